@@ -1,0 +1,88 @@
+Module getAntrag
+    ''' <summary>
+    ''' Each entry is an ArrayList holding one result row's columns in procedure order. drawAntraege
+    ''' reads indexes 0 to 5.
+    ''' </summary>
+    Dim arrayAntraege As New ArrayList
+
+    Public Sub fillAntraege()
+        Dim strSQl As String
+        ' With boolKolonneOnly or boolAntragKolonne set, globKolID is passed as a third argument.
+        If boolKolonneOnly Or boolAntragKolonne Then
+            strSQl = "EXEC Planer_GetAntraege '" & intPARClient & "','" & intShownYear & "','" & Replace(globKolID, "'", "''") & "'"
+        Else
+            strSQl = "EXEC Planer_GetAntraege '" & intPARClient & "','" & intShownYear & "'"
+        End If
+        ' Cleared before querying, so a failed query leaves the list empty. Errors are swallowed.
+        arrayAntraege.Clear()
+        Try
+            Dim Index As Integer = 0
+            Using conn_SQL = MakeNewConnection()
+                ' Opened first so GetSQLDataReader finds an open connection and does not dispose
+                ' it before the reader is used.
+                conn_SQL.Open()
+                Using datareaderSQL = GetSQLDataReader(strSQl, conn_SQL)
+                    ' A Nothing reader from GetSQLDataReader makes HasRows throw, and that ends in
+                    ' the empty Catch.
+                    If datareaderSQL.HasRows Then
+                        Do While datareaderSQL.Read
+                            Dim subArray As New ArrayList
+                            For subIndex As Int16 = 0 To datareaderSQL.FieldCount - 1
+                                subArray.Add(datareaderSQL.GetValue(subIndex))
+                            Next
+                            arrayAntraege.Add(subArray)
+                        Loop
+                    End If
+                End Using
+            End Using
+
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Public Sub drawAntraege()
+        ' Hidden while rebuilt and shown again at the end.
+        PanelAntrag.Visible = False
+        PanelAntrag.Controls.Clear()
+        Dim test As CustomListEntry2
+        For Each Antrag As ArrayList In arrayAntraege
+            ' And binds tighter than Or. Mode 0 shows every request, mode 8 only those whose
+            ' column 3 equals strPARPersNr, and other modes show none.
+            If intPARGridMode = 0 Or intPARGridMode = 8 And Antrag(3) = strPARPersNr Then
+                test = New CustomListEntry2
+                test.lblName.Text = Antrag(0)
+                test.lblCount.Text = Antrag(1)
+                test.lblDate.Text = Antrag(2)
+                test.lblName.Tag = Antrag(3)
+                test.lblDate.Tag = Antrag(4)
+                test.Tag = Antrag(5)
+                AddHandler test.lblCount.Click, AddressOf Click_Antrag
+                AddHandler test.lblDate.Click, AddressOf Click_Antrag
+                AddHandler test.lblName.Click, AddressOf Click_Antrag
+                PanelAntrag.Controls.Add(test)
+            End If
+
+        Next
+        ' 90% of BorderRight's width and 83% of its height, offset by 5% and 9%. For example, a
+        ' 200x600 border gives a 180x498 panel at (10, 54).
+        PanelAntrag.Size = New Size(BorderRight.Width * 0.9, BorderRight.Height * 0.83)
+        PanelAntrag.Location = New Point(BorderRight.Width * 0.05, BorderRight.Height * 0.09)
+        For Each Antrag As CustomListEntry2 In PanelAntrag.Controls
+            Antrag.Width = PanelAntrag.Width - 18
+            Antrag.lblName.Font = fontUnscaledStandard
+            Antrag.lblDate.Font = fontUnscaledStandard
+            Antrag.lblCount.Font = fontUnscaledStandard
+
+            ' Names wider than their label get a 60 px row, all others 40 px.
+            If TextRenderer.MeasureText(Antrag.lblName.Text, fontUnscaledStandard).Width > Antrag.lblName.Width Then
+                Antrag.Height = 60
+            Else
+                Antrag.Height = 40
+            End If
+
+        Next
+        PanelAntrag.Visible = True
+    End Sub
+
+End Module

@@ -1,0 +1,4 @@
+Partial Class Personalplaner
+    Inherits System.Windows.Forms.Form
+
+End Class

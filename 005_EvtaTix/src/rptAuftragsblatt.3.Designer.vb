@@ -1,0 +1,4 @@
+Partial Class rptAuftragsblatt
+    Inherits DevExpress.XtraReports.UI.XtraReport
+
+End Class

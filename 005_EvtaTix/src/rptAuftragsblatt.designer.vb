@@ -1,0 +1,132 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class rptAuftragsblatt
+    Inherits DevExpress.XtraReports.UI.XtraReport
+
+    'Report overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Report Designer
+    Private components As System.ComponentModel.IContainer
+
+    Friend WithEvents TopMargin As DevExpress.XtraReports.UI.TopMarginBand
+    Friend WithEvents BottomMargin As DevExpress.XtraReports.UI.BottomMarginBand
+    Friend WithEvents Detail As DevExpress.XtraReports.UI.DetailBand
+    Friend WithEvents ReportHeader As DevExpress.XtraReports.UI.ReportHeaderBand
+    Friend WithEvents PageFooter As DevExpress.XtraReports.UI.PageFooterBand
+    Friend WithEvents lblSeite As DevExpress.XtraReports.UI.XRPageInfo
+    Friend WithEvents lblDatum As DevExpress.XtraReports.UI.XRPageInfo
+    Friend WithEvents lblÜberschrift As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents Überschrift As DevExpress.XtraReports.UI.XRControlStyle
+    Friend WithEvents Standardtext As DevExpress.XtraReports.UI.XRControlStyle
+    Friend WithEvents lblErfasstVon As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblErfasstAm As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtErfasstAm As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtErfasstVon As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents GroupHeaderBand1 As DevExpress.XtraReports.UI.GroupHeaderBand
+    Friend WithEvents lblKDBestellNr As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtAuftragsdatum As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblAuftragsdatum As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents GroupFooter1 As DevExpress.XtraReports.UI.GroupFooterBand
+    Friend WithEvents txtKDBestellNr As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents DetailReport As DevExpress.XtraReports.UI.DetailReportBand
+    Friend WithEvents Detail1 As DevExpress.XtraReports.UI.DetailBand
+    Friend WithEvents lblWichtigkeit As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents DetailReport1 As DevExpress.XtraReports.UI.DetailReportBand
+    Friend WithEvents Detail2 As DevExpress.XtraReports.UI.DetailBand
+    Friend WithEvents DetailReport2 As DevExpress.XtraReports.UI.DetailReportBand
+    Friend WithEvents Detail3 As DevExpress.XtraReports.UI.DetailBand
+    Friend WithEvents DetailReport3 As DevExpress.XtraReports.UI.DetailReportBand
+    Friend WithEvents Detail4 As DevExpress.XtraReports.UI.DetailBand
+    Friend WithEvents DetailReport4 As DevExpress.XtraReports.UI.DetailReportBand
+    Friend WithEvents Detail5 As DevExpress.XtraReports.UI.DetailBand
+    Friend WithEvents DetailReport5 As DevExpress.XtraReports.UI.DetailReportBand
+    Friend WithEvents Detail6 As DevExpress.XtraReports.UI.DetailBand
+    Friend WithEvents Standardtext_blau As DevExpress.XtraReports.UI.XRControlStyle
+    Friend WithEvents Standardtext_bold_blau As DevExpress.XtraReports.UI.XRControlStyle
+    Friend WithEvents lblMWST As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtKategorie As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblKategorie As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtAuftragsart As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblAuftragsart As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents DetailReport6 As DevExpress.XtraReports.UI.DetailReportBand
+    Friend WithEvents Detail7 As DevExpress.XtraReports.UI.DetailBand
+    Friend WithEvents txtFahrzeug As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtVerantwortlicher As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtSonstiges As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtOrtsbeschreibung As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtArbeitsort As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblArbeit As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblFahrzeug As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblVerantwortlicher As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblSonstiges As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblOrtsbeschreibung As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblArbeitsort As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblPrio As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblTermin As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblTerminwunsch As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblSollkosten As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblStatus As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblKunde As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblAuftragFür As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblSachbearbeiter As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblSachkonto As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblKostenstelle As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblKostenträger As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblUnterschrift As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblErledigtAm As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents XrLine2 As DevExpress.XtraReports.UI.XRLine
+    Friend WithEvents XrLine1 As DevExpress.XtraReports.UI.XRLine
+    Friend WithEvents txtErledigtAm As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents XrSubreport1 As DevExpress.XtraReports.UI.XRSubreport
+    Friend WithEvents txtArbeit As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtTermin As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtPrio As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtTerminwunsch As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtSollkosten As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtStatus As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtKunde As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtAuftragFür As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtSachbearbeiter As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtSachkonto As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtKostenstelle As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtKostenträger As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents DetailReport7 As DevExpress.XtraReports.UI.DetailReportBand
+    Friend WithEvents Detail8 As DevExpress.XtraReports.UI.DetailBand
+    Friend WithEvents lblIstkosten As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtIstkosten As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents Überschrift_blau As DevExpress.XtraReports.UI.XRControlStyle
+    Friend WithEvents lblFußzeile As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents XrLine3 As DevExpress.XtraReports.UI.XRLine
+    Friend WithEvents Standardtext_bold As DevExpress.XtraReports.UI.XRControlStyle
+    Friend WithEvents XrLine4 As DevExpress.XtraReports.UI.XRLine
+    Friend WithEvents XrPanel1 As DevExpress.XtraReports.UI.XRPanel
+    Friend WithEvents Zwischenüberschrift_bold_blau As DevExpress.XtraReports.UI.XRControlStyle
+    Friend WithEvents txtAnsprechpartner As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblAnsprechpartner As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents XrPanel2 As DevExpress.XtraReports.UI.XRPanel
+    Friend WithEvents XrLabel19 As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents XrPanel3 As DevExpress.XtraReports.UI.XRPanel
+    Friend WithEvents XrLabel20 As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents XrPanel4 As DevExpress.XtraReports.UI.XRPanel
+    Friend WithEvents XrLabel21 As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents Standardtext_rot As DevExpress.XtraReports.UI.XRControlStyle
+    Friend WithEvents txtMWST As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblLängengrad As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtLängengrad As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents lblBreitengrad As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents txtBreitengrad As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents XrPictureBox5 As DevExpress.XtraReports.UI.XRPictureBox
+    Friend WithEvents XrPictureBox1 As DevExpress.XtraReports.UI.XRPictureBox
+    Friend WithEvents XrPictureBox2 As DevExpress.XtraReports.UI.XRPictureBox
+    Friend WithEvents XrPictureBox3 As DevExpress.XtraReports.UI.XRPictureBox
+    Friend WithEvents SqlDataSource1 As DevExpress.DataAccess.Sql.SqlDataSource
+    Friend WithEvents XrLabel1 As DevExpress.XtraReports.UI.XRLabel
+    Private lstReportBreaks As List(Of Integer)
+
+End Class

@@ -1,0 +1,4 @@
+Partial Class rptUnfallblatt
+    Inherits DevExpress.XtraReports.UI.XtraReport
+
+End Class

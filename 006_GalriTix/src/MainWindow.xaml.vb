@@ -1,0 +1,307 @@
+Imports Esri.ArcGISRuntime.UI
+Imports Esri.ArcGISRuntime
+Imports Esri.ArcGISRuntime.Symbology
+Imports MahApps.Metro.Controls
+Imports System.Data.SqlClient
+Imports System.Windows
+Imports System.Windows.Controls.Primitives
+Imports System.Windows.Threading
+
+
+<Microsoft.VisualBasic.CompilerServices.DesignerGenerated>
+Partial Public Class MainWindow
+
+    Inherits MetroWindow
+
+#Region "Variablen"
+
+    Private TimerLoading As New DispatcherTimer
+    Private TimerCheckShellParameter As New DispatcherTimer
+    Private HighestIndex As Integer
+    Public Stationierungsbezeichnung As String
+
+#End Region 'Variablen'
+
+#Region "Controls"
+
+    Friend WithEvents frmMain As Global.GalriTix.MainWindow
+    Friend WithEvents GridMain As Global.System.Windows.Controls.Grid
+    Friend WithEvents RowMessages As Global.System.Windows.Controls.RowDefinition
+    Friend WithEvents MenuMain As Global.System.Windows.Controls.Menu
+    Friend WithEvents MI_AddPoints As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_AddLines As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_AddPolygon As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_AddMultiPoints As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_AddRectangle As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_CreateAbschnittPoint As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_CreateAbschnittPolyline As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_CreateAbschnittPolygon As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_MessenStrecke As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_MessenFläche As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_Auswählen As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_Import As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_Export As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_Fahrzeugortung As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_Grundkarten As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_2D As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_3D As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_Offline As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_WMS As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_AddWMS As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_Systeminfo As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents MI_Close As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents SP_InfoMain As Global.System.Windows.Controls.StackPanel
+    Friend WithEvents brdAdminMode As Global.System.Windows.Controls.Border
+    Friend WithEvents btnPageSettings As Global.System.Windows.Controls.Button
+    Friend WithEvents MenuClient As Global.System.Windows.Controls.Menu
+    Friend WithEvents MainMenuMandant As Global.System.Windows.Controls.MenuItem
+    Friend WithEvents brdMain As Global.System.Windows.Controls.Border
+    Friend WithEvents Frame_MainWindow As Global.System.Windows.Controls.Frame
+    Friend WithEvents FlyoutMenuLeftMini As Global.MahApps.Metro.Controls.Flyout
+    Friend WithEvents StackPanelMini As Global.System.Windows.Controls.StackPanel
+    Friend WithEvents Bad_Badge_Einsatzdarstellung As Global.MahApps.Metro.Controls.Badged
+    Friend WithEvents FlyoutKarteninfos As Global.MahApps.Metro.Controls.Flyout
+    Friend WithEvents btnCloseFlyoutPoiInfo As Global.System.Windows.Controls.Button
+    Friend WithEvents txtSearchPOIs As Global.System.Windows.Controls.TextBox
+    Friend WithEvents TV_Karteninfos As Global.System.Windows.Controls.TreeView
+    Friend WithEvents FlyoutPoiInfo As Global.MahApps.Metro.Controls.Flyout
+    Friend WithEvents SV_PoiInfo As Global.System.Windows.Controls.ScrollViewer
+    Friend WithEvents SP_PoiInfo As Global.System.Windows.Controls.StackPanel
+    Friend WithEvents SP_ChartStatistik As Global.System.Windows.Controls.StackPanel
+    Friend WithEvents btnBack As Global.System.Windows.Controls.Button
+    Friend WithEvents TabControl_Statistik As Global.MahApps.Metro.Controls.MetroAnimatedTabControl
+    Friend WithEvents Tab_TelematikStunden As Global.MahApps.Metro.Controls.MetroTabItem
+    Friend WithEvents Frame_StatisticSTD As Global.System.Windows.Controls.Frame
+    Friend WithEvents Tab_TelematikKilometer As Global.MahApps.Metro.Controls.MetroTabItem
+    Friend WithEvents Frame_StatisticKm As Global.System.Windows.Controls.Frame
+    Friend WithEvents btnNext As Global.System.Windows.Controls.Button
+    Friend WithEvents btnEditPOI As Global.System.Windows.Controls.Button
+    Friend WithEvents btnMedia As Global.System.Windows.Controls.Button
+    Friend WithEvents BadgeMedia As Global.MahApps.Metro.Controls.Badged
+    Friend WithEvents brdLoadTracking As Global.System.Windows.Controls.Border
+    Friend WithEvents TeBloLoadTracking As Global.System.Windows.Controls.TextBlock
+    Friend WithEvents FlyoutTracking As Global.MahApps.Metro.Controls.Flyout
+    Friend WithEvents btnCloseFlyoutTracking As Global.System.Windows.Controls.Button
+    Friend WithEvents cboTracking As Global.System.Windows.Controls.ComboBox
+    Friend WithEvents SP_Tracking As Global.System.Windows.Controls.StackPanel
+    Friend WithEvents SP_TrackingButtons As Global.System.Windows.Controls.StackPanel
+    Friend WithEvents brdRefreshTracking As Global.System.Windows.Controls.Border
+    Friend WithEvents btnRefreshTracking As Global.System.Windows.Controls.Button
+    Friend WithEvents brdStopTracking As Global.System.Windows.Controls.Border
+    Friend WithEvents btnStopTracking As Global.System.Windows.Controls.Button
+    Friend WithEvents chkAutoRefresh As Global.System.Windows.Controls.CheckBox
+    Friend WithEvents FlyoutLegende As Global.MahApps.Metro.Controls.Flyout
+    Friend WithEvents TeBloLegende As Global.System.Windows.Controls.TextBlock
+    Friend WithEvents SV_Legende As Global.System.Windows.Controls.ScrollViewer
+    Friend WithEvents SP_Legende As Global.System.Windows.Controls.StackPanel
+    Friend WithEvents FlyoutTrackingLegende As Global.MahApps.Metro.Controls.Flyout
+    Friend WithEvents TeBloTrackingLegende As Global.System.Windows.Controls.TextBlock
+    Friend WithEvents SV_TrackingLegende As Global.System.Windows.Controls.ScrollViewer
+    Friend WithEvents SP_TrackingLegende As Global.System.Windows.Controls.StackPanel
+    Friend WithEvents FlyoutDrive As Global.MahApps.Metro.Controls.Flyout
+    Friend WithEvents TeBlo_Akt As Global.System.Windows.Controls.TextBlock
+    Friend WithEvents TeBlo_Von As Global.System.Windows.Controls.TextBlock
+    Friend WithEvents Slider_Drive As Global.System.Windows.Controls.Slider
+    Friend WithEvents TeBlo_Bis As Global.System.Windows.Controls.TextBlock
+    Friend WithEvents Follow_Drive As Global.System.Windows.Controls.Button
+    Friend WithEvents LeftEnd_Drive As Global.System.Windows.Controls.Button
+    Friend WithEvents Left_Drive As Global.System.Windows.Controls.Primitives.RepeatButton
+    Friend WithEvents Start_Drive As Global.System.Windows.Controls.Button
+    Friend WithEvents Right_Drive As Global.System.Windows.Controls.Primitives.RepeatButton
+    Friend WithEvents RightEnd_Drive As Global.System.Windows.Controls.Button
+    Friend WithEvents Speed_Drive As Global.System.Windows.Controls.Button
+    Friend WithEvents FlyoutTrackingDrive As Global.MahApps.Metro.Controls.Flyout
+    Friend WithEvents TeBlo_TrackingAkt As Global.System.Windows.Controls.TextBlock
+    Friend WithEvents TeBlo_TrackingVon As Global.System.Windows.Controls.TextBlock
+    Friend WithEvents Slider_TrackingDrive As Global.System.Windows.Controls.Slider
+    Friend WithEvents TeBlo_TrackingBis As Global.System.Windows.Controls.TextBlock
+    Friend WithEvents LeftEnd_TrackingDrive As Global.System.Windows.Controls.Button
+    Friend WithEvents Left_TrackingDrive As Global.System.Windows.Controls.Primitives.RepeatButton
+    Friend WithEvents Start_TrackingDrive As Global.System.Windows.Controls.Button
+    Friend WithEvents Right_TrackingDrive As Global.System.Windows.Controls.Primitives.RepeatButton
+    Friend WithEvents RightEnd_TrackingDrive As Global.System.Windows.Controls.Button
+    Friend WithEvents FlyoutFlightMode As Global.MahApps.Metro.Controls.Flyout
+    Friend WithEvents Kmh_Plus As Global.System.Windows.Controls.Primitives.RepeatButton
+    Friend WithEvents Kmh_Minus As Global.System.Windows.Controls.Primitives.RepeatButton
+    Friend WithEvents Grid_Loading As Global.System.Windows.Controls.Grid
+    Friend WithEvents brdLogo As Global.System.Windows.Controls.Border
+    Friend WithEvents TB_Firma As Global.System.Windows.Controls.TextBlock
+    Friend WithEvents TB_Modul_1 As Global.System.Windows.Controls.TextBlock
+    Friend WithEvents TB_Modul_2 As Global.System.Windows.Controls.TextBlock
+    Friend WithEvents ProgressbarLoading As Global.MahApps.Metro.Controls.MetroProgressBar
+    Friend WithEvents brdShowMedia As Global.System.Windows.Controls.Border
+    Friend WithEvents WPMedia As Global.System.Windows.Controls.WrapPanel
+    Friend WithEvents btnClose_Media As Global.System.Windows.Controls.Button
+    Friend WithEvents brdChildForm As Global.System.Windows.Controls.Border
+    Friend WithEvents frChildFrame As Global.System.Windows.Controls.Frame
+    Friend WithEvents brdLockScreen As Global.System.Windows.Controls.Border
+    Friend WithEvents BrdCenterSmall As Global.System.Windows.Controls.Border
+    Friend WithEvents Frame_CenterSmall As Global.System.Windows.Controls.Frame
+
+    Private _contentLoaded As Boolean
+
+#End Region 'Controls'
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+#Region "MapScale"
+
+    ''' <summary>
+    ''' Keeps the scale and center of the 2D view when the base map changes. The values are read
+    ''' from the current viewpoint and set again on the new map.
+    ''' </summary>
+    Private Sub SetMapScales()
+
+        Member_Page_Gmap.brdFlight.Visibility = Visibility.Collapsed
+        Dim dblScale As Double
+        ' A CenterAndScale viewpoint gives a center point as TargetGeometry and the scale
+        ' denominator as TargetScale, so 25000 means 1:25,000. Both are read before SearchMap
+        ' runs, so they describe the map being left.
+        dblScale = Member_Page_Gmap.myMapView.GetCurrentViewpoint(Esri.ArcGISRuntime.Mapping.ViewpointType.CenterAndScale).TargetScale
+
+        Dim MyExtend As Geometry.Geometry
+
+        MyExtend = Member_Page_Gmap.myMapView.GetCurrentViewpoint(Esri.ArcGISRuntime.Mapping.ViewpointType.CenterAndScale).TargetGeometry
+
+
+        ' Appending "" turns Nothing into "", so when no base map is active the length is 0 and
+        ' nothing changes.
+        If Len(strActBasemap & "") > 0 Then
+
+            If Not strActBasemap = "OpenStreetMap" Then
+
+                ' A name with the "3D_" prefix means the 3D view is active. In that case the scale
+                ' and center are not carried over. The OpenStreetMap option is checked and the 2D
+                ' view is shown again.
+                If Left(strActBasemap, 3) = "3D_" Then
+                    '3D-Karte ist offen!
+                    RBOpenMap.IsChecked = True
+                    Member_Page_Gmap.MySceneView.Visibility = Visibility.Collapsed
+                    Member_Page_Gmap.myMapView.Visibility = Visibility.Visible
+                Else
+                    SearchMap(strActBasemap)
+                    ' The scale and center are restored only when the new base map is 2D. A 3D map
+                    ' uses the scene view, not myMapView.
+                    If Not bool3D Then
+
+                        ' Both calls start without being awaited: first the scale, then the center
+                        ' point.
+                        Member_Page_Gmap.myMapView.SetViewpointScaleAsync(dblScale)
+                        Member_Page_Gmap.myMapView.SetViewpointCenterAsync(MyExtend)
+                    End If
+                End If
+
+            Else
+                ' For OpenStreetMap only the views are switched. SearchMap is not called and the
+                ' viewpoint is not set.
+                Member_Page_Gmap.MySceneView.Visibility = Visibility.Collapsed
+                Member_Page_Gmap.myMapView.Visibility = Visibility.Visible
+            End If
+        End If
+    End Sub
+
+#End Region 'MapScale'
+
+#Region "Timer"
+
+
+
+
+    ''' <summary>
+    ''' Looks for an update request that another program writes to tblGISShellParameter. If one is
+    ''' found, the map information is reloaded and the request is removed.
+    ''' </summary>
+    Public Sub Timer_CheckShellParameter()
+        Dim mySQL As String
+        Dim myReader As SqlDataReader
+
+        ' While the shared connection is closed, nothing is queried, and any request waits for a
+        ' later call.
+        If Not conn_SQL.State.ToString.ToLower = "closed" Then
+
+            ' A request is a row with Parameter 'GalriTix_Update' for the current user and the
+            ' active client. Only whether such a row exists is checked.
+            mySQL = "Select tblGISShellParameter.[Values], tblGISShellParameter.Timestamp
+        From tblGISShellParameter
+        WHERE (((tblGISShellParameter.Parameter)='GalriTix_Update') AND ((tblGISShellParameter.[User])=@User) AND ((tblGISShellParameter.ClientID)=@ClientID))"
+
+            Dim myCommand As New SqlCommand(mySQL, conn_SQL)
+            ' Environment.UserName is the Windows login name, so only instances running under the
+            ' same login pick up the request.
+            myCommand.Parameters.AddWithValue("@User", Environment.UserName)
+            myCommand.Parameters.AddWithValue("@ClientID", lngActClientID)
+            myReader = myCommand.ExecuteReader()
+            If myReader.HasRows Then
+
+                ' The poll timer is stopped during the reload and started again only after the
+                ' request rows are deleted.
+                TimerCheckShellParameter.Stop()
+                boolUpdateParameter = True
+                CloseFlyouts()
+                FlyoutDrive.IsOpen = False
+
+                FlyoutPoiInfo.IsOpen = False
+
+                ' The cached telematics info, the overlays and the checked map infos are emptied
+                ' on both the 2D and the 3D view, so LoadKarteninfos starts from an empty state.
+                DicTeleInfo.Clear()
+                lstActOverlay.Clear()
+                lstCheckedKarteninfos.Clear()
+                Member_Page_Gmap.myMapView.GraphicsOverlays.Clear()
+                Member_Page_Gmap.MySceneView.GraphicsOverlays.Clear()
+
+                ' IsBackground lets the process exit even if this thread is still running.
+                Dim FillStartParameter As New Threading.Thread(AddressOf Thread_FillStartParameter)
+                FillStartParameter.IsBackground = True
+                FillStartParameter.Start()
+
+                ' This blocks the UI thread until Thread_FillStartParameter has finished, so
+                ' LoadKarteninfos only runs after it. No other dispatcher work runs while waiting.
+                Do Until Not FillStartParameter.IsAlive
+                    'nix
+                Loop
+
+                LoadKarteninfos()
+
+                If (IsNothing(ThreadLoadPOIs)) Then
+
+                End If
+
+                ' Deleting every matching row consumes the request. If the rows stayed, the next
+                ' poll would find them and reload again.
+                mySQL = "DELETE FROM tblGISShellParameter
+            WHERE Parameter = 'GalriTix_Update' AND [User] = @User AND ClientID = @ClientID"
+
+                Dim myCommand2 As New SqlCommand(mySQL, conn_SQL)
+                myCommand2.Parameters.AddWithValue("@User", Environment.UserName)
+                myCommand2.Parameters.AddWithValue("@ClientID", lngActClientID)
+                myCommand2.ExecuteNonQuery()
+
+                ' A minimized window is brought back maximized, not to its earlier size, so the
+                ' reloaded map can be seen.
+                If Me.WindowState = WindowState.Minimized Then
+                    Me.WindowState = WindowState.Maximized
+                End If
+
+                ' Setting Topmost on and then off again raises the window above the others without
+                ' keeping it pinned on top.
+                Me.Topmost = True
+                Me.Topmost = False
+
+
+                TimerCheckShellParameter.Start()
+
+
+
+            End If
+            myReader.Close()
+        End If
+
+    End Sub
+
+
+#End Region 'Timer'
+
+End Class

@@ -1,0 +1,4 @@
+Partial Public Class MainPage_FahrzeugeUndGeraete
+    Inherits System.Windows.Controls.Page
+
+End Class

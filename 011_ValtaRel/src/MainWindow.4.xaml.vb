@@ -1,0 +1,4 @@
+Partial Public Class MainWindow
+    Inherits MahApps.Metro.Controls.MetroWindow
+
+End Class

@@ -1,0 +1,5 @@
+Imports MahApps.Metro
+
+Partial Public Class SubPage_ExportERechnung
+
+End Class

@@ -1,0 +1,4 @@
+Partial Public Class SubPage_Leistungsbereiche_Besonderheiten
+    Inherits System.Windows.Controls.Page
+
+End Class

@@ -1,0 +1,2 @@
+Partial Public Class SubPage_Prueftermine_Calendar
+End Class

@@ -1,0 +1,2 @@
+Partial Public Class SubPage_FahrzeugeUndGeraete_Preisermittlung
+End Class
