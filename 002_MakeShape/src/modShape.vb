@@ -50,6 +50,9 @@ Module modShape
 
 
         aryHeaderData = Nothing
+        ' X, Y and the GPS string are found by their header names: GalriTix writes them in columns 3/4/5,
+        ' ValtaRel in 0/1/2 (map POIs, Kataster) or after the order columns (Aufträge).
+        Dim lngX As Integer = Array.IndexOf(strAryHead, "dblx"), lngY As Integer = Array.IndexOf(strAryHead, "dbly"), lngGPS As Integer = Array.IndexOf(strAryHead, "gpsstring")
 
         'Wenn zb.2.Koord fehlt kein PUnkt?
 
@@ -59,10 +62,10 @@ Module modShape
             'Header schreiben
             If Len(aryHeaderData(0)) > 0 Then
                 'Feststellen ob Punkte oder Streckendaten aufgenommen wurden
-                If Len(aryHeaderData(3)) > 1 And Len(aryHeaderData(4)) > 1 Then blnWertpunkt = True
+                If Len(aryHeaderData(lngX)) > 1 And Len(aryHeaderData(lngY)) > 1 Then blnWertpunkt = True
                 ' Any single record sets a flag for the whole export. A record with a non-empty
-                ' column 0 must have at least six columns.
-                If Len(aryHeaderData(5)) > 1 Then blnStreckenklassifizierung = True
+                ' column 0 must reach the X, Y and GPS columns.
+                If Len(aryHeaderData(lngGPS)) > 1 Then blnStreckenklassifizierung = True
             End If
         Next
 
@@ -150,18 +153,18 @@ Module modShape
                     'Punkte in Existierenden Daten am Feldbeginn bestimmen
                     Dim ObjShape As Shape = New Shape
                     If blnWertpunkt Then
-                        If Len(aryHeaderData(3)) <= 1 Or Len(aryHeaderData(4)) <= 1 Then Continue For
+                        If Len(aryHeaderData(lngX)) <= 1 Or Len(aryHeaderData(lngY)) <= 1 Then Continue For
                         'PointString Bestimmen "Typ|dblX|dblY"
-                        strFOK = Replace(aryHeaderData(4) & "|" & aryHeaderData(3) & "|", ".", ",")
+                        strFOK = Replace(aryHeaderData(lngY) & "|" & aryHeaderData(lngX) & "|", ".", ",")
                         'Punktestring, wenn Punkt, Form oder Linie
                         strFOK = "1;" & strFOK
                         blnPolyline = True
                     ElseIf blnStreckenklassifizierung Then
-                        If Len(aryHeaderData(5)) > 1 Then
+                        If Len(aryHeaderData(lngGPS)) > 1 Then
                             ' Commas and spaces both become separators, e.g. "8.1,47.2 8.2,47.3"
                             ' gives "3;0;8.1|47.2|8.2|47.3". Decimal points stay as they are here,
                             ' unlike in the point branch.
-                            strFOK = "3;0;" & aryHeaderData(5)
+                            strFOK = "3;0;" & aryHeaderData(lngGPS)
                             strFOK = Replace(strFOK, ",", "|")
                             strFOK = Replace(strFOK, " ", "|")
                             blnPolyline = True
@@ -335,5 +338,6 @@ Module modShape
                 End If
             End If
         Next
+        Return True
     End Function
 End Module
