@@ -1127,6 +1127,11 @@ Public Class Functions
 
     End Function
 
+    ' Alter Name (dinob) von GetCynerenObjectID
+    Public Shared Function GetDinobObjectID(ByVal ObjectID As Long, SQLConn As SqlConnection) As Long
+        Return GetCynerenObjectID(ObjectID, SQLConn)
+    End Function
+
     'Gibt den String direkt zurück mit Tauschenden Punkten
     Public Shared Function GetThousandsPoints(Value As Double, Optional ZweiStellig As Boolean = False) As Object
 

@@ -685,6 +685,15 @@ Public Class SQL
         Return drSQL
     End Function
 
+    ' Returns an open reader. A connection opened here is closed when the reader is closed.
+    Public Shared Function ExecuteSQLReader(ByVal strSQL As String, ByVal CmdType As CommandType, ByVal Conn_SQL As SqlClient.SqlConnection) As SqlClient.SqlDataReader
+        Dim weOpened As Boolean = (Conn_SQL.State = ConnectionState.Closed)
+        If weOpened Then Conn_SQL.Open()
+        Using SQLCmd As New SqlClient.SqlCommand(strSQL, Conn_SQL) With {.CommandType = CmdType}
+            Return SQLCmd.ExecuteReader(If(weOpened, CommandBehavior.CloseConnection, CommandBehavior.Default))
+        End Using
+    End Function
+
     Public Shared Function CheckDatabase(
     ByVal IsSQLServerConnected As Boolean,
     ByVal Database As String,

@@ -1,7 +1,8 @@
 Imports System.IO
 
 Public Class clsModuleUpdater
-    Public Sub CopyUpdateModule(Backend As String, Frontend As String)
+    Public Function CopyUpdateModule(Backend As String, Frontend As String) As Boolean
+        Dim success As Boolean = True
         Dim folderModulPath As String = Path.Combine(Backend, "FE", "Module")
 
         For Each folder As String In Directory.GetDirectories(folderModulPath)
@@ -11,13 +12,13 @@ Public Class clsModuleUpdater
             End If
 
             If "[EvtaTix][ZalneLix]".Contains(folderName) Then
-                RobocopyTransfer(folder, Path.Combine(Frontend, "Module", folderName),
-                                 "/MIR /MT:8 /R:2 /W:2")
+                If Not RobocopyTransfer(folder, Path.Combine(Frontend, "Module", folderName),
+                                 "/MIR /MT:8 /R:2 /W:2") Then success = False
             End If
 
         Next
-
-    End Sub
+        Return success
+    End Function
     Private Function RobocopyTransfer(sourcePath As String, destinationPath As String, options As String) As Boolean
         Dim process As New Process()
         Try
@@ -39,8 +40,8 @@ Public Class clsModuleUpdater
                 Debug.WriteLine($"Command: robocopy ""{sourcePath}"" ""{destinationPath}"" {options}")
             End If
 
-            ' Return True if successful, False otherwise
-            Return exitCode <= 1
+            ' Return True if successful (robocopy codes below 8), False otherwise
+            Return exitCode < 8
         Catch ex As Exception
             ' Log any exceptions that occur
             Debug.WriteLine($"Exception in RobocopyTransfer: {ex.Message}")

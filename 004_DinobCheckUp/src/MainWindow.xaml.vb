@@ -135,7 +135,7 @@ Ende:
 
     Private Function GetCurrentClockSpeed() As UInteger
         Try
-            Dim i As UInteger = Convert.ToUInt32(Registry.LocalMachine.OpenSubKey("HARDWARE\DESCRIPTION\System\CentralProcessor\0").GetValue("~MHz", 0))
+            Dim i As UInteger = System.Convert.ToUInt32(Registry.LocalMachine.OpenSubKey("HARDWARE\DESCRIPTION\System\CentralProcessor\0").GetValue("~MHz", 0))
 
             Return i
         Catch ex As Exception
@@ -520,7 +520,7 @@ Ende:
             mailClient.Send(mailMessage)
             mailClient.Dispose()
 
-            Threading.Thread.Sleep(500)
+            System.Threading.Thread.Sleep(500)
 
             MsgBox("Testmail wurde von " & absender & " an " & firstEmpfaenger & " verschickt.", MsgBoxStyle.OkOnly, "Testmail")
         Catch ex As Exception
