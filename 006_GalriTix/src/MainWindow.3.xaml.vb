@@ -187,7 +187,7 @@ Partial Public Class MainWindow
 
                 Dim TmpTextBlock As New TextBlock
                 TmpTextBlock.Text = StartDate.ToShortTimeString & " - " & EndDate.ToShortTimeString & " Uhr"
-                TmpTextBlock.Foreground = dinob.Base.Colors.Default_Gray
+                TmpTextBlock.Foreground = cyneren.base.Colors.Default_Gray
                 TmpTextBlock.Margin = New Windows.Thickness(39, 0, 0, 5)
                 TmpTextBlock.FontSize = 10
                 SP_Tracking.Children.Add(TmpTextBlock)

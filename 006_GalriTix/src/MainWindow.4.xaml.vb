@@ -167,7 +167,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub Right_TrackingDrive_Click(sender As Object, e As RoutedEventArgs)
-        If CLng(Member_MainWindows.Slider_TrackingDrive.Value) + 1 < Member_MainWindows.Slider_TrackingDrive.MaxHeight Then
+        If CLng(Member_MainWindows.Slider_TrackingDrive.Value) + 1 < Member_MainWindows.Slider_TrackingDrive.Maximum Then
             Member_MainWindows.Slider_TrackingDrive.Value = CLng(Member_MainWindows.Slider_TrackingDrive.Value) + 1
         Else
             Member_MainWindows.Slider_TrackingDrive.Value = Member_MainWindows.Slider_TrackingDrive.Maximum

@@ -78,7 +78,7 @@ Partial Public Class MainWindow
                     ' Measuring uses the sketch editor like drawing, and this flag sends the
                     ' finished geometry to measurement instead of feature creation.
                     bool_Measurement = True
-                    Dim otmpsymbol As SimpleLineSymbol = New SimpleLineSymbol(SimpleLineSymbolStyle.Dot, Drawing.Color.Red, 3)
+                    Dim otmpsymbol As SimpleLineSymbol = New SimpleLineSymbol(SimpleLineSymbolStyle.Dot, System.Drawing.Color.Red, 3)
                     creationMode = SketchCreationMode.Polyline
                     ' Measured lines do not need to offer vertices, unlike drawn features, which
                     ' keep the default of True.

@@ -97,7 +97,7 @@ Partial Public Class MainWindow
                     .AnimateHide = False,
                     .AnimateShow = False
                 }
-            Await ShowMessageAsync(System.Windows.Application.Current.MainWindow, "Verbindung nicht möglich", "Keine Verbindung zum angegebenen SQL-Server möglich (" & strServer & ").", MessageDialogStyle.Affirmative, settings)
+            Await DialogManager.ShowMessageAsync(System.Windows.Application.Current.MainWindow, "Verbindung nicht möglich", "Keine Verbindung zum angegebenen SQL-Server möglich (" & strServer & ").", MessageDialogStyle.Affirmative, settings)
             CloseApplication()
             Exit Sub
         End If
@@ -196,7 +196,7 @@ Partial Public Class MainWindow
         settings.AnimateShow = False
         boolClosed = False
 
-        Dim result = Await ShowMessageAsync(Me, "GalriTix beenden", "Möchten Sie GalriTix jetzt beenden?", MessageDialogStyle.AffirmativeAndNegative, settings)
+        Dim result = Await DialogManager.ShowMessageAsync(Me, "GalriTix beenden", "Möchten Sie GalriTix jetzt beenden?", MessageDialogStyle.AffirmativeAndNegative, settings)
 
         If result = MessageDialogResult.Affirmative Then
             CloseApplication()
@@ -210,7 +210,7 @@ Partial Public Class MainWindow
 
         FlyoutMenuLeftMini.Width = 60
         ProgressbarLoading.Value = 10
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
         SetMapScales()
 
         FillTeleEinsatzTypColors()
@@ -222,15 +222,15 @@ Partial Public Class MainWindow
 
         ' DoEvents keeps the UI responsive while the start-parameter thread runs.
         While ThreadStartParameter.IsAlive
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
         End While
 
         ProgressbarLoading.Value = 50
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         LoadKarteninfos()
         ProgressbarLoading.Value = 60
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         If Not IsNothing(ThreadLoadPOIs) Then
             ' This loop waits for the POI thread on the UI thread without pumping messages, so the
@@ -245,10 +245,10 @@ Partial Public Class MainWindow
         ThreadFlushMemory.IsBackground = True
         ThreadFlushMemory.Start()
         ProgressbarLoading.Value = 96
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         If boolAutoGenerateScreenshot = False Then
-            AddHandler TimerCheckShellParameter.Tick, AddressOf Me.TimerTickShellParameter
+            AddHandler TimerCheckShellParameter.Tick, AddressOf Me.Timer_CheckShellParameter
             TimerCheckShellParameter.Interval = New TimeSpan(0, 0, 0, 2)
 
             TimerCheckShellParameter.Start()
@@ -292,7 +292,7 @@ Partial Public Class MainWindow
         e.Cancel = True
 
 
-        Dim result = Await ShowMessageAsync(Me, "GalriTix beenden", "Möchten Sie GalriTix jetzt beenden?", MessageDialogStyle.AffirmativeAndNegative, settings)
+        Dim result = Await DialogManager.ShowMessageAsync(Me, "GalriTix beenden", "Möchten Sie GalriTix jetzt beenden?", MessageDialogStyle.AffirmativeAndNegative, settings)
 
         If result = MessageDialogResult.Affirmative Then
             CloseApplication()

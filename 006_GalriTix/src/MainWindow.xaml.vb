@@ -8,7 +8,6 @@ Imports System.Windows.Controls.Primitives
 Imports System.Windows.Threading
 
 
-<Microsoft.VisualBasic.CompilerServices.DesignerGenerated>
 Partial Public Class MainWindow
 
     Inherits MetroWindow
@@ -21,126 +20,6 @@ Partial Public Class MainWindow
     Public Stationierungsbezeichnung As String
 
 #End Region 'Variablen'
-
-#Region "Controls"
-
-    Friend WithEvents frmMain As Global.GalriTix.MainWindow
-    Friend WithEvents GridMain As Global.System.Windows.Controls.Grid
-    Friend WithEvents RowMessages As Global.System.Windows.Controls.RowDefinition
-    Friend WithEvents MenuMain As Global.System.Windows.Controls.Menu
-    Friend WithEvents MI_AddPoints As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_AddLines As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_AddPolygon As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_AddMultiPoints As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_AddRectangle As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_CreateAbschnittPoint As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_CreateAbschnittPolyline As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_CreateAbschnittPolygon As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_MessenStrecke As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_MessenFläche As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_Auswählen As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_Import As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_Export As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_Fahrzeugortung As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_Grundkarten As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_2D As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_3D As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_Offline As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_WMS As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_AddWMS As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_Systeminfo As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_Close As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents SP_InfoMain As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents brdAdminMode As Global.System.Windows.Controls.Border
-    Friend WithEvents btnPageSettings As Global.System.Windows.Controls.Button
-    Friend WithEvents MenuClient As Global.System.Windows.Controls.Menu
-    Friend WithEvents MainMenuMandant As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents brdMain As Global.System.Windows.Controls.Border
-    Friend WithEvents Frame_MainWindow As Global.System.Windows.Controls.Frame
-    Friend WithEvents FlyoutMenuLeftMini As Global.MahApps.Metro.Controls.Flyout
-    Friend WithEvents StackPanelMini As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents Bad_Badge_Einsatzdarstellung As Global.MahApps.Metro.Controls.Badged
-    Friend WithEvents FlyoutKarteninfos As Global.MahApps.Metro.Controls.Flyout
-    Friend WithEvents btnCloseFlyoutPoiInfo As Global.System.Windows.Controls.Button
-    Friend WithEvents txtSearchPOIs As Global.System.Windows.Controls.TextBox
-    Friend WithEvents TV_Karteninfos As Global.System.Windows.Controls.TreeView
-    Friend WithEvents FlyoutPoiInfo As Global.MahApps.Metro.Controls.Flyout
-    Friend WithEvents SV_PoiInfo As Global.System.Windows.Controls.ScrollViewer
-    Friend WithEvents SP_PoiInfo As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents SP_ChartStatistik As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents btnBack As Global.System.Windows.Controls.Button
-    Friend WithEvents TabControl_Statistik As Global.MahApps.Metro.Controls.MetroAnimatedTabControl
-    Friend WithEvents Tab_TelematikStunden As Global.MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents Frame_StatisticSTD As Global.System.Windows.Controls.Frame
-    Friend WithEvents Tab_TelematikKilometer As Global.MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents Frame_StatisticKm As Global.System.Windows.Controls.Frame
-    Friend WithEvents btnNext As Global.System.Windows.Controls.Button
-    Friend WithEvents btnEditPOI As Global.System.Windows.Controls.Button
-    Friend WithEvents btnMedia As Global.System.Windows.Controls.Button
-    Friend WithEvents BadgeMedia As Global.MahApps.Metro.Controls.Badged
-    Friend WithEvents brdLoadTracking As Global.System.Windows.Controls.Border
-    Friend WithEvents TeBloLoadTracking As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents FlyoutTracking As Global.MahApps.Metro.Controls.Flyout
-    Friend WithEvents btnCloseFlyoutTracking As Global.System.Windows.Controls.Button
-    Friend WithEvents cboTracking As Global.System.Windows.Controls.ComboBox
-    Friend WithEvents SP_Tracking As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents SP_TrackingButtons As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents brdRefreshTracking As Global.System.Windows.Controls.Border
-    Friend WithEvents btnRefreshTracking As Global.System.Windows.Controls.Button
-    Friend WithEvents brdStopTracking As Global.System.Windows.Controls.Border
-    Friend WithEvents btnStopTracking As Global.System.Windows.Controls.Button
-    Friend WithEvents chkAutoRefresh As Global.System.Windows.Controls.CheckBox
-    Friend WithEvents FlyoutLegende As Global.MahApps.Metro.Controls.Flyout
-    Friend WithEvents TeBloLegende As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents SV_Legende As Global.System.Windows.Controls.ScrollViewer
-    Friend WithEvents SP_Legende As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents FlyoutTrackingLegende As Global.MahApps.Metro.Controls.Flyout
-    Friend WithEvents TeBloTrackingLegende As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents SV_TrackingLegende As Global.System.Windows.Controls.ScrollViewer
-    Friend WithEvents SP_TrackingLegende As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents FlyoutDrive As Global.MahApps.Metro.Controls.Flyout
-    Friend WithEvents TeBlo_Akt As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TeBlo_Von As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents Slider_Drive As Global.System.Windows.Controls.Slider
-    Friend WithEvents TeBlo_Bis As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents Follow_Drive As Global.System.Windows.Controls.Button
-    Friend WithEvents LeftEnd_Drive As Global.System.Windows.Controls.Button
-    Friend WithEvents Left_Drive As Global.System.Windows.Controls.Primitives.RepeatButton
-    Friend WithEvents Start_Drive As Global.System.Windows.Controls.Button
-    Friend WithEvents Right_Drive As Global.System.Windows.Controls.Primitives.RepeatButton
-    Friend WithEvents RightEnd_Drive As Global.System.Windows.Controls.Button
-    Friend WithEvents Speed_Drive As Global.System.Windows.Controls.Button
-    Friend WithEvents FlyoutTrackingDrive As Global.MahApps.Metro.Controls.Flyout
-    Friend WithEvents TeBlo_TrackingAkt As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TeBlo_TrackingVon As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents Slider_TrackingDrive As Global.System.Windows.Controls.Slider
-    Friend WithEvents TeBlo_TrackingBis As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents LeftEnd_TrackingDrive As Global.System.Windows.Controls.Button
-    Friend WithEvents Left_TrackingDrive As Global.System.Windows.Controls.Primitives.RepeatButton
-    Friend WithEvents Start_TrackingDrive As Global.System.Windows.Controls.Button
-    Friend WithEvents Right_TrackingDrive As Global.System.Windows.Controls.Primitives.RepeatButton
-    Friend WithEvents RightEnd_TrackingDrive As Global.System.Windows.Controls.Button
-    Friend WithEvents FlyoutFlightMode As Global.MahApps.Metro.Controls.Flyout
-    Friend WithEvents Kmh_Plus As Global.System.Windows.Controls.Primitives.RepeatButton
-    Friend WithEvents Kmh_Minus As Global.System.Windows.Controls.Primitives.RepeatButton
-    Friend WithEvents Grid_Loading As Global.System.Windows.Controls.Grid
-    Friend WithEvents brdLogo As Global.System.Windows.Controls.Border
-    Friend WithEvents TB_Firma As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TB_Modul_1 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TB_Modul_2 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents ProgressbarLoading As Global.MahApps.Metro.Controls.MetroProgressBar
-    Friend WithEvents brdShowMedia As Global.System.Windows.Controls.Border
-    Friend WithEvents WPMedia As Global.System.Windows.Controls.WrapPanel
-    Friend WithEvents btnClose_Media As Global.System.Windows.Controls.Button
-    Friend WithEvents brdChildForm As Global.System.Windows.Controls.Border
-    Friend WithEvents frChildFrame As Global.System.Windows.Controls.Frame
-    Friend WithEvents brdLockScreen As Global.System.Windows.Controls.Border
-    Friend WithEvents BrdCenterSmall As Global.System.Windows.Controls.Border
-    Friend WithEvents Frame_CenterSmall As Global.System.Windows.Controls.Frame
-
-    Private _contentLoaded As Boolean
-
-#End Region 'Controls'
 
     Public Sub New()
         InitializeComponent()
@@ -175,7 +54,7 @@ Partial Public Class MainWindow
                 ' A name with the "3D_" prefix means the 3D view is active. In that case the scale
                 ' and center are not carried over. The OpenStreetMap option is checked and the 2D
                 ' view is shown again.
-                If Left(strActBasemap, 3) = "3D_" Then
+                If Strings.Left(strActBasemap, 3) = "3D_" Then
                     '3D-Karte ist offen!
                     RBOpenMap.IsChecked = True
                     Member_Page_Gmap.MySceneView.Visibility = Visibility.Collapsed
@@ -253,7 +132,7 @@ Partial Public Class MainWindow
                 Member_Page_Gmap.MySceneView.GraphicsOverlays.Clear()
 
                 ' IsBackground lets the process exit even if this thread is still running.
-                Dim FillStartParameter As New Threading.Thread(AddressOf Thread_FillStartParameter)
+                Dim FillStartParameter As New System.Threading.Thread(AddressOf Thread_FillStartParameter)
                 FillStartParameter.IsBackground = True
                 FillStartParameter.Start()
 

@@ -1,4 +1,3 @@
-Imports GalriTix.MainWindow
 Imports System.Threading
 Imports System.Windows
 Imports System.Windows.Media.Imaging
@@ -270,7 +269,7 @@ Partial Module ModFunctions
 
         ' Each call starts its own worker. ThreadLoadPOIs keeps only the latest one, so
         ' lstActiveThreads is what lets the timer wait for all of them.
-        ThreadLoadPOIs = New System.Threading.Thread(Sub() LoadPOIsThread(Tag))
+        ThreadLoadPOIs = New System.Threading.Thread(Sub() Thread_LoadPOIs(Tag))
         ThreadLoadPOIs.Priority = System.Threading.ThreadPriority.Highest
         ThreadLoadPOIs.IsBackground = True
         lstActiveThreads.Add(ThreadLoadPOIs)

@@ -229,6 +229,78 @@ Partial Module ModFunctions
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' Tap on the map (2D or 3D view): identifies the graphics under the tapped point in the view
+    ''' that is shown, keeps the hit overlays in ActFoundOverlay (the last non-empty result also in
+    ''' LastFoundOverlay, which the drive replay falls back on), marks the topmost graphic and loads
+    ''' its infos into the POI panel. A tap on nothing closes the panels unless a drive replay runs.
+    ''' </summary>
+    Public Async Sub SelectPOIsAsync(e As GeoViewInputEventArgs)
+
+        boolFoundPOI = False
+        boolShowTimeline = False
+
+        If bool_AddPOI = True Or boolFlightMode = True Then Exit Sub
+        ' In measurement mode a tap only arms the measurement.
+        If bool_Measurement Then
+            boolDoMeasure = True
+            Exit Sub
+        End If
+
+        Dim myView As GeoView
+        If bool3D = True Then
+            myView = Member_Page_Gmap.MySceneView
+        Else
+            myView = Member_Page_Gmap.myMapView
+        End If
+
+        RemoveTimeSpanSymbols(True)
+        For Each overlay As GraphicsOverlay In myView.GraphicsOverlays
+            overlay.ClearSelection()
+        Next
+
+        Dim results As IReadOnlyList(Of IdentifyGraphicsOverlayResult) = Await myView.IdentifyGraphicsOverlaysAsync(e.Position, 10, False, 1)
+        ActFoundOverlay = results
+        If results.Count > 0 Then LastFoundOverlay = results
+
+        If results.Count > 0 AndAlso results(0).Graphics.Count > 0 Then
+            Dim myGraphic As Graphic = results(0).Graphics(0)
+            ' A text symbol is the drive label: it closes both panels and the drive highlight.
+            If myGraphic.Symbol.GetType().Name = "TextSymbol" Then
+                Member_MainWindows.FlyoutPoiInfo.IsOpen = False
+                Member_MainWindows.FlyoutDrive.IsOpen = False
+                myView.GraphicsOverlays.Remove(GraphicTimeSpanOverlay_Drive)
+                CloseFlyouts()
+                Exit Sub
+            End If
+
+            myGraphic.GraphicsOverlay.SelectionColor = System.Drawing.ColorTranslator.FromHtml(Member_MainWindows.FindResource("Color_Map_SelectedPOI").ToString)
+            myGraphic.IsSelected = True
+            ActSelectedID = myGraphic.Attributes.Keys(0)
+            ' Marker codes as in SelectPOIsAsync_Auswahl: 1 point, 2 polyline, 3 polygon.
+            If myGraphic.Symbol.GetType().Name = "SimpleMarkerSymbol" Then
+                byte_AddMarkerArt = 1
+            ElseIf myGraphic.Symbol.GetType().Name = "SimpleFillSymbol" Then
+                byte_AddMarkerArt = 3
+            ElseIf myGraphic.Symbol.GetType().Name = "SimpleLineSymbol" Then
+                byte_AddMarkerArt = 2
+            End If
+
+            LoadPoiInfo(myGraphic)
+        End If
+
+        If boolFoundPOI = True Then
+            Member_MainWindows.FlyoutPoiInfo.IsOpen = True
+            If boolShowTimeline = True AndAlso Not Member_MainWindows.FlyoutDrive.IsOpen Then Member_MainWindows.FlyoutDrive.IsOpen = True
+        ElseIf IsNothing(TimerDrive) OrElse TimerDrive.IsEnabled = False Then
+            ' While a drive replay runs, the open panels and the drive highlight are kept.
+            Member_MainWindows.FlyoutPoiInfo.IsOpen = False
+            Member_MainWindows.FlyoutDrive.IsOpen = False
+            myView.GraphicsOverlays.Remove(GraphicTimeSpanOverlay_Drive)
+        End If
+
+    End Sub
 #End Region
 
 

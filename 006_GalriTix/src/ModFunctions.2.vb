@@ -214,7 +214,7 @@ Partial Module ModFunctions
                     ' Only R, G and B are taken from the parsed colour, so any alpha in the hex
                     ' string is dropped.
                     border_temp.Background = New SolidColorBrush(Color.FromRgb(
-                    Drawing.ColorTranslator.FromHtml(hexfill).R, Drawing.ColorTranslator.FromHtml(hexfill).G, Drawing.ColorTranslator.FromHtml(hexfill).B))
+                    System.Drawing.ColorTranslator.FromHtml(hexfill).R, System.Drawing.ColorTranslator.FromHtml(hexfill).G, System.Drawing.ColorTranslator.FromHtml(hexfill).B))
                     border_temp.BorderThickness = New Thickness(1)
                     border_temp.BorderBrush = Colors.Default_Black
                 ElseIf bytState = "2" Then
@@ -222,7 +222,7 @@ Partial Module ModFunctions
                     border_temp.Height = 8
                     border_temp.Width = 15
                     border_temp.Background = New SolidColorBrush(Color.FromRgb(
-                    Drawing.ColorTranslator.FromHtml(hexfill).R, Drawing.ColorTranslator.FromHtml(hexfill).G, Drawing.ColorTranslator.FromHtml(hexfill).B))
+                    System.Drawing.ColorTranslator.FromHtml(hexfill).R, System.Drawing.ColorTranslator.FromHtml(hexfill).G, System.Drawing.ColorTranslator.FromHtml(hexfill).B))
                     border_temp.BorderThickness = New Thickness(1)
                     border_temp.BorderBrush = Colors.Default_Black
                 Else
@@ -231,7 +231,7 @@ Partial Module ModFunctions
                     border_temp.Background = Nothing
                     border_temp.BorderThickness = New Thickness(2)
                     border_temp.BorderBrush = New SolidColorBrush(Color.FromRgb(
-                    Drawing.ColorTranslator.FromHtml(hexfill).R, Drawing.ColorTranslator.FromHtml(hexfill).G, Drawing.ColorTranslator.FromHtml(hexfill).B))
+                    System.Drawing.ColorTranslator.FromHtml(hexfill).R, System.Drawing.ColorTranslator.FromHtml(hexfill).G, System.Drawing.ColorTranslator.FromHtml(hexfill).B))
                     border_temp.VerticalAlignment = VerticalAlignment.Center
                 End If
 

@@ -315,7 +315,7 @@ Partial Module ModFunctions
             ' The tag holds the action and the entry, split by "|". For example, "löschen|Layer
             ' A".
             spMenuItem.Tag = (picprop.Keys(i)) & "|" & MenuItem_Icon
-            spMenuItem.HorizontalAlignment = HorizontalAlignment.Stretch
+            spMenuItem.HorizontalAlignment = System.Windows.HorizontalAlignment.Stretch
             ' Negative horizontal margins stretch the item over the menu's icon and padding
             ' columns.
             spMenuItem.Margin = New Thickness(-28, -5, -28, -5)
@@ -332,7 +332,7 @@ Partial Module ModFunctions
 
             lblMenuItem.Text = picprop.Keys(i)
             lblMenuItem.FontSize = 14
-            lblMenuItem.VerticalAlignment = VerticalAlignment.Center
+            lblMenuItem.VerticalAlignment = System.Windows.VerticalAlignment.Center
             lblMenuItem.Foreground = cyneren.base.Colors.Default_Black
             lblMenuItem.Margin = New Thickness(8)
 

@@ -21,10 +21,6 @@ Module ModFunctions
     Public boolRemoveAllPOIs As Boolean
     Public Member_MainWindows As MainWindow
     Public Member_Page_Gmap As Page_GMap
-    Public lstCboPois As List(Of CheckBox)
-    Public DicTeleEinsatzTypColors As Dictionary(Of String, SolidColorBrush)
-    Public boolAutoGenerateScreenshot As Boolean
-    Public lstCheckedKarteninfos As List(Of String)
 
 
     Private Sub ZoomIntoView(ByVal POITag As String)
@@ -111,7 +107,7 @@ Module ModFunctions
 
             For i = 0 To 3
                 System.Windows.Forms.Application.DoEvents()
-                Threading.Thread.Sleep(5)
+                System.Threading.Thread.Sleep(5)
             Next
 
             Call LoadPOIs(sender.tag)
@@ -190,9 +186,9 @@ Module ModFunctions
             CircleCheckDevice.CornerRadius = New CornerRadius((CircleCheckDevice.Height))
             CircleCheckDevice.BorderThickness = New Thickness(1)
             CircleCheckDevice.BorderBrush = cyneren.base.Colors.Default_Black
-            CircleCheckDevice.VerticalAlignment = VerticalAlignment.Center
+            CircleCheckDevice.VerticalAlignment = System.Windows.VerticalAlignment.Center
             CircleCheckDevice.Margin = New Thickness(0, 0, 5, 0)
-            CircleCheckDevice.HorizontalAlignment = HorizontalAlignment.Left
+            CircleCheckDevice.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
             ' Every entry needs a color in DicTeleEinsatzTypColors, otherwise the lookup throws;
             ' duplicate entries give duplicate rows.
             CircleCheckDevice.Background = DicTeleEinsatzTypColors(lstEinsatzArten(i))

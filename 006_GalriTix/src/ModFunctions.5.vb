@@ -156,12 +156,12 @@ Partial Module ModFunctions
                             myborder.Background = Nothing
                             myborder.BorderThickness = New Thickness(2)
                             myborder.BorderBrush = sp_linebrush
-                            myborder.VerticalAlignment = VerticalAlignment.Center
+                            myborder.VerticalAlignment = System.Windows.VerticalAlignment.Center
 
                         End If
-                        myborder.VerticalAlignment = VerticalAlignment.Center
+                        myborder.VerticalAlignment = System.Windows.VerticalAlignment.Center
                         myborder.Margin = New Thickness(0, 0, 5, 0)
-                        myborder.HorizontalAlignment = HorizontalAlignment.Left
+                        myborder.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
                         sp_mync.Children.Add(myborder)
 
                         Dim ta As New Controls.TextBlock
@@ -269,10 +269,10 @@ Partial Module ModFunctions
                                 myborder.BorderThickness = New Thickness(1)
                                 myborder.BorderBrush = Colors.Default_Black
 
-                                myborder.VerticalAlignment = VerticalAlignment.Center
+                                myborder.VerticalAlignment = System.Windows.VerticalAlignment.Center
 
                                 myborder.Margin = New Thickness(0, 0, 5, 0)
-                                myborder.HorizontalAlignment = HorizontalAlignment.Left
+                                myborder.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
                                 myborder.Background = DicTeleEinsatzTypColors(TypListe(icount))
                                 sp_mync.Children.Add(myborder)
 
@@ -427,12 +427,12 @@ Partial Module ModFunctions
                             myborder.Background = Nothing
                             myborder.BorderThickness = New Thickness(2)
                             myborder.BorderBrush = sp_linebrush
-                            myborder.VerticalAlignment = VerticalAlignment.Center
+                            myborder.VerticalAlignment = System.Windows.VerticalAlignment.Center
 
                         End If
-                        myborder.VerticalAlignment = VerticalAlignment.Center
+                        myborder.VerticalAlignment = System.Windows.VerticalAlignment.Center
                         myborder.Margin = New Thickness(0, 0, 5, 0)
-                        myborder.HorizontalAlignment = HorizontalAlignment.Left
+                        myborder.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
                         sp_mync.Children.Add(myborder)
 
                         Dim ta As New Controls.TextBlock
@@ -523,10 +523,10 @@ Partial Module ModFunctions
                                 myborder.BorderThickness = New Thickness(1)
                                 myborder.BorderBrush = Colors.Default_Black
 
-                                myborder.VerticalAlignment = VerticalAlignment.Center
+                                myborder.VerticalAlignment = System.Windows.VerticalAlignment.Center
 
                                 myborder.Margin = New Thickness(0, 0, 5, 0)
-                                myborder.HorizontalAlignment = HorizontalAlignment.Left
+                                myborder.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
                                 myborder.Background = DicTeleEinsatzTypColors(TypListe(icount))
                                 sp_mync.Children.Add(myborder)
 

@@ -70,7 +70,7 @@ Partial Module ModFunctions
                     lstInfos.Add(CStr(Attr(1))) 'Objektinfo - Namen des Objekts
                     lstInfos.Add("Objektnummer: " & CStr(Attr(0))) 'ObjektID
                     lstInfos.Add("Abschnitt: " & CStr(Attr(15))) 'Standort des Objekts
-                    lstInfos.Add("Generation: " & CStr(Attr(9))) 'Aktuelle Generation
+                    lstInfos.Add("Generation: " & CStr(Attr(8))) 'Aktuelle Generation
                     lstInfos.Add("Kontrolleur: " & CStr(Attr(4))) 'Kontrolleur
 
                     lstInfos.Add("letzte Kontrolle: " & CStr(Attr(10))) 'Vorläufige Kontrolle, aktuelle Kontrolle

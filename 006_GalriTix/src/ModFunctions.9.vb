@@ -24,8 +24,8 @@ Partial Module ModFunctions
             ' The first call creates the "OL_TimeSpan" overlay and label. Later calls only move
             ' that graphic and replace its symbol, so the overlay is never added twice.
             If IsNothing(GraphicTimeSpan_Drive) Then
-                Dim txt As New Symbology.TextSymbol(Split(lstMappoints_Drive(Member_MainWindows.Slider_Drive.Value).Attributes.Values(0), "|")(7), Drawing.Color.Black, 9, HorizontalAlignment.Left, VerticalAlignment.Bottom)
-                txt.BackgroundColor = Drawing.Color.White
+                Dim txt As New Esri.ArcGISRuntime.Symbology.TextSymbol(Split(lstMappoints_Drive(Member_MainWindows.Slider_Drive.Value).Attributes.Values(0), "|")(7), System.Drawing.Color.Black, 9, HorizontalAlignment.Left, VerticalAlignment.Bottom)
+                txt.BackgroundColor = System.Drawing.Color.White
                 txt.OffsetY = 20
 
                 Dim gr As New Esri.ArcGISRuntime.UI.Graphic(lstMappoints_Drive(Member_MainWindows.Slider_Drive.Value).Geometry, txt)
@@ -56,8 +56,8 @@ Partial Module ModFunctions
 
                 lstMappoints_Drive(Member_MainWindows.Slider_Drive.Value).IsSelected = True
 
-                Dim txt As New Symbology.TextSymbol(Split(lstMappoints_Drive(Member_MainWindows.Slider_Drive.Value).Attributes.Values(0), "|")(7), Drawing.Color.Black, 9, HorizontalAlignment.Left, VerticalAlignment.Bottom)
-                txt.BackgroundColor = Drawing.Color.White
+                Dim txt As New Esri.ArcGISRuntime.Symbology.TextSymbol(Split(lstMappoints_Drive(Member_MainWindows.Slider_Drive.Value).Attributes.Values(0), "|")(7), System.Drawing.Color.Black, 9, HorizontalAlignment.Left, VerticalAlignment.Bottom)
+                txt.BackgroundColor = System.Drawing.Color.White
                 txt.OffsetY = 20
                 GraphicTimeSpan_Drive.Symbol = txt
 

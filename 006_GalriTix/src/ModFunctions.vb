@@ -282,7 +282,7 @@ Partial Module ModFunctions
                             ' changes the global strActProxyServer, so the placeholder is also
                             ' what goes to the database.
                             If Len(strActProxyServer) = 0 Then
-                                strActProxyServer = "http: //0.0.0.0:0"
+                                strActProxyServer = "http://0.0.0.0:0"
                             End If
 
                             aSec.Attributes(0).value = strActProxyServer

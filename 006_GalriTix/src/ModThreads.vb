@@ -615,8 +615,8 @@ Module ModThreads
                                             'Label
                                             If boolDrawTextsymbol = True Then
                                                 If Len(DataTable_GISKarteninfos.Rows(CounterGIS)(3) & vbNullString) > 0 Then
-                                                    Dim Text As New TextSymbol(DataTable_GISKarteninfos.Rows(CounterGIS)(3), Drawing.Color.Black, 9, 0, 1)
-                                                    Text.BackgroundColor = Drawing.Color.White
+                                                    Dim Text As New TextSymbol(DataTable_GISKarteninfos.Rows(CounterGIS)(3), System.Drawing.Color.Black, 9, 0, 1)
+                                                    Text.BackgroundColor = System.Drawing.Color.White
                                                     ' The label offset is half the marker size plus one,
                                                     ' e.g. radius 10 gives 6.
                                                     Text.OffsetY = radius / 2 + 1
@@ -645,8 +645,8 @@ Module ModThreads
 
                                         If boolDrawTextsymbol = True Then
                                             If Len(DataTable_GISKarteninfos.Rows(CounterGIS)(3) & vbNullString) > 0 Then
-                                                Dim Text As New TextSymbol(DataTable_GISKarteninfos.Rows(CounterGIS)(3), Drawing.Color.Black, 9, 0, 1)
-                                                Text.BackgroundColor = Drawing.Color.White
+                                                Dim Text As New TextSymbol(DataTable_GISKarteninfos.Rows(CounterGIS)(3), System.Drawing.Color.Black, 9, 0, 1)
+                                                Text.BackgroundColor = System.Drawing.Color.White
                                                 Text.OffsetY = radius / 2 + 1
 
                                                 Dim textgraphic_Point As New Graphic(mapCoord, Text)
@@ -709,8 +709,8 @@ Module ModThreads
                                                 'Label
                                                 If boolDrawTextsymbol = True Then
                                                     If Len(DataTable_GISKarteninfos.Rows(CounterGIS)(3) & vbNullString) > 0 Then
-                                                        Dim Text As New TextSymbol(DataTable_GISKarteninfos.Rows(CounterGIS)(3), Drawing.Color.Black, 9, 0, 1)
-                                                        Text.BackgroundColor = Drawing.Color.White
+                                                        Dim Text As New TextSymbol(DataTable_GISKarteninfos.Rows(CounterGIS)(3), System.Drawing.Color.Black, 9, 0, 1)
+                                                        Text.BackgroundColor = System.Drawing.Color.White
                                                         Text.OffsetY = radius / 2
 
                                                         Dim textgraphic_Linie As New Graphic(gpstyp, Text)
@@ -784,8 +784,8 @@ Module ModThreads
 
                                                 If boolDrawTextsymbol = True Then
                                                     If Len(DataTable_GISKarteninfos.Rows(CounterGIS)(3) & vbNullString) > 0 Then
-                                                        Dim Text As New TextSymbol(DataTable_GISKarteninfos.Rows(CounterGIS)(3), Drawing.Color.Black, 9, 0, 1)
-                                                        Text.BackgroundColor = Drawing.Color.White
+                                                        Dim Text As New TextSymbol(DataTable_GISKarteninfos.Rows(CounterGIS)(3), System.Drawing.Color.Black, 9, 0, 1)
+                                                        Text.BackgroundColor = System.Drawing.Color.White
                                                         Text.OffsetY = radius / 2
                                                         ' ScaleSymbols is set on the whole overlay, not only
                                                         ' on this label.
@@ -1057,8 +1057,8 @@ Module ModThreads
 
                             'Label
                             If boolDrawTextsymbol Then
-                                Dim Text As New TextSymbol(DataTable_Kataster.Rows(Counter)(0), Drawing.Color.Black, 9, 0, 1)
-                                Text.BackgroundColor = Drawing.Color.White
+                                Dim Text As New TextSymbol(DataTable_Kataster.Rows(Counter)(0), System.Drawing.Color.Black, 9, 0, 1)
+                                Text.BackgroundColor = System.Drawing.Color.White
                                 Text.OffsetY = radius / 2 + 1
 
                                 Dim textgraphic_Point As New Graphic(mapCoord, Text)
@@ -1108,8 +1108,8 @@ Module ModThreads
 
                                     'Label
                                     If boolDrawTextsymbol Then
-                                        Dim Text As New TextSymbol(DataTable_Kataster.Rows(Counter)(0), Drawing.Color.Black, 9, 0, 1)
-                                        Text.BackgroundColor = Drawing.Color.White
+                                        Dim Text As New TextSymbol(DataTable_Kataster.Rows(Counter)(0), System.Drawing.Color.Black, 9, 0, 1)
+                                        Text.BackgroundColor = System.Drawing.Color.White
 
                                         ' The line label sits on the path's extent, with no
                                         ' offset.
@@ -1164,8 +1164,8 @@ Module ModThreads
 
                                     If boolDrawTextsymbol Then
 
-                                        Dim Text As New TextSymbol(DataTable_Kataster.Rows(Counter)(0), Drawing.Color.Black, 9, 0, 1)
-                                        Text.BackgroundColor = Drawing.Color.White
+                                        Dim Text As New TextSymbol(DataTable_Kataster.Rows(Counter)(0), System.Drawing.Color.Black, 9, 0, 1)
+                                        Text.BackgroundColor = System.Drawing.Color.White
                                         Text.OffsetY = radius / 2
 
                                         Dim textgraphic_Polygon As New Graphic(Polygonbuilder.Extent, Text)
@@ -1323,8 +1323,8 @@ Module ModThreads
         If boolDrawTextsymbol Then
             ' The start label shows the first key of dic. It sits on the first geometry drawn: the
             ' first point, or the builder's extent after its first line point.
-            Dim Text As New TextSymbol(dic.Keys(0), Drawing.Color.Black, 9, 0, 1)
-            Text.BackgroundColor = Drawing.Color.White
+            Dim Text As New TextSymbol(dic.Keys(0), System.Drawing.Color.Black, 9, 0, 1)
+            Text.BackgroundColor = System.Drawing.Color.White
             Text.OffsetY = radius / 2
 
             Dim textgraphic_Polygon As New Graphic(ZeitstempelGeometry, Text)
@@ -1431,8 +1431,8 @@ Module ModThreads
 
         'START-ZeitstempelPunkt erstellen
         If boolDrawTextsymbol Then
-            Dim Text As New TextSymbol(dic.Keys(0), Drawing.Color.Black, 9, 0, 1)
-            Text.BackgroundColor = Drawing.Color.White
+            Dim Text As New TextSymbol(dic.Keys(0), System.Drawing.Color.Black, 9, 0, 1)
+            Text.BackgroundColor = System.Drawing.Color.White
             Text.OffsetY = radius / 2
 
             Dim textgraphic_Polygon As New Graphic(ZeitstempelGeometry, Text)
@@ -1492,8 +1492,8 @@ Module ModThreads
 
                         'Label
                         If boolDrawTextsymbol Then
-                            Dim Text As New TextSymbol(DataTable_Aufträge.Rows(Counter)(0), Drawing.Color.Black, 9, 0, 1)
-                            Text.BackgroundColor = Drawing.Color.White
+                            Dim Text As New TextSymbol(DataTable_Aufträge.Rows(Counter)(0), System.Drawing.Color.Black, 9, 0, 1)
+                            Text.BackgroundColor = System.Drawing.Color.White
                             Text.OffsetY = radius / 2 + 1
 
                             Dim textgraphic_Point As New Graphic(mapCoord, Text)

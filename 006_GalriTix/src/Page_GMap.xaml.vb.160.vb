@@ -524,7 +524,7 @@ Partial Public Class Page_GMap
                                 strGPSStringRetro = strBeschreibung
                             End If
 
-                            If Len(Member_Page_Gmap.txtKlasse.Text & "") = 0 Or Len(Member_Page_Gmap.txtKlasse.Text & "") = 0 Or Len(Member_Page_Gmap.txtKlasse.Text & "") = 0 Or Len(Member_Page_Gmap.txtKlasse.Text & "") = 0 Then
+                            If Len(Member_Page_Gmap.txtKlasse.Text & "") = 0 Or Len(Member_Page_Gmap.txtZwischen.Text & "") = 0 Or Len(Member_Page_Gmap.txtNKAbschnitt.Text & "") = 0 Or Len(Member_Page_Gmap.txtPufferMeter.Text & "") = 0 Then
                                 MsgBox("Bitte füllen Sie alle Pflichtfelder aus!")
                                 Exit Sub
                             End If

@@ -28,8 +28,8 @@ Public Class Page_Info
         If e.NewValue Then
             TeBlo_LizenzFuer.Text = "Lizenziert für: " + strActClient
             TeBlo_LizenzNummer.Text = "Version: " + AppInfo.FileVersion.ToString
-            ' Strips the title prefix, e.g. "GalriTix | Standard" becomes "Edition: Standard".
-            TeBlo_LizenzVersion.Text = "Edition: " + Replace(Member_MainWindows.Title, "GalriTix | ", "")
+            ' Strips the title prefix, e.g. "GIS | Pro" becomes "Edition: Pro".
+            TeBlo_LizenzVersion.Text = "Edition: " + Replace(Member_MainWindows.Title, "GIS | ", "")
             TeBlo_Copyright.Text = AppInfo.LegalCopyright
             TeBlo_User.Text = "Benutzername: " + Environment.UserName
             TeBlo_Server.Text = "Server: " + strServer

@@ -54,7 +54,7 @@ Public Class Page_Settings
       ' Leaving admin mode restores the version and title saved beforehand and hides the admin
       ' marker.
       ByteVersion = byteOldVersion
-      Me.Title = strOldTitle
+      Member_MainWindows.Title = strOldTitle
       Member_MainWindows.brdAdminMode.Visibility = Visibility.Collapsed
     End If
     
