@@ -383,7 +383,7 @@ pass:
             Exit Sub
         End Try
 
-        For Each data In arraySelectedCells
+        For Each data As Object In arraySelectedCells
             ' Like against "0" matches only an exact "0", so rows with personnel number 0 are
             ' skipped.
             If Not (data(0).ToString Like CStr(0)) Then
@@ -1065,7 +1065,7 @@ pass:
             For Each item As ArrayList In arrayTMPGrid
                 Dim intRowCounter As Integer = 0
                 Dim intRowCounter2 As Integer = intFirstRowINdex
-                For Each data In item
+                For Each data As Object In item
 
                     ' Position modulo 3 selects value, back colour or fore colour, matching the
                     ' snapshot layout.
