@@ -83,7 +83,7 @@ Public Class SafeUpload
         Try
             intMode = -1
             Dim strCommandLine As String = Environment.CommandLine
-            strCommandLine = strCommandLine.Substring(strCommandLine.IndexOf(".exe") + 6)
+            strCommandLine = strCommandLine.Substring(strCommandLine.IndexOf(".exe") + 4).TrimStart(""""c, " "c)
             intMode = strCommandLine.Split(";")(0)
             dictSettings("Name") = strCommandLine.Split(";")(1)
 
@@ -556,7 +556,7 @@ Public Class SafeUpload
             IO.File.AppendAllText(strLogPath, Environment.NewLine & "Dateien: ")
 
             For intZaehlerListeLesen = 0 To arylstDateiListeFertig.Count - 1
-                strFilename = arylstDateiListeFertig(intZaehlerListeLesen).ToString.Substring(arylstDateiListeFertig(intZaehlerListeLesen).ToString.LastIndexOf("\") + 1, arylstDateiListeFertig(intZaehlerListeLesen).ToString.Length - 1 - arylstDateiListeFertig(intZaehlerListeLesen).ToString.LastIndexOf("\"))
+                strFilename = arylstDateiListeFertig(intZaehlerListeLesen).ToString.Substring(arylstDateiListeFertig(intZaehlerListeLesen).ToString.LastIndexOfAny("\/".ToCharArray) + 1, arylstDateiListeFertig(intZaehlerListeLesen).ToString.Length - 1 - arylstDateiListeFertig(intZaehlerListeLesen).ToString.LastIndexOfAny("\/".ToCharArray))
                 Dim infoReader As System.IO.FileInfo
                 infoReader = New System.IO.FileInfo(arylstDateiListeFertig(intZaehlerListeLesen).ToString)
                 Try
@@ -582,7 +582,7 @@ Public Class SafeUpload
             showMessage(5)
             For intZaehlerListeLesen = 0 To arylstDateiListeFertig.Count - 1
 
-                Dim strZipName = arylstDateiListeFertig(intZaehlerListeLesen).ToString.Substring(arylstDateiListeFertig(intZaehlerListeLesen).ToString.LastIndexOf("\") + 1, arylstDateiListeFertig(intZaehlerListeLesen).ToString.Length - 1 - arylstDateiListeFertig(intZaehlerListeLesen).ToString.LastIndexOf("\"))
+                Dim strZipName = arylstDateiListeFertig(intZaehlerListeLesen).ToString.Substring(arylstDateiListeFertig(intZaehlerListeLesen).ToString.LastIndexOfAny("\/".ToCharArray) + 1, arylstDateiListeFertig(intZaehlerListeLesen).ToString.Length - 1 - arylstDateiListeFertig(intZaehlerListeLesen).ToString.LastIndexOfAny("\/".ToCharArray))
                 Dim Zippath As String = strUploadDirectory & strZipName & ".7z"
 
                 Dim procZip As New Process
@@ -1337,7 +1337,7 @@ Public Class SafeUpload
 
     Public Function ZipAFile(strFile As String) As String
         Try
-            Dim strfileName = strFile.ToString.Substring(strFile.ToString.LastIndexOf("\") + 1, strFile.ToString.Length - 1 - strFile.ToString.LastIndexOf("\"))
+            Dim strfileName = strFile.ToString.Substring(strFile.ToString.LastIndexOfAny("\/".ToCharArray) + 1, strFile.ToString.Length - 1 - strFile.ToString.LastIndexOfAny("\/".ToCharArray))
             ' Eine ZIP-Datei erstellen
             Using zip As New ZipFile()
                 zip.UseZip64WhenSaving = Zip64Option.AsNecessary
