@@ -30,7 +30,8 @@ namespace LiveCharts.Wpf
     public abstract class Series : FrameworkElement, ISeriesView
     {
         public static readonly DependencyProperty TitleProperty = Dp.Reg<Series, string>(nameof(Title));
-        public static readonly DependencyProperty ValuesProperty = Dp.Reg<Series, IChartValues>(nameof(Values));
+        public static readonly DependencyProperty ValuesProperty = DependencyProperty.Register(nameof(Values), typeof(IChartValues), typeof(Series),
+            new FrameworkPropertyMetadata(null, OnValuesChanged));
         public static readonly DependencyProperty DataLabelsProperty = Dp.Reg<Series, bool>(nameof(DataLabels));
         public static readonly DependencyProperty StrokeProperty = Dp.Reg<Series, Brush>(nameof(Stroke));
         public static readonly DependencyProperty FillProperty = Dp.Reg<Series, Brush>(nameof(Fill));
@@ -42,6 +43,17 @@ namespace LiveCharts.Wpf
         public Brush Stroke { get { return (Brush)GetValue(StrokeProperty); } set { SetValue(StrokeProperty, value); } }
         public Brush Fill { get { return (Brush)GetValue(FillProperty); } set { SetValue(FillProperty, value); } }
         public double StrokeThickness { get { return (double)GetValue(StrokeThicknessProperty); } set { SetValue(StrokeThicknessProperty, value); } }
+
+        private static void OnValuesChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
+        {
+            // The charts holding this series draw again when the values are replaced or change.
+            var s = (Series)d;
+            if (e.OldValue is INotifyCollectionChanged o) o.CollectionChanged -= s.OnValuesCollectionChanged;
+            if (e.NewValue is INotifyCollectionChanged n) n.CollectionChanged += s.OnValuesCollectionChanged;
+            Chart.Redraw(s);
+        }
+
+        private void OnValuesCollectionChanged(object sender, NotifyCollectionChangedEventArgs e) { Chart.Redraw(this); }
 
         internal double[] Numbers() { return Values == null ? new double[0] : Values.AsDoubles().ToArray(); }
     }
@@ -253,6 +265,8 @@ namespace LiveCharts.Wpf
         public double InnerRadius { get { return (double)GetValue(InnerRadiusProperty); } set { SetValue(InnerRadiusProperty, value); } }
         public bool DisableAnimations { get { return (bool)GetValue(DisableAnimationsProperty); } set { SetValue(DisableAnimationsProperty, value); } }
 
+        public Gauge() { DefaultStyleKey = GetType(); }
+
         protected override void OnRender(DrawingContext dc)
         {
             base.OnRender(dc);
@@ -292,7 +306,11 @@ namespace LiveCharts.Wpf.Charts.Base
             return DependencyProperty.Register(name, typeof(T), typeof(Chart), new FrameworkPropertyMetadata(def, FrameworkPropertyMetadataOptions.AffectsRender));
         }
 
-        protected Chart() { Series = new SeriesCollection(); }
+        protected Chart()
+        {
+            DefaultStyleKey = GetType();   // no theme template: the chart draws itself (OnRender)
+            Series = new SeriesCollection();
+        }
 
         public SeriesCollection Series { get { return (SeriesCollection)GetValue(SeriesProperty); } set { SetValue(SeriesProperty, value); } }
         public LegendLocation LegendLocation { get { return (LegendLocation)GetValue(LegendLocationProperty); } set { SetValue(LegendLocationProperty, value); } }
@@ -327,25 +345,12 @@ namespace LiveCharts.Wpf.Charts.Base
         {
             var c = (Chart)d;
             if (e.OldValue is SeriesCollection o) o.CollectionChanged -= c.OnSeriesListChanged;
-            if (e.NewValue is SeriesCollection n) { n.CollectionChanged += c.OnSeriesListChanged; foreach (var s in n) c.Watch(s); }
+            if (e.NewValue is SeriesCollection n) n.CollectionChanged += c.OnSeriesListChanged;
             charts.RemoveAll(w => !w.TryGetTarget(out var x));
             if (!charts.Any(w => w.TryGetTarget(out var x) && x == c)) charts.Add(new WeakReference<Chart>(c));
         }
 
-        private void OnSeriesListChanged(object sender, NotifyCollectionChangedEventArgs e)
-        {
-            if (e.NewItems != null) foreach (ISeriesView s in e.NewItems) Watch(s);
-            InvalidateVisual();
-        }
-
-        private void Watch(ISeriesView s)
-        {
-            if (s?.Values is INotifyCollectionChanged values) { values.CollectionChanged -= OnValuesChanged; values.CollectionChanged += OnValuesChanged; }
-            if (s is Series ws) System.ComponentModel.DependencyPropertyDescriptor.FromProperty(LiveCharts.Wpf.Series.ValuesProperty, typeof(LiveCharts.Wpf.Series))
-                .AddValueChanged(ws, (o, a) => { Watch(ws); InvalidateVisual(); });
-        }
-
-        private void OnValuesChanged(object sender, NotifyCollectionChangedEventArgs e) { InvalidateVisual(); }
+        private void OnSeriesListChanged(object sender, NotifyCollectionChangedEventArgs e) { InvalidateVisual(); }
 
         protected abstract void DrawPlot(DrawingContext dc, Rect area);
 

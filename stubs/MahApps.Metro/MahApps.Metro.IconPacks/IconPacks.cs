@@ -20,14 +20,15 @@ namespace MahApps.Metro.IconPacks
     {
         protected PackIconControlBase()
         {
-            Width = 16;
-            Height = 16;
-            Focusable = false;
+            SetCurrentValue(WidthProperty, 16d);
+            SetCurrentValue(HeightProperty, 16d);
+            SetCurrentValue(FocusableProperty, false);
             var t = new ControlTemplate(GetType());
             var b = new FrameworkElementFactory(typeof(Border));
             b.SetValue(Border.BackgroundProperty, new TemplateBindingExtension(BackgroundProperty));
             t.VisualTree = b;
-            Template = t;
+            DefaultStyleKey = GetType();
+            SetCurrentValue(TemplateProperty, t);
         }
     }
 

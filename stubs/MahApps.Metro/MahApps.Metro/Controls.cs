@@ -27,6 +27,28 @@ namespace MahApps.Metro.Controls
         }
     }
 
+    /// <summary>Walks up the visual (else logical) tree.</summary>
+    public static class TreeHelper
+    {
+        /// <summary>The nearest ancestor of type T of an element, or Nothing.</summary>
+        public static T TryFindParent<T>(this DependencyObject child) where T : DependencyObject
+        {
+            for (var p = Parent(child); p != null; p = Parent(p))
+                if (p is T found) return found;
+            return null;
+        }
+
+        private static DependencyObject Parent(DependencyObject d)
+        {
+            if (d == null) return null;
+            DependencyObject p = null;
+            if (d is Visual || d is System.Windows.Media.Media3D.Visual3D) p = VisualTreeHelper.GetParent(d);
+            if (p == null && d is FrameworkElement fe) p = fe.Parent ?? fe.TemplatedParent;
+            if (p == null && d is FrameworkContentElement fce) p = fce.Parent;
+            return p;
+        }
+    }
+
     /// <summary>Side of the window a flyout slides in from.</summary>
     public enum Position { Left, Right, Top, Bottom }
 
@@ -43,11 +65,25 @@ namespace MahApps.Metro.Controls
         public static readonly DependencyProperty TitleTemplateProperty = Dp.Reg<MetroWindow, DataTemplate>(nameof(TitleTemplate));
         public static readonly DependencyProperty ShowCloseButtonProperty = Dp.Reg<MetroWindow, bool>(nameof(ShowCloseButton), true);
         public static readonly DependencyProperty WindowTransitionsEnabledProperty = Dp.Reg<MetroWindow, bool>(nameof(WindowTransitionsEnabled), true);
+        public static readonly DependencyProperty NonActiveBorderBrushProperty = Dp.Reg<MetroWindow, Brush>(nameof(NonActiveBorderBrush));
+        public static readonly DependencyProperty OverrideDefaultWindowCommandsBrushProperty = Dp.Reg<MetroWindow, Brush>(nameof(OverrideDefaultWindowCommandsBrush));
+        public static readonly DependencyProperty TitleForegroundProperty = Dp.Reg<MetroWindow, Brush>(nameof(TitleForeground));
+        public static readonly DependencyProperty WindowTitleBrushProperty = Dp.Reg<MetroWindow, Brush>(nameof(WindowTitleBrush));
+        public static readonly DependencyProperty NonActiveWindowTitleBrushProperty = Dp.Reg<MetroWindow, Brush>(nameof(NonActiveWindowTitleBrush));
+        public static readonly DependencyProperty TitleBarHeightProperty = Dp.Reg<MetroWindow, int>(nameof(TitleBarHeight), 30);
+        public static readonly DependencyProperty TitleAlignmentProperty = Dp.Reg<MetroWindow, HorizontalAlignment>(nameof(TitleAlignment), HorizontalAlignment.Stretch);
 
         public FlyoutsControl Flyouts { get { return (FlyoutsControl)GetValue(FlyoutsProperty); } set { SetValue(FlyoutsProperty, value); } }
         public DataTemplate TitleTemplate { get { return (DataTemplate)GetValue(TitleTemplateProperty); } set { SetValue(TitleTemplateProperty, value); } }
         public bool ShowCloseButton { get { return (bool)GetValue(ShowCloseButtonProperty); } set { SetValue(ShowCloseButtonProperty, value); } }
         public bool WindowTransitionsEnabled { get { return (bool)GetValue(WindowTransitionsEnabledProperty); } set { SetValue(WindowTransitionsEnabledProperty, value); } }
+        public Brush NonActiveBorderBrush { get { return (Brush)GetValue(NonActiveBorderBrushProperty); } set { SetValue(NonActiveBorderBrushProperty, value); } }
+        public Brush OverrideDefaultWindowCommandsBrush { get { return (Brush)GetValue(OverrideDefaultWindowCommandsBrushProperty); } set { SetValue(OverrideDefaultWindowCommandsBrushProperty, value); } }
+        public Brush TitleForeground { get { return (Brush)GetValue(TitleForegroundProperty); } set { SetValue(TitleForegroundProperty, value); } }
+        public Brush WindowTitleBrush { get { return (Brush)GetValue(WindowTitleBrushProperty); } set { SetValue(WindowTitleBrushProperty, value); } }
+        public Brush NonActiveWindowTitleBrush { get { return (Brush)GetValue(NonActiveWindowTitleBrushProperty); } set { SetValue(NonActiveWindowTitleBrushProperty, value); } }
+        public int TitleBarHeight { get { return (int)GetValue(TitleBarHeightProperty); } set { SetValue(TitleBarHeightProperty, value); } }
+        public HorizontalAlignment TitleAlignment { get { return (HorizontalAlignment)GetValue(TitleAlignmentProperty); } set { SetValue(TitleAlignmentProperty, value); } }
 
         public MetroWindow()
         {
@@ -67,7 +103,8 @@ namespace MahApps.Metro.Controls
             decorator.AppendChild(grid);
             border.AppendChild(decorator);
             t.VisualTree = border;
-            Template = t;
+            DefaultStyleKey = GetType();
+            SetCurrentValue(TemplateProperty, t);
         }
     }
 
@@ -76,6 +113,8 @@ namespace MahApps.Metro.Controls
     {
         public static readonly DependencyProperty CloseButtonEnabledProperty = Dp.Reg<MetroTabItem, bool>(nameof(CloseButtonEnabled));
         public bool CloseButtonEnabled { get { return (bool)GetValue(CloseButtonEnabledProperty); } set { SetValue(CloseButtonEnabledProperty, value); } }
+        public static readonly DependencyProperty CloseButtonMarginProperty = Dp.Reg<MetroTabItem, Thickness>(nameof(CloseButtonMargin));
+        public Thickness CloseButtonMargin { get { return (Thickness)GetValue(CloseButtonMarginProperty); } set { SetValue(CloseButtonMarginProperty, value); } }
     }
 
     /// <summary>A tab control with extra content right of the tab strip.</summary>
@@ -104,10 +143,16 @@ namespace MahApps.Metro.Controls
         public static readonly DependencyProperty IconProperty = Dp.Reg<DropDownButton, object>(nameof(Icon));
         public static readonly DependencyProperty DropDownProperty = Dp.Reg<DropDownButton, object>(nameof(DropDown));
         public static readonly DependencyProperty DropDownContentProperty = Dp.Reg<DropDownButton, object>(nameof(DropDownContent));
-        public static readonly DependencyProperty IsExpandedProperty = Dp.Reg<DropDownButton, bool>(nameof(IsExpanded), false, OnIsExpandedChanged);
+        public static readonly DependencyProperty IsExpandedProperty = Dp.Reg<DropDownButton, bool>(nameof(IsExpanded), false);
         public static readonly DependencyProperty IsPressedProperty = Dp.Reg<DropDownButton, bool>(nameof(IsPressed));
         public static readonly DependencyProperty ArrowVisibilityProperty = Dp.Reg<DropDownButton, Visibility>(nameof(ArrowVisibility), Visibility.Visible);
         public static readonly DependencyProperty ContentVisibilityProperty = Dp.Reg<DropDownButton, Visibility>(nameof(ContentVisibility), Visibility.Visible);
+        public static readonly DependencyProperty ArrowBrushProperty = Dp.Reg<DropDownButton, Brush>(nameof(ArrowBrush));
+        public static readonly DependencyProperty ArrowMouseOverBrushProperty = Dp.Reg<DropDownButton, Brush>(nameof(ArrowMouseOverBrush));
+        public static readonly DependencyProperty ArrowPressedBrushProperty = Dp.Reg<DropDownButton, Brush>(nameof(ArrowPressedBrush));
+        public Brush ArrowBrush { get { return (Brush)GetValue(ArrowBrushProperty); } set { SetValue(ArrowBrushProperty, value); } }
+        public Brush ArrowMouseOverBrush { get { return (Brush)GetValue(ArrowMouseOverBrushProperty); } set { SetValue(ArrowMouseOverBrushProperty, value); } }
+        public Brush ArrowPressedBrush { get { return (Brush)GetValue(ArrowPressedBrushProperty); } set { SetValue(ArrowPressedBrushProperty, value); } }
         public static readonly RoutedEvent ClickEvent = EventManager.RegisterRoutedEvent(nameof(Click), RoutingStrategy.Bubble, typeof(RoutedEventHandler), typeof(DropDownButton));
 
         public object Content { get { return GetValue(ContentProperty); } set { SetValue(ContentProperty, value); } }
@@ -123,8 +168,10 @@ namespace MahApps.Metro.Controls
 
         public DropDownButton()
         {
-            Template = DropDownTemplates.Build(typeof(DropDownButton), false);
+            DefaultStyleKey = GetType();
+            SetCurrentValue(TemplateProperty, DropDownTemplates.Build(typeof(DropDownButton), false));
             AddHandler(ButtonBase.ClickEvent, new RoutedEventHandler(OnInnerClick));
+            AddHandler(MenuItem.ClickEvent, new RoutedEventHandler((s, e) => IsExpanded = false));
         }
 
         private void OnInnerClick(object sender, RoutedEventArgs e)
@@ -133,8 +180,6 @@ namespace MahApps.Metro.Controls
             e.Handled = true;
             RaiseEvent(new RoutedEventArgs(ClickEvent, this));
         }
-
-        private static void OnIsExpandedChanged(DependencyObject d, DependencyPropertyChangedEventArgs e) { }
     }
 
     /// <summary>A button with a main action and a list of further items in a drop-down.</summary>
@@ -152,7 +197,8 @@ namespace MahApps.Metro.Controls
 
         public SplitButton()
         {
-            Template = DropDownTemplates.Build(typeof(SplitButton), true);
+            DefaultStyleKey = GetType();
+            SetCurrentValue(TemplateProperty, DropDownTemplates.Build(typeof(SplitButton), true));
             AddHandler(ButtonBase.ClickEvent, new RoutedEventHandler(OnInnerClick));
             SelectionChanged += (s, e) => IsExpanded = false;
         }
@@ -181,7 +227,15 @@ namespace MahApps.Metro.Controls
             if (split)
             {
                 var main = new FrameworkElementFactory(typeof(Button), MainName);
-                main.SetValue(ContentControl.ContentProperty, new TemplateBindingExtension(SplitButton.ContentProperty));
+                var face = new FrameworkElementFactory(typeof(StackPanel));
+                face.SetValue(StackPanel.OrientationProperty, Orientation.Horizontal);
+                var icon = new FrameworkElementFactory(typeof(ContentPresenter));
+                icon.SetValue(ContentPresenter.ContentProperty, new TemplateBindingExtension(SplitButton.IconProperty));
+                var content = new FrameworkElementFactory(typeof(ContentPresenter));
+                content.SetValue(ContentPresenter.ContentProperty, new TemplateBindingExtension(SplitButton.ContentProperty));
+                face.AppendChild(icon);
+                face.AppendChild(content);
+                main.AppendChild(face);
                 toggle.SetValue(ContentControl.ContentProperty, "\u25BE");
                 toggle.SetValue(DockPanel.DockProperty, Dock.Right);
                 var dock = new FrameworkElementFactory(typeof(DockPanel));
@@ -191,9 +245,22 @@ namespace MahApps.Metro.Controls
             }
             else
             {
-                toggle.SetValue(ContentControl.ContentProperty, new TemplateBindingExtension(DropDownButton.ContentProperty));
-                toggle.SetValue(Control.BackgroundProperty, new TemplateBindingExtension(Control.BackgroundProperty));
-                toggle.SetValue(Control.ForegroundProperty, new TemplateBindingExtension(Control.ForegroundProperty));
+                foreach (var dp in new[] { Control.BackgroundProperty, Control.ForegroundProperty, Control.BorderBrushProperty, Control.BorderThicknessProperty, Control.PaddingProperty })
+                    toggle.SetValue(dp, new TemplateBindingExtension(dp));
+                var face = new FrameworkElementFactory(typeof(StackPanel));
+                face.SetValue(StackPanel.OrientationProperty, Orientation.Horizontal);
+                var icon = new FrameworkElementFactory(typeof(ContentPresenter));
+                icon.SetValue(ContentPresenter.ContentProperty, new TemplateBindingExtension(DropDownButton.IconProperty));
+                var content = new FrameworkElementFactory(typeof(ContentPresenter));
+                content.SetValue(ContentPresenter.ContentProperty, new TemplateBindingExtension(DropDownButton.ContentProperty));
+                content.SetValue(UIElement.VisibilityProperty, new TemplateBindingExtension(DropDownButton.ContentVisibilityProperty));
+                var arrow = new FrameworkElementFactory(typeof(TextBlock));
+                arrow.SetValue(TextBlock.TextProperty, " \u25BE");
+                arrow.SetValue(UIElement.VisibilityProperty, new TemplateBindingExtension(DropDownButton.ArrowVisibilityProperty));
+                face.AppendChild(icon);
+                face.AppendChild(content);
+                face.AppendChild(arrow);
+                toggle.AppendChild(face);
                 grid.AppendChild(toggle);
             }
             var popup = new FrameworkElementFactory(typeof(Popup));

@@ -42,10 +42,16 @@ namespace MahApps.Metro.Controls
             text.SetValue(ContentPresenter.ContentProperty, new TemplateBindingExtension(StateContentProperty));
             text.SetValue(FrameworkElement.MarginProperty, new Thickness(6, 0, 6, 0));
             text.SetValue(FrameworkElement.VerticalAlignmentProperty, VerticalAlignment.Center);
+            var header = new FrameworkElementFactory(typeof(ContentPresenter));
+            header.SetValue(ContentPresenter.ContentProperty, new TemplateBindingExtension(HeaderProperty));
+            header.SetValue(FrameworkElement.MarginProperty, new Thickness(0, 0, 6, 0));
+            header.SetValue(FrameworkElement.VerticalAlignmentProperty, VerticalAlignment.Center);
+            panel.AppendChild(header);
             panel.AppendChild(box);
             panel.AppendChild(text);
             t.VisualTree = panel;
-            Template = t;
+            DefaultStyleKey = GetType();
+            SetCurrentValue(TemplateProperty, t);
             SetValue(StateContentProperty, OffContent);
         }
 
@@ -61,7 +67,7 @@ namespace MahApps.Metro.Controls
     public class Flyout : HeaderedContentControl
     {
         public static readonly DependencyProperty IsOpenProperty = Dp.Reg<Flyout, bool>(nameof(IsOpen), false, OnIsOpenChanged);
-        public static readonly DependencyProperty PositionProperty = Dp.Reg<Flyout, Position>(nameof(Position), Position.Left);
+        public static readonly DependencyProperty PositionProperty = Dp.Reg<Flyout, Position>(nameof(Position), Position.Left, OnPositionChanged);
         public static readonly DependencyProperty IsModalProperty = Dp.Reg<Flyout, bool>(nameof(IsModal));
         public static readonly DependencyProperty IsPinnedProperty = Dp.Reg<Flyout, bool>(nameof(IsPinned), true);
         public static readonly DependencyProperty IsAutoCloseEnabledProperty = Dp.Reg<Flyout, bool>(nameof(IsAutoCloseEnabled));
@@ -93,6 +99,7 @@ namespace MahApps.Metro.Controls
         public Flyout()
         {
             Visibility = Visibility.Collapsed;
+            SetCurrentValue(HorizontalAlignmentProperty, HorizontalAlignment.Left);
             var t = new ControlTemplate(typeof(Flyout));
             var border = new FrameworkElementFactory(typeof(Border));
             border.SetValue(Border.BackgroundProperty, new TemplateBindingExtension(BackgroundProperty));
@@ -115,8 +122,20 @@ namespace MahApps.Metro.Controls
             dock.AppendChild(content);
             border.AppendChild(dock);
             t.VisualTree = border;
-            Template = t;
+            DefaultStyleKey = GetType();
+            SetCurrentValue(TemplateProperty, t);
             AddHandler(ButtonBase.ClickEvent, new RoutedEventHandler(OnCloseClick));
+        }
+
+        private static void OnPositionChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
+        {
+            // The flyout keeps to its side of the window unless the XAML aligns it itself.
+            var f = (Flyout)d;
+            var p = (Position)e.NewValue;
+            if (p == Position.Left || p == Position.Right)
+                f.SetCurrentValue(HorizontalAlignmentProperty, p == Position.Left ? HorizontalAlignment.Left : HorizontalAlignment.Right);
+            else
+                f.SetCurrentValue(VerticalAlignmentProperty, p == Position.Top ? VerticalAlignment.Top : VerticalAlignment.Bottom);
         }
 
         private void OnCloseClick(object sender, RoutedEventArgs e)
@@ -162,6 +181,12 @@ namespace MahApps.Metro.Controls
         public static readonly DependencyProperty BadgeProperty = Dp.Reg<Badged, object>(nameof(Badge), null, OnBadgeChanged);
         public static readonly DependencyProperty BadgeBackgroundProperty = Dp.Reg<Badged, Brush>(nameof(BadgeBackground), Brushes.Red);
         public static readonly DependencyProperty BadgeForegroundProperty = Dp.Reg<Badged, Brush>(nameof(BadgeForeground), Brushes.White);
+        public static readonly DependencyProperty BadgeFontSizeProperty = Dp.Reg<Badged, double>(nameof(BadgeFontSize), SystemFonts.MessageFontSize);
+        public static readonly DependencyProperty BadgeFontWeightProperty = Dp.Reg<Badged, FontWeight>(nameof(BadgeFontWeight), FontWeights.Normal);
+        public static readonly DependencyProperty BadgeFontFamilyProperty = Dp.Reg<Badged, FontFamily>(nameof(BadgeFontFamily), SystemFonts.MessageFontFamily);
+        public double BadgeFontSize { get { return (double)GetValue(BadgeFontSizeProperty); } set { SetValue(BadgeFontSizeProperty, value); } }
+        public FontWeight BadgeFontWeight { get { return (FontWeight)GetValue(BadgeFontWeightProperty); } set { SetValue(BadgeFontWeightProperty, value); } }
+        public FontFamily BadgeFontFamily { get { return (FontFamily)GetValue(BadgeFontFamilyProperty); } set { SetValue(BadgeFontFamilyProperty, value); } }
         private static readonly DependencyProperty BadgeVisibilityProperty = Dp.Reg<Badged, Visibility>("BadgeVisibility", Visibility.Collapsed);
 
         public object Badge { get { return GetValue(BadgeProperty); } set { SetValue(BadgeProperty, value); } }
@@ -184,11 +209,15 @@ namespace MahApps.Metro.Controls
             var text = new FrameworkElementFactory(typeof(ContentPresenter));
             text.SetValue(ContentPresenter.ContentProperty, new TemplateBindingExtension(BadgeProperty));
             text.SetValue(TextElement.ForegroundProperty, new TemplateBindingExtension(BadgeForegroundProperty));
+            text.SetValue(TextElement.FontSizeProperty, new TemplateBindingExtension(BadgeFontSizeProperty));
+            text.SetValue(TextElement.FontWeightProperty, new TemplateBindingExtension(BadgeFontWeightProperty));
+            text.SetValue(TextElement.FontFamilyProperty, new TemplateBindingExtension(BadgeFontFamilyProperty));
             badge.AppendChild(text);
             grid.AppendChild(content);
             grid.AppendChild(badge);
             t.VisualTree = grid;
-            Template = t;
+            DefaultStyleKey = GetType();
+            SetCurrentValue(TemplateProperty, t);
         }
 
         private static void OnBadgeChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
@@ -201,9 +230,10 @@ namespace MahApps.Metro.Controls
     /// <summary>A number box with up/down buttons; Value (Double?) stays within Minimum..Maximum and raises ValueChanged.</summary>
     public class NumericUpDown : Control
     {
-        public static readonly DependencyProperty ValueProperty = Dp.Reg<NumericUpDown, double?>(nameof(Value), null, OnValueChanged);
-        public static readonly DependencyProperty MinimumProperty = Dp.Reg<NumericUpDown, double>(nameof(Minimum), double.MinValue);
-        public static readonly DependencyProperty MaximumProperty = Dp.Reg<NumericUpDown, double>(nameof(Maximum), double.MaxValue);
+        public static readonly DependencyProperty ValueProperty = DependencyProperty.Register(nameof(Value), typeof(double?), typeof(NumericUpDown),
+            new FrameworkPropertyMetadata(null, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, OnValueChanged, (d, v) => ((NumericUpDown)d).Clamp((double?)v)));
+        public static readonly DependencyProperty MinimumProperty = Dp.Reg<NumericUpDown, double>(nameof(Minimum), double.MinValue, (d, e) => d.CoerceValue(ValueProperty));
+        public static readonly DependencyProperty MaximumProperty = Dp.Reg<NumericUpDown, double>(nameof(Maximum), double.MaxValue, (d, e) => d.CoerceValue(ValueProperty));
         public static readonly DependencyProperty IntervalProperty = Dp.Reg<NumericUpDown, double>(nameof(Interval), 1d);
         public static readonly DependencyProperty StringFormatProperty = Dp.Reg<NumericUpDown, string>(nameof(StringFormat), "", OnValueChanged);
         public static readonly DependencyProperty HideUpDownButtonsProperty = Dp.Reg<NumericUpDown, bool>(nameof(HideUpDownButtons), false, OnValueChanged);
@@ -212,7 +242,7 @@ namespace MahApps.Metro.Controls
         public static readonly DependencyProperty SelectionBrushProperty = Dp.Reg<NumericUpDown, Brush>(nameof(SelectionBrush), SystemColors.HighlightBrush);
         public static readonly RoutedEvent ValueChangedEvent = EventManager.RegisterRoutedEvent(nameof(ValueChanged), RoutingStrategy.Bubble, typeof(RoutedPropertyChangedEventHandler<double?>), typeof(NumericUpDown));
 
-        public double? Value { get { return (double?)GetValue(ValueProperty); } set { SetValue(ValueProperty, Clamp(value)); } }
+        public double? Value { get { return (double?)GetValue(ValueProperty); } set { SetValue(ValueProperty, value); } }
         public double Minimum { get { return (double)GetValue(MinimumProperty); } set { SetValue(MinimumProperty, value); } }
         public double Maximum { get { return (double)GetValue(MaximumProperty); } set { SetValue(MaximumProperty, value); } }
         public double Interval { get { return (double)GetValue(IntervalProperty); } set { SetValue(IntervalProperty, value); } }
@@ -227,6 +257,12 @@ namespace MahApps.Metro.Controls
         private readonly RepeatButton up = new RepeatButton { Content = "+" };
         private readonly RepeatButton down = new RepeatButton { Content = "\u2212" };
         private readonly Grid root = new Grid();
+        private readonly UIElement host;
+
+        protected override int VisualChildrenCount { get { return 1; } }
+        protected override Visual GetVisualChild(int index) { return host; }
+        protected override Size MeasureOverride(Size constraint) { host.Measure(constraint); return host.DesiredSize; }
+        protected override Size ArrangeOverride(Size arrangeBounds) { host.Arrange(new Rect(arrangeBounds)); return arrangeBounds; }
 
         public NumericUpDown()
         {
@@ -246,21 +282,18 @@ namespace MahApps.Metro.Controls
             down.Click += (s, e) => Value = (Value ?? 0) - Interval;
             box.LostKeyboardFocus += (s, e) => TakeText();
             box.KeyDown += (s, e) => { if (e.Key == Key.Enter) TakeText(); };
-            var t = new ControlTemplate(typeof(NumericUpDown));
-            var border = new FrameworkElementFactory(typeof(Border));
-            border.SetValue(Border.BackgroundProperty, new TemplateBindingExtension(BackgroundProperty));
-            border.SetValue(Border.BorderBrushProperty, new TemplateBindingExtension(BorderBrushProperty));
-            border.SetValue(Border.BorderThicknessProperty, new TemplateBindingExtension(BorderThicknessProperty));
-            border.SetValue(Border.PaddingProperty, new TemplateBindingExtension(PaddingProperty));
-            var host = new FrameworkElementFactory(typeof(ContentPresenter));
-            host.SetValue(ContentPresenter.ContentProperty, root);
-            border.AppendChild(host);
-            t.VisualTree = border;
-            Template = t;
+            var border = new Border { Child = root };
+            border.SetBinding(Border.BackgroundProperty, new Binding(nameof(Background)) { Source = this });
+            border.SetBinding(Border.BorderBrushProperty, new Binding(nameof(BorderBrush)) { Source = this });
+            border.SetBinding(Border.BorderThicknessProperty, new Binding(nameof(BorderThickness)) { Source = this });
+            border.SetBinding(Border.PaddingProperty, new Binding(nameof(Padding)) { Source = this });
+            host = border;
+            DefaultStyleKey = GetType();
+            AddVisualChild(host);
             ShowValue();
         }
 
-        private double? Clamp(double? v)
+        private object Clamp(double? v)
         {
             if (!v.HasValue) return null;
             return Math.Min(Maximum, Math.Max(Minimum, v.Value));
@@ -308,15 +341,17 @@ namespace MahApps.Metro.Controls
 
         private readonly TextBox box = new TextBox();
 
+        protected override int VisualChildrenCount { get { return 1; } }
+        protected override Visual GetVisualChild(int index) { return box; }
+        protected override Size MeasureOverride(Size constraint) { box.Measure(constraint); return box.DesiredSize; }
+        protected override Size ArrangeOverride(Size arrangeBounds) { box.Arrange(new Rect(arrangeBounds)); return arrangeBounds; }
+
         public TimePicker()
         {
             box.LostKeyboardFocus += (s, e) => TakeText();
             box.KeyDown += (s, e) => { if (e.Key == Key.Enter) TakeText(); };
-            var t = new ControlTemplate(typeof(TimePicker));
-            var host = new FrameworkElementFactory(typeof(ContentPresenter));
-            host.SetValue(ContentPresenter.ContentProperty, box);
-            t.VisualTree = host;
-            Template = t;
+            DefaultStyleKey = GetType();
+            AddVisualChild(box);
         }
 
         private void TakeText()
@@ -368,7 +403,8 @@ namespace MahApps.Metro.Controls
             bar.SetValue(ForegroundProperty, new TemplateBindingExtension(ForegroundProperty));
             bar.SetValue(MinHeightProperty, 4d);
             t.VisualTree = bar;
-            Template = t;
+            DefaultStyleKey = GetType();
+            SetCurrentValue(TemplateProperty, t);
         }
     }
 
@@ -386,7 +422,8 @@ namespace MahApps.Metro.Controls
             text.SetValue(HorizontalAlignmentProperty, HorizontalAlignment.Center);
             text.SetValue(VerticalAlignmentProperty, VerticalAlignment.Center);
             t.VisualTree = text;
-            Template = t;
+            DefaultStyleKey = GetType();
+            SetCurrentValue(TemplateProperty, t);
         }
     }
 }
