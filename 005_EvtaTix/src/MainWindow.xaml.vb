@@ -159,6 +159,17 @@ Public Class MainWindow
 
             report.DisplayName = Functions.strPARReport
 
+            ' Rechnungsaufträge im E-Rechnungsmodus (OutputMode 2) werden je Auftrag als PDF mit der
+            ' XML-Datei exportiert statt in der Vorschau gezeigt.
+            If IsInvoiceReportCall() Then
+                Dim jobs As List(Of InvoiceReportJobInfo) = LoadCurrentInvoiceReportJobs()
+                ValidateSameOutputMode(jobs)
+                If jobs.Count > 0 AndAlso jobs(0).OutputMode = 2 Then
+                    ExportEInvoiceJobs(jobs)
+                    Return
+                End If
+            End If
+
             ' Reports registered for direct PDF output never reach the preview. The process ends
             ' inside the export.
             If Functions.DicMainPDFReportsID.ContainsKey(Functions.lngDBObjectID) Then
@@ -420,6 +431,56 @@ Public Class MainWindow
 
     End Sub
 
+    ''' <summary>
+    ''' Exportiert jeden Auftrag einzeln als PDF (rptInvoice für diese InvoiceReportJobId) in den Ordner
+    ''' E-Rechnungen_<Zeitstempel> auf dem Desktop, legt die XML-Datei daneben und schreibt OutputPath und
+    ''' JobStatus (1 = exportiert, 2 = Fehler mit ErrorMessage) zurück. Ein fehlerhafter Auftrag hält die
+    ''' übrigen nicht auf.
+    ''' </summary>
+    Private Sub ExportEInvoiceJobs(jobs As List(Of InvoiceReportJobInfo))
+
+        Dim strExportFolder As String = GetDesktopInvoiceExportFolder()
+        Dim intFehler As Integer = 0
+
+        Me.Hide()
+
+        For Each job As InvoiceReportJobInfo In jobs
+            Try
+                ValidateEInvoiceJob(job)
+
+                Dim strPdfPath As String = BuildEInvoicePdfPath(strExportFolder, job)
+
+                Using rpt As New rptInvoice()
+                    rpt.Parameters("InvoiceReportJobId").Value = job.Id
+                    rpt.RequestParameters = False
+                    rpt.DisplayName = Functions.strPARReport
+                    rpt.CreateDocument()
+                    rpt.ExportToPdf(strPdfPath)
+                End Using
+
+                System.IO.File.Copy(job.EInvoiceXmlPath, System.IO.Path.ChangeExtension(strPdfPath, ".xml"), True)
+
+                UpdateInvoiceReportJobOutput(job.Id, strPdfPath)
+                UpdateInvoiceReportJobStatus(job.Id, 1, Nothing)
+
+            Catch ex As Exception
+                intFehler += 1
+                Try
+                    If job IsNot Nothing Then UpdateInvoiceReportJobStatus(job.Id, 2, ex.Message)
+                Catch
+                End Try
+            End Try
+        Next
+
+        If intFehler > 0 Then
+            MsgBox(CStr(intFehler) & " von " & CStr(jobs.Count) & " E-Rechnungen konnten nicht exportiert werden.")
+        End If
+
+        Process.Start(New ProcessStartInfo(strExportFolder) With {.UseShellExecute = True})
+        Environment.Exit(0)
+
+    End Sub
+
 #End Region
 
 
@@ -642,7 +703,7 @@ Public Class MainWindow
                             Case Is = ""
                                 cyneren.base.Functions.SetFieldValue("boolUhrzeitformat", btnZeitformat.IsChecked, Functions.intPARClientID,,, "Lohnschalter", "Reportschalter", Functions.lngActUserID, sqlCon)
                             Case Is <> btnZeitformat.IsChecked
-                                cyneren.base.Functions.UpdateFieldValue(0, "boolUhrzeitformat", "", Functions.intPARClientID,,, "Lohnschalter", "Reportschalter", Functions.lngActUserID,, btnZeitformat.IsChecked, False, sqlCon)
+                                cyneren.base.Functions.UpdateFieldValue(0, "boolUhrzeitformat", "", Functions.intPARClientID,,, "Lohnschalter", "Reportschalter", Functions.lngActUserID, "FieldValue", btnZeitformat.IsChecked, False, sqlCon)
                             Case Is = btnZeitformat.IsChecked
                         End Select
 

@@ -152,7 +152,7 @@ Partial Public Class rptEinsatzbericht
                 txtFußzeile.Text = Replace(txtFußzeile.Text, "strFuß", strApplicationTitle & " | Einsatz nach Baulastträgern")
             Case 174 'Einsatzbericht nach Straße
                 txtFußzeile.Text = Replace(txtFußzeile.Text, "strFuß", strApplicationTitle & " | Einsatz nach Straßen")
-            Case 174 'Einsatzbericht nach Straße und OD
+            Case 175 'Einsatzbericht nach Straße und OD
                 txtFußzeile.Text = Replace(txtFußzeile.Text, "strFuß", strApplicationTitle & " | nach Staßen und OD")
         End Select
 
@@ -172,7 +172,7 @@ Partial Public Class rptEinsatzbericht
                 txtÜberschrift.Text = "Einsatzbericht Zusammenfassung nach Baulastträgern"
             Case 174 'Einsatzbericht nach Straße
                 txtÜberschrift.Text = "Einsatzbericht Zusammenfassung nach Straßen"
-            Case 174 'Einsatzbericht nach Straße und OD
+            Case 175 'Einsatzbericht nach Straße und OD
                 txtÜberschrift.Text = "Einsatzbericht Zusammenfassung nach Straßen und OD"
         End Select
 

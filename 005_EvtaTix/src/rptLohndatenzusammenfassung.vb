@@ -284,4 +284,24 @@ Partial Public Class rptLohndatenzusammenfassung
         End If
     End Sub
 
+    ''' <summary>
+    ''' Duplexdruck wie in rptAuftragsblatt: jede Person (Überschrift XrLabel7) beginnt auf einer ungeraden Seite.
+    ''' </summary>
+    Private Sub rptLohndatenzusammenfassung_AfterPrint(sender As Object, e As EventArgs)
+        Dim intDublexdruckShift As Integer = 0
+        If bolDuplexdruck = True Then
+            lstReportBreaks = lstReportBreaks.Distinct.ToList()
+            For Each li As Integer In lstReportBreaks
+                If li <> 1 AndAlso (li + intDublexdruckShift) Mod 2 = 0 Then
+                    Dim leerSeite As New rptBlankPage
+                    leerSeite.CreateDocument(False)
+                    Me.Pages.Insert(li - 1 + intDublexdruckShift, leerSeite.Pages(0))
+                    intDublexdruckShift = intDublexdruckShift + 1
+                End If
+            Next
+        End If
+
+        SetLoadingScreen(False)
+    End Sub
+
 End Class

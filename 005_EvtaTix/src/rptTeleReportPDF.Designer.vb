@@ -2336,4 +2336,144 @@ Partial Class rptTeleReportPDF
 
     End Sub
 
+    'XtraReport overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Report Designer
+    Private components As System.ComponentModel.IContainer
+    Friend WithEvents TopMargin As DevExpress.XtraReports.UI.TopMarginBand
+    Friend WithEvents BottomMargin As DevExpress.XtraReports.UI.BottomMarginBand
+    Friend WithEvents lblDatumFußzeile As DevExpress.XtraReports.UI.XRPageInfo
+    Friend WithEvents lblSeiteFußzeile As DevExpress.XtraReports.UI.XRPageInfo
+    Friend WithEvents Detail As DevExpress.XtraReports.UI.DetailBand
+    Friend WithEvents ReportHeader As DevExpress.XtraReports.UI.ReportHeaderBand
+    Friend WithEvents XrSubreport1 As DevExpress.XtraReports.UI.XRSubreport
+    Friend WithEvents XrLabel3 As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents XrTable3 As DevExpress.XtraReports.UI.XRTable
+    Friend WithEvents XrTableRow3 As DevExpress.XtraReports.UI.XRTableRow
+    Friend WithEvents XrTableCell17 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell18 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell19 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell20 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTable1 As DevExpress.XtraReports.UI.XRTable
+    Friend WithEvents XrTableRow1 As DevExpress.XtraReports.UI.XRTableRow
+    Friend WithEvents XrTableCell1 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell2 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell3 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell4 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell5 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell6 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell7 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell9 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell10 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell73 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell74 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTable2 As DevExpress.XtraReports.UI.XRTable
+    Friend WithEvents XrTableRow2 As DevExpress.XtraReports.UI.XRTableRow
+    Friend WithEvents XrTableCell11 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell12 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell13 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell14 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell15 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell16 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents lblÜberschrift As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents ReportFooter As DevExpress.XtraReports.UI.ReportFooterBand
+    Friend WithEvents lblUnterschrift As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents XrLine2 As DevExpress.XtraReports.UI.XRLine
+    Friend WithEvents XrLabel1 As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents XrLine1 As DevExpress.XtraReports.UI.XRLine
+    Friend WithEvents XrLabel2 As DevExpress.XtraReports.UI.XRLabel
+    Friend WithEvents XrLine3 As DevExpress.XtraReports.UI.XRLine
+    Friend WithEvents SqlDataSource1 As DevExpress.DataAccess.Sql.SqlDataSource
+    Friend WithEvents XrTableRow6 As DevExpress.XtraReports.UI.XRTableRow
+    Friend WithEvents XrTableCell101 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell102 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell103 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell104 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell105 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell106 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell107 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell108 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell109 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell110 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell111 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell112 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell113 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell114 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell115 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell116 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell117 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell118 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell119 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell120 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell121 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell122 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell123 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell124 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell125 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell126 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableRow7 As DevExpress.XtraReports.UI.XRTableRow
+    Friend WithEvents XrTableCell127 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell128 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell129 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell130 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell131 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell132 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell133 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell134 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell135 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell136 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell137 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell138 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell139 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell140 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell141 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell142 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell143 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell144 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell145 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell146 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell147 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell148 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell149 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell150 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell151 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell152 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableRow8 As DevExpress.XtraReports.UI.XRTableRow
+    Friend WithEvents XrTableCell153 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell154 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell155 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell156 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell157 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell158 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell159 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell160 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell161 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell162 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell163 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell164 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell165 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell166 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell167 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell168 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell169 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell170 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell171 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell172 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell173 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell174 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell175 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell176 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell177 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents XrTableCell178 As DevExpress.XtraReports.UI.XRTableCell
+    Friend WithEvents DetailReport As DevExpress.XtraReports.UI.DetailReportBand
+    Friend WithEvents DetailSummary As DevExpress.XtraReports.UI.DetailBand
+    Friend WithEvents GroupHeaderSummary As DevExpress.XtraReports.UI.GroupHeaderBand
+
 End Class

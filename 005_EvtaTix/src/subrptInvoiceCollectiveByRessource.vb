@@ -8,7 +8,7 @@ Public Class subrptInvoiceCollectiveByRessource
         InitializeComponent()
 
         'Alle SqlDataSource Verbindungen auf das SubReport auf die Endpoint-Anmeldedaten anpassen.
-        For Each dataSource In DevExpress.XtraReports.DataSourceManager.GetDataSources(Me, False)
+        For Each dataSource As Object In DevExpress.XtraReports.DataSourceManager.GetDataSources(Me, False)
             If TypeOf dataSource Is DevExpress.DataAccess.Sql.SqlDataSource Then
                 dataSource.ConnectionParameters = Functions.ReportconnectionParameters
 
