@@ -1,0 +1,780 @@
+// Stand-in for Microsoft SQL Server: one login session - runs T-SQL batches, procedures and transactions on SQLite.
+using System.Globalization;
+using System.Text;
+using Microsoft.Data.Sqlite;
+
+namespace SqlServerStandIn;
+
+public sealed class Var { public string Type; public object Value = DBNull.Value; }
+
+public sealed class Frame
+{
+    public Dictionary<string, Var> Vars = new(StringComparer.OrdinalIgnoreCase);
+    public bool InProc;
+}
+
+sealed class ReturnSignal : Exception { public object Value; public ReturnSignal(object v) { Value = v; } }
+sealed class LoopSignal : Exception { public bool Break; public LoopSignal(bool b) { Break = b; } }
+
+sealed class ProcDef
+{
+    public string Name;
+    public List<(string name, string type, List<Tok> def, bool output)> Params = new();
+    public List<Stmt> Body;
+    public string ReturnType;
+}
+
+public sealed class Session : IDisposable
+{
+    static int _nextSpid = 51;
+    readonly Server _srv;
+    SqliteConnection _c;
+    public string Database, User, App, Language = "us_english";
+    public int Spid = Interlocked.Increment(ref _nextSpid);
+    public long RowCount;
+    public int TranCount, LastError, DateFirst = 7, CatchNumber;
+    public string CatchMessage, LastErrorMessage;
+    public readonly HashSet<string> TableVars = new(StringComparer.OrdinalIgnoreCase);
+    public CultureInfo Culture = CultureInfo.GetCultureInfo("en-US");
+    public string ServerName => _srv.Name;
+    bool _noCount;
+    long _tranId;
+    static readonly Dictionary<string, ProcDef> ProcCache = new();
+
+    public Session(Server srv, string db, string user, string app, string language = null)
+    {
+        _srv = srv; User = user ?? ""; App = app ?? "";
+        SetLanguage(language);
+        Open(db);
+    }
+
+    void SetLanguage(string lang)
+    {
+        if (string.IsNullOrEmpty(lang)) return;
+        Language = lang;
+        if (lang.StartsWith("German", StringComparison.OrdinalIgnoreCase) || lang.StartsWith("Deutsch", StringComparison.OrdinalIgnoreCase))
+        { Culture = CultureInfo.GetCultureInfo("de-DE"); DateFirst = 1; Language = "Deutsch"; }
+        else { Culture = CultureInfo.GetCultureInfo("en-US"); DateFirst = 7; }
+    }
+
+    void Open(string db)
+    {
+        var c = _srv.OpenDatabase(db, this);
+        _c?.Dispose();
+        _c = c; Database = db;
+    }
+
+    public void Dispose()
+    {
+        _srv.ReleaseLocks(this, false);
+        try { _c?.Dispose(); } catch { }
+    }
+
+    public void ResetConnection()
+    {
+        if (TranCount > 0) { try { Raw("ROLLBACK"); } catch { } TranCount = 0; }
+        _srv.ReleaseLocks(this, false);
+        try
+        {
+            var temps = new List<string>();
+            using (var cmd = _c.CreateCommand()) { cmd.CommandText = "SELECT name FROM sqlite_temp_master WHERE type = 'table'"; using var r = cmd.ExecuteReader(); while (r.Read()) temps.Add(r.GetString(0)); }
+            foreach (var t in temps.Where(t => t.StartsWith('#'))) Raw($"DROP TABLE temp.\"{t}\"");
+        }
+        catch { }
+        _noCount = false;
+    }
+
+    void Raw(string sql) { using var cmd = _c.CreateCommand(); cmd.CommandText = sql; cmd.ExecuteNonQuery(); }
+
+    /// <summary>Declared column types of a table ("" when unknown).</summary>
+    public Dictionary<string, string> ColumnTypes(string table)
+    {
+        var d = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+        try
+        {
+            using var cmd = _c.CreateCommand();
+            cmd.CommandText = "SELECT name, type FROM pragma_table_info($t)";
+            cmd.Parameters.AddWithValue("$t", table);
+            using var r = cmd.ExecuteReader();
+            while (r.Read()) d[r.GetString(0)] = r.IsDBNull(1) ? "" : r.GetString(1);
+        }
+        catch { }
+        return d;
+    }
+
+    // ---------- entry points ----------
+    public void ExecuteBatch(string sql, TokenWriter w, Frame frame, bool inProc)
+    {
+        frame ??= new Frame { InProc = inProc };
+        if (_srv.Verbose) Console.Error.WriteLine($"[{Spid}] batch: {(sql.Length > 2000 ? sql[..2000] + "..." : sql)}");
+        List<Stmt> stmts;
+        try { stmts = new Parser(sql).ParseAll(); }
+        catch (TsqlException ex) { Fail(w, frame, ex); return; }
+        catch (Exception ex) { Fail(w, frame, new TsqlException(102, "Incorrect syntax: " + ex.Message, 15)); return; }
+        try { RunList(stmts, frame, w); }
+        catch (ReturnSignal) { }
+        catch (LoopSignal) { }
+        catch (BatchAbort) { }
+    }
+
+    sealed class BatchAbort : Exception { }
+
+    void Fail(TokenWriter w, Frame f, TsqlException ex)
+    {
+        LastError = ex.Number; LastErrorMessage = ex.Message;
+        if (_srv.Verbose) Console.Error.WriteLine($"[{Spid}] error {ex.Number}: {ex.Message}");
+        w.Error(ex.Number, ex.Class, ex.Message, _srv.Name);
+        w.Done(f.InProc ? (byte)0xFF : (byte)0xFD, 0x02, 0, 0);
+    }
+
+    public void ExecuteRpc(string proc, List<RpcParam> pars, TokenWriter w)
+    {
+        if (_srv.Verbose) Console.Error.WriteLine($"[{Spid}] rpc {proc}: " + string.Join(", ", pars.Select(p => $"{p.Name}={(Conv.ToText(p.Value) is string t && t.Length > 200 ? t[..200] + "..." : Conv.ToText(p.Value))}")));
+        var frame = new Frame { InProc = true };
+        int status = 0;
+        var outputs = new List<(int ordinal, RpcParam p, Func<object> get)>();
+        try
+        {
+            if (proc.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase))
+            {
+                var stmt = Conv.ToText(pars[0].Value) ?? "";
+                var defs = pars.Count > 1 ? ParseParamDefs(Conv.ToText(pars[1].Value) ?? "") : new();
+                for (int i = 0; i < defs.Count; i++)
+                {
+                    var (name, type, _, _) = defs[i];
+                    var p = pars.Skip(2).FirstOrDefault(x => x.Name.Equals(name, StringComparison.OrdinalIgnoreCase)) ?? (i + 2 < pars.Count && pars[i + 2].Name == "" ? pars[i + 2] : null);
+                    var v = new Var { Type = type, Value = p == null ? DBNull.Value : Conv.Coerce(Conv.ToSqlite(p.Value), type) };
+                    frame.Vars[name] = v;
+                    if (p != null && p.IsOutput) outputs.Add((pars.IndexOf(p), p, () => v.Value));
+                }
+                bool noCount = _noCount;
+                ExecuteBatch(stmt, w, frame, true);
+                _noCount = noCount;
+            }
+            else
+            {
+                var args = pars.Select(p => (name: p.Name.ToLowerInvariant(), value: Conv.ToSqlite(p.Value), output: p.IsOutput)).ToList();
+                var result = CallProc(proc, args, w, frame);
+                status = result.status;
+                foreach (var p in pars.Where(p => p.IsOutput))
+                {
+                    var key = p.Name.ToLowerInvariant();
+                    if (result.outputs.TryGetValue(key, out var val)) outputs.Add((pars.IndexOf(p), p, () => val));
+                }
+            }
+        }
+        catch (TsqlException ex) { Fail(w, frame, ex); w.ReturnStatus(-6); w.Done(0xFE, 0x02, 0, 0); return; }
+        catch (SqliteException ex) { Fail(w, frame, Map(ex)); w.ReturnStatus(-6); w.Done(0xFE, 0x02, 0, 0); return; }
+        w.ReturnStatus(status);
+        foreach (var (ordinal, p, get) in outputs)
+        {
+            w.B(0xAC); w.U16((ushort)ordinal); w.BVarChar(p.Name); w.B(1); w.I32(0); w.U16(1);
+            w.TypeInfo(p.Type); w.Value(p.Type, get());
+        }
+        w.Done(0xFE, 0, 0, 0);
+    }
+
+    static List<(string name, string type, List<Tok> def, bool output)> ParseParamDefs(string text)
+    {
+        var r = new List<(string, string, List<Tok>, bool)>();
+        var toks = Lexer.Lex(text);
+        foreach (var part in Parser.SplitCommas(toks))
+        {
+            if (part.Count == 0 || part[0].Kind != K.Var) continue;
+            int i = 1;
+            if (i < part.Count && part[i].Is("AS")) i++;
+            var type = new StringBuilder();
+            if (i < part.Count) { type.Append(part[i].Text); i++; }
+            if (i < part.Count && part[i].Kind == K.LP)
+            {
+                type.Append('(');
+                i++;
+                while (i < part.Count && part[i].Kind != K.RP) { type.Append(part[i].Text); i++; }
+                type.Append(')'); i++;
+            }
+            List<Tok> def = null; bool output = false;
+            for (; i < part.Count; i++)
+            {
+                if (part[i].IsOp("=")) { def = new(); i++; while (i < part.Count && !part[i].Is("OUTPUT") && !part[i].Is("OUT") && !part[i].Is("READONLY")) def.Add(part[i++]); i--; }
+                else if (part[i].Is("OUTPUT") || part[i].Is("OUT")) output = true;
+            }
+            r.Add((part[0].Text.ToLowerInvariant(), type.ToString(), def, output));
+        }
+        return r;
+    }
+
+    // ---------- procedures ----------
+    (int status, Dictionary<string, object> outputs) CallProc(string name, List<(string name, object value, bool output)> args, TokenWriter w, Frame caller)
+    {
+        var lname = name.ToLowerInvariant();
+        var outs = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+        object Arg(string pname, int pos)
+        {
+            var a = args.FirstOrDefault(x => x.name == pname);
+            if (a.name != null) return a.value;
+            return pos < args.Count && string.IsNullOrEmpty(args[pos].name) ? args[pos].value : null;
+        }
+        switch (lname)
+        {
+            case "sp_getapplock":
+                {
+                    var res = Conv.ToText(Arg("@resource", 0));
+                    var owner = Conv.ToText(Arg("@lockowner", 2)) ?? "Transaction";
+                    var to = Arg("@locktimeout", 3);
+                    int timeout = to == null || to is DBNull ? -1 : (int)Conv.ToLong(to);
+                    if (owner.Equals("Transaction", StringComparison.OrdinalIgnoreCase) && TranCount == 0)
+                        throw new TsqlException(1223, "Cannot obtain a lock on resource because the lock owner is Transaction and no transaction is open.");
+                    return (_srv.GetAppLock(this, res, owner.Equals("Transaction", StringComparison.OrdinalIgnoreCase), timeout), outs);
+                }
+            case "sp_releaseapplock":
+                return (_srv.ReleaseAppLock(this, Conv.ToText(Arg("@resource", 0))) ? 0 : -999, outs);
+            case "sp_executesql":
+                {
+                    // EXEC sp_executesql @stmt, N'@p int', @p = 1
+                    var rpc = new List<RpcParam>();
+                    foreach (var a in args) rpc.Add(new RpcParam { Name = a.name ?? "", Value = a.value, Type = TdsType.NVarChar(true), Status = (byte)(a.output ? 1 : 0) });
+                    var stmt = Conv.ToText(rpc[0].Value);
+                    var defs = rpc.Count > 1 ? ParseParamDefs(Conv.ToText(rpc[1].Value) ?? "") : new();
+                    var f = new Frame { InProc = true };
+                    for (int i = 0; i < defs.Count; i++)
+                    {
+                        var p = rpc.Skip(2).FirstOrDefault(x => x.Name.Equals(defs[i].name, StringComparison.OrdinalIgnoreCase)) ?? (i + 2 < rpc.Count && rpc[i + 2].Name == "" ? rpc[i + 2] : null);
+                        f.Vars[defs[i].name] = new Var { Type = defs[i].type, Value = p == null ? DBNull.Value : Conv.Coerce(p.Value, defs[i].type) };
+                    }
+                    ExecuteBatchInner(stmt, w, f);
+                    foreach (var d in defs) if (d.output) outs[d.name] = f.Vars[d.name].Value;
+                    return (0, outs);
+                }
+        }
+        var def = LoadProc(name);
+        var frame = new Frame { InProc = true };
+        for (int i = 0; i < def.Params.Count; i++)
+        {
+            var (pn, type, dflt, _) = def.Params[i];
+            var a = args.FirstOrDefault(x => x.name == pn);
+            object v;
+            if (a.name == null && i < args.Count && string.IsNullOrEmpty(args[i].name)) a = args[i];
+            if (a.name != null || (i < args.Count && string.IsNullOrEmpty(args[i].name) && a.value != null))
+                v = a.value is DefaultMarker ? (dflt != null ? Eval(dflt, frame) : DBNull.Value) : Conv.Coerce(a.value, type);
+            else if (dflt != null) v = Conv.Coerce(Eval(dflt, frame), type);
+            else throw new TsqlException(201, $"Procedure or function '{def.Name}' expects parameter '{pn}', which was not supplied.");
+            frame.Vars[pn] = new Var { Type = type, Value = v };
+        }
+        int status = 0;
+        bool noCount = _noCount; // SET options made in a procedure end with it
+        try { RunList(def.Body, frame, w); }
+        catch (ReturnSignal r) { status = r.Value == null || r.Value is DBNull ? 0 : (int)Conv.ToLong(r.Value); }
+        finally { _noCount = noCount; }
+        foreach (var p in def.Params) if (p.output) outs[p.name] = frame.Vars[p.name].Value;
+        return (status, outs);
+    }
+
+    void ExecuteBatchInner(string sql, TokenWriter w, Frame f)
+    {
+        var stmts = new Parser(sql).ParseAll();
+        try { RunList(stmts, f, w); } catch (ReturnSignal) { }
+    }
+
+    sealed class DefaultMarker { }
+
+    ProcDef LoadProc(string name)
+    {
+        string src = null;
+        using (var cmd = _c.CreateCommand())
+        {
+            cmd.CommandText = "SELECT src FROM __procs WHERE name = $n COLLATE NOCASE";
+            cmd.Parameters.AddWithValue("$n", name);
+            src = cmd.ExecuteScalar() as string;
+        }
+        if (src == null) throw new TsqlException(2812, $"Could not find stored procedure '{name}'.");
+        lock (ProcCache) if (ProcCache.TryGetValue(src, out var cached)) return cached;
+        var toks = Lexer.Lex(src);
+        int i = 1;
+        if (toks[i].Is("OR")) i += 2;
+        i++; // PROC
+        var def = new ProcDef { Name = name };
+        while (i + 1 < toks.Count && toks[i + 1].Kind == K.Dot) i += 2;
+        i++;
+        if (i < toks.Count && toks[i].Kind == K.Var == false && toks[i].Kind == K.Num) i += 2; // ;1
+        bool paren = i < toks.Count && toks[i].Kind == K.LP;
+        if (paren) i++;
+        int depth = 0, st = i;
+        while (i < toks.Count && !(depth == 0 && toks[i].Is("AS") && (i == st || toks[i - 1].Kind != K.Var)))
+        {
+            if (toks[i].Kind == K.LP) depth++;
+            if (toks[i].Kind == K.RP) depth--;
+            if (depth < 0) { depth = 0; }
+            if (toks[i].Is("WITH") && depth == 0) break;
+            i++;
+        }
+        if (i < toks.Count && toks[i].Is("WITH")) while (i < toks.Count && !toks[i].Is("AS")) i++;
+        int end = i;
+        for (int k = st; k < i; k++) if (toks[k].Is("RETURNS")) { if (end > k) end = k; def.ReturnType = toks[k + 1].Text + (toks[k + 2].Kind == K.LP ? "(" + toks[k + 3].Text + ")" : ""); break; }
+        if (paren) { int j = end - 1; while (j > st && toks[j].Kind != K.RP) j--; if (j > st) end = j; }
+        var ptext = end > st ? src[toks[st].Start..toks[end - 1].End] : "";
+        def.Params = ParseParamDefs(ptext);
+        var body = i + 1 < toks.Count ? src[toks[i + 1].Start..] : "";
+        def.Body = new Parser(body).ParseAll();
+        lock (ProcCache) ProcCache[src] = def;
+        return def;
+    }
+
+    // ---------- scalar user functions (CREATE FUNCTION ... RETURNS type) ----------
+    readonly HashSet<string> _udfs = new(StringComparer.OrdinalIgnoreCase);
+
+    /// <summary>Registers a scalar function of the database on this connection; false if there is none.</summary>
+    public bool EnsureUdf(string name)
+    {
+        if (_udfs.Contains(name)) return true;
+        using (var cmd = _c.CreateCommand())
+        {
+            cmd.CommandText = "SELECT 1 FROM __procs WHERE name = $n COLLATE NOCASE AND src LIKE '%FUNCTION%'";
+            cmd.Parameters.AddWithValue("$n", name);
+            if (cmd.ExecuteScalar() == null) return false;
+        }
+        _c.CreateFunction(name, (object[] args) => CallUdf(name, args), false);
+        _udfs.Add(name);
+        return true;
+    }
+
+    object CallUdf(string name, object[] args)
+    {
+        var def = LoadProc(name);
+        var frame = new Frame { InProc = true };
+        for (int i = 0; i < def.Params.Count; i++)
+        {
+            var (pn, type, dflt, _) = def.Params[i];
+            frame.Vars[pn] = new Var { Type = type, Value = i < args.Length ? Conv.Coerce(args[i] ?? DBNull.Value, type) : dflt != null ? Eval(dflt, frame) : DBNull.Value };
+        }
+        object result = DBNull.Value;
+        try { RunList(def.Body, frame, new TokenWriter()); }
+        catch (ReturnSignal r) { result = r.Value ?? DBNull.Value; }
+        catch (BatchAbort) { throw new InvalidOperationException(LastErrorMessage); }
+        result = Conv.Coerce(result, def.ReturnType);
+        return result is DBNull ? null : result;
+    }
+
+    // ---------- statements ----------
+    void RunList(List<Stmt> list, Frame f, TokenWriter w)
+    {
+        foreach (var s in list) Run(s, f, w);
+    }
+
+    void Run(Stmt s, Frame f, TokenWriter w)
+    {
+        try { RunInner(s, f, w); }
+        catch (SqliteException ex) { Raise(Map(ex), f, w); }
+        catch (TsqlException ex) { Raise(ex, f, w); }
+    }
+
+    int _tryDepth;
+    void Raise(TsqlException ex, Frame f, TokenWriter w)
+    {
+        LastError = ex.Number;
+        if (_tryDepth > 0) throw new CaughtError(ex);
+        Fail(w, f, ex);
+        throw new BatchAbort();
+    }
+    sealed class CaughtError : Exception { public TsqlException Err; public CaughtError(TsqlException e) : base(e.Message) { Err = e; } }
+
+    TsqlException Map(SqliteException ex)
+    {
+        var m = ex.Message;
+        var msg = m;
+        int q1 = m.IndexOf('\''), q2 = m.LastIndexOf('\'');
+        if (m.StartsWith("SQLite Error") && q1 >= 0 && q2 > q1) msg = m[(q1 + 1)..q2];
+        if (msg.StartsWith("no such table: ")) return new TsqlException(208, $"Invalid object name '{msg[15..].Replace("main.", "")}'.");
+        if (msg.StartsWith("no such column: ")) return new TsqlException(207, $"Invalid column name '{msg[16..]}'.");
+        if (msg.StartsWith("UNIQUE constraint failed")) return new TsqlException(2627, "Violation of PRIMARY KEY or UNIQUE KEY constraint. Cannot insert duplicate key (" + msg[25..] + ").", 14);
+        if (msg.StartsWith("NOT NULL constraint failed: ")) return new TsqlException(515, $"Cannot insert the value NULL into column '{msg[28..]}'; column does not allow nulls. INSERT fails.");
+        if (msg.Contains("already exists")) return new TsqlException(2714, "There is already an object named " + msg.Replace("table ", "").Replace(" already exists", "") + " in the database.");
+        if (msg.Contains("syntax error")) return new TsqlException(102, "Incorrect syntax: " + msg, 15);
+        return new TsqlException(50000, msg);
+    }
+
+    void RunInner(Stmt s, Frame f, TokenWriter w)
+    {
+        switch (s)
+        {
+            case BlockStmt b: RunList(b.Body, f, w); break;
+            case IfStmt i:
+                if (Truth(i.Cond, f)) { if (i.Then != null) Run(i.Then, f, w); }
+                else if (i.Else != null) Run(i.Else, f, w);
+                break;
+            case WhileStmt wh:
+                for (int guard = 0; Truth(wh.Cond, f); guard++)
+                {
+                    try { Run(wh.Body, f, w); }
+                    catch (LoopSignal ls) { if (ls.Break) break; }
+                }
+                break;
+            case LoopCtlStmt lc: throw new LoopSignal(lc.Break);
+            case DeclareStmt d:
+                foreach (var (name, type, init) in d.Vars)
+                {
+                    if (type.StartsWith("TABLE(", StringComparison.OrdinalIgnoreCase))
+                    {
+                        // a table variable is a temp table "#name" for the session
+                        TableVars.Add(name);
+                        Raw($"DROP TABLE IF EXISTS temp.\"#{name.TrimStart('@')}\"");
+                        var ddl = "CREATE TABLE [#" + name.TrimStart('@') + "] " + type[5..];
+                        RunSql(new SqlStmt { Toks = Lexer.Lex(ddl) }, f, w);
+                        continue;
+                    }
+                    var v = new Var { Type = type };
+                    if (init != null) v.Value = Conv.Coerce(Eval(init, f), type);
+                    f.Vars[name] = v;
+                }
+                break;
+            case SetVarStmt sv:
+                {
+                    if (!f.Vars.TryGetValue(sv.Name, out var v)) throw new TsqlException(137, $"Must declare the scalar variable \"{sv.Name}\".", 15);
+                    var val = Eval(sv.Expr, f);
+                    if (sv.Op != "=")
+                    {
+                        var opTok = new Tok { Kind = K.Op, Text = sv.Op[..1] };
+                        var expr = new List<Tok> { new Tok { Kind = K.Var, Text = sv.Name }, opTok, new Tok { Kind = K.LP, Text = "(" } };
+                        expr.AddRange(sv.Expr); expr.Add(new Tok { Kind = K.RP, Text = ")" });
+                        val = Eval(expr, f);
+                    }
+                    v.Value = Conv.Coerce(val, v.Type);
+                    break;
+                }
+            case SetOptionStmt so: SetOption(so.Toks, w); break;
+            case ReturnStmt r: throw new ReturnSignal(r.Expr == null ? null : Eval(r.Expr, f));
+            case ExecStmt e: Exec(e, f, w); break;
+            case TranStmt t:
+                switch (t.Kind)
+                {
+                    case "BEGIN": BeginTran(w); break;
+                    case "COMMIT": CommitTran(w); break;
+                    case "ROLLBACK": RollbackTran(w); break;
+                }
+                if (!f.InProc) w.Done(0xFD, 0, 0, 0);
+                break;
+            case TryStmt ts:
+                {
+                    _tryDepth++;
+                    try { Run(ts.Try, f, w); _tryDepth--; }
+                    catch (CaughtError ce)
+                    {
+                        _tryDepth--;
+                        CatchMessage = ce.Err.Message; CatchNumber = ce.Err.Number;
+                        Run(ts.Catch, f, w);
+                    }
+                    catch { _tryDepth--; throw; }
+                    break;
+                }
+            case RaiseStmt rs:
+                {
+                    if (rs.Throw && rs.Args.Count == 0) throw new TsqlException(CatchNumber == 0 ? 50000 : CatchNumber, CatchMessage ?? "");
+                    if (rs.Throw) throw new TsqlException((int)Conv.ToLong(Eval(rs.Args[0], f)), Conv.ToText(Eval(rs.Args[1], f)));
+                    var msg = Conv.ToText(Eval(rs.Args[0], f)) ?? "";
+                    int sev = rs.Args.Count > 1 ? (int)Conv.ToLong(Eval(rs.Args[1], f)) : 16;
+                    var fmtArgs = rs.Args.Skip(3).Select(a => Eval(a, f)).ToList();
+                    int ai = 0;
+                    msg = System.Text.RegularExpressions.Regex.Replace(msg, @"%[-+ 0#]*\d*(?:\.\d+)?[dsiuxXo]", m => ai < fmtArgs.Count ? Conv.ToText(fmtArgs[ai++]) : m.Value);
+                    if (sev <= 10) { w.Info(50000, (byte)sev, msg, _srv.Name); break; }
+                    throw new TsqlException(50000, msg, (byte)Math.Min(sev, 18));
+                }
+            case PrintStmt p: w.Info(0, 0, Conv.ToText(Eval(p.Expr, f)) ?? "", _srv.Name); break;
+            case CreateProcStmt cp:
+                {
+                    using var cmd = _c.CreateCommand();
+                    cmd.CommandText = cp.Alter ? "INSERT OR REPLACE INTO __procs(name, src) VALUES ($n, $s)" : "INSERT INTO __procs(name, src) VALUES ($n, $s)";
+                    cmd.Parameters.AddWithValue("$n", cp.Name); cmd.Parameters.AddWithValue("$s", cp.Source);
+                    try { cmd.ExecuteNonQuery(); }
+                    catch (SqliteException) { throw new TsqlException(2714, $"There is already an object named '{cp.Name}' in the database."); }
+                    if (!f.InProc) w.Done(0xFD, 0, 0, 0);
+                    break;
+                }
+            case UseStmt u:
+                Open(u.Db);
+                w.EnvChangeStr(1, u.Db, Database);
+                w.Done(0xFD, 0, 0, 0);
+                break;
+            case BackupStmt bk:
+                {
+                    var path = Conv.ToText(Eval(bk.Path, f));
+                    var db = bk.Db.StartsWith('@') ? Conv.ToText(Eval(new List<Tok> { new Tok { Kind = K.Var, Text = bk.Db } }, f)) : bk.Db;
+                    _srv.Backup(db, path, string.Equals(Database, db, StringComparison.OrdinalIgnoreCase) ? _c : null);
+                    w.Info(3014, 0, $"BACKUP DATABASE successfully processed.", _srv.Name);
+                    w.Done(0xFD, 0, 0, 0);
+                    break;
+                }
+            case SqlStmt q: RunSql(q, f, w); break;
+        }
+    }
+
+    void SetOption(List<Tok> toks, TokenWriter w)
+    {
+        var opt = toks.Count > 1 ? toks[1].U : "";
+        var val = toks.Count > 2 ? toks[^1] : null;
+        switch (opt)
+        {
+            case "NOCOUNT": _noCount = val != null && val.Is("ON"); break;
+            case "DATEFIRST": DateFirst = (int)Conv.ToLong(val.Text); break;
+            case "LANGUAGE": SetLanguage(val.Text); break;
+        }
+    }
+
+    void Exec(ExecStmt e, Frame f, TokenWriter w)
+    {
+        if (e.Dynamic != null)
+        {
+            var sql = Conv.ToText(Eval(e.Dynamic, f)) ?? "";
+            ExecuteBatchInner(sql, w, new Frame { InProc = true });
+            return;
+        }
+        var args = new List<(string name, object value, bool output)>();
+        foreach (var (name, expr, output) in e.Args)
+        {
+            if (expr.Count == 1 && expr[0].Is("DEFAULT")) { args.Add((name, new DefaultMarker(), output)); continue; }
+            args.Add((name, Eval(expr, f), output));
+        }
+        var (status, outs) = CallProc(e.Proc, args, w, f);
+        // OUTPUT arguments flow back into the caller's variables
+        var def = e.Proc.StartsWith("sp_", StringComparison.OrdinalIgnoreCase) ? null : LoadProc(e.Proc);
+        for (int i = 0; i < e.Args.Count; i++)
+        {
+            var (name, expr, output) = e.Args[i];
+            if (!output || expr.Count != 1 || expr[0].Kind != K.Var) continue;
+            var pname = name ?? (def != null && i < def.Params.Count ? def.Params[i].name : null);
+            if (pname != null && outs.TryGetValue(pname, out var v) && f.Vars.TryGetValue(expr[0].Text.ToLowerInvariant(), out var target))
+                target.Value = Conv.Coerce(v, target.Type);
+        }
+        if (e.RetVar != null)
+        {
+            if (!f.Vars.TryGetValue(e.RetVar, out var rv)) throw new TsqlException(137, $"Must declare the scalar variable \"{e.RetVar}\".", 15);
+            rv.Value = (long)status;
+        }
+        w.Done(0xFE, 0, 0xE0, 0);
+    }
+
+    // ---------- expressions ----------
+    object Eval(List<Tok> expr, Frame f)
+    {
+        if (expr == null || expr.Count == 0) return DBNull.Value;
+        var tr = new Translator(this);
+        var sql = "SELECT " + tr.Expression(expr);
+        using var cmd = Command(sql, tr, f);
+        var v = cmd.ExecuteScalar();
+        return v ?? DBNull.Value;
+    }
+
+    bool Truth(List<Tok> cond, Frame f)
+    {
+        var tr = new Translator(this);
+        var sql = "SELECT CASE WHEN " + tr.Expression(cond) + " THEN 1 ELSE 0 END";
+        using var cmd = Command(sql, tr, f);
+        return Conv.ToLong(cmd.ExecuteScalar()) == 1;
+    }
+
+    SqliteCommand Command(string sql, Translator tr, Frame f)
+    {
+        var cmd = _c.CreateCommand();
+        cmd.CommandText = sql;
+        foreach (var v in tr.UsedVars)
+        {
+            if (v.StartsWith("@__seq")) continue;
+            if (!f.Vars.TryGetValue(v, out var var)) { cmd.Dispose(); throw new TsqlException(137, $"Must declare the scalar variable \"{v}\".", 15); }
+            cmd.Parameters.AddWithValue(v, Conv.ToSqlite(var.Value));
+        }
+        foreach (var (p, seq) in tr.Sequences)
+        {
+            using var sc = _c.CreateCommand();
+            sc.CommandText = "UPDATE __seq SET nextval = nextval + inc WHERE name = $n COLLATE NOCASE RETURNING nextval - inc";
+            sc.Parameters.AddWithValue("$n", seq);
+            var val = sc.ExecuteScalar() ?? throw new TsqlException(208, $"Invalid object name '{seq}'.");
+            cmd.Parameters.AddWithValue(p, val);
+        }
+        return cmd;
+    }
+
+    void RunSql(SqlStmt q, Frame f, TokenWriter w)
+    {
+        var toks = q.Toks;
+        if (toks.Count == 0) return;
+        var first = toks[0].U;
+        if (first is "GRANT" or "DENY" or "REVOKE" or "WAITFOR" or "OPEN" or "CLOSE" or "DEALLOCATE" or "FETCH") return;
+        if (first is "CREATE" or "ALTER" && toks.Count > 1 && (toks[1].Is("FUNCTION") || toks[1].Is("TRIGGER")))
+            throw new TsqlException(50000, "CREATE FUNCTION/TRIGGER is not supported by this SQL Server stand-in");
+        // SELECT @v = expr, ... [FROM ...]: assignment
+        List<string> assign = null;
+        int sel = 1;
+        if (first == "SELECT" && toks.Count > 3 && toks[1].Is("TOP")) sel = toks[2].Kind == K.LP ? 5 : 3;
+        if (first == "SELECT" && toks.Count > sel + 1 && toks[sel].Kind == K.Var && toks[sel + 1].IsOp("="))
+        {
+            assign = new();
+            var nt = toks.Take(sel).ToList();
+            int depth = 0, i = sel;
+            bool itemStart = true;
+            for (; i < toks.Count; i++)
+            {
+                var t = toks[i];
+                if (depth == 0 && (t.Is("FROM") || t.Is("WHERE") || t.Is("ORDER") || t.Is("GROUP") || t.Is("UNION"))) break;
+                if (itemStart && t.Kind == K.Var && i + 1 < toks.Count && toks[i + 1].IsOp("=")) { assign.Add(t.Text.ToLowerInvariant()); i++; itemStart = false; continue; }
+                if (t.Kind == K.LP || t.Is("CASE")) depth++;
+                if ((t.Kind == K.RP || t.Is("END")) && depth > 0) depth--;
+                itemStart = depth == 0 && t.Kind == K.Comma;
+                nt.Add(t);
+            }
+            nt.AddRange(toks.Skip(i));
+            toks = nt;
+        }
+        var tr = new Translator(this);
+        var sql = tr.Statement(toks, out var kind);
+        if (_srv.Verbose) Console.Error.WriteLine($"[{Spid}]   -> {(sql.Length > 2000 ? sql[..2000] + "..." : sql)}");
+        if (string.IsNullOrWhiteSpace(sql)) { if (!f.InProc) w.Done(0xFD, 0, 0, 0); return; }
+        using var cmd = Command(sql, tr, f);
+        byte doneTok = f.InProc ? (byte)0xFF : (byte)0xFD;
+        if (assign != null)
+        {
+            using var r = cmd.ExecuteReader();
+            long n = 0;
+            while (r.Read())
+            {
+                n++;
+                for (int k = 0; k < assign.Count && k < r.FieldCount; k++)
+                {
+                    if (!f.Vars.TryGetValue(assign[k], out var v)) throw new TsqlException(137, $"Must declare the scalar variable \"{assign[k]}\".", 15);
+                    v.Value = Conv.Coerce(r.GetValue(k), v.Type);
+                }
+            }
+            RowCount = n;
+            return;
+        }
+        bool returnsRows = kind == "SELECT" || sql.Contains(" RETURNING ") || kind == "SELECTINTO" == false && sql.StartsWith("SELECT", StringComparison.OrdinalIgnoreCase);
+        if (kind == "SELECTINTO") returnsRows = false;
+        if (returnsRows)
+        {
+            using var r = cmd.ExecuteReader();
+            do
+            {
+                if (r.FieldCount == 0) continue;
+                SendRows(r, w, doneTok, kind);
+            } while (r.NextResult());
+            return;
+        }
+        int affected = cmd.ExecuteNonQuery();
+        ushort curCmd = kind switch { "INSERT" => 0xC3, "UPDATE" => 0xC5, "DELETE" => 0xC4, "SELECTINTO" => 0xC1, _ => 0 };
+        RowCount = curCmd == 0 ? 0 : Math.Max(affected, 0);
+        if (kind == "SELECTINTO") { using var c2 = _c.CreateCommand(); c2.CommandText = "SELECT changes()"; RowCount = Conv.ToLong(c2.ExecuteScalar()); }
+        w.Done(doneTok, (ushort)(curCmd != 0 && !_noCount ? 0x10 : 0), curCmd, RowCount);
+    }
+
+    static bool IsPlainName(string n) => n.Length > 0 && n[0] != '@' && n.All(ch => char.IsLetterOrDigit(ch) || ch == '_' || ch == ' ' || ch == '#' || ch == '@' || ch == '$' || ch == '-' || ch == '.') && !n.Contains('(');
+
+    void SendRows(SqliteDataReader r, TokenWriter w, byte doneTok, string kind)
+    {
+        int n = r.FieldCount;
+        var rows = new List<object[]>();
+        var decl = new string[n];
+        bool first = true;
+        while (r.Read())
+        {
+            if (first) { for (int i = 0; i < n; i++) decl[i] = SafeDecl(r, i); first = false; }
+            var vals = new object[n];
+            r.GetValues(vals);
+            rows.Add(vals);
+        }
+        if (first) for (int i = 0; i < n; i++) decl[i] = SafeDecl(r, i);
+        try
+        {
+            var schema = r.GetSchemaTable();
+            var cache = new Dictionary<string, Dictionary<string, string>>(StringComparer.OrdinalIgnoreCase);
+            for (int i = 0; i < n && i < schema.Rows.Count; i++)
+            {
+                var tbl = schema.Rows[i]["BaseTableName"] as string; var col = schema.Rows[i]["BaseColumnName"] as string;
+                if (string.IsNullOrEmpty(tbl) || string.IsNullOrEmpty(col)) continue;
+                if (!cache.TryGetValue(tbl, out var types)) cache[tbl] = types = ColumnTypes(tbl);
+                if (types.TryGetValue(col, out var full) && !string.IsNullOrEmpty(full)) decl[i] = full;
+            }
+        }
+        catch { }
+        var cols = new List<(string, TdsType)>();
+        for (int i = 0; i < n; i++)
+        {
+            var name = r.GetName(i);
+            if (!IsPlainName(name)) name = "";
+            cols.Add((name, TypeOf(decl[i], rows, i)));
+        }
+        var tw = new TokenWriter();
+        try
+        {
+            tw.ColMetadata(cols);
+            var types = cols.Select(c => c.Item2).ToList();
+            foreach (var row in rows) tw.Row(types, row);
+        }
+        catch (TsqlException) { throw; }
+        catch (Exception ex) { throw new TsqlException(245, "Conversion failed: " + ex.Message); }
+        w.Bytes(tw.ToArray());
+        RowCount = rows.Count;
+        w.Done(doneTok, (ushort)(_noCount ? 0 : 0x10), 0xC1, rows.Count);
+    }
+
+    static string SafeDecl(SqliteDataReader r, int i)
+    {
+        try { return r.GetDataTypeName(i); } catch { return null; }
+    }
+
+    static TdsType TypeOf(string decl, List<object[]> rows, int i)
+    {
+        if (!string.IsNullOrEmpty(decl) && decl is not ("INTEGER" or "REAL" or "TEXT" or "BLOB" or "NUM" or "INT" or "NUMERIC"))
+        {
+            var t = TdsType.FromSqlName(decl);
+            if (t.Code == 0xE7 && t.Len != 0xFFFF && rows.Any(x => x[i] is string s && s.Length > 4000)) t = TdsType.NVarChar(true);
+            return t;
+        }
+        bool any = false, allLong = true, allNum = true, allDate = true, anyBlob = false, big = false, longStr = false;
+        foreach (var row in rows)
+        {
+            var v = row[i];
+            if (v is DBNull || v == null) continue;
+            any = true;
+            if (v is long l) { if (l > int.MaxValue || l < int.MinValue) big = true; allDate = false; }
+            else if (v is double) { allLong = false; allDate = false; }
+            else if (v is string s) { allLong = false; allNum = false; if (!Conv.LooksLikeStoredDate(s)) allDate = false; if (s.Length > 4000) longStr = true; }
+            else if (v is byte[]) { anyBlob = true; allLong = false; allNum = false; allDate = false; }
+        }
+        if (!any) return decl == "INTEGER" ? TdsType.IntN(4, "int") : decl == "REAL" ? TdsType.FromSqlName("float") : TdsType.NVarChar(false);
+        if (anyBlob) return TdsType.VarBinary(true);
+        if (allLong) return big ? TdsType.IntN(8, "bigint") : TdsType.IntN(4, "int");
+        if (allNum) return TdsType.FromSqlName("float");
+        if (allDate) return TdsType.FromSqlName("datetime");
+        return TdsType.NVarChar(longStr);
+    }
+
+    // ---------- transactions ----------
+    public void BeginTran(TokenWriter w)
+    {
+        if (TranCount == 0)
+        {
+            Raw("BEGIN IMMEDIATE");
+            _tranId = Random.Shared.NextInt64(1, long.MaxValue);
+            w.EnvChangeTran(8, _tranId, 0);
+        }
+        TranCount++;
+    }
+
+    public void CommitTran(TokenWriter w)
+    {
+        if (TranCount == 0) throw new TsqlException(3902, "The COMMIT TRANSACTION request has no corresponding BEGIN TRANSACTION.");
+        TranCount--;
+        if (TranCount == 0)
+        {
+            Raw("COMMIT");
+            w.EnvChangeTran(9, 0, _tranId);
+            _srv.ReleaseLocks(this, true);
+        }
+    }
+
+    public void RollbackTran(TokenWriter w)
+    {
+        if (TranCount == 0) throw new TsqlException(3903, "The ROLLBACK TRANSACTION request has no corresponding BEGIN TRANSACTION.");
+        TranCount = 0;
+        Raw("ROLLBACK");
+        w.EnvChangeTran(10, 0, _tranId);
+        _srv.ReleaseLocks(this, true);
+    }
+}

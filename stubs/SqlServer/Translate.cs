@@ -1,0 +1,827 @@
+// Stand-in for Microsoft SQL Server: translates the T-SQL statements the project sends into SQLite SQL.
+using System.Globalization;
+using System.Text;
+using System.Text.RegularExpressions;
+
+namespace SqlServerStandIn;
+
+/// <summary>A node of a statement: a token, a parenthesised group or a CASE ... END group.</summary>
+public sealed class Node
+{
+    public Tok T;                 // leaf
+    public List<Node> Kids;       // group
+    public bool IsCase;
+    public bool IsGroup => Kids != null;
+    public string Out;            // translated text (leaf override)
+    public static Node Leaf(Tok t) => new() { T = t };
+    public static Node Raw(string s) => new() { Out = s };
+    public bool Word(string w) => T != null && T.Is(w);
+}
+
+public sealed class Translator
+{
+    readonly Session _s;
+    public readonly HashSet<string> UsedVars = new();
+    public readonly List<(string param, string seq)> Sequences = new();
+    public Translator(Session s) { _s = s; }
+
+    static readonly HashSet<string> Hints = new(StringComparer.OrdinalIgnoreCase)
+    { "NOLOCK", "ROWLOCK", "UPDLOCK", "READPAST", "HOLDLOCK", "TABLOCK", "TABLOCKX", "XLOCK", "READUNCOMMITTED", "READCOMMITTED", "PAGLOCK", "SERIALIZABLE", "REPEATABLEREAD", "NOWAIT" };
+
+    static readonly Regex DateLit = new(@"^(\d{4})-?(\d{2})-?(\d{2})(?:[ T](\d{1,2}):(\d{2})(?::(\d{2})(?:\.(\d{1,7}))?)?)?$");
+
+    public static string NormalizeDateLiteral(string s)
+    {
+        var m = DateLit.Match(s);
+        if (!m.Success) return null;
+        if (s.Length == 8 || s.Length == 10 || s.Length > 10)
+        {
+            if (!(s.Length == 8 && !s.Contains('-') || s.Length >= 10 && s[4] == '-' || s.Length > 8 && s[8] == ' ' && !s.Contains('-'))) return null;
+            int y = int.Parse(m.Groups[1].Value), mo = int.Parse(m.Groups[2].Value), d = int.Parse(m.Groups[3].Value);
+            if (y < 1753 || mo < 1 || mo > 12 || d < 1 || d > DateTime.DaysInMonth(y, mo)) return null;
+            var dt = new DateTime(y, mo, d);
+            if (m.Groups[4].Success)
+            {
+                dt = dt.AddHours(int.Parse(m.Groups[4].Value)).AddMinutes(int.Parse(m.Groups[5].Value));
+                if (m.Groups[6].Success) dt = dt.AddSeconds(int.Parse(m.Groups[6].Value));
+                if (m.Groups[7].Success) dt = dt.AddTicks(long.Parse(m.Groups[7].Value.PadRight(7, '0')));
+            }
+            return Conv.DateText(dt);
+        }
+        return null;
+    }
+
+    public static string Q(string s) => "'" + s.Replace("'", "''") + "'";
+    static string QI(string s) => "\"" + s.Replace("\"", "\"\"") + "\"";
+
+    // ---------- pre-pass on flat tokens ----------
+    List<Tok> Prepass(List<Tok> src)
+    {
+        var t = src.Select(x => x.Clone()).ToList();
+        var r = new List<Tok>();
+        for (int i = 0; i < t.Count; i++)
+        {
+            var x = t[i];
+            bool name(int k) => k < t.Count && (t[k].Kind == K.Word || t[k].Kind == K.QIdent);
+            bool dot(int k) => k < t.Count && t[k].Kind == K.Dot;
+            // db.dbo.x / db..x / dbo.x
+            if (name(i) && dot(i + 1) && name(i + 2) && t[i + 2].Text.Equals("dbo", StringComparison.OrdinalIgnoreCase) && dot(i + 3)) { i += 3; continue; }
+            if (name(i) && dot(i + 1) && dot(i + 2)) { i += 2; continue; }
+            if (name(i) && x.Text.Equals("dbo", StringComparison.OrdinalIgnoreCase) && dot(i + 1) && (r.Count == 0 || r[^1].Kind != K.Dot)) { i++; continue; }
+            if (name(i) && (x.Text.Equals("sys", StringComparison.OrdinalIgnoreCase) || x.Text.Equals("INFORMATION_SCHEMA", StringComparison.OrdinalIgnoreCase)) && dot(i + 1) && name(i + 2))
+            {
+                r.Add(new Tok { Kind = K.QIdent, Text = x.Text.ToLowerInvariant() == "sys" ? "sys." + t[i + 2].Text.ToLowerInvariant() : "INFORMATION_SCHEMA." + t[i + 2].Text.ToUpperInvariant() });
+                i += 2; continue;
+            }
+            // table hints
+            if ((x.Is("WITH") && i + 1 < t.Count && t[i + 1].Kind == K.LP && i + 2 < t.Count && Hints.Contains(t[i + 2].Text)) ||
+                (x.Kind == K.LP && i + 1 < t.Count && Hints.Contains(t[i + 1].Text) && r.Count > 0 && (r[^1].Kind == K.Word || r[^1].Kind == K.QIdent)))
+            {
+                int j = i; while (j < t.Count && t[j].Kind != K.RP) j++;
+                i = j; continue;
+            }
+            if (x.Is("NEXT") && i + 2 < t.Count && t[i + 1].Is("VALUE") && t[i + 2].Is("FOR"))
+            {
+                int j = i + 3; string seq = t[j].Text;
+                while (j + 2 < t.Count && t[j + 1].Kind == K.Dot) { j += 2; seq = t[j].Text; }
+                var p = "@__seq" + Sequences.Count;
+                Sequences.Add((p, seq));
+                r.Add(new Tok { Kind = K.Var, Text = p });
+                i = j; continue;
+            }
+            if (x.Kind == K.Var && _s.TableVars.Contains(x.Text)) { r.Add(new Tok { Kind = K.QIdent, Text = "#" + x.Text.ToLowerInvariant().TrimStart('@') }); continue; }
+            if (x.Kind == K.Var) { x.Text = x.Text.ToLowerInvariant(); UsedVars.Add(x.Text); }
+            r.Add(x);
+        }
+        return r;
+    }
+
+    // ---------- tree ----------
+    static List<Node> Tree(List<Tok> t, ref int i, bool inParen, bool inCase)
+    {
+        var r = new List<Node>();
+        while (i < t.Count)
+        {
+            var x = t[i];
+            if (x.Kind == K.LP) { i++; var g = Tree(t, ref i, true, false); r.Add(new Node { Kids = g }); continue; }
+            if (x.Kind == K.RP) { if (inParen) { i++; return r; } i++; r.Add(Node.Leaf(x)); continue; }
+            if (x.Is("CASE")) { i++; var g = Tree(t, ref i, false, true); g.Insert(0, Node.Leaf(x)); r.Add(new Node { Kids = g, IsCase = true }); continue; }
+            if (x.Is("END") && inCase) { i++; r.Add(Node.Leaf(x)); return r; }
+            r.Add(Node.Leaf(x)); i++;
+        }
+        return r;
+    }
+
+    static string Emit(List<Node> ns)
+    {
+        var sb = new StringBuilder();
+        foreach (var n in ns) { if (sb.Length > 0) sb.Append(' '); sb.Append(Emit(n)); }
+        return sb.ToString();
+    }
+    static string Emit(Node n)
+    {
+        if (n.Out != null) return n.Out;
+        if (n.IsGroup) return n.IsCase ? Emit(n.Kids) : "(" + Emit(n.Kids) + ")";
+        var t = n.T;
+        return t.Kind switch
+        {
+            K.QIdent => QI(t.Text),
+            K.Str => Q(t.Text),
+            K.Word when t.Text.StartsWith('#') => QI(t.Text),
+            _ => t.Text,
+        };
+    }
+
+    static bool IsName(Node n) => n.T != null && (n.T.Kind == K.Word || n.T.Kind == K.QIdent);
+
+    // ---------- expressions ----------
+    static readonly HashSet<string> NonOperand = new(StringComparer.OrdinalIgnoreCase)
+    {
+        "AND","OR","NOT","SELECT","FROM","WHERE","THEN","ELSE","WHEN","AS","ON","SET","IS","IN","LIKE","BETWEEN","VALUES","ORDER","GROUP","BY",
+        "HAVING","JOIN","INNER","LEFT","RIGHT","OUTER","FULL","CROSS","UNION","ALL","DISTINCT","TOP","INTO","RETURN","INSERT","UPDATE","DELETE",
+        "IF","WHILE","PRINT","DESC","ASC","LIMIT","OFFSET","EXISTS","ESCAPE","NULL","END","CASE","OVER","PARTITION","ROWS","FETCH","NEXT","ONLY","RETURNING","COLLATE","WITH","DEFAULT","CONSTRAINT","PRIMARY","KEY","REFERENCES","UNIQUE","CHECK","IDENTITY","EXEC","EXECUTE","DECLARE"
+    };
+
+    void Transform(List<Node> ns)
+    {
+        for (int i = 0; i < ns.Count; i++)
+        {
+            var n = ns[i];
+            if (n.IsGroup) { Transform(n.Kids); continue; }
+            var t = n.T; if (t == null) continue;
+            if (t.Kind == K.Str)
+            {
+                var d = NormalizeDateLiteral(t.Text);
+                if (d != null) n.Out = Q(d);
+                // 'True'/'False' compared with a bit column: SQL Server converts them to 1/0
+                else if ((t.Text.Equals("True", StringComparison.OrdinalIgnoreCase) || t.Text.Equals("False", StringComparison.OrdinalIgnoreCase)) &&
+                         ((i > 0 && IsCompare(ns[i - 1])) || (i + 1 < ns.Count && IsCompare(ns[i + 1]))))
+                    n.Out = t.Text.Equals("True", StringComparison.OrdinalIgnoreCase) ? "1" : "0";
+                continue;
+            }
+            if (t.Kind == K.GVar) { n.Out = GlobalVar(t.Text); continue; }
+            if (t.Kind == K.QIdent && i + 1 < ns.Count && ns[i + 1].IsGroup && !ns[i + 1].IsCase && (i == 0 || ns[i - 1].T == null || ns[i - 1].T.Kind != K.Dot))
+            {
+                _s.EnsureUdf(t.Text);
+                continue;
+            }
+            if (t.Kind == K.Word)
+            {
+                var u = t.U;
+                if (u is "CURRENT_TIMESTAMP") { n.Out = NowSql; continue; }
+                if (u is "SYSTEM_USER" or "CURRENT_USER" or "SESSION_USER") { n.Out = Q(_s.User); continue; }
+                if (u == "TRUE" || u == "FALSE") continue;
+                if (i + 1 < ns.Count && ns[i + 1].IsGroup && !ns[i + 1].IsCase && (i == 0 || ns[i - 1].T == null || ns[i - 1].T.Kind != K.Dot))
+                {
+                    var res = Function(u, ns[i + 1].Kids);
+                    if (res != null) { n.Out = res; ns.RemoveAt(i + 1); }
+                    else if (!NonOperand.Contains(u) && !SqliteFuncs.Contains(u)) _s.EnsureUdf(t.Text);
+                }
+            }
+        }
+        Top(ns);
+        OffsetFetch(ns);
+        NestedJoins(ns);
+        Plus(ns);
+    }
+
+    // ---------- A JOIN B JOIN C ON c1 ON c2  ->  A JOIN (B JOIN C ON c1) ON c2 ----------
+    static readonly HashSet<string> ClauseEnd = new(StringComparer.OrdinalIgnoreCase) { "WHERE", "GROUP", "ORDER", "HAVING", "UNION", "EXCEPT", "INTERSECT", "OPTION", "SET", "OUTPUT", "FOR" };
+    static bool IsJoinStart(Node n) => n.Out == null && (n.Word("INNER") || n.Word("LEFT") || n.Word("RIGHT") || n.Word("FULL") || n.Word("CROSS") || n.Word("JOIN"));
+
+    static void NestedJoins(List<Node> ns)
+    {
+        for (int f = 0; f < ns.Count; f++)
+        {
+            if (!ns[f].Word("FROM")) continue;
+            int end = f + 1;
+            while (end < ns.Count && !(ns[end].T != null && ns[end].Out == null && (ClauseEnd.Contains(ns[end].T.Text) || ns[end].T.Kind == K.Semi)) && ns[end].Out?.StartsWith("LIMIT") != true && !ns[end].Word("FROM")) end++;
+            var src = ns.GetRange(f + 1, end - f - 1);
+            // only when a joined table is followed by another JOIN before its ON
+            bool nested = false;
+            for (int i = 0; i < src.Count; i++)
+                if (src[i].Word("JOIN") && !(i > 0 && src[i - 1].Word("CROSS")))
+                {
+                    int k = i + 1; SkipRef(src, ref k);
+                    if (k < src.Count && IsJoinStart(src[k])) { nested = true; break; }
+                }
+            if (!nested) continue;
+            int p = 0;
+            var rebuilt = Source(src, ref p, false);
+            rebuilt.AddRange(src.Skip(p));
+            ns.RemoveRange(f + 1, end - f - 1);
+            ns.InsertRange(f + 1, rebuilt);
+        }
+    }
+
+    static void SkipRef(List<Node> src, ref int k)
+    {
+        if (k < src.Count) k++;
+        while (k + 1 < src.Count && src[k].T?.Kind == K.Dot) k += 2;
+        if (k < src.Count && src[k].Word("AS")) k++;
+        if (k < src.Count && IsName(src[k]) && !IsJoinStart(src[k]) && !src[k].Word("ON") && src[k].T.Kind != K.Comma) k++;
+    }
+
+    static List<Node> Source(List<Node> src, ref int p, bool nestedRight)
+    {
+        var left = new List<Node>();
+        int st = p; SkipRef(src, ref p); left.AddRange(src.GetRange(st, p - st));
+        bool any = false;
+        while (p < src.Count && IsJoinStart(src[p]))
+        {
+            any = true;
+            var op = new List<Node>();
+            while (p < src.Count && IsJoinStart(src[p])) { op.Add(src[p]); if (src[p++].Word("JOIN")) break; }
+            bool cross = op.Any(o => o.Word("CROSS"));
+            var right = Source(src, ref p, true);
+            var joined = new List<Node>(left); joined.AddRange(op);
+            joined.Add(right.Count == 1 ? right[0] : new Node { Kids = right });
+            if (!cross && p < src.Count && src[p].Word("ON"))
+            {
+                joined.Add(src[p++]);
+                int cs = p;
+                while (p < src.Count && !IsJoinStart(src[p]) && !src[p].Word("ON") && src[p].T?.Kind != K.Comma) p++;
+                joined.AddRange(src.GetRange(cs, p - cs));
+            }
+            left = joined;
+        }
+        return nestedRight && any ? new List<Node> { new Node { Kids = left } } : left;
+    }
+
+    static readonly HashSet<string> SqliteFuncs = new(StringComparer.OrdinalIgnoreCase)
+    { "COUNT", "SUM", "MIN", "MAX", "AVG", "ABS", "UPPER", "LOWER", "LTRIM", "RTRIM", "TRIM", "REPLACE", "COALESCE", "NULLIF", "ROW_NUMBER", "RANK", "DENSE_RANK", "VALUES", "IN", "EXISTS", "OVER", "CHAR", "INTO", "TABLE" };
+
+    static bool IsCompare(Node n) => n.T != null && n.Out == null && (n.T.IsOp("=") || n.T.IsOp("<>") || n.T.IsOp("!="));
+
+    string NowSql => "strftime('%Y-%m-%d %H:%M:%f','now','localtime')";
+
+    string GlobalVar(string g) => g.ToUpperInvariant() switch
+    {
+        "@@IDENTITY" => "last_insert_rowid()",
+        "@@ROWCOUNT" => _s.RowCount.ToString(),
+        "@@TRANCOUNT" => _s.TranCount.ToString(),
+        "@@ERROR" => _s.LastError.ToString(),
+        "@@SPID" => _s.Spid.ToString(),
+        "@@VERSION" => Q("Microsoft SQL Server 2022 (stand-in on SQLite)"),
+        "@@SERVERNAME" => Q(_s.ServerName),
+        "@@FETCH_STATUS" => "-1",
+        "@@DATEFIRST" => _s.DateFirst.ToString(),
+        "@@LANGUAGE" => Q(_s.Language),
+        _ => "NULL",
+    };
+
+    static List<List<Node>> Args(List<Node> kids)
+    {
+        var r = new List<List<Node>>(); var cur = new List<Node>();
+        foreach (var k in kids)
+        {
+            if (k.T != null && k.T.Kind == K.Comma && k.Out == null) { r.Add(cur); cur = new(); continue; }
+            cur.Add(k);
+        }
+        if (cur.Count > 0 || r.Count > 0) r.Add(cur);
+        return r;
+    }
+
+    static string PartName(List<Node> a) => Q(a.Count > 0 ? (a[0].T?.Text ?? Emit(a)).Trim('\'').ToLowerInvariant() : "");
+
+    static string TypeText(List<Node> a)
+    {
+        var sb = new StringBuilder();
+        foreach (var n in a) sb.Append(n.IsGroup ? "(" + string.Join("", n.Kids.Select(k => k.T?.Text ?? Emit(k))) + ")" : n.T?.Text ?? Emit(n));
+        return sb.ToString();
+    }
+
+    string Function(string u, List<Node> kids)
+    {
+        // arguments are transformed first (kids already transformed by caller order? do it here)
+        var a = Args(kids);
+        string A(int k) => k < a.Count ? Emit(a[k]) : "NULL";
+        switch (u)
+        {
+            case "CAST":
+                {
+                    int asAt = kids.FindLastIndex(k => k.Word("AS"));
+                    if (asAt < 0) return null;
+                    var val = kids.Take(asAt).ToList(); var type = kids.Skip(asAt + 1).ToList();
+                    Transform(val);
+                    return $"tsql_convert({Q(TypeText(type))}, {Emit(val)}, NULL)";
+                }
+            case "TRY_CAST":
+                {
+                    int asAt = kids.FindLastIndex(k => k.Word("AS"));
+                    var val = kids.Take(asAt).ToList(); var type = kids.Skip(asAt + 1).ToList();
+                    Transform(val);
+                    return $"tsql_tryconvert({Q(TypeText(type))}, {Emit(val)}, NULL)";
+                }
+        }
+        foreach (var arg in a) Transform(arg);
+        switch (u)
+        {
+            case "GETDATE": case "SYSDATETIME": return NowSql;
+            case "GETUTCDATE": case "SYSUTCDATETIME": return "strftime('%Y-%m-%d %H:%M:%f','now')";
+            case "ISNULL": return $"ifnull({A(0)}, {A(1)})";
+            case "IIF": return $"(CASE WHEN {A(0)} THEN {A(1)} ELSE {A(2)} END)";
+            case "LEN": return $"length(rtrim({A(0)}, ' '))";
+            case "DATALENGTH": return $"length({A(0)})";
+            case "LEFT": return $"substr({A(0)}, 1, {A(1)})";
+            case "RIGHT": return $"tsql_right({A(0)}, {A(1)})";
+            case "SUBSTRING": return $"substr({A(0)}, {A(1)}, {A(2)})";
+            case "CHARINDEX": return $"tsql_charindex({A(0)}, {A(1)}, {(a.Count > 2 ? A(2) : "1")})";
+            case "PATINDEX": return null;
+            case "CONVERT": return $"tsql_convert({Q(TypeText(a[0]))}, {A(1)}, {(a.Count > 2 ? A(2) : "NULL")})";
+            case "TRY_CONVERT": return $"tsql_tryconvert({Q(TypeText(a[0]))}, {A(1)}, {(a.Count > 2 ? A(2) : "NULL")})";
+            case "DATEADD": return $"tsql_dateadd({PartName(a[0])}, {A(1)}, {A(2)})";
+            case "DATEDIFF": return $"tsql_datediff({PartName(a[0])}, {A(1)}, {A(2)})";
+            case "DATEPART": return $"tsql_datepart({PartName(a[0])}, {A(1)})";
+            case "DATENAME": return $"tsql_datename({PartName(a[0])}, {A(1)})";
+            case "YEAR": return $"tsql_datepart('year', {A(0)})";
+            case "MONTH": return $"tsql_datepart('month', {A(0)})";
+            case "DAY": return $"tsql_datepart('day', {A(0)})";
+            case "DATEFROMPARTS": return $"tsql_datefromparts({A(0)}, {A(1)}, {A(2)})";
+            case "EOMONTH": return $"tsql_eomonth({A(0)}, {(a.Count > 1 ? A(1) : "0")})";
+            case "ISDATE": return $"tsql_isdate({A(0)})";
+            case "ISNUMERIC": return $"tsql_isnumeric({A(0)})";
+            case "FORMAT": return $"tsql_format({A(0)}, {A(1)}, {(a.Count > 2 ? A(2) : "NULL")})";
+            case "STR": return $"tsql_str({A(0)}, {(a.Count > 1 ? A(1) : "10")}, {(a.Count > 2 ? A(2) : "0")})";
+            case "CONCAT": return "(" + string.Join(" || ", a.Select(x => $"ifnull({Emit(x)}, '')")) + ")";
+            case "CEILING": return $"tsql_ceiling({A(0)})";
+            case "FLOOR": return $"tsql_floor({A(0)})";
+            case "POWER": return $"tsql_power({A(0)}, {A(1)})";
+            case "SQRT": return $"tsql_power({A(0)}, 0.5)";
+            case "ROUND": return $"round({A(0)}, {A(1)})";
+            case "REPLICATE": return $"tsql_replicate({A(0)}, {A(1)})";
+            case "SPACE": return $"tsql_replicate(' ', {A(0)})";
+            case "NEWID": return "tsql_newid()";
+            case "ASCII": case "UNICODE": return $"unicode({A(0)})";
+            case "NCHAR": return $"char({A(0)})";
+            case "STRING_AGG": return $"group_concat({A(0)}, {A(1)})";
+            case "SCOPE_IDENTITY": return "last_insert_rowid()";
+            case "IDENT_CURRENT": return $"(SELECT seq FROM sqlite_sequence WHERE name = tsql_objname({A(0)}) COLLATE NOCASE)";
+            case "OBJECT_ID": return $"(SELECT id FROM (SELECT name, rowid AS id FROM sqlite_master WHERE type IN ('table','view') UNION ALL SELECT name, 1000000 + rowid FROM sqlite_temp_master WHERE type = 'table' UNION ALL SELECT name, -rowid FROM __procs) WHERE name = tsql_objname({A(0)}) COLLATE NOCASE LIMIT 1)";
+            case "DB_NAME": return Q(_s.Database);
+            case "DB_ID": return "1";
+            case "SERVERPROPERTY": return $"tsql_serverproperty({A(0)})";
+            case "SUSER_SNAME": case "SUSER_NAME": case "USER_NAME": case "CURRENT_USER": return Q(_s.User);
+            case "HOST_NAME": return Q(Environment.MachineName);
+            case "APP_NAME": return Q(_s.App);
+            case "ERROR_MESSAGE": return Q(_s.CatchMessage ?? "");
+            case "ERROR_NUMBER": return _s.CatchNumber.ToString();
+            case "ERROR_SEVERITY": return "16";
+            case "ERROR_STATE": return "1";
+            case "ERROR_LINE": return "1";
+            case "ERROR_PROCEDURE": return "NULL";
+            case "XACT_STATE": return _s.TranCount > 0 ? "1" : "0";
+            case "OPENROWSET":
+                if (a.Count > 0 && a[0].Count > 1 && a[0][0].Word("BULK"))
+                    return $"(SELECT tsql_readfile({Emit(a[0].Skip(1).ToList())}, {Q(a.Count > 1 ? Emit(a[1]).ToUpperInvariant() : "SINGLE_CLOB")}) AS BulkColumn)";
+                return null;
+            case "CHOOSE": return $"(CASE {A(0)} " + string.Join(" ", a.Skip(1).Select((x, k) => $"WHEN {k + 1} THEN {Emit(x)}")) + " END)";
+        }
+        return null;
+    }
+
+    // TOP n / TOP (n) -> LIMIT n at the end of the list
+    static void Top(List<Node> ns)
+    {
+        for (int i = 0; i < ns.Count; i++)
+        {
+            if (!ns[i].Word("TOP")) continue;
+            if (i > 0 && !(ns[i - 1].Word("SELECT") || ns[i - 1].Word("DISTINCT") || ns[i - 1].Word("ALL"))) continue;
+            var val = ns[i + 1];
+            string n = Emit(val);
+            int remove = 2;
+            bool percent = i + 2 < ns.Count && ns[i + 2].Word("PERCENT");
+            if (percent) remove++;
+            if (i + remove + 1 < ns.Count && ns[i + remove].Word("WITH") && ns[i + remove + 1].Word("TIES")) remove += 2;
+            ns.RemoveRange(i, remove);
+            // end of this SELECT: the end of the list, or before a following UNION at this level
+            int end = ns.Count;
+            for (int j = i; j < ns.Count; j++) if (ns[j].Word("UNION") || ns[j].Word("EXCEPT") || ns[j].Word("INTERSECT")) { end = j; break; }
+            if (!percent) ns.Insert(end, Node.Raw("LIMIT " + n));
+        }
+    }
+
+    // ORDER BY ... OFFSET n ROWS [FETCH NEXT m ROWS ONLY] -> LIMIT m OFFSET n
+    static void OffsetFetch(List<Node> ns)
+    {
+        int o = ns.FindIndex(n => n.Word("OFFSET"));
+        if (o < 0 || o + 2 >= ns.Count || !(ns[o + 2].Word("ROWS") || ns[o + 2].Word("ROW"))) return;
+        string off = Emit(ns[o + 1]), lim = "-1";
+        int end = o + 3;
+        if (end + 4 < ns.Count + 1 && end < ns.Count && ns[end].Word("FETCH"))
+        {
+            lim = Emit(ns[end + 2]);
+            end += 5; // FETCH NEXT m ROWS ONLY
+        }
+        ns.RemoveRange(o, Math.Min(end, ns.Count) - o);
+        ns.Insert(o, Node.Raw($"LIMIT {lim} OFFSET {off}"));
+    }
+
+    // '+' -> tsql_add (string concatenation or addition, decided on the values)
+    static bool IsOperand(Node n)
+    {
+        if (n.IsGroup) return true;
+        if (n.Out != null) return true;
+        var t = n.T;
+        return t.Kind switch
+        {
+            K.Str or K.Num or K.Var or K.GVar or K.QIdent => true,
+            K.Word => !NonOperand.Contains(t.Text),
+            _ => false,
+        };
+    }
+
+    static void Plus(List<Node> ns)
+    {
+        if (!ns.Any(n => n.T != null && (n.T.IsOp("+") || n.T.IsOp("-")) && n.Out == null)) return;
+        int i = 0;
+        var r = new List<Node>();
+        while (i < ns.Count)
+        {
+            bool prevOperand = r.Count > 0 && IsOperand(r[^1]);
+            if (!IsOperand(ns[i]) && !(ns[i].T != null && (ns[i].T.IsOp("-") || ns[i].T.IsOp("+") || ns[i].T.IsOp("~")) && !prevOperand))
+            { r.Add(ns[i]); i++; continue; }
+            // parse additive expression: term ((+|-) term)*
+            int st = i;
+            var terms = new List<List<Node>>(); var ops = new List<string>();
+            var term = ReadTerm(ns, ref i);
+            if (term == null) { r.Add(ns[st]); i = st + 1; continue; }
+            terms.Add(term);
+            while (i < ns.Count && ns[i].T != null && ns[i].Out == null && (ns[i].T.IsOp("+") || ns[i].T.IsOp("-")))
+            {
+                int save = i; var op = ns[i].T.Text; i++;
+                var t2 = ReadTerm(ns, ref i);
+                if (t2 == null) { i = save; break; }
+                ops.Add(op); terms.Add(t2);
+            }
+            if (ops.Count == 0) { r.AddRange(ns.GetRange(st, i - st)); continue; }
+            string acc = Emit(terms[0]);
+            for (int k = 0; k < ops.Count; k++)
+                acc = ops[k] == "+" ? $"tsql_add({acc}, {Emit(terms[k + 1])})" : $"tsql_sub({acc}, {Emit(terms[k + 1])})";
+            r.Add(Node.Raw(acc));
+        }
+        ns.Clear(); ns.AddRange(r);
+    }
+
+    // term: unary* primary ((*|/|%) unary* primary)*
+    static List<Node> ReadTerm(List<Node> ns, ref int i)
+    {
+        var r = new List<Node>();
+        while (true)
+        {
+            while (i < ns.Count && ns[i].T != null && ns[i].Out == null && (ns[i].T.IsOp("-") || ns[i].T.IsOp("+") || ns[i].T.IsOp("~"))) r.Add(ns[i++]);
+            if (i >= ns.Count || !IsOperand(ns[i])) return null;
+            r.Add(ns[i++]);
+            // dotted names and function calls
+            while (i + 1 < ns.Count && ns[i].T != null && ns[i].T.Kind == K.Dot) { r.Add(ns[i++]); r.Add(ns[i++]); }
+            if (i < ns.Count && ns[i].IsGroup && !ns[i].IsCase && r[^1].T != null && (r[^1].T.Kind == K.Word)) r.Add(ns[i++]);
+            if (i < ns.Count && ns[i].T != null && ns[i].Out == null && (ns[i].T.IsOp("*") || ns[i].T.IsOp("/") || ns[i].T.IsOp("%"))) { r.Add(ns[i++]); continue; }
+            return r;
+        }
+    }
+
+    // ---------- statements ----------
+    public string Statement(List<Tok> toks, out string kind)
+    {
+        var t = Prepass(toks);
+        int p = 0;
+        var ns = Tree(t, ref p, false, false);
+        kind = ns.Count > 0 && ns[0].T != null ? ns[0].T.U ?? "" : "";
+        if (kind == "WITH")
+        {
+            // CTE: the statement kind is the first main keyword after the CTE groups
+            foreach (var n in ns) if (n.Word("SELECT") || n.Word("INSERT") || n.Word("UPDATE") || n.Word("DELETE")) { kind = n.T.U; break; }
+        }
+        if (kind == "CREATE" || kind == "ALTER" || kind == "DROP" || kind == "TRUNCATE") return Ddl(ns, ref kind);
+        bool plain = ns.Count > 0 && !ns[0].Word("WITH");
+        if (kind == "SELECT" && plain) SelectInto(ns, ref kind);
+        if (kind == "INSERT" && plain) Insert(ns);
+        if (kind == "UPDATE" && plain) Update(ns);
+        if (kind == "DELETE" && plain) Delete(ns);
+        Transform(ns);
+        return Emit(ns);
+    }
+
+    /// <summary>Translates an expression to SQLite (for SET, IF, RETURN, DECLARE).</summary>
+    public string Expression(List<Tok> toks)
+    {
+        var t = Prepass(toks); int p = 0;
+        var ns = Tree(t, ref p, false, false);
+        Transform(ns);
+        return Emit(ns);
+    }
+
+    void SelectInto(List<Node> ns, ref string kind)
+    {
+        int into = ns.FindIndex(n => n.Word("INTO"));
+        if (into < 0) return;
+        var target = ns[into + 1];
+        var name = target.T.Text;
+        ns.RemoveRange(into, 2);
+        ns.Insert(0, Node.Raw("CREATE " + (name.StartsWith('#') ? "TEMP " : "") + "TABLE " + QI(name) + " AS"));
+        kind = "SELECTINTO";
+    }
+
+    void Insert(List<Node> ns)
+    {
+        // INSERT [INTO] t [(cols)] [OUTPUT ...] VALUES (...) | SELECT ...
+        int k = 1;
+        if (k < ns.Count && ns[k].Word("INTO")) k++;
+        if (k >= ns.Count) return;
+        var table = ns[k].T?.Text;
+        k++;
+        List<string> cols = null;
+        if (k < ns.Count && ns[k].IsGroup) { cols = Args(ns[k].Kids).Select(a => a.LastOrDefault()?.T?.Text).ToList(); k++; }
+        Output(ns, k, ns.Count);
+        // wrap values of date/bit columns so that they are stored in the canonical form
+        int v = ns.FindIndex(n => n.Word("VALUES"));
+        if (v < 0 || table == null) return;
+        var types = _s.ColumnTypes(table);
+        if (cols == null) cols = types.Keys.ToList();
+        for (int j = v + 1; j < ns.Count; j++)
+        {
+            if (!ns[j].IsGroup) continue;
+            var args = Args(ns[j].Kids);
+            if (args.Count != cols.Count) continue;
+            var newKids = new List<Node>();
+            for (int c = 0; c < args.Count; c++)
+            {
+                if (c > 0) newKids.Add(Node.Raw(","));
+                var f = cols[c] != null && types.TryGetValue(cols[c], out var ty) ? Conv.StoreFunc(ty) : null;
+                if (f != null) { newKids.Add(Node.Raw(f + "(")); newKids.AddRange(args[c]); newKids.Add(Node.Raw(", NULL)")); }
+                else newKids.AddRange(args[c]);
+            }
+            ns[j].Kids = newKids;
+        }
+    }
+
+    void Output(List<Node> ns, int from, int to)
+    {
+        int o = ns.FindIndex(from, n => n.Word("OUTPUT"));
+        if (o < 0) return;
+        int e = o + 1;
+        while (e < ns.Count && !(ns[e].Word("VALUES") || ns[e].Word("SELECT") || ns[e].Word("WHERE") || ns[e].Word("FROM") || ns[e].Word("DEFAULT"))) e++;
+        var outNodes = ns.GetRange(o + 1, e - o - 1);
+        ns.RemoveRange(o, e - o);
+        // Inserted.X / Deleted.X -> X
+        var cleaned = new List<Node>();
+        for (int i = 0; i < outNodes.Count; i++)
+        {
+            if ((outNodes[i].Word("INSERTED") || outNodes[i].Word("DELETED")) && i + 1 < outNodes.Count && outNodes[i + 1].T?.Kind == K.Dot) { i++; continue; }
+            cleaned.Add(outNodes[i]);
+        }
+        ns.Add(Node.Raw("RETURNING"));
+        ns.AddRange(cleaned);
+    }
+
+    static readonly HashSet<string> JoinWords = new(StringComparer.OrdinalIgnoreCase) { "INNER", "JOIN", "LEFT", "RIGHT", "FULL", "OUTER", "CROSS", "ON", "WHERE" };
+
+    void Update(List<Node> ns)
+    {
+        // UPDATE t SET ... [OUTPUT ...] [FROM ...] [WHERE ...]
+        if (ns.Count > 2 && ns[1].Word("TOP")) return;
+        var target = ns[1].T?.Text;
+        int setAt = ns.FindIndex(n => n.Word("SET"));
+        if (setAt < 0) return;
+        int from = ns.FindIndex(setAt + 1, n => n.Word("FROM"));
+        int where = ns.FindIndex(setAt + 1, n => n.Word("WHERE"));
+        // the real table behind an alias: UPDATE t1 SET ... FROM tbl t1
+        string real = target, alias = null;
+        if (from > 0 && from + 2 < ns.Count && IsName(ns[from + 1]))
+        {
+            int k = from + 2;
+            if (ns[k].Word("AS")) k++;
+            if (k < ns.Count && IsName(ns[k]) && !JoinWords.Contains(ns[k].T.Text) && string.Equals(ns[k].T.Text, target, StringComparison.OrdinalIgnoreCase))
+            { real = ns[from + 1].T.Text; alias = target; }
+        }
+        var types = real != null ? _s.ColumnTypes(real) : new();
+        // SET col = value: no qualifier on the left (SQLite), date/bit values in their stored form
+        int setEnd = new[] { from, where, ns.FindIndex(setAt + 1, n => n.Word("OUTPUT")) }.Where(x => x > 0).DefaultIfEmpty(ns.Count).Min();
+        var assigns = Args(ns.GetRange(setAt + 1, setEnd - setAt - 1));
+        var rebuilt = new List<Node>();
+        foreach (var a in assigns)
+        {
+            if (rebuilt.Count > 0) rebuilt.Add(Node.Raw(","));
+            int eq = a.FindIndex(n => n.T != null && n.T.IsOp("="));
+            if (eq >= 3 && a[eq - 2].T?.Kind == K.Dot) { a.RemoveRange(0, eq - 1); eq = 1; }
+            var col = eq > 0 ? a[eq - 1].T?.Text : null;
+            var f = col != null && types.TryGetValue(col, out var ty) ? Conv.StoreFunc(ty) : null;
+            if (f != null) { rebuilt.AddRange(a.Take(eq + 1)); rebuilt.Add(Node.Raw(f + "(")); rebuilt.AddRange(a.Skip(eq + 1)); rebuilt.Add(Node.Raw(", NULL)")); }
+            else rebuilt.AddRange(a);
+        }
+        ns.RemoveRange(setAt + 1, setEnd - setAt - 1);
+        ns.InsertRange(setAt + 1, rebuilt);
+        Output(ns, setAt, ns.Count);
+        from = ns.FindIndex(setAt + 1, n => n.Word("FROM"));
+        if (from < 0) return;
+        where = ns.FindIndex(from, n => n.Word("WHERE"));
+        int ret = ns.FindIndex(from, n => n.Out == "RETURNING");
+        int fromEnd = where >= 0 ? where : ret >= 0 ? ret : ns.Count;
+        var fromNodes = ns.GetRange(from + 1, fromEnd - from - 1);
+        var whereNodes = where >= 0 ? ns.GetRange(where + 1, (ret >= 0 ? ret : ns.Count) - where - 1) : new List<Node>();
+        var tail = ret >= 0 ? ns.GetRange(ret, ns.Count - ret) : new List<Node>();
+        if (fromNodes.Count == 1 && string.Equals(fromNodes[0].T?.Text, target, StringComparison.OrdinalIgnoreCase))
+        { ns.RemoveRange(from, fromEnd - from); return; }
+        // first FROM item is the target itself: take it out, its join condition goes to WHERE (SQLite UPDATE ... FROM)
+        if (!(IsName(fromNodes[0]) && (string.Equals(fromNodes[0].T.Text, real, StringComparison.OrdinalIgnoreCase)))) return;
+        int i = 1;
+        if (i < fromNodes.Count && fromNodes[i].Word("AS")) i++;
+        if (alias != null || (i < fromNodes.Count && IsName(fromNodes[i]) && !JoinWords.Contains(fromNodes[i].T.Text) && fromNodes[i].T.Kind != K.Comma)) i++;
+        var rest = fromNodes.Skip(i).ToList();
+        var cond = new List<Node>();
+        if (rest.Count > 0 && rest[0].T?.Kind == K.Comma) rest.RemoveAt(0);
+        else if (rest.Count > 0)
+        {
+            int j = 0;
+            while (j < rest.Count && (rest[j].Word("INNER") || rest[j].Word("LEFT") || rest[j].Word("RIGHT") || rest[j].Word("OUTER") || rest[j].Word("CROSS") || rest[j].Word("JOIN"))) j++;
+            rest.RemoveRange(0, j);
+            int on = rest.FindIndex(n => n.Word("ON"));
+            if (on >= 0)
+            {
+                int next = rest.FindIndex(on + 1, n => n.Word("INNER") || n.Word("LEFT") || n.Word("RIGHT") || n.Word("JOIN") || n.Word("CROSS") || n.Word("FULL"));
+                if (next < 0) next = rest.Count;
+                cond = rest.GetRange(on + 1, next - on - 1);
+                rest.RemoveRange(on, next - on);
+            }
+        }
+        ns.RemoveRange(from, ns.Count - from);
+        ns[1] = Node.Raw(QI(real) + (alias != null ? " AS " + QI(alias) : ""));
+        if (rest.Count > 0) { ns.Add(Node.Raw("FROM")); ns.AddRange(rest); }
+        if (cond.Count > 0 || whereNodes.Count > 0)
+        {
+            ns.Add(Node.Raw("WHERE"));
+            if (cond.Count > 0) ns.Add(new Node { Kids = cond });
+            if (cond.Count > 0 && whereNodes.Count > 0) ns.Add(Node.Raw("AND"));
+            if (whereNodes.Count > 0) ns.Add(new Node { Kids = whereNodes });
+        }
+        ns.AddRange(tail);
+    }
+
+    void Delete(List<Node> ns)
+    {
+        // DELETE [FROM] t FROM ... WHERE ... -> DELETE FROM t WHERE rowid IN (SELECT t.rowid FROM ... WHERE ...)
+        int k = 1;
+        if (k < ns.Count && ns[k].Word("FROM")) k++;
+        if (k >= ns.Count) return;
+        var target = ns[k].T?.Text;
+        int from2 = ns.FindIndex(k + 1, n => n.Word("FROM"));
+        if (from2 < 0) { if (k == 1) ns.Insert(1, Node.Raw("FROM")); return; }
+        var rest = ns.GetRange(from2, ns.Count - from2);
+        string real = target;
+        for (int i = 1; i + 1 < rest.Count; i++)
+            if (IsName(rest[i]) && !JoinWords.Contains(rest[i].T.Text) && !rest[i].Word("AS") && IsName(rest[i + 1]) && string.Equals(rest[i + 1].T.Text, target, StringComparison.OrdinalIgnoreCase)) real = rest[i].T.Text;
+            else if (i + 2 < rest.Count && rest[i + 1].Word("AS") && IsName(rest[i]) && string.Equals(rest[i + 2].T?.Text, target, StringComparison.OrdinalIgnoreCase)) real = rest[i].T.Text;
+        var sub = new List<Node> { Node.Raw($"SELECT {QI(target)}.rowid") };
+        sub.AddRange(rest);
+        ns.RemoveRange(1, ns.Count - 1);
+        ns.Add(Node.Raw("FROM " + QI(real) + " WHERE rowid IN"));
+        ns.Add(new Node { Kids = sub });
+    }
+
+    // ---------- DDL ----------
+    string Ddl(List<Node> ns, ref string kind)
+    {
+        var what = ns.Count > 1 ? ns[1].T?.U : null;
+        if (kind == "TRUNCATE") { kind = "DELETE"; return "DELETE FROM " + QI(ns[2].T.Text); }
+        if (kind == "CREATE" && what == "TABLE") return CreateTable(ns);
+        if (kind == "CREATE" && (what == "SEQUENCE"))
+        {
+            long start = 1, inc = 1;
+            for (int i = 3; i < ns.Count; i++)
+            {
+                if (ns[i].Word("START") && i + 2 < ns.Count) start = long.Parse(Emit(ns[i + 2]).Replace(" ", ""));
+                if (ns[i].Word("INCREMENT") && i + 2 < ns.Count) inc = long.Parse(Emit(ns[i + 2]).Replace(" ", ""));
+            }
+            kind = "DDL";
+            return $"INSERT OR REPLACE INTO __seq(name, nextval, inc) VALUES ({Q(ns[2].T.Text)}, {start}, {inc})";
+        }
+        if ((kind == "CREATE" || kind == "ALTER") && what == "VIEW")
+        {
+            int asAt = ns.FindIndex(n => n.Word("AS"));
+            var body = ns.GetRange(asAt + 1, ns.Count - asAt - 1);
+            var sel = body.Where(n => !(n.T != null && n.T.Kind == K.Semi)).ToList();
+            var name = ns[2].T.Text;
+            var selKind = "SELECT";
+            SelectInto(sel, ref selKind);
+            Transform(sel);
+            kind = "DDL";
+            return (kind == "ALTER" ? $"DROP VIEW IF EXISTS {QI(name)}; " : "") + $"CREATE VIEW {QI(name)} AS " + Emit(sel);
+        }
+        if (kind == "CREATE" && (what == "INDEX" || what == "UNIQUE" || what == "NONCLUSTERED" || what == "CLUSTERED"))
+        {
+            int on = ns.FindIndex(n => n.Word("ON"));
+            int idx = ns.FindIndex(n => n.Word("INDEX"));
+            var cols = ns[on + 2];
+            kind = "DDL";
+            var colList = string.Join(", ", Args(cols.Kids).Select(a => Emit(a.Take(1).ToList())));
+            return $"CREATE {(what == "UNIQUE" ? "UNIQUE " : "")}INDEX IF NOT EXISTS {QI(ns[idx + 1].T.Text)} ON {QI(ns[on + 1].T.Text)} ({colList})";
+        }
+        if (kind == "DROP")
+        {
+            kind = "DDL";
+            bool ifExists = ns.Count > 3 && ns[2].Word("IF");
+            int nameAt = ifExists ? 4 : 2;
+            var names = Args(ns.GetRange(nameAt, ns.Count - nameAt)).Select(a => a.Last().T.Text).ToList();
+            if (what is "PROCEDURE" or "PROC" or "FUNCTION") return string.Join("; ", names.Select(n => $"DELETE FROM __procs WHERE name = {Q(n)} COLLATE NOCASE"));
+            if (what == "SEQUENCE") return string.Join("; ", names.Select(n => $"DELETE FROM __seq WHERE name = {Q(n)} COLLATE NOCASE"));
+            if (what == "INDEX") return string.Join("; ", names.Select(n => $"DROP INDEX IF EXISTS {QI(n)}"));
+            return string.Join("; ", names.Select(n => $"DROP {what} {(ifExists ? "IF EXISTS " : "")}{QI(n)}"));
+        }
+        if (kind == "ALTER" && what == "TABLE")
+        {
+            kind = "DDL";
+            var table = ns[2].T.Text;
+            var act = ns[3].T?.U;
+            if (act == "ADD")
+            {
+                if (ns[4].Word("CONSTRAINT") || ns[4].Word("PRIMARY") || ns[4].Word("FOREIGN") || ns[4].Word("UNIQUE") || ns[4].Word("CHECK")) return "";
+                var cols = Args(ns.GetRange(4, ns.Count - 4));
+                return string.Join("; ", cols.Select(c => $"ALTER TABLE {QI(table)} ADD COLUMN " + ColumnDef(c, out _)));
+            }
+            if (act == "DROP")
+            {
+                if (ns[4].Word("CONSTRAINT")) return "";
+                int c = ns[4].Word("COLUMN") ? 5 : 4;
+                return $"ALTER TABLE {QI(table)} DROP COLUMN {QI(ns[c].T.Text)}";
+            }
+            return "";
+        }
+        kind = "DDL";
+        return "";
+    }
+
+    string CreateTable(List<Node> ns)
+    {
+        var name = ns[2].T.Text;
+        var body = ns[3];
+        var defs = new List<string>();
+        string identityCol = null;
+        var pk = new List<string>();
+        foreach (var a in Args(body.Kids))
+        {
+            if (a.Count == 0) continue;
+            var f = a[0];
+            if (f.Word("CONSTRAINT") || f.Word("PRIMARY") || f.Word("FOREIGN") || f.Word("UNIQUE") || f.Word("CHECK") || f.Word("INDEX"))
+            {
+                int p = a.FindIndex(n => n.Word("PRIMARY"));
+                if (p >= 0)
+                {
+                    var g = a.Skip(p).FirstOrDefault(n => n.IsGroup);
+                    if (g != null) pk.AddRange(Args(g.Kids).Select(x => x[0].T.Text));
+                }
+                continue;
+            }
+            var def = ColumnDef(a, out bool ident);
+            if (ident) identityCol = a[0].T.Text;
+            defs.Add(def);
+        }
+        if (pk.Count > 0 && !(pk.Count == 1 && string.Equals(pk[0], identityCol, StringComparison.OrdinalIgnoreCase)))
+            defs.Add((identityCol != null ? "UNIQUE (" : "PRIMARY KEY (") + string.Join(", ", pk.Select(QI)) + ")"); // the IDENTITY column is SQLite's key
+        else if (pk.Count == 1 && identityCol == null) defs.Add("PRIMARY KEY (" + QI(pk[0]) + ")");
+        return "CREATE " + (name.StartsWith('#') ? "TEMP " : "") + "TABLE " + QI(name) + " (" + string.Join(", ", defs) + ")";
+    }
+
+    string ColumnDef(List<Node> a, out bool identity)
+    {
+        identity = false;
+        var col = a[0].T.Text;
+        int i = 1;
+        // computed column
+        if (i < a.Count && a[i].Word("AS"))
+        {
+            var e = a.Skip(i + 1).TakeWhile(n => !n.Word("PERSISTED")).ToList();
+            Transform(e);
+            return QI(col) + " GENERATED ALWAYS AS (" + Emit(e) + ") VIRTUAL";
+        }
+        var type = new StringBuilder(a[i].T.Text); i++;
+        if (i < a.Count && a[i].IsGroup) { type.Append('(').Append(string.Join("", a[i].Kids.Select(k => k.T?.Text))).Append(')'); i++; }
+        var t = type.ToString().ToLowerInvariant().Replace("(max)", "(-1)");
+        bool notNull = false, pkey = false, unique = false;
+        string def = null;
+        for (; i < a.Count; i++)
+        {
+            var n = a[i];
+            if (n.Word("IDENTITY")) { identity = true; if (i + 1 < a.Count && a[i + 1].IsGroup) i++; }
+            else if (n.Word("NOT") && i + 1 < a.Count && a[i + 1].Word("NULL")) { notNull = true; i++; }
+            else if (n.Word("PRIMARY")) { pkey = true; i++; }
+            else if (n.Word("UNIQUE")) unique = true;
+            else if (n.Word("DEFAULT"))
+            {
+                var e = new List<Node> { a[i + 1] }; i++;
+                Transform(e);
+                def = Emit(e);
+                if (!def.StartsWith('(')) def = "(" + def + ")";
+            }
+            else if (n.Word("REFERENCES")) { i++; if (i + 1 < a.Count && a[i + 1].IsGroup) i++; }
+            else if (n.Word("CHECK")) i++;
+        }
+        if (identity) return QI(col) + " INTEGER PRIMARY KEY AUTOINCREMENT";
+        var sb = new StringBuilder(QI(col) + " " + t);
+        if (Conv.IsTextType(t)) sb.Append(" COLLATE NOCASE");
+        if (notNull) sb.Append(" NOT NULL");
+        if (def != null) sb.Append(" DEFAULT " + def);
+        if (pkey) sb.Append(" PRIMARY KEY");
+        if (unique) sb.Append(" UNIQUE");
+        return sb.ToString();
+    }
+}
