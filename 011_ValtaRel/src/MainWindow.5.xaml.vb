@@ -160,12 +160,12 @@ Partial Public Class MainWindow
 
             Try
 
-                Threading.Thread.Sleep(500)
+                System.Threading.Thread.Sleep(500)
 
                 ' File.Move fails when the target exists, so the old launcher must be deleted
                 ' first.
                 IO.File.Delete(AppDomain.CurrentDomain.BaseDirectory & "EvtaLor.exe")
-                Threading.Thread.Sleep(500)
+                System.Threading.Thread.Sleep(500)
 
                 IO.File.Move(AppDomain.CurrentDomain.BaseDirectory & "EvtaLor.exe_Update", AppDomain.CurrentDomain.BaseDirectory & "EvtaLor.exe")
 

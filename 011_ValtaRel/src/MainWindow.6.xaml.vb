@@ -489,7 +489,7 @@ Partial Public Class MainWindow
                 brdTimeout.Visibility = Visibility.Visible
                 TimerTimeout.Interval = New System.TimeSpan(0, 0, 1)
             End If
-            AddHandler TimerTimeout.Tick, AddressOf TimerTimeout_Tick
+            AddHandler TimerTimeout.Tick, AddressOf CheckTimer_Timeout
             TimerTimeout.Start()
             TimerTimeout_StartTime = Now()
         End If

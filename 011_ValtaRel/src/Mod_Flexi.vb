@@ -68,4 +68,19 @@ Module Mod_Flexi
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Sum of one column over the rows the grid shows (its filtered view); cells that are not
+    ''' numbers are skipped. Runs on a worker thread, so the view is fetched through the dispatcher.
+    ''' </summary>
+    Public Function GetFlexiSummen(UC As UC_Flexi, strColumnName As String) As Double
+        Dim DV As DataView = UC.Dispatcher.Invoke(Function() TryCast(UC.GetDGMain.ItemsSource, DataView))
+        Dim dSumme As Double = 0
+        If IsNothing(DV) OrElse Not DV.Table.Columns.Contains(strColumnName) Then Return 0
+        For Each drv As DataRowView In DV
+            Dim Value = drv(strColumnName)
+            If IsNumeric(Value) AndAlso Not IsDate(Value) Then dSumme += CDbl(Value)
+        Next
+        Return dSumme
+    End Function
+
 End Module

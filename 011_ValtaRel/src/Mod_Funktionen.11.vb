@@ -47,7 +47,7 @@ Partial Module Mod_Funktionen
         Dim dialogResult As Boolean = Await ShowMessageBox(CurrentWindow, Title, Message, "Ok")
     End Sub
 
-    Public Async Function ShowMessageBox(MW As MetroWindow, Title As String, MsgText As String, AffirmativeText As String, Optional NegativeButtonText As String = "", Optional FirstAuxiliaryButtonText As String = "", Optional SecondAuxiliaryButtonText As String = "", Optional DefaultButtonFocus As Byte = 0) As Task(Of Boolean)
+    Public Async Function ShowMessageBox(MW As MetroWindow, Title As String, MsgText As String, Optional AffirmativeText As String = "Ok", Optional NegativeButtonText As String = "", Optional FirstAuxiliaryButtonText As String = "", Optional SecondAuxiliaryButtonText As String = "", Optional DefaultButtonFocus As Byte = 0) As Task(Of Boolean)
         Dim result As MessageDialogResult
         If IsNothing(MW) Then
             ' DirectCast throws if the main window is not a MetroWindow.

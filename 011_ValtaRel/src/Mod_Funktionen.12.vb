@@ -113,7 +113,7 @@ Partial Module Mod_Funktionen
             Try
                 ' Each entry holds "|"-separated fields, and only the first field is passed on as
                 ' the file to save.
-                Dim lst_files As List(Of String) = DragAndDrop.GetMedia(AreaID, lngOldID, , strActBackendPath, lngActClientID, Conn_SQL)
+                Dim lst_files As List(Of String) = DragAndDrop.GetMedia(AreaID, lngOldID, "", strActBackendPath, lngActClientID, Conn_SQL)
 
                 'Anlegen der neuen Media Einträge
                 If lst_files.Count > 0 Then
@@ -121,7 +121,7 @@ Partial Module Mod_Funktionen
                         Dim arrfile() As String = ft.Split("|")
 
                         'Anlegen der neuen Bilddatei
-                        Await Task.Run(Sub() DragAndDrop.SaveMedia(AreaID, lngNewID, , arrfile(0), strActBackendPath, lngActClientID, lngActUserID, strActUsername, Conn_SQL))
+                        Await Task.Run(Sub() DragAndDrop.SaveMedia(AreaID, lngNewID, "", arrfile(0), strActBackendPath, lngActClientID, lngActUserID, strActUsername, Conn_SQL))
                     Next
                 End If
 

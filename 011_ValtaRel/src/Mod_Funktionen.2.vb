@@ -243,8 +243,8 @@ Partial Module Mod_Funktionen
         ca_backgroundEaseOut.EasingMode = EasingMode.EaseOut
         ca_Background.EasingFunction = ca_backgroundEaseOut
         If blnWasDisabled = False Then
-            AddHandler ca_Background.Completed, AddressOf RestoreButtonState
-            AddHandler ca_Background.Completed, AddressOf DisableButtonState
+            AddHandler ca_Background.Completed, Sub() cmg.ClearValue(Button.BackgroundProperty)
+            AddHandler ca_Background.Completed, Sub() cmg.IsEnabled = False
         End If
 
         dccb.BeginAnimation(SolidColorBrush.ColorProperty, ca_Background)

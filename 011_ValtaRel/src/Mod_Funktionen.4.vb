@@ -370,7 +370,7 @@ Partial Module Mod_Funktionen
                 WHERE FlexiSourceZusatzID = " & lngActSourceZusatzID
             End If
 
-            Using SQLite_Cone = MakeNewSQLiteConnection(strActSQLiteDatabase)
+            Using SQLite_Cone = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, , True)
                 Using SQLite_Cmd As New SQLiteCommand(strSql, SQLite_Cone)
                     Using rd As SQLiteDataReader = SQLite_Cmd.ExecuteReader
                         If rd.Read Then

@@ -52,10 +52,12 @@ Module Mod_LockScreen
 
     ' Opens or closes the lock screen.
 
-    Public Sub SwitchLockScreen(ByVal ModulName As String, ByVal strUri As String, ByVal OpenPage As Boolean)
+    Public Sub SwitchLockScreen(ByVal ModulName As String, ByVal strUri As String, Optional ByVal OpenPage As Boolean? = Nothing)
         strOldUri = strUri
         ' Strips one leading slash so that "/X" and "X" count as the same entry in lstSubPages.
         If Left(strUri, 1) = "/" Then strUri = Right(strUri, Len(strUri) - 1)
+        ' Without OpenPage the call switches: a page already on the stack closes, any other opens.
+        If OpenPage Is Nothing Then OpenPage = Not lstSubPages.Contains(strUri)
 
         If OpenPage = True Then
             If lstSubPages.Contains(strUri) = False Then

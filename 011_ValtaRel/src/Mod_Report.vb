@@ -23,7 +23,7 @@ Module Mod_Report
     ''' Returns the MultiSelection flag for the object. It defaults to True when no row exists or
     ''' anything fails, including a value that does not convert to Boolean.
     ''' </summary>
-    Public Function GetObjectReportSettings_MultiSelection(ObjectID As Long, Conn_SQLite As SQLite.SQLiteConnection)
+    Public Function GetObjectReportSettings_MultiSelection(ObjectID As Long, Conn_SQLite As SQLiteConnection)
         Dim Bytecode As Boolean = True
 
         Try
@@ -31,8 +31,8 @@ Module Mod_Report
 
             ' ObjectID is a Long, so only its digits enter the query text.
             strSQL_Settings = "SELECT MultiSelection FROM tblDBObjectReportSettings WHERE DBObjectID=" & ObjectID & ""
-            Using Command_Settings As New SQLite.SQLiteCommand(strSQL_Settings, Conn_SQLite)
-                Using Reader_Settings As SQLite.SQLiteDataReader = Command_Settings.ExecuteReader
+            Using Command_Settings As New SQLiteCommand(strSQL_Settings, Conn_SQLite)
+                Using Reader_Settings As SQLiteDataReader = Command_Settings.ExecuteReader
                     If Reader_Settings.Read Then
                         Bytecode = Reader_Settings("MultiSelection")
                     End If
@@ -49,7 +49,7 @@ Module Mod_Report
     ''' Returns the ShowFlexiFilter flag for the object. It defaults to False when no row exists or
     ''' anything fails.
     ''' </summary>
-    Public Function GetObjectReportSettings_ShowFlexiFilter(ObjectID As Long, Conn_SQLite As SQLite.SQLiteConnection)
+    Public Function GetObjectReportSettings_ShowFlexiFilter(ObjectID As Long, Conn_SQLite As SQLiteConnection)
         Dim Bytecode As Boolean = False
 
         Try
@@ -57,8 +57,8 @@ Module Mod_Report
 
 
             strSQL_Settings = "SELECT ShowFlexiFilter FROM tblDBObjectReportSettings WHERE DBObjectID=" & ObjectID & ""
-            Using Command_Settings As New SQLite.SQLiteCommand(strSQL_Settings, Conn_SQLite)
-                Using Reader_Settings As SQLite.SQLiteDataReader = Command_Settings.ExecuteReader
+            Using Command_Settings As New SQLiteCommand(strSQL_Settings, Conn_SQLite)
+                Using Reader_Settings As SQLiteDataReader = Command_Settings.ExecuteReader
                     If Reader_Settings.Read Then
                         Bytecode = Reader_Settings("ShowFlexiFilter")
                     End If

@@ -106,7 +106,7 @@ Module Mod_Save
                                 MsgBox("UC-Objekt nicht gefunden!")
                         End Select
                         Dim BUColumnID As Long = GetBUColumnID(lbltext)
-                        Dim ClsBu As clsBuColumns = DicClsMainBUColumnDetails(BUColumnID)
+                        Dim ClsBu As BUColumnDetails = DicClsMainBUColumnDetails(BUColumnID)
                         If Not IsNothing(ClsBu) Then
                             Select Case ClsBu.ColumnType
                                 Case "1"
@@ -391,7 +391,7 @@ Module Mod_Save
                 value = GetValueFromCheckChanges(ParentStackPanel)
                 Dim BUColumnID As Long = Mod_Funktionen.GetBUColumnID(lbltext)
                 If BUColumnID <> 0 Then
-                    Dim ClsBu As clsBuColumns = DicClsMainBUColumnDetails(BUColumnID)
+                    Dim ClsBu As BUColumnDetails = DicClsMainBUColumnDetails(BUColumnID)
                     If Not IsNothing(ClsBu) Then
                         If ClsBu.ColumnType = "1" Then
                             value = Replace(Replace(Replace(Replace(value.ToLower, "true", "1"), "wahr", "1"), "false", "0"), "falsch", "0")
@@ -578,7 +578,7 @@ Module Mod_Save
                         MsgBox("UC-Objekt nicht gefunden!")
                 End Select
                 Dim BUColumnID As Long = GetBUColumnID(lbltext)
-                Dim ClsBu As clsBuColumns = DicClsMainBUColumnDetails(BUColumnID)
+                Dim ClsBu As BUColumnDetails = DicClsMainBUColumnDetails(BUColumnID)
                 If Not IsNothing(ClsBu) Then
                     If ClsBu.ColumnType = "1" Then
                         value = Replace(Replace(Replace(Replace(value.ToLower, "true", "1"), "wahr", "1"), "false", "0"), "falsch", "0")

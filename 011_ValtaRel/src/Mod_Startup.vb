@@ -149,7 +149,7 @@ Module Mod_Startup
             Using SQLCmd As New SqlCommand(strSQL, SQLConn)
                 Using SQLReader As SqlDataReader = SQLCmd.ExecuteReader()
                     While SQLReader.Read()
-                        Dim strEinsatzTypColor As String = ValtaRel.Functions.Nz(SQLReader.GetValue(1), "")
+                        Dim strEinsatzTypColor As String = Functions.Nz(SQLReader.GetValue(1), "")
 
                         If Len(strEinsatzTypColor) > 0 Then
                             If DicTeleEinsatzTypColors.ContainsKey(SQLReader.GetValue(0)) = False Then
@@ -173,9 +173,9 @@ Module Mod_Startup
     ''' SetTabletMode then applies the sizes and writes the value back.
     ''' </summary>
     Public Sub GetTabletMode()
-        Dim SQLConn As SqlConnection = ValtaRel.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False, True, Nothing, -1)
+        Dim SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False, True, Nothing, -1)
 
-        If ValtaRel.Functions.GetFieldValue("", "1", lngActClientID, lngActUserID, "", "DBTabletMode", "", "", SQLConn).Count > 0 Then
+        If Functions.GetFieldValue("", "1", lngActClientID, lngActUserID, "", "DBTabletMode", "", "", SQLConn).Count > 0 Then
             boolTabletMode = True
         Else
             boolTabletMode = False
@@ -215,15 +215,15 @@ Module Mod_Startup
 
         ' Inserts a row when none exists for this client, user and group, and otherwise updates
         ' it. The value is stored as 0 or 1, matching the "1" lookup in GetTabletMode.
-        Using SQLConn As SqlConnection = ValtaRel.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
-            If ValtaRel.Functions.GetFieldValue("", "", lngActClientID, lngActUserID, "", "DBTabletMode", "", "", SQLConn).Count = 0 Then
-                ValtaRel.Functions.SetFieldValue("", bytValue, lngActClientID, lngActUserID, "", "DBTabletMode", "", "", SQLConn)
+        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
+            If Functions.GetFieldValue("", "", lngActClientID, lngActUserID, "", "DBTabletMode", "", "", SQLConn).Count = 0 Then
+                Functions.SetFieldValue("", bytValue, lngActClientID, lngActUserID, "", "DBTabletMode", "", "", SQLConn)
             Else
                 strSQL = "UPDATE tblFieldValue SET FieldValue='" & bytValue & "'
                 WHERE (ClientID = " & lngActClientID & ") AND (FieldIdentity = " & lngActUserID & ") AND ([Group]='DBTabletMode')"
 
                 Try
-                    ValtaRel.SQL.ExecuteSQLString(strSQL, SQLConn)
+                    SQL.ExecuteSQLString(strSQL, SQLConn)
                 Catch ex As Exception
                     MsgBox(ex.Message)
                 End Try
@@ -244,15 +244,15 @@ Module Mod_Startup
             End If
         End If
 
-        Using SQLConn As SqlConnection = ValtaRel.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
-            If ValtaRel.Functions.GetFieldValue("", "", lngActClientID, lngActUserID, "", "DBOpenMaximized", "", "", SQLConn).Count = 0 Then
-                ValtaRel.Functions.SetFieldValue("", bytValue, lngActClientID, lngActUserID, "", "DBOpenMaximized", "", "", SQLConn)
+        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
+            If Functions.GetFieldValue("", "", lngActClientID, lngActUserID, "", "DBOpenMaximized", "", "", SQLConn).Count = 0 Then
+                Functions.SetFieldValue("", bytValue, lngActClientID, lngActUserID, "", "DBOpenMaximized", "", "", SQLConn)
             Else
                 strSQL = "UPDATE tblFieldValue SET FieldValue='" & bytValue & "'
                 WHERE (ClientID = " & lngActClientID & ") AND (FieldIdentity = " & lngActUserID & ") AND ([Group]='DBOpenMaximized')"
 
                 Try
-                    ValtaRel.SQL.ExecuteSQLString(strSQL, SQLConn)
+                    SQL.ExecuteSQLString(strSQL, SQLConn)
                 Catch ex As Exception
                     MsgBox(ex.Message)
                 End Try
@@ -265,11 +265,11 @@ Module Mod_Startup
     ''' notifications are enabled. Any stored "0" turns them off.
     ''' </summary>
     Public Sub GetSettings_ShowNotifications(SQLConn As SqlConnection)
-        If ValtaRel.Functions.GetFieldValue("", "1", lngActClientID, lngActUserID, "", "DBShowNotifications", "", "", SQLConn).Count > 0 Then
+        If Functions.GetFieldValue("", "1", lngActClientID, lngActUserID, "", "DBShowNotifications", "", "", SQLConn).Count > 0 Then
             boolShowNotifications = True
         Else
-            If ValtaRel.Functions.GetFieldValue("", "0", lngActClientID, lngActUserID, "", "DBShowNotifications", "", "", SQLConn).Count = 0 Then
-                ValtaRel.Functions.SetFieldValue("", 1, lngActClientID, lngActUserID, "", "DBShowNotifications", "", "", SQLConn)
+            If Functions.GetFieldValue("", "0", lngActClientID, lngActUserID, "", "DBShowNotifications", "", "", SQLConn).Count = 0 Then
+                Functions.SetFieldValue("", 1, lngActClientID, lngActUserID, "", "DBShowNotifications", "", "", SQLConn)
                 boolShowNotifications = True
             Else
                 boolShowNotifications = False
@@ -286,10 +286,10 @@ Module Mod_Startup
         boolShrinkPics = True
 
         Try
-            Dim ColFields As List(Of String) = ValtaRel.Functions.GetFieldValue("", "", lngActClientID, lngActUserID, "", "ValtaRel_ShrinkPics", "", "", SQLConn)
+            Dim ColFields As List(Of String) = Functions.GetFieldValue("", "", lngActClientID, lngActUserID, "", "ValtaRel_ShrinkPics", "", "", SQLConn)
 
             If ColFields.Count = 0 Then
-                ValtaRel.Functions.SetFieldValue("", "True", lngActClientID, lngActUserID, "", "ValtaRel_ShrinkPics", "", "", SQLConn)
+                Functions.SetFieldValue("", "True", lngActClientID, lngActUserID, "", "ValtaRel_ShrinkPics", "", "", SQLConn)
             Else
                 boolShrinkPics = ColFields(0)
             End If
@@ -307,10 +307,10 @@ Module Mod_Startup
         boolSaveGridSplitterPositions = False
 
         Try
-            Dim ColFields As List(Of String) = ValtaRel.Functions.GetFieldValue("", "", lngActClientID, lngActUserID, "", "ValtaRel_SaveGridSplitters", "", "", SQLConn)
+            Dim ColFields As List(Of String) = Functions.GetFieldValue("", "", lngActClientID, lngActUserID, "", "ValtaRel_SaveGridSplitters", "", "", SQLConn)
 
             If ColFields.Count = 0 Then
-                ValtaRel.Functions.SetFieldValue("", "False", lngActClientID, lngActUserID, "", "ValtaRel_SaveGridSplitters", "", "", SQLConn)
+                Functions.SetFieldValue("", "False", lngActClientID, lngActUserID, "", "ValtaRel_SaveGridSplitters", "", "", SQLConn)
             Else
                 boolSaveGridSplitterPositions = ColFields(0)
             End If
@@ -323,7 +323,7 @@ Module Mod_Startup
         ' Skipped in tablet mode so it cannot override the maximized state that SetTabletMode
         ' applies. SetWindowMaximized also writes the value back.
         If boolTabletMode = False Then
-            If ValtaRel.Functions.GetFieldValue("", "1", lngActClientID, lngActUserID, "", "DBOpenMaximized", "", "", SQLConn).Count > 0 Then
+            If Functions.GetFieldValue("", "1", lngActClientID, lngActUserID, "", "DBOpenMaximized", "", "", SQLConn).Count > 0 Then
                 boolOpenMaximized = True
             Else
                 boolOpenMaximized = False
@@ -340,15 +340,15 @@ Module Mod_Startup
             bytValue = 1
         End If
 
-        Using SQLConn As SqlConnection = ValtaRel.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
-            If ValtaRel.Functions.GetFieldValue("", "", lngActClientID, lngActUserID, "", "DBShowNotifications", "", "", SQLConn).Count = 0 Then
-                ValtaRel.Functions.SetFieldValue("", bytValue, lngActClientID, lngActUserID, "", "DBShowNotifications", "", "", SQLConn)
+        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
+            If Functions.GetFieldValue("", "", lngActClientID, lngActUserID, "", "DBShowNotifications", "", "", SQLConn).Count = 0 Then
+                Functions.SetFieldValue("", bytValue, lngActClientID, lngActUserID, "", "DBShowNotifications", "", "", SQLConn)
             Else
                 strSQL = "UPDATE tblFieldValue SET FieldValue='" & bytValue & "'
                 WHERE (ClientID = " & lngActClientID & ") AND (FieldIdentity = " & lngActUserID & ") AND ([Group]='DBShowNotifications')"
 
                 Try
-                    ValtaRel.SQL.ExecuteSQLString(strSQL, SQLConn)
+                    SQL.ExecuteSQLString(strSQL, SQLConn)
                 Catch ex As Exception
                     MsgBox(ex.Message)
                 End Try
@@ -369,17 +369,17 @@ Module Mod_Startup
     ''' used.
     ''' </summary>
     Public Function GetCustomerID(strKundennamen As String) As Long
-        Using SQLiteConn As SQLite.SQLiteConnection = ValtaRel.SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase)
+        Using SQLiteConn As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, , True)
             Dim strSQL As String = "SELECT tblDBCustomer.CustomerID
             FROM tblDBCustomer
             WHERE (((tblDBCustomer.Customer)=@Customer))"
 
-            Using SQLiteCmd As New SQLite.SQLiteCommand(strSQL, SQLiteConn)
+            Using SQLiteCmd As New SQLiteCommand(strSQL, SQLiteConn)
                 SQLiteCmd.Parameters.AddWithValue("@Customer", strKundennamen)
 
-                Using SQLiteReader As SQLite.SQLiteDataReader = SQLiteCmd.ExecuteReader
+                Using SQLiteReader As SQLiteDataReader = SQLiteCmd.ExecuteReader
                     If SQLiteReader.Read = True Then
-                        GetCustomerID = ValtaRel.Functions.Nz(SQLiteReader.GetValue(0), 0)
+                        GetCustomerID = Functions.Nz(SQLiteReader.GetValue(0), 0)
                     End If
                 End Using
             End Using
@@ -391,10 +391,10 @@ Module Mod_Startup
         ' active customer stays in the local SQLite table. If lngActCustomerID matches no row,
         ' every row is deleted.
         If Environment.UserDomainName.ToLower <> "cyneren" Then
-            Using SQLiteConn As SQLite.SQLiteConnection = ValtaRel.SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase)
+            Using SQLiteConn As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, , True)
                 Dim strSQL As String = "DELETE FROM tblDBCustomer WHERE CustomerID<>@CustomerID"
 
-                Using SQLiteCmd As New SQLite.SQLiteCommand(strSQL, SQLiteConn)
+                Using SQLiteCmd As New SQLiteCommand(strSQL, SQLiteConn)
                     SQLiteCmd.Parameters.AddWithValue("@CustomerID", lngActCustomerID)
                     SQLiteCmd.ExecuteNonQuery()
                 End Using
@@ -455,7 +455,7 @@ Es werden alle noch geöffneten Seiten geschlossen.", "Ja", "Nein")
             Next
 
             'LastYear in tblFieldValue schreiben
-            Using SQLConn As SqlConnection = ValtaRel.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
+            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
                 ' Persists the chosen year so it is used again next time.
                 SetActYearInFieldValue(lngActYear, SQLConn)
             End Using
@@ -478,8 +478,8 @@ Das Programm wird anschließend neu gestartet.", "Ja", "Nein")
 
             ' LastClientID is written before the restart, so the new instance starts with the
             ' chosen client.
-            Using SQLConnNeu As SqlConnection = ValtaRel.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
-                ValtaRel.SQL.UpdateTable("tblUser", "UserID", lngActUserID, "", DicUserValues, SQLConnNeu)
+            Using SQLConnNeu As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
+                SQL.UpdateTable("tblUser", "UserID", lngActUserID, "", DicUserValues, SQLConnNeu)
             End Using
 
             ' Restart launches a new instance, and Shutdown then ends this one.

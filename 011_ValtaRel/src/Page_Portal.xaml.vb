@@ -612,7 +612,7 @@ Public Class Page_Portal
             If SP_Elements_Favoriten.Children(lngCursor).GetType().Name <> "Separator" Then
                 ' Only the part before the first "|" is used as the object ID. The Long tags set
                 ' in LoadElements_Favoriten contain no "|", so the whole value is used for them.
-                Dim lngDBObjectID As Long = Split(SP_Elements_Favoriten.Children(lngCursor).Tag, "|")(0)
+                Dim lngDBObjectID As Long = Split(CObj(SP_Elements_Favoriten.Children(lngCursor)).Tag, "|")(0)
                 Mod_Ressourcenmanager_Funktionen.strSQL = "UPDATE tblDBUserFavMenu
             SET tblDBUserFavMenu.MenuPosition = " & (lngCursor + 1) & "
             FROM tblDBUserFavMenu

@@ -11,7 +11,7 @@ Public Class Page_ToolTip_UserInfo
             TeBloMandantID.Text = lngActClientID
             TeBloServer.Text = strActServer
             TeBloDatabase.Text = strActDatabase
-            SetImage(brdUserImage, enumClient.KAEV_2024, lngActUserID, strActUsername, Nothing)
+            SetImage(brdUserImage, 26, lngActUserID, strActUsername, Nothing)
         End If
     End Sub
 End Class

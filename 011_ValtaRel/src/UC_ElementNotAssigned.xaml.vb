@@ -84,4 +84,18 @@ Public Class UC_ElementNotAssigned
         End Set
     End Property
 
+    ' Image beside the title; empty shows none.
+    Private UC_ImageSource_Value As String = String.Empty
+    Public Property UC_ImageSource As String
+        Get
+            Return UC_ImageSource_Value
+        End Get
+        Set(value As String)
+            If value <> UC_ImageSource_Value Then
+                UC_ImageSource_Value = value
+                NotifyPropertyChanged("UC_ImageSource")
+            End If
+        End Set
+    End Property
+
 End Class

@@ -63,7 +63,7 @@ Public Class UC_FavoritePicture
             Dim strPageName As String = "mti_Media"
             For Each mtiFound In FindLogicalChildren(Of MetroTabItem)(DicMainPages(lngActDBObjectID))
                 If mtiFound.Name = strPageName Then
-                    Dim mtc = mtiFound.parent
+                    Dim mtc As Object = mtiFound.parent
                     For intLoop = 0 To mtc.Items.Count - 1
                         If mtc.Items(intLoop).name = strPageName Then
                             mtc.SelectedIndex = intLoop

@@ -396,7 +396,7 @@ Partial Public Class UC_Flexi
         ' parent, or whose parent was skipped, is dropped.
         ssql = ssql & " ORDER BY MenuPosition"
 
-        Using SQLiteConnection = MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
+        Using SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
             Using SQLiteCommand As New System.Data.SQLite.SQLiteCommand(ssql, SQLiteConnection)
 
                 SQLiteCommand.Parameters.AddWithValue("@SourceID", lngActSourceID)

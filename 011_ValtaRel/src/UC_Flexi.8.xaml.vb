@@ -235,7 +235,7 @@ Partial Public Class UC_Flexi
                         ' These header panels are listed in visible-column order.
                         lstSPSearchMain.Add(SPMainTop)
 
-                        AddHandler SPMainTop.MouseDown, AddressOf SP_SearchHead_MouseDown
+                        AddHandler SPMainTop.MouseDown, AddressOf OrderGrid
 
                         Dim GrSortStatus = New Grid() With {
                         .Height = 28,

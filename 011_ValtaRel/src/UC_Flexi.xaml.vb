@@ -77,9 +77,6 @@ Partial Public Class UC_Flexi
     Private _lastFlexiLayoutKey As String = ""
     Private _lastDatagridStyleStatus As Integer = -1
 
-    Friend WithEvents brdFlexiMain As Border
-    Friend WithEvents brdLoadData As Border
-    Friend WithEvents TeBloLoadData As TextBlock
     Friend WithEvents DDB_FlexiSettings As DropDownButton
     Friend WithEvents MI_Flexi_Spalteneinstellungen As MenuItem
     Friend WithEvents MI_Flexi_Summen As MenuItem

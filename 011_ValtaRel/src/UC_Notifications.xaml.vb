@@ -227,7 +227,7 @@ Public Class UC_Notifications
         ' throws.
         Using sqlconMain As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase,
                                                                                     strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
-            intAffectedRows = cyneren.base.SQL.ExecuteSQLString(strSQL, sqlconMain, 0, Nothing)
+            intAffectedRows = cyneren.base.SQL.ExecuteSQLString_rowsAffected(strSQL, sqlconMain, 0)
         End Using
 
         '############################################################################################

@@ -110,3 +110,22 @@ Public Class Forecastday
     ''' </summary>
     Public Property hour() As List(Of Hour)
 End Class
+
+Public Class WeatherData
+    Public Property location As Location
+    Public Property forecast As Forecast
+End Class
+
+Public Class Location
+    Public Property name As String
+    Public Property region As String
+End Class
+
+Public Class Forecast
+    Public Property forecastday As List(Of Forecastday)
+End Class
+
+Public Class Condition
+    Public Property text As String
+    Public Property code As Integer
+End Class

@@ -83,10 +83,10 @@ Class Widget_Lagerbestaende
             Using SQLCmd As New SqlClient.SqlCommand(strSQL, SQLConn)
                 SQLCmd.Parameters.AddWithValue("@Year", lngActYear)
                 SQLCmd.Parameters.AddWithValue("@ClientID", lngActClientID)
-                GetSQLString = SQLCmd.ExecuteReader()
+                Return SQLCmd.ExecuteReader()
             End Using
         Catch ex As Exception
-            GetSQLString = Nothing
+            Return Nothing
         End Try
     End Function
 

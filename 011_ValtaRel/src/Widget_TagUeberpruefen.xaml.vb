@@ -91,7 +91,7 @@ Public Class Widget_TagUeberpruefen
 
         Dim intCount As Long = 1
 
-        Using objDBConn As SqlConnection = ValtaRel.SQL.MakeNewSQLConnection(
+        Using objDBConn As SqlConnection = MakeNewSQLConnection(
     strActServer,
     strActDatabase,
     strActSQLUser,
@@ -116,7 +116,7 @@ Public Class Widget_TagUeberpruefen
 
                 ' Extrahieren der Datenwerte
                 Dim myDate As Date = ObjGeplant.GetValue(0)
-                Dim Nam As String = ValtaRel.Functions.Nz(ObjGeplant.GetValue(1))
+                Dim Nam As String = Functions.Nz(ObjGeplant.GetValue(1))
                 Dim Std As Double = ObjGeplant.GetValue(2)
                 Dim Diff As Double = ObjGeplant.GetValue(3)
                 Dim ÜStunden As Double = ObjGeplant.GetValue(4)

@@ -46,7 +46,7 @@ Public Class Widget_Verlauf
 
                         ' The module name and menu path are looked up in the local SQLite
                         ' database, with one connection per row.
-                        Using LiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase)
+                        Using LiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, , True)
                             strModulname = SQLite.GetModulName(lngModulID, LiteConnection)
                             strMenuPath = SQLite.GetMenuPath(lngModulID, LiteConnection)
                         End Using

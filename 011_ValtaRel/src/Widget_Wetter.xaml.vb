@@ -72,7 +72,7 @@ Public Class Widget_Wetter
         If WeatherIconCache.TryGetValue(Code, cachedIcon) Then Return cachedIcon
 
         Dim icon As BitmapImage = Nothing
-        Using conValtaRel As SQLiteConnection = cyneren.base.SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase)
+        Using conValtaRel As SQLiteConnection = cyneren.base.SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, , True)
             Using cmdValtaRel As New SQLiteCommand("SELECT IconPath FROM tblDBWeatherIcons WHERE Code=@Code", conValtaRel)
                 cmdValtaRel.Parameters.AddWithValue("@Code", Code)
                 Using rdr As SQLiteDataReader = cmdValtaRel.ExecuteReader

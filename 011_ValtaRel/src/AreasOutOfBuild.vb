@@ -1,0 +1,49 @@
+' Build staging only (issue 13), compile-only placeholders: the shell names these classes and members,
+' whose files are still out of the build (ValtaRel.vbproj, OutArea14/15/16). Each placeholder leaves this
+' file when its real file comes in (issues 14-16); the file goes when it is empty.
+Partial Public Class UC_Map
+End Class
+Partial Public Class MainPage_Kataster
+End Class
+Partial Public Class MainPage_Ressourcenmanager
+End Class
+Partial Public Class UC_Media
+End Class
+Partial Public Class SubPage_Einsatzmanager_Strassenfilter
+    Inherits Page
+End Class
+Partial Public Class Page_MapOwnPOI
+    Inherits Page
+End Class
+Partial Public Class ClsDynamicContextMenu
+    ' Called by UC_Flexi's "select all" menu entry; the real method is in ClsDynamicContextMenu.vb (issue 16).
+    Public Sub SelectAll_MultiSelect(sender As Object, e As RoutedEventArgs)
+        Throw New NotSupportedException("ClsDynamicContextMenu.vb is not yet in the build (issue 16).")
+    End Sub
+End Class
+Partial Public Class Page_CheckAndShowMassenänderung
+    Inherits Page
+End Class
+Module AreasOutOfBuild_Functions
+    ' Startup steps of MainWindow.StartBackgroundStartupTasks; issue 16 names them among the MainSettings
+    ' functions defined nowhere. RunBackgroundStartupStep logs the exception and goes on.
+    Public Sub CleanOldTransfers(SQLConn As SqlClient.SqlConnection, boolSilent As Boolean)
+        Throw New NotSupportedException("CleanOldTransfers: issue 16")
+    End Sub
+    Public Sub StartUpdate(SQLConn As SqlClient.SqlConnection)
+        Throw New NotSupportedException("StartUpdate: issue 16")
+    End Sub
+    Public Sub CheckBackupRestore(strServer As String, strDatabase As String, strUser As String, strPassword As String, SQLConn As SqlClient.SqlConnection)
+        Throw New NotSupportedException("CheckBackupRestore: issue 16")
+    End Sub
+    ' ClsDynamicFunctions.GetExcelReport: the real one is in ModExcel.vb (issue 14, with the Excel stand-in).
+    Public Sub ExportToExcelHelper(DBObjectID As Long)
+        Throw New NotSupportedException("ModExcel.vb is not yet in the build (issue 14).")
+    End Sub
+End Module
+Module Mod_GIS
+    ' ClsDynamicFunctions (own POIs): the real module is Mod_GIS.vb (issue 15).
+    Public Sub SaveAsOwnPOI(lstReturnedValues As List(Of String))
+        Throw New NotSupportedException("Mod_GIS.vb is not yet in the build (issue 15).")
+    End Sub
+End Module
