@@ -1,8 +1,6 @@
 ' Build staging only (issue 13), compile-only placeholders: the shell names these classes and members,
 ' whose files are still out of the build (ValtaRel.vbproj, OutArea14/15/16). Each placeholder leaves this
 ' file when its real file comes in (issues 14-16); the file goes when it is empty.
-Partial Public Class UC_Map
-End Class
 Partial Public Class MainPage_Kataster
 End Class
 Partial Public Class MainPage_Ressourcenmanager
@@ -39,11 +37,5 @@ Module AreasOutOfBuild_Functions
     ' ClsDynamicFunctions.GetExcelReport: the real one is in ModExcel.vb (issue 14, with the Excel stand-in).
     Public Sub ExportToExcelHelper(DBObjectID As Long)
         Throw New NotSupportedException("ModExcel.vb is not yet in the build (issue 14).")
-    End Sub
-End Module
-Module Mod_GIS
-    ' ClsDynamicFunctions (own POIs): the real module is Mod_GIS.vb (issue 15).
-    Public Sub SaveAsOwnPOI(lstReturnedValues As List(Of String))
-        Throw New NotSupportedException("Mod_GIS.vb is not yet in the build (issue 15).")
     End Sub
 End Module

@@ -94,3 +94,65 @@ Public Class Base64StringToImageConverter_blur
         Return Binding.DoNothing
     End Function
 End Class
+
+''' <summary>
+''' Visible gives True, any other visibility False (UC_Map).
+''' </summary>
+Public Class VisibilityToBool
+    Implements IValueConverter
+
+    Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
+        Return TypeOf value Is Visibility AndAlso CType(value, Visibility) = Visibility.Visible
+    End Function
+
+    Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
+        Return If(TypeOf value Is Boolean AndAlso CBool(value), Visibility.Visible, Visibility.Collapsed)
+    End Function
+End Class
+
+''' <summary>
+''' Negates a Boolean both ways (UC_Map: a panel is enabled while the settings are not active).
+''' </summary>
+Public Class BoolNegation
+    Implements IValueConverter
+
+    Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
+        Return Not (TypeOf value Is Boolean AndAlso CBool(value))
+    End Function
+
+    Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
+        Return Not (TypeOf value Is Boolean AndAlso CBool(value))
+    End Function
+End Class
+
+''' <summary>
+''' Visible only when every bound value is True.
+''' </summary>
+Public Class BoolMultiVisibleConverter
+    Implements IMultiValueConverter
+
+    Public Function Convert(values() As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IMultiValueConverter.Convert
+        Return If(values IsNot Nothing AndAlso values.All(Function(v) TypeOf v Is Boolean AndAlso CBool(v)), Visibility.Visible, Visibility.Collapsed)
+    End Function
+
+    Public Function ConvertBack(value As Object, targetTypes() As Type, parameter As Object, culture As CultureInfo) As Object() Implements IMultiValueConverter.ConvertBack
+        Return Nothing
+    End Function
+End Class
+
+''' <summary>
+''' Visible when the bound value equals Constant, else collapsed.
+''' </summary>
+Public Class Comparer
+    Implements IValueConverter
+
+    Public Property Constant As Object
+
+    Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
+        Return If(value IsNot Nothing AndAlso Constant IsNot Nothing AndAlso value.ToString() = Constant.ToString(), Visibility.Visible, Visibility.Collapsed)
+    End Function
+
+    Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
+        Return Binding.DoNothing
+    End Function
+End Class

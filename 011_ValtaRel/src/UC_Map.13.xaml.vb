@@ -128,7 +128,7 @@ Partial Public Class UC_Map
                         Dim SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
                         Using SQLConn
                             Try
-                                cyneren.base.SQL.UpdateTable("tbl NK Abschnitte", "NKAbschnittID", actID, , Val, SQLConn)
+                                cyneren.base.SQL.UpdateTable("tbl NK Abschnitte", "NKAbschnittID", actID, "", Val, SQLConn)
                             Catch ex As Exception
                                 MsgBox(ex.Message)
                             End Try
@@ -140,7 +140,7 @@ Partial Public Class UC_Map
                                 Dim Punkt = CType(GeometryEngine.Project(myMapView.SketchEditor.Geometry, SpatialReferences.Wgs84), MapPoint)
                                 Dim Val As New Dictionary(Of String, String) From {{"Y", CType(Punkt.X * 6000000, Long)}, {"X", CType(Punkt.Y * 6000000, Long)}}
                                 Using SQLConn As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
-                                    cyneren.base.SQL.UpdateTable("tblAuftragsErinnerung", "AuftragserinnID", actID, , Val, SQLConn)
+                                    cyneren.base.SQL.UpdateTable("tblAuftragsErinnerung", "AuftragserinnID", actID, "", Val, SQLConn)
                                 End Using
                             Case Else
                                 Using tsqlConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
@@ -161,7 +161,7 @@ Partial Public Class UC_Map
                             Dim SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
                             Using SQLConn
                                 Try
-                                    cyneren.base.SQL.UpdateTable("tblAuftragsErinnerung", "AuftragserinnID", actID, , Val, SQLConn)
+                                    cyneren.base.SQL.UpdateTable("tblAuftragsErinnerung", "AuftragserinnID", actID, "", Val, SQLConn)
 
                                 Catch ex As Exception
                                     MsgBox(ex.Message)
@@ -204,7 +204,7 @@ Partial Public Class UC_Map
                                         Dim Val As New Dictionary(Of String, String) From {{"geomString", "'" & geostring & "'"}, {"LatitudeMax", Left((ymax), 9)}, {"LatitudeMin", Left((ymin), 9)}, {"LongitudeMin", Left((xmin), 9)}, {"LongitudeMax", Left((xmax), 9)}, {"POIGeography", "'Null'"}, {"POIGeographyArea", "'Null'"}}
                                         Dim tsqlConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
                                         Using tsqlConn
-                                            cyneren.base.SQL.UpdateTable("tblTelePOI", "TelePOIID", PoiID, , Val, tsqlConn)
+                                            cyneren.base.SQL.UpdateTable("tblTelePOI", "TelePOIID", PoiID, "", Val, tsqlConn)
                                             ' This runs on the same connection after the update,
                                             ' so it sees the new geomString.
                                             cyneren.base.Sql.ExecuteSQLString("EXECUTE [fillGeography]", tsqlConn)
@@ -224,7 +224,7 @@ Partial Public Class UC_Map
                         Dim SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
                         Using SQLConn
                             Try
-                                cyneren.base.SQL.UpdateTable("tblKunden", "Kundennummer", actID, , Val, SQLConn)
+                                cyneren.base.SQL.UpdateTable("tblKunden", "Kundennummer", actID, "", Val, SQLConn)
                             Catch ex As Exception
                                 MsgBox(ex.Message)
                             End Try
@@ -236,7 +236,7 @@ Partial Public Class UC_Map
                         Dim SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
                         Using SQLConn
                             Try
-                                cyneren.base.SQL.UpdateTable("tblLieferanten", "LieferantJD", actID, , Val, SQLConn)
+                                cyneren.base.SQL.UpdateTable("tblLieferanten", "LieferantJD", actID, "", Val, SQLConn)
                             Catch ex As Exception
                                 MsgBox(ex.Message)
                             End Try

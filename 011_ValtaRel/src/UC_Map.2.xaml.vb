@@ -150,7 +150,7 @@ Partial Public Class UC_Map
         Return boolLoadDynamic
     End Function
 
-    Private Sub MyMapView_GeoViewTapped(sender As Object, e As Esri.ArcGISRuntime.UI.Controls.GeoViewInputEventArgs) Handles MySceneView.GeoViewTapped
+    Private Sub MyMapView_GeoViewTapped(sender As Object, e As Esri.ArcGISRuntime.UI.Controls.GeoViewInputEventArgs) Handles MySceneView.GeoViewTapped, myMapView.GeoViewTapped
         If UC_AllowTapped_Value Then
             SelectPOIsAsync(e)
         End If

@@ -50,7 +50,7 @@ Partial Public Class UC_Map
             brdLoading.Visibility = Visibility.Visible
             For zz As Integer = 0 To 3
                 System.Windows.Forms.Application.DoEvents()
-                Threading.Thread.Sleep(10)
+                System.Threading.Thread.Sleep(10)
             Next
         Else
             brdLoading.Visibility = Visibility.Hidden

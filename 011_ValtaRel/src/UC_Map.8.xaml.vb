@@ -21,7 +21,6 @@ Partial Public Class UC_Map
     Inherits System.Windows.Controls.UserControl
     Implements System.ComponentModel.INotifyPropertyChanged
 
-    Private _contentLoaded As Boolean
 
     ''' <summary>
     ''' Holds the table and field names used to read point-of-interest locations from a database

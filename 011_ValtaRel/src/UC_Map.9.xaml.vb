@@ -138,7 +138,7 @@ Partial Public Class UC_Map
     Public Async Sub chkOwnPOI_Click(sender As Object, e As RoutedEventArgs)
         Try
             Dim MainPage As UC_Map = DicMainPages.Item(lngActDBObjectID).getUC_Map
-            Dim chk As Controls.CheckBox = sender
+            Dim chk As System.Windows.Controls.CheckBox = sender
             ' IsChecked is nullable. When it is Nothing, the condition is false and the Else
             ' branch runs.
             If Not chk.IsChecked Then
@@ -169,7 +169,7 @@ Partial Public Class UC_Map
             Try
                 Dim aGeocoder As LocatorTask = New LocatorTask(New Uri("https://geocode-api.arcgis.com/arcgis/rest/services/World/GeocodeServer"))
                 aGeocoder.ApiKey = "YOUR_ARCGIS_API_KEY"
-                Dim reslocation = Await aGeocoder.GeocodeAsync(sender.text)
+                Dim reslocation = Await aGeocoder.GeocodeAsync(e.OriginalSource.Text)
 
                 ' Only the first geocode match is used. No match throws on index 0, and the view
                 ' stays where it was.

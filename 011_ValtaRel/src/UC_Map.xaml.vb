@@ -67,8 +67,8 @@ Partial Public Class UC_Map
     Private MP_Richtungspfeile As New List(Of MapPoint)
 
     'Füllfarben müssen hex Codes sein!
-    Private Default_SelectionColor As System.Drawing.Color = Drawing.ColorTranslator.FromHtml(Application.Current.FindResource("Color_Map_SelectedPOI").ToString())
-    Private Default_Outline As System.Drawing.Color = Drawing.ColorTranslator.FromHtml("#727272")
+    Private Default_SelectionColor As System.Drawing.Color = System.Drawing.ColorTranslator.FromHtml(Application.Current.FindResource("Color_Map_SelectedPOI").ToString())
+    Private Default_Outline As System.Drawing.Color = System.Drawing.ColorTranslator.FromHtml("#727272")
 #End Region
 
     Private UC_IsSettingsButtonVisibility_Value As Visibility = Visibility.Visible
@@ -76,63 +76,6 @@ Partial Public Class UC_Map
     Private ReadOnly _colorCache As New Dictionary(Of String, System.Drawing.Color)
     Private boolCreateNewMap As Boolean
 
-#Region "Controls"
-    Friend WithEvents GridMap As Global.System.Windows.Controls.Grid
-    Friend WithEvents UC_Ausgeklinkt As UC_ElementNotAssigned
-    Friend WithEvents brdMap As Global.System.Windows.Controls.Border
-    Friend WithEvents MapContainer As Global.System.Windows.Controls.Grid
-    Friend WithEvents myMapView As Global.Esri.ArcGISRuntime.UI.Controls.MapView
-    Friend WithEvents MySceneView As Global.Esri.ArcGISRuntime.UI.Controls.SceneView
-    Friend WithEvents UC_SearchLocation As UC_TextboxSearch
-    Friend WithEvents brdMapSettings As Global.System.Windows.Controls.Border
-    Friend WithEvents DDB As Global.MahApps.Metro.Controls.DropDownButton
-    Friend WithEvents MI_OpenDraw As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_DrawPoint As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_DrawLine As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_DrawPolygon As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_OpenDrawOwnPoi As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_OpenMeasure As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_MeasureLine As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_MeasureArea As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_OpenCutter As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_CutterLine As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_SearchPOIs As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_SetNewMap As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_Import As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_OwnPOI As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_MakePhoto As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_Ausklinken As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_Separator As Global.System.Windows.Controls.Separator
-    Friend WithEvents MI_OpenSettings As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents brd_OwnPOIs As Global.System.Windows.Controls.Border
-    Friend WithEvents SP_OwnPOIs As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents brdLockMap As Global.System.Windows.Controls.Border
-    Friend WithEvents ImgLockedMap As Global.System.Windows.Controls.Image
-    Friend WithEvents btnMore As Global.System.Windows.Controls.Button
-    Friend WithEvents TeBloArea As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents brdAttibutes As Global.System.Windows.Controls.Border
-    Friend WithEvents SP_Attribute As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents brdWebBrowser As Global.System.Windows.Controls.Border
-    Friend WithEvents TeBloTitle As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents WBInfo As Global.System.Windows.Controls.WebBrowser
-    Friend WithEvents brdSketch As Global.System.Windows.Controls.Border
-    Friend WithEvents btnSketch_AddPoint As Global.System.Windows.Controls.Button
-    Friend WithEvents btnSketch_AddMultiPoint As Global.System.Windows.Controls.Button
-    Friend WithEvents btnSketch_AddLine As Global.System.Windows.Controls.Button
-    Friend WithEvents btnSketch_AddPolygon As Global.System.Windows.Controls.Button
-    Friend WithEvents btnSketch_Abort As Global.System.Windows.Controls.Button
-    Friend WithEvents brd_SketchSave As Global.System.Windows.Controls.Border
-    Friend WithEvents btnSketchSave_Abort As Global.System.Windows.Controls.Button
-    Friend WithEvents btnSketchSave_Save As Global.System.Windows.Controls.Button
-    Friend WithEvents brd_Measurement As Global.System.Windows.Controls.Border
-    Friend WithEvents TeBlo_Measure_UE As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents btnClose_SVMeasurement As Global.System.Windows.Controls.Button
-    Friend WithEvents TeBlo_Measure As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents brdLoading As Global.System.Windows.Controls.Grid
-    Friend WithEvents txtLoadingMini As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents Flyout_Mapinfo As Global.MahApps.Metro.Controls.Flyout
-    Friend WithEvents TeBlo_MapInfo As Global.System.Windows.Controls.TextBlock
-#End Region
 
     ''' <summary>
     ''' Returns Nothing while the control is not hosted in a window, for example before it is
@@ -254,11 +197,11 @@ Partial Public Class UC_Map
             If Not boolAdminMode Then
                 ' The runtime license is set only outside admin mode; the API key is set in both
                 ' cases.
-                ArcGISRuntimeEnvironment.SetLicense("YOUR_ARCGIS_RUNTIME_LICENSE_KEY")
+                Esri.ArcGISRuntime.ArcGISRuntimeEnvironment.SetLicense("YOUR_ARCGIS_RUNTIME_LICENSE_KEY")
             End If
             ' Must be set before the maps below are built, since the style basemaps are requested
             ' with this key.
-            ArcGISRuntimeEnvironment.ApiKey = "YOUR_ARCGIS_API_KEY"
+            Esri.ArcGISRuntime.ArcGISRuntimeEnvironment.ApiKey = "YOUR_ARCGIS_API_KEY"
 
             Try
 

@@ -207,7 +207,7 @@ namespace Esri.ArcGISRuntime.Mapping
     {
         ArcGISImagery, ArcGISImageryStandard, ArcGISImageryLabels, ArcGISLightGray, ArcGISDarkGray, ArcGISNavigation,
         ArcGISStreets, ArcGISStreetsNight, ArcGISTopographic, ArcGISTerrain, ArcGISHumanGeography, ArcGISHumanGeographyDetail,
-        ArcGISChartedTerritoryBase, OSMStandard, OsmStandard
+        ArcGISChartedTerritoryBase, OSMStandard
     }
 
     public enum ViewpointType { CenterAndScale, BoundingGeometry }
