@@ -10,9 +10,6 @@ End Class
 Partial Public Class SubPage_Einsatzmanager_Strassenfilter
     Inherits Page
 End Class
-Partial Public Class Page_MapOwnPOI
-    Inherits Page
-End Class
 Partial Public Class ClsDynamicContextMenu
     ' Called by UC_Flexi's "select all" menu entry; the real method is in ClsDynamicContextMenu.vb (issue 16).
     Public Sub SelectAll_MultiSelect(sender As Object, e As RoutedEventArgs)

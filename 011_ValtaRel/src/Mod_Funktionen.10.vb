@@ -84,7 +84,7 @@ Partial Module Mod_Funktionen
             Next
             ' Removes the trailing comma, e.g. {12, 40} gives "12,40". An empty order list makes
             ' Len - 1 equal -1, and Left then throws.
-            strAuftragIDs = Left(strAuftragIDs, Len(strAuftragIDs) - 1)
+            strAuftragIDs = Strings.Left(strAuftragIDs, Len(strAuftragIDs) - 1)
             Dim VW_Kataster As String = "vw_Flexi" & DicMainPages(lngActDBObjectID).strActKatasterShortName & "_" & lngActClientID
             Dim sql As String = "SELECT * FROM tblAuftragserinnerung WHERE AuftragsErinnID in(" & strAuftragIDs & ") "
             Using cnnAuftrag As SqlClient.SqlConnection = MakeNewSQLConnection(strActServer,
@@ -107,7 +107,7 @@ Partial Module Mod_Funktionen
 
                             Dim Maßnahmen As String = Nz(reader("Auftrag"))
                             dic.Add("Auftrag", reader("AuftragsErinnID"))
-                            dic.Add("Auftragsstatus", GetAuftragsstatus(reader("AuftragsErinnID"), cnnAuftrag))
+                            dic.Add("Auftragsstatus", Auftraege.GetAuftragsstatus(reader("AuftragsErinnID"), cnnAuftrag))
                             dic.Add("AuftrStatusID", Nz(reader("Status")))
                             Dim sqlGPS As String = "SELECT * FROM " & VW_Kataster & " WHERE ObjectID=@ObjectID"
 
@@ -149,7 +149,7 @@ Partial Module Mod_Funktionen
                             Maßnahmen = RemoveSonderzeichen(Maßnahmen)
                             ' For a 600-character text, Maßnahme1 holds characters 1–255,
                             ' Maßnahme2 holds 255–600 and Maßnahme3 holds 510–600.
-                            dic.Add("Maßnahme1", Left(Maßnahmen, 255))
+                            dic.Add("Maßnahme1", Strings.Left(Maßnahmen, 255))
                             dic.Add("Maßnahme2", Mid(Maßnahmen, 255))
                             dic.Add("Maßnahme3", Mid(Maßnahmen, 510))
                             ' The header comes only from the first order's keys. If that order has
@@ -161,7 +161,7 @@ Partial Module Mod_Funktionen
                                 For d = 0 To dic.Count - 1
                                     strErsteZeile = strErsteZeile & RemoveSonderzeichen(dic.Keys(d)) & "|"
                                 Next
-                                strErsteZeile = Left(strErsteZeile, Len(strErsteZeile) - 1)
+                                strErsteZeile = Strings.Left(strErsteZeile, Len(strErsteZeile) - 1)
 
                                 ' GetBytes never emits a byte order mark, even with True passed,
                                 ' so the file starts directly with the header text.
@@ -181,7 +181,7 @@ Partial Module Mod_Funktionen
                                 strShapeExport = strShapeExport & dic.Values(k) & "|"
 
                             Next
-                            strShapeExport = Left(strShapeExport, Len(strShapeExport) - 1)
+                            strShapeExport = Strings.Left(strShapeExport, Len(strShapeExport) - 1)
                             info = New UTF8Encoding(True).GetBytes(strShapeExport)
                             fs.Write(info, 0, info.Length)
                             i = 1
@@ -239,14 +239,14 @@ Partial Module Mod_Funktionen
                                 strDBEntries = strDBEntries & GetHeaderData(DG, i, lstDBFields(DB)) & "|"
                             End If
                         Next
-                        strDBEntries = Left(strDBEntries, Len(strDBEntries) - 1)
+                        strDBEntries = Strings.Left(strDBEntries, Len(strDBEntries) - 1)
 
                         Dim lstKatasterValues As New List(Of String)
                         'BegehungsArt des GPS-Datensatzes
                         If DG.SelectedItems.Count = 1 Then
                             lstKatasterValues = DicMainPages(lngActDBObjectID).lstKatasterValues
                         Else
-                            lstKatasterValues = GetSingleKatasterValues_ActGeneration(Replace(strActModul, "Kataster-", ""), lngActClientID, lngObjID, cnn)
+                            lstKatasterValues = cyneren.base.Kataster.GetSingleKatasterValues_ActGeneration(Replace(strActModul, "Kataster-", ""), lngActClientID, lngObjID, cnn)
                         End If
 
 

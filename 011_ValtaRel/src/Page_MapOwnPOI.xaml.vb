@@ -661,7 +661,7 @@ Public Class Page_MapOwnPOI
             Try
                 Using mySQLConnection_write = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
 
-                    Dim strName As String = GetPersNr(GetPersID(lngActUserID, lngActClientID, lngActYear, mySQLConnection_write), mySQLConnection_write)
+                    Dim strName As String = GetValues.GetPersNr(GetValues.GetPersID(lngActUserID, lngActClientID, lngActYear, mySQLConnection_write), mySQLConnection_write)
 
                     If Len(strName) = 0 Then
                         Await ShowMessageBox(CurrentWindow, "Benutzer nicht gefunden", "Ihr aktueller Benutzer " & strActUsername & " wurde in den Stammdaten nicht gefunden, bzw. es wurde noch keine Verknüpfung hergestellt.", "Ok")
@@ -683,7 +683,7 @@ Public Class Page_MapOwnPOI
 
                     Dim MarkerArt As Byte = 0
 
-                    Dim lstAuftragsstatien As List(Of String) = GetListAuftragsstatus(lngActClientID, mySQLConnection_write)
+                    Dim lstAuftragsstatien As List(Of String) = Auftraege.GetListAuftragsstatus(lngActClientID, mySQLConnection_write)
                     For Each Auftragsstatus In lstAuftragsstatien
                         ' Status entries have the form "name|value". The entry named "angefragt",
                         ' compared case-insensitively, supplies the value; without it Status stays

@@ -92,7 +92,7 @@ Public Class Page_ShapeImport
         Dim c As Int16 = 0
         While (c <= 3)
             Forms.Application.DoEvents()
-            Threading.Thread.Sleep(10)
+            System.Threading.Thread.Sleep(10)
             c = c + 1
         End While
         Try
@@ -420,7 +420,7 @@ Public Class Page_ShapeImport
         Dim c As Int16 = 0
         While (c <= 3)
             Forms.Application.DoEvents()
-            Threading.Thread.Sleep(10)
+            System.Threading.Thread.Sleep(10)
             c = c + 1
         End While
 

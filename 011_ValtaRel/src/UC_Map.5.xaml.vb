@@ -57,7 +57,7 @@ Partial Public Class UC_Map
         End If
     End Sub
 
-    Public Sub ResetOwnPOIs(Title As String, chk As Global.System.Windows.Controls.CheckBox)
+    Public Sub ResetOwnPOIs(Title As String, Optional chk As Global.System.Windows.Controls.CheckBox = Nothing)
         ' When chk is Nothing, the checkbox list is left unchanged and only overlays are
         ' removed.
         If IsNothing(chk) = False Then
