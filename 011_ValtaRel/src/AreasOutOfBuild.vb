@@ -6,6 +6,10 @@ End Class
 Partial Public Class MainPage_Ressourcenmanager
 End Class
 Partial Public Class UC_Media
+    ' Called by MainPage_Auftragsmanager (issue 15); the real method is in uc_media.xaml.vb (issue 14).
+    Public Sub SearchMedia(lngAreaID As Long, Optional lngID As Long = 0, Optional strID As String = "", Optional TabControl As Object = Nothing, Optional Dokumentenmanagement As Boolean = False, Optional ShowFavMenu As Boolean = True, Optional ShowAdd As Boolean = True)
+        Throw New NotSupportedException("uc_media.xaml.vb is not yet in the build (issue 14).")
+    End Sub
 End Class
 Partial Public Class SubPage_Einsatzmanager_Strassenfilter
     Inherits Page

@@ -283,7 +283,7 @@ Public Class MainPage_Auftragsmanager
 
             ' Code 0 unlocks every listed field except UC_ErledigtAm and hides the note.
             LockFields(0)
-            SetFields_ToNew(Me, False, , MTC, MainPagePropertys.DGFlexi)
+            SetFields_ToNew(Me, False, Nothing, MTC, MainPagePropertys.DGFlexi)
             ShowPageSaveButton(True, Me, False, btnAbort, btnSave, btnNew, btnSaveAndNext, UC_Flexi)
         End If
     End Sub
@@ -301,7 +301,7 @@ Public Class MainPage_Auftragsmanager
         ' Empty means validation passed and no mass change was declined. Only then is the form
         ' cleared for the next order.
         If Len(strCheckBeforeSave) = 0 Then
-            SetFields_ToNew(Me, False, , MTC, MainPagePropertys.DGFlexi)
+            SetFields_ToNew(Me, False, Nothing, MTC, MainPagePropertys.DGFlexi)
             ShowPageSaveButton(True, Me, False, btnAbort, btnSave, btnNew, btnSaveAndNext, UC_Flexi, 0)
         End If
     End Sub
@@ -733,7 +733,7 @@ Public Class MainPage_Auftragsmanager
     ''' boolAllowChanges is True only while this handler runs. It always returns to False, also when
     ''' selection changes are blocked.
     ''' </summary>
-    Public Sub DGrid_Flexi_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+    Public Sub DGrid_Flexi_SelectionChanged(sender As Object, e As Controls.SelectionChangedEventArgs)
         'bei jedem DGreftechten der Datenmenge wird diese prozedur durchgelaufen und
         'als erstes das lngActID gesetzt und die anderen daten im Details geladen
         MainPagePropertys.boolAllowChanges = True

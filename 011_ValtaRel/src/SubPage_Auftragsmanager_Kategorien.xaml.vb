@@ -42,7 +42,7 @@ Public Class SubPage_Auftragsmanager_Kategorien
 
         ' Rows are limited to the current client and sorted by name.
         strSQL = "SELECT * FROM tblAuftragserinnerungKategorien WHERE ClientID=@ClientID ORDER BY Bauwerk"
-        Using conSQL As SqlConnection = base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
+        Using conSQL As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             Using cmdSQL As New SqlCommand(strSQL, conSQL)
                 cmdSQL.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
 
@@ -183,7 +183,7 @@ Public Class SubPage_Auftragsmanager_Kategorien
         ' Nothing is deleted unless the user confirms with "Ja".
         If boolResult = False Then Return
 
-        Using conSQL As SqlConnection = base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
+        Using conSQL As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             Dim strOperationenUsedSQL As String = "SELECT tblAuftragserinnerungKategorien.KatKontrID
             FROM tblAuftragserinnerungKategorien
             WHERE (((tblAuftragserinnerungKategorien.KatKontrID)=@KatKontrID))"
@@ -226,7 +226,7 @@ Public Class SubPage_Auftragsmanager_Kategorien
             Return
         End If
 
-        Using conSQL As SqlConnection = base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
+        Using conSQL As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             Select Case ByteStatus
                 Case 1
                     'neu anlegen
@@ -235,7 +235,7 @@ Public Class SubPage_Auftragsmanager_Kategorien
                         {"ClientID", lngActClientID}
                     }
 
-                    base.SQL.InsertInto("tblAuftragserinnerungKategorien",
+                    cyneren.base.SQL.InsertInto("tblAuftragserinnerungKategorien",
                                                dicMandatoryValues,
                                                conSQL)
                 Case 2
@@ -245,7 +245,7 @@ Public Class SubPage_Auftragsmanager_Kategorien
                     {"Bauwerk", "'" & strBauwerkName.Replace("'", "''") & "'"}
                 }
 
-                    base.SQL.UpdateTable("tblAuftragserinnerungKategorien", "KatKontrID", lngKatKontrID, "",
+                    cyneren.base.SQL.UpdateTable("tblAuftragserinnerungKategorien", "KatKontrID", lngKatKontrID, "",
                                          dicValues, conSQL)
             End Select
         End Using
