@@ -3,9 +3,8 @@
 ' file when its real file comes in (issues 14-16); the file goes when it is empty.
 Partial Public Class MainPage_Kataster
 End Class
-Partial Public Class MainPage_Ressourcenmanager
-End Class
 Partial Public Class UC_Media
+    Inherits UserControl
     ' Called by MainPage_Auftragsmanager (issue 15); the real method is in uc_media.xaml.vb (issue 14).
     Public Sub SearchMedia(lngAreaID As Long, Optional lngID As Long = 0, Optional strID As String = "", Optional TabControl As Object = Nothing, Optional Dokumentenmanagement As Boolean = False, Optional ShowFavMenu As Boolean = True, Optional ShowAdd As Boolean = True)
         Throw New NotSupportedException("uc_media.xaml.vb is not yet in the build (issue 14).")
@@ -37,6 +36,13 @@ Module AreasOutOfBuild_Functions
     End Sub
     ' ClsDynamicFunctions.GetExcelReport: the real one is in ModExcel.vb (issue 14, with the Excel stand-in).
     Public Sub ExportToExcelHelper(DBObjectID As Long)
+        Throw New NotSupportedException("ModExcel.vb is not yet in the build (issue 14).")
+    End Sub
+End Module
+Module ModExcel
+    ' Page_Ressourcenmanager.ExcelExport (issue 15); the real module is ModExcel.vb (issue 14): this
+    ' placeholder module goes when ModExcel.vb comes in.
+    Public Sub ExportFlexiToExcelHelper(exportFlexi As UC_Flexi)
         Throw New NotSupportedException("ModExcel.vb is not yet in the build (issue 14).")
     End Sub
 End Module

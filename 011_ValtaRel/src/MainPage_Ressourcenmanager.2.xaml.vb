@@ -7,16 +7,6 @@ Imports System.Windows.Input
 Partial Public Class MainPage_Ressourcenmanager
     Inherits Page
 
-    Friend WithEvents tb_Menge As UC_TextboxNumbers
-    Friend WithEvents tb_EPreis As UC_TextboxNumbers
-    Friend WithEvents tb_rMenge As UC_TextboxNumbers
-    Friend WithEvents check_SollZurück As CheckBox
-    Friend WithEvents tb_geplRückgabeDatum As UC_DatePicker
-    Friend WithEvents cb_RückgabeAm As UC_DatePicker
-    Friend WithEvents tb_geplRückgabe As UC_TextboxText
-    Friend WithEvents btnNew As Button
-    Friend WithEvents btnAbort As Button
-    Friend WithEvents btnSave As Button
 
     Private Sub ClearFields()
         Me.UC_Date.Content.children(0).SelectedDate = Nothing
@@ -150,7 +140,7 @@ Partial Public Class MainPage_Ressourcenmanager
                     .Interval = New TimeSpan(0, 0, 1)
                     .Start()
                 End With
-                AddHandler timerSearchNow.Tick, AddressOf GetDinobMatEpreis
+                AddHandler timerSearchNow.Tick, AddressOf GetCynerenMatEpreis
             End If
         End If
     End Sub

@@ -16,15 +16,7 @@ Imports MahApps.Metro.Controls.Dialogs
 Partial Public Class MainPage_Ressourcenmanager
     Inherits System.Windows.Controls.Page
 
-    Friend WithEvents btnEditAuftrag As System.Windows.Controls.Button
-    Friend WithEvents UC_Search As ValtaRel.UC_TextboxSearch
-    Friend WithEvents TabControl_More As MahApps.Metro.Controls.MetroAnimatedTabControl
-    Friend WithEvents mti_Media As MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents UC_Media As ValtaRel.UC_Media
-    Friend WithEvents GrSplit_Horizontal As System.Windows.Controls.GridSplitter
-    Friend WithEvents GrSplit_Vertical As System.Windows.Controls.GridSplitter
 
-    Private _contentLoaded As Boolean
 
 #Region "Grid Events"
 #Region "Page Mode"

@@ -42,7 +42,7 @@ Partial Public Class MainPage_Ressourcenmanager
 
     Private Sub Grid_Page_Initialized(sender As Object, e As EventArgs) Handles Grid_Page.Initialized
         MainPage_Global_Ressourcenmanager = Me
-        PageLoadStartParameter(MainPagePropertys, txtStartmenuUser, Grid_Page, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, False, True, Nothing, 0L, Nothing, False)
+        PageLoadStartParameter(MainPagePropertys, txtStartmenuUser, Grid_Page, Nothing, UC_Search.Content.children(0), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, False, True, Nothing, 0L, Nothing, False)
         Call FillObjectLists()
         Call FillTempTable()
         If boolOpenOnlyOne Then SPPageNotch.Visibility = Visibility.Collapsed

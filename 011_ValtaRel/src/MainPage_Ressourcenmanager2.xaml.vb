@@ -702,15 +702,15 @@ Public Class MainPage_Ressourcenmanager2
 
                 ' Set Visibity of Stackpanel and it's children
                 SP_Material.Visibility = Visibility.Visible
-                SP_Material.Children(0).UC_IsAllowNullVisibility = Visibility.Visible
+                CType(SP_Material.Children(0), UC_TextblockTitle).UC_IsAllowNullVisibility = Visibility.Visible
 
                 SP_Artikel.Visibility = Visibility.Collapsed
-                SP_Artikel.Children(0).UC_IsAllowNullVisibility = Visibility.Collapsed
+                CType(SP_Artikel.Children(0), UC_TextblockTitle).UC_IsAllowNullVisibility = Visibility.Collapsed
 
                 SP_Kennzeichen.Visibility = Visibility.Collapsed
-                SP_Kennzeichen.Children(0).UC_IsAllowNullVisibility = Visibility.Collapsed
+                CType(SP_Kennzeichen.Children(0), UC_TextblockTitle).UC_IsAllowNullVisibility = Visibility.Collapsed
 
-                SP_Material.Children(0).uc_text = "Ressource (" & Ressource & ")"
+                CType(SP_Material.Children(0), UC_TextblockTitle).uc_text = "Ressource (" & Ressource & ")"
 
                 ' Zustand SelectedIndex ursprünglich laden
                 Dim cboRessource As ComboBox = UC_Material.Content.children(0)
@@ -739,15 +739,15 @@ Public Class MainPage_Ressourcenmanager2
             Case "Fahrzeuge"
                 ' Set Visibity of Stackpanel and it's children
                 SP_Kennzeichen.Visibility = Visibility.Visible
-                SP_Kennzeichen.Children(0).UC_IsAllowNullVisibility = Visibility.Visible
+                CType(SP_Kennzeichen.Children(0), UC_TextblockTitle).UC_IsAllowNullVisibility = Visibility.Visible
 
                 SP_Artikel.Visibility = Visibility.Collapsed
-                SP_Artikel.Children(0).UC_IsAllowNullVisibility = Visibility.Collapsed
+                CType(SP_Artikel.Children(0), UC_TextblockTitle).UC_IsAllowNullVisibility = Visibility.Collapsed
 
                 SP_Material.Visibility = Visibility.Collapsed
-                SP_Material.Children(0).UC_IsAllowNullVisibility = Visibility.Collapsed
+                CType(SP_Material.Children(0), UC_TextblockTitle).UC_IsAllowNullVisibility = Visibility.Collapsed
 
-                SP_Kennzeichen.Children(0).uc_text = "Ressource (" & Ressource & ")"
+                CType(SP_Kennzeichen.Children(0), UC_TextblockTitle).uc_text = "Ressource (" & Ressource & ")"
 
                 ' Zustand SelectedIndex ursprünglich laden
                 Dim cboRessource As ComboBox = UC_Kennzeichen.Content.children(0)
@@ -769,15 +769,15 @@ Public Class MainPage_Ressourcenmanager2
 
                 ' Set Visibity of Stackpanel and it's children
                 SP_Artikel.Visibility = Visibility.Visible
-                SP_Artikel.Children(0).UC_IsAllowNullVisibility = Visibility.Visible
+                CType(SP_Artikel.Children(0), UC_TextblockTitle).UC_IsAllowNullVisibility = Visibility.Visible
 
                 SP_Material.Visibility = Visibility.Collapsed
-                SP_Material.Children(0).UC_IsAllowNullVisibility = Visibility.Collapsed
+                CType(SP_Material.Children(0), UC_TextblockTitle).UC_IsAllowNullVisibility = Visibility.Collapsed
 
                 SP_Kennzeichen.Visibility = Visibility.Collapsed
-                SP_Kennzeichen.Children(0).UC_IsAllowNullVisibility = Visibility.Collapsed
+                CType(SP_Kennzeichen.Children(0), UC_TextblockTitle).UC_IsAllowNullVisibility = Visibility.Collapsed
 
-                SP_Artikel.Children(0).uc_text = "Ressource (" & Ressource & ")"
+                CType(SP_Artikel.Children(0), UC_TextblockTitle).uc_text = "Ressource (" & Ressource & ")"
 
                 ' Zustand SelectedIndex ursprünglich laden
                 Dim cboRessource As ComboBox = UC_Artikel.Content.children(0)

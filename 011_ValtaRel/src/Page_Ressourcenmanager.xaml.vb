@@ -15,57 +15,31 @@ Partial Public Class MainPage_Ressourcenmanager
     Dim DGFlexi As DataGrid
     Dim DTFlexi As DataTable
 
-    Friend WithEvents cb_Herausgeber As Global.ValtaRel.UC_Combobox
 
-    Friend WithEvents cb_Empfänger As Global.ValtaRel.UC_Combobox
 
-    Friend WithEvents cb_Auftrag As Global.ValtaRel.UC_Combobox
 
-    Friend WithEvents UC_Flexi As Global.ValtaRel.UC_Flexi
 
-    Friend WithEvents Grid_Page As Grid
 
-    Friend WithEvents Row_Flexi As RowDefinition
 
-    Friend WithEvents brdUeberschrift As Border
 
-    Friend WithEvents ImgPage As Image
 
-    Friend WithEvents txtStartmenuUser As TextBlock
 
-    Friend WithEvents SPPageNotch As StackPanel
 
-    Friend WithEvents DDB_Help As MahApps.Metro.Controls.DropDownButton
 
-    Friend WithEvents MI_Help_Notes As MenuItem
 
-    Friend WithEvents MI_Helpcenter As MenuItem
 
-    Friend WithEvents MI_CreateAsStandAlone As MenuItem
 
-    Friend WithEvents btnRefresh As Button
 
-    Friend WithEvents btnNotchOut As Button
 
-    Friend WithEvents btnNotchIn As Button
 
-    Friend WithEvents btnClosePage As Button
 
-    Friend WithEvents MTC As MahApps.Metro.Controls.MetroAnimatedTabControl
 
-    Friend WithEvents mti_Fakturierung As MahApps.Metro.Controls.MetroTabItem
 
-    Friend WithEvents UC_Date As UC_DatePicker
 
-    Friend WithEvents RB_M As RadioButton
 
-    Friend WithEvents RB_F As RadioButton
 
-    Friend WithEvents RB_A As RadioButton
 
-    Friend WithEvents cb_Ressource As UC_Combobox
 
-    Friend WithEvents tb_Einheit As UC_TextboxText
 
 #Region " Routine Section "
 
@@ -353,11 +327,11 @@ Partial Public Class MainPage_Ressourcenmanager
     End Sub
 
     Private Sub TabControl_More_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
-        SetMTCForecolor(sender)
+        SetMTCForecolor(sender, e)
     End Sub
 
     Private Sub MTC_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
-        SetMTCForecolor(sender)
+        SetMTCForecolor(sender, e)
     End Sub
 
     Private Sub btnEditAuftrag_Click(sender As Object, e As RoutedEventArgs)

@@ -326,7 +326,7 @@ Public Class SubPage_Ressourcenmanager_Neu
             strSQL = strSQL & " VALUES(@Name, @VerwHauhsID, 1000, @Kundennummer, @MWSt, @Auftrag,"
             strSQL = strSQL & " @AuftragsDatum, GETDATE(), @ClientID, 0, 0, @AuftragFuer, @MerkDatum, @VerwKostenstID)"
             strSQL = strSQL & " SELECT SCOPE_IDENTITY()"
-            Using sqlConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False, True, Nothing, -1)
+            Using sqlConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False, True, Nothing, -1)
                 ' The helper may hand back an already open connection, so it is opened only when
                 ' needed.
                 If sqlConn.State <> ConnectionState.Open Then sqlConn.Open()
@@ -427,7 +427,7 @@ Public Class SubPage_Ressourcenmanager_Neu
             ' Speichern disabled until the user types one.
             Try
                 If tb_Text.Content.children(0).text = "" Then
-                    Using sqlConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
+                    Using sqlConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
                         tb_Text.Content.children(0).text = GetValues.GetDefaultOrderText(lngActClientID, lngActDBObjectID, sqlConn)
                     End Using
 

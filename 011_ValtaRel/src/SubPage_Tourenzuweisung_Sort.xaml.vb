@@ -72,7 +72,7 @@ Public Class SubPage_Ressourcenmanager_Tourenzuweisung
 			strFilter = Mid(strFilter, 1, Len(strFilter) - 3)
 
 		End If
-		UC_Flexi.dgMain.ItemsSource.Filter = New Predicate(Of Object)(AddressOf FilterClient)
+		UC_Flexi.GetDGMain().ItemsSource.Filter = New Predicate(Of Object)(AddressOf FilterClient)
 	End Sub
 
 	Private Function FilterClient(item As Object) As Boolean
@@ -124,6 +124,8 @@ Public Class SubPage_Ressourcenmanager_Tourenzuweisung
 		'Flexi Grid Stammdaten einstellen
 		Dim DGQueryParameters As New clsFlexiQueryParameters With {.strSourceModul = "Ressourcenmanager_Tourenzuweisung", .lngSourceID = 29}
 		UC_Flexi.BuildGrid(DGQueryParameters)
+		RemoveHandler UC_Flexi.GetDGMain().SelectionChanged, AddressOf UC_Flexi_SelectionChanged
+		AddHandler UC_Flexi.GetDGMain().SelectionChanged, AddressOf UC_Flexi_SelectionChanged
 
 
 		strSQL = "SELECT tblWDTourenStrecken_View.Abschnitt AS Leitung, tblWDTourenStrecken_View.Beginn, tblWDTourenStrecken_View.Ende, tblNK_Haltung.Durchm, tblNK_Haltung.Ansicht, tblNK_Haltung.HoeheG1, tblNK_Haltung.HoeheG2, tblNK_Haltung.Hoehe3, tblNK_Haltung.HoeheG4, tblWDTourenStrecken_View.TStreckID,tblWDTourenStrecken_View.RechNKAbschnittID,tblNK_Haltung.LHZO1, tblNK_Haltung.LHZO2, tblNK_Haltung.LHZO3, tblNK_Haltung.LHZO4, tblNK_Haltung.LHZO5, tblNK_Haltung.LHZO6, tblNK_Haltung.LHZO7, tblNK_Haltung.LHZO8, tblNK_Haltung.LHZO9, tblNK_Haltung.LHZO10
@@ -192,8 +194,8 @@ Public Class SubPage_Ressourcenmanager_Tourenzuweisung
 
     End Sub
 
-    Private Sub UC_Flexi_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles UC_Flexi.m_DGrid_Flexi.SelectionChanged
-        If IsNothing(UC_Flexi.dgMain.SelectedItem) = True Then
+    Private Sub UC_Flexi_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+        If IsNothing(UC_Flexi.GetDGMain().SelectedItem) = True Then
             'Do nothing
         Else
 
