@@ -24,3 +24,47 @@ End Class
 Public Enum enuMessageBoxStyleSignal As Byte
     Green = 0
 End Enum
+
+''' <summary>
+''' Hint codes of the planning grid: the number after the last "|" of a cell value (Planen_Grid).
+''' -1 and -2 (birthday, jubilee) are set by the grid itself.
+''' </summary>
+Public Class clsEnums
+    Public Enum HinweisID As Integer
+        WarningMissingWorkTimeContingent = 1
+        WarningOvershootOfTheTimeAccount = 2
+        WarningMissingWorkingHours = 3
+        SickLaw = 4
+        PublicHolidayService = 5
+    End Enum
+End Class
+
+''' <summary>DBObjectIDs of the planning modules (121: Arbeitszeiten, as MI_OpenArbeitszeiten opens it).</summary>
+Public Enum eObjectIDs As Long
+    Arbeitszeiten = 121
+End Enum
+
+''' <summary>Columns of a planning grid row: the personnel number comes first.</summary>
+Public Enum ePsColums As Integer
+    PersNr = 0
+End Enum
+
+''' <summary>Positions in a UC_PlanerGrid.DicBuchungen entry (8 Beschreibung, 9 Beschreibung2).</summary>
+Public Enum eAZBuchungDic As Integer
+    Fehlermeldung = 8
+    Fehlermeldung_Detail = 9
+End Enum
+
+''' <summary>Page types of clsMainPagePropertys: the page's DBObjectID (121: Arbeitszeiten).</summary>
+Public Enum Page_TypeEnum As Long
+    PT_Arbeitszeiten = 121
+End Enum
+
+''' <summary>DBObjectIDs passed to MakeFunction (87: own notes, as the other pages call it).</summary>
+Public Enum Function_Enum As Long
+    FU_OwnNote = 87
+End Enum
+
+Public Enum enuCustomFunctions As Long
+    OwnNotes = 87
+End Enum

@@ -210,7 +210,7 @@ Public Class SubPage_Arbeitszeiten_Kopieren
             StatusMessage = Left(StatusMessage, Len(StatusMessage) - 2) & "."
             Await ShowMessageBox(CurrentWindow, "Kopiervorgang abgeschlossen", "Bei den nachfolgenden Personen konnten die Zeiten nicht kopiert werden:" & vbNewLine & StatusMessage)
         Else
-            ShowStatusInfo(strTitle & " kopiert!")
+            ShowStatusInfo(strTitle & " kopiert!", "Green")
         End If
     End Sub
 End Class

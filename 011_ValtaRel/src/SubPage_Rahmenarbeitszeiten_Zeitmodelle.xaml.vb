@@ -212,7 +212,7 @@ Public Class SubPage_Rahmenarbeitszeiten_Zeitmodelle
         MATC.SelectedIndex = 0
     End Sub
 
-    Private Sub MTC_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+    Private Sub MTC_SelectionChanged(sender As Object, e As System.Windows.Controls.SelectionChangedEventArgs)
         SetMTCForecolor(sender, e)
     End Sub
 

@@ -82,7 +82,7 @@ Public Class SubPage_Zeiterfassung_Korrektur
             ' The long date is cut at its first comma, so with a German culture the result is the
             ' weekday plus the short date. Without a comma, the whole long date is kept.
             Dat.Text = Split(defContenctDate.ToLongDateString, ",", -1, CompareMethod.Binary)(0) + ", " + defContenctDate.ToShortDateString
-            Dim objPerson As Object = GetPersName(strBuchungsDaten(1), lngActYear, lngActClientID, ActSQLConnection)
+            Dim objPerson As Object = GetValues.GetPersName(strBuchungsDaten(1), lngActYear, lngActClientID, ActSQLConnection)
             Person.Text = objPerson
 
             ' Std_HHMM turns decimal hours into h:mm with minutes truncated, e.g. 7.5 gives 7:30
@@ -254,7 +254,7 @@ Public Class SubPage_Zeiterfassung_Korrektur
                 Dim datVon As Date = CType(VonChangedTime, Date)
                 ' The hours are the plain span from Bis to Von, e.g. 08:00 to 16:30 gives 8.5. A
                 ' Bis earlier than Von gives a negative span.
-                Dim persStd As Double = GetDeziStunden(CType(BisChangedTime, Date) - datVon, 4)
+                Dim persStd As Double = GetValues.GetDeziStunden(CType(BisChangedTime, Date) - datVon, 4)
 
                 ' Double-to-string follows the current culture, so "8,5" becomes "8.5" for SQL.
                 ExecuteSQLString(" UPDATE [dbo].[tbl Nachk Personal]

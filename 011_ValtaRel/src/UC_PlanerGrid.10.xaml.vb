@@ -145,7 +145,7 @@ Partial Public Class UC_PlanerGrid
 
         Else
             ' The export runs off the UI thread so the loading overlay can show.
-            Await Task.Run(Function() SourceToExcelAsync())
+            Await Task.Run(Function() SetExcelReport(ByteVisibleSpalten))
         End If
 
         MI_SourceToExcel.IsEnabled = True

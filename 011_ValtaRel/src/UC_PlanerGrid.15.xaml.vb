@@ -50,7 +50,7 @@ Partial Public Class UC_PlanerGrid
             For z = 0 To DGMain.GetSelectedCells.Count - 1
                 Dim item As GridCellInfo = DGMain.GetSelectedCells.Item(z)
 
-                Dim strperid As String = CType(item.RowData, DataRowView).Row.ItemArray.Item(0)
+                Dim strperid As String = CType(item.RowData, DataRowView).Row.ItemArray(0)
                 ' Day columns are mapped by their date as ddMMyyyy, so the mapping name gives the
                 ' booking day. Each cell books a single day, with start and end both set to it.
                 Dim datdate As Date = DateTime.ParseExact(item.Column.MappingName, "ddMMyyyy", CultureInfo.InvariantCulture)

@@ -22,7 +22,7 @@ Partial Public Class UC_PlanerGrid
         Me.brdCellInfo.Visibility = Visibility.Collapsed
     End Sub
 
-    Private Sub MTC_SelectionChanged(sender As Object, e As Syncfusion.UI.Xaml.Grid.SelectionChangedEventArgs)
+    Private Sub MTC_SelectionChanged(sender As Object, e As Controls.SelectionChangedEventArgs)
 
         SetMTCForecolor(sender, Nothing)
 

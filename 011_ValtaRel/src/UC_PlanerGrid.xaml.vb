@@ -145,52 +145,6 @@ Partial Public Class UC_PlanerGrid
 
     Dim boolReadOnly As Boolean = False
 
-    Friend WithEvents GrMain As System.Windows.Controls.Grid
-    Friend WithEvents RD_1 As System.Windows.Controls.RowDefinition
-    Friend WithEvents GrDG As System.Windows.Controls.Grid
-    Friend WithEvents DGMain As Global.Syncfusion.UI.Xaml.Grid.SfDataGrid
-    Friend WithEvents SHR_Holidays As Global.Syncfusion.UI.Xaml.Grid.StackedHeaderRow
-    Friend WithEvents SHR_KW As Global.Syncfusion.UI.Xaml.Grid.StackedHeaderRow
-    Friend WithEvents BrdVertical As System.Windows.Controls.Border
-    Friend WithEvents BrdHorizontal As System.Windows.Controls.Border
-    Friend WithEvents BrdHorizontal2 As System.Windows.Controls.Border
-    Friend WithEvents btnShowWarnings As System.Windows.Controls.Button
-    Friend WithEvents btnJumpToMonth_First As System.Windows.Controls.Button
-    Friend WithEvents btnJumpToMonth_Next As System.Windows.Controls.Button
-    Friend WithEvents btnCalendar As System.Windows.Controls.Button
-    Friend WithEvents TeBloJahr As System.Windows.Controls.TextBlock
-    Friend WithEvents btnJumpToMonth_Previous As System.Windows.Controls.Button
-    Friend WithEvents btnJumpToMonth_Last As System.Windows.Controls.Button
-    Friend WithEvents DDB2 As Global.MahApps.Metro.Controls.DropDownButton
-    Friend WithEvents cb_Info As System.Windows.Controls.CheckBox
-    Friend WithEvents MI_OpenRahmenarbeitszeiten As System.Windows.Controls.MenuItem
-    Friend WithEvents MI_OpenArbeitszeiten As System.Windows.Controls.MenuItem
-    Friend WithEvents MI_SourceToExcel As System.Windows.Controls.MenuItem
-    Friend WithEvents TeBloCounter As System.Windows.Controls.TextBlock
-    Friend WithEvents brdCellInfo As System.Windows.Controls.Border
-    Friend WithEvents btnCloseCellInfo As System.Windows.Controls.Button
-    Friend WithEvents TabControl_More As Global.MahApps.Metro.Controls.MetroAnimatedTabControl
-    Friend WithEvents TeBloZelleninfo As UC_TabItemHaeder
-    Friend WithEvents UC_Info_NoData As UC_ElementNotAssigned
-    Friend WithEvents SV_Info As System.Windows.Controls.ScrollViewer
-    Friend WithEvents SP_Info As System.Windows.Controls.VirtualizingStackPanel
-    Friend WithEvents TeBloErrors As UC_TabItemHaeder
-    Friend WithEvents UC_Errors_NoData As UC_ElementNotAssigned
-    Friend WithEvents SP_Errors As System.Windows.Controls.VirtualizingStackPanel
-    Friend WithEvents btnDeleteAllCellInfo As System.Windows.Controls.Button
-    Friend WithEvents brdLegende As System.Windows.Controls.Border
-    Friend WithEvents SP_Legende_Default1 As System.Windows.Controls.StackPanel
-    Friend WithEvents SP_Legende_Default2 As System.Windows.Controls.StackPanel
-    Friend WithEvents SP_Legende_Default3 As System.Windows.Controls.StackPanel
-    Friend WithEvents SP_Legende As System.Windows.Controls.StackPanel
-    Friend WithEvents SPLegende As System.Windows.Controls.StackPanel
-    Friend WithEvents brdLoadingAsync As System.Windows.Controls.Border
-    Friend WithEvents brdReadOnly As System.Windows.Controls.Border
-    Friend WithEvents TeBloReadOnly As System.Windows.Controls.TextBlock
-    Friend WithEvents btnOptional As System.Windows.Controls.Button
-    Friend WithEvents ImgOptional As System.Windows.Controls.Image
-    Friend WithEvents brdLoadBuchung As System.Windows.Controls.Border
-    Friend WithEvents TeBloStatusMessage As System.Windows.Controls.TextBlock
 
 
     Private Sub UserControl_Initialized(sender As Object, e As EventArgs)

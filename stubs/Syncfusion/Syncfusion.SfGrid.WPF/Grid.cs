@@ -388,7 +388,7 @@ namespace Syncfusion.UI.Xaml.Grid
             else if (shown.TryGetValue(dc, out GridColumn col)) col.Width = width;
         }
 
-        private void BuildColumns()
+        internal void BuildColumns()
         {
             inner.Columns.Clear();
             shown.Clear();
@@ -532,5 +532,7 @@ namespace Syncfusion.UI.Xaml.Grid.Helpers
     {
         /// <summary>The row panel of the grid, with its row heights.</summary>
         public static VisualContainer GetVisualContainer(SfDataGrid dataGrid) { return dataGrid?.Container; }
+        /// <summary>Builds the shown columns again from the grid's column collection.</summary>
+        public static void RefreshColumns(SfDataGrid dataGrid) { dataGrid?.BuildColumns(); }
     }
 }
