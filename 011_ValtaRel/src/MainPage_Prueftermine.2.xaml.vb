@@ -61,7 +61,7 @@ Partial Public Class MainPage_Prueftermine
     Private Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
         SaveWithoutLockScreen()
     End Sub
-    Public Sub DGrid_Flexi_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+    Public Sub DGrid_Flexi_SelectionChanged(sender As Object, e As Controls.SelectionChangedEventArgs)
         ' boolAllowChanges stays True only while the fields are filled from the selection. It is
         ' reset at the end, whether or not anything was loaded.
         MainPagePropertys.boolAllowChanges = True

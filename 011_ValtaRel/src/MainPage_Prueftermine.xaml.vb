@@ -113,62 +113,6 @@ Partial Public Class MainPage_Prueftermine
     Friend WithEvents WP_Basis As System.Windows.Controls.WrapPanel
     Friend WithEvents brdAuftragsstatus As System.Windows.Controls.Border
     Friend WithEvents DDB As MahApps.Metro.Controls.DropDownButton
-    Friend WithEvents DDB_Offen As System.Windows.Controls.MenuItem
-    Friend WithEvents DDB_Erledigt As System.Windows.Controls.MenuItem
-    Friend WithEvents TeBloErledigtInfos As System.Windows.Controls.TextBlock
-    Friend WithEvents UC_WarningInfos As UC_InfoLabel
-    Friend WithEvents SP_Changes_01 As System.Windows.Controls.StackPanel
-    Friend WithEvents UC_PrüfterminID As UC_TextboxNumbers
-    Friend WithEvents UC_AuftragsErinnID As UC_TextboxNumbers
-    Friend WithEvents SP_KFZ As System.Windows.Controls.StackPanel
-    Friend WithEvents UC_Kennzeichen As UC_Combobox
-    Friend WithEvents UC_Prüfart As UC_Combobox
-    Friend WithEvents UC_Auftragsstatus As UC_TextboxText
-    Friend WithEvents SP_Changes_02 As System.Windows.Controls.StackPanel
-    Friend WithEvents UC_NextDate As UC_DatePicker
-    Friend WithEvents btnOpenCalendar As System.Windows.Controls.Button
-    Friend WithEvents TeBloSelectedMonth As System.Windows.Controls.TextBlock
-    Friend WithEvents btnDeleteCalendar As System.Windows.Controls.Button
-    Friend WithEvents UC_NextKM As UC_TextboxNumbers
-    Friend WithEvents UC_NextStd As UC_TextboxNumbers
-    Friend WithEvents SP_Changes_03 As System.Windows.Controls.StackPanel
-    Friend WithEvents UC_Kurznotiz As UC_TextboxTextAutosize
-    Friend WithEvents SP_Hinweis As System.Windows.Controls.StackPanel
-    Friend WithEvents ImgHinweis As System.Windows.Controls.Image
-    Friend WithEvents TeBloHinweis As System.Windows.Controls.TextBlock
-    Friend WithEvents UC_Info As UC_InfoLabel
-    Friend WithEvents UC_InfoHasFolgeTermin As UC_InfoLabel
-    Friend WithEvents btnNew As System.Windows.Controls.Button
-    Friend WithEvents btnAbort As System.Windows.Controls.Button
-    Friend WithEvents btnSave As System.Windows.Controls.Button
-    Friend WithEvents btnSaveAndNext As System.Windows.Controls.Button
-    Friend WithEvents UC_Search As UC_TextboxSearch
-    Friend WithEvents GrZusatz As System.Windows.Controls.Grid
-    Friend WithEvents TeBloInfo_1 As System.Windows.Controls.TextBlock
-    Friend WithEvents TeBloInfo_2 As System.Windows.Controls.TextBlock
-    Friend WithEvents TeBloInfo_3 As System.Windows.Controls.TextBlock
-    Friend WithEvents TeBloInfo_4 As System.Windows.Controls.TextBlock
-    Friend WithEvents TeBloInfo_5 As System.Windows.Controls.TextBlock
-    Friend WithEvents UC_Flexi As UC_Flexi
-    Friend WithEvents TabControl_More As MahApps.Metro.Controls.MetroAnimatedTabControl
-    Friend WithEvents mti_Jahresübersicht As MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents UC_Search_Jahresübersicht As UC_TextboxSearch
-    Friend WithEvents DDB_Jahre As MahApps.Metro.Controls.DropDownButton
-    Friend WithEvents DDB_Betriebszweig As MahApps.Metro.Controls.DropDownButton
-    Friend WithEvents UC_NoData As UC_ElementNotAssigned
-    Friend WithEvents SP_Elements As System.Windows.Controls.StackPanel
-    Friend WithEvents mti_Service As MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents DDB_BetriebszweigService As MahApps.Metro.Controls.DropDownButton
-    Friend WithEvents SP_Elements_KM As System.Windows.Controls.StackPanel
-    Friend WithEvents chkNoMaintenenceEntries As System.Windows.Controls.CheckBox
-    Friend WithEvents UC_NoData_KM As UC_ElementNotAssigned
-    Friend WithEvents SP_Elements_Std As System.Windows.Controls.StackPanel
-    Friend WithEvents UC_NoData_Std As UC_ElementNotAssigned
-    Friend WithEvents mti_Media As MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents UC_Media As UC_Media
-    Friend WithEvents GrSplit_Horizontal As System.Windows.Controls.GridSplitter
-    Friend WithEvents GrSplit_Vertical As System.Windows.Controls.GridSplitter
-    Friend WithEvents brdDeletePanel As System.Windows.Controls.Border
 
 #End Region
 

@@ -162,4 +162,15 @@ Partial Public Class SubPage_Prueftermine_SetHistoryValues
         ' Saving follows the checkbox both ways. Unticking it blocks saving again.
         btnSave.IsEnabled = CB_NewErledigungsdate.IsChecked
     End Sub
+
+    ' Hands the entered values to Prüfung_Fortschreiben in the order it reads them: 0 the personnel
+    ' number, 1 the date, 2 the operating hours, 3 the mileage.
+    Private Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
+        ReturnedValue = New List(Of String) From {
+            CStr(Functions.Nz(UC_PersNr.Content.children(0).SelectedValue, "")),
+            CStr(Functions.Nz(DatErledigungsdate.SelectedDate, Now)),
+            CStr(Functions.Nz(UC_StdNew.Content.children(0).Text, "")),
+            CStr(Functions.Nz(UC_KmNew.Content.children(0).Text, ""))}
+        MainSubWindow_Global.Close()
+    End Sub
 End Class
