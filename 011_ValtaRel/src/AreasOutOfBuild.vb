@@ -1,8 +1,6 @@
 ' Build staging only (issue 13), compile-only placeholders: the shell names these classes and members,
 ' whose files are still out of the build (ValtaRel.vbproj, OutArea14/15/16). Each placeholder leaves this
 ' file when its real file comes in (issues 14-16); the file goes when it is empty.
-Partial Public Class MainPage_Kataster
-End Class
 Partial Public Class UC_Media
     Inherits UserControl
     ' Called by MainPage_Auftragsmanager (issue 15); the real method is in uc_media.xaml.vb (issue 14).

@@ -55,7 +55,7 @@ Partial Public Class MainPage_Kataster
     End Sub
 
     Private Async Sub TabControl_More_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
-        SetMTCForecolor(sender)
+        SetMTCForecolor(sender, e)
     End Sub
 
 End Class

@@ -280,7 +280,7 @@ Partial Public Class MainPage_Kataster
 
                                         ' This uses the still-open connection, so it must run
                                         ' before the Finally block disposes it.
-                                        SaveKatasterKontrolle(lngObjectID, lngHistArt, Now.Date, dteHistDate, strHistPers, HistCheckChanges, True, lngActClientID, lngActUserID, myConn)
+                                        cyneren.base.Kataster.SaveKatasterKontrolle(lngObjectID, lngHistArt, Now.Date, dteHistDate, strHistPers, HistCheckChanges, True, lngActClientID, lngActUserID, myConn)
                                     End If
                                 End If
                             End If

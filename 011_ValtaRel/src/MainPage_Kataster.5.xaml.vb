@@ -199,7 +199,7 @@ Partial Public Class MainPage_Kataster
         Me.Dispatcher.InvokeAsync(
             Sub()
                 Dim strLa As String = ""
-                uc_Flexi.FillLabel(strSQL, MO_Modulname, strLa, False, 0)
+                uc_Flexi.BuildAnalyse(strSQL, "Objectart", "AnzahlvonObjectart", "Objektart", SP_Analyse, TeBloAnalyseTitle, 30)
 
             End Sub)
 
@@ -221,7 +221,7 @@ Partial Public Class MainPage_Kataster
         Me.Dispatcher.InvokeAsync(
             Sub()
                 Dim strLa As String = ""
-                uc_Flexi.FillLabel(strSQL, MO_Modulname, strLa, False, 1)
+                uc_Flexi.BuildAnalyse(strSQL, "Abschnitt", "AnzahlvonAbschnitt", "Ort", SP_Analyse, TeBloAnalyseTitle, 30)
 
             End Sub)
 
@@ -242,7 +242,7 @@ Partial Public Class MainPage_Kataster
         Me.Dispatcher.InvokeAsync(
             Sub()
                 Dim strLa As String = ""
-                uc_Flexi.FillLabel(strSQL, MO_Modulname, strLa, False, 2)
+                uc_Flexi.BuildAnalyse(strSQL, "KontrollArt", "AnzahlvonKontrollArt", "Kontrollart", SP_Analyse, TeBloAnalyseTitle, 30)
 
             End Sub)
     End Sub
@@ -261,7 +261,7 @@ Partial Public Class MainPage_Kataster
         Me.Dispatcher.InvokeAsync(
             Sub()
                 Dim strLa As String = ""
-                uc_Flexi.FillLabel(strSQL, MO_Modulname, strLa, False, 3)
+                uc_Flexi.BuildAnalyse(strSQL, "Kontrolleur", "AnzahlvonKontrolleur", "Kontrolleur", SP_Analyse, TeBloAnalyseTitle, 30)
 
             End Sub)
     End Sub
@@ -280,7 +280,7 @@ Partial Public Class MainPage_Kataster
         Me.Dispatcher.InvokeAsync(
             Sub()
                 Dim strLa As String = ""
-                uc_Flexi.FillLabel(strSQL, MO_Modulname, strLa, False, 0)
+                uc_Flexi.BuildAnalyse(strSQL, "Akt_Generation", "AnzahlvonAkt_Generation", "Generation", SP_Analyse, TeBloAnalyseTitle, 30)
 
             End Sub)
     End Sub

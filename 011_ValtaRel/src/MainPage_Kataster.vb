@@ -75,7 +75,7 @@ Partial Public Class MainPage_Kataster
             solBackDetail = clsThememanager.White
             solBrush = FindResource("Default_Gray_Light1")
 
-            Using SQLClient1 As SqlClient.SqlConnection = base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
+            Using SQLClient1 As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
                 ' The change tracking and the lookup dictionaries are emptied before the values
                 ' are read, so they never mix values from two objects.
                 DicCheckChanges.Clear()
@@ -85,7 +85,7 @@ Partial Public Class MainPage_Kataster
                 ' header loop below finds them under letzte_kontrolle and kontrolleur. Each entry
                 ' has the form "key|value", and only the first two parts are kept.
                 If boolDifferentGeneration Then
-                    lstKatasterValues = base.Kataster.GetSingleKatasterValues_AllGeneration(strActKatasterShortName, lngActClientID, lngObjektID, lngActGeneration, SQLClient1)
+                    lstKatasterValues = cyneren.base.Kataster.GetSingleKatasterValues_AllGeneration(strActKatasterShortName, lngActClientID, lngObjektID, lngActGeneration, SQLClient1)
 
                     For i = 0 To lstKatasterValues.Count - 1 Step 1
                         Dim kp As String() = lstKatasterValues(i).Split("|")
@@ -101,7 +101,7 @@ Partial Public Class MainPage_Kataster
                     Next
 
                 Else
-                    lstKatasterValues = base.Kataster.GetSingleKatasterValues_ActGeneration(strActKatasterShortName, lngActClientID, lngObjektID, SQLClient1)
+                    lstKatasterValues = cyneren.base.Kataster.GetSingleKatasterValues_ActGeneration(strActKatasterShortName, lngActClientID, lngObjektID, SQLClient1)
                 End If
 
                 ' A missing value list exits before BeginInit, so no init scope is left open.
@@ -822,14 +822,14 @@ Partial Public Class MainPage_Kataster
                     Select Case Split(lstKatasterValues(i), "|")(0).ToLower
                         Case "objectid"
                             txtObjectID.Text = strValue
-                            UC_ObjectID.Parent.Visibility = Visibility.Collapsed
+                            CType(UC_ObjectID.Parent, UIElement).Visibility = Visibility.Collapsed
                         Case "externobjectid"
                             txtExternObjectID.Text = strValue
-                            UC_ExternObjectID.Parent.Visibility = Visibility.Visible
+                            CType(UC_ExternObjectID.Parent, UIElement).Visibility = Visibility.Visible
                             If boolUseOwnObjectID Then
-                                UC_ExternObjectID.Parent.isenabled = True
+                                CType(UC_ExternObjectID.Parent, UIElement).IsEnabled = True
                             Else
-                                UC_ExternObjectID.Parent.isenabled = False
+                                CType(UC_ExternObjectID.Parent, UIElement).IsEnabled = False
                             End If
                         Case "abschnitt"
                             cboAbschnitt.Text = strValue

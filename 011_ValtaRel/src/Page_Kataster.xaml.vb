@@ -13,19 +13,12 @@ Imports Esri.ArcGISRuntime.Geometry
 Partial Public Class MainPage_Kataster
     Inherits System.Windows.Controls.Page
 
-    Friend WithEvents Row_Page As System.Windows.Controls.RowDefinition
 
-    Friend WithEvents WP_Kopfdaten As System.Windows.Controls.WrapPanel
 
-    Friend WithEvents WP_KatasterFields As System.Windows.Controls.WrapPanel
 
-    Friend WithEvents DDButton As MahApps.Metro.Controls.DropDownButton
 
-    Friend WithEvents UC_Flexi As UC_Flexi
 
-    Friend WithEvents TabControl_More As MahApps.Metro.Controls.MetroAnimatedTabControl
 
-    Friend WithEvents UC_Map As UC_Map
 
     Private aryNextVisitDate() As TypeNextVisitDate
 

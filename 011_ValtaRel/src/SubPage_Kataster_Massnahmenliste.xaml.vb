@@ -199,7 +199,7 @@ Public Class SubPage_Kataster_Massnahmenliste
 
     Private Async Sub btnShapeExport_Click(sender As Object, e As RoutedEventArgs)
 
-        If Await CheckGIS(lngActGISVersion) Then
+        If Await CheckGIS(lngActGISVersion, 2) Then
 
             ' The export takes the main page's grid, not the tiles on this page.
             ExportShape(DicMainPages(lngActDBObjectID).getUC_Flexi.GetDGMain, "Kataster-Aufträge")

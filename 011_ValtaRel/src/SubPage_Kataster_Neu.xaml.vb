@@ -934,10 +934,10 @@ Public Class SubPage_Kataster_Neu
 
                 ' CreateObject and SaveKatasterKontrolle share conn_update. That connection is
                 ' closed only at the end of this method.
-                lngNewObjectID = Kataster.CreateObject(lngExternObjectID, lngObjectArt, value, lngKatasterID, dblKM, dblLaenge, dblBreite, , conn_update)
+                lngNewObjectID = Kataster.CreateObject(lngExternObjectID, lngObjectArt, value, lngKatasterID, dblKM, dblLaenge, dblBreite, "", conn_update)
                 int_Progress = 50
                 RefreshLoading(int_Progress)
-                Kataster.SaveKatasterKontrolle(lngNewObjectID, lngKontrollArtID, dat_Save_Datum.Text, dat_Save_NächstesKontrolldatum.Text, strCurrentUserName, lstChanges, , lngActClientID, lngActUserID, conn_update)
+                Kataster.SaveKatasterKontrolle(lngNewObjectID, lngKontrollArtID, dat_Save_Datum.Text, dat_Save_NächstesKontrolldatum.Text, strCurrentUserName, lstChanges, False, lngActClientID, lngActUserID, conn_update)
                 If TSBCreateAuftrag.IsOn Then
                     Dim TaskID As Long = Kataster.CreateTaskFromKataster(lngNewObjectID, DicMainPages(lngActDBObjectID).strActKatasterShortName, lngActClientID, lngActUserID, strActUsername, strActBackendPath, SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False))
 
@@ -1091,7 +1091,7 @@ Public Class SubPage_Kataster_Neu
                         flx.RefreshDataTable("ObjectID", lstCreateFlexi(i), strSourceString, dtFlexi, DicMainPages(lngActDBObjectID).MainPagePropertys.boolNew, conn_update)
                     Next
 
-                    flx.SetFlexiLabelAnzahl(, dtFlexi)
+                    flx.SetFlexiLabelAnzahl(dtFlexi.DefaultView, dtFlexi)
 
                 End If
 

@@ -65,7 +65,7 @@ Public Class SubPage_Kataster_Objektarten
                             Try
                                 BrushBackGround = .ConvertFromString(strBackGroundColor)
                             Catch ex As Exception
-                                BrushBackGround = New SolidColorBrush(Colors.Gray)
+                                BrushBackGround = New SolidColorBrush(System.Windows.Media.Colors.Gray)
                             End Try
                             Dim UC As New UC_ElementAssigned With {
                                 .UC_Title = strTitle,

@@ -75,7 +75,7 @@ Public Class SubPage_Kataster_Statistik
 
                         chartValues.Add(sdr.GetValue(1))
 
-                        Dim strColor = GetObjectArtColor(DicMainPages(lngActDBObjectID).strActKatasterShortName, strObjectArt, lngActClientID, cn)
+                        Dim strColor = cyneren.base.Kataster.GetObjectArtColor(DicMainPages(lngActDBObjectID).strActKatasterShortName, strObjectArt, lngActClientID, cn)
 
                         ' Types with no stored colour are drawn in dark grey.
                         If Len(strColor) = 0 Then
@@ -111,7 +111,7 @@ Public Class SubPage_Kataster_Statistik
                         ' and legend entry.
                         Dim dblAnzahl As Double = sdr.GetValue(1)
 
-                        Dim strColorA = GetObjectArtColor(DicMainPages(lngActDBObjectID).strActKatasterShortName, strName, lngActClientID, cn)
+                        Dim strColorA = cyneren.base.Kataster.GetObjectArtColor(DicMainPages(lngActDBObjectID).strActKatasterShortName, strName, lngActClientID, cn)
 
                         If Len(strColorA) = 0 Then strColorA = "#404040"
 
