@@ -3,6 +3,8 @@
 ' file when its real file comes in (issues 14-16); the file goes when it is empty.
 Partial Public Class UC_Media
     Inherits UserControl
+    ' Read by MainPage_Schadenmanager (issue 15); the real field is in uc_media.xaml.vb (issue 14).
+    Public lstMedia As List(Of String)
     ' Called by MainPage_Auftragsmanager (issue 15); the real method is in uc_media.xaml.vb (issue 14).
     Public Sub SearchMedia(lngAreaID As Long, Optional lngID As Long = 0, Optional strID As String = "", Optional TabControl As Object = Nothing, Optional Dokumentenmanagement As Boolean = False, Optional ShowFavMenu As Boolean = True, Optional ShowAdd As Boolean = True)
         Throw New NotSupportedException("uc_media.xaml.vb is not yet in the build (issue 14).")

@@ -692,7 +692,7 @@ Public Class MainPage_Schadenmanager
         If Show = True Then
             For i = 0 To 3
                 System.Windows.Forms.Application.DoEvents()
-                Threading.Thread.Sleep(10)
+                System.Threading.Thread.Sleep(10)
 
             Next
         Else

@@ -943,7 +943,7 @@ Cancel:
         Dim strValues As String = ""
         For Each l In lstCols
             Dim strTmp As String = ""
-            For Each val In l
+            For Each val As String In l
                 strTmp &= val & ","
             Next
             strTmp = "(" & strTmp.TrimEnd(",") & ")"
