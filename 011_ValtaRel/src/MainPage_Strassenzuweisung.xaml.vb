@@ -1260,7 +1260,7 @@ Public Class MainPage_Strassenzuweisung
                        errResponse.StatusCode = HttpStatusCode.ServiceUnavailable OrElse
                        errResponse.StatusCode = HttpStatusCode.GatewayTimeout Then
                         If attempt < maxRetries Then
-                            Threading.Thread.Sleep(3000 * attempt)
+                            System.Threading.Thread.Sleep(3000 * attempt)
                             Continue For
                         End If
                     End If
@@ -1340,7 +1340,7 @@ Public Class MainPage_Strassenzuweisung
                     ' With the last argument true, FilterBox keeps ways that cross the box
                     ' complete. ToComplete then resolves their nodes. The Intersects check below
                     ' drops ways whose geometry still misses the area.
-                    Dim s = New OsmSharp.Streams.PBFOsmStreamSource(fs).FilterBox(left, top, right, bottom, True).ToComplete()
+                    Dim s = OsmSharp.Streams.OsmStreamExtensions.ToComplete(OsmSharp.Streams.OsmStreamExtensions.FilterBox(New OsmSharp.Streams.PBFOsmStreamSource(fs), left, top, right, bottom, True))
 
                     For Each element In s
 
@@ -1480,7 +1480,7 @@ Public Class MainPage_Strassenzuweisung
         Dim strHighwayType As String = ""
 
         ' "highway"-Key identifizieren
-        For Each tag In osmGeo.Tags
+        For Each tag As OsmSharp.Tags.Tag In osmGeo.Tags
             If tag.Key IsNot Nothing AndAlso tag.Key.Trim().ToLower() = "highway" Then
                 strHighwayType = tag.Value.Trim().ToLower()
                 Exit For
@@ -1546,7 +1546,7 @@ Public Class MainPage_Strassenzuweisung
 
         Dim dblPufferMeter As Double = poi.Puffermeter
 
-        WritePOIThreadSafe(strFullName, poi.PoiTyp, strGeo, lngX1, lngX2, lngY1, lngY2, strKlasse, 1, baulastID, poi.Datum, dblPufferMeter, lngActClientID, sqlConnection, poi.Geschwindigkeit)
+        Telematik.WritePOIThreadSafe(strFullName, poi.PoiTyp, strGeo, lngX1, lngX2, lngY1, lngY2, strKlasse, 1, baulastID, poi.Datum, dblPufferMeter, lngActClientID, sqlConnection, poi.Geschwindigkeit)
 
     End Sub
     ''' <summary>

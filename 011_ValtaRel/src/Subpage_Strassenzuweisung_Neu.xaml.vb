@@ -90,4 +90,26 @@ Partial Public Class SubPage_Strassenzuweisung_Neu
         SwitchLockScreen(strModulname, Me.NavigationService.Source.ToString, False)
     End Sub
 
+    ' Saves the new street entry as the other new-entry pages do (Mod_Save.SaveData into tblTelePOI)
+    ' and returns to the page.
+    Private Sub btnSave_Click(sender As Object, e As RoutedEventArgs)
+        ShowLoading_Page(True, brdLoading)
+        Dim lngNewID As Long
+        With DicMainPages(lngDBObjectID).MainPagePropertys
+            Using SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
+                lngNewID = SaveData(strTablename, strTableIDField, .lngactid, .boolnew, .boolCopy, .lngAreaID, .lstCheckChanges, strActModul, lngActSourceID, lngDBObjectID, False, True, SQLConn, True)
+            End Using
+            .lstCheckChanges.Clear()
+            .boolnew = False
+        End With
+        ShowPageSaveButton(False, DicMainPages(lngDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0L)
+        If lngNewID > 0 Then
+            ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)
+        Else
+            ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
+        End If
+        SwitchLockScreen(strModulname, NavigationService.Source.ToString, False)
+        ShowLoading_Page(False, brdLoading)
+    End Sub
+
 End Class
