@@ -73,7 +73,7 @@ Public Class MainPage_Tourenzuweisung
 
         If btnNew.Visibility <> Visibility.Collapsed Then
             MainPagePropertys.boolNew = True
-            SetFields_ToNew(Me, , UC_TourID.Content.children(0), MTC)
+            SetFields_ToNew(Me, False, UC_TourID.Content.children(0), MTC)
 
             ShowPageSaveButton(True, Me, , btnAbort, btnSave, btnNew, btnSaveAndNext, UC_Flexi)
 
@@ -90,7 +90,7 @@ Public Class MainPage_Tourenzuweisung
             SetFields(MainPagePropertys.strTableIDField, Me, , MainPagePropertys.lngActID, , True)
 
             MainPagePropertys.boolCopy = True
-            ShowStatusInfo("Funktion nicht verfügbar!")
+            ShowStatusInfo("Funktion nicht verfügbar!", "Green")
         End If
 
     End Sub

@@ -34,7 +34,7 @@ Public Class SubPage_EditTourenzuweisung
 
         Using dbConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             Using dbCmd As New SqlClient.SqlCommand(strSQL, dbConn)
-                dbCmd.Parameters.Add("@ClientID", Data.SqlDbType.Int).Value = lngActClientID
+                dbCmd.Parameters.Add("@ClientID", System.Data.SqlDbType.Int).Value = lngActClientID
                 Using dbReader As SqlClient.SqlDataReader = dbCmd.ExecuteReader()
                     While dbReader.Read
                         'Daten aus DB holen
