@@ -5,6 +5,14 @@ Partial Public Class UC_Media
     Inherits UserControl
     ' Read by MainPage_Schadenmanager (issue 15); the real field is in uc_media.xaml.vb (issue 14).
     Public lstMedia As List(Of String)
+    ' Used by MainPage_Einsatzmanager (issue 15); the real members are in uc_media.xaml(.vb) (issue 14).
+    Friend GridMedia As Grid
+    Public Sub SetSubLabel(Caption As String)
+        Throw New NotSupportedException("uc_media.xaml.vb is not yet in the build (issue 14).")
+    End Sub
+    Public Sub ResetMedia()
+        Throw New NotSupportedException("uc_media.xaml.vb is not yet in the build (issue 14).")
+    End Sub
     ' Called by MainPage_Auftragsmanager (issue 15); the real method is in uc_media.xaml.vb (issue 14).
     Public Sub SearchMedia(lngAreaID As Long, Optional lngID As Long = 0, Optional strID As String = "", Optional TabControl As Object = Nothing, Optional Dokumentenmanagement As Boolean = False, Optional ShowFavMenu As Boolean = True, Optional ShowAdd As Boolean = True)
         Throw New NotSupportedException("uc_media.xaml.vb is not yet in the build (issue 14).")

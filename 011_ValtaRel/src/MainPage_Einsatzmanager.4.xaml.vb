@@ -49,7 +49,7 @@ Partial Public Class MainPage_Einsatzmanager
         HAVING (tmptblFlexiFilterIDUser.FlexiFilterModulID = " & lngActDBObjectID & ") AND (tmptblFlexiFilterIDUser.UserID = " & lngActUserID & ")
         ORDER BY Anzahl DESC"
         Dispatcher.InvokeAsync(Sub()
-                                   ControlFactory(UC, Nothing, SQLCommandText, 0, 0.25)
+                                   UC.BuildAnalyse(SQLCommandText, "Ort", "Anzahl", "nach Straßen", SP_Analyse, TeBloAnalyseTitle, 30)
                                End Sub)
     End Sub
 
@@ -61,7 +61,7 @@ Partial Public Class MainPage_Einsatzmanager
         GROUP BY vw_TeleEinsatzArtenMengen.EinsatzTyp
         ORDER BY Count(vw_TeleEinsatzArtenMengen.EinsatzTyp) DESC"
         Dispatcher.InvokeAsync(Sub()
-                                   ControlFactory(UC, Nothing, SQLCommandText, 0, 0.25)
+                                   UC.BuildAnalyse(SQLCommandText, "EinsatzTyp", "AnzahlvonEinsatzTyp", "nach Einsatzart", SP_Analyse, TeBloAnalyseTitle, 0)
                                End Sub)
     End Sub
 

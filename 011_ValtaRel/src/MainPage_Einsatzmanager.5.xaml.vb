@@ -84,7 +84,7 @@ Partial Public Class MainPage_Einsatzmanager
             For i = 0 To UC_Map.myMapView.GraphicsOverlays.Count - 1
                 ' Only overlays whose Id starts with "Karteninfo_" hold the GPS point graphics
                 ' that are matched here.
-                If Left(UC_Map.myMapView.GraphicsOverlays(i).Id, 11) = "Karteninfo_" Then
+                If Strings.Left(UC_Map.myMapView.GraphicsOverlays(i).Id, 11) = "Karteninfo_" Then
                     For j = 0 To UC_Map.myMapView.GraphicsOverlays(i).Graphics.Count - 1
                         Dim gr = UC_Map.myMapView.GraphicsOverlays(i).Graphics(j)
                         ' The first attribute key of each graphic is taken as its TeleGPSID and

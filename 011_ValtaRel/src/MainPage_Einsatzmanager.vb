@@ -6,14 +6,6 @@ Imports cyneren.base
 Partial Public Class MainPage_Einsatzmanager
     Inherits Page
 
-    Friend WithEvents TeBlo_Start As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents Slider_Drive As Global.System.Windows.Controls.Slider
-    Friend WithEvents TeBlo_Ende As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TabControl_More As Global.MahApps.Metro.Controls.MetroAnimatedTabControl
-    Friend WithEvents Slider_Hoehenprofil As Global.System.Windows.Controls.Slider
-    Friend WithEvents UC_Media As Global.ValtaRel.UC_Media
-    Friend WithEvents SP_Sensorik As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents UC_NoData_Sensorik As Global.ValtaRel.UC_ElementNotAssigned
 
     Public lngActTeleGPSID As Long
     Private strActKFZ As String
@@ -21,7 +13,7 @@ Partial Public Class MainPage_Einsatzmanager
     Private strActSchadbild As String
     Private strActBeschreibung As String
     Private strActSelectedTime As String
-    Private ThreadLoadSensorik As Threading.Thread
+    Private ThreadLoadSensorik As System.Threading.Thread
 
     Private DT_Einsatzdaten As DataTable
     Public DT_EinsatzPunktdaten As DataTable
@@ -83,7 +75,7 @@ Partial Public Class MainPage_Einsatzmanager
         If (Not boolStramot) Then
             ' The thread is a background thread, so it does not keep the process alive when the
             ' application exits. It is started only outside Stramot mode.
-            ThreadLoadSensorik = New Threading.Thread(AddressOf LoadSensorik) With {.IsBackground = True}
+            ThreadLoadSensorik = New System.Threading.Thread(AddressOf LoadSensorik) With {.IsBackground = True}
             ThreadLoadSensorik.Start()
         End If
 
