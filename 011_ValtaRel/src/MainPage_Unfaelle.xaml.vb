@@ -33,9 +33,9 @@ Public Class MainPage_Unfaelle : Inherits Page
 #Region "MainPageFunctions"
     Private Sub Page_Initialized(sender As Object, e As EventArgs)
         PageLoadStartParameter(MainPagePropertys, txtStartmenuUser, Grid_Page, UC_Flexi, UC_Search.Content.children(0), MTC, TabControl_More, btnClosePage, btnRefresh, btnNotchIn, btnNotchOut, btnFavorite, False, True, Nothing, 0, DDB_Help, True)
-        Using SQLConn As SqlConnection = dinob.Base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
-            Dim lstStatus As List(Of String) = GetListAuftragsstatus(lngActClientID, SQLConn)
-            Dim lstAuftraege As List(Of String) = GetListAuftragsstatus(lngActClientID, SQLConn)
+        Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
+            Dim lstStatus As List(Of String) = Auftraege.GetListAuftragsstatus(lngActClientID, SQLConn)
+            Dim lstAuftraege As List(Of String) = Auftraege.GetListAuftragsstatus(lngActClientID, SQLConn)
             SetGPSFromSKAuftraege(SQLConn)
             ' This runs after the tracking update and touches only rows whose X and Y are both
             ' still empty, so tracking coordinates win. Object coordinates fill the rest, each
@@ -64,7 +64,7 @@ Public Class MainPage_Unfaelle : Inherits Page
 
         ' Clearing first keeps a repeated fill from duplicating the menu items.
         DirectCast(DDB, ItemsControl).Items.Clear()
-        Dim lststatus = GetListAuftragsstatus(lngActClientID, SQLConn)
+        Dim lststatus = Auftraege.GetListAuftragsstatus(lngActClientID, SQLConn)
 
         For i As Integer = 0 To lststatus.Count - 1
             ' DDB_Click reads this Tag to find the matching combobox entry.
@@ -72,7 +72,7 @@ Public Class MainPage_Unfaelle : Inherits Page
 
             Dim spContent As New StackPanel With {.Orientation = Orientation.Horizontal}
             Dim brdStatus As New Border() With {
-                .Background = GetAuftragsColors(Split(lststatus(i), "|")(0), 1001001, Nothing),
+                .Background = cyneren.base.Colors.GetAuftragsColors(Split(lststatus(i), "|")(0), 1001001, Nothing),
                 .BorderThickness = New Thickness(1),
                 .BorderBrush = clsThememanager.Default_SlateGray,
                 .Height = 15,
@@ -202,7 +202,7 @@ Public Class MainPage_Unfaelle : Inherits Page
         If Len(strCheckBeforeSave) > 0 Then
             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheckBeforeSave, "Ok", "", "", "", 0)
         Else
-            Using SQLConn As SqlConnection = dinob.Base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
+            Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
                 Dim lngSavedID As Long = SaveData(strSaveTablename, MainPagePropertys.strTableIDField, MainPagePropertys.lngActID, boolNew, boolCopy, MainPagePropertys.lngAreaID, MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, SQLConn, True)
                 If boolSaveAndNext Then
                     ' For save-and-next, the change list is refilled with the locked fields
@@ -274,7 +274,7 @@ Public Class MainPage_Unfaelle : Inherits Page
         ' Appending Nothing turns a null Content into "", so Len does not fail on an empty
         ' dropdown.
         If Len(DDB.Content & Nothing) > 0 Then
-            brdAuftragsstatus.Background = GetAuftragsColors(DDB.Content, 1001001, Nothing)
+            brdAuftragsstatus.Background = cyneren.base.Colors.GetAuftragsColors(DDB.Content, 1001001, Nothing)
         Else
             brdAuftragsstatus.Background = Nothing
         End If

@@ -498,7 +498,7 @@ Module Mod_PWC
                 Await ShowMessageBox(CurrentWindow, "Plausibilitätskonflikt", "Es wurden " & intTBCounter & " Tagesberichte geschrieben und nachfolgende Fehler gefunden:" & vbNewLine & Message)
             Else
                 If intTBCounter > 0 Then
-                    ShowStatusInfo("Es wurden " & intTBCounter & " Tagesberichte eingelesen")
+                    ShowStatusInfo("Es wurden " & intTBCounter & " Tagesberichte eingelesen", "Green")
                 End If
             End If
 

@@ -68,3 +68,13 @@ End Enum
 Public Enum enuCustomFunctions As Long
     OwnNotes = 87
 End Enum
+
+''' <summary>
+''' DBObjectIDs of pages without a fixed number in the code (PWC: MainPage_PWC; its tblDBObject row
+''' in Base.db carries the same ID).
+''' </summary>
+Public Class Enumeratoren
+    Public Enum dinobTable As Long
+        PWC = 96
+    End Enum
+End Class

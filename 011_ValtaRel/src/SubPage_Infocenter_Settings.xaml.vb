@@ -44,7 +44,7 @@ Class SubPage_Infocenter_Settings
             Dim spColorDot As New StackPanel() With {.Orientation = Orientation.Horizontal}
             ' Only "Termine" becomes "-Termine" for the colour lookup. Replace is case-sensitive,
             ' so "Prüftermine" keeps its own key.
-            Dim brdColorDotBackground As New Border() With {.Height = 10, .Width = 10, .CornerRadius = New CornerRadius(10), .Margin = New Thickness(10, 0, 5, 0), .Background = GetColors_Infocenter(Replace(liste(i), "Termine", "-Termine"))}
+            Dim brdColorDotBackground As New Border() With {.Height = 10, .Width = 10, .CornerRadius = New CornerRadius(10), .Margin = New Thickness(10, 0, 5, 0), .Background = cyneren.base.Colors.GetColors_Infocenter(Replace(liste(i), "Termine", "-Termine"))}
             Dim tbModuleNr As New TextBlock() With {.Text = liste(i), .VerticalAlignment = VerticalAlignment.Center, .Margin = New Thickness(0, 10, 0, 10), .FontSize = 13, .Foreground = Default_Black, .Width = 215, .FontWeight = FontWeights.SemiBold}
             Dim toggleHidden As New ToggleSwitch() With {.Foreground = Default_Black, .ContentDirection = FlowDirection.LeftToRight, .Margin = New Thickness(0, 0, 10, 0), .FontSize = 11, .FontWeight = FontWeights.SemiBold, .OnContent = "An", .OffContent = "Aus"}
             If Not IsNothing(arrCacheValues) Then
@@ -86,7 +86,7 @@ Class SubPage_Infocenter_Settings
             ' The save loop relies on each SP_Main child being a Border around a StackPanel with
             ' the text at index 1 and the switch at index 2. Page_Initialized clears SP_Main and
             ' builds every row this way.
-            Dim spActKategorie As StackPanel = SP_Main.Children(i).child
+            Dim spActKategorie As StackPanel = CType(SP_Main.Children(i), Border).Child
             If CType(spActKategorie.Children(2), ToggleSwitch).IsOn = False Then
                 Dim tbActKategorie As TextBlock = spActKategorie.Children(1)
                 strNewHiddenCategories &= tbActKategorie.Text & "|"

@@ -253,7 +253,7 @@ Public Class UC_Calendar
                     ' --- Texte einfügen ---
                     Dim tbInfo = New TextBlock With {
                     .Text = text,
-                    .Background = GetColors_Infocenter(text),
+                    .Background = cyneren.base.Colors.GetColors_Infocenter(text),
                     .Foreground = White,
                     .TextTrimming = TextTrimming.CharacterEllipsis,
                     .FontSize = 11,
