@@ -387,7 +387,7 @@ Partial Public Class MainPage_Aufmassübersicht
     Public Async Sub XlsWW_Brandenburg_LVAuswertung(ByVal templatePath As String, vonDate As Date, bisDate As Date, targetFile As String, SavePath As String)
         ' Wasser/Wege Brandenburg: XlsLeistungsverzeichnis wird um eine ShowDialog erweitert
 
-        Dim xlApp As Application = Nothing
+        Dim xlApp As Microsoft.Office.Interop.Excel.Application = Nothing
         Dim xlWb As Workbook = Nothing
         Dim xlWsRechnungen As Worksheet = Nothing
         Dim xlWsVerrechnungssaetze As Worksheet = Nothing
@@ -401,7 +401,7 @@ Partial Public Class MainPage_Aufmassübersicht
             Else
 
                 ' --- Excel starten ---
-                xlApp = New Application With {.DisplayAlerts = False, .Visible = False}
+                xlApp = New Microsoft.Office.Interop.Excel.Application With {.DisplayAlerts = False, .Visible = False}
 
                 xlWb = xlApp.Workbooks.Open(templatePath)
                 ' Saving as the target at once makes the later xlWb.Save write to the new file and
