@@ -163,7 +163,7 @@ Public Class MainWindow
         SQLReader_ImportTB.Close()
         SQLConnection_ImportTB.Close()
 
-        ExpErrors.Header = "Hinweismeldungen (" & SP_Expander.Children.Count - 1 & ")"
+        ExpErrors.Header = "Hinweismeldungen (" & SP_Expander.Children.Count & ")"
 
         brdLoading.Visibility = Visibility.Collapsed
     End Sub

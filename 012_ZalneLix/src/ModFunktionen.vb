@@ -472,7 +472,7 @@ Module ModFunktionen
         MainWindow_Global.TeBloSSTitle.Text = "Schnittstelle: " & strActBezeichnung
 
         If MainWindow_Global.boolFindParameter = False Or lngActClientID = 0 Then
-            Using SQLConn As SqlConnection = BaseSQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConn As SqlConnection = BaseSQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 If lngActClientID = 0 AndAlso Environment.GetCommandLineArgs.Length <= 1 Then
                     Dim strSQL As String = "SELECT LastClientID FROM tblUser WHERE NTUser=@NTUser"
                     Using CmdUser As New SqlCommand(strSQL, SQLConn)
@@ -505,13 +505,14 @@ Module ModFunktionen
             LstSaveFinal.Clear()
 
             LstSaveErrors.Clear()
+            strActArchivePath = ""
 
             'SQLite-Conn öffnen
             Using Conn_SQLite As SQLiteConnection = BaseSQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", False)
                 Conn_SQLite.Open()
 
                 'SQL-Conn öffnen
-                Using SQLConn As SqlConnection = BaseSQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                Using SQLConn As SqlConnection = BaseSQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                     'Encoding auslesen
                     Select Case strEncodingType.ToUpper
                         Case "ASCII"
@@ -644,7 +645,7 @@ Module ModFunktionen
     End Sub
 
     Public Sub SaveValues(SchnittstellenID As Long, Schnittstellenname As String, Conn_SQLite As SQLiteConnection)
-        Using SQLConn As SqlConnection = BaseSQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = BaseSQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             SaveValues(SchnittstellenID, Schnittstellenname, Conn_SQLite, SQLConn)
         End Using
     End Sub
@@ -749,7 +750,7 @@ Module ModFunktionen
                             If Len(DicSaveSpecials_Create.Keys(i)) > 0 Then
                                 Dim Dic_Stammdaten As New Dictionary(Of String, String)
                                 Dic_Stammdaten.Add(strParentSuchfeld, "'" & Replace(DicSaveValues.Values(i), "'", "''") & "'")
-                                Dic_Stammdaten = AddSpecialFields(strTablename, Dic_Stammdaten, SQLConn) ' zusätzliche Felder Ergänzen
+                                Dic_Stammdaten = AddSpecialFields(strConnTablename, Dic_Stammdaten, SQLConn) ' zusätzliche Felder Ergänzen
                                 'Behandlung, wenn VerbundView in der TextBox hinzugefügt werden soll
                                 If strConnTablename = "tblKraftstoffe" Then 'SSpalte 568 - strParentSuchfeld = MatCode
                                     'Mit Sonderbehandlung
@@ -1182,33 +1183,33 @@ NextLoop:
                 Dim x As MessageDialogResult = Await DialogManager.ShowMessageAsync(MW, Title, MsgText, MessageDialogStyle.AffirmativeAndNegative, mySettings)
                 Select Case x
                     Case MessageDialogResult.Negative
-                        ShowMessageBox = False
+                        Return False
                     Case Else
-                        ShowMessageBox = True
+                        Return True
                 End Select
             Case 2  '3 Antwortmöglichkeiten
                 Dim x As MessageDialogResult = Await DialogManager.ShowMessageAsync(MW, Title, MsgText, MessageDialogStyle.AffirmativeAndNegativeAndSingleAuxiliary, mySettings)
                 Select Case x
                     Case MessageDialogResult.Negative
-                        ShowMessageBox = False
+                        Return False
                     Case Else
-                        ShowMessageBox = True
+                        Return True
                 End Select
             Case 3  '4 Antwortmöglichkeiten
                 Dim x As MessageDialogResult = Await DialogManager.ShowMessageAsync(MW, Title, MsgText, MessageDialogStyle.AffirmativeAndNegativeAndDoubleAuxiliary, mySettings)
                 Select Case x
                     Case MessageDialogResult.Negative
-                        ShowMessageBox = False
+                        Return False
                     Case Else
-                        ShowMessageBox = True
+                        Return True
                 End Select
             Case 0  'nur affirmative Antwortmöglichkeit
                 Dim x As MessageDialogResult = Await DialogManager.ShowMessageAsync(MW, Title, MsgText, MessageDialogStyle.Affirmative, mySettings)
                 Select Case x
                     Case MessageDialogResult.Negative
-                        ShowMessageBox = False
+                        Return False
                     Case Else
-                        ShowMessageBox = True
+                        Return True
                 End Select
         End Select
 

@@ -226,7 +226,7 @@ Module ModImportTB
                                             ' #################################################################
                                             ' 5.5 Auslesen und Eintragen Nachk-Personal
                                             ' #################################################################
-                                            strSQL = "Select NachkID,BlattNr,Personal_ID,Personal_Von,Personal_Bis,Personal_Std from tblNachkALL_TB where BlattNr=" & intBlattNr & "AND Personal_ID IS NOT NULL"
+                                            strSQL = "Select NachkID,BlattNr,Personal_ID,Personal_Von,Personal_Bis,Personal_Std from tblNachkALL_TB where BlattNr=" & intBlattNr & " AND Personal_ID IS NOT NULL"
 
                                             Using objNKPersCommand As New OleDbCommand(strSQL, Conn_OLEDB)
                                                 Using Reader_OLEDB2 As OleDbDataReader = objNKPersCommand.ExecuteReader
@@ -290,7 +290,7 @@ Module ModImportTB
                                                                 strErrorInsertPers &= " | " & IIf(IsDBNull(Reader_OLEDB.GetValue(2)), "-", Reader_OLEDB.GetValue(2))
                                                                 strErrorInsertPers &= " | " & Format(Reader_OLEDB2.GetValue(3), "HH:mm:ss")
                                                                 strErrorInsertPers &= " | " & Format(Reader_OLEDB2.GetValue(4), "HH:mm:ss")
-                                                                WriteDinobErrorLog(2, lngActUserID, strBatch, "Fehler [TB_Insert_Pers] - " & result(0).ItemArray(1) & "|BlattNr:" & intBlattNr & "|Datei: " & strSourceFile & "|strSQL: " & Replace(strSQL, "'", "''"), "ReadMobileTB", Replace(strSQL, "'", "''"), strErrorInsertPers)
+                                                                WriteDinobErrorLog(2, lngActUserID, strBatch, "Fehler [TB_Insert_Pers] - " & If(result Is Nothing, "", result(0).ItemArray(1)) & "|BlattNr:" & intBlattNr & "|Datei: " & strSourceFile & "|strSQL: " & Replace(strSQL, "'", "''"), "ReadMobileTB", Replace(strSQL, "'", "''"), strErrorInsertPers)
                                                                 Continue While
                                                             End If
 
@@ -318,7 +318,7 @@ Module ModImportTB
                                                                             Dim result3 As IEnumerable = SQL.GetValuesFromSQL(strSQL, ConnSQL)
 
                                                                             If result3 Is Nothing OrElse result3(0).ItemArray(0) = 0 Then
-                                                                                WriteDinobErrorLog(3, lngActUserID, strBatch, "Fehler [TB_Insert_Zuschl] - " & result(0).ItemArray(1) & "|BlattNr:" & intBlattNr & "|Datei: " & strSourceFile & "|strSQL: " & Replace(strSQL, "'", "''"), "ReadMobileTB", Replace(strSQL, "'", "''"), GetErrorText(intKalkID, ConnSQL))
+                                                                                WriteDinobErrorLog(3, lngActUserID, strBatch, "Fehler [TB_Insert_Zuschl] - " & If(result3 Is Nothing, "", result3(0).ItemArray(1)) & "|BlattNr:" & intBlattNr & "|Datei: " & strSourceFile & "|strSQL: " & Replace(strSQL, "'", "''"), "ReadMobileTB", Replace(strSQL, "'", "''"), GetErrorText(intKalkID, ConnSQL))
                                                                             End If
 
                                                                         End While
@@ -364,7 +364,7 @@ Module ModImportTB
 
                                             ' Nachfrage zur Ermittlung der Korrektheit der DB-Struktur. Bei älteren OleDB-Instanzen kann die Abfrage auf Kfz_Repariert einen Fehler auslösen.
                                             strSQL = "Select NachkID,BlattNr,Kfz_FuGID,KfZ_Std,Fremd_FuGID,Fremd_Std,Material_TBID,Material_Menge,Kfz_Repariert,Kfz_Reparaturbeschreibung "
-                                            strSQL &= "from tblNachkALL_TB where BlattNr=" & intBlattNr & "AND Personal_ID IS NULL Order by Kfz_Repariert asc"
+                                            strSQL &= "from tblNachkALL_TB where BlattNr=" & intBlattNr & " AND Personal_ID IS NULL Order by Kfz_Repariert asc"
                                             Try
                                                 Using objNKFugFremdMatCommand As New OleDbCommand(strSQL, Conn_OLEDB)
                                                     Using Reader_OLEDB2 As OleDbDataReader = objNKFugFremdMatCommand.ExecuteReader
@@ -374,7 +374,7 @@ Module ModImportTB
                                             Catch ex As Exception
                                                 boolQuelleVonLVTB = True
                                                 strSQL = "Select NachkID,BlattNr,Kfz_FuGID,KfZ_Std,Fremd_FuGID,Fremd_Std,Material_TBID,Material_Menge "
-                                                strSQL &= "from tblNachkALL_TB where BlattNr=" & intBlattNr & "AND Personal_ID IS NULL"
+                                                strSQL &= "from tblNachkALL_TB where BlattNr=" & intBlattNr & " AND Personal_ID IS NULL"
                                             End Try
 
                                             Using objNKFugFremdMatCommand As New OleDbCommand(strSQL, Conn_OLEDB)
@@ -421,7 +421,7 @@ Module ModImportTB
                                                                 Dim result6 As IEnumerable = SQL.GetValuesFromSQL(strSQL, ConnSQL)
 
                                                                 If result6 Is Nothing OrElse result6(0).ItemArray(0) = 0 Then
-                                                                    WriteDinobErrorLog(4, lngActUserID, strBatch, "Fehler [TB_Insert_FuG] FuG - " & result6(0).ItemArray(1) & "|BlattNr:" & intBlattNr & "|Datei: " & strSourceFile & "|strSQL: " & Replace(strSQL, "'", "''"), "ReadMobileTB", Replace(strSQL, "'", "''"), GetErrorText(intKalkID, ConnSQL))
+                                                                    WriteDinobErrorLog(4, lngActUserID, strBatch, "Fehler [TB_Insert_FuG] FuG - " & If(result6 Is Nothing, "", result6(0).ItemArray(1)) & "|BlattNr:" & intBlattNr & "|Datei: " & strSourceFile & "|strSQL: " & Replace(strSQL, "'", "''"), "ReadMobileTB", Replace(strSQL, "'", "''"), GetErrorText(intKalkID, ConnSQL))
                                                                 End If
                                                                 Continue While
                                                             End If
@@ -436,7 +436,7 @@ Module ModImportTB
                                                                 Dim result7 As IEnumerable = SQL.GetValuesFromSQL(strSQL, ConnSQL)
 
                                                                 If result7 Is Nothing OrElse result7(0).ItemArray(0) = 0 Then
-                                                                    WriteDinobErrorLog(5, lngActUserID, strBatch, "Fehler [TB_Insert_FuG] Fremd - " & result7(0).ItemArray(1) & "|BlattNr:" & intBlattNr & "|Datei: " & strSourceFile & "|strSQL: " & Replace(strSQL, "'", "''"), "ReadMobileTB", Replace(strSQL, "'", "''"), GetErrorText(intKalkID, ConnSQL))
+                                                                    WriteDinobErrorLog(5, lngActUserID, strBatch, "Fehler [TB_Insert_FuG] Fremd - " & If(result7 Is Nothing, "", result7(0).ItemArray(1)) & "|BlattNr:" & intBlattNr & "|Datei: " & strSourceFile & "|strSQL: " & Replace(strSQL, "'", "''"), "ReadMobileTB", Replace(strSQL, "'", "''"), GetErrorText(intKalkID, ConnSQL))
                                                                 End If
                                                                 Continue While
                                                             End If
@@ -458,7 +458,7 @@ Module ModImportTB
                                                                 Dim result8 As IEnumerable = SQL.GetValuesFromSQL(strSQL, ConnSQL)
 
                                                                 If result8 Is Nothing OrElse result8(0).ItemArray(0) = 0 Then
-                                                                    WriteDinobErrorLog(6, lngActUserID, strBatch, "Fehler [TB_Insert_Mat] - " & result8(0).ItemArray(1) & "|BlattNr:" & intBlattNr & "|Datei: " & strSourceFile & "|strSQL: " & Replace(strSQL, "'", "''"), "ReadMobileTB", Replace(strSQL, "'", "''"), GetErrorText(intKalkID, ConnSQL))
+                                                                    WriteDinobErrorLog(6, lngActUserID, strBatch, "Fehler [TB_Insert_Mat] - " & If(result8 Is Nothing, "", result8(0).ItemArray(1)) & "|BlattNr:" & intBlattNr & "|Datei: " & strSourceFile & "|strSQL: " & Replace(strSQL, "'", "''"), "ReadMobileTB", Replace(strSQL, "'", "''"), GetErrorText(intKalkID, ConnSQL))
                                                                 End If
                                                             End If
                                                         End While
@@ -518,7 +518,7 @@ Module ModImportTB
                     WriteDinobErrorLog(10, lngActUserID, strBatch, "Fehler. Allgemeiner Fehler beim Einlesen der Datei. " & ex.Message & " |BlattNr:-|Datei: " & strSourceFile & "|strSQL:-", "ReadMobileTB", "-")
                 Finally
                     ' #################################################################
-                    ' 6. Einträge aus tblDinobErrorLog finden
+                    ' 6. Einträge aus tblCynerenErrorLog finden
                     ' #################################################################
                     Try
 
@@ -527,7 +527,7 @@ Module ModImportTB
                         ' contain that fragment or the file is archived as clean. Apostrophes are
                         ' dropped from the name here because WriteDinobErrorLog strips them from
                         ' ErrorInfo as well.
-                        strSQL = "SELECT [ErrorInfo],[DateTimeOfError],[ErrorState],[ErrorOberflaeche] FROM [dbo].[tblDinobErrorLog] "
+                        strSQL = "SELECT [ErrorInfo],[DateTimeOfError],[ErrorState],[ErrorOberflaeche] FROM [dbo].[tblCynerenErrorLog] "
                         strSQL &= "WHERE [ErrorState] = '" & Replace(strBatch, "'", "''") & "'"
                         strSQL &= "AND [ErrorInfo] LIKE '%|Datei: " & Replace(strSourceFile, "'", "") & "|%' ORDER BY [ErrorLogID]"
 

@@ -19,7 +19,7 @@ Module ModSmartCity
 
         Dim dicValues As Dictionary(Of String, String)
 
-        Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Try
                 If Directory.Exists(strAPath) Then
                     dicValues = Nothing
@@ -191,7 +191,7 @@ Module ModSmartCity
                                "FROM tblAuftragserinnerung " &
                                "WHERE AuftragsErinnID=@AuftragsErinnID"
 
-        Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQLCommand As New SqlCommand(strSQL, SQLConn)
                 SQLCommand.Parameters.AddWithValue("@AuftragsErinnID", AuftragsErinnID)
 

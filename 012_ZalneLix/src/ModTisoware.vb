@@ -30,7 +30,7 @@ Module ModTisoware
         End If
 
         'ausführen der SPs
-        Using SQLconn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLconn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             ' Both procedures run after all files are saved and in this order. Errors are
             ' swallowed, so the second one runs even if the first fails.
             Try

@@ -16,7 +16,7 @@ Public Class SqlServerFixture
     Private ReadOnly _log As New Text.StringBuilder()
 
     Public Sub New()
-        Dim dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Dim dir As New DirectoryInfo(Path.GetDirectoryName(New Uri(GetType(SqlServerFixture).Assembly.CodeBase).LocalPath))
         Do Until File.Exists(Path.Combine(dir.FullName, "stubs", "SqlServer", "SqlServer.csproj"))
             dir = dir.Parent
             If dir Is Nothing Then Throw New InvalidOperationException("stubs/SqlServer not found above " & AppDomain.CurrentDomain.BaseDirectory)
