@@ -47,3 +47,14 @@ Module Mod_GIS
         Throw New NotSupportedException("Mod_GIS.vb is not yet in the build (issue 15).")
     End Sub
 End Module
+' Issue 16 (admin area) names these; each leaves when its real file comes in (issues 14/15).
+Partial Public Class Page_MonthCalendar
+    Inherits Page
+End Class
+Partial Public Class UC_Map
+    ' MainPage_Admin_POI: the real members are in UC_Map.xaml.vb / UC_Map.12.xaml.vb (issue 15).
+    Public boolDontMakeView As Boolean
+    Public Sub ShowGeodatenWithFlexi(FlexiColumn_ID As String, DG As DataGrid, Optional OverlayID As String = "Karteninfo_")
+        Throw New NotSupportedException("UC_Map is not yet in the build (issue 15).")
+    End Sub
+End Class

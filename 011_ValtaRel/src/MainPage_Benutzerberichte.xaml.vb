@@ -78,7 +78,7 @@ Public Class MainPage_Benutzerberichte
                             Dim strSubTitle As String = ""
                             ' Opened and closed for each row, while the SQL Server reader is still
                             ' open.
-                            Using SQLiteConn As SQLiteConnection = MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
+                            Using SQLiteConn As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
                                 strTitle = GetObjectTitle(lngBenutzeberichtsID, SQLiteConn)
                                 strSubTitle = GetObjectMenuDescription(lngBenutzeberichtsID, SQLiteConn)
                             End Using
@@ -97,7 +97,7 @@ Public Class MainPage_Benutzerberichte
                      .UC_BorderThickness = New Thickness(0)}
 
                             Dim DDB As MahApps.Metro.Controls.DropDownButton = UC_Element.ObjDDB
-                            Dim MI As New Controls.MenuItem With {.Header = "Öffnen", .Tag = UC_Element.Tag, .Template = FindResource("Template_DDBMenuItem")}
+                            Dim MI As New MenuItem With {.Header = "Öffnen", .Tag = UC_Element.Tag, .Template = FindResource("Template_DDBMenuItem")}
                             DDB.Items.Add(MI)
                             AddHandler MI.Click, AddressOf MI_Edit_Click
                             AddHandler UC_Element.MouseDown, AddressOf MI_Edit_Click

@@ -373,7 +373,7 @@ Public Class SubPage_Benutzerverwaltung_Gruppen
 
         ' Permission objects come from the local SQLite database, while users and groups come from
         ' SQL Server.
-        Using CN As SQLiteConnection = MakeNewSQLiteConnection(strActSQLiteDatabase)
+        Using CN As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
             Using CMD As New SQLiteCommand(strSQL, CN)
                 Using RS As SQLiteDataReader = Await CMD.ExecuteReaderAsync
                     While Await RS.ReadAsync

@@ -1,0 +1,14 @@
+''' <summary>
+''' Schlüssel in DicSubPages: die Benutzerverwaltung meldet sich mit ihrer DBObjectID 129 an
+''' (MainPage_Benutzerverwaltung.lngDBObjectID), ihre Unterseiten lesen sie darüber.
+''' </summary>
+Public Enum SubPages As Long
+    SubP_Benutzerverwaltung_Benutzer = 129
+End Enum
+
+''' <summary>
+''' AreaID der Tabellen in tblDragAndDrop (Benutzerbilder: 26, wie in MainWindow/Page_MainSettings).
+''' </summary>
+Public Enum TableID As Long
+    tblUser = 26
+End Enum
