@@ -171,7 +171,7 @@ Public Class Page_ReportFlexi
         btnOpenReport.IsEnabled = False
         SP_Categories.Children.Clear()
 
-        Using Conn_SQLite As SQLiteConnection = MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
+        Using Conn_SQLite As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
             ' Only visible, non-admin top-level entries (ParentID=0) become categories. Their
             ' children are the reports.
             Dim strSQL As String = "SELECT * FROM tblDBReports
@@ -289,7 +289,7 @@ Public Class Page_ReportFlexi
         ResetUCs(SP_Reports)
         MarkUC(myUC)
         Dim lngReportID As Long = myUC.Tag(0)
-        Using Conn_SQLite As SQLiteConnection = MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
+        Using Conn_SQLite As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
             lngActSelectedDBObjectID_Report = GetDBObjectID_Report(lngReportID, Conn_SQLite)
             lngActSelectedDBObjectID_Modul = GetDBObjectID_Modul(lngReportID, Conn_SQLite)
         End Using
@@ -322,7 +322,7 @@ Public Class Page_ReportFlexi
         btnOpenReport.IsEnabled = False
 
         SP_Reports.Children.Clear()
-        Using Conn_SQLite As SQLiteConnection = MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
+        Using Conn_SQLite As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
 
             TeBloReportsTitle.Text = "Berichte (" & GetReportName(ReportID, Conn_SQLite) & ")"
             Dim strSQL As String
@@ -445,7 +445,7 @@ Public Class Page_ReportFlexi
     Private Sub CreateReportsDetails(ReportID As Long)
         Dim lngSourceID As Long
 
-        Using Conn_SQLite As SQLiteConnection = MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
+        Using Conn_SQLite As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
             lngSourceID = GetSourceID(ReportID, Conn_SQLite)
             TeBloReportsDetailsTitle.Text = "Berichtsdetails (" & GetReportName(ReportID, Conn_SQLite) & ")"
         End Using
@@ -459,7 +459,7 @@ Public Class Page_ReportFlexi
 
         'TableIDField ermitteln:
         Dim strSQL As String = "SELECT * FROM tblFlexiColumns WHERE FlexiSourceID=@FlexiSourceID and PrimaryKey=1"
-        Using Conn_SQLite As SQLiteConnection = MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
+        Using Conn_SQLite As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
             Using Cmd As New SQLiteCommand(strSQL, Conn_SQLite)
                 Cmd.Parameters.AddWithValue("@FlexiSourceID", lngActSourceID)
                 Using Dt_FlexiColumns As SQLiteDataReader = Cmd.ExecuteReader()
@@ -480,7 +480,7 @@ Public Class Page_ReportFlexi
         SetLoadingMainWindowMini(True, "Daten werden geladen...", 30, True)
 
         strSQL = "SELECT PreviewPicture FROM tblDBReports WHERE DBReportID = @DBReportID"
-        Using Conn_SQLite As SQLiteConnection = MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
+        Using Conn_SQLite As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
             Using Cmd As New SQLiteCommand(strSQL, Conn_SQLite)
                 Cmd.Parameters.AddWithValue("@DBReportID", ReportID)
                 Using Dt_Report As SQLiteDataReader = Cmd.ExecuteReader()
@@ -598,7 +598,7 @@ Public Class Page_ReportFlexi
         Return strReportIDs
     End Function
     Private Sub MI_AddToFavorite_Click(sender As Object, e As RoutedEventArgs)
-        Using Conn_SQLite As SQLiteConnection = MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
+        Using Conn_SQLite As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
             ' The menu item's Tag holds the DBReportID set when the list was built.
             Dim menuID As Long = sender.tag
             Dim strReportName As String = GetReportName(menuID, Conn_SQLite)
@@ -748,7 +748,7 @@ Public Class Page_ReportFlexi
 
         Dim strReportTitle As String = ""
 
-        Using Conn_SQLite As SQLiteConnection = MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
+        Using Conn_SQLite As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
             strReportTitle = GetDBObjectTitle(lngActSelectedDBObjectID_Report, Conn_SQLite)
         End Using
 

@@ -227,11 +227,11 @@ Partial Public Class Page_FlexiFilter
         End If
         strSQL &= " " & strWhere & " GROUP BY tblFlexiColumns.ColumnCaption, tblFlexiColumns.ColumnName, tblFlexiColumns.ColumnType ORDER BY tblFlexiColumns.OrderPosition"
 
-        Dim dtFields As Data.DataTable
+        Dim dtFields As DataTable
         Using sqlconLocal As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
             Using sqlcmd As New SQLiteCommand(strSQL, sqlconLocal)
                 Using reader As SQLiteDataReader = sqlcmd.ExecuteReader
-                    dtFields = New Data.DataTable()
+                    dtFields = New DataTable()
                     dtFields.Load(reader)
                 End Using
             End Using

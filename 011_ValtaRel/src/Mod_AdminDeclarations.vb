@@ -12,3 +12,11 @@ End Enum
 Public Enum TableID As Long
     tblUser = 26
 End Enum
+
+Module Mod_AdminDeclarations
+    ''' <summary>
+    ''' Zugangsdaten des Download-Servers (Page_Download); die Werte stehen nicht im Quelltext.
+    ''' </summary>
+    Public strFTPUser As String = "<FTP_USER>"
+    Public strFTPPassword As String = "<FTP_PASSWORD>"
+End Module
