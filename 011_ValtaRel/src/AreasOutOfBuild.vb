@@ -15,15 +15,6 @@ End Class
 Partial Public Class Page_MapOwnPOI
     Inherits Page
 End Class
-Partial Public Class ClsDynamicContextMenu
-    ' Called by UC_Flexi's "select all" menu entry; the real method is in ClsDynamicContextMenu.vb (issue 16).
-    Public Sub SelectAll_MultiSelect(sender As Object, e As RoutedEventArgs)
-        Throw New NotSupportedException("ClsDynamicContextMenu.vb is not yet in the build (issue 16).")
-    End Sub
-End Class
-Partial Public Class Page_CheckAndShowMassenänderung
-    Inherits Page
-End Class
 Module AreasOutOfBuild_Functions
     ' Startup steps of MainWindow.StartBackgroundStartupTasks; issue 16 names them among the MainSettings
     ' functions defined nowhere. RunBackgroundStartupStep logs the exception and goes on.
@@ -57,4 +48,47 @@ Partial Public Class UC_Map
     Public Sub ShowGeodatenWithFlexi(FlexiColumn_ID As String, DG As DataGrid, Optional OverlayID As String = "Karteninfo_")
         Throw New NotSupportedException("UC_Map is not yet in the build (issue 15).")
     End Sub
+    ' ClsDynamicContextMenu.GetTelePOIStrassen: the real members are in UC_Map.xaml / UC_Map.*.xaml.vb (issue 15).
+    Friend myMapView As Esri.ArcGISRuntime.UI.Controls.MapView
+    Friend brdMapSettings, brdMap, brd_SketchSave As Border
+    Friend btnSketchSave_Save As Button
+    Public boolUseSketchEditor As Boolean
+    Public Class SearchPOIInformations
+        Public HasXY As Boolean = True
+        Public HasGeostring As Boolean = True
+        Public HasGeotype As Boolean = True
+    End Class
+    Public Sub SetUCMap_Loading(Show As Boolean)
+        Throw New NotSupportedException("UC_Map is not yet in the build (issue 15).")
+    End Sub
+    Public Function GetRectEnvelopeWgs84(rect As Esri.ArcGISRuntime.Geometry.Geometry) As Esri.ArcGISRuntime.Geometry.Envelope
+        Throw New NotSupportedException("UC_Map is not yet in the build (issue 15).")
+    End Function
+    Public Sub FillList_XY(clsInfos As SearchPOIInformations, IDList As List(Of Long), env As Esri.ArcGISRuntime.Geometry.Envelope)
+        Throw New NotSupportedException("UC_Map is not yet in the build (issue 15).")
+    End Sub
+    Public Sub FillList_Geostring(clsInfos As SearchPOIInformations, lstIDs As List(Of Long), env As Esri.ArcGISRuntime.Geometry.Envelope)
+        Throw New NotSupportedException("UC_Map is not yet in the build (issue 15).")
+    End Sub
+    Public Sub FillList_GeoType(clsInfos As SearchPOIInformations, lstIDs As List(Of Long), env As Esri.ArcGISRuntime.Geometry.Envelope)
+        Throw New NotSupportedException("UC_Map is not yet in the build (issue 15).")
+    End Sub
+End Class
+Module AreasOutOfBuild_Functions16
+    ' ClsDynamicContextMenu: the real ones are in ModExcel.vb (issue 14) and Mod_Funktionen.10.vb (issue 15).
+    Public Sub ExportFlexiToExcelHelper(exportFlexi As UC_Flexi)
+        Throw New NotSupportedException("ModExcel.vb is not yet in the build (issue 14).")
+    End Sub
+    Public Sub CreateKatasterExcelvorlage()
+        Throw New NotSupportedException("ModExcel.vb is not yet in the build (issue 14).")
+    End Sub
+    Public Sub ReadKatasterExcelvorlage()
+        Throw New NotSupportedException("ModExcel.vb is not yet in the build (issue 14).")
+    End Sub
+    Public Sub ExportShape(ByVal DG As DataGrid, Optional ByVal strExportModul As String = "")
+        Throw New NotSupportedException("Mod_Funktionen.10.vb is not yet in the build (issue 15).")
+    End Sub
+End Module
+Partial Public Class UC_Aufträge
+    Inherits UserControl
 End Class

@@ -177,7 +177,7 @@ Public Class ClsDynamicContextMenu
 
         Dim strFeaturesToChange As String = ""
 
-        MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
+        SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
 
         Dim boolOpenedShell As Boolean
         Dim strPath As String = OpenModulFile("GalriTix")
@@ -686,7 +686,7 @@ Public Class ClsDynamicContextMenu
             If DicMainPages.Item(lngActDBObjectID).MainPagePropertys.boolShowDelete = False Then
                 Kataster.DeleteObject(lngFlexiDSObjectID, lngActUserID, MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False, True, Nothing, -1))
             Else
-                RestoreObject(lngFlexiDSObjectID, MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False, True, Nothing, -1))
+                Kataster.RestoreObject(lngFlexiDSObjectID, MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False, True, Nothing, -1))
             End If
         Next
 

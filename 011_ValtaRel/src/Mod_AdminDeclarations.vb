@@ -20,3 +20,11 @@ Module Mod_AdminDeclarations
     Public strFTPUser As String = "<FTP_USER>"
     Public strFTPPassword As String = "<FTP_PASSWORD>"
 End Module
+
+''' <summary>
+''' Basisklasse für Klassen, die Änderungen ihrer Eigenschaften melden (clsDynamicAdminFunctions).
+''' </summary>
+Public MustInherit Class PropertyChangedMeldungImpl
+    Implements System.ComponentModel.INotifyPropertyChanged
+    Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
+End Class

@@ -98,7 +98,7 @@ Partial Public Class UC_Flexi
 
         ' Add Handler to Flexi
         Dim Item2 As New ClsDynamicContextMenu
-        AddHandler myMenuItemSelect.Click, Sub(s, ev) Item2.SelectAll_MultiSelect(s, ev)
+        AddHandler myMenuItemSelect.Click, Sub(s, ev) Item2.fctSelectAllFlexiRows()
         FlexiContextMenu.Items.Add(myMenuItemSelect)
 
         Dim myMenuItemFilter As New MenuItem
