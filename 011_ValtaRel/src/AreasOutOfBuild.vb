@@ -85,6 +85,9 @@ Module AreasOutOfBuild_Functions16
     Public Sub ReadKatasterExcelvorlage()
         Throw New NotSupportedException("ModExcel.vb is not yet in the build (issue 14).")
     End Sub
+    Public Sub ExportToExcel(ByVal DBObjectID As Long)
+        Throw New NotSupportedException("ModExcel.vb is not yet in the build (issue 14).")
+    End Sub
     Public Sub ExportShape(ByVal DG As DataGrid, Optional ByVal strExportModul As String = "")
         Throw New NotSupportedException("Mod_Funktionen.10.vb is not yet in the build (issue 15).")
     End Sub

@@ -7,8 +7,6 @@ Imports MahApps.Metro.Controls
 Partial Public Class MainPage_MainSettings
     Inherits System.Windows.Controls.Page
 
-    Friend WithEvents SP_DinobUserVersions As StackPanel
-
 #Region "Admin"
 
     ''' <summary>

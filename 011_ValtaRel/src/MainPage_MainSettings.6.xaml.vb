@@ -166,7 +166,7 @@ Partial Public Class MainPage_MainSettings
         Initializing_LoadDrives(False)
         ' Page_Initialized returns to its caller here. Everything below runs later, once the CPU
         ' info is back, and LoadSystem relies on CPUItem being set.
-        CPUItem = Await Task.Run(Function() GetCPUInfos())
+        CPUItem = Await Task.Run(Function() GetCPUInfo())
         LoadSystem()
         SetImage(brdUserImage, 26, lngActUserID, strActUsername, Nothing)
         LoadAutostart()

@@ -106,7 +106,7 @@ Partial Public Class MainPage_MainSettings
         Dispatcher.InvokeAsync(Sub() BeschleunigerPositionierung())
         ' The management studio part is only reloaded on refresh, and only when no SQL server
         ' loading is already running.
-        If Refresh = True Then If boolSQLServerLoading = False Then Dispatcher.InvokeAsync(Sub() SetManagementStudio())
+        If Refresh = True Then If boolSQLServerLoading = False Then Dispatcher.InvokeAsync(Sub() SetSQLServer())
         Dispatcher.InvokeAsync(Sub() SetThemes())
         Dispatcher.InvokeAsync(Sub() SetStartupFunctions())
 
@@ -117,9 +117,9 @@ Partial Public Class MainPage_MainSettings
 
         Try
 
-            ' The WMI read runs off the UI thread. The code after the await continues on the UI
+            ' The drive read runs off the UI thread. The code after the await continues on the UI
             ' thread, which the control updates need.
-            Dim List As List(Of String) = Await Task.Run(Function() ReadDrivesDatafromWindowsManagementInstrumentation())
+            Dim List As List(Of String) = Await Task.Run(Function() LoadDrives())
             ' Drives are collected in SP_Member and attached only after the loop, so a failure
             ' mid-loop shows no partial row.
             Dim SP_Member As New StackPanel With {.Orientation = Orientation.Horizontal}

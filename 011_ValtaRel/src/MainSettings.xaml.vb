@@ -25,12 +25,7 @@ Partial Class MainPage_MainSettings
 
     Private Async Sub btnNetworkPerformane_Click(sender As Object, e As RoutedEventArgs)
 
-        Me.Dispatcher.InvokeAsync(
-            Sub()
-                Dim sigfile As String = "e:\Dyn\ZDMP-signed\SampleZDMP.pdf"
-                Dim msg = PrepareSendAnKassenbuch(sigfile)
-                MsgBox(msg)
-            End Sub)
+        Me.Dispatcher.InvokeAsync(Sub() TestPingLatency())
 
     End Sub
 

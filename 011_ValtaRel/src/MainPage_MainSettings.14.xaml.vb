@@ -1,0 +1,23 @@
+Partial Public Class MainPage_MainSettings
+    Inherits Page
+
+    ''' <summary>
+    ''' Ordnerstatistik eines Backend-Ordners (Pfad, Dateien, Ordner, Größe, größte Datei, Ordner mit den
+    ''' meisten Dateien), für Grid_IsVisibleChanged. Ohne Ordner gilt der Backendpfad selbst.
+    ''' </summary>
+    Private Function GetBackendStats(Optional strFolder As String = "") As Task(Of List(Of String))
+        Return GetFolderStats(IO.Path.Combine(strActBackendPath, strFolder))
+    End Function
+
+    ' Initializing_LoadDrives reiht diese drei Abschnitte ein; welche Elemente sie füllten, nennt die
+    ' Seite nicht mehr (ihre XAML fehlte), daher bleiben sie ohne Wirkung.
+    Private Sub SetThemes()
+    End Sub
+
+    Private Sub SetStartupFunctions()
+    End Sub
+
+    Private Sub BeschleunigerPositionierung()
+    End Sub
+
+End Class
