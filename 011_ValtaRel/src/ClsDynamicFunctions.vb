@@ -271,7 +271,7 @@ Public Class ClsDynamicFunctions
             ' several arguments.
             Dim strReport As String = Replace(Split(strParameter, "|")(0), " ", "@@")
             Dim strActModul1 As String = Replace(strActModul, " ", "@@")
-            Dim strActModul2 As String = Replace(Replace(strActModul, "Kataster-", ""), " ", "@@)")
+            Dim strActModul2 As String = Replace(Replace(strActModul, "Kataster-", ""), " ", "@@")
             Dim boolFound As Boolean = True
 
             ' A missing DataExists method or any exception leaves boolFound True, so the report
@@ -487,7 +487,7 @@ Public Class ClsDynamicFunctions
             End Using
 
             If System.IO.File.Exists(strPath) = True Then
-                strOpenArgs = "0;" & strActClientname & ";" & strFileName
+                strOpenArgs = "0;" & strActClientname & ";" & strBackupPath
             Else
                 Await ShowMessageBox(CurrentWindow, "Plausibilitätskonflikt",
                                            "SafeUpload.exe nicht gefunden", "Ok", "", "", "", 0)
@@ -504,7 +504,7 @@ Public Class ClsDynamicFunctions
                 psiUpload.FileName = System.IO.Path.GetFileName(strPath)
                 psiUpload.WorkingDirectory = System.IO.Path.GetDirectoryName(strPath)
                 psiUpload.Arguments = strOpenArgs
-                Process.Start(psiUpload)
+                Await Task.Run(Sub() Process.Start(psiUpload).WaitForExit())
                 Kill(strBackupPath)
                 SetLoadingMainWindow(False, "Daten werden geladen...", 30, False, 0, True)
             End If
