@@ -114,7 +114,22 @@ Partial Public Class MainPage_MainSettings
 
     End Sub
     Private Sub LoadAutostart()
-
+        ' Die Autostart-Module des Benutzers (tblFieldValue, Gruppe BaseAutostart, FieldValue = DBObjectID),
+        ' je Eintrag mit "Entfernen" (MI_Delete_Click liest die ID aus Tag(0)).
+        SP_Autostart.Children.Clear()
+        Using SQLConn As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            ' GetFieldValue liefert neun Werte je Zeile, der erste ist FieldValue.
+            Dim lstAutostart As List(Of String) = Functions.GetFieldValue("", "", lngActClientID, lngActUserID, "", "BaseAutostart", "", "", SQLConn)
+            Using SQLiteConn As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
+                For i = 0 To lstAutostart.Count - 1 Step 9
+                    Dim UC As New UC_ElementAssigned With {.UC_Title = SQLite.GetModulName(CLng(lstAutostart(i)), SQLiteConn), .UC_SubTitle = "ID: " & lstAutostart(i), .UC_IsEditDDBVisibility = Visibility.Visible}
+                    Dim MI As New System.Windows.Controls.MenuItem With {.Header = "Entfernen", .Tag = New String() {lstAutostart(i)}, .Template = FindResource("Template_DDBMenuItem")}
+                    AddHandler MI.Click, AddressOf MI_Delete_Click
+                    UC.ObjDDB.Items.Add(MI)
+                    SP_Autostart.Children.Add(UC)
+                Next
+            End Using
+        End Using
     End Sub
     ''' <summary>
     ''' Reads the stored page settings for whichever module strActModul names at the moment of
