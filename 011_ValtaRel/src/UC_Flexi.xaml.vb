@@ -77,11 +77,6 @@ Partial Public Class UC_Flexi
     Private _lastFlexiLayoutKey As String = ""
     Private _lastDatagridStyleStatus As Integer = -1
 
-    Friend WithEvents DDB_FlexiSettings As DropDownButton
-    Friend WithEvents MI_Flexi_Spalteneinstellungen As MenuItem
-    Friend WithEvents MI_Flexi_Summen As MenuItem
-    Friend WithEvents CB_Flexi_Summen As CheckBox
-    Friend WithEvents MI_Flexi_Jahresübergreifend As MenuItem
 
     Public Sub New()
         ' In the designer the constructor leaves before InitializeComponent, so the timer handler
