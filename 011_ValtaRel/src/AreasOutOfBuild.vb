@@ -2,6 +2,19 @@
 ' whose files are still out of the build (ValtaRel.vbproj, OutArea14/15/16). Each placeholder leaves this
 ' file when its real file comes in (issues 14-16); the file goes when it is empty.
 Partial Public Class UC_Map
+    ' Named by the master-data pages (issue 14: Lieferanten, Orte, Page_EditFieldValues); the real
+    ' members are in UC_Map.xaml.vb, UC_Map.4/.10/.12.xaml.vb (issue 15).
+    Public DicKatasterObjektArten As New Dictionary(Of Long, String)
+    Public boolDontMakeView As Boolean
+    Public Sub ShowGeodatenWithFlexi(FlexiColumn_ID As String, DG As DataGrid, Optional OverlayID As String = "Karteninfo_")
+        Throw New NotSupportedException("UC_Map.12.xaml.vb is not yet in the build (issue 15).")
+    End Sub
+    Public Function GeocodeAddressAsync(address As String) As Task(Of Esri.ArcGISRuntime.Geometry.MapPoint)
+        Throw New NotSupportedException("UC_Map.10.xaml.vb is not yet in the build (issue 15).")
+    End Function
+    Public Function CreateGeoType(Geo As Esri.ArcGISRuntime.Geometry.Geometry) As String
+        Throw New NotSupportedException("UC_Map.4.xaml.vb is not yet in the build (issue 15).")
+    End Function
 End Class
 Partial Public Class MainPage_Kataster
 End Class
@@ -35,10 +48,6 @@ Module AreasOutOfBuild_Functions
     End Sub
     Public Sub CheckBackupRestore(strServer As String, strDatabase As String, strUser As String, strPassword As String, SQLConn As SqlClient.SqlConnection)
         Throw New NotSupportedException("CheckBackupRestore: issue 16")
-    End Sub
-    ' ClsDynamicFunctions.GetExcelReport: the real one is in ModExcel.vb (issue 14, with the Excel stand-in).
-    Public Sub ExportToExcelHelper(DBObjectID As Long)
-        Throw New NotSupportedException("ModExcel.vb is not yet in the build (issue 14).")
     End Sub
 End Module
 Module Mod_GIS

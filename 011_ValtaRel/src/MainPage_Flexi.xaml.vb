@@ -9,7 +9,7 @@ Imports MahApps.Metro.Controls.Dialogs
 ''' lngActSourceID and strActFlexiModul are shared state that this page sets and reads.
 ''' </summary>
 Public Class MainPage_Flexi
-    Public MainPagePropertys As New clsMainPagePropertys With {
+    Public MainPagePropertys As New clsMainPagePropertys(lngActDBObjectID) With {
             .lngSourceID = 0,
             .lngAreaID = 0,
             .strTableIDField = "",
@@ -23,7 +23,7 @@ Public Class MainPage_Flexi
     Dim TimerLoadDataFromOpenArgs As New DispatcherTimer
     Private Sub Page_Initialized(sender As Object, e As EventArgs)
         Dim booHasOpenArgs As Boolean = False
-        PageLoadStartParameter(MainPagePropertys, txtStartmenuUser)
+        PageLoadStartParameter(MainPagePropertys, txtStartmenuUser, Grid_Page)
 
         ' Open arguments count only with at least two entries. Entry 1 is matched against the
         ' Modul name further down.
@@ -168,13 +168,13 @@ Public Class MainPage_Flexi
             CboModulauswahl.setvalue(MahApps.Metro.Controls.TextBoxHelper.WatermarkProperty, "laden...")
             CboModulauswahl.Text = ""
 
-            UC_Flexi.BuildGrid(strActModul, lngActSourceID)
+            UC_Flexi.BuildGrid(strActModul, lngActSourceID, MainPagePropertys.lngDBObjectID)
 
             DGFlexi = UC_Flexi.GetDGMain()
 
             CboModulauswahl.SetValue(MahApps.Metro.Controls.TextBoxHelper.WatermarkProperty, "Modulauswahl")
             txtStartmenuUser.Text = "FLEXI | " & strActFlexiModul.ToUpper
-            SetPageTitle("Flexi", txtStartmenuUser)
+            SetPageTitle("Flexi", txtStartmenuUser, lngActSourceID, MainPagePropertys.lngDBObjectID, False)
 
             brdLeft.Visibility = Visibility.Visible
             brdRight.Visibility = Visibility.Visible
@@ -201,15 +201,15 @@ Public Class MainPage_Flexi
     Private Sub BtnRefresh_Click(sender As Object, e As RoutedEventArgs)
         ' Refresh uses the shared module values that were last set by a selection or a visibility
         ' change.
-        UC_Flexi.BuildGrid(strActModul, lngActSourceID)
+        UC_Flexi.BuildGrid(strActModul, lngActSourceID, MainPagePropertys.lngDBObjectID)
     End Sub
     Private Sub BtnNotch_Click(sender As Object, e As RoutedEventArgs)
         ' Dispatch is by button name. btnNotchIn passes its own Tag to NotchPageIn.
         Select Case sender.name
             Case "btnNotchOut"
-                NotchPageOut(MainWindow_Global.TabControl_Main.SelectedItem)
+                NotchPageOut(MainWindow_Global.TabControl_Main.SelectedItem, Nothing)
             Case "btnNotchIn"
-                NotchPageIn(sender.tag)
+                NotchPageIn(sender.tag, Nothing)
         End Select
     End Sub
     Private Sub BtnClosePage_Click(sender As Object, e As RoutedEventArgs)

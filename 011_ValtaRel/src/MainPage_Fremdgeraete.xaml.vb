@@ -82,7 +82,7 @@ Public Class MainPage_Fremdgeraete
         ' is not collapsed.
         If btnNew.Visibility <> Visibility.Collapsed Then
             MainPagePropertys.boolNew = True
-            SetFields_ToNew(Me, , UC_Kennzeichen.Content.children(0), MTC, MainPagePropertys.DGFlexi)
+            SetFields_ToNew(Me, False, UC_Kennzeichen.Content.children(0), MTC, MainPagePropertys.DGFlexi)
             ShowPageSaveButton(True, Me, False, btnAbort, btnSave, btnNew, btnSaveAndNext, UC_Flexi)
         End If
 
@@ -308,7 +308,7 @@ Public Class MainPage_Fremdgeraete
         Else
 
             ShowStatusInfo("Datensatz gespeichert")
-            SetFields_ToNew(Me,,, MTC, MainPagePropertys.DGFlexi)
+            SetFields_ToNew(Me, False, Nothing, MTC, MainPagePropertys.DGFlexi)
             ShowPageSaveButton(True, Me, False, btnAbort, btnSave, btnNew, btnSaveAndNext, UC_Flexi)
 
         End If
@@ -361,7 +361,7 @@ Public Class MainPage_Fremdgeraete
 
         ' When nothing was saved and CheckIsDeleted returns False, edit mode and pending changes
         ' stay as they were, and only the loading overlay is hidden.
-        If lngRes_SaveOrUpdate = 0 AndAlso CheckIsDeleted(MainPagePropertys) = False Then
+        If lngRes_SaveOrUpdate = 0 AndAlso CheckIsDeleted(MainPagePropertys, "isdeleted|") = False Then
             SetLoadingMainWindowMini(False, "Daten werden geladen...", 30, True)
             Exit Function
         End If
@@ -491,7 +491,7 @@ Public Class MainPage_Fremdgeraete
                                                     If Await ShowMessageBox(CurrentWindow, "Plausibilisierungshinweis", SQLreader("msgText"), "Ja", "Nein") = False Then
 
                                                         'Wenn die Meldung nicht bestätigt wird, soll der Datensatz zur Sicherheit gelöscht werden
-                                                        If CheckIsDeleted(MainPagePropertys) = False Then MainPagePropertys.boolDelete = True
+                                                        If CheckIsDeleted(MainPagePropertys, "isdeleted|") = False Then MainPagePropertys.boolDelete = True
 
                                                         Return False
 

@@ -130,7 +130,7 @@ Public Class MainPage_Orte
         HAVING((([tbl Nachkalkulation].year) = " & lngActYear & ") And (([tbl Nachkalkulation].ClientID)=" & lngActClientID & "))
         ORDER BY Gesamt DESC, [tbl Nachkalkulation].[NK-Abschnitt]"
 
-        UC_Statistik.SetStatistik(sql, "NKAbschnittID", "NK-Abschnitt", "Gesamt", 3, " €", 2)
+        UC_Statistik.SetStatistik(sql, "NKAbschnittID", "NK-Abschnitt", "Gesamt", 3, " €", 2, True)
 
 
     End Sub

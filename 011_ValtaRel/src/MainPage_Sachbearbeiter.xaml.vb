@@ -302,8 +302,7 @@ Partial Public Class MainPage_Sachbearbeiter
 
     Private Async Function SQL_CheckAbhaengigkeiten(lngID As Long, Year As Long) As Task(Of Boolean)
         ' True is the default result. New records (id 0) return here without any server check.
-        SQL_CheckAbhaengigkeiten = True
-        If lngID = 0 Then Exit Function
+        If lngID = 0 Then Return True
         Dim msgType As String = "", msgText As String, rowindex As Long, lstSaveValues As List(Of String)
         If lngID = 0 Then
             lstSaveValues = GetSaveValues(MainPagePropertys.lstCheckChanges, lngID, lngActClientID, 0, strActUsername, Now, True)
@@ -369,6 +368,7 @@ Partial Public Class MainPage_Sachbearbeiter
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
+        Return True
     End Function
 
     Private Async Function SQL_SaveOrUpdate(lngID As Long, Year As Long) As Task(Of Long)
@@ -460,18 +460,19 @@ Partial Public Class MainPage_Sachbearbeiter
         'Jetzt das Ergebnis in Variable schaufeln...
         Select Case msgType.ToLower
             Case "ok"
-                SQL_SaveOrUpdate = lngNewId
+                Return lngNewId
             Case "error"
                 Await ShowMessageBox(CurrentWindow, "Plausibilitätskonflikt", msgText, "Ok", "", "", "", 0)
                 Return 0
             Case Else
-                SQL_SaveOrUpdate = 0
+                Return 0
         End Select
     End Function
 
     Private Async Function SQL_Delete(ID As Long) As Task(Of Long)
         Dim strSqlCmd As String = ""
         Dim msgNumber As String = "", msgType As String = "", msgText As String = ""
+        Dim lngResult As Long
         Dim SQLConn As SqlConnection, transaction As SqlClient.SqlTransaction
 
         strSqlCmd = "DECLARE @valToInsert dbo.tblt_Sachbearbeiter_bearbeiterIds
@@ -492,7 +493,7 @@ Partial Public Class MainPage_Sachbearbeiter
                             Select Case msgType.ToLower
                                 Case "ok"
                                     If IsNumeric(SQLDataReader.Item("msgText")) Then
-                                        SQL_Delete = SQLDataReader.Item("msgText")
+                                        lngResult = SQLDataReader.Item("msgText")
                                     End If
                                 Case "warning"
                                     msgText = SQLDataReader.Item("msgText")
@@ -526,8 +527,9 @@ Partial Public Class MainPage_Sachbearbeiter
                 Await ShowMessageBox(CurrentWindow, "Plausibilitätskonflikt", msgText, "Ok", "", "", "", 0)
                 Return 0
             Case Else
-                SQL_Delete = 0
+                lngResult = 0
         End Select
+        Return lngResult
     End Function
 
     Private Async Sub ExecStartUpProcedures()

@@ -601,7 +601,7 @@ Public Class MainPage_Spezialitäten
                                 {"Datum", "'" & Replace(strDate, "'", "''") & "'"}
                             }
 
-                    UpdateTable("tblFahrzeugeErsatzteile", "FzErsatzDetID", lngID, , dctFelder, cn)
+                    UpdateTable("tblFahrzeugeErsatzteile", "FzErsatzDetID", lngID, "", dctFelder, cn)
 
                     lngResult = MainPagePropertys.lngActID
 

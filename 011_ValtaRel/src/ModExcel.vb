@@ -280,7 +280,7 @@ Module ModExcel
                             {"ClientID", lngActClientID},
                             {"Year", lngActYear}
                         }
-                        InsertInto("Klasse", fiels, SQLConn)
+                        cyneren.base.SQL.InsertInto("Klasse", fiels, SQLConn)
                     End If
                 End Using
             End Using
@@ -297,7 +297,7 @@ Module ModExcel
             fiels.Add("ClientID", lngActClientID)
             fiels.Add("User", "'" & Replace(strActUsername, "'", "''") & "'")
 
-            InsertInto("tbl NK Abschnitte", fiels, SQLConn)
+            cyneren.base.SQL.InsertInto("tbl NK Abschnitte", fiels, SQLConn)
 
             ' Takes the highest NKAbschnittID in the whole table. This is the new row only if no
             ' other insert happened in between.

@@ -426,7 +426,7 @@ Partial Module Mod_Funktionen
     ''' Seconds is the fade-in time only. Without a close button the border also fades back out, so
     ''' it is visible for about 2 × Seconds in total, for example 1 s in and 1 s out.
     ''' </summary>
-    Public Sub ShowStatusInfo(Text As String, Farbe As String, Optional Seconds As Double = 1, Optional ShowCloseButton As Boolean = False)
+    Public Sub ShowStatusInfo(Text As String, Optional Farbe As String = "Green", Optional Seconds As Double = 1, Optional ShowCloseButton As Boolean = False)
         MainWindow_Global.BrdStatusInfo.Visibility = Visibility.Visible
         ' The icon starts collapsed and is shown again only for "Green" and "Red".
         MainWindow_Global.ImgStatusInfo.Visibility = Visibility.Collapsed

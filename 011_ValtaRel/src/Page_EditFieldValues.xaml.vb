@@ -719,4 +719,16 @@ Public Class Page_EditFieldValues
                 SwitchLockScreen(strActModul, "/ValtaRel;component/Module/Benutzerverwaltung/SubPage_Benutzerverwaltung_Gruppen.xaml", True)
         End Select
     End Sub
+    ''' <summary>
+    ''' Next FieldIdentity of the cadastre's object types (group "<short name>|ObjectArt" of the
+    ''' client): the highest plus one, 1 for the first.
+    ''' </summary>
+    Private Function GetMaxFieldIdentityObjectArt(strKatasterShortName As String, lngClientID As Long, SQLConn As SqlClient.SqlConnection) As Long
+        Using SQLCmd As New SqlClient.SqlCommand("SELECT MAX(FieldIdentity) FROM tblFieldValue WHERE [Group]=@Group AND ClientID=@ClientID", SQLConn)
+            SQLCmd.Parameters.AddWithValue("@Group", strKatasterShortName & "|ObjectArt")
+            SQLCmd.Parameters.AddWithValue("@ClientID", lngClientID)
+            Dim objMax As Object = SQLCmd.ExecuteScalar()
+            Return If(IsDBNull(objMax) OrElse objMax Is Nothing, 0, CLng(objMax)) + 1
+        End Using
+    End Function
 End Class

@@ -342,7 +342,7 @@ Public Class Page_EditKolonne
 
 
                             ' Only the name changes; ClientID is left as stored.
-                            SQL.UpdateTable("tblPersonalkolonne", "KolID", UC_ID.Content.children(0).text, , Felder, ObjConnection)
+                            SQL.UpdateTable("tblPersonalkolonne", "KolID", UC_ID.Content.children(0).text, "", Felder, ObjConnection)
 
                     End Select
 

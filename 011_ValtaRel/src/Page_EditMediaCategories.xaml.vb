@@ -48,7 +48,7 @@ Public Class Page_EditMediaCategories
                                 .UC_IsEditDDBVisibility = Visibility.Visible,
                                 .UC_DDBEditText = "Bearbeiten",
                                 .UC_ShowMouseOverEffect = True}
-                            Dim ObjDDB As ComboBox = uc.ObjDDB
+                            Dim ObjDDB = uc.ObjDDB
                             Dim MI_Edit = New MenuItem With {.Header = "Editieren", .Template = Me.FindResource("Template_DDBMenuItem_Edit")}
                             ObjDDB.Items.Add(MI_Edit)
                             Dim MI_Delete = New MenuItem With {.Header = "Löschen", .Template = Me.FindResource("Template_DDBMenuItem_Delete")}

@@ -283,7 +283,7 @@ Public Class Page_EditTables
     Private Sub ChangeSource(sender As Object, e As EventArgs)
         ' The current sort is copied from the displayed DataView, so filtering keeps the
         ' column order the user chose.
-        Dim NewView As New DataView With {.Table = DT, .Sort = DG.ItemsSource.Sort}
+        Dim NewView As New DataView With {.Table = DT, .Sort = CType(DG.ItemsSource, DataView).Sort}
 
         Dim strFilter As String
         ' Standard-View: Sucheinstellung

@@ -217,7 +217,7 @@ Class SubPage_Kostenarten_Kostenträger
 #End Region
 
 #Region "Search"
-    Private Sub TxtSearch_TextChanged(sender As Object, e As Controls.TextChangedEventArgs)
+    Private Sub TxtSearch_TextChanged(sender As Object, e As TextChangedEventArgs)
         ' Debounce: each keystroke stops the running timer and starts a new one, so the search
         ' runs 1 second after the last key, or right away once the box is empty.
         If TimerSearchFlexiFields IsNot Nothing Then TimerSearchFlexiFields.Stop()

@@ -498,14 +498,14 @@ Public Class SubPage_Leistungsbereiche_Besonderheiten
             Dim Farbe = colorDialog.Color
             'Schwarz anpassen
             If Farbe.Name = "Black" Then
-                Return New SolidColorBrush(Colors.Black)
+                Return New SolidColorBrush(System.Windows.Media.Colors.Black)
             Else
                 ' The alpha of the dialog colour is dropped and FromRgb yields an opaque colour,
                 ' so the stored hex always begins with "#FF".
                 Return New SolidColorBrush(System.Windows.Media.Color.FromRgb(Farbe.R, Farbe.G, Farbe.B))
             End If
         Else
-            Return New SolidColorBrush(Colors.Black)
+            Return New SolidColorBrush(System.Windows.Media.Colors.Black)
         End If
     End Function
 End Class

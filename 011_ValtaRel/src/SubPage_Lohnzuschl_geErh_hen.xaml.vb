@@ -41,7 +41,7 @@ Public Class SubPage_LohnzuschlägeErhöhen
 
         ' Len treats Nothing as length 0, so an empty or Nothing result counts as no problems.
         If Len(strResult) > 0 Then
-            Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strResult, "Ok", "", "", "", MsgBoxIcon.Exclamation)
+            Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strResult, "Ok", "", "", "", MessageBoxImage.Exclamation)
             ' Saving stops while any problem is listed; the user corrects the fields and clicks
             ' Speichern again.
             Exit Sub

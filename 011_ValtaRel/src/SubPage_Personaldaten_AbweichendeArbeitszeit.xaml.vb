@@ -165,7 +165,7 @@ Public Class SubPage_Personaldaten_AbweichendeArbeitszeit
                     DicValues.Add("bis", "'" & UC_Bis.Content.children(0).selecteddatetime.tolongtimestring & "'")
                     DicValues.Add("Std", ToSqlNumber(UC_Std.Content.children(0).text))
                     DicValues.Add("PauseStd", ToSqlNumber(UC_PauseStd.Content.children(0).text))
-                    UpdateTable("tblArbeitszeit", "ID", CStr(CLng(UC_ID.Content.children(0).text)), , DicValues, SQLConn)
+                    UpdateTable("tblArbeitszeit", "ID", CStr(CLng(UC_ID.Content.children(0).text)), "", DicValues, SQLConn)
             End Select
         End Using
         ' Rebuild the list, return to the overview and mark a change, so that closing the page

@@ -96,7 +96,7 @@ Public Class SubPage_Personaldaten_EditFehlzeiten
                             Else
                                 Dim lngFarbe As Integer = Nz(SQLRead.Item("Farbe"), Nothing)
                                 If Len(lngFarbe) > 0 Then
-                                    Dim strHEX As String = GetHexFromAccess(lngFarbe)
+                                    Dim strHEX As String = cyneren.base.Colors.GetHexFromAccess(lngFarbe)
 
                                     colFarbe = CType((New BrushConverter().ConvertFromString(strHEX)), SolidColorBrush)
                                 End If

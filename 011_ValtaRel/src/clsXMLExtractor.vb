@@ -16,7 +16,7 @@ Public Class clsXMLExtractor
         Try
             ' Import mode with no password is enough here, because the document is only read and
             ' never saved.
-            Using doc As PdfDocument = PdfReader.Open(pdfPath, PdfDocumentOpenMode.Import, Nothing)
+            Using doc As PdfDocument = PdfReader.Open(pdfPath, PdfDocumentOpenMode.Import)
                 ' Try to get EmbeddedFiles through the catalog
                 Dim catalog As PdfCatalog = doc.Internals.Catalog
 
@@ -180,7 +180,7 @@ Public Class clsXMLExtractor
     Public Function ExtractXmlFromPdf_OLD(pdfPath As String) As String
 
         Try
-            Using doc As PdfDocument = PdfReader.Open(pdfPath, PdfDocumentOpenMode.Import, Nothing)
+            Using doc As PdfDocument = PdfReader.Open(pdfPath, PdfDocumentOpenMode.Import)
 
 
                 ' Debug: Prüfe den Catalog

@@ -375,7 +375,7 @@ Public Class UC_Media
                 End If
                 Dim ctx As String = lst.Item(i)
                 Dim tag As String() = ctx.Split("|")
-                Dim lngPKey As String = tag.Item(2)
+                Dim lngPKey As String = tag(2)
                 ' 0 = Pfad, 1 = Löschbar, 2 = PKey, 3 = Typ, 4 = Endung, 5 = Bild, 6 = No
                 If IsNothing(lstMediaFlexi) = False Then
                     If lstMediaFlexi.Count > 0 Then
@@ -384,10 +384,10 @@ Public Class UC_Media
                         End If
                     End If
                 End If
-                Dim strPfad As String = tag.Item(0)
-                Dim strBeschreibung As String = tag.Item(5)
-                Dim strEndung As String = tag.Item(4)
-                Dim strNO As String = tag.Item(6)
+                Dim strPfad As String = tag(0)
+                Dim strBeschreibung As String = tag(5)
+                Dim strEndung As String = tag(4)
+                Dim strNO As String = tag(6)
 
                 Dim img As New System.Windows.Controls.Image
                 Dim ib As New ImageBrush
@@ -431,7 +431,7 @@ Public Class UC_Media
 
                 ' Index 7 holds the subtitle text for the detail row. The tile view does not read
                 ' it.
-                Dim datum As String = tag.Item(7)
+                Dim datum As String = tag(7)
 
                 ' In Kataster modules, the second-to-last path folder must be a number. It is
                 ' added in brackets, so a file in folder "12" shows "Title [12]". A non-numeric
@@ -530,7 +530,7 @@ Public Class UC_Media
                 ' lngActDBObjectID is 100.
                 If boolShowFavMenu AndAlso lngActDBObjectID <> 100 Then
                     Try
-                        If tag.Item(3) = "Bilder" Then
+                        If tag(3) = "Bilder" Then
                             Dim miFav As New MenuItem
                             miFav.Tag = lst.Item(i)
                             miFav.Header = "Als Favorit markieren"
@@ -582,7 +582,7 @@ Public Class UC_Media
                     DDB.Items.Add(mi)
                 End If
 
-                If tag.Item(3) = "Bilder" And Left(strActModul, 9) <> "Kataster-" Then
+                If tag(3) = "Bilder" And Left(strActModul, 9) <> "Kataster-" Then
                     Dim miReport As New MenuItem
                     miReport.Header = "Auf Bericht anzeigen"
                     miReport.Tag = lst.Item(i)
@@ -592,7 +592,7 @@ Public Class UC_Media
                     miReport.Padding = New Thickness(0, 10, 0, 10)
 
                     Using cnSQL = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, , -1)
-                        Dim lngKey As Long = SQL.GetSingleIntFromSQL("SELECT VisibleReport FROM tblDragAndDrop WHERE PrimaryKey = " & CLng(Val(tag.Item(2))), cnSQL)
+                        Dim lngKey As Long = SQL.GetSingleIntFromSQL("SELECT VisibleReport FROM tblDragAndDrop WHERE PrimaryKey = " & CLng(Val(tag(2))), cnSQL)
                         miReport.IsChecked = lngKey
                     End Using
 
@@ -618,7 +618,7 @@ Public Class UC_Media
                 Dim ctl As New System.Windows.Controls.StackPanel
                 Dim ctx As String = Lst.Item(i)
                 Dim tag As String() = ctx.Split("|")
-                Dim lngPKey As String = tag.Item(2)
+                Dim lngPKey As String = tag(2)
                 ' 0 = Pfad, 1 = Löschbar, 2 = PKey, 3 = Typ, 4 = Endung, 5 = Bild, 6 = No
                 If IsNothing(lstMediaFlexi) = False Then
                     If lstMediaFlexi.Count > 0 Then
@@ -627,10 +627,10 @@ Public Class UC_Media
                         End If
                     End If
                 End If
-                Dim strPfad As String = tag.Item(0)
-                Dim strBeschreibung As String = tag.Item(5)
-                Dim strEndung As String = tag.Item(4)
-                Dim strNO As String = tag.Item(6)
+                Dim strPfad As String = tag(0)
+                Dim strBeschreibung As String = tag(5)
+                Dim strEndung As String = tag(4)
+                Dim strNO As String = tag(6)
 
                 Dim img As New System.Windows.Controls.Image
                 Dim ib As New ImageBrush
@@ -654,7 +654,7 @@ Public Class UC_Media
 
                 ' Index 8 must read "True" or "False"; any other text makes the conversion throw
                 ' and stops the build.
-                Dim boolImageExists As Boolean = CType(tag.Item(8), Boolean)
+                Dim boolImageExists As Boolean = CType(tag(8), Boolean)
 
                 If strEndung = "JPG" OrElse strEndung = "JPEG" OrElse strEndung = "PNG" Then
                     If boolImageExists Then

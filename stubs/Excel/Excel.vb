@@ -23,6 +23,7 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Enum XlLineStyle
         xlContinuous
+        xlLineStyleNone = -4142
     End Enum
 
     Public Enum XlWindowState
@@ -97,7 +98,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Sub
         ' Like Excel, a new sheet goes before the active one and becomes active.
         Public Function Add() As _Worksheet
-            Dim ws As New _Worksheet(_app)
+            Dim ws As New Worksheet(_app)
             ws.Name = "Tabelle" & (List.Count + 1).ToString
             Dim pos = If(_book.ActiveSheet Is Nothing, List.Count, List.IndexOf(_book.ActiveSheet))
             List.Insert(pos, ws)
@@ -119,6 +120,14 @@ Namespace Microsoft.Office.Interop.Excel
         Public Property Color As Object
     End Class
 
+    ' Worksheet is the sheet type 011's ModExcel names; every sheet Sheets.Add makes is one.
+    Public Class Worksheet
+        Inherits _Worksheet
+        Friend Sub New(app As Application)
+            MyBase.New(app)
+        End Sub
+    End Class
+
     Public Class _Worksheet
         Public Property Name As String
         Public ReadOnly Property Application As Application
@@ -136,6 +145,8 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         Public Function Range(Cell1 As Object, Optional Cell2 As Object = Nothing) As Range
+            ' Two cells (Range objects) span the range between them (011 ModExcel).
+            If TypeOf Cell1 Is Range Then Return SpanOf(DirectCast(Cell1, Range), If(TryCast(Cell2, Range), DirectCast(Cell1, Range)))
             Dim a As String = CStr(Cell1)
             If Cell2 Is Nothing AndAlso a.Contains(":") Then
                 Cell2 = a.Split(":"c)(1)
@@ -151,8 +162,10 @@ Namespace Microsoft.Office.Interop.Excel
             Return New Range(Me, Math.Min(r1, r2), Math.Min(c1, c2), Math.Max(r1, r2), Math.Max(c1, c2))
         End Function
 
-        ' "A:C" gives whole columns.
-        Public Function Columns(Index As Object) As Range
+        ' "A:C" gives whole columns; a number one column, none all (011 ModExcel).
+        Public Function Columns(Optional Index As Object = Nothing) As Range
+            If Index Is Nothing Then Return New Range(Me, 1, 1, 1048576, 16384)
+            If IsNumeric(Index) Then Return New Range(Me, 1, CInt(Index), 1048576, CInt(Index))
             Dim parts = CStr(Index).Split(":"c)
             Dim r As Integer, c1 As Integer, c2 As Integer
             ParseAddress(parts(0) & "1", r, c1)
