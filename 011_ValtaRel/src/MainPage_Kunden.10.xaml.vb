@@ -42,7 +42,7 @@ Partial Public Class MainPage_Kunden
         strCheckBeforeSave = CheckBeforeSave(Me, False, True)
 
         'bei Plausibilitätsfehler raus
-        If Len(strCheckBeforeSave) > 0 Then Call Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheckBeforeSave, "Ok", "", "", "", 0) : Exit Function
+        If Len(strCheckBeforeSave) > 0 Then Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheckBeforeSave, "Ok", "", "", "", 0) : Exit Function
 
         'Abweichungen in Rechnungsdaten gefunden => rücksprache
         If UseERechnung AndAlso CheckBTDifferences() Then
@@ -151,7 +151,7 @@ Partial Public Class MainPage_Kunden
     Private Async Sub btnAddAnsprechpartner_Click(sender As Object, e As RoutedEventArgs)
         ' Contact persons need a saved customer to attach to.
         If MainPagePropertys.boolNew Then
-            Call Await ShowMessageBox(CurrentWindow, "Kein selektierter Datensatz", "Diese Funktionalität wird blockiert, da kein Datensatz selektiert wurde", "Ok", "", "", "", 0) : Exit Sub
+            Await ShowMessageBox(CurrentWindow, "Kein selektierter Datensatz", "Diese Funktionalität wird blockiert, da kein Datensatz selektiert wurde", "Ok", "", "", "", 0) : Exit Sub
         End If
 
         SwitchLockScreen(strActModul, "/ValtaRel;component/Module/Stammdaten/Kunden/SubPage_Kunden_Ansprechpartner.xaml", True)

@@ -5,35 +5,17 @@ Imports System.Windows.Threading
 Imports System.Text.RegularExpressions
 Imports MahApps.Metro.Controls
 
-Imports Cyneren = cyneren.base
+
 
 
 Partial Public Class MainPage_Kunden
 	Inherits Page
 
-	Friend WithEvents MTC As MetroAnimatedTabControl
-	Friend WithEvents TeBlo_Anrede As TextBlock
-	Friend WithEvents UC_Vorname As UC_TextboxText
-	Friend WithEvents UC_NachName As UC_TextboxText
-	Friend WithEvents UC_Adresszusatz As UC_TextboxTextAutosize
-	Friend WithEvents UC_Name As UC_TextboxTextAutosize
-	Friend WithEvents UC_Anrede As UC_TextboxText
-	Friend WithEvents UC_BT_Name As UC_TextboxText
-	Friend WithEvents UC_BT_Land As UC_Combobox
-	Friend WithEvents btnNew As Button
-	Friend WithEvents btnAbort As Button
-	Friend WithEvents btnSave As Button
-	Friend WithEvents btnSaveAndNext As Button
-	Friend WithEvents UC_Flexi As UC_Flexi
-	Friend WithEvents TabControl_More As MetroAnimatedTabControl
-	Friend WithEvents UC_Aufträge As UC_Aufträge
-	Friend WithEvents UC_Map As UC_Map
-	Friend WithEvents UC_Media As UC_Media
 
 	Private Sub FillBTsFirstTime()
 		Try
-			Using SQLConn As SqlClient.SqlConnection = Cyneren.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
-				If Cyneren.Functions.GetFieldValue("", "executed", lngActClientID, "", "", "ValtaRel_KundenBTs", "", "", SQLConn).Count = 0 Then
+			Using SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
+				If cyneren.base.Functions.GetFieldValue("", "executed", lngActClientID, "", "", "ValtaRel_KundenBTs", "", "", SQLConn).Count = 0 Then
 
 					Dim gesamt As Integer
 					Dim verarbeitet As Integer
@@ -75,9 +57,9 @@ Partial Public Class MainPage_Kunden
 
 								' This overwrites the page's current ID for each row. After the
 								' loop it holds the last row's customer number.
-								MainPagePropertys.lngActID = Cyneren.Functions.Nz(rdrBT("Kundennummer"), Nothing)
+								MainPagePropertys.lngActID = cyneren.base.Functions.Nz(rdrBT("Kundennummer"), Nothing)
 
-								strValue = Cyneren.Functions.Nz(rdrBT("PLZ und Ort"), Nothing)
+								strValue = cyneren.base.Functions.Nz(rdrBT("PLZ und Ort"), Nothing)
 
 								If Len(strValue) > 0 Then
 									' Normalisieren: Leerzeichen vereinheitlichen
@@ -125,35 +107,35 @@ Partial Public Class MainPage_Kunden
 									End If
 								End If
 
-								strValue = Cyneren.Functions.Nz(rdrBT("Name"), Nothing)
+								strValue = cyneren.base.Functions.Nz(rdrBT("Name"), Nothing)
 
 								BT = "BT-44"
 								If Len(strValue) > 0 Then
 									ValidateCynerenKundeBusinessTermValue(MainPagePropertys.lngActID, BT, strValue, lngActClientID, Now, VTStart, VTEnde, SQLConn)
 								End If
 
-								strValue = Cyneren.Functions.Nz(rdrBT("Telefon"), Nothing)
+								strValue = cyneren.base.Functions.Nz(rdrBT("Telefon"), Nothing)
 
 								BT = "BT-57"
 								If Len(strValue) > 0 Then
 									ValidateCynerenKundeBusinessTermValue(MainPagePropertys.lngActID, BT, strValue, lngActClientID, Now, VTStart, VTEnde, SQLConn)
 								End If
 
-								strValue = Cyneren.Functions.Nz(rdrBT("Mail"), Nothing)
+								strValue = cyneren.base.Functions.Nz(rdrBT("Mail"), Nothing)
 
 								BT = "BT-49"
 								If Len(strValue) > 0 Then
 									ValidateCynerenKundeBusinessTermValue(MainPagePropertys.lngActID, BT, strValue, lngActClientID, Now, VTStart, VTEnde, SQLConn)
 								End If
 
-								strValue = Cyneren.Functions.Nz(rdrBT("LeitwegID"), Nothing)
+								strValue = cyneren.base.Functions.Nz(rdrBT("LeitwegID"), Nothing)
 
 								BT = "BT-10"
 								If Len(strValue) > 0 Then
 									ValidateCynerenKundeBusinessTermValue(MainPagePropertys.lngActID, BT, strValue, lngActClientID, Now, VTStart, VTEnde, SQLConn)
 								End If
 
-								strValue = Cyneren.Functions.Nz(rdrBT("Straße"), Nothing)
+								strValue = cyneren.base.Functions.Nz(rdrBT("Straße"), Nothing)
 
 								BT = "BT-50"
 								If Len(strValue) > 0 Then
@@ -165,7 +147,7 @@ Partial Public Class MainPage_Kunden
 						End Using
 					End Using
 					' This is reached only after the reader is exhausted without an exception.
-					Cyneren.Functions.SetFieldValue(Now, "executed", lngActClientID, "", "", "ValtaRel_KundenBTs", "", "", SQLConn)
+					cyneren.base.Functions.SetFieldValue(Now, "executed", lngActClientID, "", "", "ValtaRel_KundenBTs", "", "", SQLConn)
 
 				End If
 			End Using
@@ -229,7 +211,7 @@ Partial Public Class MainPage_Kunden
 		If Not MainPagePropertys.boolAllowChanges Then
 			Try
 				MainPagePropertys.boolAllowChanges = True
-				Using SQLConn As SqlClient.SqlConnection = Cyneren.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
+				Using SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
 					For Each ctrl As Object In FindLogicalChildren(Of UserControl)(Me)
 						If lstUC.Contains(ctrl.GetType.Name) Then
 							If Not IsNothing(CStr(ctrl.tag)) Then
@@ -303,7 +285,7 @@ Partial Public Class MainPage_Kunden
 	Public Sub GoSetData(sender As Object, e As EventArgs)
 		' Stopping the timer makes this run once per timer start.
 		If TimerSetData.IsEnabled Then TimerSetData.Stop()
-		TeBlo_Anrede.Text = Cyneren.Functions.Nz(UC_Anrede.Content.children(0).text, "Firma / Verein / Sonstiges")
+		TeBlo_Anrede.Text = cyneren.base.Functions.Nz(UC_Anrede.Content.children(0).text, "Firma / Verein / Sonstiges")
 		SetAnredetyp(GetAnrede)
 
 		' These calls are queued and run after this method returns, in this order.
@@ -360,7 +342,7 @@ Partial Public Class MainPage_Kunden
 	Private Sub SaveBTs(lngID As Long)
 		Dim VTStart As Date = CDate("01.01.1900")
 		Dim VTEnde As Date = CDate("31.12.9999")
-		Using SQLConn As SqlClient.SqlConnection = Cyneren.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
+		Using SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
 			For Each ctrl As Object In FindLogicalChildren(Of UserControl)(Me)
 				If lstUC.Contains(ctrl.GetType.Name) Then
 					Dim tagText As String = ctrl.tag

@@ -16,34 +16,6 @@ Partial Public Class MainPage_Kunden
 
     Private TxtSearch_Ansprechpartner As System.Windows.Controls.TextBox
 
-    Friend WithEvents DDB_Anrede As MahApps.Metro.Controls.DropDownButton
-    Friend WithEvents Img_Anrede As System.Windows.Controls.Image
-    Friend WithEvents GrVornameNachname As System.Windows.Controls.Grid
-    Friend WithEvents UCTitle_Vorname As UC_TextblockTitle
-    Friend WithEvents UCTitle_NachName As UC_TextblockTitle
-    Friend WithEvents SP_Adresszusatz As System.Windows.Controls.StackPanel
-    Friend WithEvents SP_Name As System.Windows.Controls.StackPanel
-    Friend WithEvents UCTitle_Name As UC_TextblockTitle
-    Friend WithEvents UC_Straße As UC_TextboxText
-    Friend WithEvents UC_PLZundOrt As UC_TextboxText
-    Friend WithEvents ColorGradientStop As System.Windows.Media.GradientStop
-    Friend WithEvents brdColorVorschau As System.Windows.Controls.Border
-    Friend WithEvents Img_RG As System.Windows.Controls.Image
-    Friend WithEvents SV_Privat As System.Windows.Controls.ScrollViewer
-    Friend WithEvents SV_Organisation As System.Windows.Controls.ScrollViewer
-    Friend WithEvents UC_TeBlo_Mail As UC_TextblockTitle
-    Friend WithEvents UC_BT_Teblo_Name As UC_TextblockTitle
-    Friend WithEvents UC_BT_Postleitzahl As UC_TextboxText
-    Friend WithEvents UC_BT_Stadt As UC_TextboxText
-    Friend WithEvents UC_BT_Ansprechpartner As UC_Combobox
-    Friend WithEvents UC_BT_Teblo_Land As UC_TextblockTitle
-    Friend WithEvents UC_BT_StraßeUndHausnummer As UC_TextboxText
-    Friend WithEvents UC_BT_Telefon As UC_TextboxText
-    Friend WithEvents UC_BT_Mail As UC_TextboxText
-    Friend WithEvents UC_BT_Teblo_LeitwegID As UC_TextblockTitle
-    Friend WithEvents UC_BT_LeitwegID As UC_TextboxNumbers
-    Friend WithEvents UC_BT_Bundesland As UC_TextboxText
-    Friend WithEvents SP_Ansprechpartner As System.Windows.Controls.VirtualizingStackPanel
 
 
     ''' <summary>

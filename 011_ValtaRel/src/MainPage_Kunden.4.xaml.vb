@@ -8,28 +8,6 @@ Imports cyneren.base
 Partial Public Class MainPage_Kunden
     Inherits Page
 
-    Friend WithEvents Grid_Page As Grid
-    Friend WithEvents Row_Title As RowDefinition
-    Friend WithEvents Row_Page As RowDefinition
-    Friend WithEvents Row_Flexi As RowDefinition
-    Friend WithEvents Col_1 As ColumnDefinition
-    Friend WithEvents Col_2 As ColumnDefinition
-    Friend WithEvents brdUeberschrift As Border
-    Friend WithEvents ImgPage As Image
-    Friend WithEvents txtStartmenuUser As TextBlock
-    Friend WithEvents SPPageNotch As StackPanel
-    Friend WithEvents btnFavorite As Button
-    Friend WithEvents DDB_Help As DropDownButton
-    Friend WithEvents MI_Help_Notes As MenuItem
-    Friend WithEvents MI_Helpcenter As MenuItem
-    Friend WithEvents MI_CreateAsStandAlone As MenuItem
-    Friend WithEvents btnPageSettings As Button
-    Friend WithEvents btnRefresh As Button
-    Friend WithEvents btnNotchOut As Button
-    Friend WithEvents btnNotchIn As Button
-    Friend WithEvents btnClosePage As Button
-    Friend WithEvents AdminInfos As Label
-    Friend WithEvents MTI_Basis As MetroTabItem
 
     ''' <summary>
     ''' Syncs one business term with the row valid on ActDate: an empty Value deletes that row, a

@@ -106,15 +106,15 @@ Partial Public Class MainPage_Kunden
             End If
         End If
 
-        AddHandler UC_Straße.Content.children(0).TextChanged, AddressOf BT_TextChanged
-        AddHandler UC_Mail.Content.children(0).TextChanged, AddressOf BT_TextChanged
-        AddHandler UC_Telefon.Content.children(0).TextChanged, AddressOf BT_TextChanged
+        AddHandler CType(UC_Straße.Content.children(0), TextBox).TextChanged, AddressOf BT_TextChanged
+        AddHandler CType(UC_Mail.Content.children(0), TextBox).TextChanged, AddressOf BT_TextChanged
+        AddHandler CType(UC_Telefon.Content.children(0), TextBox).TextChanged, AddressOf BT_TextChanged
 
         ' In admin mode the rights check is skipped. Otherwise missing rights switch e-invoicing
         ' off.
         If boolAdminMode = False Then
             Using _SQLConnection As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
-                If CheckBenutzerberechtigung(lngActUserID, GetDinobObjectID(lngActDBObjectID, _SQLConnection), _SQLConnection) = False Then
+                If CheckBenutzerberechtigung(lngActUserID, GetDinobObjectID(lngActDBObjectID), _SQLConnection) = False Then
                     ' berechtigung fehlt -> eRechnung BT raus nehmen
                     UseERechnung = False
                 End If

@@ -15,7 +15,6 @@ Imports cyneren.base
 Partial Public Class MainPage_Kunden
     Inherits System.Windows.Controls.Page
 
-    Friend WithEvents DDB_Jahre As Global.MahApps.Metro.Controls.DropDownButton
 
     Private Sub DDB_Years_Click(sender As Object, e As RoutedEventArgs)
 
