@@ -42,7 +42,7 @@ Partial Public Class MainPage_Personaldaten
         Using DBConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
             ' Leaving with Exit Sub inside Using still disposes the connection, and the sub-page
             ' opens only after the check passes.
-            If Not CheckBenutzerberechtigung(lngActUserID, GetCynerenObjectID(CynerenObjects.Personal_Modul, DBConnection), DBConnection) Then
+            If Not CheckBenutzerberechtigung(lngActUserID, GetDinobObjectID(MainPagePropertys.lngDBObjectID), DBConnection) Then
                 Await ShowMessageBox(CurrentWindow, "Zugriff nicht möglich", "Dieses Modul ist für Sie entweder nicht freigegeben oder Sie verfügen nicht über ausreichende Benutzerberechtigungen.", "Ok", "", "", "", 0)
                 Exit Sub
             End If
@@ -52,7 +52,7 @@ Partial Public Class MainPage_Personaldaten
 
     Public Async Sub OpenChangePreise()
         Using DBConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
-            If Not CheckBenutzerberechtigung(lngActUserID, GetCynerenObjectID(CynerenObjects.Personal_Modul, DBConnection), DBConnection) Then
+            If Not CheckBenutzerberechtigung(lngActUserID, GetDinobObjectID(MainPagePropertys.lngDBObjectID), DBConnection) Then
                 Await ShowMessageBox(CurrentWindow, "Zugriff nicht möglich", "Dieses Modul ist für Sie entweder nicht freigegeben oder Sie verfügen nicht über ausreichende Benutzerberechtigungen.", "Ok", "", "", "", 0)
                 Exit Sub
             End If
@@ -91,4 +91,11 @@ Partial Public Class MainPage_Personaldaten
 
 #End Region
 
+    ''' <summary>
+    ''' Refills the employee's detail panels (holidays, overtime, absences, travel allowance,
+    ''' working times, specialities, media) as a new selection does.
+    ''' </summary>
+    Private Sub FillPanels()
+        GoSetData(Nothing, EventArgs.Empty)
+    End Sub
 End Class

@@ -94,7 +94,7 @@ Partial Class MainPage_Personaldaten
         AddHandler DirectCast(UC_Transponder.Content.children(0), TextBox).TextChanged, AddressOf Transponder_TextChanged
         AddHandler DirectCast(UC_PZELogik.Content.children(0), ComboBox).SelectionChanged, AddressOf PZE_Logik_SelectionChanged
 
-        Dim strSQL As String = "Select secondFieldValue ,FieldValue
+        Dim strSQLPZE As String = "Select secondFieldValue ,FieldValue
         FROM tblFieldValue
         WHERE tblFieldValue.[Group] = 'Lohnschalter'
         AND ClientID = @ClientID
@@ -103,7 +103,7 @@ Partial Class MainPage_Personaldaten
         Dim _DP4Connection As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
         Using _DP4Connection
 
-            Using cmd As New SqlClient.SqlCommand(strSQL, _DP4Connection)
+            Using cmd As New SqlClient.SqlCommand(strSQLPZE, _DP4Connection)
                 cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 Dim _datareader As SqlDataReader = cmd.ExecuteReader
                 Using _datareader

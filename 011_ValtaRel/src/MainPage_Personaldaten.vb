@@ -163,7 +163,7 @@ Partial Public Class MainPage_Personaldaten
                                             If datDatum.ToShortDateString = Now.ToShortDateString Then tbDatum.FontWeight = FontWeights.Bold
 
                                             Dim brdZeit As New Border With {.CornerRadius = New CornerRadius(2.5), .Padding = New Thickness(1.5), .Width = 85, .Background = brushFarbe, .Margin = New Thickness(0, 1.5, 0, 1.5)}
-                                            Dim tbZeit As New TextBlock With {.Text = datUhrzeitVon.ToShortTimeString & " - " & datUhrzeitBis.ToShortTimeString, .FontSize = 11, .FontWeight = FontWeights.SemiBold, .TextAlignment = TextAlignment.Center, .Foreground = GetReverseColor(brushFarbe, 0.55)}
+                                            Dim tbZeit As New TextBlock With {.Text = datUhrzeitVon.ToShortTimeString & " - " & datUhrzeitBis.ToShortTimeString, .FontSize = 11, .FontWeight = FontWeights.SemiBold, .TextAlignment = TextAlignment.Center, .Foreground = cyneren.base.Colors.GetReverseColor(brushFarbe, 0.55)}
                                             If datDatum.ToShortDateString = Now.ToShortDateString Then tbZeit.FontWeight = FontWeights.Bold
                                             brdZeit.Child = tbZeit
 
