@@ -20,8 +20,6 @@ Partial Public Class MainPage_Kataster
 End Class
 Partial Public Class MainPage_Ressourcenmanager
 End Class
-Partial Public Class UC_Media
-End Class
 Partial Public Class SubPage_Einsatzmanager_Strassenfilter
     Inherits Page
 End Class

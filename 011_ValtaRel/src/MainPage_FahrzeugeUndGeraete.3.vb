@@ -215,4 +215,20 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
 
     End Function
 
+    ''' <summary>
+    ''' After a save: vehicles and devices of the client and year that belong to a device group
+    ''' with a group price take that price, Extern adding their own txtProzente percent (as the
+    ''' group page's recalculation does). Groups without a price leave their members as they are.
+    ''' </summary>
+    Private Sub CheckAndSetGerätegruppe(ClientID As Long, Year As Long, SQLConn As SqlConnection)
+        Using cmd As New SqlCommand("UPDATE tblFahrzeugeundGeräte
+            SET tblFahrzeugeundGeräte.Preis = tblGerätegruppe.GeraeteGruppenEuro, tblFahrzeugeundGeräte.Extern = (tblGerätegruppe.GeraeteGruppenEuro + (tblGerätegruppe.GeraeteGruppenEuro * ISNULL(tblFahrzeugeundGeräte.txtProzente,0)/100))
+            FROM dbo.tblFahrzeugeundGeräte INNER JOIN dbo.tblGerätegruppe ON tblGerätegruppe.ClientID = tblFahrzeugeundGeräte.ClientID AND tblGerätegruppe.GeräteGrID = tblFahrzeugeundGeräte.GeräteGrID
+            WHERE tblFahrzeugeundGeräte.ClientID = @ClientID AND tblFahrzeugeundGeräte.Year = @Year AND tblGerätegruppe.GeraeteGruppenEuro>0", SQLConn)
+            cmd.Parameters.AddWithValue("@ClientID", ClientID)
+            cmd.Parameters.AddWithValue("@Year", Year)
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
 End Class

@@ -28,7 +28,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
             End Using
 
             ' The refresh is queued and not awaited. It runs even when no row was deleted.
-            Dispatcher.InvokeAsync(AddressOf Me.GetAnbaugeräte)
+            Dispatcher.InvokeAsync(AddressOf Me.SetAnbaugeraete)
         End If
     End Sub
 #End Region

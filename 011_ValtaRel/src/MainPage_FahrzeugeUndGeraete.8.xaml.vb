@@ -1,7 +1,7 @@
 Option Explicit On
 Option Infer Off
 
-Imports StringExtensions
+
 Imports cyneren.base
 Imports MahApps.Metro.Controls
 Imports MahApps.Metro.Controls.Dialogs

@@ -158,7 +158,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
 
         LoadInputWindow(New SubPage_FahrzeugeUndGeraete_Anbau)
 
-        Me.Dispatcher.InvokeAsync(AddressOf LoadAnbaugeräteViewGrid)
+        Me.Dispatcher.InvokeAsync(AddressOf SetAnbaugeraete)
 
     End Sub
 #End Region

@@ -359,12 +359,4 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
         MakeFunction(137, "")
     End Sub
 
-    Friend WithEvents Grid_Page As System.Windows.Controls.Grid
-    Friend WithEvents Row_Title As System.Windows.Controls.RowDefinition
-    Friend WithEvents Row_Page As System.Windows.Controls.RowDefinition
-    Friend WithEvents Row_Flexi As System.Windows.Controls.RowDefinition
-    Friend WithEvents Col_1 As System.Windows.Controls.ColumnDefinition
-    Friend WithEvents Col_2 As System.Windows.Controls.ColumnDefinition
-    Friend WithEvents brdUeberschrift As System.Windows.Controls.Border
-    Friend WithEvents ImgPage As System.Windows.Controls.Image
 End Class
