@@ -111,6 +111,47 @@ INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMe
 VALUES (83, 'Modul', 'OpenPage(Startmenü, /ValtaRel;component/Module/Portal/Page_Portal.xaml)', 'Startmenü', 'Startmenü', 'Startmenü Portal Start', 0, 0, 83);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode)
 VALUES (1, 0, 83, 'Startmenü', 1, 0);
+-- Master data (issue 14): the Stammdaten folder and its pages; OpenPage(<name>, <pack path>|<DBObjectID>).
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (9, 'Modul', 'OpenPage(Personaldaten, /ValtaRel;component/Module/Stammdaten/Personaldaten/MainPage_Personaldaten.xaml|9)', 'Personaldaten', 'Personaldaten', 'Stammdaten Personaldaten', 0, 0, 9);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (18, 'Modul', 'OpenPage(Fahrzeuge und Geräte, /ValtaRel;component/Module/Stammdaten/FahrzeugeUndGeraete/MainPage_FahrzeugeUndGeraete.xaml|18)', 'Fahrzeuge und Geräte', 'Fahrzeuge und Geräte', 'Stammdaten Fahrzeuge und Geräte', 0, 0, 18);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (20, 'Modul', 'OpenPage(Leistungsbereiche, /ValtaRel;component/Module/Stammdaten/Leistungsbereiche/MainPage_Leistungsbereiche.xaml|20)', 'Leistungsbereiche', 'Leistungsbereiche', 'Stammdaten Leistungsbereiche', 0, 0, 20);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (21, 'Modul', 'OpenPage(Material, /ValtaRel;component/Module/Stammdaten/Material/MainPage_Material.xaml|21)', 'Material', 'Material', 'Stammdaten Material', 0, 0, 21);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (22, 'Modul', 'OpenPage(Orte, /ValtaRel;component/Module/Stammdaten/Orte/MainPage_Orte.xaml|22)', 'Orte', 'Orte', 'Stammdaten Orte', 0, 0, 22);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (23, 'Modul', 'OpenPage(Lohnzuschläge, /ValtaRel;component/Module/Stammdaten/Lohnzuschläge/MainPage_Lohnzuschläge.xaml|23)', 'Lohnzuschläge', 'Lohnzuschläge', 'Stammdaten Lohnzuschläge', 0, 0, 23);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (69, 'Modul', 'OpenPage(Lieferanten, /ValtaRel;component/Module/Stammdaten/Lieferanten/MainPage_Lieferanten.xaml|69)', 'Lieferanten', 'Lieferanten', 'Stammdaten Lieferanten', 0, 0, 69);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (70, 'Modul', 'OpenPage(Kunden, /ValtaRel;component/Module/Stammdaten/Kunden/MainPage_Kunden.xaml|70)', 'Kunden', 'Kunden', 'Stammdaten Kunden', 0, 0, 70);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (71, 'Modul', 'OpenPage(Fremdgeräte, /ValtaRel;component/Module/Stammdaten/Fremdgeraete/MainPage_Fremdgeraete.xaml|71)', 'Fremdgeräte', 'Fremdgeräte', 'Stammdaten Fremdgeräte', 0, 0, 71);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (72, 'Modul', 'OpenPage(Sachbearbeiter, /ValtaRel;component/Module/Stammdaten/Sachbearbeiter/MainPage_Sachbearbeiter.xaml|72)', 'Sachbearbeiter', 'Sachbearbeiter', 'Stammdaten Sachbearbeiter', 0, 0, 72);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (102, 'Modul', 'OpenPage(Spezialitäten, /ValtaRel;component/Module/Stammdaten/Spezialitäten/MainPage_Spezialitäten.xaml|102)', 'Spezialitäten', 'Spezialitäten', 'Stammdaten Spezialitäten', 0, 0, 102);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (104, 'Modul', 'OpenPage(Kreditorenrechnungen, /ValtaRel;component/Module/Stammdaten/Kreditorenrechnungen/MainPage_Kreditorenrechnungen.xaml|104)', 'Kreditorenrechnungen', 'Kreditorenrechnungen', 'Stammdaten Kreditorenrechnungen', 0, 0, 104);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (131, 'Modul', 'OpenPage(Kostenarten, /ValtaRel;component/Module/Stammdaten/Kostenarten/MainPage_Kostenarten.xaml|131)', 'Kostenarten', 'Kostenarten', 'Stammdaten Kostenarten', 0, 0, 131);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (100, 0, NULL, 'Stammdaten', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (101, 100, 9, 'Personaldaten', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (102, 100, 18, 'Fahrzeuge und Geräte', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (103, 100, 20, 'Leistungsbereiche', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (104, 100, 21, 'Material', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (105, 100, 22, 'Orte', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (106, 100, 23, 'Lohnzuschläge', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (107, 100, 69, 'Lieferanten', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (108, 100, 70, 'Kunden', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (109, 100, 71, 'Fremdgeräte', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (110, 100, 72, 'Sachbearbeiter', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (111, 100, 102, 'Spezialitäten', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (112, 100, 104, 'Kreditorenrechnungen', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (113, 100, 131, 'Kostenarten', 1, 0);
 -- The widgets of the portal: PageName is the page below /ValtaRel;component/Widgets/.
 INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Visible, OnlyAdminMode, DefaultShowFirstTime) VALUES (1, 'Angemeldete Benutzer', 'Widget_AngemeldeteBenutzer.xaml', 1, 1, 0, 1);
 INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Visible, OnlyAdminMode, DefaultShowFirstTime) VALUES (2, 'Anzahl angemeldeter Benutzer', 'Widget_AngemeldeteBenutzerAnzahl.xaml', 2, 1, 0, 0);

@@ -81,14 +81,15 @@ Partial Module Mod_Funktionen
 
                         ' Strips every "(" prefix and every ")" and splits on commas, so
                         ' "OpenPage(12, /ValtaRel;component/X.xaml)" yields the trimmed path
-                        ' "/ValtaRel;component/X.xaml". Any other part count stores an empty path
+                        ' "/ValtaRel;component/X.xaml" (a "|<DBObjectID>" after the path, which
+                        ' ClsDynamicFunctions.OpenPage reads, is cut off). Any other part count stores an empty path
                         ' for that ID.
                         Dim parts() As String = objectCodeDescription.Replace("OpenPage(", "").Replace(")", "").Split(",")
                         Dim str_Page As String = ""
 
                         If parts.Length = 2 Then
                             'Neue Page
-                            str_Page = parts(1).Trim
+                            str_Page = Split(parts(1).Trim, "|")(0)
                         Else
                             'Alte Page
                         End If

@@ -345,7 +345,7 @@ Public Class UC_TextboxText
             ' The sender is stored before the memo page opens, so that page can reach this
             ' TextBox.
             objMemo = sender
-            SwitchLockScreen(strActModul, "/ValtaRel;component/Pages/Main/Page_Memo.xaml", True)
+            SwitchLockScreen(strActModul, "/ValtaRel;component/Main/Pages/Page_Memo.xaml", True)
         End If
     End Sub
 
