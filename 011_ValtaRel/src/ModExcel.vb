@@ -334,9 +334,9 @@ Module ModExcel
             For i As Integer = 0 To lstClsCurrentColumnSettings.Count - 1
                 Dim colName As String = Replace(Replace(lstClsCurrentColumnSettings(i).ColumnName, "[", ""), "]", "")
 
-                ' A column missing from the table gets no cell and does not advance c. Later
-                ' values therefore sit one column left of their header, because
-                ' ExportFlexiToExcel_ClosedXml writes a header for every passed setting.
+                ' A column missing from the table gets no cell but still takes its column, so
+                ' later values stay under the header ExportFlexiToExcel_ClosedXml writes for every
+                ' passed setting.
                 If dt.Columns.Contains(colName) Then
                     Try
                         Dim rawValue As Object = Nz(dt.Rows(rowIndex)(colName), "")
@@ -390,9 +390,9 @@ Module ModExcel
                         End If
                     Catch ex As Exception
                     End Try
-                    ' This is outside the Try, so a failed cell still advances the column.
-                    c += 1
                 End If
+                ' This is outside the Try, so a failed cell still advances the column.
+                c += 1
             Next
 
             r += 1
