@@ -213,7 +213,7 @@ Module Mod_Save
                         If AreaID > 0 Then
                             ' Media are copied from the record currently open on the page to the
                             ' new record, and only when AreaID is above 0.
-                            CopyMedia(AreaID, DicMainPages(lngDBObjectID).lngactid, lngNewID, Conn_SQL)
+                            CopyMedia(AreaID, DicMainPages(lngDBObjectID).MainPagePropertys.lngactid, lngNewID, Conn_SQL)
                         End If
                     End If
                 End If
@@ -273,7 +273,7 @@ Module Mod_Save
             UC_Flexi.ResizeDatagridColumns()
             ' Selecting the last item assumes the new record is appended at the end of the grid.
             DG.SelectedIndex = DG.Items.Count - 1
-            DicMainPages(lngDBObjectID).lngactid = lngNewID
+            DicMainPages(lngDBObjectID).MainPagePropertys.lngactid = lngNewID
         Else
             UC_Flexi.RefreshDataTable(strTableIDField, lngActID, strSourceSQL, dtFlexiGrid, DicMainPages(lngDBObjectID).MainPagePropertys.boolNew, Conn_SQL, Nothing)
             DG.SelectedIndex = -1
