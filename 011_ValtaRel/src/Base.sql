@@ -111,7 +111,8 @@ INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMe
 VALUES (83, 'Modul', 'OpenPage(Startmenü, /ValtaRel;component/Module/Portal/Page_Portal.xaml)', 'Startmenü', 'Startmenü', 'Startmenü Portal Start', 0, 0, 83);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode)
 VALUES (1, 0, 83, 'Startmenü', 1, 0);
--- Master data (issue 14): the Stammdaten folder and its pages; OpenPage(<name>, <pack path>|<DBObjectID>).
+-- Master data (issue 14; menu IDs 14xx): the Stammdaten folder, its pages (OpenPage(<name>, <pack path>|<DBObjectID>))
+-- and the e-invoice import/export subpages (OpenChildPage(<module>, <pack path>)).
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
 VALUES (9, 'Modul', 'OpenPage(Personaldaten, /ValtaRel;component/Module/Stammdaten/Personaldaten/MainPage_Personaldaten.xaml|9)', 'Personaldaten', 'Personaldaten', 'Stammdaten Personaldaten', 0, 0, 9);
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
@@ -138,20 +139,26 @@ INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMe
 VALUES (104, 'Modul', 'OpenPage(Kreditorenrechnungen, /ValtaRel;component/Module/Stammdaten/Kreditorenrechnungen/MainPage_Kreditorenrechnungen.xaml|104)', 'Kreditorenrechnungen', 'Kreditorenrechnungen', 'Stammdaten Kreditorenrechnungen', 0, 0, 104);
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
 VALUES (131, 'Modul', 'OpenPage(Kostenarten, /ValtaRel;component/Module/Stammdaten/Kostenarten/MainPage_Kostenarten.xaml|131)', 'Kostenarten', 'Kostenarten', 'Stammdaten Kostenarten', 0, 0, 131);
-INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (100, 0, NULL, 'Stammdaten', 1, 0);
-INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (101, 100, 9, 'Personaldaten', 1, 0);
-INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (102, 100, 18, 'Fahrzeuge und Geräte', 1, 0);
-INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (103, 100, 20, 'Leistungsbereiche', 1, 0);
-INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (104, 100, 21, 'Material', 1, 0);
-INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (105, 100, 22, 'Orte', 1, 0);
-INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (106, 100, 23, 'Lohnzuschläge', 1, 0);
-INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (107, 100, 69, 'Lieferanten', 1, 0);
-INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (108, 100, 70, 'Kunden', 1, 0);
-INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (109, 100, 71, 'Fremdgeräte', 1, 0);
-INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (110, 100, 72, 'Sachbearbeiter', 1, 0);
-INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (111, 100, 102, 'Spezialitäten', 1, 0);
-INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (112, 100, 104, 'Kreditorenrechnungen', 1, 0);
-INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (113, 100, 131, 'Kostenarten', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1400, 0, NULL, 'Stammdaten', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1401, 1400, 9, 'Personaldaten', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1402, 1400, 18, 'Fahrzeuge und Geräte', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1403, 1400, 20, 'Leistungsbereiche', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1404, 1400, 21, 'Material', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1405, 1400, 22, 'Orte', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1406, 1400, 23, 'Lohnzuschläge', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1407, 1400, 69, 'Lieferanten', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1408, 1400, 70, 'Kunden', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1409, 1400, 71, 'Fremdgeräte', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1410, 1400, 72, 'Sachbearbeiter', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1411, 1400, 102, 'Spezialitäten', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1412, 1400, 104, 'Kreditorenrechnungen', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1413, 1400, 131, 'Kostenarten', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (501, 'Funktion', 'OpenChildPage(Kreditorenrechnungen, /ValtaRel;component/Module/Stammdaten/Kreditorenrechnungen/SubPage_ImportERechnung.xaml)', 'E-Rechnung importieren', 'E-Rechnung importieren', 'Stammdaten E-Rechnung XRechnung ZUGFeRD Import', 0, 0, 501);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (502, 'Funktion', 'OpenChildPage(Kunden, /ValtaRel;component/Module/Stammdaten/Kunden/SubPage_ExportERechnung.xaml)', 'E-Rechnung exportieren', 'E-Rechnung exportieren', 'Stammdaten E-Rechnung XRechnung Export', 0, 0, 502);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1414, 1400, 501, 'E-Rechnung importieren', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1415, 1400, 502, 'E-Rechnung exportieren', 1, 0);
 -- The widgets of the portal: PageName is the page below /ValtaRel;component/Widgets/.
 INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Visible, OnlyAdminMode, DefaultShowFirstTime) VALUES (1, 'Angemeldete Benutzer', 'Widget_AngemeldeteBenutzer.xaml', 1, 1, 0, 1);
 INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Visible, OnlyAdminMode, DefaultShowFirstTime) VALUES (2, 'Anzahl angemeldeter Benutzer', 'Widget_AngemeldeteBenutzerAnzahl.xaml', 2, 1, 0, 0);
