@@ -159,6 +159,69 @@ INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMe
 VALUES (502, 'Funktion', 'OpenChildPage(Kunden, /ValtaRel;component/Module/Stammdaten/Kunden/SubPage_ExportERechnung.xaml)', 'E-Rechnung exportieren', 'E-Rechnung exportieren', 'Stammdaten E-Rechnung XRechnung Export', 0, 0, 502);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1414, 1400, 501, 'E-Rechnung importieren', 1, 0);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1415, 1400, 502, 'E-Rechnung exportieren', 1, 0);
+-- Lookup tables of the master data (issue 14): OpenChildPage functions under Stammdaten > Tabellen; 137 is also the
+-- spare-parts management that MainPage_FahrzeugeUndGeraete's btnVerwErsatzteile opens.
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1420, 1400, NULL, 'Tabellen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (503, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Main/Pages/Page_EditBetriebszweige.xaml)', 'Betriebszweige', 'Betriebszweige', 'Stammdaten Tabellen Betriebszweige', 0, 0, 503);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1421, 1420, 503, 'Betriebszweige', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (504, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Main/Pages/Page_EditEinheiten.xaml)', 'Einheiten', 'Einheiten', 'Stammdaten Tabellen Einheiten', 0, 0, 504);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1422, 1420, 504, 'Einheiten', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (505, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Main/Pages/Page_EditKolonne.xaml)', 'Kolonnen', 'Kolonnen', 'Stammdaten Tabellen Kolonnen', 0, 0, 505);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1423, 1420, 505, 'Kolonnen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (506, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Main/Pages/Page_EditKostenstellen.xaml)', 'Kostenstellen', 'Kostenstellen', 'Stammdaten Tabellen Kostenstellen', 0, 0, 506);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1424, 1420, 506, 'Kostenstellen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (507, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Main/Pages/Page_EditNTUser.xaml)', 'Windows-Benutzer', 'Windows-Benutzer', 'Stammdaten Tabellen Windows-Benutzer', 0, 0, 507);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1425, 1420, 507, 'Windows-Benutzer', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (508, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Main/Pages/Page_EditWDGebiet.xaml)', 'Gebiete', 'Gebiete', 'Stammdaten Tabellen Gebiete', 0, 0, 508);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1426, 1420, 508, 'Gebiete', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (509, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Orte/SubPage_EditKlasse.xaml)', 'Klassen', 'Klassen', 'Stammdaten Tabellen Klassen', 0, 0, 509);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1427, 1420, 509, 'Klassen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (510, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/FahrzeugeUndGeraete/SubPage_EditKraftstoffe.xaml)', 'Kraftstoffe', 'Kraftstoffe', 'Stammdaten Tabellen Kraftstoffe', 0, 0, 510);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1428, 1420, 510, 'Kraftstoffe', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (137, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/FahrzeugeUndGeraete/SubPage_Ersatzteile.xaml)', 'Ersatzteile', 'Ersatzteile', 'Stammdaten Tabellen Ersatzteile', 0, 0, 137);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1429, 1420, 137, 'Ersatzteile', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (511, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/FahrzeugeUndGeraete/SubPage_FahrzeugeUndGeraete_Geraetegruppe.xaml)', 'Gerätegruppen', 'Gerätegruppen', 'Stammdaten Tabellen Gerätegruppen', 0, 0, 511);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1430, 1420, 511, 'Gerätegruppen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (512, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Kostenarten/SubPage_Kostenarten_Kostenstellen.xaml)', 'Kostenstellen (Kostenarten)', 'Kostenstellen (Kostenarten)', 'Stammdaten Tabellen Kostenstellen (Kostenarten)', 0, 0, 512);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1431, 1420, 512, 'Kostenstellen (Kostenarten)', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (513, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Kostenarten/SubPage_Kostenarten_Kostenträger.xaml)', 'Kostenträger', 'Kostenträger', 'Stammdaten Tabellen Kostenträger', 0, 0, 513);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1432, 1420, 513, 'Kostenträger', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (514, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Kostenarten/SubPage_Kostenarten_Sachkonten.xaml)', 'Sachkonten', 'Sachkonten', 'Stammdaten Tabellen Sachkonten', 0, 0, 514);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1433, 1420, 514, 'Sachkonten', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (515, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Kunden/SubPage_Kunden_Anredetyp.xaml)', 'Anredetypen', 'Anredetypen', 'Stammdaten Tabellen Anredetypen', 0, 0, 515);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1434, 1420, 515, 'Anredetypen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (516, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Leistungsbereiche/SubPage_Leistungsbereiche_Besonderheiten.xaml)', 'Besonderheiten', 'Besonderheiten', 'Stammdaten Tabellen Besonderheiten', 0, 0, 516);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1435, 1420, 516, 'Besonderheiten', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (517, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Leistungsbereiche/SubPage_Leistungsbereiche_Leistungsgruppen.xaml)', 'Leistungsgruppen', 'Leistungsgruppen', 'Stammdaten Tabellen Leistungsgruppen', 0, 0, 517);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1436, 1420, 517, 'Leistungsgruppen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (518, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Leistungsbereiche/SubPage_Leistungsbereiche_Produkte.xaml)', 'Produkte', 'Produkte', 'Stammdaten Tabellen Produkte', 0, 0, 518);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1437, 1420, 518, 'Produkte', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (519, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Personaldaten/SubPage_Notizen_Kategorie.xaml)', 'Notizkategorien', 'Notizkategorien', 'Stammdaten Tabellen Notizkategorien', 0, 0, 519);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1438, 1420, 519, 'Notizkategorien', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (520, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Personaldaten/SubPage_Personaldaten_Settings.xaml)', 'Personal-Einstellungen', 'Personal-Einstellungen', 'Stammdaten Tabellen Personal-Einstellungen', 0, 0, 520);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1439, 1420, 520, 'Personal-Einstellungen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (521, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Spezialitäten/SubPage_Spezialitäten.xaml)', 'Spezialitäten (Gruppen)', 'Spezialitäten (Gruppen)', 'Stammdaten Tabellen Spezialitäten (Gruppen)', 0, 0, 521);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1440, 1420, 521, 'Spezialitäten (Gruppen)', 1, 0);
 -- The widgets of the portal: PageName is the page below /ValtaRel;component/Widgets/.
 INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Visible, OnlyAdminMode, DefaultShowFirstTime) VALUES (1, 'Angemeldete Benutzer', 'Widget_AngemeldeteBenutzer.xaml', 1, 1, 0, 1);
 INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Visible, OnlyAdminMode, DefaultShowFirstTime) VALUES (2, 'Anzahl angemeldeter Benutzer', 'Widget_AngemeldeteBenutzerAnzahl.xaml', 2, 1, 0, 0);
