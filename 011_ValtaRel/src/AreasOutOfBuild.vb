@@ -2,12 +2,23 @@
 ' whose files are still out of the build (ValtaRel.vbproj, OutArea14/15/16). Each placeholder leaves this
 ' file when its real file comes in (issues 14-16); the file goes when it is empty.
 Partial Public Class UC_Map
+    ' Named by the master-data pages (issue 14: Lieferanten, Orte, Page_EditFieldValues); the real
+    ' members are in UC_Map.xaml.vb, UC_Map.4/.10/.12.xaml.vb (issue 15).
+    Public DicKatasterObjektArten As New Dictionary(Of Long, String)
+    Public boolDontMakeView As Boolean
+    Public Sub ShowGeodatenWithFlexi(FlexiColumn_ID As String, DG As DataGrid, Optional OverlayID As String = "Karteninfo_")
+        Throw New NotSupportedException("UC_Map.12.xaml.vb is not yet in the build (issue 15).")
+    End Sub
+    Public Function GeocodeAddressAsync(address As String) As Task(Of Esri.ArcGISRuntime.Geometry.MapPoint)
+        Throw New NotSupportedException("UC_Map.10.xaml.vb is not yet in the build (issue 15).")
+    End Function
+    Public Function CreateGeoType(Geo As Esri.ArcGISRuntime.Geometry.Geometry) As String
+        Throw New NotSupportedException("UC_Map.4.xaml.vb is not yet in the build (issue 15).")
+    End Function
 End Class
 Partial Public Class MainPage_Kataster
 End Class
 Partial Public Class MainPage_Ressourcenmanager
-End Class
-Partial Public Class UC_Media
 End Class
 Partial Public Class SubPage_Einsatzmanager_Strassenfilter
     Inherits Page
@@ -27,10 +38,6 @@ Module AreasOutOfBuild_Functions
     Public Sub CheckBackupRestore(strServer As String, strDatabase As String, strUser As String, strPassword As String, SQLConn As SqlClient.SqlConnection)
         Throw New NotSupportedException("CheckBackupRestore: issue 16")
     End Sub
-    ' ClsDynamicFunctions.GetExcelReport: the real one is in ModExcel.vb (issue 14, with the Excel stand-in).
-    Public Sub ExportToExcelHelper(DBObjectID As Long)
-        Throw New NotSupportedException("ModExcel.vb is not yet in the build (issue 14).")
-    End Sub
 End Module
 Module Mod_GIS
     ' ClsDynamicFunctions (own POIs): the real module is Mod_GIS.vb (issue 15).
@@ -43,11 +50,6 @@ Partial Public Class Page_MonthCalendar
     Inherits Page
 End Class
 Partial Public Class UC_Map
-    ' MainPage_Admin_POI: the real members are in UC_Map.xaml.vb / UC_Map.12.xaml.vb (issue 15).
-    Public boolDontMakeView As Boolean
-    Public Sub ShowGeodatenWithFlexi(FlexiColumn_ID As String, DG As DataGrid, Optional OverlayID As String = "Karteninfo_")
-        Throw New NotSupportedException("UC_Map is not yet in the build (issue 15).")
-    End Sub
     ' ClsDynamicContextMenu.GetTelePOIStrassen: the real members are in UC_Map.xaml / UC_Map.*.xaml.vb (issue 15).
     Friend myMapView As Esri.ArcGISRuntime.UI.Controls.MapView
     Friend brdMapSettings, brdMap, brd_SketchSave As Border
@@ -75,19 +77,7 @@ Partial Public Class UC_Map
     End Sub
 End Class
 Module AreasOutOfBuild_Functions16
-    ' ClsDynamicContextMenu: the real ones are in ModExcel.vb (issue 14) and Mod_Funktionen.10.vb (issue 15).
-    Public Sub ExportFlexiToExcelHelper(exportFlexi As UC_Flexi)
-        Throw New NotSupportedException("ModExcel.vb is not yet in the build (issue 14).")
-    End Sub
-    Public Sub CreateKatasterExcelvorlage()
-        Throw New NotSupportedException("ModExcel.vb is not yet in the build (issue 14).")
-    End Sub
-    Public Sub ReadKatasterExcelvorlage()
-        Throw New NotSupportedException("ModExcel.vb is not yet in the build (issue 14).")
-    End Sub
-    Public Sub ExportToExcel(ByVal DBObjectID As Long)
-        Throw New NotSupportedException("ModExcel.vb is not yet in the build (issue 14).")
-    End Sub
+    ' ClsDynamicContextMenu: the real one is in Mod_Funktionen.10.vb (issue 15).
     Public Sub ExportShape(ByVal DG As DataGrid, Optional ByVal strExportModul As String = "")
         Throw New NotSupportedException("Mod_Funktionen.10.vb is not yet in the build (issue 15).")
     End Sub
