@@ -111,6 +111,117 @@ INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMe
 VALUES (83, 'Modul', 'OpenPage(Startmenü, /ValtaRel;component/Module/Portal/Page_Portal.xaml)', 'Startmenü', 'Startmenü', 'Startmenü Portal Start', 0, 0, 83);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode)
 VALUES (1, 0, 83, 'Startmenü', 1, 0);
+-- Master data (issue 14; menu IDs 14xx): the Stammdaten folder, its pages (OpenPage(<name>, <pack path>|<DBObjectID>))
+-- and the e-invoice import/export subpages (OpenChildPage(<module>, <pack path>)).
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (9, 'Modul', 'OpenPage(Personaldaten, /ValtaRel;component/Module/Stammdaten/Personaldaten/MainPage_Personaldaten.xaml|9)', 'Personaldaten', 'Personaldaten', 'Stammdaten Personaldaten', 0, 0, 9);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (18, 'Modul', 'OpenPage(Fahrzeuge und Geräte, /ValtaRel;component/Module/Stammdaten/FahrzeugeUndGeraete/MainPage_FahrzeugeUndGeraete.xaml|18)', 'Fahrzeuge und Geräte', 'Fahrzeuge und Geräte', 'Stammdaten Fahrzeuge und Geräte', 0, 0, 18);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (20, 'Modul', 'OpenPage(Leistungsbereiche, /ValtaRel;component/Module/Stammdaten/Leistungsbereiche/MainPage_Leistungsbereiche.xaml|20)', 'Leistungsbereiche', 'Leistungsbereiche', 'Stammdaten Leistungsbereiche', 0, 0, 20);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (21, 'Modul', 'OpenPage(Material, /ValtaRel;component/Module/Stammdaten/Material/MainPage_Material.xaml|21)', 'Material', 'Material', 'Stammdaten Material', 0, 0, 21);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (22, 'Modul', 'OpenPage(Orte, /ValtaRel;component/Module/Stammdaten/Orte/MainPage_Orte.xaml|22)', 'Orte', 'Orte', 'Stammdaten Orte', 0, 0, 22);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (23, 'Modul', 'OpenPage(Lohnzuschläge, /ValtaRel;component/Module/Stammdaten/Lohnzuschläge/MainPage_Lohnzuschläge.xaml|23)', 'Lohnzuschläge', 'Lohnzuschläge', 'Stammdaten Lohnzuschläge', 0, 0, 23);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (69, 'Modul', 'OpenPage(Lieferanten, /ValtaRel;component/Module/Stammdaten/Lieferanten/MainPage_Lieferanten.xaml|69)', 'Lieferanten', 'Lieferanten', 'Stammdaten Lieferanten', 0, 0, 69);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (70, 'Modul', 'OpenPage(Kunden, /ValtaRel;component/Module/Stammdaten/Kunden/MainPage_Kunden.xaml|70)', 'Kunden', 'Kunden', 'Stammdaten Kunden', 0, 0, 70);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (71, 'Modul', 'OpenPage(Fremdgeräte, /ValtaRel;component/Module/Stammdaten/Fremdgeraete/MainPage_Fremdgeraete.xaml|71)', 'Fremdgeräte', 'Fremdgeräte', 'Stammdaten Fremdgeräte', 0, 0, 71);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (72, 'Modul', 'OpenPage(Sachbearbeiter, /ValtaRel;component/Module/Stammdaten/Sachbearbeiter/MainPage_Sachbearbeiter.xaml|72)', 'Sachbearbeiter', 'Sachbearbeiter', 'Stammdaten Sachbearbeiter', 0, 0, 72);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (102, 'Modul', 'OpenPage(Spezialitäten, /ValtaRel;component/Module/Stammdaten/Spezialitäten/MainPage_Spezialitäten.xaml|102)', 'Spezialitäten', 'Spezialitäten', 'Stammdaten Spezialitäten', 0, 0, 102);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (104, 'Modul', 'OpenPage(Kreditorenrechnungen, /ValtaRel;component/Module/Stammdaten/Kreditorenrechnungen/MainPage_Kreditorenrechnungen.xaml|104)', 'Kreditorenrechnungen', 'Kreditorenrechnungen', 'Stammdaten Kreditorenrechnungen', 0, 0, 104);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (131, 'Modul', 'OpenPage(Kostenarten, /ValtaRel;component/Module/Stammdaten/Kostenarten/MainPage_Kostenarten.xaml|131)', 'Kostenarten', 'Kostenarten', 'Stammdaten Kostenarten', 0, 0, 131);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1400, 0, NULL, 'Stammdaten', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1401, 1400, 9, 'Personaldaten', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1402, 1400, 18, 'Fahrzeuge und Geräte', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1403, 1400, 20, 'Leistungsbereiche', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1404, 1400, 21, 'Material', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1405, 1400, 22, 'Orte', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1406, 1400, 23, 'Lohnzuschläge', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1407, 1400, 69, 'Lieferanten', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1408, 1400, 70, 'Kunden', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1409, 1400, 71, 'Fremdgeräte', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1410, 1400, 72, 'Sachbearbeiter', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1411, 1400, 102, 'Spezialitäten', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1412, 1400, 104, 'Kreditorenrechnungen', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1413, 1400, 131, 'Kostenarten', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (501, 'Funktion', 'OpenChildPage(Kreditorenrechnungen, /ValtaRel;component/Module/Stammdaten/Kreditorenrechnungen/SubPage_ImportERechnung.xaml)', 'E-Rechnung importieren', 'E-Rechnung importieren', 'Stammdaten E-Rechnung XRechnung ZUGFeRD Import', 0, 0, 501);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (502, 'Funktion', 'OpenChildPage(Kunden, /ValtaRel;component/Module/Stammdaten/Kunden/SubPage_ExportERechnung.xaml)', 'E-Rechnung exportieren', 'E-Rechnung exportieren', 'Stammdaten E-Rechnung XRechnung Export', 0, 0, 502);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1414, 1400, 501, 'E-Rechnung importieren', 1, 0);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1415, 1400, 502, 'E-Rechnung exportieren', 1, 0);
+-- Lookup tables of the master data (issue 14): OpenChildPage functions under Stammdaten > Tabellen; 137 is also the
+-- spare-parts management that MainPage_FahrzeugeUndGeraete's btnVerwErsatzteile opens.
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1420, 1400, NULL, 'Tabellen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (503, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Main/Pages/Page_EditBetriebszweige.xaml)', 'Betriebszweige', 'Betriebszweige', 'Stammdaten Tabellen Betriebszweige', 0, 0, 503);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1421, 1420, 503, 'Betriebszweige', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (504, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Main/Pages/Page_EditEinheiten.xaml)', 'Einheiten', 'Einheiten', 'Stammdaten Tabellen Einheiten', 0, 0, 504);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1422, 1420, 504, 'Einheiten', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (505, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Main/Pages/Page_EditKolonne.xaml)', 'Kolonnen', 'Kolonnen', 'Stammdaten Tabellen Kolonnen', 0, 0, 505);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1423, 1420, 505, 'Kolonnen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (506, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Main/Pages/Page_EditKostenstellen.xaml)', 'Kostenstellen', 'Kostenstellen', 'Stammdaten Tabellen Kostenstellen', 0, 0, 506);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1424, 1420, 506, 'Kostenstellen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (507, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Main/Pages/Page_EditNTUser.xaml)', 'Windows-Benutzer', 'Windows-Benutzer', 'Stammdaten Tabellen Windows-Benutzer', 0, 0, 507);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1425, 1420, 507, 'Windows-Benutzer', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (508, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Main/Pages/Page_EditWDGebiet.xaml)', 'Gebiete', 'Gebiete', 'Stammdaten Tabellen Gebiete', 0, 0, 508);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1426, 1420, 508, 'Gebiete', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (509, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Orte/SubPage_EditKlasse.xaml)', 'Klassen', 'Klassen', 'Stammdaten Tabellen Klassen', 0, 0, 509);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1427, 1420, 509, 'Klassen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (510, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/FahrzeugeUndGeraete/SubPage_EditKraftstoffe.xaml)', 'Kraftstoffe', 'Kraftstoffe', 'Stammdaten Tabellen Kraftstoffe', 0, 0, 510);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1428, 1420, 510, 'Kraftstoffe', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (137, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/FahrzeugeUndGeraete/SubPage_Ersatzteile.xaml)', 'Ersatzteile', 'Ersatzteile', 'Stammdaten Tabellen Ersatzteile', 0, 0, 137);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1429, 1420, 137, 'Ersatzteile', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (511, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/FahrzeugeUndGeraete/SubPage_FahrzeugeUndGeraete_Geraetegruppe.xaml)', 'Gerätegruppen', 'Gerätegruppen', 'Stammdaten Tabellen Gerätegruppen', 0, 0, 511);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1430, 1420, 511, 'Gerätegruppen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (512, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Kostenarten/SubPage_Kostenarten_Kostenstellen.xaml)', 'Kostenstellen (Kostenarten)', 'Kostenstellen (Kostenarten)', 'Stammdaten Tabellen Kostenstellen (Kostenarten)', 0, 0, 512);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1431, 1420, 512, 'Kostenstellen (Kostenarten)', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (513, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Kostenarten/SubPage_Kostenarten_Kostenträger.xaml)', 'Kostenträger', 'Kostenträger', 'Stammdaten Tabellen Kostenträger', 0, 0, 513);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1432, 1420, 513, 'Kostenträger', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (514, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Kostenarten/SubPage_Kostenarten_Sachkonten.xaml)', 'Sachkonten', 'Sachkonten', 'Stammdaten Tabellen Sachkonten', 0, 0, 514);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1433, 1420, 514, 'Sachkonten', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (515, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Kunden/SubPage_Kunden_Anredetyp.xaml)', 'Anredetypen', 'Anredetypen', 'Stammdaten Tabellen Anredetypen', 0, 0, 515);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1434, 1420, 515, 'Anredetypen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (516, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Leistungsbereiche/SubPage_Leistungsbereiche_Besonderheiten.xaml)', 'Besonderheiten', 'Besonderheiten', 'Stammdaten Tabellen Besonderheiten', 0, 0, 516);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1435, 1420, 516, 'Besonderheiten', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (517, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Leistungsbereiche/SubPage_Leistungsbereiche_Leistungsgruppen.xaml)', 'Leistungsgruppen', 'Leistungsgruppen', 'Stammdaten Tabellen Leistungsgruppen', 0, 0, 517);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1436, 1420, 517, 'Leistungsgruppen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (518, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Leistungsbereiche/SubPage_Leistungsbereiche_Produkte.xaml)', 'Produkte', 'Produkte', 'Stammdaten Tabellen Produkte', 0, 0, 518);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1437, 1420, 518, 'Produkte', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (519, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Personaldaten/SubPage_Notizen_Kategorie.xaml)', 'Notizkategorien', 'Notizkategorien', 'Stammdaten Tabellen Notizkategorien', 0, 0, 519);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1438, 1420, 519, 'Notizkategorien', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (520, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Personaldaten/SubPage_Personaldaten_Settings.xaml)', 'Personal-Einstellungen', 'Personal-Einstellungen', 'Stammdaten Tabellen Personal-Einstellungen', 0, 0, 520);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1439, 1420, 520, 'Personal-Einstellungen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (521, 'Funktion', 'OpenChildPage(Stammdaten, /ValtaRel;component/Module/Stammdaten/Spezialitäten/SubPage_Spezialitäten.xaml)', 'Spezialitäten (Gruppen)', 'Spezialitäten (Gruppen)', 'Stammdaten Tabellen Spezialitäten (Gruppen)', 0, 0, 521);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1440, 1420, 521, 'Spezialitäten (Gruppen)', 1, 0);
 -- The widgets of the portal: PageName is the page below /ValtaRel;component/Widgets/.
 INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Visible, OnlyAdminMode, DefaultShowFirstTime) VALUES (1, 'Angemeldete Benutzer', 'Widget_AngemeldeteBenutzer.xaml', 1, 1, 0, 1);
 INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Visible, OnlyAdminMode, DefaultShowFirstTime) VALUES (2, 'Anzahl angemeldeter Benutzer', 'Widget_AngemeldeteBenutzerAnzahl.xaml', 2, 1, 0, 0);
@@ -133,3 +244,56 @@ INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Vis
 INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Visible, OnlyAdminMode, DefaultShowFirstTime) VALUES (19, 'Wetter', 'Widget_Wetter.xaml', 19, 1, 0, 1);
 INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Visible, OnlyAdminMode, DefaultShowFirstTime) VALUES (20, 'Gesamtkosten', 'widget_Gesamtkosten.xaml', 20, 1, 0, 0);
 INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Visible, OnlyAdminMode, DefaultShowFirstTime) VALUES (21, 'Heatmap Leistungen', 'widget_HeatmapLeistungen.xaml', 21, 1, 0, 0);
+-- Admin and settings area (issue 16). MainPage_MainSettings reads tblDBAdminCommands for its admin
+-- buttons; DynamicFunction is a public method of clsDynamicAdminFunctions ("Method" or "Method|Parameter").
+CREATE TABLE tblDBAdminCommands (
+    DBAdminCommandID INTEGER PRIMARY KEY,
+    Kategorie TEXT NOT NULL,
+    OrderPosition INTEGER NOT NULL DEFAULT 0,
+    Title TEXT NOT NULL,
+    Description TEXT,
+    FieldTyp TEXT NOT NULL DEFAULT 'Button',
+    Color TEXT,
+    DynamicFunction TEXT,
+    Visible BOOLEAN NOT NULL DEFAULT 1
+);
+INSERT INTO tblDBAdminCommands (DBAdminCommandID, Kategorie, OrderPosition, Title, Description, DynamicFunction) VALUES
+ (1, 'Datenbank', 1, 'Statistiken aktualisieren', 'UPDATE STATISTICS auf dem SQL-Server', 'UpdateStatsSQL'),
+ (2, 'Datenbank', 2, 'Indizes reorganisieren', 'Indizes der Datenbank pflegen', 'ReorganizeIndizies'),
+ (3, 'Datenbank', 3, 'SQL-Skript ausführen', 'Ein SQL-Skript auf dem SQL-Server ausführen', 'ExecuteSQLScript'),
+ (4, 'Datenbank', 4, 'Tabellen bearbeiten', 'Werte der Tabellen bearbeiten', 'EditTables'),
+ (5, 'Datenbank', 5, 'Basis-Datenbank übertragen', 'Base.db auf den SQL-Server kopieren', 'AdminBaseDBtoMSSQL'),
+ (6, 'Datenbank', 6, 'BU-Version löschen', 'tblBUVersion leeren', 'SQL_DeleteBUVersion'),
+ (7, 'Datenbank', 7, 'Kalenderdetails neu berechnen', 'Kalenderdetails neu berechnen', 'SQL_RecalcKalenderdetails'),
+ (8, 'Flexi', 1, 'Spalteneinstellungen zurücksetzen', 'Flexi-Spalten der Benutzer zurücksetzen', 'ResetFlexiColumnSettings'),
+ (9, 'Personal', 1, 'Personalkosten neu berechnen', 'Personalkosten neu berechnen', 'Recalc_Personalkosten'),
+ (10, 'Personal', 2, 'Fehlzeiten bearbeiten', 'Fehlzeiten bearbeiten', 'EditFehlzeiten'),
+ (11, 'Benutzer', 1, 'Loginart TB2 setzen', 'Loginart der Benutzer setzen', 'SetLoginart_TB2'),
+ (12, 'Kataster', 1, 'Katasteraufträge aktualisieren', 'Aufträge der Kataster aktualisieren', 'RefreshKatasterAufträge'),
+ (13, 'Kataster', 2, 'Erste Kataster-Generation aktualisieren', 'Erste Generation der Kataster neu setzen', 'RefreshFirstKatasterGeneration'),
+ (14, 'Kataster', 3, 'Katasterdaten löschen', 'Daten eines Katasters löschen', 'DeleteKatasterdaten'),
+ (15, 'Kataster', 4, 'ObjectIDs suchen', 'Alle ObjectIDs der Kataster suchen', 'Kataster_FindAllObjectID'),
+ (16, 'Dateien', 1, 'Bilder verkleinern', 'Bilder in den Ordnern verkleinern', 'ShrinkPicsInFolders'),
+ (17, 'Dateien', 2, 'Geotyp der Bilder reparieren', 'Geotyp der Bilder reparieren', 'RepairImageGeoType'),
+ (18, 'Dateien', 3, 'PWC-Downloadpfad aktualisieren', 'PWC-Downloadpfad aktualisieren', 'UpdatePWCDownloadPath'),
+ (19, 'Dateien', 4, 'Tisoware-Downloadpfad aktualisieren', 'Tisoware-Downloadpfad aktualisieren', 'UpdateTisowareDownloadPath'),
+ (20, 'Telematik', 1, 'Beschädigte POI-Polygone reparieren', 'POI-Polygone der Telematik reparieren', 'RepairDamagedTelePOIPolygons'),
+ (21, 'System', 1, 'Arbeitsspeicher freigeben', 'Arbeitsspeicher freigeben', 'ResetRAM');
+-- Pages of the area: the ObjectCodeDescription runs through MakeFunction (ClsDynamicFunctions).
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID) VALUES
+ (81, 'Modul', 'OpenPage(Einstellungen, /ValtaRel;component/Module/Settings/MainPage_Settings.xaml)', 'Einstellungen', 'Einstellungen', 'Einstellungen Admin', 0, 0, 81),
+ (84, 'Funktion', 'OpenChildPage(Download, /ValtaRel;component/Main/Pages/Page_Download.xaml)', 'Download', 'Download', 'Download Update', 0, 0, 84),
+ (129, 'Modul', 'OpenPage(Benutzerverwaltung, /ValtaRel;component/Module/Benutzerverwaltung/MainPage_Benutzerverwaltung.xaml)', 'Benutzerverwaltung', 'Benutzerverwaltung', 'Benutzer Gruppen Rechte', 0, 0, 129),
+ (166, 'Funktion', 'OpenChildPage(Mandanteninfos, /ValtaRel;component/Module/Settings/SubPage_Settings_Mandanteninfos.xaml)', 'Mandanteninfos', 'Mandanteninfos', 'Mandant', 0, 0, 166),
+ (1601, 'Modul', 'OpenPage(Benutzerberichte, /ValtaRel;component/Module/Admin/MainPage_Benutzerberichte.xaml)', 'Benutzerberichte', 'Benutzerberichte', 'Berichte', 0, 0, 1601),
+ (1602, 'Modul', 'OpenPage(Benutzerprotokoll, /ValtaRel;component/Module/Admin/MainPage_Admin_UserLog.xaml)', 'Benutzerprotokoll', 'Benutzerprotokoll', 'Admin Log', 0, 0, 1602),
+ (1603, 'Modul', 'OpenPage(Eigene POIs, /ValtaRel;component/Module/Admin/MainPage_Admin_POI.xaml)', 'Eigene POIs', 'Eigene POIs', 'Admin POI', 0, 0, 1603),
+ (1604, 'Modul', 'OpenPage(Berichte, /ValtaRel;component/Main/Pages/Page_ReportFlexi.xaml)', 'Berichte', 'Berichte', 'Berichte Flexi', 0, 0, 1604);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES
+ (1600, 0, NULL, 'Verwaltung', 1, 0),
+ (1601, 1600, 81, 'Einstellungen', 1, 0),
+ (1602, 1600, 129, 'Benutzerverwaltung', 1, 0),
+ (1603, 1600, 1601, 'Benutzerberichte', 1, 0),
+ (1604, 1600, 1604, 'Berichte', 1, 0),
+ (1605, 1600, 1602, 'Benutzerprotokoll', 1, 1),
+ (1606, 1600, 1603, 'Eigene POIs', 1, 1);

@@ -26,96 +26,6 @@ Partial Public Class MainPage_MainSettings
     ''' </summary>
     Private ReadOnly AdminCommandSearchItems As New List(Of AdminCommandSearchItem)
 
-    Friend WithEvents MTI_Festplatte As Global.MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents SP_Datenträger As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents MTI_Ram As Global.MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents UC_RAM_Auslastung As UC_ElementAssigned
-    Friend WithEvents UC_RAM_Gesamt As UC_ElementAssigned
-    Friend WithEvents UC_RAM_InVerwendung As UC_ElementAssigned
-    Friend WithEvents UC_RAM_Verfügbar As UC_ElementAssigned
-    Friend WithEvents MTI_CPU As Global.MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents UC_CPU_Auslastung As UC_ElementAssigned
-    Friend WithEvents UC_CPU_Kerne As UC_ElementAssigned
-    Friend WithEvents UC_CPU_GHz As UC_ElementAssigned
-    Friend WithEvents MTI_SQLServer As Global.MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents Grid_SQL As Global.System.Windows.Controls.Grid
-    Friend WithEvents SP_SQLServer2 As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents UC_SQLServer As UC_ElementAssigned
-    Friend WithEvents UC_Database As UC_ElementAssigned
-    Friend WithEvents UC_Logfile As UC_ElementAssigned
-    Friend WithEvents UC_TempDBs As UC_ElementAssigned
-    Friend WithEvents UC_CompatibilityLevel As UC_ElementAssigned
-    Friend WithEvents UC_RecoveryModel As UC_ElementAssigned
-    Friend WithEvents UC_DBOwner As UC_ElementAssigned
-    Friend WithEvents UC_ServerRole As UC_ElementAssigned
-    Friend WithEvents SP_SQLServer3 As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents UC_SQL_CheckDB As UC_ElementAssigned
-    Friend WithEvents UC_SQL_Performancetest As UC_ElementAssigned
-    Friend WithEvents UC_SQL_Sessions_Active As UC_ElementAssigned
-    Friend WithEvents UC_SQL_Sessions_Blocking As UC_ElementAssigned
-    Friend WithEvents UC_SQL_CPU As UC_ElementAssigned
-    Friend WithEvents UC_SQL_RAM As UC_ElementAssigned
-    Friend WithEvents brdLoadingSQL As Global.System.Windows.Controls.Border
-    Friend WithEvents MTI_Netzwerk As Global.MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents SP_Netzwerk As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents TeBlo_Domäne As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents SP_Adapter As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents btnNetworkPerformane As Global.System.Windows.Controls.Button
-    Friend WithEvents MTI_Dienste As Global.MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents SP_Dienste As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents SP_Dienste_Status As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents SP_Dienste_InstallServer As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents SP_Dienste_InstallPath As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents MTI_Backendpfad As Global.MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents SP_Backendpfad_Path As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents SP_Backendpfad_Files As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents SP_Backendpfad_Folders As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents SP_Backendpfad_Size As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents SP_Backendpfad_MostFiles As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents brdLoadingBackend As Global.System.Windows.Controls.Border
-    Friend WithEvents MTI_License As Global.MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents TeBloLicenses As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents SPLicenses As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents TeBloRegisteredDevices As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents SPRegisteredDevices As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents MTI_Anpassen As Global.MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents SPSettings_Anpassen As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents UC_Tabletmode As UC_SettingsToggleSwitch
-    Friend WithEvents UC_OpenMaximized As UC_SettingsToggleSwitch
-    Friend WithEvents UC_ShowNotifications As UC_SettingsToggleSwitch
-    Friend WithEvents UC_ShrinkPics As UC_SettingsToggleSwitch
-    Friend WithEvents SPSettings_Anpassen2 As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents UC_Zoom As UC_SettingsSlider
-    Friend WithEvents UC_SaveGridSplitters As UC_SettingsToggleSwitch
-    Friend WithEvents UC_Mailtest As UC_ElementAssigned
-    Friend WithEvents UC_Mailabsender As UC_ElementAssigned
-    Friend WithEvents TSB_Proxy As UC_SettingsToggleSwitch
-    Friend WithEvents UC_Proxy As UC_TextboxText
-    Friend WithEvents btnSaveProxy As Global.System.Windows.Controls.Button
-    Friend WithEvents MTI_Update As Global.MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents SP_ReleaseNotes As Global.System.Windows.Controls.VirtualizingStackPanel
-    Friend WithEvents TeBloTitle2 As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents TeBloSubTitle As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents MTI_Datenschutz As Global.MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents SV_Datenschutz As Global.System.Windows.Controls.ScrollViewer
-    Friend WithEvents SPDatenschutz As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents MI_DSH As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MI_WB As Global.System.Windows.Controls.MenuItem
-    Friend WithEvents MTI_Entwicklung As Global.MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents SVAdmin As Global.System.Windows.Controls.ScrollViewer
-    Friend WithEvents LoginEffect As Global.System.Windows.Media.Effects.BlurEffect
-    Friend WithEvents TeBlo_AdminBefehle As Global.System.Windows.Controls.TextBlock
-    Friend WithEvents UC_SearchAdminCommands As UC_TextboxSearch
-    Friend WithEvents SP_AdminCommands As Global.System.Windows.Controls.StackPanel
-    Friend WithEvents TSB_AdminMode As UC_SettingsToggleSwitch
-    Friend WithEvents TSB_DarkMode As UC_SettingsToggleSwitch
-    Friend WithEvents UC_ApplicationTitle As UC_ElementAssigned
-    Friend WithEvents UC_ExportErrorlog As UC_SettingsButton
-    Friend WithEvents UC_ExportChangelog As UC_SettingsButton
-    Friend WithEvents UC_Search As UC_TextboxSearch
-    Friend WithEvents brdLoadData As Global.System.Windows.Controls.Border
-    Friend WithEvents TeBloLoadData As Global.System.Windows.Controls.TextBlock
-
     ''' <summary>
     ''' Without an As clause this returns Object, so callers must cast it to
     ''' MetroAnimatedTabControl before using its members.
@@ -204,7 +114,22 @@ Partial Public Class MainPage_MainSettings
 
     End Sub
     Private Sub LoadAutostart()
-
+        ' Die Autostart-Module des Benutzers (tblFieldValue, Gruppe BaseAutostart, FieldValue = DBObjectID),
+        ' je Eintrag mit "Entfernen" (MI_Delete_Click liest die ID aus Tag(0)).
+        SP_Autostart.Children.Clear()
+        Using SQLConn As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            ' GetFieldValue liefert neun Werte je Zeile, der erste ist FieldValue.
+            Dim lstAutostart As List(Of String) = Functions.GetFieldValue("", "", lngActClientID, lngActUserID, "", "BaseAutostart", "", "", SQLConn)
+            Using SQLiteConn As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
+                For i = 0 To lstAutostart.Count - 1 Step 9
+                    Dim UC As New UC_ElementAssigned With {.UC_Title = SQLite.GetModulName(CLng(lstAutostart(i)), SQLiteConn), .UC_SubTitle = "ID: " & lstAutostart(i), .UC_IsEditDDBVisibility = Visibility.Visible}
+                    Dim MI As New System.Windows.Controls.MenuItem With {.Header = "Entfernen", .Tag = New String() {lstAutostart(i)}, .Template = FindResource("Template_DDBMenuItem")}
+                    AddHandler MI.Click, AddressOf MI_Delete_Click
+                    UC.ObjDDB.Items.Add(MI)
+                    SP_Autostart.Children.Add(UC)
+                Next
+            End Using
+        End Using
     End Sub
     ''' <summary>
     ''' Reads the stored page settings for whichever module strActModul names at the moment of
