@@ -87,32 +87,6 @@ Partial Public Class MainPage_Prueftermine
 
 #Region "Controls"
 
-    Friend WithEvents Grid_Page As System.Windows.Controls.Grid
-    Friend WithEvents Row_Title As System.Windows.Controls.RowDefinition
-    Friend WithEvents Row_Page As System.Windows.Controls.RowDefinition
-    Friend WithEvents Row_Flexi As System.Windows.Controls.RowDefinition
-    Friend WithEvents Col_1 As System.Windows.Controls.ColumnDefinition
-    Friend WithEvents Col_2 As System.Windows.Controls.ColumnDefinition
-    Friend WithEvents brdUeberschrift As System.Windows.Controls.Border
-    Friend WithEvents ImgPage As System.Windows.Controls.Image
-    Friend WithEvents txtStartmenuUser As System.Windows.Controls.TextBlock
-    Friend WithEvents SPPageNotch As System.Windows.Controls.StackPanel
-    Friend WithEvents btnFavorite As System.Windows.Controls.Button
-    Friend WithEvents DDB_Help As MahApps.Metro.Controls.DropDownButton
-    Friend WithEvents MI_Help_Notes As System.Windows.Controls.MenuItem
-    Friend WithEvents MI_Helpcenter As System.Windows.Controls.MenuItem
-    Friend WithEvents MI_CreateAsStandAlone As System.Windows.Controls.MenuItem
-    Friend WithEvents btnPageSettings As System.Windows.Controls.Button
-    Friend WithEvents btnRefresh As System.Windows.Controls.Button
-    Friend WithEvents btnNotchOut As System.Windows.Controls.Button
-    Friend WithEvents btnNotchIn As System.Windows.Controls.Button
-    Friend WithEvents btnClosePage As System.Windows.Controls.Button
-    Friend WithEvents AdminInfos As System.Windows.Controls.Label
-    Friend WithEvents MTC As MahApps.Metro.Controls.MetroAnimatedTabControl
-    Friend WithEvents MTI_Basis As MahApps.Metro.Controls.MetroTabItem
-    Friend WithEvents WP_Basis As System.Windows.Controls.WrapPanel
-    Friend WithEvents brdAuftragsstatus As System.Windows.Controls.Border
-    Friend WithEvents DDB As MahApps.Metro.Controls.DropDownButton
 
 #End Region
 
