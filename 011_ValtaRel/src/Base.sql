@@ -297,3 +297,60 @@ INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, M
  (1604, 1600, 1604, 'Berichte', 1, 0),
  (1605, 1600, 1602, 'Benutzerprotokoll', 1, 1),
  (1606, 1600, 1603, 'Eigene POIs', 1, 1);
+-- Operations (issue 15; menu IDs 15xx): the Betrieb folder and its pages (OpenPage(<name>, <pack path>|<DBObjectID>)),
+-- each with the DBObjectID its page passes to clsMainPagePropertys (96: Enumeratoren.dinobTable.PWC).
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1500, 0, NULL, 'Betrieb', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (67, 'Modul', 'OpenPage(Auftragsmanager, /ValtaRel;component/MainPage_Auftragsmanager.xaml|67)', 'Auftragsmanager', 'Auftragsmanager', 'Betrieb Auftragsmanager', 0, 0, 67);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1501, 1500, 67, 'Auftragsmanager', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (1, 'Modul', 'OpenPage(Ressourcenmanager, /ValtaRel;component/MainPage_Ressourcenmanager.xaml|1)', 'Ressourcenmanager', 'Ressourcenmanager', 'Betrieb Ressourcenmanager', 0, 0, 1);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1502, 1500, 1, 'Ressourcenmanager', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (106, 'Modul', 'OpenPage(Ressourcen buchen, /ValtaRel;component/MainPage_Ressourcenmanager2.xaml|106)', 'Ressourcen buchen', 'Ressourcen buchen', 'Betrieb Ressourcen buchen', 0, 0, 106);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1503, 1500, 106, 'Ressourcen buchen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (10, 'Modul', 'OpenPage(Leistungserfassung, /ValtaRel;component/MainPage_Leistungserfassung.xaml|10)', 'Leistungserfassung', 'Leistungserfassung', 'Betrieb Leistungserfassung', 0, 0, 10);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1504, 1500, 10, 'Leistungserfassung', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (97, 'Modul', 'OpenPage(Bestandszuweisung, /ValtaRel;component/MainPage_Bestandszuweisung.xaml|97)', 'Bestandszuweisung', 'Bestandszuweisung', 'Betrieb Bestandszuweisung', 0, 0, 97);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1505, 1500, 97, 'Bestandszuweisung', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (82, 'Modul', 'OpenPage(Grünflächenmanager, /ValtaRel;component/MainPage_Gr_nfl_chenmanager.xaml|82)', 'Grünflächenmanager', 'Grünflächenmanager', 'Betrieb Grünflächenmanager', 0, 0, 82);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1506, 1500, 82, 'Grünflächenmanager', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (96, 'Modul', 'OpenPage(PWC, /ValtaRel;component/MainPage_PWC.xaml|96)', 'PWC', 'PWC', 'Betrieb PWC', 0, 0, 96);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1507, 1500, 96, 'PWC', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (100, 'Modul', 'OpenPage(Dokumentenmanager, /ValtaRel;component/MainPage_Dokumentenmanager.xaml|100)', 'Dokumentenmanager', 'Dokumentenmanager', 'Betrieb Dokumentenmanager', 0, 0, 100);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1508, 1500, 100, 'Dokumentenmanager', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (76, 'Modul', 'OpenPage(Infocenter, /ValtaRel;component/MainPage_Infocenter.xaml|76)', 'Infocenter', 'Infocenter', 'Betrieb Infocenter', 0, 0, 76);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1509, 1500, 76, 'Infocenter', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (132, 'Modul', 'OpenPage(Prüftermine, /ValtaRel;component/MainPage_Prueftermine.xaml|132)', 'Prüftermine', 'Prüftermine', 'Betrieb Prüftermine', 0, 0, 132);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1510, 1500, 132, 'Prüftermine', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (94, 'Modul', 'OpenPage(Unfälle, /ValtaRel;component/MainPage_Unfaelle.xaml|94)', 'Unfälle', 'Unfälle', 'Betrieb Unfälle', 0, 0, 94);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1511, 1500, 94, 'Unfälle', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (125, 'Modul', 'OpenPage(Unfalldokumentation, /ValtaRel;component/MainPage_Unfalldokumentation.xaml|125)', 'Unfalldokumentation', 'Unfalldokumentation', 'Betrieb Unfalldokumentation', 0, 0, 125);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1512, 1500, 125, 'Unfalldokumentation', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (65, 'Modul', 'OpenPage(Fahrzeugortung, /ValtaRel;component/MainPage_Fahrzeugortung.xaml|65)', 'Fahrzeugortung', 'Fahrzeugortung', 'Betrieb Fahrzeugortung', 0, 0, 65);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1513, 1500, 65, 'Fahrzeugortung', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (169, 'Modul', 'OpenPage(Schadenmanager, /ValtaRel;component/MainPage_Schadenmanager.xaml|169)', 'Schadenmanager', 'Schadenmanager', 'Betrieb Schadenmanager', 0, 0, 169);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1514, 1500, 169, 'Schadenmanager', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (95, 'Modul', 'OpenPage(Schadkatalog, /ValtaRel;component/MainPage_Schadkatalog.xaml|95)', 'Schadkatalog', 'Schadkatalog', 'Betrieb Schadkatalog', 0, 0, 95);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1515, 1500, 95, 'Schadkatalog', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (79, 'Modul', 'OpenPage(Straßenzuweisung, /ValtaRel;component/MainPage_Strassenzuweisung.xaml|79)', 'Straßenzuweisung', 'Straßenzuweisung', 'Betrieb Straßenzuweisung', 0, 0, 79);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1516, 1500, 79, 'Straßenzuweisung', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (98, 'Modul', 'OpenPage(Tourenzuweisung, /ValtaRel;component/Module/Stammdaten/Tourenzuweisung/MainPage_Tourenzuweisung.xaml|98)', 'Tourenzuweisung', 'Tourenzuweisung', 'Betrieb Tourenzuweisung', 0, 0, 98);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1517, 1500, 98, 'Tourenzuweisung', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (159, 'Modul', 'OpenPage(Kartenexplorer, /ValtaRel;component/MainPage_Kartenexplorer.xaml|159)', 'Kartenexplorer', 'Kartenexplorer', 'Betrieb Kartenexplorer', 0, 0, 159);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1518, 1500, 159, 'Kartenexplorer', 1, 0);
