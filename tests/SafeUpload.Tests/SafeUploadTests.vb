@@ -2,9 +2,12 @@ Imports System.Reflection
 Imports System.Threading
 Imports System.Windows.Forms
 Imports cyneren.base
+Imports FubarDev.FtpServer
+Imports FubarDev.FtpServer.FileSystem.DotNet
+Imports Microsoft.Extensions.DependencyInjection
 
 ' Jobs of SafeUpload: settings with the 3DES-encrypted proxy password, the name rule, the command line "1;name;file…"
-' (decrypt).
+' (decrypt) and the upload through WinSCP (here its stand-in) to a loopback FTP server.
 Public Class SafeUploadTests
     Private Shared Function NewFolder() As String
         Dim strDir = Path.Combine(Path.GetTempPath(), "SafeUpload_" & Guid.NewGuid().ToString("N"))
@@ -63,5 +66,59 @@ Public Class SafeUploadTests
         End Using
         Assert.Equal("Inhalt", File.ReadAllText(strFile))
         Assert.False(File.Exists(strFile & ".cyneren"))
+    End Sub
+
+    <Fact>
+    Public Sub Upload_PutsTheFolderOnTheServerMovesItAndRemovesTheLocalCopy()
+        Dim strRoot = NewFolder()
+        Directory.CreateDirectory(Path.Combine(strRoot, "CynerenFTP", "Upload"))
+        Directory.CreateDirectory(Path.Combine(strRoot, "CynerenFTP", "Datenbanken_SafeUpload"))
+        Dim strLocal = Path.Combine(NewFolder(), "Tester_1")
+        Directory.CreateDirectory(strLocal)
+        File.WriteAllText(Path.Combine(strLocal, "Protokoll.txt"), "Name: Tester")
+        File.WriteAllBytes(Path.Combine(strLocal, "a.7z.cyneren"), New Byte(99999) {})
+
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Dim intPort = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
+        listener.Stop()
+        Dim services As New ServiceCollection()
+        services.AddLogging()
+        services.Configure(Of DotNetFileSystemOptions)(Sub(o) o.RootPath = strRoot)
+        services.Configure(Of FtpServerOptions)(Sub(o)
+                                                    o.ServerAddress = "127.0.0.1"
+                                                    o.Port = intPort
+                                                End Sub)
+        services.AddFtpServer(Function(b) b.UseDotNetFileSystem().EnableAnonymousAuthentication())
+        Dim provider = services.BuildServiceProvider()
+        Try
+            Dim host = provider.GetRequiredService(Of IFtpServerHost)()
+            host.StartAsync(CancellationToken.None).Wait()
+            Try
+                Dim dblProgress As Double
+                Using session As New WinSCP.Session
+                    AddHandler session.FileTransferProgress, Sub(s, e) dblProgress = e.OverallProgress
+                    session.Open(New WinSCP.SessionOptions With {.Protocol = WinSCP.Protocol.Ftp, .FtpMode = WinSCP.FtpMode.Passive,
+                                 .HostName = "127.0.0.1", .PortNumber = intPort, .UserName = "anonymous", .Password = "test@example.com"})
+                    session.ListDirectory("/CynerenFTP/Upload")
+                    session.PutFiles(strLocal & Path.DirectorySeparatorChar, "/CynerenFTP/Upload/", True, Nothing)
+                    Assert.True(session.FileExists("/CynerenFTP/Upload/Tester_1"))
+                    session.MoveFile("/CynerenFTP/Upload/Tester_1", "/CynerenFTP/Datenbanken_SafeUpload/")
+                    session.Close()
+                End Using
+                Assert.Equal(1.0, dblProgress)
+                Assert.False(Directory.Exists(strLocal))
+                Assert.Equal(100000, New FileInfo(Path.Combine(strRoot, "CynerenFTP", "Datenbanken_SafeUpload", "Tester_1", "a.7z.cyneren")).Length)
+                Assert.Equal("Name: Tester", File.ReadAllText(Path.Combine(strRoot, "CynerenFTP", "Datenbanken_SafeUpload", "Tester_1", "Protokoll.txt")))
+            Finally
+                host.StopAsync(CancellationToken.None).Wait()
+            End Try
+        Finally
+            ' The FTP server's own dispose may trip over its connection list after the stop; that is not 013's job.
+            Try
+                provider.Dispose()
+            Catch ex As InvalidOperationException
+            End Try
+        End Try
     End Sub
 End Class
