@@ -1,7 +1,7 @@
 ' Stand-in for Microsoft.Office.Interop.Excel, the members 011_ValtaRel's ModExcel calls: cells
 ' indexed and written through ranges, values and 2-D value arrays, fonts/fills/formats held on the
 ' range, whole columns and the used range, and workbooks saved to / opened from .xlsx files through
-' ClosedXML (cell texts only).
+' ClosedXML (cell values and formulas).
 Imports ClosedXML.Excel
 
 Namespace Microsoft.Office.Interop.Excel
@@ -13,6 +13,7 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Enum XlBorderWeight
         xlMedium = -4138
+        xlThin = 2
     End Enum
 
     Public Enum XlAutoFilterOperator
@@ -67,9 +68,11 @@ Namespace Microsoft.Office.Interop.Excel
                     ws.Name = src.Name
                     For Each c In src.CellsUsed()
                         ws.Values(Tuple.Create(c.Address.RowNumber, c.Address.ColumnNumber)) = c.GetFormattedString()
+                        If c.HasFormula Then ws.Formulas(Tuple.Create(c.Address.RowNumber, c.Address.ColumnNumber)) = c.FormulaR1C1
                     Next
                 Next
             End Using
+            wb.FullName = Filename
             Return wb
         End Function
     End Class
@@ -81,17 +84,22 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        ' Writes the cell texts of every sheet (in sheet order) to an .xlsx file.
-        Public Sub SaveAs(Filename As Object)
+        ' Writes the cell values and formulas of every sheet (in sheet order) to an .xlsx file, which
+        ' the workbook's later Save writes again.
+        Public Sub SaveAs(Filename As Object, Optional FileFormat As Object = Nothing)
             Using xl As New XLWorkbook()
                 For Each ws In Worksheets.List
                     Dim target = xl.Worksheets.Add(ws.Name)
                     For Each kv In ws.Values
-                        target.Cell(kv.Key.Item1, kv.Key.Item2).Value = kv.Value
+                        target.Cell(kv.Key.Item1, kv.Key.Item2).Value = XLCellValue.FromObject(kv.Value)
+                    Next
+                    For Each kv In ws.Formulas
+                        target.Cell(kv.Key.Item1, kv.Key.Item2).FormulaR1C1 = kv.Value
                     Next
                 Next
                 xl.SaveAs(CStr(Filename))
             End Using
+            FullName = CStr(Filename)
         End Sub
 
         Public Sub Close(Optional SaveChanges As Object = Nothing, Optional Filename As Object = Nothing)
@@ -148,7 +156,10 @@ Namespace Microsoft.Office.Interop.Excel
                     End If
                     Return New Range(_sheet, Row + CInt(RowIndex) - 1, Column, Row + CInt(RowIndex) - 1, LastColumn)
                 End If
-                Dim r = Row + CInt(RowIndex) - 1, c = Column + CInt(ColumnIndex) - 1
+                ' The column as a number or by its letters (Cells(row, "A")).
+                Dim col As Integer, r0 As Integer
+                If IsNumeric(ColumnIndex) Then col = CInt(ColumnIndex) Else _Worksheet.ParseAddress(CStr(ColumnIndex) & "1", r0, col)
+                Dim r = Row + CInt(RowIndex) - 1, c = Column + col - 1
                 Return New Range(_sheet, r, c, r, c)
             End Get
             Set(value As Object)
@@ -179,7 +190,7 @@ Namespace Microsoft.Office.Interop.Excel
         ' A single cell gives its text; a 2-D array (0- or 1-based) is written from the first cell on.
         Public Property Value As Object
             Get
-                Dim v As String = Nothing
+                Dim v As Object = Nothing
                 _sheet.Values.TryGetValue(Tuple.Create(Row, Column), v)
                 Return v
             End Get
@@ -201,18 +212,23 @@ Namespace Microsoft.Office.Interop.Excel
             End Set
         End Property
 
-        ' The range's texts as a 1-based 2-D array, as Excel hands them out.
-        Public ReadOnly Property Value2 As Object
+        ' The range's values as a 1-based 2-D array, as Excel hands them out (one cell: its value);
+        ' setting it writes as Value does.
+        Public Property Value2 As Object
             Get
+                If Row = LastRow AndAlso Column = LastColumn Then Return Value
                 Dim arr = Array.CreateInstance(GetType(Object), New Integer() {LastRow - Row + 1, LastColumn - Column + 1}, New Integer() {1, 1})
                 For r = Row To LastRow
                     For c = Column To LastColumn
-                        Dim v As String = Nothing
+                        Dim v As Object = Nothing
                         If _sheet.Values.TryGetValue(Tuple.Create(r, c), v) Then arr.SetValue(v, r - Row + 1, c - Column + 1)
                     Next
                 Next
                 Return arr
             End Get
+            Set(value As Object)
+                Me.Value = value
+            End Set
         End Property
 
         ' "A1" or "$A$1".
@@ -243,8 +259,9 @@ Namespace Microsoft.Office.Interop.Excel
             If v Is Nothing OrElse IsDBNull(v) Then
                 _sheet.Values.Remove(Tuple.Create(r, c))
             Else
-                _sheet.Values(Tuple.Create(r, c)) = CStr(v)
+                _sheet.Values(Tuple.Create(r, c)) = If(TypeOf v Is String OrElse TypeOf v Is Date OrElse TypeOf v Is Boolean OrElse IsNumeric(v), v, CStr(v))
             End If
+            _sheet.Formulas.Remove(Tuple.Create(r, c))
         End Sub
     End Class
 

@@ -131,8 +131,8 @@ Namespace Microsoft.Office.Interop.Excel
     Public Class _Worksheet
         Public Property Name As String
         Public ReadOnly Property Application As Application
-        ' Cell texts by (row, column), both 1-based.
-        Public ReadOnly Values As New Dictionary(Of Tuple(Of Integer, Integer), String)
+        ' Cell values (texts, or numbers/dates as written) by (row, column), both 1-based.
+        Public ReadOnly Values As New Dictionary(Of Tuple(Of Integer, Integer), Object)
 
         Friend Sub New(app As Application)
             Application = app
@@ -244,10 +244,12 @@ Namespace Microsoft.Office.Interop.Excel
             Return New Range(_sheet, r, c, r, c)
         End Function
 
-        Public ReadOnly Property Borders(Index As XlBordersIndex) As Border
+        ' With no index: the border of all edges of the range (011 UC_PlanerGrid).
+        Public ReadOnly Property Borders(Optional Index As Object = Nothing) As Border
             Get
-                If Not _borders.ContainsKey(Index) Then _borders(Index) = New Border()
-                Return _borders(Index)
+                Dim key = If(Index Is Nothing, CType(-1, XlBordersIndex), CType(Index, XlBordersIndex))
+                If Not _borders.ContainsKey(key) Then _borders(key) = New Border()
+                Return _borders(key)
             End Get
         End Property
 
