@@ -354,3 +354,29 @@ INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, M
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
 VALUES (159, 'Modul', 'OpenPage(Kartenexplorer, /ValtaRel;component/MainPage_Kartenexplorer.xaml|159)', 'Kartenexplorer', 'Kartenexplorer', 'Betrieb Kartenexplorer', 0, 0, 159);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1518, 1500, 159, 'Kartenexplorer', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (185, 'Modul', 'OpenPage(Aufmaßübersicht, /ValtaRel;component/MainPage_Aufma__bersicht.xaml|185)', 'Aufmaßübersicht', 'Aufmaßübersicht', 'Betrieb Aufmaßübersicht', 0, 0, 185);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1519, 1500, 185, 'Aufmaßübersicht', 1, 0);
+-- The planning pages (issue 15) in the Betrieb > Planen folder, each with the DBObjectID that UC_PlanerGrid switches on.
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1520, 1500, NULL, 'Planen', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (121, 'Modul', 'OpenPage(Arbeitszeiten, /ValtaRel;component/MainPage_Arbeitszeiten.xaml|121)', 'Arbeitszeiten', 'Arbeitszeiten', 'Betrieb Planen Arbeitszeiten', 0, 0, 121);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1521, 1520, 121, 'Arbeitszeiten', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (130, 'Modul', 'OpenPage(Rahmenarbeitszeiten, /ValtaRel;component/MainPage_Rahmenarbeitszeiten.xaml|130)', 'Rahmenarbeitszeiten', 'Rahmenarbeitszeiten', 'Betrieb Planen Rahmenarbeitszeiten', 0, 0, 130);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1522, 1520, 130, 'Rahmenarbeitszeiten', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (122, 'Modul', 'OpenPage(Antragsplanung, /ValtaRel;component/MainPage_Antragsplanung.xaml|122)', 'Antragsplanung', 'Antragsplanung', 'Betrieb Planen Antragsplanung', 0, 0, 122);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1523, 1520, 122, 'Antragsplanung', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (120, 'Modul', 'OpenPage(Schichtplanung, /ValtaRel;component/MainPage_Schichtplanung.xaml|120)', 'Schichtplanung', 'Schichtplanung', 'Betrieb Planen Schichtplanung', 0, 0, 120);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1524, 1520, 120, 'Schichtplanung', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (77, 'Modul', 'OpenPage(Personalplanung, /ValtaRel;component/MainPage_Personalplanung.xaml|77)', 'Personalplanung', 'Personalplanung', 'Betrieb Planen Personalplanung', 0, 0, 77);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1525, 1520, 77, 'Personalplanung', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (101, 'Modul', 'OpenPage(Zeiterfassung, /ValtaRel;component/MainPage_Zeiterfassung.xaml|101)', 'Zeiterfassung', 'Zeiterfassung', 'Betrieb Planen Zeiterfassung', 0, 0, 101);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1526, 1520, 101, 'Zeiterfassung', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (197, 'Modul', 'OpenPage(Urlaub und Überstunden, /ValtaRel;component/MainPage_Urlaub_berstunden.xaml|197)', 'Urlaub und Überstunden', 'Urlaub und Überstunden', 'Betrieb Planen Urlaub und Überstunden', 0, 0, 197);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1527, 1520, 197, 'Urlaub und Überstunden', 1, 0);

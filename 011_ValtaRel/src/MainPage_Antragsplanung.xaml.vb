@@ -45,9 +45,9 @@ Public Class MainPage_Antragsplanung
     '---------------------------------------------------------------------------------------------------------------------------
     Private Sub btnPageSettings_Click(sender As Object, e As RoutedEventArgs)
         ' The pack URI names a XAML resource in the ValtaRel assembly; moving or renaming
-        ' Page_PlanerSettings.xaml means updating this string, as nothing checks it at compile
+        ' SubPage_Personalplanung_Settings.xaml means updating this string, as nothing checks it at compile
         ' time.
-        Call SwitchLockScreen(strActModul, "/ValtaRel;component/Main/Page_PlanerSettings.xaml", True)
+        Call SwitchLockScreen(strActModul, "/ValtaRel;component/Module/Planen/Personal/SubPage_Personalplanung_Settings.xaml", True)
     End Sub
     '---------------------------------------------------------------------------------------------------------------------------
     ' GetUC_Flexi

@@ -30,7 +30,7 @@ Public Class MainPage_Schichtplanung
     End Sub
 
     Private Sub btnPageSettings_Click(sender As Object, e As RoutedEventArgs)
-        Call SwitchLockScreen(strActModul, "/ValtaRel;component/Main/Page_PlanerSettings.xaml", True)
+        Call SwitchLockScreen(strActModul, "/ValtaRel;component/Module/Planen/Personal/SubPage_Personalplanung_Settings.xaml", True)
     End Sub
 
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
