@@ -67,22 +67,44 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        ' Moves the cells at and below the range (in its columns) down by its row count.
+        ' Moves the cells at and below the range (in its columns) down by its row count; like Excel, the
+        ' sheet's formulas then point at the rows their references pointed at before.
         Public Function Insert(Optional Shift As Object = Nothing, Optional CopyOrigin As Object = Nothing) As Object
-            ShiftDown(_sheet.Values, LastRow - Row + 1)
-            ShiftDown(_sheet.Formulas, LastRow - Row + 1)
+            Dim n = LastRow - Row + 1
+            Dim moved = _sheet.Values.Where(Function(kv) kv.Key.Item1 >= Row AndAlso kv.Key.Item2 >= Column AndAlso kv.Key.Item2 <= LastColumn).ToList()
+            For Each kv In moved
+                _sheet.Values.Remove(kv.Key)
+            Next
+            For Each kv In moved
+                _sheet.Values(Tuple.Create(kv.Key.Item1 + n, kv.Key.Item2)) = kv.Value
+            Next
+            Dim formulas = _sheet.Formulas.ToList()
+            _sheet.Formulas.Clear()
+            For Each kv In formulas
+                Dim oldRow = kv.Key.Item1, c = kv.Key.Item2
+                Dim newRow = If(oldRow >= Row AndAlso c >= Column AndAlso c <= LastColumn, oldRow + n, oldRow)
+                _sheet.Formulas(Tuple.Create(newRow, c)) = ShiftRowReferences(kv.Value, oldRow, newRow, n)
+            Next
             Return True
         End Function
 
-        Private Sub ShiftDown(Of T)(cells As Dictionary(Of Tuple(Of Integer, Integer), T), n As Integer)
-            Dim moved = cells.Where(Function(kv) kv.Key.Item1 >= Row AndAlso kv.Key.Item2 >= Column AndAlso kv.Key.Item2 <= LastColumn).ToList()
-            For Each kv In moved
-                cells.Remove(kv.Key)
+        ' Row parts of the R1C1 references (R, R[k], Rk; not in quoted texts): a target on this sheet at
+        ' or below the first inserted row moves down by n; a relative one keeps its target.
+        Private Function ShiftRowReferences(formula As String, oldRow As Integer, newRow As Integer, n As Integer) As String
+            Dim parts = formula.Split(""""c)
+            For i = 0 To parts.Length - 1 Step 2
+                parts(i) = Regex.Replace(parts(i), "(?:(?<=!)|(?<![A-Za-z0-9_.'\]]))R(?:\[(-?\d+)\]|(\d+))?(?=C|:|[^A-Za-z0-9(]|$)",
+                    Function(m)
+                        Dim absolute = m.Groups(2).Success
+                        Dim target = If(absolute, CInt(m.Groups(2).Value), oldRow + If(m.Groups(1).Success, CInt(m.Groups(1).Value), 0))
+                        Dim otherSheet = m.Index > 0 AndAlso parts(i)(m.Index - 1) = "!"c
+                        If target >= Row AndAlso Not otherSheet Then target += n
+                        If absolute Then Return "R" & target
+                        Return If(target = newRow, "R", "R[" & (target - newRow) & "]")
+                    End Function)
             Next
-            For Each kv In moved
-                cells(Tuple.Create(kv.Key.Item1 + n, kv.Key.Item2)) = kv.Value
-            Next
-        End Sub
+            Return String.Join("""", parts)
+        End Function
 
         Public Function Resize(Optional RowSize As Object = Nothing, Optional ColumnSize As Object = Nothing) As Range
             Dim rows = If(RowSize Is Nothing, LastRow - Row + 1, CInt(RowSize))
