@@ -57,7 +57,8 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Partial Public Class Workbooks
-        ' Opens an .xlsx: every non-empty cell of each sheet as text.
+        ' Opens an .xlsx: every non-empty cell of each sheet with its value (number, date, boolean or
+        ' text) and its formula.
         Public Function Open(Filename As String) As Workbook
             Dim wb = Add()
             Using xl As New XLWorkbook(Filename)
@@ -67,13 +68,23 @@ Namespace Microsoft.Office.Interop.Excel
                     first = False
                     ws.Name = src.Name
                     For Each c In src.CellsUsed()
-                        ws.Values(Tuple.Create(c.Address.RowNumber, c.Address.ColumnNumber)) = c.GetFormattedString()
+                        ws.Values(Tuple.Create(c.Address.RowNumber, c.Address.ColumnNumber)) = CellValue(c)
                         If c.HasFormula Then ws.Formulas(Tuple.Create(c.Address.RowNumber, c.Address.ColumnNumber)) = c.FormulaR1C1
                     Next
                 Next
             End Using
             wb.FullName = Filename
             Return wb
+        End Function
+
+        Private Shared Function CellValue(c As IXLCell) As Object
+            Select Case c.Value.Type
+                Case XLDataType.Number : Return c.Value.GetNumber()
+                Case XLDataType.DateTime : Return c.Value.GetDateTime()
+                Case XLDataType.Boolean : Return c.Value.GetBoolean()
+                Case XLDataType.Text : Return c.Value.GetText()
+            End Select
+            Return c.GetFormattedString()
         End Function
     End Class
 
@@ -212,16 +223,16 @@ Namespace Microsoft.Office.Interop.Excel
             End Set
         End Property
 
-        ' The range's values as a 1-based 2-D array, as Excel hands them out (one cell: its value);
-        ' setting it writes as Value does.
+        ' The range's values as a 1-based 2-D array, as Excel hands them out (one cell: its value),
+        ' dates as serial numbers; setting it writes as Value does.
         Public Property Value2 As Object
             Get
-                If Row = LastRow AndAlso Column = LastColumn Then Return Value
+                If Row = LastRow AndAlso Column = LastColumn Then Return If(TypeOf Value Is Date, CDate(Value).ToOADate(), Value)
                 Dim arr = Array.CreateInstance(GetType(Object), New Integer() {LastRow - Row + 1, LastColumn - Column + 1}, New Integer() {1, 1})
                 For r = Row To LastRow
                     For c = Column To LastColumn
                         Dim v As Object = Nothing
-                        If _sheet.Values.TryGetValue(Tuple.Create(r, c), v) Then arr.SetValue(v, r - Row + 1, c - Column + 1)
+                        If _sheet.Values.TryGetValue(Tuple.Create(r, c), v) Then arr.SetValue(If(TypeOf v Is Date, CDate(v).ToOADate(), v), r - Row + 1, c - Column + 1)
                     Next
                 Next
                 Return arr
