@@ -10,7 +10,7 @@ Imports System.Windows.Controls
 
 Public Class SubPage_Ressourcenmanager_Tourenzuweisung
 
-	Public SubPagePropertys As New clsMainPagePropertys
+	Public SubPagePropertys As New clsMainPagePropertys(98) With {.lngSourceID = 29, .lngAreaID = 29, .strTableIDField = "TStreckID", .ObjPage = Me}
     Private EditTables As List(Of Long)
     Private strActGeometry, strHintID As String
     Private strSQL, strFilter As String
@@ -19,7 +19,7 @@ Public Class SubPage_Ressourcenmanager_Tourenzuweisung
     Public lngNKAbschnittID As Long
 
     Private Sub SubPage_Ressourcenmanager_Tourenzuweisung_Loaded(sender As Object, e As RoutedEventArgs)
-        lngActClientID = txtStartmenuUserCustomer.Tag
+        ' lngActClientID already holds the client chosen at start (MainWindow sets it).
 		GetAndShowTourplanning()
 	End Sub
 
@@ -61,18 +61,18 @@ Public Class SubPage_Ressourcenmanager_Tourenzuweisung
 
 	Private Sub txtSearchBox_TextChanged(sender As Object, e As TextChangedEventArgs)
 		strFilter = ""
-		If Len(txtSearchBox.Text & vbNullString) > 0 Then
+		If Len(UC_Search.Content.children(0).Text & vbNullString) > 0 Then
 
 			For i = 0 To dbMainTable.Columns.Count - 1
 				If Not dbMainTable.Columns.Item(i).DataType.Name = "DateTime" Then
-					strFilter = strFilter & "[" & dbMainTable.Columns.Item(i).ColumnName & "] LIKE '%" & txtSearchBox.Text & "%' OR "
-				ElseIf Not IsNothing(txtSearchBox.Text & vbNullString) Then
+					strFilter = strFilter & "[" & dbMainTable.Columns.Item(i).ColumnName & "] LIKE '%" & UC_Search.Content.children(0).Text & "%' OR "
+				ElseIf Not IsNothing(UC_Search.Content.children(0).Text & vbNullString) Then
 				End If
 			Next
 			strFilter = Mid(strFilter, 1, Len(strFilter) - 3)
 
 		End If
-		UC_Flexi.GetDGMain().ItemsSource.Filter = New Predicate(Of Object)(AddressOf FilterClient)
+		UC_Flexi.GetDGMain().Items.Filter = New Predicate(Of Object)(AddressOf FilterClient)
 	End Sub
 
 	Private Function FilterClient(item As Object) As Boolean
@@ -122,8 +122,7 @@ Public Class SubPage_Ressourcenmanager_Tourenzuweisung
 		If dgCombo.SelectedValue = Nothing Then Exit Sub
 
 		'Flexi Grid Stammdaten einstellen
-		Dim DGQueryParameters As New clsFlexiQueryParameters With {.strSourceModul = "Ressourcenmanager_Tourenzuweisung", .lngSourceID = 29}
-		UC_Flexi.BuildGrid(DGQueryParameters)
+		UC_Flexi.BuildGrid("Ressourcenmanager_Tourenzuweisung", 29, SubPagePropertys.lngDBObjectID)
 		RemoveHandler UC_Flexi.GetDGMain().SelectionChanged, AddressOf UC_Flexi_SelectionChanged
 		AddHandler UC_Flexi.GetDGMain().SelectionChanged, AddressOf UC_Flexi_SelectionChanged
 
@@ -164,7 +163,7 @@ Public Class SubPage_Ressourcenmanager_Tourenzuweisung
 
                             If lngStreckID > 0 Then
 
-                                Mod_Save.SaveData("tblWDTourenStrecken", "TStreckID", lngStreckID, False, False, UC_Flexi.AreaID, Nothing, strActModul, lngActSourceID, lngActDBObjectID, False, Me.IsVisible, , False)
+                                Mod_Save.SaveData("tblWDTourenStrecken", "TStreckID", lngStreckID, False, False, SubPagePropertys.lngAreaID, Nothing, strActModul, lngActSourceID, lngActDBObjectID, False, Me.IsVisible, MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword), False)
 
                             End If 'parameterkontrolle
 
@@ -179,7 +178,7 @@ Public Class SubPage_Ressourcenmanager_Tourenzuweisung
 
 
     Private Sub SetNK_Haltung()
-        Dim SqlConn As New SqlConnection With {.ConnectionString = strLocaldbconnection_String}
+        Dim SqlConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
 
     End Sub
 
@@ -189,8 +188,7 @@ Public Class SubPage_Ressourcenmanager_Tourenzuweisung
 
     Private Sub btnClosePage_Click(sender As Object, e As RoutedEventArgs)
         UC_Flexi.Dispose()
-        Dim objMain As MainWindow = CType(Application.Current.MainWindow, MainWindow)
-        objMain.btnCloseRes_Click(Nothing, Nothing)
+        SwitchLockScreen(strActModul, NavigationService.Source.ToString, False)
 
     End Sub
 

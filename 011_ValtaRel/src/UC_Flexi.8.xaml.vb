@@ -684,6 +684,39 @@ Partial Public Class UC_Flexi
         FadeInDataGrid()
     End Sub
 
+    ''' <summary>
+    ''' Shows the rows of a special query in the grid that BuildGrid laid out for the module: the layout's
+    ''' columns show the query's fields of the same name. Modul names the grid (as in BuildGrid); without a
+    ''' layout yet, BuildGrid lays it out for Modul and SourceID first.
+    ''' </summary>
+    Public Sub BuildSpecialGrid(Modul As String, SourceID As Long, strSQL As String)
+        If IsNothing(DGMain) Then BuildGrid(Modul, SourceID, lngActDBObjectID, False)
+        If IsNothing(DGMain) Then Exit Sub
+        If Modul = "Flexi" Then strFlexiName = strActFlexiModul Else strFlexiName = Modul
+        strSource = strSQL
+
+        Using Sqlconn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
+            Using DTSource As New SqlCommand(strSQL, Sqlconn)
+                DT = New DataTable() With {.TableName = "DT"}
+                DT.Load(DTSource.ExecuteReader())
+            End Using
+        End Using
+
+        DGMain.ItemsSource = DT.DefaultView
+        SetFilteredView(DT.DefaultView, False)
+        DTFiltered = DT
+        SetFlexiLabelAnzahl(Nothing, DT)
+    End Sub
+
+    ''' <summary>
+    ''' Releases the grid's rows and table when the page holding the grid closes.
+    ''' </summary>
+    Public Sub Dispose()
+        If Not IsNothing(DGMain) Then DGMain.ItemsSource = Nothing
+        If Not IsNothing(DT) Then DT.Dispose()
+        DT = Nothing
+    End Sub
+
 #End Region
 
 End Class
