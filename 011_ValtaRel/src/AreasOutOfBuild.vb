@@ -2,13 +2,14 @@
 ' whose files are still out of the build (ValtaRel.vbproj, OutArea14/15/16). Each placeholder leaves this
 ' file when its real file comes in (issues 14-16); the file goes when it is empty.
 Module AreasOutOfBuild_Functions
-    ' Startup steps of MainWindow.StartBackgroundStartupTasks; issue 16 names them among the MainSettings
-    ' functions defined nowhere. RunBackgroundStartupStep logs the exception and goes on.
+    ' Startup steps of MainWindow.RunBackgroundStartupProceduresAsync; issue 16 names them among the
+    ' MainSettings functions defined nowhere. RunBackgroundStartupStep logs the exception and goes on.
+    ' No file of the project shows what they do: 011 and 003 name no transfer table, field-value group or
+    ' folder (the one "Transfer" folder, 012's TB_Update\Transfer\<ClientID>\, is ZalneLix's mobile-report
+    ' import and named nowhere in 011), and no code checks a backup or restore at start (the
+    ' only backup/restore code is the manual ClsDynamicFunctions.BackupDatabase and Page_Login.RecoverDatabase).
     Public Sub CleanOldTransfers(SQLConn As SqlClient.SqlConnection, boolSilent As Boolean)
         Throw New NotSupportedException("CleanOldTransfers: issue 16")
-    End Sub
-    Public Sub StartUpdate(SQLConn As SqlClient.SqlConnection)
-        Throw New NotSupportedException("StartUpdate: issue 16")
     End Sub
     Public Sub CheckBackupRestore(strServer As String, strDatabase As String, strUser As String, strPassword As String, SQLConn As SqlClient.SqlConnection)
         Throw New NotSupportedException("CheckBackupRestore: issue 16")

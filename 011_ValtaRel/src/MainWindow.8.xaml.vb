@@ -182,6 +182,20 @@ Partial Public Class MainWindow
         End While
     End Sub
 
+    ''' <summary>
+    ''' Startup step of RunBackgroundStartupProceduresAsync: hooks Timer_CheckForUpdates_Tick to
+    ''' TimerCheckForUpdates and starts it. The timer starts with interval 0, so the first tick checks
+    ''' at once and sets the 5-minute interval; BrdNewUpdateAvailable_Click stops it for the download
+    ''' and RefreshPage starts it again. The timer belongs to the UI thread, so it is started through
+    ''' that thread's dispatcher. The check asks only the update server; SQLConn is not needed.
+    ''' </summary>
+    Private Sub StartUpdate(SQLConn As SqlClient.SqlConnection)
+        Dispatcher.Invoke(Sub()
+                              AddHandler TimerCheckForUpdates.Tick, AddressOf Timer_CheckForUpdates_Tick
+                              TimerCheckForUpdates.Start()
+                          End Sub)
+    End Sub
+
     Private Async Sub Timer_CheckForUpdates_Tick()
         If TimerCheckForUpdates.Interval.Minutes = 0 Then
             TimerCheckForUpdates.Interval = TimeSpan.FromMinutes(5)
