@@ -10,7 +10,11 @@ Partial Public Class MainPage_MainSettings
     End Function
 
     ' Initializing_LoadDrives reiht diese drei Abschnitte ein; welche Elemente sie füllten, nennt die
-    ' Seite nicht mehr (ihre XAML fehlte), daher bleiben sie ohne Wirkung.
+    ' Seite nicht mehr (ihre XAML fehlte), daher bleiben sie ohne Wirkung. Auch die Feldliste der Seite
+    ' (die Friend WithEvents aus ihrem generierten Code, im ersten Stand von MainPage_MainSettings.xaml.vb)
+    ' hat kein Element für Themes, Startfunktionen oder Beschleuniger: die Schalter der Reiter Anpassen
+    ' (Tablet, Maximiert, Benachrichtigungen, Bilder, GridSplitter, Zoom) und Entwicklung (Admin-, Dark Mode)
+    ' setzt LoadParameter.
     Private Sub SetThemes()
     End Sub
 
