@@ -1,6 +1,4 @@
-' Build staging only (issue 13), compile-only placeholders: the shell names these classes and members,
-' whose files are still out of the build (ValtaRel.vbproj, OutArea14/15/16). Each placeholder leaves this
-' file when its real file comes in (issues 14-16); the file goes when it is empty.
+' Compile-only placeholders for what MainWindow calls and no file of the project defines (see README).
 Module AreasOutOfBuild_Functions
     ' Startup steps of MainWindow.RunBackgroundStartupProceduresAsync; issue 16 names them among the
     ' MainSettings functions defined nowhere. RunBackgroundStartupStep logs the exception and goes on.
