@@ -20,12 +20,12 @@ GO
 CREATE PROCEDURE dbo.PW_set
     @strNTUser nvarchar(100),
     @strPassword nvarchar(128),
-    @responseMessage nvarchar(250) OUTPUT
+    @responseMessage nvarchar(250) = NULL OUTPUT
 AS
 BEGIN
     SET NOCOUNT ON;
     UPDATE dbo.tblUser SET [Password] = @strPassword WHERE NTUser = @strNTUser;
-    SET @responseMessage = N'Success';
+    IF @@ROWCOUNT = 0 SET @responseMessage = N'bad_user' ELSE SET @responseMessage = N'Success';
     SELECT @responseMessage;
 END
 GO

@@ -625,13 +625,14 @@ Module Functions
             Exit Sub
         End If
         ' Row 2 holds the weekday label; its first two characters are compared with "Mo"/"So".
-        ' SelectedCells(0) must be a Sunday lying right of the last entry, which must be a Monday.
-        Dim anyDay As String = Trim(grid.Item(grid.SelectedCells.Item(0).ColumnIndex, 2).Value).Substring(0, 2)
-        If anyDay = "So" And grid.SelectedCells.Item(0).ColumnIndex > grid.SelectedCells.Item(grid.SelectedCells.Count - 1).ColumnIndex Then
+        ' The rightmost selected cell must be a Sunday, the leftmost a Monday.
+        Dim listSel As List(Of DataGridViewCell) = SelectedCellsRightToLeft()
+        Dim anyDay As String = Trim(grid.Item(listSel(0).ColumnIndex, 2).Value).Substring(0, 2)
+        If anyDay = "So" And listSel(0).ColumnIndex > listSel(listSel.Count - 1).ColumnIndex Then
             soEnd = True
         End If
 
-        anyDay = Trim(grid.Item(grid.SelectedCells.Item(grid.SelectedCells.Count - 1).ColumnIndex, 2).Value).Substring(0, 2)
+        anyDay = Trim(grid.Item(listSel(listSel.Count - 1).ColumnIndex, 2).Value).Substring(0, 2)
         If anyDay = "Mo" Then
             monStart = True
         End If

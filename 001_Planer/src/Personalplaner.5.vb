@@ -332,7 +332,7 @@ Partial Public Class Personalplaner
 
         ' GetTypeFromProgID returns Nothing when Excel is not registered. In that case an info box
         ' without an action button is shown, and the export dialog does not open.
-        Dim xlApp As System.Type = System.Type.GetTypeFromProgID("Excel.Application")
+        Dim xlApp As System.Type = Steuerung.GetTypeFromProgID("Excel.Application")
         If xlApp Is Nothing Then
             InfoFlex2.Tag = 1
             InfoFlex2.btAction.Visible = False

@@ -425,11 +425,13 @@ WHERE [vw_Arbeitszeiten].[Date] >= @von
                 ' More than 28 selected cells leave the preview empty, because it was already
                 ' cleared above.
                 If grid.SelectedCells.Count <= 28 Then
-                    For Each singlecell As DataGridViewCell In grid.SelectedCells
+                    For Each singlecell As DataGridViewCell In SelectedCellsRightToLeft()
                         gridPreview.Columns.Add(grid.Columns(singlecell.ColumnIndex).HeaderText, "")
                     Next
+                    ' Row 0 must be a real row: a new-row placeholder keeps no values (Mono).
+                    If gridPreview.Rows.Count = 0 OrElse gridPreview.Rows(0).IsNewRow Then gridPreview.Rows.Insert(0, 1)
                     Dim i As Int16 = 0
-                    For Each singlecell As DataGridViewCell In grid.SelectedCells
+                    For Each singlecell As DataGridViewCell In SelectedCellsRightToLeft()
                         gridPreview.Item(i, 0).Value = singlecell.Value
                         gridPreview.Item(i, 0).Style.BackColor = singlecell.Style.BackColor
                         gridPreview.Item(i, 0).Style.ForeColor = singlecell.Style.ForeColor
@@ -523,7 +525,7 @@ WHERE [vw_Arbeitszeiten].[Date] >= @von
     End Sub
 
     Private Sub Timer_CheckForChange_Tick(sender As Object, e As EventArgs) Handles Timer_CheckForChange.Tick
-
+        If Not boolCurrentlyWriting Then startThreadCheck()
     End Sub
 
 

@@ -181,7 +181,7 @@ Partial Public Class Personalplaner
 
         'Restart App with params
         Dim proz As New Process
-        proz.StartInfo.FileName = Application.StartupPath & "\Planer.exe"
+        proz.StartInfo.FileName = IO.Path.Combine(Application.StartupPath, "Planer.exe")
         ' Any mode except 999 is passed through; 999 is replaced by 8. Arguments become "<mode>
         ' <dd.MM.yyyy> <year> <ClientID> <PersNr>".
         If intStandAloneMode <> 999 Then

@@ -117,6 +117,7 @@ Partial Public Class Personalplaner
 
             Timer_refreshUI.Start()
             Timer_Events.Start()
+            Timer_CheckForChange.Start()
             Visible = True
         End If
 

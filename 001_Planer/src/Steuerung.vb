@@ -179,7 +179,7 @@ Module Steuerung
     Public bcUpdateQueue As New BlockingCollection(Of UpdateQueue)
 
     Public boolActionsBlocked As Boolean = False
-    Public boolAllSelect As Boolean = False
+    Public boolAllSelect As Boolean = True
     Public boolAllVisible As Boolean = True
     Public boolAscend As Boolean = True
     Public boolCurrentlyWriting As Boolean = False
@@ -216,6 +216,35 @@ Module Steuerung
     Private Function LockWindowUpdateNative(hWndLock As IntPtr) As Boolean
     End Function
 
+    ''' <summary>
+    ''' Type.GetTypeFromProgID ohne COM-Registrierung (Mono): die Klasse eines referenzierten
+    ''' Assemblies, deren ProgId-Attribut passt, sonst die Registrierung; Nothing, wenn keine da ist.
+    ''' </summary>
+    Public Function GetTypeFromProgID(strProgID As String) As Type
+        For Each asmName In Reflection.Assembly.GetExecutingAssembly().GetReferencedAssemblies()
+            Try
+                For Each t As Type In Reflection.Assembly.Load(asmName).GetExportedTypes()
+                    Dim attr = CType(Attribute.GetCustomAttribute(t, GetType(ProgIdAttribute)), ProgIdAttribute)
+                    If attr IsNot Nothing AndAlso attr.Value = strProgID Then Return t
+                Next
+            Catch ex As Exception
+            End Try
+        Next
+        Try
+            Return Type.GetTypeFromProgID(strProgID)
+        Catch ex As NotImplementedException
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Die markierten Zellen von rechts nach links (Windows liefert SelectedCells beim Ziehen so,
+    ''' Mono nach Position): Element 0 ist der letzte Tag der Auswahl.
+    ''' </summary>
+    Public Function SelectedCellsRightToLeft() As List(Of DataGridViewCell)
+        Return grid.SelectedCells.Cast(Of DataGridViewCell).OrderByDescending(Function(c) c.ColumnIndex).ToList()
+    End Function
+
     Public Function LockWindowUpdate(hWndLock As IntPtr) As Boolean
         Try
             Return LockWindowUpdateNative(hWndLock)
@@ -241,7 +270,7 @@ Module Steuerung
         CheckSQLPassword(strBackendpath)
 
         If args.Length > 0 AndAlso IsNumeric(args(0)) Then intStandAloneMode = CInt(args(0))
-        If args.Length >= 5 Then
+        If args.Length >= 5 AndAlso IsNumeric(args(0)) Then
             ' 999 (Start ohne Benutzer) ist der Antragsplaner.
             intPARGridMode = If(intStandAloneMode = 999, 8, intStandAloneMode)
             intPARBusYear = CInt(args(2))

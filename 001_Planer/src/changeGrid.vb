@@ -264,9 +264,9 @@ pass:
                                 End If
                             End If
                         ElseIf intMOde = 1 Then
-                            ' Grid row 4 holds the weekday abbreviation. Deleting restores the
-                            ' weekend colour on "Sa"/"So".
-                            If grid(item.ColumnIndex, 4).Value = "Sa" Or grid(item.ColumnIndex, 4).Value = "So" Then
+                            ' Grid row 2 starts with the weekday abbreviation (setNewTopDesign). Deleting
+                            ' restores the weekend colour on "Sa"/"So".
+                            If {"Sa", "So"}.Contains(Left(Trim(grid(item.ColumnIndex, 2).Value), 2)) Then
                                 item.Style.BackColor = colorSASO
                                 item.Value = ""
                             Else
@@ -1193,9 +1193,9 @@ pass:
         Dim dblVergleich As Double
 
         Try
-            ' The run starts at the column after the first selected cell. Its header holds the
+            ' The run starts at the column after the rightmost selected cell. Its header holds the
             ' date before "|".
-            datefrom = Split(grid.Columns(selCellCol(0).ColumnIndex + 1).HeaderText, "|")(0)
+            datefrom = Split(grid.Columns(SelectedCellsRightToLeft()(0).ColumnIndex + 1).HeaderText, "|")(0)
             datetemp = datefrom
             dateto = strBis
 
@@ -1262,7 +1262,7 @@ pass:
 
             Personalplaner.Panel_Krankheitstage.Visible = True
             Personalplaner.SplitContainer.Enabled = False
-            arraySavedSelection = arraySelectedCells
+            arraySavedSelection = New ArrayList
 
             While Personalplaner.Panel_Krankheitstage.Visible = True
 

@@ -349,6 +349,7 @@ public static class Conv
         });
         c.CreateFunction("tsql_readfile", (string path, string kind) =>
         {
+            if (Path.DirectorySeparatorChar == '/' && path != null) path = path.Replace('\\', '/');
             if (!File.Exists(path)) throw new TsqlException(4860, $"Cannot bulk load. The file \"{path}\" does not exist or you don't have file access rights.");
             return kind == "SINGLE_BLOB" ? File.ReadAllBytes(path) : (object)File.ReadAllText(path);
         });

@@ -190,6 +190,7 @@ public sealed class Server
     // ---------- BACKUP DATABASE ... TO DISK ----------
     public void Backup(string db, string path, SqliteConnection current)
     {
+        if (Path.DirectorySeparatorChar == '/') path = path.Replace('\\', '/');
         var dir = Path.GetDirectoryName(path);
         if (!string.IsNullOrEmpty(dir)) Directory.CreateDirectory(dir);
         if (File.Exists(path)) File.Delete(path);
