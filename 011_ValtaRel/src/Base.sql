@@ -111,6 +111,10 @@ INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMe
 VALUES (83, 'Modul', 'OpenPage(Startmenü, /ValtaRel;component/Module/Portal/Page_Portal.xaml)', 'Startmenü', 'Startmenü', 'Startmenü Portal Start', 0, 0, 83);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode)
 VALUES (1, 0, 83, 'Startmenü', 1, 0);
+-- Eigene Notizen: opened by MakeFunction(87, <DBObjectID of the page>) from every page's help menu and by the main
+-- window's MI_OpenNotice; no menu row (GetModulName falls back to ObjectTitle 'Notizen').
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (87, 'Modul', 'OpenPage(Notizen, /ValtaRel;component/MainPage_Notizen.xaml|87)', 'Notizen', 'Notizen', 'Notizen Eigene Notizen', 0, 0, 87);
 -- Master data (issue 14; menu IDs 14xx): the Stammdaten folder, its pages (OpenPage(<name>, <pack path>|<DBObjectID>))
 -- and the e-invoice import/export subpages (OpenChildPage(<module>, <pack path>)).
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
