@@ -384,3 +384,8 @@ INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, M
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
 VALUES (197, 'Modul', 'OpenPage(Urlaub und Überstunden, /ValtaRel;component/MainPage_Urlaub_berstunden.xaml|197)', 'Urlaub und Überstunden', 'Urlaub und Überstunden', 'Betrieb Planen Urlaub und Überstunden', 0, 0, 197);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1527, 1520, 197, 'Urlaub und Überstunden', 1, 0);
+-- PZE correction requests (tblPZEKorrektur): MainPage_PZE_Korrekturantrag registers itself as DBObjectID 154 and closes
+-- through the lock screen, so it is an OpenChildPage function.
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (154, 'Funktion', 'OpenChildPage(PZE-Korrekturanträge, /ValtaRel;component/MainPage_PZE_Korrekturantrag.xaml)', 'PZE-Korrekturanträge', 'PZE-Korrekturanträge', 'Betrieb Planen PZE Korrektur', 0, 0, 154);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1528, 1520, 154, 'PZE-Korrekturanträge', 1, 0);

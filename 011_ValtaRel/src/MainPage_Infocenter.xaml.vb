@@ -96,7 +96,9 @@ Public Class MainPage_Infocenter
     End Sub
 
     Public Sub btnNew_Click(sender As Object, e As RoutedEventArgs)
-        'temporäre Funktionen
+        ' SubPage_Infocenter_Neu takes the marked day (ActMarkDate) for the new entry.
+        MainPagePropertys.boolNew = True
+        SwitchLockScreen(strActModul, "/ValtaRel;component/Module/Infocenter/SubPage_Infocenter_Neu.xaml", True)
     End Sub
 
     Private Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
@@ -835,7 +837,7 @@ Public Class MainPage_Infocenter
     End Sub
 
     ''' <summary>
-    ''' Remembers the clicked text and clears boolNew, so a following save runs with boolNew False.
+    ''' Remembers the clicked text and clears boolNew, then opens SubPage_Infocenter_Neu to edit that entry.
     ''' </summary>
     Private Sub EditSonstiges(sender As Object, e As RoutedEventArgs)
         Dim tblo As TextBlock = CType(sender, TextBlock)
@@ -843,6 +845,7 @@ Public Class MainPage_Infocenter
         ActTermin = tblo.Text
 
         MainPagePropertys.boolNew = False
+        SwitchLockScreen(strActModul, "/ValtaRel;component/Module/Infocenter/SubPage_Infocenter_Neu.xaml", True)
     End Sub
 
     Private Sub btnMonth_Previous_Click(sender As Object, e As RoutedEventArgs)
