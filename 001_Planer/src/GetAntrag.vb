@@ -13,8 +13,9 @@ Module getAntrag
         Else
             strSQl = "EXEC Planer_GetAntraege '" & intPARClient & "','" & intShownYear & "'"
         End If
-        ' Cleared before querying, so a failed query leaves the list empty. Errors are swallowed.
-        arrayAntraege.Clear()
+        ' Filled into a new list that replaces arrayAntraege at the end, so a reload thread and the
+        ' UI thread loading at once cannot add the rows twice. Errors are swallowed.
+        Dim arrayNeu As New ArrayList
         Try
             Dim Index As Integer = 0
             Using conn_SQL = MakeNewConnection()
@@ -30,7 +31,7 @@ Module getAntrag
                             For subIndex As Int16 = 0 To datareaderSQL.FieldCount - 1
                                 subArray.Add(datareaderSQL.GetValue(subIndex))
                             Next
-                            arrayAntraege.Add(subArray)
+                            arrayNeu.Add(subArray)
                         Loop
                     End If
                 End Using
@@ -39,6 +40,7 @@ Module getAntrag
         Catch ex As Exception
 
         End Try
+        arrayAntraege = arrayNeu
     End Sub
 
     Public Sub drawAntraege()

@@ -204,6 +204,8 @@ Partial Public Class Personalplaner
         If intSortCol <> 0 Then 'Spalte nach welcher zuletzt sortiert wurde
             RestoreOrder() 'Order Restore after loading Grid
         End If
+        ' In mode 8 selections and the row highlight follow the applicant's row, as after ReloadAndResize.
+        If intPARGridMode = 8 Then intRowIndexAntragsPerson = GetPersonRow(strPARPersNr)
         SplitContainer.Visible = True
         lbl_RowHighlight.Visible = False
         lblLoadInfo.Visible = False 'lbl_RefreshInfo

@@ -113,6 +113,19 @@ Public Class PlanerJobTests
     End Sub
 
     <Fact>
+    Public Sub A_RequestPlanner_SelectionMovesToTheApplicantsRow()
+        intPARGridMode = 8 ' Antragsplaner of Pers Nr 123, loaded as at its start
+        Try
+            Functions.Reload(fx.Form.gridPlaner, fx.Form.lblWaitMSG)
+            Markiere("125", "2026-03-03")
+            Assert.Equal("123", CStr(grid(0, grid.SelectedCells(0).RowIndex).Value))
+        Finally
+            intPARGridMode = 0
+            Functions.Reload(fx.Form.gridPlaner, fx.Form.lblWaitMSG)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub B_BookRangeFromMenu_ThenDelete_UpdatesBalance()
         ' Mon 2 to Sun 8 March, flexitime (menu entry of type 12): five working days of 8 hours.
         Markiere("124", "2026-03-02", "2026-03-03", "2026-03-04", "2026-03-05", "2026-03-06", "2026-03-07", "2026-03-08")
