@@ -41,3 +41,15 @@ BEGIN
     SELECT UserID FROM dbo.tblUser WHERE NTUser = @strNTUser AND [Password] = @strPassword AND isDeleted = 0;
 END
 GO
+
+-- Mod_Save.SaveData writes the old value of each changed field here before it updates a record.
+IF OBJECT_ID(N'dbo.tblUpdateHistory') IS NULL
+CREATE TABLE dbo.tblUpdateHistory (
+    UpdateHistoryID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ColumnID bigint NOT NULL,
+    DS_PKID bigint NOT NULL,
+    OldValue nvarchar(max) NULL,
+    UserID int NULL,
+    [Timestamp] datetime NULL
+)
+GO
