@@ -1,0 +1,69 @@
+' Mod_Funktionen.ExportShape (011's shape export from a Kataster grid, compiled here with ShapeExportStandIns.vb):
+' the selected row goes into ShapeExport in the program folder, and the MakeShape.exe it starts there (002)
+' reads it back into a point shapefile under the backend path of MakeShape's cyneren.ini.
+Imports System.IO
+Imports NetTopologySuite.IO.Esri
+
+Public Class ShapeExportTests
+
+    <Fact>
+    Public Sub Kataster_Zeile_wird_von_MakeShape_zum_Punkt()
+        Dim strWurzel = Path.Combine(Path.GetTempPath(), "ValtaRelShape_" & Guid.NewGuid.ToString("N"))
+        Dim strApp = Path.Combine(strWurzel, "App")
+        Directory.CreateDirectory(strApp)
+        For Each strDatei In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory).Select(Function(f) Path.GetFileName(f)).
+                Where(Function(f) f.StartsWith("MakeShape.exe") OrElse f = "MapWinGIS.dll" OrElse f.StartsWith("NetTopologySuite") OrElse (f.StartsWith("System.") AndAlso f.EndsWith(".dll")))
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, strDatei), Path.Combine(strApp, strDatei))
+        Next
+        File.WriteAllText(Path.Combine(strApp, "cyneren.ini"), "Backend-Pfad = " & Path.Combine(strWurzel, "Backend"))
+
+        strActApplicationPath = strApp & Path.DirectorySeparatorChar
+        strActBackendPath = strActApplicationPath
+        strActServer = "127.0.0.1" : strActDatabase = "cynerentest" : strActSQLUser = "sa" : strActSQLPassword = ""
+        strActModul = "Kataster-Baum" : strActClientname = "Musterstadt" : lngActClientID = 5 : lngActDBObjectID = 40
+        Dim Seite As New MainPage_Kataster With {.strActKatasterShortName = "Baum", .lstKatasterValues = New List(Of String) From {"ID7|gut"}}
+        Seite.DicKatasterKopfdatenFields.Add("ObjectID", "") : Seite.DicKatasterKopfdatenFields.Add("Objectart", "") : Seite.DicKatasterKopfdatenFields.Add("GPSString", "")
+        Seite.DicKatasterIDFields.Add(7, "") : Seite.DicKatasterFieldTitles.Add("7", "Zustand")
+        Seite.getUC_Map.DicKatasterGeoDaten.Add(17, "8.25|47.5|0|0|0|1")
+        DicMainPages(40) = Seite
+        Dim DG As New DataGrid
+        DG.SelectedItems.Add(New Dictionary(Of String, Object) From {{"ObjectID", 17}, {"Objectart", "Linde"}, {"GPSString", "0"}})
+
+        ' 011 runs in German: the "." of the stored coordinates is swapped for "," before CDbl.
+        Dim Kultur = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Dim Fang As New Fehlerfang
+        Threading.SynchronizationContext.SetSynchronizationContext(Fang)
+        ExportShape(DG)
+        Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
+        Threading.Thread.CurrentThread.CurrentCulture = Kultur
+        Assert.Null(Fang.Fehler)
+
+        Dim strShp = Path.Combine(strWurzel, "Backend", "Shapes", "Musterstadt", "5", "Kataster-Baum")
+        Dim punkte As IEnumerable(Of NetTopologySuite.Features.Feature) = Nothing
+        For t = 1 To 600
+            Try
+                punkte = Shapefile.ReadAllFeatures(Directory.GetFiles(strShp, "*.shp").Single)
+                Exit For
+            Catch ex As Exception When t < 600
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
+        Assert.Equal("POINT (8.25 47.5)", punkte.Single.Geometry.AsText())
+        ' MakeShape takes the first three letters of a column name for its type (str, lng, dbl ...).
+        Assert.Equal({"17", "Linde", "gut"}, punkte.Single.Attributes.GetValues().Select(Function(v) Trim(CStr(v))))
+    End Sub
+
+    ' Catches what the Async Sub throws, which would otherwise end the test host.
+    Private Class Fehlerfang
+        Inherits Threading.SynchronizationContext
+        Public Fehler As Exception
+        Public Overrides Sub Post(d As Threading.SendOrPostCallback, state As Object)
+            Try
+                d(state)
+            Catch ex As Exception
+                Fehler = ex
+            End Try
+        End Sub
+    End Class
+End Class
