@@ -90,10 +90,6 @@ Namespace MahApps.Metro.Controls
     End Class
 End Namespace
 
-Public Class DataGrid
-    Public Property SelectedIndex As Integer
-    Public ReadOnly Property Items As New List(Of Object)
-End Class
 
 Public Class UC_Flexi
     Public Function GetDT() As DataTable
