@@ -30,7 +30,7 @@ Public Class Button
     Public Property ToolTip As Object
 End Class
 
-Public Class MainWindow
+Partial Public Class MainWindow
     Public ReadOnly Property MenuMain As New Menu
     Public Sub MenuItem_Click(sender As Object, e As RoutedEventArgs)
     End Sub
@@ -41,7 +41,7 @@ Public Class Page_Portal
     End Sub
 End Class
 
-Public Module Mod_Funktionen
+Partial Public Module Mod_Funktionen
     Public MainWindow_Global As New MainWindow
     Public Page_Portal_Global As Page_Portal
     Public lstAllMenus As New List(Of MenuItem)
@@ -77,7 +77,7 @@ Public Module Mod_Funktionen
         Return Not lstNoAccess.Contains(DBObjectID)
     End Function
 
-    Public Sub ShowStatusInfo(Text As String, Optional Farbe As String = "Green")
+    Public Sub ShowStatusInfo(Text As String, Optional Farbe As String = "Green", Optional Seconds As Double = 1, Optional ShowCloseButton As Boolean = False)
     End Sub
 
     Public Sub DeleteFavMenu(MenuID As Long)

@@ -91,7 +91,7 @@ Namespace MahApps.Metro.Controls
 End Namespace
 
 
-Public Class UC_Flexi
+Partial Public Class UC_Flexi
     Public Function GetDT() As DataTable
         Return New DataTable
     End Function

@@ -25,11 +25,11 @@ Partial Public Module Mod_Funktionen
     Public strActApplicationPath, strActBackendPath, strActClientname, strActModul As String
     Public CurrentWindow As Object
 
-    Public Function ShowMessageBox(MW As Object, Title As String, MsgText As String, Optional AffirmativeText As String = "Ok") As Task(Of Boolean)
+    Public Function ShowMessageBox(MW As Object, Title As String, MsgText As String, Optional AffirmativeText As String = "Ok", Optional NegativeButtonText As String = "", Optional FirstAuxiliaryButtonText As String = "", Optional SecondAuxiliaryButtonText As String = "", Optional DefaultButtonFocus As Byte = 0) As Task(Of Boolean)
         Return Task.FromResult(True)
     End Function
 
-    Public Sub SetLoadingMainWindow(Show As Boolean, Optional Loadingtext As String = "", Optional SleepTime As Integer = 30)
+    Public Sub SetLoadingMainWindow(Show As Boolean, Optional Loadingtext As String = "", Optional SleepTime As Integer = 30, Optional ShowProgressbar As Boolean = False, Optional dblProgress As Double = 0, Optional RecalcAll As Boolean = True)
     End Sub
 
     Public Function GetHeaderData(DG As DataGrid, Index As Long, DGFieldName As String) As String

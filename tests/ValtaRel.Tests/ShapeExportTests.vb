@@ -55,7 +55,7 @@ Public Class ShapeExportTests
     End Sub
 
     ' Catches what the Async Sub throws, which would otherwise end the test host.
-    Private Class Fehlerfang
+    Friend Class Fehlerfang
         Inherits Threading.SynchronizationContext
         Public Fehler As Exception
         Public Overrides Sub Post(d As Threading.SendOrPostCallback, state As Object)
