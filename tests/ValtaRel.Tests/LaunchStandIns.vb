@@ -35,7 +35,7 @@ Partial Public Module Mod_Funktionen
     Public Sub WriteInFlexiFilterIDUser(IDColumn As String, DG As Object, SQLCon As SqlClient.SqlConnection, Optional OnlySelectedItems As Boolean = True)
     End Sub
 
-    Public Sub MakeFunction(DBObjectID As Long, Optional ModulName As String = "")
+    Public Sub MakeFunction(DBObjectID As Long, Optional OpenArgs As String = "")
     End Sub
 
     Public Function CheckGIS(FindVersion As Long, RequiredVersion As Long) As Task(Of Boolean)
@@ -53,10 +53,10 @@ Public Module ModExcel
 End Module
 
 Public Module Mod_LockScreen
-    Public Function LoadInputWindow(myPage As Object, Optional b As Boolean = False) As Object
+    Public Function LoadInputWindow(myPage As Object, Optional ShowCloseButton As Boolean = False) As List(Of String)
         Return Nothing
     End Function
-    Public Sub SwitchLockScreen(strName As String, strSoftlink As String, b As Boolean)
+    Public Sub SwitchLockScreen(ModulName As String, strUri As String, Optional OpenPage As Boolean? = Nothing)
     End Sub
 End Module
 
@@ -76,6 +76,6 @@ Public Module Mod_Report
 End Module
 
 Public Module Mod_GIS
-    Public Sub SaveAsOwnPOI(lst As Object)
+    Public Sub SaveAsOwnPOI(lstReturnedValues As List(Of String))
     End Sub
 End Module
