@@ -46,3 +46,34 @@ CREATE TABLE dbo.tblYear (
     [Year] int NOT NULL PRIMARY KEY
 )
 GO
+
+-- needed by 011 start, login and admin pages (Mod_Startup.vb:79, Page_Login.xaml.vb:696, MainPage_Benutzerberichte,
+-- MainPage_Admin_UserLog, admin buttons RefreshFirstKatasterGeneration / DeleteKatasterdaten)
+ALTER TABLE dbo.tblClient ADD [Level] int NULL
+GO
+ALTER TABLE dbo.tblClient ADD ClientDescription nvarchar(255) NULL
+GO
+IF OBJECT_ID(N'dbo.tblSQLObject') IS NULL
+CREATE TABLE dbo.tblSQLObject (
+    DBObjectID int NOT NULL PRIMARY KEY,
+    DinobObjectID int NULL,
+    CynerenObjectID int NULL,
+    ObjectMenuDescription nvarchar(255) NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblObject') IS NULL
+CREATE TABLE dbo.tblObject (
+    ObjectID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ObjectKatasterID int NULL,
+    ActualGeneration int NULL,
+    deleteDate datetime NULL,
+    deleteUserID int NOT NULL DEFAULT (0)
+)
+GO
+IF OBJECT_ID(N'dbo.tblObjectKontrolle') IS NULL
+CREATE TABLE dbo.tblObjectKontrolle (
+    ObjectKontrollID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ObjectID int NOT NULL,
+    Generation int NULL
+)
+GO

@@ -53,3 +53,412 @@ CREATE TABLE dbo.tblUpdateHistory (
     [Timestamp] datetime NULL
 )
 GO
+
+-- ===== Start and shell (MainWindow*, Page_Login, Page_Portal, widgets, ModNotifications) =====
+
+-- The licence table: clsLicense.CheckLicense looks for the machine's key (licence key & product ending),
+-- WriteLicense adds it, the settings page lists (MainSettings.12) and deletes (MainSettings.13) the rows.
+-- The table ships empty: without a row for the machine the start stops at the licence page.
+IF OBJECT_ID(N'dbo.tblsFehler') IS NULL
+CREATE TABLE dbo.tblsFehler (
+    sFehlerID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    sFehler nvarchar(100) NOT NULL,
+    sFehlBeschreib nvarchar(255) NULL,
+    sFehlTimestamp datetime NULL
+)
+GO
+
+-- tblUser's columns beside those of 001_Planer.sql: Page_Login's first user of a recovered database,
+-- the user pages (Benutzerverwaltung), the transfer of staff to users (TransformUsersToNTUsers), the
+-- timeout (Page_Timeout) and the users without a password (SetDefaultUserPasswords: HashPW IS NULL).
+ALTER TABLE dbo.tblUser ADD LastYear int NULL
+GO
+ALTER TABLE dbo.tblUser ADD HideStartUp bit NOT NULL DEFAULT (0)
+GO
+ALTER TABLE dbo.tblUser ADD ChristianName nvarchar(100) NULL
+GO
+ALTER TABLE dbo.tblUser ADD LastName nvarchar(100) NULL
+GO
+ALTER TABLE dbo.tblUser ADD datCreate datetime NULL
+GO
+ALTER TABLE dbo.tblUser ADD createFrom int NULL
+GO
+ALTER TABLE dbo.tblUser ADD HashPW nvarchar(128) NULL
+GO
+ALTER TABLE dbo.tblUser ADD [Timeout] int NULL
+GO
+
+-- PW_set also fills HashPW, the column the program tests for "no password yet".
+IF OBJECT_ID(N'dbo.PW_set') IS NOT NULL DROP PROCEDURE dbo.PW_set
+GO
+CREATE PROCEDURE dbo.PW_set
+    @strNTUser nvarchar(100),
+    @strPassword nvarchar(128),
+    @responseMessage nvarchar(250) = NULL OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE dbo.tblUser SET [Password] = @strPassword, HashPW = @strPassword WHERE NTUser = @strNTUser;
+    IF @@ROWCOUNT = 0 SET @responseMessage = N'bad_user' ELSE SET @responseMessage = N'Success';
+    SELECT @responseMessage;
+END
+GO
+
+-- Logged-in users: Mod_Funktionen.LogUser adds a row at sign-in and deletes the user's rows at sign-out;
+-- the widgets, Page_LoggedUser and the settings page count and list them (AuftragsUser 0: a program user).
+IF OBJECT_ID(N'dbo.tblLogUser') IS NULL
+CREATE TABLE dbo.tblLogUser (
+    CurID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [User] nvarchar(100) NOT NULL,
+    eingelogged datetime NULL,
+    ausgelogged datetime NULL,
+    AuftragsUser bit NOT NULL DEFAULT (0)
+)
+GO
+
+-- The notification centre (ModNotifications, UC_Notifications): one row per message, user and client;
+-- the lengths are those ModNotifications cuts the values to.
+IF OBJECT_ID(N'dbo.tblNotifications') IS NULL
+CREATE TABLE dbo.tblNotifications (
+    NotificationsID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Title nvarchar(50) NOT NULL,
+    SubTitle nvarchar(255) NULL,
+    [Timestamp] datetime NULL,
+    ImageSource nvarchar(255) NULL,
+    DynamicFunction nvarchar(50) NULL,
+    ActionID bigint NULL,
+    ClientID int NOT NULL,
+    UserID bigint NOT NULL
+)
+GO
+
+-- Outdated services for the notification centre (Noti_CheckServices). The required version of each service
+-- is the ValidFrom date that MainWindow.CheckServices copies from Base.db's tblServices into tblFieldValue
+-- (group Dienst_Soll_Version, client 1000000: secondFieldValue = service, FieldValue = ValidFrom); each
+-- running service reports in group service_Heartbeat (FieldValue = service, secondFieldValue = time,
+-- thirdFieldValue = 'Servername: …', fourthFieldValue = 'Install-Pfad: …'). A service counts as outdated
+-- when its last report is older than the date its required version is valid from.
+IF OBJECT_ID(N'dbo.Dienste_CheckUpdate') IS NOT NULL DROP PROCEDURE dbo.Dienste_CheckUpdate
+GO
+CREATE PROCEDURE dbo.Dienste_CheckUpdate
+    @ClientID int = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT s.secondFieldValue AS DienstName,
+           CONVERT(nvarchar(30), h.LetzteMeldung, 120) AS IstVersion,
+           s.FieldValue AS SollVersion,
+           REPLACE(h.Server, N'Servername: ', N'') AS ServerName,
+           REPLACE(h.Pfad, N'Install-Pfad: ', N'') AS Installpfad
+    FROM dbo.tblFieldValue AS s
+    INNER JOIN (SELECT FieldValue AS Dienst, MAX(thirdFieldValue) AS Server, MAX(fourthFieldValue) AS Pfad,
+                       MAX(TRY_CONVERT(datetime, secondFieldValue, 120)) AS LetzteMeldung
+                FROM dbo.tblFieldValue
+                WHERE [Group] = N'service_Heartbeat' AND (@ClientID IS NULL OR ClientID = @ClientID)
+                GROUP BY FieldValue) AS h ON h.Dienst = s.secondFieldValue
+    WHERE s.[Group] = N'Dienst_Soll_Version'
+      AND h.LetzteMeldung < TRY_CONVERT(datetime, s.FieldValue, 120)
+    ORDER BY s.secondFieldValue;
+END
+GO
+
+-- The portal's widgets of each user (Page_Portal, Page_AddWidgets, MainWindow.CleanWidgets); the widget
+-- list itself is Base.db's tblDBWidgets.
+IF OBJECT_ID(N'dbo.tblDBUserWidgets') IS NULL
+CREATE TABLE dbo.tblDBUserWidgets (
+    DBUserWidgetID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    UserID int NOT NULL,
+    DBWidgetID int NOT NULL,
+    WidgetCaption nvarchar(255) NULL,
+    PageName nvarchar(255) NULL,
+    MenuPosition int NOT NULL DEFAULT (0)
+)
+GO
+
+-- The portal's favourite menu entries of each user (Mod_CreateMenu, Page_Portal): a menu row of
+-- tblSQLObjectMenu.
+IF OBJECT_ID(N'dbo.tblDBUserFavMenu') IS NULL
+CREATE TABLE dbo.tblDBUserFavMenu (
+    DBUserFavMenuID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    UserID int NOT NULL,
+    DBObjectMenuID int NOT NULL,
+    MenuPosition int NOT NULL DEFAULT (0)
+)
+GO
+
+-- The default favourites Page_Login writes for the first user of a recovered database.
+IF OBJECT_ID(N'dbo.tblUserFavoriteMenu') IS NULL
+CREATE TABLE dbo.tblUserFavoriteMenu (
+    UserFavoriteMenuID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    UserID int NOT NULL,
+    MenuStructureID int NOT NULL,
+    ObjectID int NOT NULL,
+    Position int NOT NULL DEFAULT (0)
+)
+GO
+
+-- Base.db's menu on the server: Mod_DBTransfer.BaseDBtoMSSQL drops and makes it anew from Base.db's
+-- tblDBObjectMenu at every start; here in the same form, for the portal's favourites before the first copy.
+IF OBJECT_ID(N'dbo.tblSQLObjectMenu') IS NULL
+CREATE TABLE dbo.tblSQLObjectMenu (
+    DBObjectMenuID int NOT NULL PRIMARY KEY,
+    DBObjectMenuParentID int NULL,
+    DBObjectID int NULL,
+    MenuName nvarchar(max) NULL,
+    Visible bit NOT NULL DEFAULT (1),
+    OnlyAdminMode bit NOT NULL DEFAULT (0)
+)
+GO
+
+-- ===== Admin area (Verwaltung: Einstellungen, Benutzerverwaltung, Benutzerberichte, Berichte, Benutzerprotokoll) =====
+
+-- Licensed modules of the customer (MainSettings.12): the module names come from Base.db's
+-- tblDBLicenceModul (copied as tblSQLLicenceModul), the quantities per customer. Both ship empty.
+IF OBJECT_ID(N'dbo.tblSQLLicenceModul') IS NULL
+CREATE TABLE dbo.tblSQLLicenceModul (
+    DBLicenceModulID int NOT NULL PRIMARY KEY,
+    DBLicenceModul nvarchar(max) NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblSQLCustomerLicence') IS NULL
+CREATE TABLE dbo.tblSQLCustomerLicence (
+    CustomerLicenceID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    CustomerID int NOT NULL,
+    DBLicenceModulID int NOT NULL,
+    CustomerLicenceModulQuantities int NOT NULL DEFAULT (0)
+)
+GO
+
+-- Mail senders of a client and the mail categories they serve (SubPage_Settings_Mailtest); the categories
+-- are made by Mod_Funktionen.InsertDefaultMailKategorien.
+IF OBJECT_ID(N'dbo.tblMailAbsender') IS NULL
+CREATE TABLE dbo.tblMailAbsender (
+    MailAbsenderID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    MailBezeichnung nvarchar(255) NULL,
+    MailAbsenderAdresse nvarchar(255) NULL,
+    MailServer nvarchar(255) NULL,
+    MailPort int NULL,
+    MailUserName nvarchar(255) NULL,
+    MailPassword nvarchar(255) NULL,
+    ClientID int NULL,
+    UserID int NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblMailKategorien') IS NULL
+CREATE TABLE dbo.tblMailKategorien (
+    MailKategorieID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    MailKategorie nvarchar(255) NOT NULL,
+    MailSichtbarkeit nvarchar(50) NULL,
+    ClientID int NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblMailZuordnung') IS NULL
+CREATE TABLE dbo.tblMailZuordnung (
+    MailZuordnungID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    MailAbsenderID int NOT NULL,
+    MailKategorieID int NOT NULL
+)
+GO
+
+-- Emptied by the admin buttons "BU-Version löschen" (SQL_DeleteBUVersion) and RepairImageGeoType.
+IF OBJECT_ID(N'dbo.tblBUVersion') IS NULL
+CREATE TABLE dbo.tblBUVersion (
+    BUVersionID int IDENTITY(1,1) NOT NULL PRIMARY KEY
+)
+GO
+
+-- User groups and their members (SubPage_Benutzerverwaltung_Gruppen).
+IF OBJECT_ID(N'dbo.tblUserGroup') IS NULL
+CREATE TABLE dbo.tblUserGroup (
+    UserGroupID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    GroupDescription nvarchar(255) NOT NULL,
+    datCreate datetime NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblUserGroupMember') IS NULL
+CREATE TABLE dbo.tblUserGroupMember (
+    UserGroupMemberID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    UserGroupID int NOT NULL,
+    UserID int NOT NULL
+)
+GO
+
+-- Which user opened which module (Benutzerprotokoll, MainPage_Admin_UserLog): written by
+-- Base_Modul_UserCheck when a page loads.
+IF OBJECT_ID(N'dbo.tblCynerenUserObjectLog') IS NULL
+CREATE TABLE dbo.tblCynerenUserObjectLog (
+    LogID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    UserID int NOT NULL,
+    ObjectID int NOT NULL,
+    ClientID int NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
+-- Notes (Eigene Notizen and the pages' notes): GetValues.GetObjectNotesCount counts a client's rows, the
+-- pages delete a row by ObjectNotesID, MainPage_Notizen moves it to a page (DBObjectID); the other fields
+-- come through Mod_Save.SaveData.
+IF OBJECT_ID(N'dbo.tblObjectNotes') IS NULL
+CREATE TABLE dbo.tblObjectNotes (
+    ObjectNotesID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    DBObjectID int NULL,
+    ClientID int NULL
+)
+GO
+
+-- Run by Mod_PageSettings.PageLoadStartParameter for every page a non-admin opens: records the opening
+-- in tblCynerenUserObjectLog (the caller looks at no result).
+IF OBJECT_ID(N'dbo.Base_Modul_UserCheck') IS NOT NULL DROP PROCEDURE dbo.Base_Modul_UserCheck
+GO
+CREATE PROCEDURE dbo.Base_Modul_UserCheck
+    @intUserID int,
+    @intDBObjectID int,
+    @intClientID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO dbo.tblCynerenUserObjectLog (UserID, ObjectID, ClientID, [Timestamp])
+    VALUES (@intUserID, @intDBObjectID, @intClientID, GETDATE());
+END
+GO
+
+-- The next free number of a column (Mod_PageSettings: a new store's LagerArtID): the highest number in
+-- @strField of @strTable (names passed bracketed) for the client, in @intYear when it is not 0, plus 1.
+-- @boolIsNumber 1: the column is a number, else text holding a number. UC_TextblockTitle passes
+-- @intObjectKontrollFieldID instead: the highest value of that field in tblObjectKontrollDetail plus 1.
+IF OBJECT_ID(N'dbo.getNextNumber') IS NOT NULL DROP PROCEDURE dbo.getNextNumber
+GO
+CREATE PROCEDURE dbo.getNextNumber
+    @strTable nvarchar(255) = NULL,
+    @strField nvarchar(255) = NULL,
+    @intClientID int = NULL,
+    @intYear int = 0,
+    @boolIsNumber bit = 1,
+    @intObjectKontrollFieldID nvarchar(50) = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF @intObjectKontrollFieldID IS NOT NULL
+    BEGIN
+        SELECT ISNULL(MAX(TRY_CAST(FieldValue AS bigint)), 0) + 1 AS NextNumber
+        FROM dbo.tblObjectKontrollDetail WHERE ObjectKontrollFieldID = TRY_CAST(@intObjectKontrollFieldID AS int);
+        RETURN;
+    END
+    DECLARE @sql nvarchar(max) = N'SELECT ISNULL(MAX(' +
+        CASE WHEN @boolIsNumber = 1 THEN @strField ELSE N'TRY_CAST(' + @strField + N' AS bigint)' END +
+        N'), 0) + 1 AS NextNumber FROM ' + @strTable + N' WHERE ClientID = ' + CAST(@intClientID AS nvarchar(20));
+    IF ISNULL(@intYear, 0) <> 0 SET @sql = @sql + N' AND [Year] = ' + CAST(@intYear AS nvarchar(10));
+    EXEC (@sql);
+END
+GO
+
+-- "Indizes reorganisieren" (ReorganizeIndizies): reorganises every index of the database's tables.
+IF OBJECT_ID(N'dbo.Cyneren_MaintainIndexes') IS NOT NULL DROP PROCEDURE dbo.Cyneren_MaintainIndexes
+GO
+CREATE PROCEDURE dbo.Cyneren_MaintainIndexes
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @sql nvarchar(max) = N'';
+    SELECT @sql = @sql + N'ALTER INDEX ALL ON dbo.' + QUOTENAME(name) + N' REORGANIZE; ' FROM sys.tables;
+    IF LEN(@sql) > 0 EXEC (@sql);
+END
+GO
+
+-- The drives of the database files with their size and free share (MainSettings.8): Drive (letter),
+-- TotalGB, PercentFree.
+IF OBJECT_ID(N'dbo.Dinob_GetDiskFreeSpace') IS NOT NULL DROP PROCEDURE dbo.Dinob_GetDiskFreeSpace
+GO
+CREATE PROCEDURE dbo.Dinob_GetDiskFreeSpace
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT DISTINCT LEFT(vs.volume_mount_point, 1) AS Drive,
+           CAST(vs.total_bytes / 1073741824.0 AS decimal(18, 2)) AS TotalGB,
+           CAST(vs.available_bytes * 100.0 / vs.total_bytes AS decimal(5, 2)) AS PercentFree
+    FROM sys.master_files AS mf
+    CROSS APPLY sys.dm_os_volume_stats(mf.database_id, mf.file_id) AS vs;
+END
+GO
+
+-- "Kalenderdetails neu berechnen" (SQL_RecalcKalenderdetails) empties tblKalenderdetails and runs this for
+-- every year of tblYear and the next year: one row per day of @intyear that is missing.
+IF OBJECT_ID(N'dbo.checkKalender') IS NOT NULL DROP PROCEDURE dbo.checkKalender
+GO
+CREATE PROCEDURE dbo.checkKalender
+    @intyear int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @Tag datetime = DATEFROMPARTS(@intyear, 1, 1);
+    WHILE YEAR(@Tag) = @intyear
+    BEGIN
+        IF NOT EXISTS (SELECT 1 FROM dbo.tblKalenderdetails WHERE [Date] = @Tag)
+            INSERT INTO dbo.tblKalenderdetails ([Date], MonthName, KW, DayName)
+            VALUES (@Tag, DATENAME(month, @Tag), DATEPART(iso_week, @Tag), DATENAME(weekday, @Tag));
+        SET @Tag = DATEADD(day, 1, @Tag);
+    END
+END
+GO
+
+-- "Personalkosten neu berechnen" (Recalc_Personalkosten): the costs (Euro) of the staff bookings of the
+-- client between the dates, of one staff number or of all, from the internal price valid on the day
+-- (tblEPreisHistorie).
+IF OBJECT_ID(N'dbo.PersonalCostsRecalc') IS NOT NULL DROP PROCEDURE dbo.PersonalCostsRecalc
+GO
+CREATE PROCEDURE dbo.PersonalCostsRecalc
+    @strPersNr nvarchar(20) = NULL,
+    @vonDatum datetime,
+    @bisDatum datetime,
+    @intClientID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE dbo.[tbl Nachk Personal]
+    SET Euro = ROUND(ISNULL([tbl Nachk Personal].Std, 0) * ISNULL((SELECT TOP (1) h.InternEPreis FROM dbo.tblEPreisHistorie AS h
+                     WHERE h.ClientID = nk.ClientID AND h.PersNr = [tbl Nachk Personal].Name
+                       AND h.GueltigVon <= nk.Datum AND (h.GueltigBis IS NULL OR h.GueltigBis >= nk.Datum)
+                     ORDER BY h.GueltigVon DESC), 0), 2)
+    FROM dbo.[tbl Nachk Personal] INNER JOIN dbo.[tbl Nachkalkulation] AS nk ON nk.[Blatt Nr] = [tbl Nachk Personal].[Blatt Nr]
+    WHERE nk.ClientID = @intClientID AND nk.Datum >= @vonDatum AND nk.Datum <= @bisDatum
+      AND (@strPersNr IS NULL OR [tbl Nachk Personal].Name = @strPersNr);
+END
+GO
+
+-- Recalc_Fahrzeugkosten: the same for the vehicle bookings ([tbl Nachk Geräte]: hours times the internal
+-- price of the number plate valid on the day).
+IF OBJECT_ID(N'dbo.FahrzeugCostsRecalc') IS NOT NULL DROP PROCEDURE dbo.FahrzeugCostsRecalc
+GO
+CREATE PROCEDURE dbo.FahrzeugCostsRecalc
+    @strKennzeichen nvarchar(50) = NULL,
+    @vonDatum datetime,
+    @bisDatum datetime,
+    @intClientID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE dbo.[tbl Nachk Geräte]
+    SET Euro = ROUND(ISNULL([tbl Nachk Geräte].Stunden, 0) * ISNULL((SELECT TOP (1) h.InternEPreis FROM dbo.tblEPreisHistorie AS h
+                     WHERE h.ClientID = nk.ClientID AND h.Kennzeichen = [tbl Nachk Geräte].Kennzeichen
+                       AND h.GueltigVon <= nk.Datum AND (h.GueltigBis IS NULL OR h.GueltigBis >= nk.Datum)
+                     ORDER BY h.GueltigVon DESC), 0), 2)
+    FROM dbo.[tbl Nachk Geräte] INNER JOIN dbo.[tbl Nachkalkulation] AS nk ON nk.[Blatt Nr] = [tbl Nachk Geräte].[Blatt Nr]
+    WHERE nk.ClientID = @intClientID AND nk.Datum >= @vonDatum AND nk.Datum <= @bisDatum
+      AND (@strKennzeichen IS NULL OR [tbl Nachk Geräte].Kennzeichen = @strKennzeichen);
+END
+GO
+
+-- "Erste Kataster-Generation aktualisieren" (RefreshFirstKatasterGeneration, also after DeleteKatasterdaten):
+-- every object without a current generation gets its first one, or the highest generation of its controls;
+-- Kataster.vb counts ActualGeneration up from there.
+IF OBJECT_ID(N'dbo.Kataster_FillFirstGenValues') IS NOT NULL DROP PROCEDURE dbo.Kataster_FillFirstGenValues
+GO
+CREATE PROCEDURE dbo.Kataster_FillFirstGenValues
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE dbo.tblObject
+    SET ActualGeneration = ISNULL((SELECT MAX(k.Generation) FROM dbo.tblObjectKontrolle AS k WHERE k.ObjectID = tblObject.ObjectID), 1)
+    WHERE ActualGeneration IS NULL OR ActualGeneration = 0;
+END
+GO

@@ -301,6 +301,91 @@ INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, M
  (1604, 1600, 1604, 'Berichte', 1, 0),
  (1605, 1600, 1602, 'Benutzerprotokoll', 1, 1),
  (1606, 1600, 1603, 'Eigene POIs', 1, 1);
+-- Verwaltung's "Datenbanksicherung" (MainWindow MI_DatabaseBackup: MakeFunction(8)): ClsDynamicFunctions.BackupDatabase.
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (8, 'Funktion', 'BackupDatabase', 'Datenbanksicherung', 'Datenbanksicherung', 'Datenbank Sicherung Backup', 0, 0, 8);
+-- Reports of Page_ReportFlexi: rows with ParentID 0 are the categories, the others the reports in them
+-- (DBObjectID_Report: the report run by EvtaTix, DBObjectID_Modul: its module, FlexiSourceID: the Flexi grid of
+-- its records, PreviewPicture: the URI of a preview). Category 10 lists every report, 11 the user's favourites
+-- (tblDBUserFavReports on the server).
+CREATE TABLE tblDBReports (
+    DBReportID INTEGER PRIMARY KEY,
+    ParentID INTEGER NOT NULL DEFAULT 0,
+    Name TEXT NOT NULL,
+    Description TEXT,
+    Icon TEXT,
+    PreviewPicture TEXT,
+    DBObjectID_Report INTEGER NOT NULL DEFAULT 0,
+    DBObjectID_Modul INTEGER NOT NULL DEFAULT 0,
+    FlexiSourceID INTEGER NOT NULL DEFAULT 0,
+    Position INTEGER NOT NULL DEFAULT 0,
+    Visible BOOLEAN NOT NULL DEFAULT 1,
+    OnlyAdminMode BOOLEAN NOT NULL DEFAULT 0
+);
+INSERT INTO tblDBReports (DBReportID, ParentID, Name, Position) VALUES (10, 0, 'Alle Berichte', 1), (11, 0, 'Favoriten', 2);
+-- The tables Mod_DBTransfer.BaseDBtoMSSQL copies to the server at every start (beside tblDBObjectMenu), each made
+-- there from its definition here (tblDB… becomes tblSQL…). The modules a customer can license; no licence rows.
+CREATE TABLE tblDBLicenceModul (
+    DBLicenceModulID INTEGER PRIMARY KEY,
+    DBLicenceModul TEXT NOT NULL
+);
+-- The import/export interfaces (as in 012's Base.db, which ZalneLix reads).
+CREATE TABLE tblDBSchnittstellen (
+    SchnittstellenID INTEGER PRIMARY KEY,
+    Bezeichnung TEXT NOT NULL,
+    Pfad TEXT,
+    Format TEXT,
+    Spaltentitel BOOLEAN NOT NULL DEFAULT 0,
+    Trenner TEXT,
+    Export BOOLEAN NOT NULL DEFAULT 0,
+    DatenreihenBeginn INTEGER NOT NULL DEFAULT 0,
+    EncodingType TEXT NOT NULL DEFAULT 'DEFAULT',
+    DatenreihenEndeMinus INTEGER NOT NULL DEFAULT 0,
+    SpalteDatumArchivierung INTEGER NOT NULL DEFAULT -1,
+    Typ TEXT NOT NULL DEFAULT '',
+    Art TEXT NOT NULL DEFAULT 'Import',
+    Source_QueryToText TEXT,
+    Source_QueryToSchnittjournal TEXT,
+    Source_QueryToCheck TEXT,
+    DeleteSourceFileAfterSave BOOLEAN NOT NULL DEFAULT 0
+);
+CREATE TABLE tblDBSchnittstellenDetail (
+    SchnittstellenDetailID INTEGER PRIMARY KEY,
+    SchnittstellenID INTEGER NOT NULL REFERENCES tblDBSchnittstellen (SchnittstellenID),
+    ColumnID INTEGER,
+    Position INTEGER NOT NULL,
+    anlegen BOOLEAN,
+    ColumnIDVerbindung INTEGER,
+    ZusammengesetzteSpalten INTEGER,
+    Pflichtfeld BOOLEAN,
+    ColumnIDVerbindungView TEXT,
+    FehlerIgnorieren BOOLEAN,
+    SuchenErsetzen TEXT,
+    Duplikatsprüfung BOOLEAN,
+    Sonderfeld BOOLEAN,
+    SkipWhenEmpty BOOLEAN,
+    Format TEXT,
+    ParentSuchfeld TEXT,
+    ParentRueckgabefeld TEXT
+);
+-- The objects of a customer; only the rows of the running customer (CynerenKunde) are copied.
+CREATE TABLE tblDBCynerenKundenObject (
+    CynerenKundenObjectID INTEGER PRIMARY KEY,
+    CynerenKunde TEXT NOT NULL,
+    DBObjectID INTEGER,
+    TestEnde DATETIME
+);
+-- E-invoice lookups: the business terms (BT) under their groups (BG), and the ISO 6523 ICD codes.
+CREATE TABLE tbl_Invoice_businessTermsRecrusiv (
+    businessTermID INTEGER PRIMARY KEY,
+    businessTerm TEXT NOT NULL,
+    parentBusinessTerm TEXT
+);
+CREATE TABLE tbl_Invoice_Iso_6523_ICD_list (
+    ICDID INTEGER PRIMARY KEY,
+    ICD TEXT NOT NULL,
+    Bezeichnung TEXT
+);
 -- Operations (issue 15; menu IDs 15xx): the Betrieb folder and its pages (OpenPage(<name>, <pack path>|<DBObjectID>)),
 -- each with the DBObjectID its page passes to clsMainPagePropertys (96: Enumeratoren.dinobTable.PWC).
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1500, 0, NULL, 'Betrieb', 1, 0);

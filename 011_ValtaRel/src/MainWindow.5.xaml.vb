@@ -61,7 +61,9 @@ Partial Public Class MainWindow
         'X--   Init Ini              ---+
         'X-------------------------------+
 
-        Dim dicIni As Dictionary(Of String, String) = Functions.ReadIni(AppDomain.CurrentDomain.BaseDirectory)
+        ' The folder the ini is read from; SafeUpload (BackupDatabase) lies beside it.
+        strActIniPath = AppDomain.CurrentDomain.BaseDirectory
+        Dim dicIni As Dictionary(Of String, String) = Functions.ReadIni(strActIniPath)
 
         If IsNothing(dicIni) Then
 
@@ -134,7 +136,7 @@ Partial Public Class MainWindow
         'X--   Basisdatenbank zu MSSQL übernehmen---+
         '  ------------------------------------------+
 
-        If ParameterArgs.Count > 0 Then
+        If ParameterArgs.Count > 1 Then
 
             If Len(ParameterArgs(1)) > 0 Then
 

@@ -107,6 +107,7 @@ public sealed class Server
                 "CREATE TEMP VIEW \"sys.tables\" AS SELECT name COLLATE NOCASE AS name, rowid AS object_id FROM sqlite_master WHERE type = 'table' AND name NOT LIKE '\\_\\_%' ESCAPE '\\';" +
                 "CREATE TEMP VIEW \"sys.views\" AS SELECT name COLLATE NOCASE AS name, rowid AS object_id FROM sqlite_master WHERE type = 'view';" +
                 "CREATE TEMP VIEW \"sys.procedures\" AS SELECT name FROM __procs;" +
+                "CREATE TEMP VIEW sysobjects AS SELECT name, type AS xtype, object_id AS id FROM \"sys.objects\";" +
                 "CREATE TEMP VIEW \"INFORMATION_SCHEMA.TABLES\" AS SELECT 'dbo' AS TABLE_SCHEMA, name COLLATE NOCASE AS TABLE_NAME, CASE type WHEN 'view' THEN 'VIEW' ELSE 'BASE TABLE' END AS TABLE_TYPE FROM sqlite_master WHERE type IN ('table','view') AND name NOT LIKE '\\_\\_%' ESCAPE '\\' AND name <> 'sqlite_sequence';" +
                 "CREATE TEMP VIEW \"INFORMATION_SCHEMA.COLUMNS\" AS SELECT 'dbo' AS TABLE_SCHEMA, m.name COLLATE NOCASE AS TABLE_NAME, p.name COLLATE NOCASE AS COLUMN_NAME, p.cid + 1 AS ORDINAL_POSITION, " +
                 "replace(lower(CASE WHEN instr(p.type, '(') > 0 THEN substr(p.type, 1, instr(p.type, '(') - 1) ELSE p.type END), 'integer', 'int') AS DATA_TYPE, CASE WHEN p.\"notnull\" THEN 'NO' ELSE 'YES' END AS IS_NULLABLE, " +

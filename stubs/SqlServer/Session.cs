@@ -226,6 +226,7 @@ public sealed class Session : IDisposable
                         throw new TsqlException(1223, "Cannot obtain a lock on resource because the lock owner is Transaction and no transaction is open.");
                     return (_srv.GetAppLock(this, res, owner.Equals("Transaction", StringComparison.OrdinalIgnoreCase), timeout), outs);
                 }
+            case "sp_updatestats": return (0, outs);   // statistics: SQLite keeps none to refresh
             case "sp_releaseapplock":
                 return (_srv.ReleaseAppLock(this, Conv.ToText(Arg("@resource", 0))) ? 0 : -999, outs);
             case "sp_executesql":

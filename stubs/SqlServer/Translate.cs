@@ -322,6 +322,7 @@ public sealed class Translator
             case "ISNULL": return $"ifnull({A(0)}, {A(1)})";
             case "IIF": return $"(CASE WHEN {A(0)} THEN {A(1)} ELSE {A(2)} END)";
             case "LEN": return $"length(rtrim({A(0)}, ' '))";
+            case "QUOTENAME": return $"('[' || replace({A(0)}, ']', ']]') || ']')";
             case "DATALENGTH": return $"length({A(0)})";
             case "LEFT": return $"substr({A(0)}, 1, {A(1)})";
             case "RIGHT": return $"tsql_right({A(0)}, {A(1)})";
