@@ -10,7 +10,8 @@ CREATE TABLE tblDBObject (
     Flag TEXT,
     Login BOOLEAN NOT NULL DEFAULT 0,
     IsModulAccess BOOLEAN NOT NULL DEFAULT 0,
-    DinobObjectID INTEGER
+    DinobObjectID INTEGER,
+    HelpURL TEXT
 );
 CREATE TABLE tblDBObjectMenu (
     DBObjectMenuID INTEGER PRIMARY KEY,

@@ -809,6 +809,7 @@ public sealed class Translator
             else if (n.Word("DEFAULT"))
             {
                 var e = new List<Node> { a[i + 1] }; i++;
+                if (a[i].T?.Text is "-" or "+" && i + 1 < a.Count) { e.Add(a[i + 1]); i++; }   // DEFAULT -1
                 Transform(e);
                 def = Emit(e);
                 if (!def.StartsWith('(')) def = "(" + def + ")";
