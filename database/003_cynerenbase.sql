@@ -48,7 +48,7 @@ CREATE TABLE dbo.tblYear (
 GO
 
 -- needed by 011 start, login and admin pages (Mod_Startup.vb:79, Page_Login.xaml.vb:696, MainPage_Benutzerberichte,
--- MainPage_Admin_UserLog, admin buttons RefreshFirstKatasterGeneration / DeleteKatasterdaten)
+-- MainPage_Admin_UserLog, admin buttons RefreshFirstKatasterGeneration / DeleteKatasterdaten, the error log Write_Log)
 ALTER TABLE dbo.tblClient ADD [Level] int NULL
 GO
 ALTER TABLE dbo.tblClient ADD ClientDescription nvarchar(255) NULL
@@ -75,5 +75,20 @@ CREATE TABLE dbo.tblObjectKontrolle (
     ObjectKontrollID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     ObjectID int NOT NULL,
     Generation int NULL
+)
+GO
+-- (Log.WriteIntoCynerenErrorLog's columns; ErrorNumber for 011's Write_Log)
+IF OBJECT_ID(N'dbo.tblCynerenErrorLog') IS NULL
+CREATE TABLE dbo.tblCynerenErrorLog (
+    ErrorLogID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    DateTimeOfError datetime NULL,
+    ErrorNumber int NULL,
+    ErrorState nvarchar(max) NULL,
+    ErrorInfo nvarchar(max) NULL,
+    NTUser nvarchar(255) NULL,
+    UserID int NULL,
+    SourceProcedure nvarchar(255) NULL,
+    SourceModule nvarchar(255) NULL,
+    ObjectID int NULL
 )
 GO

@@ -462,3 +462,42 @@ BEGIN
     WHERE ActualGeneration IS NULL OR ActualGeneration = 0;
 END
 GO
+
+-- The user's value of a page property (Mod_PageSettings), per access of the user to a client.
+IF OBJECT_ID(N'dbo.tblDBObjectUserProperty') IS NULL
+CREATE TABLE dbo.tblDBObjectUserProperty (
+    DBObjectUserPropertyID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    DBObjectPropertyID int NOT NULL,
+    UserClientAccessID int NOT NULL,
+    UserPropertyValue nvarchar(max) NULL
+)
+GO
+
+-- The users' favourite reports (Page_ReportFlexi, which also makes the table at its start if it is missing).
+IF OBJECT_ID(N'dbo.tblDBUserFavReports') IS NULL
+CREATE TABLE dbo.tblDBUserFavReports (
+    ReportPosition int NULL,
+    ReportName nvarchar(255) NULL,
+    UserID int NULL,
+    DBUserFavReportID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    DBReportID int NULL
+)
+GO
+
+-- The program's error log (Mod_Funktionen.WriteCynerenErrorLog, also for the start's background steps): one
+-- row of tblCynerenErrorLog.
+IF OBJECT_ID(N'dbo.Write_Log') IS NOT NULL DROP PROCEDURE dbo.Write_Log
+GO
+CREATE PROCEDURE dbo.Write_Log
+    @ErrorNumber int = 0,
+    @UserInfo nvarchar(255) = N'',
+    @ErrorState nvarchar(max) = N'',
+    @ErrorInfo nvarchar(max) = N'',
+    @SourceProcedure nvarchar(255) = N''
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO dbo.tblCynerenErrorLog (DateTimeOfError, ErrorNumber, NTUser, ErrorState, ErrorInfo, SourceProcedure)
+    VALUES (GETDATE(), @ErrorNumber, @UserInfo, @ErrorState, @ErrorInfo, @SourceProcedure);
+END
+GO

@@ -1,7 +1,7 @@
 ' The statements of 011's shell after the licence, as the pages send them (WPF pages: their text, values as
 ' parameters), against the stand-in with sample rows: login (Page_Login, Mod_Startup, LogUser), main menu favourites
 ' (Mod_CreateMenu), portal with widgets and favourites (Page_Portal, Page_AddWidgets, MainWindow.CleanWidgets, the
-' logged-in users' widgets and Page_LoggedUser) and the notification centre (ModNotifications).
+' logged-in users' widgets and Page_LoggedUser), the notification centre (ModNotifications) and the error log.
 Public Class ShellTests
     Implements IClassFixture(Of SqlServerFixture)
 
@@ -107,6 +107,15 @@ Public Class ShellTests
             Assert.Equal({"Dienst A|srv1|C:\Dienste\A"}, Dienste.AsEnumerable().Select(Function(r) r("DienstName") & "|" & r("ServerName") & "|" & r("Installpfad")))
             Assert.Equal(2, CInt(Lies(conn, "SELECT COUNT(DISTINCT FieldValue) FROM dbo.tblFieldValue WHERE [Group]=@p0 AND ClientID=@p1
                 AND TRY_CONVERT(datetime, secondFieldValue, 120) < DATEADD(HOUR, @p2, GETDATE())", "service_Heartbeat", lngClient, -3).Rows(0)(0)))
+
+            ' A failing start step is logged (Mod_Funktionen.WriteCynerenErrorLog).
+            Using cmd As New SqlClient.SqlCommand("EXECUTE [dbo].[Write_Log] @ErrorNumber = @ErrorNumber, @UserInfo = @UserInfo, @ErrorState = @ErrorState, @ErrorInfo = @ErrorInfo, @SourceProcedure = @SourceProcedure ", conn)
+                cmd.Parameters.AddWithValue("@ErrorNumber", 0) : cmd.Parameters.AddWithValue("@UserInfo", "mmuster")
+                cmd.Parameters.AddWithValue("@ErrorState", "Hintergrundroutine") : cmd.Parameters.AddWithValue("@ErrorInfo", "StartUpdate fehlgeschlagen")
+                cmd.Parameters.AddWithValue("@SourceProcedure", "RunBackgroundStartupStep")
+                cmd.ExecuteNonQuery()
+            End Using
+            Assert.Equal(1, Zeilen(conn, "SELECT * FROM tblCynerenErrorLog WHERE NTUser = @p0 AND SourceProcedure = @p1", "mmuster", "RunBackgroundStartupStep"))
         End Using
     End Sub
 End Class
