@@ -38,3 +38,9 @@ CREATE TABLE dbo.tblSQLBuColumn (
     ColumnType tinyint NOT NULL DEFAULT (0)
 )
 GO
+
+-- needed by 006 GalriTix (Aufträge layer: done date and due date of an order)
+ALTER TABLE dbo.tblAuftragserinnerung ADD ErledigtAm datetime NULL
+GO
+ALTER TABLE dbo.tblAuftragserinnerung ADD ErledigungsTermin datetime NULL
+GO

@@ -4,19 +4,17 @@ Imports System.Windows.Media.Effects
 
 ''' <summary>
 ''' Lock screen of the main window (brdLockScreen / BrdCenterSmall / Frame_CenterSmall, handed on in
-''' FrmMain_Loaded as ActBorderLock, ActBorderSmallCenter, ActFrameSmallCenter). A call while the lock
-''' screen is hidden lays it over the blurred window and shows the page strUri in the centre frame; the
-''' next call (the page's own close, with an empty Uri) hides it again and unloads the page.
+''' FrmMain_Loaded as ActBorderLock, ActBorderSmallCenter, ActFrameSmallCenter). A call with a page Uri
+''' while the lock screen is hidden lays it over the blurred window and shows the page strUri in the centre
+''' frame; any other call (the page's own close, with an empty Uri) hides it and unloads the page.
 ''' </summary>
 Module Mod_LockScreen
 
     Public Sub SwitchLockScreen(ByVal ModulName As String, ByVal strUri As String, ByVal OpenPage As Boolean)
 
-        If OpenPage = True AndAlso ActBorderLock.Visibility <> Visibility.Visible Then
+        If OpenPage = True AndAlso Len(strUri & "") > 0 AndAlso ActBorderLock.Visibility <> Visibility.Visible Then
             SetEffectsAndVisibility(True)
-            If Len(strUri & "") > 0 Then
-                ActFrameSmallCenter.Navigate(New Uri(strUri, UriKind.RelativeOrAbsolute))
-            End If
+            ActFrameSmallCenter.Navigate(New Uri(strUri, UriKind.RelativeOrAbsolute))
         Else
             SetEffectsAndVisibility(False)
         End If

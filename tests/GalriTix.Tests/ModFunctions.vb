@@ -1,6 +1,7 @@
-' Stands in for 006's ModFunctions module (ModFunctions*.vb), which holds WPF controls and cannot load under Mono:
-' only the globals and routines ModXML.vb, MainWindow.xaml.vb and MainWindow.2.xaml.vb reach; the map reload counts its calls.
-Public Module ModFunctions
+' Stands in for 006's ModFunctions module (ModFunctions*.vb), which holds WPF controls and cannot load under Mono (Friend:
+' xunit does not look into it for tests, where the WPF-typed handlers of the compiled parts would stop it):
+' only the globals and routines ModXML.vb, MainWindow.xaml.vb and MainWindow.2.xaml.vb reach; the layer tree's reload counts its calls.
+Friend Module ModFunctions
     Public strActApplicationPath, strActBackendPath, strActFrontendPath, strDriver, strServer, strDatabase, strActBasemap, strFlexiSearchText As String
     Public strUser As String = "gis_user"
     Public strPassword, strActGISVersion As String
@@ -18,10 +19,8 @@ Public Module ModFunctions
     Public lstCheckedKarteninfos As New List(Of String)
     Public intNeuGeladen As Integer
 
-    Public Sub Thread_FillStartParameter()
-        intNeuGeladen += 1
-    End Sub
     Public Sub LoadKarteninfos()
+        intNeuGeladen += 1
     End Sub
     Public Sub SwitchLockScreen(Modul As String, Uri As String, Open As Boolean)
     End Sub

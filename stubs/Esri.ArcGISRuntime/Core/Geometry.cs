@@ -1,7 +1,8 @@
 // Stand-in for Esri.ArcGISRuntime.Geometry (ArcGIS Runtime 100.x): geometry values (points, envelopes, polylines,
 // polygons, multipoints, builders, spatial references) held as given, and a GeometryEngine for the calls 006_GalriTix
 // and 011_ValtaRel make. Planar predicates/cuts hand on to NetTopologySuite; WGS84 <-> Web Mercator projection uses
-// the spherical Mercator formulas; geodetic length/area/distance use a sphere of the WGS84 mean radius.
+// the spherical Mercator formulas; geodetic length/area/distance hand on to GeographicLib.NET (geodesics on the WGS84
+// ellipsoid; the package's netstandard2.0 build serves net48).
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -273,7 +274,6 @@ namespace Esri.ArcGISRuntime.Geometry
 
     public static class GeometryEngine
     {
-        const double R = 6371008.8;          // WGS84 mean radius (m)
         const double A = 6378137.0;          // Web Mercator sphere radius (m)
 
         // ---- projection (4326 <-> 3857) ----
@@ -370,15 +370,14 @@ namespace Esri.ArcGISRuntime.Geometry
             return result.ToArray();
         }
 
-        // ---- geodetic measures on the sphere ----
+        // ---- geodetic measures on the WGS84 ellipsoid (GeographicLib) ----
         static MapPoint Geo(MapPoint p) => p.SpatialReference?.Wkid == 4326 || p.SpatialReference == null ? p : (MapPoint)Project(p, SpatialReferences.Wgs84);
 
-        static double Haversine(MapPoint a, MapPoint b)
+        static double Inverse(MapPoint a, MapPoint b, out double azimuth1)
         {
             a = Geo(a); b = Geo(b);
-            double f1 = a.Y * Math.PI / 180, f2 = b.Y * Math.PI / 180, df = f2 - f1, dl = (b.X - a.X) * Math.PI / 180;
-            double h = Math.Sin(df / 2) * Math.Sin(df / 2) + Math.Cos(f1) * Math.Cos(f2) * Math.Sin(dl / 2) * Math.Sin(dl / 2);
-            return 2 * R * Math.Asin(Math.Min(1, Math.Sqrt(h)));
+            GeographicLib.Geodesic.WGS84.Inverse(a.Y, a.X, b.Y, b.X, out double s12, out azimuth1, out double azimuth2);
+            return s12;
         }
 
         public static double LengthGeodetic(Geometry geometry, LinearUnit lengthUnit = null, GeodeticCurveType curveType = GeodeticCurveType.Geodesic)
@@ -389,7 +388,7 @@ namespace Esri.ArcGISRuntime.Geometry
                 {
                     var pts = part.Points.ToList();
                     if (geometry is Polygon && pts.Count > 2) pts.Add(pts[0]);
-                    for (int i = 1; i < pts.Count; i++) m += Haversine(pts[i - 1], pts[i]);
+                    for (int i = 1; i < pts.Count; i++) m += Inverse(pts[i - 1], pts[i], out _);
                 }
             return m / (lengthUnit ?? LinearUnits.Meters).MetersPerUnit;
         }
@@ -401,24 +400,17 @@ namespace Esri.ArcGISRuntime.Geometry
             if (geometry is Polygon pg)
                 foreach (var part in pg.Parts)
                 {
-                    var pts = part.Points.Select(Geo).ToList();
-                    double s = 0;
-                    for (int i = 0; i < pts.Count; i++)
-                    {
-                        var p1 = pts[i]; var p2 = pts[(i + 1) % pts.Count];
-                        s += (p2.X - p1.X) * Math.PI / 180 * (2 + Math.Sin(p1.Y * Math.PI / 180) + Math.Sin(p2.Y * Math.PI / 180));
-                    }
-                    total += s * R * R / 2;
+                    var area = new GeographicLib.PolygonArea(GeographicLib.Geodesic.WGS84, false);
+                    foreach (var p in part.Points.Select(Geo)) area.AddPoint(p.Y, p.X);
+                    total += area.Compute(false, true).area;
                 }
             return Math.Abs(total) / (areaUnit ?? AreaUnits.SquareMeters).SquareMetersPerUnit;
         }
 
         public static GeodeticDistanceResult DistanceGeodetic(MapPoint point1, MapPoint point2, LinearUnit distanceUnit, AngularUnit azimuthUnit, GeodeticCurveType curveType)
         {
-            var a = Geo(point1); var b = Geo(point2);
-            double f1 = a.Y * Math.PI / 180, f2 = b.Y * Math.PI / 180, dl = (b.X - a.X) * Math.PI / 180;
-            double az = Math.Atan2(Math.Sin(dl) * Math.Cos(f2), Math.Cos(f1) * Math.Sin(f2) - Math.Sin(f1) * Math.Cos(f2) * Math.Cos(dl)) * 180 / Math.PI;
-            return new GeodeticDistanceResult(Haversine(a, b) / (distanceUnit ?? LinearUnits.Meters).MetersPerUnit, az);
+            double m = Inverse(point1, point2, out double az);
+            return new GeodeticDistanceResult(m / (distanceUnit ?? LinearUnits.Meters).MetersPerUnit, az);
         }
     }
 
