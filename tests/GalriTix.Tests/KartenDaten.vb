@@ -6,11 +6,20 @@ Friend Class KartenDaten
     Public ClientID, AuftragID, ObjectID, Einsatz1, Einsatz2, TelePOIID, AbschnittID, ReferenzortID, FuGID, KartInfoIDPOI As Long
     Public ReadOnly Benutzer As String = Environment.UserName
 
+    Private ReadOnly Server As String
+
     Public Sub New(Db As SqlServerFixture)
+        Server = Db.Server
         Conn = New SqlClient.SqlConnection("Data Source=" & Db.Server & ";Database=" & SqlServerFixture.Database & ";User ID=gis_user;Password=;MultipleActiveResultSets=True")
         Conn.Open()
-        strServer = Db.Server : strDatabase = SqlServerFixture.Database : strPassword = ""
+        Aktivieren()
+    End Sub
+
+    ''' <summary>Points 006's globals (connection, server, client) at this database.</summary>
+    Public Sub Aktivieren()
+        strServer = Server : strDatabase = SqlServerFixture.Database : strPassword = ""
         conn_SQL = Conn
+        If ClientID > 0 Then lngActClientID = ClientID
     End Sub
 
     ''' <summary>Runs strSQL with @p0, @p1 ... set to Werte and gives the first value of its last result.</summary>
@@ -101,5 +110,20 @@ Friend Class KartenDaten
         Sql(Karte, ClientID, "#FFFF0000", "", Einsatz2, Nothing, "Einsatz", 1, Benutzer, Nothing, "private", "Einsatz " & Einsatz2, "Telematik")
         Sql(Karte, ClientID, "#FF808080", "", TelePOIID, Nothing, "Brücke", 2, Benutzer, Nothing, "public", "TelePOI", "TelePOI")
         KartInfoIDPOI = Neu(Karte, ClientID, "#FFFFFF00", "", 0, "13.45", "Bank", 1, Benutzer, "52.55", "own", "Bänke", "Eigene POIs")
+    End Sub
+End Class
+
+' One stand-in database with the rows above, loaded once with 006's start (Thread_FillStartParameter) for the
+' tests of the map's handlers.
+Public Class KartenFixture
+    Inherits SqlServerFixture
+    Friend ReadOnly D As KartenDaten
+
+    Public Sub New()
+        D = New KartenDaten(Me)
+        D.Anlegen()
+        ByteVersion = 2
+        DicTeleInfo.Clear() : AryMultiTeleGPSID.Clear() : DicTrackingInfo.Clear()
+        Thread_FillStartParameter()
     End Sub
 End Class
