@@ -24,7 +24,8 @@ GO
 -- tblTeleEinsatz, tblTelePOI). Breitengrad/Laengengrad hold a point in WGS84 degrees, GPSString the vertices
 -- "x,y x,y ..." of lines and polygons, Geograpy the same as geography. State: 'private' rows are deleted
 -- when the viewer closes. The column order is read by position in ExportShape (ModFunctions.14: 1 KartInfoID,
--- 4 GPSString, 5 ForeignKey, 7 Laengengrad, 12 Breitengrad, 15 Title, 16 Modul).
+-- 4 GPSString, 5 ForeignKey, 7 Breitengrad and 12 Laengengrad as ShapeExport's dblX and dblY, which MakeShape
+-- reads as latitude and longitude, 15 Title, 16 Modul).
 IF OBJECT_ID(N'dbo.tblGISKartenInfos') IS NULL
 CREATE TABLE dbo.tblGISKartenInfos (
     ClientID int NOT NULL,
@@ -34,12 +35,12 @@ CREATE TABLE dbo.tblGISKartenInfos (
     GPSString nvarchar(max) NULL,
     ForeignKey int NULL,
     MarkerSize tinyint NULL,
-    Laengengrad nvarchar(30) NULL,
+    Breitengrad nvarchar(30) NULL,
     TipText nvarchar(1000) NULL,
     MarkerArt tinyint NULL,
     opacity tinyint NULL,
     [User] nvarchar(100) NULL,
-    Breitengrad nvarchar(30) NULL,
+    Laengengrad nvarchar(30) NULL,
     [Timestamp] datetime NULL,
     [State] nvarchar(100) NULL,
     Title nvarchar(100) NULL,

@@ -1,0 +1,95 @@
+' ModFunctions.14 ExportShape (Export > Shape): the checked layers' map rows go into ShapeExport in the program folder,
+' and the MakeShape.exe that 006's build put beside GalriTix.exe (002) turns them into a point shapefile under the
+' backend path of its cyneren.ini. The program folder is a copy of GalriTix.exe's MakeShape files.
+Imports NetTopologySuite.IO.Esri
+
+Public Class ShapeExportTests
+    Implements IClassFixture(Of KartenFixture)
+
+    Private ReadOnly D As KartenDaten
+
+    Public Sub New(Fixture As KartenFixture)
+        D = Fixture.D
+        D.Aktivieren()
+    End Sub
+
+    Friend Class Fenster
+        Inherits MainWindow
+    End Class
+
+    Public Class Kartenansicht
+        Public Opacity As Double = 1
+        Public GraphicsOverlays As New List(Of Object)
+    End Class
+
+    Public Class Ankreuzfeld
+        Public IsChecked As Boolean = True
+        Public Tag As Object
+    End Class
+
+    <Fact>
+    Public Sub Kataster_und_eigene_POIs_werden_von_MakeShape_zu_Punkten()
+        Dim strWurzel = Path.Combine(Path.GetTempPath(), "GalriTixShape_" & Guid.NewGuid.ToString("N"))
+        Dim strApp = Path.Combine(strWurzel, "App")
+        Directory.CreateDirectory(strApp)
+        Dim dir As New DirectoryInfo(Path.GetDirectoryName(New Uri(GetType(ShapeExportTests).Assembly.CodeBase).LocalPath))
+        Do Until Directory.Exists(Path.Combine(dir.FullName, "006_GalriTix"))
+            dir = dir.Parent
+        Loop
+        Dim strGalriTix = Path.GetDirectoryName(Directory.GetFiles(Path.Combine(dir.FullName, "006_GalriTix", "src", "bin"), "GalriTix.exe", SearchOption.AllDirectories).First)
+        For Each strDatei In {"MakeShape.exe", "MakeShape.exe.config", "MapWinGIS.dll", "NetTopologySuite.dll", "NetTopologySuite.Features.dll", "NetTopologySuite.IO.Esri.Shapefile.dll", "System.Buffers.dll", "System.Memory.dll", "System.Numerics.Vectors.dll", "System.Runtime.CompilerServices.Unsafe.dll"}
+            File.Copy(Path.Combine(strGalriTix, strDatei), Path.Combine(strApp, strDatei))
+        Next
+        File.WriteAllText(Path.Combine(strApp, "cyneren.ini"), "Backend-Pfad = " & Path.Combine(strWurzel, "Backend"))
+
+        strActApplicationPath = strApp & Path.DirectorySeparatorChar
+        strActBackendPath = Path.Combine(strWurzel, "Backend") & Path.DirectorySeparatorChar
+        strActClient = "Musterstadt" : lngActGISVersion = 2
+        Member_MainWindows = New Fenster
+        Dim Karte = Member_Page_Gmap
+        Member_Page_Gmap = New With {.myMapView = New Kartenansicht}
+        lstCheckboxes = New List(Of Object) From {New Ankreuzfeld With {.Tag = "Baum"}, New Ankreuzfeld With {.Tag = "Bänke"}, New Ankreuzfeld With {.Tag = "Aufträge", .IsChecked = False}}
+
+        ' 006 runs in German (decimal commas). The last step, opening the folder in Explorer or the message that it
+        ' was not found after 2 seconds, has no counterpart here; the Async Sub's error is caught.
+        Dim Kultur = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Dim Fang As New Fehlerfang
+        Threading.SynchronizationContext.SetSynchronizationContext(Fang)
+        Try
+            ExportShape()
+        Finally
+            Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
+            Threading.Thread.CurrentThread.CurrentCulture = Kultur
+            Member_Page_Gmap = Karte
+        End Try
+
+        Dim strShp = Path.Combine(strWurzel, "Backend", "Shapes", "Musterstadt", CStr(D.ClientID), "GalriTix")
+        Dim Punkte As List(Of NetTopologySuite.Features.Feature) = Nothing
+        For t = 1 To 600
+            Try
+                Punkte = Shapefile.ReadAllFeatures(Directory.GetFiles(strShp, "*.shp").Single).ToList()
+                Exit For
+            Catch ex As Exception When t < 600
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
+        Assert.Equal({"POINT (13.4 52.5)", "POINT (13.45 52.55)"}, Punkte.Select(Function(p) p.Geometry.AsText()))
+        ' ObjectID: the row's KartInfoID (own POI) or, for Kataster, the object (ForeignKey, the second column as well).
+        Assert.Equal({D.ObjectID & "|" & D.ObjectID & "|Baum", D.KartInfoIDPOI & "|0|Bänke"},
+                     Punkte.Select(Function(p) String.Join("|", p.Attributes.GetValues().Take(3).Select(Function(v) Trim(CStr(v))))))
+    End Sub
+
+    ' Catches what the Async Sub throws, which would otherwise end the test host.
+    Friend Class Fehlerfang
+        Inherits Threading.SynchronizationContext
+        Public Fehler As Exception
+        Public Overrides Sub Post(d As Threading.SendOrPostCallback, state As Object)
+            Try
+                d(state)
+            Catch ex As Exception
+                Fehler = ex
+            End Try
+        End Sub
+    End Class
+End Class
