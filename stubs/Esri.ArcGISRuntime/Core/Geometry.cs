@@ -400,9 +400,16 @@ namespace Esri.ArcGISRuntime.Geometry
             if (geometry is Polygon pg)
                 foreach (var part in pg.Parts)
                 {
-                    var area = new GeographicLib.PolygonArea(GeographicLib.Geodesic.WGS84, false);
-                    foreach (var p in part.Points.Select(Geo)) area.AddPoint(p.Y, p.X);
-                    total += area.Compute(false, true).area;
+                    // the signed area between each edge (a geodesic) and the equator, summed over the ring (for rings that
+                    // do not go round a pole; PolygonArea.Compute's tuple result does not bind under Mono)
+                    var pts = part.Points.Select(Geo).ToList();
+                    for (int i = 0; i < pts.Count; i++)
+                    {
+                        var p1 = pts[i]; var p2 = pts[(i + 1) % pts.Count];
+                        GeographicLib.Geodesic.WGS84.GenInverse(p1.Y, p1.X, p2.Y, p2.X, GeographicLib.GeodesicFlags.Area,
+                            out _, out _, out _, out _, out _, out _, out double s12Area);
+                        total += s12Area;
+                    }
                 }
             return Math.Abs(total) / (areaUnit ?? AreaUnits.SquareMeters).SquareMetersPerUnit;
         }
