@@ -1,6 +1,6 @@
-' Stands in for the rest of 006's ModFunctions module that ModThreads.vb, ModFunctions.11.vb and ModFunctions.14.vb
-' reach (see ModFunctions.vb), and for the WPF names they use: brushes, the MahApps dialogs, the message box (which
-' here throws its text). LoadSensorik (ModFunctions.8) stands in for 003's sensor load, which needs user table
+' Stands in for the rest of 006's ModFunctions module that ModThreads.vb, ModFunctions.11.vb, ModFunctions.14.vb and
+' Mod_LockScreen.vb reach (see ModFunctions.vb), and for the WPF names they use: brushes, the MahApps dialogs, the
+' message box (which here throws its text), the lock screen's border, frame and blur. LoadSensorik (ModFunctions.8) stands in for 003's sensor load, which needs user table
 ' types the SQL Server stand-in does not have; it records the Einsätze it was asked for.
 Partial Friend Module ModFunctions
     Public DataAdapter_GISKarteninfos, DataAdapter_Legende, DataAdapter_Telematik, DataAdapter_Tracking, DataAdapter_Kataster, DataAdapter_Aufträge, DataAdapter_TelePOI As SqlClient.SqlDataAdapter
@@ -15,6 +15,8 @@ Partial Friend Module ModFunctions
     Public boolRemoveAllPOIs, boolUseProxy, boolProxyRestart As Boolean
     Public strActProxyServer As String
     Public lstActiveThreads As New List(Of Threading.Thread)
+    Public ActBorderLock, ActBorderSmallCenter As New Rahmen
+    Public ActFrameSmallCenter As New Rahmen
 
     Public Sub LoadSensorik(TeleEinsatzIDs As String)
         strSensorikEinsaetze = TeleEinsatzIDs
@@ -55,6 +57,9 @@ End Class
 
 Partial Public MustInherit Class MainWindow
     Public TeBloLoadTracking As New Element, brdLoadTracking As New Rahmen
+    Public brdMain, MenuMain, SP_InfoMain As New Rahmen
+    Public ResizeMode As ResizeMode = ResizeMode.CanResize
+    Public ShowCloseButton As Boolean = True
 End Class
 
 Public Enum Visibility
@@ -63,9 +68,25 @@ Public Enum Visibility
     Collapsed
 End Enum
 
+' A border, frame or panel: its visibility, the page a frame shows (Navigate/Source), an effect.
 Public Class Rahmen
     Public Visibility As Visibility = Visibility.Collapsed
+    Public Source As Uri
+    Public Effect As Object
+    Public Sub Navigate(Seite As Uri)
+        Source = Seite
+    End Sub
 End Class
+
+Public Class BlurEffect
+    Public Radius As Double
+End Class
+
+Public Enum ResizeMode
+    NoResize
+    CanMinimize
+    CanResize
+End Enum
 
 ' MahApps' message dialog: no user answers here, so every dialog counts as cancelled (Negative) and is recorded.
 Public Class DialogManager

@@ -22,8 +22,6 @@ Friend Module ModFunctions
     Public Sub LoadKarteninfos()
         intNeuGeladen += 1
     End Sub
-    Public Sub SwitchLockScreen(Modul As String, Uri As String, Open As Boolean)
-    End Sub
     Public Sub CloseFlyouts()
     End Sub
     Public Sub RemoveTimeSpanSymbols(Optional RemoveAll As Boolean = False)
