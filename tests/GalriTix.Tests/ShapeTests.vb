@@ -1,9 +1,9 @@
-' ModFunctions.14 ExportShape (Export > Shape): the checked layers' map rows go into ShapeExport in the program folder,
-' and the MakeShape.exe that 006's build put beside GalriTix.exe (002) turns them into a point shapefile under the
-' backend path of its cyneren.ini. The program folder is a copy of GalriTix.exe's MakeShape files.
+' Shape export (ModFunctions.14 ExportShape, Export > Shape): the checked layers' map rows go into ShapeExport in the
+' program folder, and the MakeShape.exe that 006's build put beside GalriTix.exe (002) turns them into a point
+' shapefile under the backend path of its cyneren.ini (the program folder is a copy of GalriTix.exe's MakeShape files).
 Imports NetTopologySuite.IO.Esri
 
-Public Class ShapeExportTests
+Public Class ShapeTests
     Implements IClassFixture(Of KartenFixture)
 
     Private ReadOnly D As KartenDaten
@@ -27,12 +27,15 @@ Public Class ShapeExportTests
         Public Tag As Object
     End Class
 
-    <Fact>
-    Public Sub Kataster_und_eigene_POIs_werden_von_MakeShape_zu_Punkten()
+    ' The shapefile MakeShape writes from the export of the Kataster row and the own POI (made once for the class).
+    Private Shared strShapedatei As String
+
+    Private Function Exportieren() As String
+        If strShapedatei IsNot Nothing Then Return strShapedatei
         Dim strWurzel = Path.Combine(Path.GetTempPath(), "GalriTixShape_" & Guid.NewGuid.ToString("N"))
         Dim strApp = Path.Combine(strWurzel, "App")
         Directory.CreateDirectory(strApp)
-        Dim dir As New DirectoryInfo(Path.GetDirectoryName(New Uri(GetType(ShapeExportTests).Assembly.CodeBase).LocalPath))
+        Dim dir As New DirectoryInfo(Path.GetDirectoryName(New Uri(GetType(ShapeTests).Assembly.CodeBase).LocalPath))
         Do Until Directory.Exists(Path.Combine(dir.FullName, "006_GalriTix"))
             dir = dir.Parent
         Loop
@@ -65,15 +68,21 @@ Public Class ShapeExportTests
         End Try
 
         Dim strShp = Path.Combine(strWurzel, "Backend", "Shapes", "Musterstadt", CStr(D.ClientID), "GalriTix")
-        Dim Punkte As List(Of NetTopologySuite.Features.Feature) = Nothing
         For t = 1 To 600
             Try
-                Punkte = Shapefile.ReadAllFeatures(Directory.GetFiles(strShp, "*.shp").Single).ToList()
+                Shapefile.ReadAllFeatures(Directory.GetFiles(strShp, "*.shp").Single).ToList()
+                strShapedatei = Directory.GetFiles(strShp, "*.shp").Single
                 Exit For
             Catch ex As Exception When t < 600
                 Threading.Thread.Sleep(100)
             End Try
         Next
+        Return strShapedatei
+    End Function
+
+    <Fact>
+    Public Sub Kataster_und_eigene_POIs_werden_von_MakeShape_zu_Punkten()
+        Dim Punkte = Shapefile.ReadAllFeatures(Exportieren()).ToList()
         Assert.Equal({"POINT (13.4 52.5)", "POINT (13.45 52.55)"}, Punkte.Select(Function(p) p.Geometry.AsText()))
         ' ObjectID: the row's KartInfoID (own POI) or, for Kataster, the object (ForeignKey, the second column as well).
         Assert.Equal({D.ObjectID & "|" & D.ObjectID & "|Baum", D.KartInfoIDPOI & "|0|Bänke"},
