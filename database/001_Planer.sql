@@ -50,6 +50,7 @@ GO
 
 IF OBJECT_ID(N'dbo.tbl Personaldaten') IS NULL
 CREATE TABLE dbo.[tbl Personaldaten] (
+    PersID int IDENTITY(1,1) NOT NULL, -- 011 (vw_Salden_Monatsstand, GetPersIDFromPersNr)
     [Pers Nr] nvarchar(20) NOT NULL,
     ClientID int NOT NULL,
     [Year] int NOT NULL,
@@ -109,6 +110,7 @@ GO
 
 IF OBJECT_ID(N'dbo.tblArbeitszeitTypPersNr') IS NULL
 CREATE TABLE dbo.tblArbeitszeitTypPersNr (
+    ID int IDENTITY(1,1) NOT NULL PRIMARY KEY, -- 011 (MainPage_Personaldaten, the working-time bookings)
     PersNr nvarchar(20) NOT NULL,
     ClientID int NULL,
     Datum datetime NOT NULL,

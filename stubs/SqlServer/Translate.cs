@@ -358,6 +358,7 @@ public sealed class Translator
             case "SCOPE_IDENTITY": return "last_insert_rowid()";
             case "IDENT_CURRENT": return $"(SELECT seq FROM sqlite_sequence WHERE name = tsql_objname({A(0)}) COLLATE NOCASE)";
             case "OBJECT_ID": return $"(SELECT id FROM (SELECT name, rowid AS id FROM sqlite_master WHERE type IN ('table','view') UNION ALL SELECT name, 1000000 + rowid FROM sqlite_temp_master WHERE type = 'table' UNION ALL SELECT name, -rowid FROM __procs) WHERE name = tsql_objname({A(0)}) COLLATE NOCASE LIMIT 1)";
+            case "TYPE_ID": return "NULL"; // user-defined table types are not kept (CREATE TYPE does nothing)
             case "DB_NAME": return Q(_s.Database);
             case "DB_ID": return "1";
             case "SERVERPROPERTY": return $"tsql_serverproperty({A(0)})";
@@ -704,8 +705,9 @@ public sealed class Translator
             var selKind = "SELECT";
             SelectInto(sel, ref selKind);
             Transform(sel);
+            var alter = kind == "ALTER";
             kind = "DDL";
-            return (kind == "ALTER" ? $"DROP VIEW IF EXISTS {QI(name)}; " : "") + $"CREATE VIEW {QI(name)} AS " + Emit(sel);
+            return (alter ? $"DROP VIEW IF EXISTS {QI(name)}; " : "") + $"CREATE VIEW {QI(name)} AS " + Emit(sel);
         }
         if (kind == "CREATE" && (what == "INDEX" || what == "UNIQUE" || what == "NONCLUSTERED" || what == "CLUSTERED"))
         {
