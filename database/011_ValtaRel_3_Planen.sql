@@ -141,7 +141,18 @@ BEGIN
 END
 GO
 
+-- Persons (001's columns, and the person's ID, "Name, Vorname" and deletion flag the planning pages read).
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'vw_Personaldaten' AND COLUMN_NAME = N'NameVorname')
+EXEC(N'ALTER VIEW dbo.vw_Personaldaten AS
+SELECT p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], p.Name, p.Vorname, p.EMail_geschaeftlich, p.Löschen, d.NTUser, u.UserID,
+       p.PersID, p.Name + N'', '' + p.Vorname AS NameVorname, ISNULL(p.Löschen, 0) AS IsDeleted
+FROM dbo.[tbl Personaldaten] p
+    LEFT JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = p.[Pers Nr] AND d.ClientID = p.ClientID AND d.[Year] = p.[Year]
+    LEFT JOIN dbo.tblUser u ON u.NTUser = d.NTUser')
+GO
+
 -- Working time per person and day (001's columns, and the model's times and pause).
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'vw_Arbeitszeiten' AND COLUMN_NAME = N'TypID')
 EXEC(N'ALTER VIEW dbo.vw_Arbeitszeiten AS
 SELECT k.[Date], a.PersNr, p.ClientID, p.[Year], ISNULL(a.NettoStd, t.NettoStd) AS NettoStd, ISNULL(k.Feiertag, '''') AS Feiertag,
        ISNULL(p.Löschen, 0) AS Löschen, a.TypID, t.UhrzeitVon, t.UhrzeitBis, ISNULL(t.Pause, 0) AS Pause
@@ -153,7 +164,8 @@ GO
 
 -- Every booking of the planning grids, one row per person and day (DS_PK: the value a source view's day cell holds).
 -- PlanerArt: Personalplaner (absences), Anträge (requested absences), Arbeitszeit, Rahmenzeit, Schichtplaner, PZE
--- (the day's time-clock reports). KurzBez is the cell text, LangBez the cell info, Beschreibung2 a time shift in hours.
+-- (the day's time-clock reports). KurzBez is the cell text, LangBez the cell info, Beschreibung2 a time shift in hours;
+-- a shift's colour number (RRGGBB) is given as its hex colour too.
 IF OBJECT_ID(N'dbo.vw_Planer_Buchungen') IS NOT NULL DROP VIEW dbo.vw_Planer_Buchungen
 GO
 CREATE VIEW dbo.vw_Planer_Buchungen AS
@@ -180,7 +192,7 @@ FROM dbo.tblRahmenzeitTypPersNr r
     INNER JOIN dbo.tblRahmenZeitTyp t ON t.TypID = r.TypID
 UNION ALL
 SELECT s.ID, s.Tag, s.Name, ISNULL(s.Schichtbeschreibung, 0), b.Kurzbez, ISNULL(b.Schichtbeschreibung, N''),
-       NULL, ISNULL(b.Farbe, 0), 120, NULL, NULL, YEAR(s.Tag), s.ClientID, N'Schichtplaner', s.Schichtbeschreibung
+       N'#' + RIGHT(N'00000' + FORMAT(ISNULL(b.Farbe, 0) & 16777215, 'X'), 6), ISNULL(b.Farbe, 0), 120, NULL, NULL, YEAR(s.Tag), s.ClientID, N'Schichtplaner', s.Schichtbeschreibung
 FROM dbo.tblSchichtTermine s
     INNER JOIN dbo.tblSchichtBeschreib b ON b.SchichtID = s.Schichtbeschreibung AND b.ClientID = s.ClientID
 UNION ALL
@@ -281,9 +293,10 @@ AS
 GO
 
 -- Books the working-time model @intTypID for a person on every day from @datvonDatum to @datbisDatum (NULL: to the
--- year's end); @intboolDelete = 1 deletes the days' models instead; @copyFromPersNr copies that person's models from
--- @datvonDatum to the year's end, and with @copyDatumTo repeats the days from/to up to @copyDatumTo. A day whose month's
--- payroll is closed (Check_Lohn_Erledigt) is refused unless @boolAdminMode, and the refusal written to tblPlanerError.
+-- year's end); @intboolDelete = 1 deletes the days' models instead; @copyFromPersNr copies that person's models (0: a
+-- free day) from @datvonDatum to the year's end, and with @copyDatumTo repeats the days from/to up to @copyDatumTo.
+-- A day whose month's payroll is closed (Check_Lohn_Erledigt) is refused unless @boolAdminMode, and the refusal written
+-- to tblPlanerError.
 -- Result, one row per day: ID, Datum (dd.MM.yyyy), PersNr, IntPK (TypID), KurzBez, LangBez, HexFarbe, DBObjectID,
 -- Fehler (0 done, 1 refused), Beschreibung (the refusal), Beschreibung2 ('error' when refused); a booked day gets a new ID.
 IF OBJECT_ID(N'dbo.AZ_Buchung') IS NOT NULL DROP PROCEDURE dbo.AZ_Buchung
@@ -324,7 +337,7 @@ BEGIN
         BEGIN
             DELETE FROM dbo.tblArbeitszeitTypPersNr WHERE PersNr = @strPerNr AND ClientID = @intClientID AND Datum = @Tag
             INSERT INTO dbo.tblArbeitszeitTypPersNr (PersNr, ClientID, Datum, TypID, NettoStd)
-            SELECT @strPerNr, @intClientID, @Tag, @Typ, NettoStd FROM dbo.tblArbeitszeitTyp WHERE TypID = @Typ
+            VALUES (@strPerNr, @intClientID, @Tag, @Typ, ISNULL((SELECT NettoStd FROM dbo.tblArbeitszeitTyp WHERE TypID = @Typ), 0))
             INSERT INTO @Ergebnis VALUES (SCOPE_IDENTITY(), @Tag, @Typ, 0, N'')
         END
         SET @Tag = DATEADD(day, 1, @Tag)
@@ -430,7 +443,8 @@ BEGIN
 END
 GO
 
--- Removes the client's working-time days of the year that no longer have a model or a person.
+-- Removes the client's working-time days of the year whose model no longer exists (TypID 0/NULL: a free day) or
+-- whose person is not in the year.
 IF OBJECT_ID(N'dbo.AZ_Aufraeumen') IS NOT NULL DROP PROCEDURE dbo.AZ_Aufraeumen
 GO
 CREATE PROCEDURE dbo.AZ_Aufraeumen @intClientID int, @intYear int
@@ -439,7 +453,7 @@ BEGIN
     SET NOCOUNT ON
     DELETE FROM dbo.tblArbeitszeitTypPersNr
     WHERE ClientID = @intClientID AND YEAR(Datum) = @intYear
-        AND (NOT EXISTS (SELECT 1 FROM dbo.tblArbeitszeitTyp t WHERE t.TypID = tblArbeitszeitTypPersNr.TypID)
+        AND ((ISNULL(TypID, 0) <> 0 AND NOT EXISTS (SELECT 1 FROM dbo.tblArbeitszeitTyp t WHERE t.TypID = tblArbeitszeitTypPersNr.TypID))
              OR NOT EXISTS (SELECT 1 FROM dbo.[tbl Personaldaten] p WHERE p.[Pers Nr] = tblArbeitszeitTypPersNr.PersNr
                                 AND p.ClientID = tblArbeitszeitTypPersNr.ClientID AND p.[Year] = @intYear))
 END

@@ -18,6 +18,8 @@ Public Class MainPage_Antragsplanung
         ' Initialized fires once the XAML content is built, so the named title-bar controls and
         ' Grid_Page are already set when passed here.
         Call PageLoadStartParameter(MainPagePropertys, txtStartmenuUser, Grid_Page, Nothing, Nothing, Nothing, Nothing, btnClosePage, Nothing, btnNotchIn, btnNotchOut, btnFavorite, False, True, Nothing, 0, DDB_Help, True)
+        ' The planning grid is built once here, as on the other planning pages.
+        UC_Planer.BuildGrid(lngActDBObjectID)
         Call SetLoadingMainWindow(False, "Daten werden geladen...", 30, False, 0, True)
     End Sub
     '---------------------------------------------------------------------------------------------------------------------------

@@ -42,7 +42,7 @@ Public Class SubPage_Arbeitszeiten_Kopieren
         ' The source person is left out, so nobody is offered a copy onto themselves.
         strSQL = "SELECT PersNr, Name FROM " & strSource & " WHERE PersNr<>@PersNr ORDER BY Name"
 
-        Using mySQLConnection As SqlClient.SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using mySQLConnection As SqlClient.SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using mySQLCommand As New SqlClient.SqlCommand(strSQL, mySQLConnection)
                 mySQLCommand.Parameters.AddWithValue("@PersNr", ToCopyPersNr)
                 Using myReader As SqlClient.SqlDataReader = mySQLCommand.ExecuteReader
@@ -127,7 +127,7 @@ Public Class SubPage_Arbeitszeiten_Kopieren
     End Sub
     Private Async Sub btnSave_Click(sender As Object, e As RoutedEventArgs)
         Dim StatusMessage As String = ""
-        Using mySQLConnection As SqlClient.SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using mySQLConnection As SqlClient.SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             ' On any error the message is shown and everything is rolled back. The grid is still
             ' refreshed and the page closed afterwards.
             Using mySQLTransaction As SqlClient.SqlTransaction = mySQLConnection.BeginTransaction
@@ -182,7 +182,7 @@ Public Class SubPage_Arbeitszeiten_Kopieren
                                 Dim PersNr As String = myReader("PersNr")
                                 ' A second connection is needed because this one is busy with the
                                 ' open reader.
-                                Using SQL2 As SqlClient.SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                                Using SQL2 As SqlClient.SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                                     Dim PersName As String = GetPersName(PersNr, lngActYear, lngActClientID, SQL2)
                                     ' Commas are stripped because the comma separates names in the
                                     ' message.

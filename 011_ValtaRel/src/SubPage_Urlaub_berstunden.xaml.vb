@@ -34,7 +34,7 @@ Public Class SubPage_UrlaubÜberstunden
             boolNew = False
             Dim strSQL As String
             strSQL = "SELECT ÜID, ÜStd,UTage,Bemerkung FROM dbo.tblÜberstundenVorjahr WHERE ÜID=@ÜID"
-            Using SQLConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using sqlcmd = New SqlClient.SqlCommand(strSQL, SQLConnection)
                     sqlcmd.Parameters.AddWithValue("@ÜID", lngÜID)
                     Using reader = sqlcmd.ExecuteReader
@@ -74,7 +74,7 @@ Public Class SubPage_UrlaubÜberstunden
             Dim strSQL As String
             strSQL = "INSERT INTO dbo.tblÜberstundenVorjahr ([Name],[UTage],[ÜStd],[Bemerkung],[Year],[ClientID],[isAutoUebernahme],[User],[Timestamp]) " &
                      "VALUES (@Name,@UTage,@ÜStd,@Bemerkung,@Year,@ClientID,@isAutoUebernahme,@User,@Timestamp)"
-            Using SQLConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using sqlcmd = New SqlClient.SqlCommand(strSQL, SQLConnection)
                     sqlcmd.Parameters.AddWithValue("@Name", strPersNr)
                     sqlcmd.Parameters.AddWithValue("@UTage", CStr(Functions.Nz(UC_Urlaub.Content.children(0).text, 0)))
@@ -95,7 +95,7 @@ Public Class SubPage_UrlaubÜberstunden
             Dim strSQL As String
             ' Name, Year, ClientID and isAutoUebernahme keep their stored values on update.
             strSQL = "UPDATE dbo.tblÜberstundenVorjahr SET [UTage]=@UTage, [ÜStd]=@ÜStd, [Bemerkung]=@Bemerkung, [User]=@User, [Timestamp]=@Timestamp WHERE ÜID=@ÜID"
-            Using SQLConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using sqlcmd = New SqlClient.SqlCommand(strSQL, SQLConnection)
                     sqlcmd.Parameters.AddWithValue("@UTage", CStr(Functions.Nz(UC_Urlaub.Content.children(0).text, 0)))
                     sqlcmd.Parameters.AddWithValue("@ÜStd", CStr(Functions.Nz(UC_Überstunden.Content.children(0).text, 0)))

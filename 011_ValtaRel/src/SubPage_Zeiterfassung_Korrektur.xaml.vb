@@ -272,7 +272,8 @@ Public Class SubPage_Zeiterfassung_Korrektur
         MainObject.ResetDicBuchungen()
 
         ' The dictionary is reset first, so reloading rebuilds the planner and DicBuchungen from
-        ' the saved values.
+        ' the saved values; LoadData adds a row per person, so the grid's rows are cleared before.
+        MainObject.GetPlanerDT.Rows.Clear()
         MainObject.LoadData(Nothing)
         MainObject.SetInfo()
 

@@ -143,7 +143,10 @@ public sealed class Session : IDisposable
                 {
                     var (name, type, _, _) = defs[i];
                     var p = pars.Skip(2).FirstOrDefault(x => x.Name.Equals(name, StringComparison.OrdinalIgnoreCase)) ?? (i + 2 < pars.Count && pars[i + 2].Name == "" ? pars[i + 2] : null);
+                    // a date sent as text ('yyyyMMdd', as 003's FormatDateToSQLDate gives it) compares with date columns
+                    // as SQL Server converts it: brought to the stored form, as date literals are
                     var v = new Var { Type = type, Value = p == null ? DBNull.Value : Conv.Coerce(Conv.ToSqlite(p.Value), type) };
+                    if (v.Value is string ps && Translator.NormalizeDateLiteral(ps) is string pd) v.Value = pd;
                     frame.Vars[name] = v;
                     if (p != null && p.IsOutput) outputs.Add((pars.IndexOf(p), p, () => v.Value));
                 }

@@ -494,6 +494,9 @@ public sealed class Translator
             foreach (var n in ns) if (n.Word("SELECT") || n.Word("INSERT") || n.Word("UPDATE") || n.Word("DELETE")) { kind = n.T.U; break; }
         }
         if (kind == "CREATE" || kind == "ALTER" || kind == "DROP" || kind == "TRUNCATE") return Ddl(ns, ref kind);
+        // query hints (OPTION (RECOMPILE) ...) end a statement; SQLite has none
+        int opt = ns.FindIndex(n => n.Word("OPTION"));
+        if (opt > 0 && opt + 1 < ns.Count && ns[opt + 1].IsGroup) ns.RemoveRange(opt, 2);
         bool plain = ns.Count > 0 && !ns[0].Word("WITH");
         if (kind == "SELECT" && plain) SelectInto(ns, ref kind);
         if (kind == "INSERT" && plain) Insert(ns);

@@ -1,7 +1,6 @@
 ' Test helper: the SQL Server stand-in with database/ and the planner's sample rows (tests/Planer.Tests/Testdaten.sql:
-' client 1001001, 2026, persons 123, 124, 125, absence types, the calendar, the Mon-Fri working days of type 1), plus what
-' 011's planning adds: the calendar's week year/month/quarter, working-time models 1 (8 h) and 2, a frame-time model,
-' a shift, 124's daily report of 04.03., the overtime surcharge, and January's payroll closed.
+' client 1001001, 2026, persons 123, 124, 125, absence types, the calendar, the Mon-Fri working days of type 1) and the
+' rows of 011's planning (Planen.sql); 011's globals after login, and a planning page opened as 011 opens it.
 Imports System.Data.SqlClient
 Imports System.Globalization
 Imports System.IO
@@ -14,18 +13,9 @@ Public Class PlanenDaten
 
     Public Sub New()
         Using c = Verbindung()
-            ExecuteSQLString(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Testdaten.sql")), c)
-            ExecuteSQLString("UPDATE tblKalenderdetails SET KWYear = YEAR([Date]), [Month] = MONTH([Date]), Quarter = DATEPART(quarter, [Date])", c)
-            ExecuteSQLString("UPDATE tblHolidayCalendar SET Ferien = N'Schulferien'", c)
-            Sql(c, "INSERT INTO tblArbeitszeitTyp (ClientID, Typ, UhrzeitVon, UhrzeitBis, NettoStd, Pause, HexFarbe) VALUES
-                (@p0, N'Normal', '18991230 07:00', '18991230 15:30', 8, 0.5, N'#FF2E8B57'), (@p0, N'Früh', '18991230 06:00', '18991230 12:00', 6, 0, N'#FFFF8000');
-                INSERT INTO tblRahmenZeitTyp (ClientID, Typ, UhrzeitVon, UhrzeitBis, HexFarbe) VALUES (@p0, N'Tag', '18991230 06:00', '18991230 18:00', N'#FF4682B4');
-                INSERT INTO tblSchichtBeschreib (SchichtID, ClientID, Schichtbeschreibung, Farbe, Kurzbez) VALUES (1, @p0, N'Frühschicht', 65535, N'F');
-                INSERT INTO tblSchichtTermine (ClientID, Name, Tag, Level, Schichtbeschreibung) VALUES (@p0, N'123', '20260302', 1, 1);
-                INSERT INTO [tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum, Antrag) VALUES (@p0, @p1, 100, '20260304', 0);
-                INSERT INTO [tbl Nachk Personal] ([Blatt Nr], Name, Std, von, bis) VALUES (SCOPE_IDENTITY(), N'124', 8.5, '18991230 07:00', '18991230 16:00');
-                INSERT INTO [tblLohnzuschläge] (LohnzuschlagID, ClientID, [Year], Lohnzuschlag, ÜStdAbfeiern) VALUES (1, @p0, @p1, N'Überstunden', N'Überstunden abfeiern');
-                INSERT INTO tblLohnErledigt (ClientID, [Year], Monat) VALUES (@p0, @p1, 1)", Mandant, Jahr)
+            For Each strDatei In {"Testdaten.sql", "Planen.sql"}
+                ExecuteSQLString(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, strDatei)), c)
+            Next
         End Using
     End Sub
 
@@ -35,14 +25,10 @@ Public Class PlanenDaten
 
     ''' <summary>Runs a statement with the values as @p0, @p1, ...</summary>
     Public Shared Sub Sql(c As SqlConnection, strSQL As String, ParamArray Werte() As Object)
-        Using cmd As New SqlCommand(strSQL, c)
-            For i = 0 To Werte.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, Werte(i))
-            Next
-            cmd.ExecuteNonQuery()
-        End Using
+        Wert(c, strSQL, Werte)
     End Sub
 
+    ''' <summary>The first value that a statement with the values as @p0, @p1, ... gives.</summary>
     Public Shared Function Wert(c As SqlConnection, strSQL As String, ParamArray Werte() As Object) As Object
         Using cmd As New SqlCommand(strSQL, c)
             For i = 0 To Werte.Length - 1
@@ -57,7 +43,7 @@ Public Class PlanenDaten
         Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
         strActServer = Server : strActDatabase = Database : strActSQLUser = "sa" : strActSQLPassword = ""
         lngActClientID = Mandant : lngActYear = Jahr : lngActUserID = 1 : strActUsername = "mmuster"
-        strActClientBundesland = "Bayern" : strActModul = "Planen" : lngActDBObjectID = DBObjectID
+        strActClientBundesland = "Bayern" : strActModul = "Planen" : lngActDBObjectID = DBObjectID : strActOpenArgs = ""
         Meldungen.Clear()
         DicMainPages.Clear()
     End Sub

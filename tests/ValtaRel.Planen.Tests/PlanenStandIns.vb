@@ -499,20 +499,30 @@ Public Class SubWindow
     End Sub
 End Class
 
-''' <summary>A planning page in 011's page list (DicMainPages), as the subpages find it: its grid and selected person/correction.</summary>
+''' <summary>A planning page in 011's page list (DicMainPages), as its subpages find it: its grid.</summary>
 Public Class PlanerPage
     Public Property UC As UC_PlanerGrid
-    Public Property MainPagePropertys As New PageProperties
-    Public Property ÜID As Long
     Public Function GetUC_Planer() As UC_PlanerGrid
         Return UC
     End Function
-    Public Function GetÜID() As Long
-        Return ÜID
-    End Function
 End Class
-Public Class PageProperties
-    Public Property strActID As String
+
+''' <summary>
+''' The Urlaub und Überstunden page in the page list: the selected person (MainPagePropertys.strActID) and correction
+''' (GetÜID). Answered as a dynamic object: Mono's late binding finds no member whose name has a non-ASCII letter.
+''' </summary>
+Public Class UrlaubPage
+    Inherits Dynamic.DynamicObject
+    Public Property PersNr As String
+    Public Property ÜID As Long
+    Public Overrides Function TryGetMember(binder As Dynamic.GetMemberBinder, ByRef result As Object) As Boolean
+        result = New With {.strActID = PersNr}
+        Return binder.Name = "MainPagePropertys"
+    End Function
+    Public Overrides Function TryInvokeMember(binder As Dynamic.InvokeMemberBinder, args() As Object, ByRef result As Object) As Boolean
+        result = ÜID
+        Return binder.Name = "GetÜID"
+    End Function
 End Class
 
 ' 011's Mod_Funktionen, Mod_LockScreen, Mod_PageSettings and Mod_Ressourcenmanager_Funktionen: their globals and the

@@ -1,0 +1,35 @@
+' Zeiterfassung (101): a person's time-clock day shows in the grid; its correction page (SubPage_Zeiterfassung_Korrektur,
+' opened for the marked cell) writes the new time, recalculates the sheet and the day's wage (Lohn_TagBerechnen: the
+' hours over the working-time model as overtime) and redraws the grid; deleting is refused here.
+Public Class ZeiterfassungTests
+    Implements IClassFixture(Of PlanenDaten)
+
+    Private ReadOnly Db As PlanenDaten
+
+    Public Sub New(Fixture As PlanenDaten)
+        Db = Fixture
+    End Sub
+
+    <Fact>
+    Public Sub Zeiten_korrigieren()
+        Dim uc = Db.Oeffnen(101)
+        Assert.StartsWith("  8.5        |", PlanenDaten.Zelle(uc, "124", #3/4/2026#))
+        PlanenDaten.Markieren(uc, "124", #3/4/2026#)
+
+        Dim Seite As New SubPage_Zeiterfassung_Korrektur
+        Dim Bis As StackPanel = CType(Seite.SPMain.Children.Single(), StackPanel).Children(1)
+        CType(Bis.Children(1), UC_TimePicker).Content.Children(0).SelectedDateTime = #5:00:00 PM#
+        PlanenDaten.Ausloesen(Seite, "btnSave_Click", Nothing)
+        Using c = Db.Verbindung()
+            Assert.Equal(10.0, PlanenDaten.Wert(c, "SELECT Std FROM [tbl Nachk Personal] WHERE Name = @p0", "124"))
+            Assert.Equal(2.0, PlanenDaten.Wert(c, "SELECT z.InklUmgZuschläge FROM [tblNachkLohnzuschläge] z INNER JOIN [tbl Nachk Personal] np ON np.ID = z.ID WHERE np.Name = @p0", "124"))
+        End Using
+        Assert.StartsWith("  10        |", PlanenDaten.Zelle(uc, "124", #3/4/2026#))
+        Assert.Equal(3, uc.GetPlanerDT().Rows.Count)
+
+        uc.DGMain.GetSelectedCells.Clear()
+        PlanenDaten.Markieren(uc, "124", #3/4/2026#)
+        PlanenDaten.Ausloesen(uc, "DeleteBuchung", Nothing)
+        Assert.Equal("Löschen nicht möglich: Das Löschen ist hier nicht möglich", Meldungen.Last())
+    End Sub
+End Class
