@@ -359,6 +359,7 @@ public sealed class Translator
             case "SCOPE_IDENTITY": return "last_insert_rowid()";
             case "IDENT_CURRENT": return $"(SELECT seq FROM sqlite_sequence WHERE name = tsql_objname({A(0)}) COLLATE NOCASE)";
             case "OBJECT_ID": return $"(SELECT id FROM (SELECT name, rowid AS id FROM sqlite_master WHERE type IN ('table','view') UNION ALL SELECT name, 1000000 + rowid FROM sqlite_temp_master WHERE type = 'table' UNION ALL SELECT name, -rowid FROM __procs) WHERE name = tsql_objname({A(0)}) COLLATE NOCASE LIMIT 1)";
+            case "TYPE_ID": return "NULL"; // user-defined table types are not kept (CREATE TYPE does nothing)
             case "DB_NAME": return Q(_s.Database);
             case "DB_ID": return "1";
             case "SERVERPROPERTY": return $"tsql_serverproperty({A(0)})";
@@ -494,6 +495,9 @@ public sealed class Translator
             foreach (var n in ns) if (n.Word("SELECT") || n.Word("INSERT") || n.Word("UPDATE") || n.Word("DELETE")) { kind = n.T.U; break; }
         }
         if (kind == "CREATE" || kind == "ALTER" || kind == "DROP" || kind == "TRUNCATE") return Ddl(ns, ref kind);
+        // query hints (OPTION (RECOMPILE) ...) end a statement; SQLite has none
+        int opt = ns.FindIndex(n => n.Word("OPTION"));
+        if (opt > 0 && opt + 1 < ns.Count && ns[opt + 1].IsGroup) ns.RemoveRange(opt, 2);
         bool plain = ns.Count > 0 && !ns[0].Word("WITH");
         if (kind == "SELECT" && plain) SelectInto(ns, ref kind);
         if (kind == "INSERT" && plain) Insert(ns);
@@ -705,8 +709,9 @@ public sealed class Translator
             var selKind = "SELECT";
             SelectInto(sel, ref selKind);
             Transform(sel);
+            var alter = kind == "ALTER";
             kind = "DDL";
-            return (kind == "ALTER" ? $"DROP VIEW IF EXISTS {QI(name)}; " : "") + $"CREATE VIEW {QI(name)} AS " + Emit(sel);
+            return (alter ? $"DROP VIEW IF EXISTS {QI(name)}; " : "") + $"CREATE VIEW {QI(name)} AS " + Emit(sel);
         }
         if (kind == "CREATE" && (what == "INDEX" || what == "UNIQUE" || what == "NONCLUSTERED" || what == "CLUSTERED"))
         {
