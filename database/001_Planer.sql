@@ -50,6 +50,7 @@ GO
 
 IF OBJECT_ID(N'dbo.tbl Personaldaten') IS NULL
 CREATE TABLE dbo.[tbl Personaldaten] (
+    PersID int NULL, -- the person's number across the years (003 GetValues)
     [Pers Nr] nvarchar(20) NOT NULL,
     ClientID int NOT NULL,
     [Year] int NOT NULL,
@@ -119,6 +120,7 @@ GO
 
 IF OBJECT_ID(N'dbo.tbl Leistungsbereiche') IS NULL
 CREATE TABLE dbo.[tbl Leistungsbereiche] (
+    LBID int NULL, -- 003 GetValues.GetLBIDByProbNr
     ProbNr int NOT NULL,
     ClientID int NOT NULL,
     [Year] int NOT NULL,
@@ -149,7 +151,8 @@ CREATE TABLE dbo.[tbl Nachk Personal] (
     Std float NULL,
     von datetime NULL,
     SchichtID int NULL,
-    KrankFlag int NULL -- answer to the 42-sick-days question: 1 yes, 2 no
+    KrankFlag int NULL, -- answer to the 42-sick-days question: 1 yes, 2 no
+    WegegeldID int NULL -- travel allowance booked (003 GetValues.getWegegeldID)
 )
 GO
 
@@ -219,7 +222,8 @@ GO
 
 IF OBJECT_ID(N'dbo.vw_Personaldaten') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_Personaldaten AS
-SELECT p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], p.Name, p.Vorname, p.EMail_geschaeftlich, p.Löschen, d.NTUser, u.UserID
+SELECT p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], p.Name, p.Vorname, p.EMail_geschaeftlich, p.Löschen, d.NTUser, u.UserID,
+    p.PersID, p.Name + N'', '' + p.Vorname AS NameVorname
 FROM dbo.[tbl Personaldaten] p
     LEFT JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = p.[Pers Nr] AND d.ClientID = p.ClientID AND d.[Year] = p.[Year]
     LEFT JOIN dbo.tblUser u ON u.NTUser = d.NTUser')

@@ -740,10 +740,8 @@ Public Class Functions
                     End If
                 Next
 
-                ' Only a file name of "cyneren.ini" is stripped from the path:
-                ' "C:\App\cyneren.ini" gives "C:\App\ExcelReports\". For the other ini names the
-                ' file name stays in the path.
-                dictReturn.Add("templatepath", Replace(strFinalFile, "cyneren.ini", "") & "ExcelReports\")
+                ' The folder of the ini found: "C:\App\cyneren.ini" gives "C:\App\ExcelReports\".
+                dictReturn.Add("templatepath", Left(strFinalFile, InStrRev(strFinalFile, "\")) & "ExcelReports\")
             Catch ex As System.IO.FileNotFoundException
                 Return Nothing
             End Try

@@ -111,12 +111,13 @@ Public Class Kataster
             lngObjectKontrolleID = CreateObjectKontrolle(lngObjectID, lngObjectKontrollArtID, datKontrollDate, strPersNr, lngGeneration, lngClientID, lngUserID, Conn_SQL)
             ' The active relations are read once, before any new detail is inserted, so the
             ' relations created in the loop are never taken for old ones. When a field has several
-            ' active rows, the last row read wins.
+            ' active rows, the last row read wins. An object without active rows yet (its first
+            ' control) gives Nothing, read as no rows.
             dctOldFieldIdentities = New Dictionary(Of Integer, (Integer, Integer))
             strSQL = "SELECT ObjectKontrollFieldID, tblObjectKontrollRelation.ObjectkontrollDetailID, ObjectKontrollID FROM dbo.tblObjectKontrollDetail " &
                      "INNER JOIN dbo.tblObjectKontrollRelation ON tblObjectKontrollRelation.ObjectkontrollDetailID=tblObjectKontrollDetail.ObjectKontrollDetailID " &
                      "WHERE isActual=1 AND ObjectKontrollID IN (SELECT ObjectKontrollID FROM dbo.tblObjectKontrolle WHERE ObjectID=" & lngObjectID & ");"
-            For Each tupDetail In SQL.GetValuesFromSQL(strSQL, Conn_SQL, 0)
+            For Each tupDetail In If(SQL.GetValuesFromSQL(strSQL, Conn_SQL, 0), New List(Of Object))
                 dctOldFieldIdentities(tupDetail.itemArray(0)) = (tupDetail.itemArray(1), tupDetail.itemArray(2))
             Next
             ' Each entry is "FieldID|Value". An entry without "|" or with a non-numeric field ID

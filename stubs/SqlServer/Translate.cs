@@ -357,6 +357,7 @@ public sealed class Translator
             case "STRING_AGG": return $"group_concat({A(0)}, {A(1)})";
             case "SCOPE_IDENTITY": return "last_insert_rowid()";
             case "IDENT_CURRENT": return $"(SELECT seq FROM sqlite_sequence WHERE name = tsql_objname({A(0)}) COLLATE NOCASE)";
+            case "QUOTENAME": return $"('[' || replace({A(0)}, ']', ']]') || ']')";
             case "OBJECT_ID": return $"(SELECT id FROM (SELECT name, rowid AS id FROM sqlite_master WHERE type IN ('table','view') UNION ALL SELECT name, 1000000 + rowid FROM sqlite_temp_master WHERE type = 'table' UNION ALL SELECT name, -rowid FROM __procs) WHERE name = tsql_objname({A(0)}) COLLATE NOCASE LIMIT 1)";
             case "DB_NAME": return Q(_s.Database);
             case "DB_ID": return "1";
@@ -421,7 +422,8 @@ public sealed class Translator
     static bool IsOperand(Node n)
     {
         if (n.IsGroup) return true;
-        if (n.Out != null) return true;
+        // the separators put between rebuilt VALUES/SET items ("," and "func(") are no operands: "1, -2" keeps its sign
+        if (n.Out != null) return n.Out != "," && !n.Out.EndsWith("(");
         var t = n.T;
         return t.Kind switch
         {
@@ -579,7 +581,25 @@ public sealed class Translator
     void Update(List<Node> ns)
     {
         // UPDATE t SET ... [OUTPUT ...] [FROM ...] [WHERE ...]
-        if (ns.Count > 2 && ns[1].Word("TOP")) return;
+        if (ns.Count > 3 && ns[1].Word("TOP"))
+        {
+            // UPDATE TOP (n) t SET ... [FROM ...] [WHERE ...] -> UPDATE t SET ... WHERE rowid IN (SELECT t.rowid FROM ... [WHERE ...] LIMIT n)
+            var n = Emit(ns[2]);
+            ns.RemoveRange(1, 2);
+            var t = ns[1].T?.Text;
+            int set1 = ns.FindIndex(x => x.Word("SET"));
+            int from1 = set1 < 0 ? -1 : ns.FindIndex(set1 + 1, x => x.Word("FROM"));
+            int where1 = set1 < 0 ? -1 : ns.FindIndex(set1 + 1, x => x.Word("WHERE"));
+            int cut = from1 > 0 ? from1 : where1;
+            if (t == null || cut < 0) return;
+            var sub = new List<Node> { Node.Raw($"SELECT {QI(t)}.rowid") };
+            if (from1 < 0) sub.Add(Node.Raw("FROM " + QI(t)));
+            sub.AddRange(ns.GetRange(cut, ns.Count - cut));
+            sub.Add(Node.Raw("LIMIT " + n));
+            ns.RemoveRange(cut, ns.Count - cut);
+            ns.Add(Node.Raw("WHERE rowid IN"));
+            ns.Add(new Node { Kids = sub });
+        }
         var target = ns[1].T?.Text;
         int setAt = ns.FindIndex(n => n.Word("SET"));
         if (setAt < 0) return;
@@ -596,7 +616,7 @@ public sealed class Translator
         }
         var types = real != null ? _s.ColumnTypes(real) : new();
         // SET col = value: no qualifier on the left (SQLite), date/bit values in their stored form
-        int setEnd = new[] { from, where, ns.FindIndex(setAt + 1, n => n.Word("OUTPUT")) }.Where(x => x > 0).DefaultIfEmpty(ns.Count).Min();
+        int setEnd = new[] { from, where, ns.FindIndex(setAt + 1, n => n.Word("OUTPUT")), ns.FindIndex(setAt + 1, n => n.Out == "WHERE rowid IN") }.Where(x => x > 0).DefaultIfEmpty(ns.Count).Min();
         var assigns = Args(ns.GetRange(setAt + 1, setEnd - setAt - 1));
         var rebuilt = new List<Node>();
         foreach (var a in assigns)
@@ -689,8 +709,10 @@ public sealed class Translator
             long start = 1, inc = 1;
             for (int i = 3; i < ns.Count; i++)
             {
-                if (ns[i].Word("START") && i + 2 < ns.Count) start = long.Parse(Emit(ns[i + 2]).Replace(" ", ""));
-                if (ns[i].Word("INCREMENT") && i + 2 < ns.Count) inc = long.Parse(Emit(ns[i + 2]).Replace(" ", ""));
+                // a negative value comes as two tokens: "-" and the number
+                long Num(int at) => Emit(ns[at]).Trim() == "-" && at + 1 < ns.Count ? -long.Parse(Emit(ns[at + 1]).Trim()) : long.Parse(Emit(ns[at]).Replace(" ", ""));
+                if (ns[i].Word("START") && i + 2 < ns.Count) start = Num(i + 2);
+                if (ns[i].Word("INCREMENT") && i + 2 < ns.Count) inc = Num(i + 2);
             }
             kind = "DDL";
             return $"INSERT OR REPLACE INTO __seq(name, nextval, inc) VALUES ({Q(ns[2].T.Text)}, {start}, {inc})";
