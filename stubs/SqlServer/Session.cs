@@ -102,6 +102,22 @@ public sealed class Session : IDisposable
         return d;
     }
 
+    /// <summary>Default expressions of a table's columns (the text of the column's DEFAULT, absent when none).</summary>
+    public Dictionary<string, string> ColumnDefaults(string table)
+    {
+        var d = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+        try
+        {
+            using var cmd = _c.CreateCommand();
+            cmd.CommandText = "SELECT name, dflt_value FROM pragma_table_info($t) WHERE dflt_value IS NOT NULL";
+            cmd.Parameters.AddWithValue("$t", table);
+            using var r = cmd.ExecuteReader();
+            while (r.Read()) d[r.GetString(0)] = r.GetString(1);
+        }
+        catch { }
+        return d;
+    }
+
     // ---------- entry points ----------
     public void ExecuteBatch(string sql, TokenWriter w, Frame frame, bool inProc)
     {

@@ -540,6 +540,7 @@ public sealed class Translator
         if (v < 0 || table == null) return;
         var types = _s.ColumnTypes(table);
         if (cols == null) cols = types.Keys.ToList();
+        Dictionary<string, string> defaults = null;
         for (int j = v + 1; j < ns.Count; j++)
         {
             if (!ns[j].IsGroup) continue;
@@ -549,6 +550,12 @@ public sealed class Translator
             for (int c = 0; c < args.Count; c++)
             {
                 if (c > 0) newKids.Add(Node.Raw(","));
+                // VALUES (..., DEFAULT, ...): the column's default (SQLite has no DEFAULT keyword there)
+                if (args[c].Count == 1 && args[c][0].Word("DEFAULT"))
+                {
+                    defaults ??= _s.ColumnDefaults(table);
+                    args[c] = new List<Node> { Node.Raw(cols[c] != null && defaults.TryGetValue(cols[c], out var dv) ? "(" + dv + ")" : "NULL") };
+                }
                 var f = cols[c] != null && types.TryGetValue(cols[c], out var ty) ? Conv.StoreFunc(ty) : null;
                 if (f != null) { newKids.Add(Node.Raw(f + "(")); newKids.AddRange(args[c]); newKids.Add(Node.Raw(", NULL)")); }
                 else newKids.AddRange(args[c]);
