@@ -1,3 +1,13 @@
+-- needed by 006 GalriTix (order layer: customer name)
+IF OBJECT_ID(N'dbo.tblKunden') IS NULL
+CREATE TABLE dbo.tblKunden (
+    Kundennummer int NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Name nvarchar(255) NULL,
+    IsDeleted bit NOT NULL DEFAULT (0)
+)
+GO
+
 -- needed by 011 admin buttons Recalc_Personalkosten / Recalc_Fahrzeugkosten (PersonalCostsRecalc,
 -- FahrzeugCostsRecalc): the internal price valid from a day, per staff number or number plate
 IF OBJECT_ID(N'dbo.tblEPreisHistorie') IS NULL
