@@ -358,7 +358,6 @@ public sealed class Translator
             case "STRING_AGG": return $"group_concat({A(0)}, {A(1)})";
             case "SCOPE_IDENTITY": return "last_insert_rowid()";
             case "IDENT_CURRENT": return $"(SELECT seq FROM sqlite_sequence WHERE name = tsql_objname({A(0)}) COLLATE NOCASE)";
-            case "QUOTENAME": return $"('[' || replace({A(0)}, ']', ']]') || ']')";
             case "OBJECT_ID": return $"(SELECT id FROM (SELECT name, rowid AS id FROM sqlite_master WHERE type IN ('table','view') UNION ALL SELECT name, 1000000 + rowid FROM sqlite_temp_master WHERE type = 'table' UNION ALL SELECT name, -rowid FROM __procs) WHERE name = tsql_objname({A(0)}) COLLATE NOCASE LIMIT 1)";
             case "TYPE_ID": return "NULL"; // user-defined table types are not kept (CREATE TYPE does nothing)
             case "DB_NAME": return Q(_s.Database);
