@@ -65,7 +65,7 @@ Friend Class KartenDaten
         ' Kataster object "Linde" (object art of Kataster "Baum") on a road section, controlled by P1.
         AbschnittID = Neu("INSERT INTO [tbl NK Abschnitte] (ClientID, Klasse, Abschnitt) VALUES (@p0, @p1, @p2)", ClientID, "K", "Hauptstraße")
         Sql("INSERT INTO tblFieldValue (FieldValue, ClientID, FieldIdentity, [Group]) VALUES (@p0, @p1, 7, @p2)", "Linde", ClientID, "Baum|ObjectArt")
-        Dim Kataster = Neu("INSERT INTO tblObjectKataster (ObjectKatasterStandardID) VALUES (3)")
+        Dim Kataster = Neu("INSERT INTO tblObjectKataster (ObjectKatasterStandardID, ClientID) VALUES (3, @p0)", ClientID)
         ObjectID = Neu("INSERT INTO tblObject (ObjectKatasterID, ObjectArtID, NKAbschnittID, Laenge, Breite, ActualGeneration, Kilometer) VALUES (@p0, 7, @p1, @p2, @p3, 1, 1.5)", Kataster, AbschnittID, "13.4", "52.5")
         Dim Kontrolle = Neu("INSERT INTO tblObjectKontrolle (ObjectID, Generation, PersNr) VALUES (@p0, 1, @p1)", ObjectID, "P1")
         Dim Parameter = Neu("INSERT INTO tblObjectServerKontrollParameter (Typ) VALUES (@p0)", "Text")
@@ -77,7 +77,7 @@ Friend Class KartenDaten
 
         ' Vehicle, two Einsätze with GPS points (X latitude, Y longitude, times 6,000,000; the last on TelePOI 900's road
     ' section) and a sensor value.
-        FuGID = Neu("INSERT INTO tblFahrzeugeundGeräte (ClientID, Kennzeichen) VALUES (@p0, @p1)", ClientID, "B-GT 1")
+        FuGID = Neu("INSERT INTO tblFahrzeugeundGeräte (ClientID, [Year], Kennzeichen) VALUES (@p0, @p1, @p2)", ClientID, Heute.Year, "B-GT 1")
         Einsatz1 = Neu("INSERT INTO tblTeleEinsatz (ClientID, FUGID, TeleVersionID) VALUES (@p0, @p1, 2)", ClientID, FuGID)
         Einsatz2 = Neu("INSERT INTO tblTeleEinsatz (ClientID, FUGID, TeleVersionID) VALUES (@p0, @p1, 2)", ClientID, FuGID)
         Sql("INSERT INTO tblDorsatec_CynerenEinsatzmanager (EinsatzNr, ClientID, Unterscheid) VALUES (@p0, @p2, 1), (@p1, @p2, 2)", Einsatz1, Einsatz2, ClientID)

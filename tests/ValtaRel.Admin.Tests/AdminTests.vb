@@ -150,7 +150,7 @@ Public Class AdminTests
             Assert.Equal(24.0, CDbl(Lies(conn, "SELECT Euro FROM [tbl Nachk Geräte] WHERE [Blatt Nr] = @p0", lngBlatt).Rows(0)(0)))
 
             ' Erste Kataster-Generation aktualisieren.
-            SQL.ExecuteSQLString("INSERT INTO tblObject (ObjectKatasterID) VALUES (1), (1)", conn)
+            SQL.ExecuteSQLString("INSERT INTO tblObject (ObjectKatasterID, ActualGeneration) VALUES (1, 0), (1, 0)", conn)
             SQL.ExecuteSQLString("INSERT INTO tblObjectKontrolle (ObjectID, Generation) VALUES (1, 1), (1, 2)", conn)
             Assert.Equal("1", ExecuteStoredProcedure("Kataster_FillFirstGenValues", conn, Nothing, 0, ""))
             SQL.ExecuteSQLString("DELETE FROM tblFieldValue
