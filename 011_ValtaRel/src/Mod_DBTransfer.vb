@@ -47,7 +47,7 @@ Module Mod_DBTransfer
                             ' SQL Server refuses to drop a table while a foreign key still
                             ' references it, so the keys pointing at this table are dropped before
                             ' CreateSQLBaseTable drops and recreates it.
-                            Dim foreignKeys = GetForeignKeys(tblName, cnn_SQL)
+                            Dim foreignKeys = GetForeignKeys(tblName.Replace("tblDB", "tblSQL"), cnn_SQL)
                             foreignKeys_lnk.AddLast(foreignKeys)
                             For Each item In foreignKeys
                                 Dim cmd = String.Format(dropForeignKeyCmd, item("table"), item("FK_NAME"))

@@ -1,4 +1,5 @@
-// Stand-in for Microsoft SQL Server: one login session - runs T-SQL batches, procedures and transactions on SQLite.
+// Stand-in for Microsoft SQL Server: one login session - runs T-SQL batches, procedures, transactions and bulk loads
+// on SQLite.
 using System.Globalization;
 using System.Text;
 using Microsoft.Data.Sqlite;
@@ -29,7 +30,11 @@ public sealed class Session : IDisposable
     static int _nextSpid = 51;
     readonly Server _srv;
     SqliteConnection _c;
-    public string Database, User, App, Language = "us_english";
+    public string Database, User, App, Host, Language = "us_english";
+    readonly string _loginDatabase, _loginLanguage;
+    /// <summary>Ends the client connection of this session (KILL, SET SINGLE_USER WITH ROLLBACK IMMEDIATE).</summary>
+    public Action Kill;
+    readonly ManualResetEventSlim _closed = new();
     public int Spid = Interlocked.Increment(ref _nextSpid);
     public long RowCount;
     public int TranCount, LastError, DateFirst = 7, CatchNumber;
@@ -41,11 +46,20 @@ public sealed class Session : IDisposable
     long _tranId;
     static readonly Dictionary<string, ProcDef> ProcCache = new();
 
-    public Session(Server srv, string db, string user, string app, string language = null)
+    public Session(Server srv, string db, string user, string app, string language = null, string host = null)
     {
-        _srv = srv; User = user ?? ""; App = app ?? "";
+        _srv = srv; User = user ?? ""; App = app ?? ""; Host = host ?? "";
         SetLanguage(language);
         Open(db);
+        _loginDatabase = db; _loginLanguage = language;
+        _srv.Register(this);
+    }
+
+    /// <summary>Closes the client connection and waits until the session is gone.</summary>
+    public void Terminate()
+    {
+        try { Kill?.Invoke(); } catch { }
+        _closed.Wait(TimeSpan.FromSeconds(10));
     }
 
     void SetLanguage(string lang)
@@ -68,6 +82,8 @@ public sealed class Session : IDisposable
     {
         _srv.ReleaseLocks(this, false);
         try { _c?.Dispose(); } catch { }
+        _srv.Unregister(this);
+        _closed.Set();
     }
 
     public void ResetConnection()
@@ -81,7 +97,10 @@ public sealed class Session : IDisposable
             foreach (var t in temps.Where(t => t.StartsWith('#'))) Raw($"DROP TABLE temp.\"{t}\"");
         }
         catch { }
-        _noCount = false;
+        _noCount = false; _fmtOnly = false; _bulk = null;
+        // sp_reset_connection: back to the login's database and language (the client expects no ENVCHANGE)
+        if (!string.Equals(Database, _loginDatabase, StringComparison.OrdinalIgnoreCase)) try { Open(_loginDatabase); } catch (TsqlException) { }
+        SetLanguage(string.IsNullOrEmpty(_loginLanguage) ? "us_english" : _loginLanguage);
     }
 
     void Raw(string sql) { using var cmd = _c.CreateCommand(); cmd.CommandText = sql; cmd.ExecuteNonQuery(); }
@@ -101,6 +120,24 @@ public sealed class Session : IDisposable
         catch { }
         return d;
     }
+
+    List<string> Strings(string sql, string arg)
+    {
+        var r = new List<string>();
+        using var cmd = _c.CreateCommand();
+        cmd.CommandText = sql;
+        cmd.Parameters.AddWithValue("$t", arg);
+        using var rd = cmd.ExecuteReader();
+        while (rd.Read()) r.Add(rd.GetValue(0).ToString());
+        return r;
+    }
+
+    /// <summary>Foreign keys of other tables that reference this table.</summary>
+    public List<string> ForeignKeysTo(string table) => Strings("SELECT DISTINCT name FROM __fks WHERE ref_tbl = $t AND tbl <> $t", table);
+    public bool ForeignKeyExists(string name) => Strings("SELECT 1 FROM __fks WHERE name = $t", name).Count > 0;
+    public bool TableExists(string table) => Strings("SELECT 1 FROM sqlite_master WHERE type = 'table' AND name = $t COLLATE NOCASE", table).Count > 0;
+    /// <summary>The primary key columns of a table in key order.</summary>
+    public List<string> PrimaryKey(string table) => Strings("SELECT name FROM pragma_table_info($t) WHERE pk > 0 ORDER BY pk", table);
 
     // ---------- entry points ----------
     public void ExecuteBatch(string sql, TokenWriter w, Frame frame, bool inProc)
@@ -228,6 +265,34 @@ public sealed class Session : IDisposable
                 }
             case "sp_releaseapplock":
                 return (_srv.ReleaseAppLock(this, Conv.ToText(Arg("@resource", 0))) ? 0 : -999, outs);
+            case "sp_who":
+                {
+                    // the sessions of the server: spid, ecid, status, loginame, hostname, blk, dbname, cmd, request_id
+                    var cols = new List<(string, TdsType)> { ("spid", TdsType.IntN(2, "smallint")), ("ecid", TdsType.IntN(2, "smallint")), ("status", TdsType.NVarChar(false)),
+                        ("loginame", TdsType.NVarChar(false)), ("hostname", TdsType.NVarChar(false)), ("blk", TdsType.NVarChar(false)), ("dbname", TdsType.NVarChar(false)),
+                        ("cmd", TdsType.NVarChar(false)), ("request_id", TdsType.IntN(4, "int")) };
+                    var who = Conv.ToText(Arg("@loginame", 0));
+                    var rows = _srv.Sessions().Where(x => x.Kill != null && (who == null || x.User.Equals(who, StringComparison.OrdinalIgnoreCase) || who.Equals(x.Spid.ToString())))
+                        .OrderBy(x => x.Spid)
+                        .Select(x => new object[] { (long)x.Spid, 0L, x == this ? "runnable" : "sleeping", x.User, x.Host, "0", x.Database, x == this ? "SELECT" : "AWAITING COMMAND", 0L }).ToList();
+                    SendTable(cols, rows, w, 0xFF);
+                    return (0, outs);
+                }
+            case "sp_tablecollations_100": case "sp_tablecollations_90": case "sp_tablecollations":
+                {
+                    // what SqlBulkCopy asks before it loads: the collation of each column of the target table, in column order
+                    var obj = Conv.ToText(Arg("@object", 0)) ?? "";
+                    var table = obj.Split('.').Select(x => x.Trim().Trim('[', ']', '"')).LastOrDefault(x => x.Length > 0) ?? obj;
+                    var cols = new List<(string, TdsType)> { ("colid", TdsType.IntN(4, "int")), ("name", TdsType.NVarChar(false)), ("tds_collation", TdsType.VarBinary(false)), ("collation", TdsType.NVarChar(false)) };
+                    var rows = new List<object[]>();
+                    foreach (var (col, type, _, _) in TableColumns(table))
+                    {
+                        bool text = type.ToLowerInvariant().Contains("char") || type.ToLowerInvariant() is "text" or "ntext";
+                        rows.Add(new object[] { (long)(rows.Count + 1), col, text ? new byte[] { 0x09, 0x04, 0xD0, 0x00, 0x34 } : DBNull.Value, text ? "Latin1_General_CI_AS" : DBNull.Value });
+                    }
+                    SendTable(cols, rows, w, 0xFF);
+                    return (0, outs);
+                }
             case "sp_executesql":
                 {
                     // EXEC sp_executesql @stmt, N'@p int', @p = 1
@@ -502,8 +567,93 @@ public sealed class Session : IDisposable
                     w.Done(0xFD, 0, 0, 0);
                     break;
                 }
+            case RestoreStmt rs: Restore(rs.Toks, f, w); break;
+            case AlterDbStmt ad: AlterDatabase(ad.Toks, f, w); break;
             case SqlStmt q: RunSql(q, f, w); break;
         }
+    }
+
+    string DbName(Tok t, Frame f) => t.Kind == K.Var ? Conv.ToText(Eval(new List<Tok> { t }, f)) : t.Is("CURRENT") ? Database : t.Text;
+
+    /// <summary>The tokens after "name =" up to the next comma or WITH at depth 0 (an option's value).</summary>
+    static List<Tok> OptionValue(List<Tok> toks, ref int i)
+    {
+        var r = new List<Tok>(); int depth = 0;
+        for (; i < toks.Count; i++)
+        {
+            var t = toks[i];
+            if (depth == 0 && (t.Kind == K.Comma || t.Is("WITH"))) break;
+            if (t.Kind == K.LP) depth++; else if (t.Kind == K.RP) depth--;
+            r.Add(t);
+        }
+        return r;
+    }
+
+    /// <summary>RESTORE DATABASE x FROM DISK = path [WITH REPLACE, MOVE ..., STATS ...] | RESTORE FILELISTONLY | VERIFYONLY FROM DISK = path.</summary>
+    void Restore(List<Tok> toks, Frame f, TokenWriter w)
+    {
+        var what = toks.Count > 1 ? toks[1].U : null;
+        int i = 2;
+        string db = null;
+        if (what is "DATABASE" or "LOG") db = DbName(toks[i++], f);
+        else if (what is not ("FILELISTONLY" or "VERIFYONLY" or "HEADERONLY" or "LABELONLY")) throw new TsqlException(155, $"'{toks.ElementAtOrDefault(1)}' is not a recognized RESTORE option.", 15);
+        string path = null;
+        bool replace = false;
+        for (; i < toks.Count; i++)
+        {
+            if (toks[i].Is("DISK") && i + 1 < toks.Count && toks[i + 1].IsOp("="))
+            {
+                i += 2;
+                path ??= Conv.ToText(Eval(OptionValue(toks, ref i), f));
+                i--;
+            }
+            else if (toks[i].Is("REPLACE")) replace = true;
+        }
+        if (path == null) throw new TsqlException(3206, "No entry in sysdevices for backup device. Update sysdevices and rerun statement.");
+        switch (what)
+        {
+            case "FILELISTONLY":
+                {
+                    var (from, file) = _srv.BackupSet(path);
+                    var cols = new List<(string, TdsType)> { ("LogicalName", TdsType.NVarChar(false)), ("PhysicalName", TdsType.NVarChar(false)), ("Type", TdsType.NVarChar(false)),
+                        ("FileGroupName", TdsType.NVarChar(false)), ("Size", TdsType.FromSqlName("bigint")), ("MaxSize", TdsType.FromSqlName("bigint")), ("FileId", TdsType.FromSqlName("bigint")) };
+                    var size = new FileInfo(Path.DirectorySeparatorChar == '/' ? path.Replace('\\', '/') : path).Length;
+                    SendTable(cols, new List<object[]> { new object[] { from, file, "D", "PRIMARY", size, 35184372080640L, 1L }, new object[] { from + "_log", file + "-wal", "L", DBNull.Value, 0L, 2199023255552L, 2L } },
+                        w, f.InProc ? (byte)0xFF : (byte)0xFD);
+                    break;
+                }
+            case "VERIFYONLY":
+                _srv.BackupSet(path);
+                w.Info(3262, 0, "The backup set on file 1 is valid.", _srv.Name);
+                w.Done(0xFD, 0, 0, 0);
+                break;
+            case "DATABASE":
+                {
+                    var pages = _srv.Restore(db, path, replace, this);
+                    w.Info(3211, 0, "100 percent processed.", _srv.Name);
+                    w.Info(3014, 0, $"RESTORE DATABASE successfully processed {pages} pages.", _srv.Name);
+                    w.Done(0xFD, 0, 0, 0);
+                    break;
+                }
+            default: throw new TsqlException(3032, $"RESTORE {what} is not supported by this SQL Server stand-in (it restores whole databases).");
+        }
+    }
+
+    /// <summary>ALTER DATABASE x SET SINGLE_USER | RESTRICTED_USER | MULTI_USER [WITH ROLLBACK IMMEDIATE]; other settings are kept as no-ops.</summary>
+    void AlterDatabase(List<Tok> toks, Frame f, TokenWriter w)
+    {
+        var db = DbName(toks[2], f);
+        int set = toks.FindIndex(t => t.Is("SET"));
+        var access = set > 0 && set + 1 < toks.Count ? toks[set + 1].U : null;
+        if (access is "SINGLE_USER" or "RESTRICTED_USER" or "MULTI_USER")
+        {
+            int with = toks.FindIndex(set, t => t.Is("WITH"));
+            bool rollback = with > 0 && with + 1 < toks.Count && toks[with + 1].Is("ROLLBACK");
+            _srv.SetUserAccess(db, access, rollback, this);
+        }
+        else if (!_srv.DatabaseExists(db))
+            throw new TsqlException(5011, $"User does not have permission to alter database '{db}', the database does not exist, or the database is not in a state that allows access checks.", 14);
+        if (!f.InProc) w.Done(0xFD, 0, 0, 0);
     }
 
     void SetOption(List<Tok> toks, TokenWriter w)
@@ -513,6 +663,7 @@ public sealed class Session : IDisposable
         switch (opt)
         {
             case "NOCOUNT": _noCount = val != null && val.Is("ON"); break;
+            case "FMTONLY": _fmtOnly = val != null && val.Is("ON"); break;
             case "DATEFIRST": DateFirst = (int)Conv.ToLong(val.Text); break;
             case "LANGUAGE": SetLanguage(val.Text); break;
         }
@@ -572,6 +723,7 @@ public sealed class Session : IDisposable
 
     SqliteCommand Command(string sql, Translator tr, Frame f)
     {
+        if (sql.Contains("\"sys.databases\"")) _srv.FillDatabases(_c);
         var cmd = _c.CreateCommand();
         cmd.CommandText = sql;
         foreach (var v in tr.UsedVars)
@@ -599,6 +751,28 @@ public sealed class Session : IDisposable
         if (first is "GRANT" or "DENY" or "REVOKE" or "WAITFOR" or "OPEN" or "CLOSE" or "DEALLOCATE" or "FETCH") return;
         if (first is "CREATE" or "ALTER" && toks.Count > 1 && (toks[1].Is("FUNCTION") || toks[1].Is("TRIGGER")))
             throw new TsqlException(50000, "CREATE FUNCTION/TRIGGER is not supported by this SQL Server stand-in");
+        byte done = f.InProc ? (byte)0xFF : (byte)0xFD;
+        switch (first)
+        {
+            case "KILL":
+                if (toks.Count < 2) throw new TsqlException(102, "Incorrect syntax near 'KILL'.", 15);
+                _srv.Kill((int)Conv.ToLong(Eval(toks.GetRange(1, 1), f)), this);
+                w.Done(done, 0, 0, 0);
+                return;
+            case "CHECKPOINT": // the write-ahead log into the data file
+                Raw("PRAGMA wal_checkpoint(PASSIVE)");
+                w.Done(done, 0, 0, 0);
+                return;
+            case "CREATE" when toks.Count > 2 && toks[1].Is("DATABASE"):
+                _srv.CreateDatabase(DbName(toks[2], f));
+                w.Done(done, 0, 0, 0);
+                return;
+            case "INSERT" when toks.Count > 2 && toks[1].Is("BULK"):
+                InsertBulk(toks, w);
+                return;
+        }
+        // SET FMTONLY ON: the statements' result columns, no rows and no changes
+        if (_fmtOnly && first != "SELECT") { w.Done(done, 0, 0, 0); return; }
         // SELECT @v = expr, ... [FROM ...]: assignment
         List<string> assign = null;
         int sel = 1;
@@ -652,7 +826,7 @@ public sealed class Session : IDisposable
             do
             {
                 if (r.FieldCount == 0) continue;
-                SendRows(r, w, doneTok, kind);
+                SendRows(r, w, doneTok, kind, _fmtOnly);
             } while (r.NextResult());
             return;
         }
@@ -665,13 +839,14 @@ public sealed class Session : IDisposable
 
     static bool IsPlainName(string n) => n.Length > 0 && n[0] != '@' && n.All(ch => char.IsLetterOrDigit(ch) || ch == '_' || ch == ' ' || ch == '#' || ch == '@' || ch == '$' || ch == '-' || ch == '.') && !n.Contains('(');
 
-    void SendRows(SqliteDataReader r, TokenWriter w, byte doneTok, string kind)
+    void SendRows(SqliteDataReader r, TokenWriter w, byte doneTok, string kind, bool metadataOnly = false)
     {
         int n = r.FieldCount;
         var rows = new List<object[]>();
         var decl = new string[n];
+        var identity = new bool[n];
         bool first = true;
-        while (r.Read())
+        while (!metadataOnly && r.Read())
         {
             if (first) { for (int i = 0; i < n; i++) decl[i] = SafeDecl(r, i); first = false; }
             var vals = new object[n];
@@ -689,6 +864,7 @@ public sealed class Session : IDisposable
                 if (string.IsNullOrEmpty(tbl) || string.IsNullOrEmpty(col)) continue;
                 if (!cache.TryGetValue(tbl, out var types)) cache[tbl] = types = ColumnTypes(tbl);
                 if (types.TryGetValue(col, out var full) && !string.IsNullOrEmpty(full)) decl[i] = full;
+                identity[i] = string.Equals(IdentityColumn(tbl), col, StringComparison.OrdinalIgnoreCase);
             }
         }
         catch { }
@@ -697,8 +873,16 @@ public sealed class Session : IDisposable
         {
             var name = r.GetName(i);
             if (!IsPlainName(name)) name = "";
-            cols.Add((name, TypeOf(decl[i], rows, i)));
+            var t = TypeOf(decl[i], rows, i);
+            t.Identity = identity[i];
+            cols.Add((name, t));
         }
+        SendTable(cols, rows, w, doneTok);
+    }
+
+    /// <summary>One result set: COLMETADATA, the rows, DONE with the row count.</summary>
+    void SendTable(List<(string, TdsType)> cols, List<object[]> rows, TokenWriter w, byte doneTok)
+    {
         var tw = new TokenWriter();
         try
         {
@@ -711,6 +895,116 @@ public sealed class Session : IDisposable
         w.Bytes(tw.ToArray());
         RowCount = rows.Count;
         w.Done(doneTok, (ushort)(_noCount ? 0 : 0x10), 0xC1, rows.Count);
+    }
+
+    /// <summary>The IDENTITY column of a table (the stand-in makes it SQLite's INTEGER PRIMARY KEY AUTOINCREMENT), or null.</summary>
+    string IdentityColumn(string table)
+    {
+        using var cmd = _c.CreateCommand();
+        cmd.CommandText = "SELECT p.name FROM pragma_table_info($t) p WHERE p.pk = 1 AND p.type = 'INTEGER' AND (SELECT count(*) FROM pragma_table_info($t) WHERE pk > 0) = 1 " +
+            "AND EXISTS (SELECT 1 FROM sqlite_master WHERE name = $t COLLATE NOCASE AND sql LIKE '%AUTOINCREMENT%' UNION ALL SELECT 1 FROM sqlite_temp_master WHERE name = $t COLLATE NOCASE AND sql LIKE '%AUTOINCREMENT%')";
+        cmd.Parameters.AddWithValue("$t", table);
+        return cmd.ExecuteScalar() as string;
+    }
+
+    /// <summary>The columns of a table in their order, as SELECT * gives them: name, declared type, default (SQL), NOT NULL.</summary>
+    List<(string name, string type, string dflt, bool notNull)> TableColumns(string table)
+    {
+        var r = new List<(string, string, string, bool)>();
+        using var cmd = _c.CreateCommand();
+        cmd.CommandText = "SELECT name, type, dflt_value, \"notnull\" FROM pragma_table_xinfo($t) WHERE hidden <> 1 ORDER BY cid";
+        cmd.Parameters.AddWithValue("$t", table);
+        using var rd = cmd.ExecuteReader();
+        while (rd.Read()) r.Add((rd.GetString(0), rd.IsDBNull(1) ? "" : rd.GetString(1), rd.IsDBNull(2) ? null : rd.GetString(2), rd.GetInt64(3) != 0));
+        return r;
+    }
+
+    // ---------- bulk load (SqlBulkCopy): INSERT BULK t (...) WITH (...), then a BULK LOAD message of rows ----------
+    sealed class BulkTarget { public string Table; public bool KeepNulls; }
+    BulkTarget _bulk;
+    bool _fmtOnly;
+
+    void InsertBulk(List<Tok> toks, TokenWriter w)
+    {
+        int i = 2;
+        string table = null;
+        while (i < toks.Count && toks[i].Kind is K.Word or K.QIdent or K.Dot) { if (toks[i].Kind != K.Dot) table = toks[i].Text; i++; }
+        if (table == null || TableColumns(table).Count == 0) throw new TsqlException(208, $"Invalid object name '{table}'.");
+        int with = toks.FindIndex(i, t => t.Is("WITH"));
+        _bulk = new BulkTarget { Table = table, KeepNulls = with > 0 && toks.Skip(with).Any(t => t.Is("KEEP_NULLS")) };
+        w.Done(0xFD, 0, 0, 0);
+    }
+
+    /// <summary>The BULK LOAD message (TDS packet type 7): COLMETADATA and ROW tokens, inserted into the INSERT BULK table.</summary>
+    public void BulkLoad(byte[] d, TokenWriter w)
+    {
+        var frame = new Frame();
+        var target = _bulk;
+        _bulk = null;
+        try
+        {
+            if (target == null) throw new TsqlException(4804, "While reading current row from host, a premature end-of-message was encountered--an incoming data stream was interrupted when the server expected to see more data. The host program may have terminated. Ensure that you are using a supported client application programming interface (API).");
+            var r = new TdsReader(d, d.Length > 0 && d[0] == 0x81 ? 0 : SkipAllHeaders(d));
+            if (r.B() != 0x81) throw new TsqlException(4804, "The bulk load data holds no column metadata.");
+            int n = r.U16();
+            var meta = new List<(string name, TdsType type)>();
+            for (int k = 0; k < n; k++)
+            {
+                r.I32(); r.U16(); // user type, flags
+                var t = r.TypeInfo();
+                meta.Add((r.Str(r.B()), t));
+            }
+            var rows = new List<object[]>();
+            while (r.Pos < d.Length)
+            {
+                var tok = r.B();
+                if (tok == 0xFD) break; // DONE: end of the rows
+                if (tok != 0xD1) throw new TsqlException(4804, $"Unexpected token 0x{tok:X2} in the bulk load data.");
+                rows.Add(meta.Select(m => r.Value(m.type.Copy())).ToArray());
+            }
+            var columns = TableColumns(target.Table).ToDictionary(c => c.name, StringComparer.OrdinalIgnoreCase);
+            var names = meta.Select(m => m.name).ToList();
+            foreach (var name in names)
+                if (!columns.ContainsKey(name)) throw new TsqlException(207, $"Invalid column name '{name}'.");
+            var cmd = _c.CreateCommand();
+            // without KEEP_NULLS a NULL takes the column's default, as in SQL Server's bulk load
+            cmd.CommandText = $"INSERT INTO \"{target.Table.Replace("\"", "\"\"")}\" (" + string.Join(", ", names.Select(x => "\"" + x.Replace("\"", "\"\"") + "\"")) + ") VALUES (" +
+                string.Join(", ", names.Select((x, k) => !target.KeepNulls && columns[x].dflt != null ? $"ifnull($p{k}, {columns[x].dflt})" : $"$p{k}")) + ")";
+            var pars = names.Select((x, k) => cmd.Parameters.AddWithValue("$p" + k, DBNull.Value)).ToList();
+            if (_srv.Verbose) Console.Error.WriteLine($"[{Spid}] bulk load: {rows.Count} rows -> {cmd.CommandText}");
+            Raw("SAVEPOINT bulkload");
+            try
+            {
+                foreach (var row in rows)
+                {
+                    for (int k = 0; k < names.Count; k++)
+                    {
+                        var v = Conv.ToSqlite(row[k]);
+                        var type = columns[names[k]].type;
+                        pars[k].Value = string.IsNullOrEmpty(type) ? v : Conv.Coerce(v, type);
+                    }
+                    cmd.ExecuteNonQuery();
+                }
+                Raw("RELEASE bulkload");
+            }
+            catch
+            {
+                Raw("ROLLBACK TO bulkload"); Raw("RELEASE bulkload");
+                throw;
+            }
+            finally { cmd.Dispose(); }
+            RowCount = rows.Count;
+            w.Done(0xFD, 0x10, 0, rows.Count);
+        }
+        catch (TsqlException ex) { Fail(w, frame, ex); }
+        catch (SqliteException ex) { Fail(w, frame, Map(ex)); }
+    }
+
+    static int SkipAllHeaders(byte[] d)
+    {
+        if (d.Length < 4) return 0;
+        int total = BitConverter.ToInt32(d, 0);
+        return total >= 4 && total <= d.Length ? total : 0;
     }
 
     static string SafeDecl(SqliteDataReader r, int i)

@@ -1,5 +1,5 @@
 // Stand-in for Microsoft SQL Server: the TDS 7.x wire protocol (PRELOGIN, LOGIN7, SQL batch, RPC,
-// transaction-manager requests, attention) as System.Data.SqlClient (Mono and .NET) speaks it.
+// transaction-manager requests, bulk load, attention) as System.Data.SqlClient (Mono and .NET) speaks it.
 using System.Net.Sockets;
 using System.Text;
 
@@ -12,6 +12,8 @@ public sealed class TdsType
     public int Len;            // length byte/ushort of the TYPE_INFO (0xFFFF = MAX/PLP)
     public byte Prec, Scale;
     public string SqlName = "nvarchar";
+    public bool Identity;      // result column is an IDENTITY column (COLMETADATA flag)
+    public TdsType Copy() => (TdsType)MemberwiseClone();
 
     public static TdsType NVarChar(bool max) => new() { Code = 0xE7, Len = max ? 0xFFFF : 8000, SqlName = "nvarchar" };
     public static TdsType VarBinary(bool max) => new() { Code = 0xA5, Len = max ? 0xFFFF : 8000, SqlName = "varbinary" };
@@ -49,7 +51,7 @@ public sealed class TdsType
             case "date": return new() { Code = 0x28, Len = 3, SqlName = "date" };
             case "time": return new() { Code = 0x29, Len = 5, Scale = 7, SqlName = "time" };
             case "uniqueidentifier": return new() { Code = 0x24, Len = 16, SqlName = "uniqueidentifier" };
-            case "varbinary": case "binary": case "image": case "blob": case "timestamp": case "rowversion":
+            case "varbinary": case "binary": case "image": case "blob": case "timestamp": case "rowversion": case "geography": case "geometry":
                 return VarBinary(p1 == -1 || baseName == "image" || baseName == "blob");
             default: return NVarChar(p1 == -1 || p1 > 4000 || baseName is "ntext" or "text" or "xml" or "");
         }
@@ -60,13 +62,14 @@ public sealed class TdsType
 public sealed class TdsConnection
 {
     readonly NetworkStream _s;
+    readonly TcpClient _client;
     readonly Server _server;
     int _packetSize = 4096;
     byte _packetId;
     Session _session;
     static readonly byte[] Collation = { 0x09, 0x04, 0xD0, 0x00, 0x34 }; // Latin1_General CI_AS
 
-    public TdsConnection(TcpClient c, Server server) { _s = c.GetStream(); _server = server; c.NoDelay = true; }
+    public TdsConnection(TcpClient c, Server server) { _client = c; _s = c.GetStream(); _server = server; c.NoDelay = true; }
 
     public void Run()
     {
@@ -99,6 +102,8 @@ public sealed class TdsConnection
             case 1: HandleBatch(data); break;
             case 3: HandleRpc(data); break;
             case 14: HandleTransMgr(data); break;
+            case 7: // bulk load data (SqlBulkCopy, after its INSERT BULK batch)
+                { var b = new TokenWriter(); _session.BulkLoad(data, b); b.FinishResponse(); Send(b); break; }
             case 6: // attention: the work is already answered, acknowledge
                 var w = new TokenWriter(); w.Done(0xFD, 0x20, 0, 0); Send(w); break;
             default:
@@ -239,16 +244,18 @@ public sealed class TdsConnection
     void HandleLogin(byte[] d)
     {
         int size = BitConverter.ToInt32(d, 8);
-        string user = LoginStr(d, 40), app = LoginStr(d, 48), lang = LoginStr(d, 64), db = LoginStr(d, 68);
+        string host = LoginStr(d, 36), user = LoginStr(d, 40), app = LoginStr(d, 48), lang = LoginStr(d, 64), db = LoginStr(d, 68);
         if (string.IsNullOrEmpty(db)) db = _server.DefaultDatabase;
         var w = new TokenWriter();
         try
         {
-            _session = new Session(_server, db, user, app, lang);
+            _session = new Session(_server, db, user, app, lang, host) { Kill = () => _client.Close() };
         }
         catch (Exception ex)
         {
-            w.Error(4060, 11, $"Cannot open database \"{db}\" requested by the login. {ex.Message}", _server.Name);
+            if (ex is TsqlException { Number: 924 } t) w.Error(t.Number, t.Class, t.Message, _server.Name);
+            else w.Error(4060, 11, $"Cannot open database \"{db}\" requested by the login. The login failed.", _server.Name);
+            w.Error(18456, 14, $"Login failed for user '{user}'.", _server.Name);
             w.Done(0xFD, 2, 0, 0); Send(w); return;
         }
         if (size >= 512 && size <= 32767) _packetSize = size;
@@ -366,8 +373,15 @@ public sealed class TdsReader
     {
         var p = new RpcParam { Name = Str(B()) };
         p.Status = B();
+        p.Type = TypeInfo();
+        p.Value = Value(p.Type);
+        return p;
+    }
+
+    /// <summary>A TYPE_INFO (RPC parameters, the COLMETADATA of a bulk load).</summary>
+    public TdsType TypeInfo()
+    {
         var t = new TdsType { Code = B() };
-        p.Type = t;
         switch (t.Code)
         {
             case 0x26: case 0x68: case 0x6D: case 0x6E: case 0x6F: case 0x24:
@@ -385,11 +399,10 @@ public sealed class TdsReader
             case 0xF3: throw new NotSupportedException("table-valued parameters");
             default: throw new NotSupportedException("parameter type 0x" + t.Code.ToString("X2"));
         }
-        p.Value = Value(t);
-        return p;
+        return t;
     }
 
-    object Value(TdsType t)
+    public object Value(TdsType t)
     {
         switch (t.Code)
         {
@@ -549,7 +562,7 @@ public sealed class TokenWriter
         B(0x81); U16((ushort)cols.Count);
         foreach (var (name, t) in cols)
         {
-            I32(0); U16(0x0001 | 0x0008); // nullable, updateable unknown
+            I32(0); U16((ushort)(0x0001 | 0x0008 | (t.Identity ? 0x0010 : 0))); // nullable, updateable unknown, identity
             TypeInfo(t);
             BVarChar(name ?? "");
         }

@@ -357,7 +357,7 @@ public sealed class Translator
             case "STRING_AGG": return $"group_concat({A(0)}, {A(1)})";
             case "SCOPE_IDENTITY": return "last_insert_rowid()";
             case "IDENT_CURRENT": return $"(SELECT seq FROM sqlite_sequence WHERE name = tsql_objname({A(0)}) COLLATE NOCASE)";
-            case "OBJECT_ID": return $"(SELECT id FROM (SELECT name, rowid AS id FROM sqlite_master WHERE type IN ('table','view') UNION ALL SELECT name, 1000000 + rowid FROM sqlite_temp_master WHERE type = 'table' UNION ALL SELECT name, -rowid FROM __procs) WHERE name = tsql_objname({A(0)}) COLLATE NOCASE LIMIT 1)";
+            case "OBJECT_ID": return $"(SELECT id FROM (SELECT name, rowid AS id FROM sqlite_master WHERE type IN ('table','view') UNION ALL SELECT name, 1000000 + rowid FROM sqlite_temp_master WHERE type = 'table' UNION ALL SELECT name, -rowid FROM __procs UNION ALL SELECT name, 500000000 + min(id) FROM __fks GROUP BY name) WHERE name = tsql_objname({A(0)}) COLLATE NOCASE LIMIT 1)";
             case "DB_NAME": return Q(_s.Database);
             case "DB_ID": return "1";
             case "SERVERPROPERTY": return $"tsql_serverproperty({A(0)})";
@@ -725,23 +725,55 @@ public sealed class Translator
             if (what is "PROCEDURE" or "PROC" or "FUNCTION") return string.Join("; ", names.Select(n => $"DELETE FROM __procs WHERE name = {Q(n)} COLLATE NOCASE"));
             if (what == "SEQUENCE") return string.Join("; ", names.Select(n => $"DELETE FROM __seq WHERE name = {Q(n)} COLLATE NOCASE"));
             if (what == "INDEX") return string.Join("; ", names.Select(n => $"DROP INDEX IF EXISTS {QI(n)}"));
+            if (what == "TABLE")
+            {
+                // SQL Server keeps a table that another table's foreign key references
+                foreach (var n in names)
+                {
+                    var fk = _s.ForeignKeysTo(n).FirstOrDefault();
+                    if (fk != null) throw new TsqlException(3726, $"Could not drop object '{n}' because it is referenced by a FOREIGN KEY constraint.");
+                }
+                return string.Join("; ", names.Select(n => $"DROP TABLE {(ifExists ? "IF EXISTS " : "")}{QI(n)}" + (n.StartsWith('#') ? "" : $"; DELETE FROM __fks WHERE tbl = {Q(n)}")));
+            }
             return string.Join("; ", names.Select(n => $"DROP {what} {(ifExists ? "IF EXISTS " : "")}{QI(n)}"));
         }
         if (kind == "ALTER" && what == "TABLE")
         {
             kind = "DDL";
             var table = ns[2].T.Text;
-            var act = ns[3].T?.U;
+            int k = 3;
+            if (ns[k].Word("WITH") && k + 1 < ns.Count && (ns[k + 1].Word("CHECK") || ns[k + 1].Word("NOCHECK"))) k += 2;
+            var act = ns[k].T?.U;
             if (act == "ADD")
             {
-                if (ns[4].Word("CONSTRAINT") || ns[4].Word("PRIMARY") || ns[4].Word("FOREIGN") || ns[4].Word("UNIQUE") || ns[4].Word("CHECK")) return "";
-                var cols = Args(ns.GetRange(4, ns.Count - 4));
-                return string.Join("; ", cols.Select(c => $"ALTER TABLE {QI(table)} ADD COLUMN " + ColumnDef(c, out _)));
+                var sql = new List<string>();
+                foreach (var c in Args(ns.GetRange(k + 1, ns.Count - k - 1)))
+                {
+                    if (c.Count == 0) continue;
+                    if (c[0].Word("CONSTRAINT") || c[0].Word("PRIMARY") || c[0].Word("FOREIGN") || c[0].Word("UNIQUE") || c[0].Word("CHECK") || c[0].Word("DEFAULT"))
+                    {
+                        // of the table constraints only foreign keys are kept (in the stand-in's catalog)
+                        var fk = TableForeignKey(c, table);
+                        if (fk != null) sql.Add(ForeignKeyRows(table, new List<Fk> { fk }, null));
+                        continue;
+                    }
+                    _fks.Clear();
+                    sql.Add($"ALTER TABLE {QI(table)} ADD COLUMN " + ColumnDef(c, out _));
+                    if (_fks.Count > 0) sql.Add(ForeignKeyRows(table, _fks, null));
+                }
+                return string.Join("; ", sql.Where(x => x.Length > 0));
             }
             if (act == "DROP")
             {
-                if (ns[4].Word("CONSTRAINT")) return "";
-                int c = ns[4].Word("COLUMN") ? 5 : 4;
+                if (ns[k + 1].Word("CONSTRAINT"))
+                {
+                    // a foreign key leaves the catalog; other constraints are not kept
+                    int c0 = k + 2;
+                    if (c0 + 1 < ns.Count && ns[c0].Word("IF") && ns[c0 + 1].Word("EXISTS")) c0 += 2;
+                    var names = Args(ns.GetRange(c0, ns.Count - c0)).Where(a => a.Count > 0).Select(a => Q(a.Last().T.Text));
+                    return $"DELETE FROM __fks WHERE tbl = {Q(table)} AND name IN ({string.Join(", ", names)})";
+                }
+                int c = ns[k + 1].Word("COLUMN") ? k + 2 : k + 1;
                 return $"ALTER TABLE {QI(table)} DROP COLUMN {QI(ns[c].T.Text)}";
             }
             return "";
@@ -757,6 +789,9 @@ public sealed class Translator
         var defs = new List<string>();
         string identityCol = null;
         var pk = new List<string>();
+        _fks.Clear();
+        var fks = new List<Fk>();
+        string colPk = null;
         foreach (var a in Args(body.Kids))
         {
             if (a.Count == 0) continue;
@@ -769,17 +804,80 @@ public sealed class Translator
                     var g = a.Skip(p).FirstOrDefault(n => n.IsGroup);
                     if (g != null) pk.AddRange(Args(g.Kids).Select(x => x[0].T.Text));
                 }
+                var fk = TableForeignKey(a, name);
+                if (fk != null) fks.Add(fk);
                 continue;
             }
             var def = ColumnDef(a, out bool ident);
             if (ident) identityCol = a[0].T.Text;
+            if (def.EndsWith(" PRIMARY KEY") || def.Contains(" PRIMARY KEY ")) colPk = a[0].T.Text;
             defs.Add(def);
         }
+        fks.InsertRange(0, _fks);
         if (pk.Count > 0 && !(pk.Count == 1 && string.Equals(pk[0], identityCol, StringComparison.OrdinalIgnoreCase)))
             defs.Add((identityCol != null ? "UNIQUE (" : "PRIMARY KEY (") + string.Join(", ", pk.Select(QI)) + ")"); // the IDENTITY column is SQLite's key
         else if (pk.Count == 1 && identityCol == null) defs.Add("PRIMARY KEY (" + QI(pk[0]) + ")");
-        return "CREATE " + (name.StartsWith('#') ? "TEMP " : "") + "TABLE " + QI(name) + " (" + string.Join(", ", defs) + ")";
+        var create = "CREATE " + (name.StartsWith('#') ? "TEMP " : "") + "TABLE " + QI(name) + " (" + string.Join(", ", defs) + ")";
+        // foreign keys are not kept for temporary tables (as in SQL Server)
+        if (fks.Count == 0 || name.StartsWith('#')) return create;
+        return create + "; " + ForeignKeyRows(name, fks, pk.Count > 0 ? pk : colPk != null ? new List<string> { colPk } : new List<string>());
     }
+
+    // ---------- foreign keys: kept in __fks (SQLite does not name them), read by sys.foreign_keys ----------
+    public sealed class Fk { public string Name, RefTable, OnDelete = "NO_ACTION", OnUpdate = "NO_ACTION"; public List<string> Cols = new(), RefCols = new(); }
+    readonly List<Fk> _fks = new();
+
+    /// <summary>REFERENCES t [(cols)] [ON DELETE|UPDATE action]..., from a[i] = REFERENCES; i ends on the last node read.</summary>
+    static Fk References(List<Node> a, ref int i, string name, List<string> cols)
+    {
+        var fk = new Fk { Name = name, Cols = cols };
+        i++;
+        while (i + 2 < a.Count && a[i + 1].T?.Kind == K.Dot) i += 2; // schema.table
+        fk.RefTable = a[i].T?.Text;
+        if (i + 1 < a.Count && a[i + 1].IsGroup) { i++; fk.RefCols = Args(a[i].Kids).Where(x => x.Count > 0).Select(x => x[0].T.Text).ToList(); }
+        while (i + 2 < a.Count && a[i + 1].Word("ON") && (a[i + 2].Word("DELETE") || a[i + 2].Word("UPDATE")))
+        {
+            bool del = a[i + 2].Word("DELETE");
+            i += 3;
+            if (i >= a.Count) break;
+            string act = a[i].T?.U ?? "";
+            if ((act == "NO" || act == "SET") && i + 1 < a.Count) { act += "_" + a[i + 1].T?.U; i++; }
+            if (del) fk.OnDelete = act; else fk.OnUpdate = act;
+        }
+        if (i + 3 < a.Count && a[i + 1].Word("NOT") && a[i + 2].Word("FOR") && a[i + 3].Word("REPLICATION")) i += 3;
+        return fk;
+    }
+
+    /// <summary>[CONSTRAINT name] FOREIGN KEY (cols) REFERENCES ... as a table constraint; null for other constraints.</summary>
+    static Fk TableForeignKey(List<Node> a, string table)
+    {
+        int f = a.FindIndex(n => n.Word("FOREIGN"));
+        int r = a.FindIndex(n => n.Word("REFERENCES"));
+        if (f < 0 || r < 0) return null;
+        string name = a[0].Word("CONSTRAINT") ? a[1].T?.Text : null;
+        var cols = a.Skip(f).FirstOrDefault(n => n.IsGroup) is { } g ? Args(g.Kids).Where(x => x.Count > 0).Select(x => x[0].T.Text).ToList() : new List<string>();
+        return References(a, ref r, name, cols);
+    }
+
+    /// <summary>The rows of __fks for the foreign keys of a table (ownPk: the key of the table itself, for a key that references it).</summary>
+    string ForeignKeyRows(string table, List<Fk> fks, List<string> ownPk)
+    {
+        var sql = new List<string>();
+        foreach (var fk in fks)
+        {
+            bool self = string.Equals(fk.RefTable, table, StringComparison.OrdinalIgnoreCase);
+            var name = fk.Name ?? $"FK__{Cut(table, 9)}__{Cut(fk.Cols.FirstOrDefault() ?? "", 5)}__{Random.Shared.NextInt64():X16}";
+            if (!self && !_s.TableExists(fk.RefTable)) throw new TsqlException(1767, $"Foreign key '{name}' references invalid table '{fk.RefTable}'.");
+            var refCols = fk.RefCols.Count > 0 ? fk.RefCols : self && ownPk != null ? ownPk : _s.PrimaryKey(fk.RefTable);
+            if (refCols.Count != fk.Cols.Count) throw new TsqlException(1778, $"Column '{fk.RefTable}' is not the same length or scale as referencing column in foreign key '{name}'.");
+            if (_s.ForeignKeyExists(name)) throw new TsqlException(2714, $"There is already an object named '{name}' in the database.");
+            for (int k = 0; k < fk.Cols.Count; k++)
+                sql.Add($"INSERT INTO __fks(name, ord, tbl, col, ref_tbl, ref_col, on_delete, on_update) VALUES ({Q(name)}, {k + 1}, {Q(table)}, {Q(fk.Cols[k])}, {Q(fk.RefTable)}, {Q(refCols[k])}, {Q(fk.OnDelete)}, {Q(fk.OnUpdate)})");
+        }
+        return string.Join("; ", sql);
+    }
+
+    static string Cut(string s, int n) => s.Length > n ? s[..n] : s;
 
     string ColumnDef(List<Node> a, out bool identity)
     {
@@ -797,10 +895,12 @@ public sealed class Translator
         if (i < a.Count && a[i].IsGroup) { type.Append('(').Append(string.Join("", a[i].Kids.Select(k => k.T?.Text))).Append(')'); i++; }
         var t = type.ToString().ToLowerInvariant().Replace("(max)", "(-1)");
         bool notNull = false, pkey = false, unique = false;
-        string def = null;
+        string def = null, constraint = null;
         for (; i < a.Count; i++)
         {
             var n = a[i];
+            if (n.Word("CONSTRAINT") && i + 1 < a.Count) { constraint = a[i + 1].T?.Text; i++; continue; }
+            if (n.Word("REFERENCES")) { _fks.Add(References(a, ref i, constraint, new List<string> { col })); constraint = null; continue; }
             if (n.Word("IDENTITY")) { identity = true; if (i + 1 < a.Count && a[i + 1].IsGroup) i++; }
             else if (n.Word("NOT") && i + 1 < a.Count && a[i + 1].Word("NULL")) { notNull = true; i++; }
             else if (n.Word("PRIMARY")) { pkey = true; i++; }
@@ -812,7 +912,6 @@ public sealed class Translator
                 def = Emit(e);
                 if (!def.StartsWith('(')) def = "(" + def + ")";
             }
-            else if (n.Word("REFERENCES")) { i++; if (i + 1 < a.Count && a[i + 1].IsGroup) i++; }
             else if (n.Word("CHECK")) i++;
         }
         if (identity) return QI(col) + " INTEGER PRIMARY KEY AUTOINCREMENT";

@@ -129,6 +129,8 @@ public sealed class PrintStmt : Stmt { public List<Tok> Expr; }
 public sealed class CreateProcStmt : Stmt { public string Name; public string Source; public bool Alter; }
 public sealed class UseStmt : Stmt { public string Db; }
 public sealed class BackupStmt : Stmt { public string Db; public List<Tok> Path; }
+public sealed class RestoreStmt : Stmt { public List<Tok> Toks; }
+public sealed class AlterDbStmt : Stmt { public List<Tok> Toks; }
 public sealed class LoopCtlStmt : Stmt { public bool Break; }
 public sealed class SqlStmt : Stmt { public List<Tok> Toks; public string First; }
 
@@ -138,7 +140,7 @@ public sealed class Parser
     {
         "SELECT","INSERT","UPDATE","DELETE","DECLARE","SET","IF","ELSE","WHILE","BEGIN","END","RETURN","EXEC","EXECUTE",
         "CREATE","DROP","ALTER","PRINT","RAISERROR","THROW","TRUNCATE","USE","COMMIT","ROLLBACK","SAVE","BACKUP","WITH",
-        "MERGE","BREAK","CONTINUE","GRANT","DENY","REVOKE","OPEN","CLOSE","FETCH","DEALLOCATE","WAITFOR"
+        "MERGE","BREAK","CONTINUE","GRANT","DENY","REVOKE","OPEN","CLOSE","FETCH","DEALLOCATE","WAITFOR","RESTORE","KILL","CHECKPOINT"
     };
     readonly List<Tok> _t;
     readonly string _src;
@@ -155,6 +157,9 @@ public sealed class Parser
         while (Cur != null)
         {
             if (Cur.Kind == K.Semi) { _p++; continue; }
+            // a batch that starts with a procedure's name runs it (EXEC may be left out there)
+            if (r.Count == 0 && Cur.Kind == K.Word && !StartKw.Contains(Cur.Text) && !(Peek() is { } nx && (nx.Kind == K.Op || nx.Kind == K.LP)))
+            { _p--; r.Add(Exec()); continue; }
             r.Add(ParseStmt());
         }
         return r;
@@ -282,8 +287,22 @@ public sealed class Parser
                     if (AtWord("WITH")) { _p++; while (Cur != null && Cur.Kind != K.Semi && !(Cur.Kind == K.Word && StartKw.Contains(Cur.Text))) _p++; }
                     return new BackupStmt { Db = db, Path = path };
                 }
+            case "RESTORE":
+                {
+                    // RESTORE DATABASE|FILELISTONLY|VERIFYONLY ... FROM DISK = ... [WITH option, ...]
+                    int st = _p; _p++;
+                    while (Cur != null && Cur.Kind != K.Semi && !(Cur.Kind == K.Word && StartKw.Contains(Cur.Text) && !Cur.Is("WITH"))) _p++;
+                    return new RestoreStmt { Toks = _t.GetRange(st, _p - st) };
+                }
             case "CREATE": case "ALTER":
                 {
+                    if (u == "ALTER" && Peek()?.U == "DATABASE")
+                    {
+                        // ALTER DATABASE x SET SINGLE_USER WITH ROLLBACK IMMEDIATE | SET MULTI_USER | ...
+                        int st = _p; _p++;
+                        while (Cur != null && Cur.Kind != K.Semi && !(Cur.Kind == K.Word && StartKw.Contains(Cur.Text) && !Cur.Is("SET") && !Cur.Is("WITH") && !(Cur.Is("ROLLBACK") && _t[_p - 1].Is("WITH")))) _p++;
+                        return new AlterDbStmt { Toks = _t.GetRange(st, _p - st) };
+                    }
                     int k = 1;
                     if (Peek()?.U == "OR" && Peek(2)?.U == "ALTER") k = 3;
                     var what = Peek(k)?.U;
@@ -314,6 +333,7 @@ public sealed class Parser
         while (at < _t.Count)
         {
             var t = _t[at];
+            if (t.Kind == K.Dot && (name == null || _t[at - 1].Kind == K.Dot)) { at++; continue; } // ..proc, db..proc
             if (t.Kind == K.Word || t.Kind == K.QIdent) { name = t.Text; at++; if (at < _t.Count && _t[at].Kind == K.Dot) { at++; continue; } }
             break;
         }
@@ -433,7 +453,10 @@ public sealed class Parser
                             cont = prev is "UNION" or "ALL" or "EXCEPT" or "INTERSECT" || (first == "INSERT" && !sawValues && !sawMain) || (first == "WITH" && !sawMain);
                             if (cont) sawMain = true;
                             break;
-                        case "SET": cont = (first == "UPDATE" || (first == "WITH" && sawMain)) && !sawSet; if (cont) sawSet = true; break;
+                        case "SET":
+                            cont = (first == "UPDATE" || (first == "WITH" && sawMain)) && !sawSet; if (cont) sawSet = true;
+                            if (first is "ALTER" or "CREATE" && prev is "DELETE" or "UPDATE") cont = true; // ON DELETE SET NULL
+                            break;
                         case "WITH": cont = (Peek()?.Kind == K.LP && _p > st + 1) || first is "CREATE" or "ALTER"; break;
                         case "INSERT": case "UPDATE": case "DELETE":
                             cont = prev == "ON" || (first == "WITH" && !sawMain);

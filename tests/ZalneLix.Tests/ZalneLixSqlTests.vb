@@ -72,8 +72,6 @@ Public Class ZalneLixSqlTests
             lst.Add(d)
         Next
         m.GetField("lngCachedSchnittstellenID", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, 77L)
-        ' The stand-in has no sys.indexes: the table's primary key as GetCachedPrimaryKeyFields would read it.
-        m.GetField("DicCachedPrimaryKeyFields", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)("tblImportTest") = New List(Of String) From {"ID"}
         LstSaveFinal.Clear() : LstSaveErrors.Clear() : ClearDictionaries()
 
         For Each strZeile In {"190826;KFZ-1;wahr;1.234,5", "190827;;falsch;1"}
