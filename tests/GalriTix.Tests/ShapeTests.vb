@@ -1,6 +1,9 @@
 ' Shape export (ModFunctions.14 ExportShape, Export > Shape): the checked layers' map rows go into ShapeExport in the
 ' program folder, and the MakeShape.exe that 006's build put beside GalriTix.exe (002) turns them into a point
 ' shapefile under the backend path of its cyneren.ini (the program folder is a copy of GalriTix.exe's MakeShape files).
+' Shape import (Page_ShapeImport): that shapefile is read, bulk-copied into tblShapeImport, and saved with "{Field}"
+' templates through tblKartenInfosTEMP into tblGISKartenInfos.
+Imports System.Reflection
 Imports NetTopologySuite.IO.Esri
 
 Public Class ShapeTests
@@ -87,6 +90,36 @@ Public Class ShapeTests
         ' ObjectID: the row's KartInfoID (own POI) or, for Kataster, the object (ForeignKey, the second column as well).
         Assert.Equal({D.ObjectID & "|" & D.ObjectID & "|Baum", D.KartInfoIDPOI & "|0|Bänke"},
                      Punkte.Select(Function(p) String.Join("|", p.Attributes.GetValues().Take(3).Select(Function(v) Trim(CStr(v))))))
+    End Sub
+
+    Friend Class Seite
+        Inherits Page_ShapeImport
+    End Class
+
+    <Fact>
+    Public Sub MakeShape_Datei_kommt_ueber_tblShapeImport_in_die_Karteninfos()
+        Dim Seite As New Seite With {.UC_ShapeFile = New Eingabe, .UC_Title = New Eingabe, .UC_Beschreibung = New Eingabe, .UC_TipText = New Eingabe,
+            .UC_ClientID = New Eingabe, .UC_Farbe = New Eingabe, .UC_Markergröße = New Eingabe, .UC_Transparenz = New Eingabe,
+            .SP_DataAssignment = New Bedienfeld, .SP_Datafields = New Bedienfeld, .brdColor = New Bedienfeld, .brdLoading = New Bedienfeld}
+        Dim strDatei = Exportieren()
+        Seite.UC_ShapeFile.Text = strDatei
+        ' btnImport_Click takes the file's name from the open dialog.
+        GetType(Page_ShapeImport).GetField("strTitle", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Seite, Path.GetFileName(strDatei))
+        Member_MainWindows = New Fenster With {.brdChildForm = New Bedienfeld}
+        Dim Handler = Sub(Name As String) GetType(Page_ShapeImport).GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Seite, {Nothing, Nothing})
+
+        Handler("btnImportShapeFile_Click")
+        Assert.Equal({"13.4|52.5|1", "13.45|52.55|1"}, D.Tabelle("SELECT cynerenX, cynerenY, cynerenTyp FROM tblShapeImport").Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
+        Assert.Equal(Path.GetFileNameWithoutExtension(strDatei).ToLower, Seite.UC_Title.Text)
+        Assert.Contains("cynerenGeoString", Seite.LV_Datafields.Items)
+
+        Seite.UC_Title.Text = "Import {objectart}"
+        Seite.UC_TipText.Text = "Nr. {objectid}"
+        Handler("btnSaveShapeFile_Click")
+        Dim Karte = D.Tabelle("SELECT Title, TipText, Breitengrad, Laengengrad, MarkerArt, [State] FROM tblGISKartenInfos WHERE Modul = 'ShapeImport' ORDER BY Title")
+        Assert.Equal({"Import Baum|Nr. " & D.ObjectID & "|52,5|13,4|1|public", "Import Bänke|Nr. " & D.KartInfoIDPOI & "|52,55|13,45|1|public"},
+                     Karte.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)))
+        Assert.Equal(Visibility.Collapsed, Seite.brdLoading.Visibility)
     End Sub
 
     ' Catches what the Async Sub throws, which would otherwise end the test host.
