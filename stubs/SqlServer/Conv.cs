@@ -363,6 +363,7 @@ public static class Conv
             if (v is string s2 && TryDate(s2, out var dt) && s2.Contains('-')) return dt.ToString(fmt, ci);
             return ToText(v);
         });
+        Geo.Register(c, s);
     }
 
     static object Sql(object v) => v is DBNull ? null : v;

@@ -117,7 +117,7 @@ public sealed class Server
     }
 
     const string CatalogViews =
-        "CREATE TABLE IF NOT EXISTS __procs(name TEXT PRIMARY KEY COLLATE NOCASE, src TEXT); CREATE TABLE IF NOT EXISTS __seq(name TEXT PRIMARY KEY COLLATE NOCASE, nextval INTEGER, inc INTEGER);" +
+        "CREATE TABLE IF NOT EXISTS __procs(name TEXT PRIMARY KEY COLLATE NOCASE, src TEXT); CREATE TABLE IF NOT EXISTS __seq(name TEXT PRIMARY KEY COLLATE NOCASE, nextval INTEGER, inc INTEGER); CREATE TABLE IF NOT EXISTS __types(name TEXT PRIMARY KEY COLLATE NOCASE, def TEXT);" +
         // foreign keys as CREATE/ALTER TABLE declared them (SQLite keeps no names for them): one row per column pair
         "CREATE TABLE IF NOT EXISTS __fks(id INTEGER PRIMARY KEY, name TEXT COLLATE NOCASE, ord INTEGER, tbl TEXT COLLATE NOCASE, col TEXT COLLATE NOCASE, ref_tbl TEXT COLLATE NOCASE, ref_col TEXT COLLATE NOCASE, on_delete TEXT, on_update TEXT);" +
         "CREATE TEMP VIEW \"sys.schemas\" AS SELECT 1 AS schema_id, 'dbo' AS name, 1 AS principal_id;" +

@@ -97,7 +97,7 @@ public sealed class Session : IDisposable
             foreach (var t in temps.Where(t => t.StartsWith('#'))) Raw($"DROP TABLE temp.\"{t}\"");
         }
         catch { }
-        _noCount = false; _fmtOnly = false; _bulk = null;
+        _noCount = false; _fmtOnly = false; _bulk = null; TableVars.Clear();
         // sp_reset_connection: back to the login's database and language (the client expects no ENVCHANGE)
         if (!string.Equals(Database, _loginDatabase, StringComparison.OrdinalIgnoreCase)) try { Open(_loginDatabase); } catch (TsqlException) { }
         SetLanguage(string.IsNullOrEmpty(_loginLanguage) ? "us_english" : _loginLanguage);
@@ -152,6 +152,9 @@ public sealed class Session : IDisposable
     public List<string> ForeignKeysTo(string table) => Strings("SELECT DISTINCT name FROM __fks WHERE ref_tbl = $t AND tbl <> $t", table);
     public bool ForeignKeyExists(string name) => Strings("SELECT 1 FROM __fks WHERE name = $t", name).Count > 0;
     public bool TableExists(string table) => Strings("SELECT 1 FROM sqlite_master WHERE type = 'table' AND name = $t COLLATE NOCASE", table).Count > 0;
+    /// <summary>Whether a table of the database (or a temporary one) has a geography column of this name.</summary>
+    public bool IsGeographyColumn(string column) => Strings("SELECT 1 FROM (SELECT name FROM sqlite_master WHERE type = 'table' UNION ALL SELECT name FROM sqlite_temp_master WHERE type = 'table') m " +
+        "JOIN pragma_table_info(m.name) p WHERE p.name = $t COLLATE NOCASE AND p.type = 'geography' LIMIT 1", column).Count > 0;
     /// <summary>The primary key columns of a table in key order.</summary>
     public List<string> PrimaryKey(string table) => Strings("SELECT name FROM pragma_table_info($t) WHERE pk > 0 ORDER BY pk", table);
 
@@ -196,6 +199,7 @@ public sealed class Session : IDisposable
                 {
                     var (name, type, _, _) = defs[i];
                     var p = pars.Skip(2).FirstOrDefault(x => x.Name.Equals(name, StringComparison.OrdinalIgnoreCase)) ?? (i + 2 < pars.Count && pars[i + 2].Name == "" ? pars[i + 2] : null);
+                    if (TableTypeDef(type) is string tableDef) { FillTableParam(name, tableDef, p?.Value, frame, w); continue; } // a table-valued parameter
                     // a date sent as text ('yyyyMMdd', as 003's FormatDateToSQLDate gives it) compares with date columns
                     // as SQL Server converts it: brought to the stored form, as date literals are
                     var v = new Var { Type = type, Value = p == null ? DBNull.Value : Conv.Coerce(Conv.ToSqlite(p.Value), type) };
@@ -241,6 +245,7 @@ public sealed class Session : IDisposable
             if (i < part.Count && part[i].Is("AS")) i++;
             var type = new StringBuilder();
             if (i < part.Count) { type.Append(part[i].Text); i++; }
+            while (i + 1 < part.Count && part[i].Kind == K.Dot) { type.Append('.').Append(part[i + 1].Text); i += 2; } // schema.type
             if (i < part.Count && part[i].Kind == K.LP)
             {
                 type.Append('(');
@@ -324,6 +329,7 @@ public sealed class Session : IDisposable
                     for (int i = 0; i < defs.Count; i++)
                     {
                         var p = rpc.Skip(2).FirstOrDefault(x => x.Name.Equals(defs[i].name, StringComparison.OrdinalIgnoreCase)) ?? (i + 2 < rpc.Count && rpc[i + 2].Name == "" ? rpc[i + 2] : null);
+                        if (TableTypeDef(defs[i].type) is string tableDef) { FillTableParam(defs[i].name, tableDef, p?.Value, f, w); continue; }
                         f.Vars[defs[i].name] = new Var { Type = defs[i].type, Value = p == null ? DBNull.Value : Conv.Coerce(p.Value, defs[i].type) };
                     }
                     ExecuteBatchInner(stmt, w, f);
@@ -339,6 +345,8 @@ public sealed class Session : IDisposable
             var a = args.FirstOrDefault(x => x.name == pn);
             object v;
             if (a.name == null && i < args.Count && string.IsNullOrEmpty(args[i].name)) a = args[i];
+            var tableDef = TableTypeDef(type);
+            if (tableDef != null) { FillTableParam(pn, tableDef, a.value, frame, w); continue; }
             if (a.name != null || (i < args.Count && string.IsNullOrEmpty(args[i].name) && a.value != null))
                 v = a.value is DefaultMarker ? (dflt != null ? Eval(dflt, frame) : DBNull.Value) : Conv.Coerce(a.value, type);
             else if (dflt != null) v = Conv.Coerce(Eval(dflt, frame), type);
@@ -354,6 +362,44 @@ public sealed class Session : IDisposable
         return (status, outs);
     }
 
+    // ---------- user-defined table types (CREATE TYPE ... AS TABLE) ----------
+    sealed class TableRef { public string Name; }
+
+    /// <summary>"TABLE(...)" of a user-defined table type, or null when the name is no table type.</summary>
+    string TableTypeDef(string type)
+    {
+        if (string.IsNullOrEmpty(type) || type.StartsWith("TABLE(", StringComparison.OrdinalIgnoreCase) || type.Contains('(')) return null;
+        using var cmd = _c.CreateCommand();
+        cmd.CommandText = "SELECT def FROM __types WHERE name = $n COLLATE NOCASE";
+        cmd.Parameters.AddWithValue("$n", type.Split('.').Last().Trim('[', ']'));
+        return cmd.ExecuteScalar() as string;
+    }
+
+    /// <summary>A table-valued parameter becomes the session table "#name" (as table variables are), filled from the
+    /// caller's table variable or from the rows sent with the RPC.</summary>
+    void FillTableParam(string pname, string tableDef, object value, Frame f, TokenWriter w)
+    {
+        var target = "#" + pname;
+        TableVars.Add(pname);
+        if (value is TableRef tr && tr.Name.Equals(target, StringComparison.OrdinalIgnoreCase)) return;
+        Raw($"DROP TABLE IF EXISTS temp.\"{target}\"");
+        RunSql(new SqlStmt { Toks = Lexer.Lex("CREATE TABLE [" + target + "] " + tableDef[5..]) }, f, w);
+        if (value is TableRef src) { Raw($"INSERT INTO temp.\"{target}\" SELECT * FROM temp.\"{src.Name}\""); return; }
+        if (value is not TvpValue tvp || tvp.Rows.Count == 0) return;
+        var cols = new List<string>();
+        using (var c = _c.CreateCommand()) { c.CommandText = $"SELECT name FROM pragma_table_info('{target.Replace("'", "''")}')"; using var r = c.ExecuteReader(); while (r.Read()) cols.Add(r.GetString(0)); }
+        using var cmd = _c.CreateCommand();
+        int n = Math.Min(cols.Count, tvp.Columns.Count);
+        cmd.CommandText = $"INSERT INTO temp.\"{target}\" (" + string.Join(", ", cols.Take(n).Select(c => "\"" + c + "\"")) + ") VALUES (" + string.Join(", ", Enumerable.Range(0, n).Select(i => "$p" + i)) + ")";
+        var ps = Enumerable.Range(0, n).Select(i => cmd.Parameters.Add("$p" + i, SqliteType.Text)).ToList();
+        var types = ColumnTypes(target);
+        foreach (var row in tvp.Rows)
+        {
+            for (int i = 0; i < n; i++) ps[i].Value = Conv.ToSqlite(Conv.Coerce(Conv.ToSqlite(row[i]), types.TryGetValue(cols[i], out var ct) ? ct : ""));
+            cmd.ExecuteNonQuery();
+        }
+    }
+
     void ExecuteBatchInner(string sql, TokenWriter w, Frame f)
     {
         var stmts = new Parser(sql).ParseAll();
@@ -365,6 +411,7 @@ public sealed class Session : IDisposable
     ProcDef LoadProc(string name)
     {
         string src = null;
+        if (name.Contains('.')) name = name.Split('.').Last().Trim('[', ']'); // an RPC names the procedure with its schema
         using (var cmd = _c.CreateCommand())
         {
             cmd.CommandText = "SELECT src FROM __procs WHERE name = $n COLLATE NOCASE";
@@ -495,18 +542,20 @@ public sealed class Session : IDisposable
                 break;
             case LoopCtlStmt lc: throw new LoopSignal(lc.Break);
             case DeclareStmt d:
-                foreach (var (name, type, init) in d.Vars)
+                foreach (var (name, declType, init) in d.Vars)
                 {
+                    var type = TableTypeDef(declType) ?? declType;
                     if (type.StartsWith("TABLE(", StringComparison.OrdinalIgnoreCase))
                     {
-                        // a table variable is a temp table "#name" for the session
+                        // a table variable is a temp table "#@name" for the session (apart from a temp table #name)
                         TableVars.Add(name);
-                        Raw($"DROP TABLE IF EXISTS temp.\"#{name.TrimStart('@')}\"");
-                        var ddl = "CREATE TABLE [#" + name.TrimStart('@') + "] " + type[5..];
+                        Raw($"DROP TABLE IF EXISTS temp.\"#{name}\"");
+                        var ddl = "CREATE TABLE [#" + name + "] " + type[5..];
                         RunSql(new SqlStmt { Toks = Lexer.Lex(ddl) }, f, w);
                         continue;
                     }
                     var v = new Var { Type = type };
+                    TableVars.Remove(name); // a scalar of the name of an earlier table variable
                     if (init != null) v.Value = Conv.Coerce(Eval(init, f), type);
                     f.Vars[name] = v;
                 }
@@ -570,6 +619,18 @@ public sealed class Session : IDisposable
                     cmd.Parameters.AddWithValue("$n", cp.Name); cmd.Parameters.AddWithValue("$s", cp.Source);
                     try { cmd.ExecuteNonQuery(); }
                     catch (SqliteException) { throw new TsqlException(2714, $"There is already an object named '{cp.Name}' in the database."); }
+                    if (!f.InProc) w.Done(0xFD, 0, 0, 0);
+                    break;
+                }
+            case TypeStmt ty:
+                {
+                    using var cmd = _c.CreateCommand();
+                    cmd.CommandText = ty.Drop ? "DELETE FROM __types WHERE name = $n" : "INSERT INTO __types(name, def) VALUES ($n, $d)";
+                    cmd.Parameters.AddWithValue("$n", ty.Name);
+                    if (!ty.Drop && ty.Def == null) { if (!f.InProc) w.Done(0xFD, 0, 0, 0); break; }
+                    if (!ty.Drop) cmd.Parameters.AddWithValue("$d", ty.Def);
+                    try { if (cmd.ExecuteNonQuery() == 0 && ty.Drop && !ty.IfExists) throw new TsqlException(218, $"Could not find the type '{ty.Name}' because it does not exist or you do not have permission."); }
+                    catch (SqliteException) { throw new TsqlException(219, $"The type '{ty.Name}' already exists, or you do not have permission to create it."); }
                     if (!f.InProc) w.Done(0xFD, 0, 0, 0);
                     break;
                 }
@@ -701,6 +762,7 @@ public sealed class Session : IDisposable
         foreach (var (name, expr, output) in e.Args)
         {
             if (expr.Count == 1 && expr[0].Is("DEFAULT")) { args.Add((name, new DefaultMarker(), output)); continue; }
+            if (expr.Count == 1 && expr[0].Kind == K.Var && TableVars.Contains(expr[0].Text)) { args.Add((name, new TableRef { Name = "#" + expr[0].Text.ToLowerInvariant() }, output)); continue; }
             args.Add((name, Eval(expr, f), output));
         }
         var (status, outs) = CallProc(e.Proc, args, w, f);
@@ -1040,7 +1102,7 @@ public sealed class Session : IDisposable
             if (t.Code == 0xE7 && t.Len != 0xFFFF && rows.Any(x => x[i] is string s && s.Length > 4000)) t = TdsType.NVarChar(true);
             return t;
         }
-        bool any = false, allLong = true, allNum = true, allDate = true, anyBlob = false, big = false, longStr = false;
+        bool any = false, allLong = true, allNum = true, allDate = true, anyBlob = false, allGeo = true, big = false, longStr = false;
         foreach (var row in rows)
         {
             var v = row[i];
@@ -1049,10 +1111,10 @@ public sealed class Session : IDisposable
             if (v is long l) { if (l > int.MaxValue || l < int.MinValue) big = true; allDate = false; }
             else if (v is double) { allLong = false; allDate = false; }
             else if (v is string s) { allLong = false; allNum = false; if (!Conv.LooksLikeStoredDate(s)) allDate = false; if (s.Length > 4000) longStr = true; }
-            else if (v is byte[]) { anyBlob = true; allLong = false; allNum = false; allDate = false; }
+            else if (v is byte[] b) { anyBlob = true; allLong = false; allNum = false; allDate = false; if (!Geo.TryRead(b, out _)) allGeo = false; }
         }
         if (!any) return decl == "INTEGER" ? TdsType.IntN(4, "int") : decl == "REAL" ? TdsType.FromSqlName("float") : TdsType.NVarChar(false);
-        if (anyBlob) return TdsType.VarBinary(true);
+        if (anyBlob) return allGeo && rows.All(x => x[i] is byte[] or DBNull or null) ? TdsType.Geography() : TdsType.VarBinary(true); // geography worked out in the statement
         if (allLong) return big ? TdsType.IntN(8, "bigint") : TdsType.IntN(4, "int");
         if (allNum) return TdsType.FromSqlName("float");
         if (allDate) return TdsType.FromSqlName("datetime");

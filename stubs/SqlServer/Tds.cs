@@ -18,6 +18,8 @@ public sealed class TdsType
     public static TdsType NVarChar(bool max) => new() { Code = 0xE7, Len = max ? 0xFFFF : 8000, SqlName = "nvarchar" };
     public static TdsType VarBinary(bool max) => new() { Code = 0xA5, Len = max ? 0xFFFF : 8000, SqlName = "varbinary" };
     public static TdsType IntN(int len, string name) => new() { Code = 0x26, Len = len, SqlName = name };
+    /// <summary>geography: a CLR type (UDT) whose values are SQL Server's serialization, sent as a PLP stream.</summary>
+    public static TdsType Geography() => new() { Code = 0xF0, Len = 0xFFFF, SqlName = "geography" };
 
     /// <summary>Result column type from a T-SQL type name as declared (nvarchar(50), decimal(18,2), ...).</summary>
     public static TdsType FromSqlName(string decl)
@@ -51,8 +53,9 @@ public sealed class TdsType
             case "date": return new() { Code = 0x28, Len = 3, SqlName = "date" };
             case "time": return new() { Code = 0x29, Len = 5, Scale = 7, SqlName = "time" };
             case "uniqueidentifier": return new() { Code = 0x24, Len = 16, SqlName = "uniqueidentifier" };
-            case "varbinary": case "binary": case "image": case "blob": case "timestamp": case "rowversion": case "geography": case "geometry":
+            case "varbinary": case "binary": case "image": case "blob": case "timestamp": case "rowversion": case "geometry":
                 return VarBinary(p1 == -1 || baseName == "image" || baseName == "blob");
+            case "geography": return Geography();
             default: return NVarChar(p1 == -1 || p1 > 4000 || baseName is "ntext" or "text" or "xml" or "");
         }
     }
@@ -348,6 +351,15 @@ public sealed class TdsConnection
     }
 }
 
+/// <summary>The rows of a table-valued parameter, by column position.</summary>
+public sealed class TvpValue
+{
+    public string TypeName;
+    public List<(TdsType type, bool skip)> Columns = new();
+    public List<object[]> Rows = new();
+    public override string ToString() => $"{TypeName}({Rows.Count} rows)";
+}
+
 public sealed class RpcParam
 {
     public string Name = "";
@@ -373,9 +385,41 @@ public sealed class TdsReader
     {
         var p = new RpcParam { Name = Str(B()) };
         p.Status = B();
-        p.Type = TypeInfo();
-        p.Value = Value(p.Type);
+        if (_d[Pos] == 0xF3) { Pos++; p.Type = TdsType.NVarChar(false); p.Value = Tvp(); return p; }
+        var t = TypeInfo();
+        p.Type = t;
+        p.Value = Value(t);
         return p;
+    }
+
+    /// <summary>A table-valued parameter (TVP_TYPE_INFO after 0xF3): type name, column metadata, rows.</summary>
+    TvpValue Tvp()
+    {
+        var v = new TvpValue();
+        Str(B()); Str(B()); v.TypeName = Str(B()); // database, schema, type name
+        int n = U16();
+        if (n != 0xFFFF)
+            for (int i = 0; i < n; i++)
+            {
+                I32(); int flags = U16(); // user type, flags
+                var t = TypeInfo();
+                Str(B());
+                v.Columns.Add((t, (flags & 0x200) != 0)); // fDefault: the column's values are not sent
+            }
+        while (_d[Pos] != 0x00)
+        {
+            byte tok = B(); int c = U16();
+            Pos += tok == 0x10 ? c * 3 : c * 2; // TVP_ORDER_UNIQUE / TVP_COLUMN_ORDERING
+        }
+        Pos++; // TVP_END_TOKEN
+        while (B() == 0x01) // TVP_ROW_TOKEN
+        {
+            var row = new object[v.Columns.Count];
+            for (int i = 0; i < row.Length; i++)
+                row[i] = v.Columns[i].skip ? DBNull.Value : Value(new TdsType { Code = v.Columns[i].type.Code, Len = v.Columns[i].type.Len, Prec = v.Columns[i].type.Prec, Scale = v.Columns[i].type.Scale });
+            v.Rows.Add(row);
+        }
+        return v;
     }
 
     /// <summary>A TYPE_INFO (RPC parameters, the COLMETADATA of a bulk load).</summary>
@@ -396,7 +440,6 @@ public sealed class TdsReader
             case 0x38: t.Len = 4; break; case 0x7F: t.Len = 8; break; case 0x3E: t.Len = 8; break;
             case 0x3B: t.Len = 4; break; case 0x3D: t.Len = 8; break; case 0x3A: t.Len = 4; break;
             case 0x3C: t.Len = 8; break; case 0x7A: t.Len = 4; break;
-            case 0xF3: throw new NotSupportedException("table-valued parameters");
             default: throw new NotSupportedException("parameter type 0x" + t.Code.ToString("X2"));
         }
         return t;
@@ -579,6 +622,7 @@ public sealed class TokenWriter
             case 0x29: case 0x2A: case 0x2B: B(t.Scale); break;
             case 0xE7: case 0xEF: case 0xA7: case 0xAF: U16((ushort)t.Len); Bytes(new byte[] { 0x09, 0x04, 0xD0, 0x00, 0x34 }); break;
             case 0xA5: case 0xAD: U16((ushort)t.Len); break;
+            case 0xF0: U16(0xFFFF); BVarChar(""); BVarChar("sys"); BVarChar(t.SqlName); USVarChar(Geo.AssemblyQualifiedName); break;
         }
     }
 
@@ -593,10 +637,10 @@ public sealed class TokenWriter
         bool isNull = v == null || v is DBNull;
         switch (t.Code)
         {
-            case 0xE7: case 0xEF: case 0xA7: case 0xAF: case 0xA5: case 0xAD:
+            case 0xE7: case 0xEF: case 0xA7: case 0xAF: case 0xA5: case 0xAD: case 0xF0:
                 {
                     byte[] raw = null;
-                    if (!isNull) raw = t.Code == 0xA5 || t.Code == 0xAD ? Conv.ToBytes(v) : t.Code == 0xA7 || t.Code == 0xAF ? Encoding.Latin1.GetBytes(Conv.ToText(v)) : Encoding.Unicode.GetBytes(Conv.ToText(v));
+                    if (!isNull) raw = t.Code is 0xA5 or 0xAD or 0xF0 ? Conv.ToBytes(v) : t.Code == 0xA7 || t.Code == 0xAF ? Encoding.Latin1.GetBytes(Conv.ToText(v)) : Encoding.Unicode.GetBytes(Conv.ToText(v));
                     if (t.Len == 0xFFFF)
                     {
                         if (isNull) { I64(-1); return; }

@@ -89,7 +89,7 @@ public sealed class Translator
                 r.Add(new Tok { Kind = K.Var, Text = p });
                 i = j; continue;
             }
-            if (x.Kind == K.Var && _s.TableVars.Contains(x.Text)) { r.Add(new Tok { Kind = K.QIdent, Text = "#" + x.Text.ToLowerInvariant().TrimStart('@') }); continue; }
+            if (x.Kind == K.Var && _s.TableVars.Contains(x.Text)) { r.Add(new Tok { Kind = K.QIdent, Text = "#" + x.Text.ToLowerInvariant() }); continue; }
             if (x.Kind == K.Var) { x.Text = x.Text.ToLowerInvariant(); UsedVars.Add(x.Text); }
             r.Add(x);
         }
@@ -144,6 +144,7 @@ public sealed class Translator
 
     void Transform(List<Node> ns)
     {
+        Geography(ns);
         for (int i = 0; i < ns.Count; i++)
         {
             var n = ns[i];
@@ -183,6 +184,39 @@ public sealed class Translator
         OffsetFetch(ns);
         NestedJoins(ns);
         Plus(ns);
+    }
+
+    // ---------- geography: geography::Point(...), x.STIntersects(...), x.Lat -> geo_static / geo_call (Geo.cs) ----------
+    void Geography(List<Node> ns)
+    {
+        string GeoArgs(List<Node> kids) { Transform(kids); var e = Emit(kids); return e.Length == 0 ? "" : ", " + e; }
+        for (int i = 0; i < ns.Count; i++)
+        {
+            if ((ns[i].Word("geography") || ns[i].Word("geometry")) && ns[i].Out == null && i + 3 < ns.Count && ns[i + 1].T?.IsOp("::") == true
+                && IsName(ns[i + 2]) && ns[i + 3].IsGroup && !ns[i + 3].IsCase)
+            {
+                ns[i] = Node.Raw($"geo_static({Q(ns[i + 2].T.Text)}{GeoArgs(ns[i + 3].Kids)})");
+                ns.RemoveRange(i + 1, 3);
+                continue;
+            }
+            if (ns[i].T?.Kind != K.Dot || ns[i].Out != null || i == 0 || i + 1 >= ns.Count || !IsName(ns[i + 1])) continue;
+            var name = ns[i + 1].T.Text;
+            bool call = i + 2 < ns.Count && ns[i + 2].IsGroup && !ns[i + 2].IsCase;
+            if (!(call ? Geo.Methods : Geo.Properties).Contains(name)) continue;
+            // the instance: a geography call just rewritten, a variable, or a column ([alias.]column)
+            int j = i - 1;
+            if (ns[j].Out?.StartsWith("geo_") != true)
+            {
+                if (!IsName(ns[j]) && ns[j].T?.Kind != K.Var) continue;
+                while (j >= 2 && ns[j - 1].T?.Kind == K.Dot && ns[j - 1].Out == null && IsName(ns[j - 2])) j -= 2;
+                if (!call && j == i - 1 && ns[j].T.Kind != K.Var && !_s.IsGeographyColumn(ns[j].T.Text)) continue; // else t.Lat: column Lat of t
+            }
+            var recv = Emit(ns.GetRange(j, i - j));
+            var raw = Node.Raw($"geo_call({Q(name)}, {recv}{(call ? GeoArgs(ns[i + 2].Kids) : "")})");
+            ns.RemoveRange(j, (call ? i + 3 : i + 2) - j);
+            ns.Insert(j, raw);
+            i = j;
+        }
     }
 
     // ---------- A JOIN B JOIN C ON c1 ON c2  ->  A JOIN (B JOIN C ON c1) ON c2 ----------
@@ -359,7 +393,7 @@ public sealed class Translator
             case "SCOPE_IDENTITY": return "last_insert_rowid()";
             case "IDENT_CURRENT": return $"(SELECT seq FROM sqlite_sequence WHERE name = tsql_objname({A(0)}) COLLATE NOCASE)";
             case "OBJECT_ID": return $"(SELECT id FROM (SELECT name, rowid AS id FROM sqlite_master WHERE type IN ('table','view') UNION ALL SELECT name, 1000000 + rowid FROM sqlite_temp_master WHERE type = 'table' UNION ALL SELECT name, -rowid FROM __procs UNION ALL SELECT name, 500000000 + min(id) FROM __fks GROUP BY name) WHERE name = tsql_objname({A(0)}) COLLATE NOCASE LIMIT 1)";
-            case "TYPE_ID": return "NULL"; // user-defined table types are not kept (CREATE TYPE does nothing)
+            case "TYPE_ID": return $"(SELECT rowid FROM __types WHERE name = tsql_objname({A(0)}) COLLATE NOCASE)";
             case "DB_NAME": return Q(_s.Database);
             case "DB_ID": return "1";
             case "SERVERPROPERTY": return $"tsql_serverproperty({A(0)})";
