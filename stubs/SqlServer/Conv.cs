@@ -343,7 +343,7 @@ public static class Conv
         }, isDeterministic: true);
         c.CreateFunction("tsql_serverproperty", (string p) => (p ?? "").ToLowerInvariant() switch
         {
-            "productversion" => "16.0.1000.6", "edition" => "Developer Edition (64-bit)", "productlevel" => "RTM", "engineedition" => "3",
+            "productversion" => "16.0.1000.6", "productmajorversion" => "16", "productminorversion" => "0", "edition" => "Developer Edition (64-bit)", "productlevel" => "RTM", "engineedition" => "3",
             "machinename" or "servername" => s.ServerName, "collation" => "Latin1_General_CI_AS", "ismultiuser" or "isfulltextinstalled" => "0",
             _ => null,
         });

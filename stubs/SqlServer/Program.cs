@@ -2,7 +2,8 @@
 // System.Data.SqlClient talks to unchanged; the T-SQL it receives runs on SQLite (Microsoft.Data.Sqlite),
 // one data file per database. A database is there when it was named with --database, made by CREATE DATABASE
 // or RESTORE, or its data file is in --data (and master, tempdb, model, msdb); a login to any other is refused
-// (4060). BACKUP writes a copy of the data file, RESTORE reads it back; sessions are listed by sp_who.
+// (4060). BACKUP writes a copy of the data file, RESTORE reads it back; sessions are listed by sp_who. geography is
+// kept in SQL Server's serialization; its geometry work is handed on to NetTopologySuite and GeographicLib (Geo.cs).
 // Start: SqlServer --port 14330 --data <dir> --schema <folder or .sql file> [--database <db>]
 using System.Net;
 using System.Net.Sockets;
@@ -159,6 +160,11 @@ public sealed class Server
         "CASE WHEN instr(p.type, '(') > 0 THEN CAST(substr(p.type, instr(p.type, '(') + 1) AS INTEGER) END AS CHARACTER_MAXIMUM_LENGTH, p.dflt_value AS COLUMN_DEFAULT " +
         "FROM sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table','view') AND m.name NOT LIKE '\\_\\_%' ESCAPE '\\';" +
         "CREATE TEMP TABLE \"sys.databases\"(name TEXT COLLATE NOCASE, database_id INTEGER);" +
+        // the files of every database (its SQLite data file and write-ahead log) and the volumes they lie on
+        "CREATE TEMP TABLE \"sys.master_files\"(database_id INTEGER, file_id INTEGER, type INTEGER, type_desc TEXT, data_space_id INTEGER, name TEXT COLLATE NOCASE, physical_name TEXT, " +
+        "state INTEGER, state_desc TEXT, size INTEGER, max_size INTEGER, growth INTEGER, is_percent_growth INTEGER, is_read_only INTEGER);" +
+        "CREATE TEMP TABLE \"sys.dm_os_volume_stats\"(database_id INTEGER, file_id INTEGER, volume_mount_point TEXT, volume_id TEXT, logical_volume_name TEXT, file_system_type TEXT, " +
+        "total_bytes INTEGER, available_bytes INTEGER, is_read_only INTEGER);" +
         // the files of this database: the SQLite data file and its write-ahead log
         "CREATE TEMP TABLE sysfiles(fileid INTEGER, groupid INTEGER, size INTEGER, maxsize INTEGER, growth INTEGER, status INTEGER, perf INTEGER, name TEXT COLLATE NOCASE, filename TEXT);" +
         "CREATE TEMP VIEW \"sys.sysfiles\" AS SELECT * FROM sysfiles;" +
@@ -184,17 +190,44 @@ public sealed class Server
         return c;
     }
 
-    /// <summary>sys.databases of a connection: the system databases and every data file in --data.</summary>
+    /// <summary>sys.databases of a connection (the system databases and every data file in --data), sys.master_files (the
+    /// data file and write-ahead log of each database that has its file, sizes in 8 KB pages) and sys.dm_os_volume_stats
+    /// (the volume each of those files lies on).</summary>
     public void FillDatabases(SqliteConnection c)
     {
         using var cmd = c.CreateCommand();
-        cmd.CommandText = "DELETE FROM \"sys.databases\"";
+        cmd.CommandText = "DELETE FROM \"sys.databases\"; DELETE FROM \"sys.master_files\"; DELETE FROM \"sys.dm_os_volume_stats\"";
         cmd.ExecuteNonQuery();
         cmd.CommandText = "INSERT INTO \"sys.databases\" VALUES ($n, $i)";
         var pn = cmd.Parameters.Add("$n", SqliteType.Text); var pi = cmd.Parameters.Add("$i", SqliteType.Integer);
+        using var mf = c.CreateCommand();
+        mf.CommandText = "INSERT INTO \"sys.master_files\" VALUES ($i, $f, $t, CASE $t WHEN 0 THEN 'ROWS' ELSE 'LOG' END, 1 - $t, $n, $p, 0, 'ONLINE', $s, " +
+            "CASE $t WHEN 0 THEN -1 ELSE 268435456 END, CASE $t WHEN 0 THEN 8192 ELSE 10 END, $t, 0); " +
+            "INSERT INTO \"sys.dm_os_volume_stats\" VALUES ($i, $f, $vm, $vm, $vl, $vt, $vs, $va, 0)";
+        foreach (var x in new[] { "$i", "$f", "$t", "$n", "$p", "$s", "$vm", "$vl", "$vt", "$vs", "$va" }) mf.Parameters.AddWithValue(x, DBNull.Value);
+        DriveInfo[] drives = null;
         int id = 1;
         foreach (var n in SystemDatabases.Concat(Directory.GetFiles(DataDir, "*.db").Select(Path.GetFileNameWithoutExtension).OrderBy(x => x, StringComparer.Ordinal)).Distinct(StringComparer.OrdinalIgnoreCase))
-        { pn.Value = n; pi.Value = id++; cmd.ExecuteNonQuery(); }
+        {
+            pn.Value = n; pi.Value = id; cmd.ExecuteNonQuery();
+            var file = FileOf(n);
+            if (File.Exists(file))
+            {
+                drives ??= DriveInfo.GetDrives();
+                var drive = drives.Where(d => file.StartsWith(d.RootDirectory.FullName, StringComparison.Ordinal)).OrderByDescending(d => d.RootDirectory.FullName.Length).FirstOrDefault();
+                object vm = DBNull.Value, vl = DBNull.Value, vt = DBNull.Value, vs = DBNull.Value, va = DBNull.Value;
+                try { if (drive != null) { vm = drive.RootDirectory.FullName; vl = drive.VolumeLabel; vt = drive.DriveFormat; vs = drive.TotalSize; va = drive.AvailableFreeSpace; } }
+                catch (Exception ex) when (ex is IOException or UnauthorizedAccessException) { }
+                mf.Parameters["$vm"].Value = vm; mf.Parameters["$vl"].Value = vl; mf.Parameters["$vt"].Value = vt; mf.Parameters["$vs"].Value = vs; mf.Parameters["$va"].Value = va;
+                foreach (var (fileId, type, path, name) in new[] { (1, 0, file, n), (2, 1, file + "-wal", n + "_log") })
+                {
+                    mf.Parameters["$i"].Value = id; mf.Parameters["$f"].Value = fileId; mf.Parameters["$t"].Value = type; mf.Parameters["$n"].Value = name; mf.Parameters["$p"].Value = path;
+                    mf.Parameters["$s"].Value = File.Exists(path) ? (new FileInfo(path).Length + 8191) / 8192 : 0;
+                    mf.ExecuteNonQuery();
+                }
+            }
+            id++;
+        }
     }
 
     void LoadSchema(string db)

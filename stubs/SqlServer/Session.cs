@@ -805,7 +805,7 @@ public sealed class Session : IDisposable
 
     SqliteCommand Command(string sql, Translator tr, Frame f)
     {
-        if (sql.Contains("\"sys.databases\"")) _srv.FillDatabases(_c);
+        if (sql.Contains("\"sys.databases\"") || sql.Contains("\"sys.master_files\"") || sql.Contains("\"sys.dm_os_volume_stats\"")) _srv.FillDatabases(_c);
         var cmd = _c.CreateCommand();
         cmd.CommandText = sql;
         foreach (var v in tr.UsedVars)

@@ -161,6 +161,21 @@ public sealed class Translator
                 continue;
             }
             if (t.Kind == K.GVar) { n.Out = GlobalVar(t.Text); continue; }
+            if (t.Kind == K.QIdent && t.Text == "sys.dm_os_volume_stats" && i >= 2 && ns[i - 1].Word("APPLY") && ns[i - 2].Word("CROSS") && i + 1 < ns.Count && ns[i + 1].IsGroup)
+            {
+                // CROSS APPLY sys.dm_os_volume_stats(database_id, file_id) AS v: the stand-in's table joined on the two arguments
+                Transform(ns[i + 1].Kids);
+                var va = Args(ns[i + 1].Kids);
+                ns.RemoveAt(i + 1);
+                int k = i + 1;
+                if (k < ns.Count && ns[k].Word("AS")) k++;
+                var alias = k < ns.Count && IsName(ns[k]) && !ClauseEnd.Contains(ns[k].T.Text) ? ns[k].T.Text : null;
+                ns.Insert(alias != null ? k + 1 : i + 1, Node.Raw($"ON {QI(alias ?? t.Text)}.database_id = ({Emit(va[0])}) AND {QI(alias ?? t.Text)}.file_id = ({Emit(va[1])})"));
+                ns[i - 2] = Node.Raw("JOIN");
+                ns.RemoveAt(i - 1);
+                i--;
+                continue;
+            }
             if (t.Kind == K.QIdent && i + 1 < ns.Count && ns[i + 1].IsGroup && !ns[i + 1].IsCase && (i == 0 || ns[i - 1].T == null || ns[i - 1].T.Kind != K.Dot))
             {
                 _s.EnsureUdf(t.Text);
@@ -392,10 +407,12 @@ public sealed class Translator
             case "STRING_AGG": return $"group_concat({A(0)}, {A(1)})";
             case "SCOPE_IDENTITY": return "last_insert_rowid()";
             case "IDENT_CURRENT": return $"(SELECT seq FROM sqlite_sequence WHERE name = tsql_objname({A(0)}) COLLATE NOCASE)";
-            case "OBJECT_ID": return $"(SELECT id FROM (SELECT name, rowid AS id FROM sqlite_master WHERE type IN ('table','view') UNION ALL SELECT name, 1000000 + rowid FROM sqlite_temp_master WHERE type = 'table' UNION ALL SELECT name, -rowid FROM __procs UNION ALL SELECT name, 500000000 + min(id) FROM __fks GROUP BY name) WHERE name = tsql_objname({A(0)}) COLLATE NOCASE LIMIT 1)";
+            // the catalog's own names are kept apart from the query's columns: OBJECT_ID(name) means the query's column
+            case "OBJECT_ID": return $"(SELECT __oid FROM ({ObjectIds}) WHERE __oname = tsql_objname({A(0)}) COLLATE NOCASE LIMIT 1)";
+            case "OBJECT_NAME": return $"(SELECT __oname FROM ({ObjectIds}) WHERE __oid = ({A(0)}) LIMIT 1)";
             case "TYPE_ID": return $"(SELECT rowid FROM __types WHERE name = tsql_objname({A(0)}) COLLATE NOCASE)";
-            case "DB_NAME": return Q(_s.Database);
-            case "DB_ID": return "1";
+            case "DB_NAME": return a.Count == 0 ? Q(_s.Database) : $"(SELECT __dbname FROM ({DatabaseIds}) WHERE __dbid = ({A(0)}))";
+            case "DB_ID": return $"(SELECT __dbid FROM ({DatabaseIds}) WHERE __dbname = {(a.Count == 0 ? Q(_s.Database) : "(" + A(0) + ")")} COLLATE NOCASE)";
             case "SERVERPROPERTY": return $"tsql_serverproperty({A(0)})";
             case "SUSER_SNAME": case "SUSER_NAME": case "USER_NAME": case "CURRENT_USER": return Q(_s.User);
             case "HOST_NAME": return Q(Environment.MachineName);
@@ -415,6 +432,10 @@ public sealed class Translator
         }
         return null;
     }
+
+    const string ObjectIds = "SELECT name AS __oname, rowid AS __oid FROM sqlite_master WHERE type IN ('table','view') UNION ALL SELECT name, 1000000 + rowid FROM sqlite_temp_master WHERE type = 'table' " +
+        "UNION ALL SELECT name, -rowid FROM __procs UNION ALL SELECT name, 500000000 + min(id) FROM __fks GROUP BY name";
+    const string DatabaseIds = "SELECT name AS __dbname, database_id AS __dbid FROM \"sys.databases\"";
 
     // TOP n / TOP (n) -> LIMIT n at the end of the list
     static void Top(List<Node> ns)
