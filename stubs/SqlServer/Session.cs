@@ -224,6 +224,7 @@ public sealed class Session : IDisposable
             }
         }
         catch (TsqlException ex) { Fail(w, frame, ex); w.ReturnStatus(-6); w.Done(0xFE, 0x02, 0, 0); return; }
+        catch (BatchAbort) { w.ReturnStatus(-6); w.Done(0xFE, 0x02, 0, 0); return; } // an error raised in the procedure, already sent
         catch (SqliteException ex) { Fail(w, frame, Map(ex)); w.ReturnStatus(-6); w.Done(0xFE, 0x02, 0, 0); return; }
         w.ReturnStatus(status);
         foreach (var (ordinal, p, get) in outputs)

@@ -389,6 +389,7 @@ public sealed class TdsReader
         var t = TypeInfo();
         p.Type = t;
         p.Value = Value(t);
+        if (t.SqlName == "xml" && p.Value is string x) p.Value = x.TrimStart('\uFEFF');
         return p;
     }
 
@@ -435,6 +436,9 @@ public sealed class TdsReader
             case 0x29: case 0x2A: case 0x2B: t.Scale = B(); break;
             case 0xE7: case 0xA7: case 0xEF: case 0xAF: t.Len = U16(); Pos += 5; break;
             case 0xA5: case 0xAD: t.Len = U16(); break;
+            case 0xF1: // xml: taken as nvarchar(max) (UTF-16 in PLP chunks); a schema collection is not checked
+                if (B() != 0) { Str(B()); Str(B()); Str(U16()); }
+                t.Code = 0xE7; t.Len = 0xFFFF; t.SqlName = "xml"; break;
             case 0x63: case 0x23: case 0x22: t.Len = I32(); if (t.Code != 0x22) Pos += 5; break;
             case 0x30: t.Len = 1; break; case 0x32: t.Len = 1; break; case 0x34: t.Len = 2; break;
             case 0x38: t.Len = 4; break; case 0x7F: t.Len = 8; break; case 0x3E: t.Len = 8; break;
