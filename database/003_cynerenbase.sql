@@ -46,3 +46,86 @@ CREATE TABLE dbo.tblYear (
     [Year] int NOT NULL PRIMARY KEY
 )
 GO
+
+-- needed by 011 Betrieb (Auftragsmanager, Ressourcenmanager, Prüftermine): work orders, their categories and
+-- priorities. Status is the order status (tblFieldValue group 'Auftragsstatus', FieldIdentity); GenehmStatus
+-- the routing between approval departments (1 passed on, 2 handed back).
+IF OBJECT_ID(N'dbo.tblAuftragserinnerung') IS NULL
+CREATE TABLE dbo.tblAuftragserinnerung (
+    AuftragsErinnID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    Auftrag nvarchar(max) NULL,
+    AuftragsDatum datetime NULL,
+    Kategorie nvarchar(255) NULL,
+    KatKontrID int NULL,
+    Status int NULL,
+    Erledigt bit NOT NULL DEFAULT (0),
+    ErledigtAm datetime NULL,
+    ErledigungsTermin datetime NULL,
+    MerkDatum datetime NULL,
+    Name nvarchar(255) NULL,
+    AusfuehrDurch nvarchar(20) NULL,
+    ProbNr nvarchar(20) NULL,
+    Kundennummer int NULL,
+    VerwHauhsID int NULL,
+    VerwKostenstID int NULL,
+    SachkontoID int NULL,
+    BearbeiterID int NULL,
+    Priorität int NULL,
+    AuftrUnterscheid int NULL,
+    AuftragFür int NULL,
+    MWSt decimal(5,2) NULL,
+    Vorkkosten decimal(18,2) NULL,
+    Kostenträger nvarchar(255) NULL,
+    FreiAuftNr nvarchar(50) NULL,
+    StraßenID nvarchar(50) NULL,
+    UnfallKM float NULL,
+    KatObjGen nvarchar(255) NULL,
+    TeleEinsatzID bigint NULL,
+    QuelleDBObjectID int NULL,
+    VonAbteilID int NULL,
+    ZuAbteilID int NULL,
+    GenehmBemerk nvarchar(max) NULL,
+    GenehmStatus int NULL,
+    X bigint NULL,
+    Y bigint NULL,
+    Geography varbinary(max) NULL,
+    [User] nvarchar(255) NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblAuftragserinnerungKategorien') IS NULL
+CREATE TABLE dbo.tblAuftragserinnerungKategorien (
+    KatKontrID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Bauwerk nvarchar(255) NULL,
+    ClientID int NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblPrioritäten') IS NULL
+CREATE TABLE dbo.[tblPrioritäten] (
+    ZustandsID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Priorität nvarchar(100) NULL,
+    PrioZahl int NULL,
+    ClientID int NULL
+)
+GO
+
+-- Orders apart from the inspection dates (category 'Prüftermine'), with their status, category and priority texts.
+IF OBJECT_ID(N'dbo.vw_Aufträge_ohne_Prüftermine') IS NULL
+EXEC(N'CREATE VIEW dbo.[vw_Aufträge_ohne_Prüftermine] AS
+SELECT a.AuftragsErinnID, a.ClientID, a.[Year], a.Auftrag, s.FieldValue AS Auftragsstatus, a.Status AS AuftragsstatusID,
+    k.Bauwerk AS AuftrKategorie, a.KatKontrID, a.Erledigt, a.ErledigtAm, a.ErledigungsTermin, a.MerkDatum,
+    ISNULL(a.AuftragsDatum, a.[Timestamp]) AS AuftragsDatum, p.Priorität AS PrioText, p.PrioZahl, a.FreiAuftNr,
+    a.StraßenID AS Abschnitt, a.Name, a.ProbNr, a.Kundennummer, a.VerwHauhsID, a.VerwKostenstID, a.SachkontoID,
+    a.AuftrUnterscheid, a.AuftragFür, a.MWSt, a.Vorkkosten, a.KatObjGen, a.TeleEinsatzID, a.[User] AS ErstelltVon,
+    a.[User] AS ErstelltName, a.X, a.Y,
+    CAST(a.AuftragsErinnID AS nvarchar(20)) + N'' | '' + ISNULL(a.Auftrag, N'''') AS Kombo
+FROM dbo.tblAuftragserinnerung a
+    LEFT JOIN dbo.tblFieldValue s ON s.[Group] = N''Auftragsstatus'' AND s.ClientID = a.ClientID AND s.FieldIdentity = a.Status
+    LEFT JOIN dbo.tblAuftragserinnerungKategorien k ON k.KatKontrID = a.KatKontrID
+    LEFT JOIN dbo.[tblPrioritäten] p ON p.ZustandsID = a.Priorität
+WHERE ISNULL(k.Bauwerk, N'''') <> N''Prüftermine''')
+GO

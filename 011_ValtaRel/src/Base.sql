@@ -389,3 +389,29 @@ INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, M
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
 VALUES (154, 'Funktion', 'OpenChildPage(PZE-Korrekturanträge, /ValtaRel;component/MainPage_PZE_Korrekturantrag.xaml)', 'PZE-Korrekturanträge', 'PZE-Korrekturanträge', 'Betrieb Planen PZE Korrektur', 0, 0, 154);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1528, 1520, 154, 'PZE-Korrekturanträge', 1, 0);
+-- Operations (issue 24): the grid sources of the Betrieb pages, and the telematics (64 Telematik, 73
+-- Streckenkontrolle: MainPage_Einsatzmanager) and object register (MainPage_Kataster, opened by its menu name
+-- "Kataster-<register>") pages in the Betrieb menu. tblFlexiSource/tblFlexiSourceZusatz are made here only as far
+-- as UC_Flexi reads them (GetFlexiTableSource: Source with @ClientID/@Year/@UserID/@DBObjectID, DeletedSource).
+CREATE TABLE IF NOT EXISTS tblFlexiSource (
+    FlexiSourceID INTEGER PRIMARY KEY,
+    Modul TEXT,
+    Source TEXT,
+    DeletedSource TEXT,
+    SourceFromSP BOOLEAN NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS tblFlexiSourceZusatz (
+    FlexiSourceZusatzID INTEGER PRIMARY KEY,
+    FlexiSourceID INTEGER NOT NULL,
+    Title TEXT,
+    Source TEXT
+);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
+ (2, 'Auftragsmanager', 'SELECT * FROM [vw_Aufträge_ohne_Prüftermine_Berechtigt] WHERE ClientID=@ClientID ORDER BY AuftragsErinnID DESC');
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
+ (2001, 2, 'AuftragsErinnID', 'Nr.', 'Zahl', 1, 60, 1),
+ (2002, 2, 'Auftrag', 'Auftrag', 'Text', 2, 250, 0),
+ (2003, 2, 'Auftragsstatus', 'Status', 'Text', 3, 100, 0),
+ (2004, 2, 'AuftrKategorie', 'Kategorie', 'Text', 4, 100, 0),
+ (2005, 2, 'MerkDatum', 'Merkdatum', 'Datum', 5, 90, 0),
+ (2006, 2, 'ErledigtAm', 'Erledigt am', 'Datum', 6, 90, 0);

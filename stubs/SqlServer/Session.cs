@@ -185,6 +185,7 @@ public sealed class Session : IDisposable
             if (i < part.Count && part[i].Is("AS")) i++;
             var type = new StringBuilder();
             if (i < part.Count) { type.Append(part[i].Text); i++; }
+            while (i + 1 < part.Count && part[i].Kind == K.Dot) { type.Append('.').Append(part[i + 1].Text); i += 2; } // schema.type
             if (i < part.Count && part[i].Kind == K.LP)
             {
                 type.Append('(');
@@ -254,6 +255,8 @@ public sealed class Session : IDisposable
             var a = args.FirstOrDefault(x => x.name == pn);
             object v;
             if (a.name == null && i < args.Count && string.IsNullOrEmpty(args[i].name)) a = args[i];
+            var tableDef = TableTypeDef(type);
+            if (tableDef != null) { FillTableParam(pn, tableDef, a.value, frame, w); continue; }
             if (a.name != null || (i < args.Count && string.IsNullOrEmpty(args[i].name) && a.value != null))
                 v = a.value is DefaultMarker ? (dflt != null ? Eval(dflt, frame) : DBNull.Value) : Conv.Coerce(a.value, type);
             else if (dflt != null) v = Conv.Coerce(Eval(dflt, frame), type);
@@ -269,6 +272,44 @@ public sealed class Session : IDisposable
         return (status, outs);
     }
 
+    // ---------- user-defined table types (CREATE TYPE ... AS TABLE) ----------
+    sealed class TableRef { public string Name; }
+
+    /// <summary>"TABLE(...)" of a user-defined table type, or null when the name is no table type.</summary>
+    string TableTypeDef(string type)
+    {
+        if (string.IsNullOrEmpty(type) || type.StartsWith("TABLE(", StringComparison.OrdinalIgnoreCase) || type.Contains('(')) return null;
+        using var cmd = _c.CreateCommand();
+        cmd.CommandText = "SELECT def FROM __types WHERE name = $n COLLATE NOCASE";
+        cmd.Parameters.AddWithValue("$n", type.Split('.').Last().Trim('[', ']'));
+        return cmd.ExecuteScalar() as string;
+    }
+
+    /// <summary>A table-valued parameter becomes the session table "#name" (as table variables are), filled from the
+    /// caller's table variable or from the rows sent with the RPC.</summary>
+    void FillTableParam(string pname, string tableDef, object value, Frame f, TokenWriter w)
+    {
+        var target = "#" + pname.TrimStart('@');
+        TableVars.Add(pname);
+        if (value is TableRef tr && tr.Name.Equals(target, StringComparison.OrdinalIgnoreCase)) return;
+        Raw($"DROP TABLE IF EXISTS temp.\"{target}\"");
+        RunSql(new SqlStmt { Toks = Lexer.Lex("CREATE TABLE [" + target + "] " + tableDef[5..]) }, f, w);
+        if (value is TableRef src) { Raw($"INSERT INTO temp.\"{target}\" SELECT * FROM temp.\"{src.Name}\""); return; }
+        if (value is not TvpValue tvp || tvp.Rows.Count == 0) return;
+        var cols = new List<string>();
+        using (var c = _c.CreateCommand()) { c.CommandText = $"SELECT name FROM pragma_table_info('{target.Replace("'", "''")}')"; using var r = c.ExecuteReader(); while (r.Read()) cols.Add(r.GetString(0)); }
+        using var cmd = _c.CreateCommand();
+        int n = Math.Min(cols.Count, tvp.Columns.Count);
+        cmd.CommandText = $"INSERT INTO temp.\"{target}\" (" + string.Join(", ", cols.Take(n).Select(c => "\"" + c + "\"")) + ") VALUES (" + string.Join(", ", Enumerable.Range(0, n).Select(i => "$p" + i)) + ")";
+        var ps = Enumerable.Range(0, n).Select(i => cmd.Parameters.Add("$p" + i, SqliteType.Text)).ToList();
+        var types = ColumnTypes(target);
+        foreach (var row in tvp.Rows)
+        {
+            for (int i = 0; i < n; i++) ps[i].Value = Conv.ToSqlite(Conv.Coerce(Conv.ToSqlite(row[i]), types.TryGetValue(cols[i], out var ct) ? ct : ""));
+            cmd.ExecuteNonQuery();
+        }
+    }
+
     void ExecuteBatchInner(string sql, TokenWriter w, Frame f)
     {
         var stmts = new Parser(sql).ParseAll();
@@ -280,6 +321,7 @@ public sealed class Session : IDisposable
     ProcDef LoadProc(string name)
     {
         string src = null;
+        if (name.Contains('.')) name = name.Split('.').Last().Trim('[', ']'); // an RPC names the procedure with its schema
         using (var cmd = _c.CreateCommand())
         {
             cmd.CommandText = "SELECT src FROM __procs WHERE name = $n COLLATE NOCASE";
@@ -410,8 +452,9 @@ public sealed class Session : IDisposable
                 break;
             case LoopCtlStmt lc: throw new LoopSignal(lc.Break);
             case DeclareStmt d:
-                foreach (var (name, type, init) in d.Vars)
+                foreach (var (name, declType, init) in d.Vars)
                 {
+                    var type = TableTypeDef(declType) ?? declType;
                     if (type.StartsWith("TABLE(", StringComparison.OrdinalIgnoreCase))
                     {
                         // a table variable is a temp table "#name" for the session
@@ -488,6 +531,18 @@ public sealed class Session : IDisposable
                     if (!f.InProc) w.Done(0xFD, 0, 0, 0);
                     break;
                 }
+            case TypeStmt ty:
+                {
+                    using var cmd = _c.CreateCommand();
+                    cmd.CommandText = ty.Drop ? "DELETE FROM __types WHERE name = $n" : "INSERT INTO __types(name, def) VALUES ($n, $d)";
+                    cmd.Parameters.AddWithValue("$n", ty.Name);
+                    if (!ty.Drop && ty.Def == null) { if (!f.InProc) w.Done(0xFD, 0, 0, 0); break; }
+                    if (!ty.Drop) cmd.Parameters.AddWithValue("$d", ty.Def);
+                    try { if (cmd.ExecuteNonQuery() == 0 && ty.Drop && !ty.IfExists) throw new TsqlException(218, $"Could not find the type '{ty.Name}' because it does not exist or you do not have permission."); }
+                    catch (SqliteException) { throw new TsqlException(219, $"The type '{ty.Name}' already exists, or you do not have permission to create it."); }
+                    if (!f.InProc) w.Done(0xFD, 0, 0, 0);
+                    break;
+                }
             case UseStmt u:
                 Open(u.Db);
                 w.EnvChangeStr(1, u.Db, Database);
@@ -530,6 +585,7 @@ public sealed class Session : IDisposable
         foreach (var (name, expr, output) in e.Args)
         {
             if (expr.Count == 1 && expr[0].Is("DEFAULT")) { args.Add((name, new DefaultMarker(), output)); continue; }
+            if (expr.Count == 1 && expr[0].Kind == K.Var && TableVars.Contains(expr[0].Text)) { args.Add((name, new TableRef { Name = "#" + expr[0].Text.ToLowerInvariant().TrimStart('@') }, output)); continue; }
             args.Add((name, Eval(expr, f), output));
         }
         var (status, outs) = CallProc(e.Proc, args, w, f);

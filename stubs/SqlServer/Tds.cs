@@ -341,6 +341,15 @@ public sealed class TdsConnection
     }
 }
 
+/// <summary>The rows of a table-valued parameter, by column position.</summary>
+public sealed class TvpValue
+{
+    public string TypeName;
+    public List<(TdsType type, bool skip)> Columns = new();
+    public List<object[]> Rows = new();
+    public override string ToString() => $"{TypeName}({Rows.Count} rows)";
+}
+
 public sealed class RpcParam
 {
     public string Name = "";
@@ -366,8 +375,46 @@ public sealed class TdsReader
     {
         var p = new RpcParam { Name = Str(B()) };
         p.Status = B();
-        var t = new TdsType { Code = B() };
+        if (_d[Pos] == 0xF3) { Pos++; p.Type = TdsType.NVarChar(false); p.Value = Tvp(); return p; }
+        var t = TypeInfo();
         p.Type = t;
+        p.Value = Value(t);
+        return p;
+    }
+
+    /// <summary>A table-valued parameter (TVP_TYPE_INFO after 0xF3): type name, column metadata, rows.</summary>
+    TvpValue Tvp()
+    {
+        var v = new TvpValue();
+        Str(B()); Str(B()); v.TypeName = Str(B()); // database, schema, type name
+        int n = U16();
+        if (n != 0xFFFF)
+            for (int i = 0; i < n; i++)
+            {
+                I32(); int flags = U16(); // user type, flags
+                var t = TypeInfo();
+                Str(B());
+                v.Columns.Add((t, (flags & 0x200) != 0)); // fDefault: the column's values are not sent
+            }
+        while (_d[Pos] != 0x00)
+        {
+            byte tok = B(); int c = U16();
+            Pos += tok == 0x10 ? c * 3 : c * 2; // TVP_ORDER_UNIQUE / TVP_COLUMN_ORDERING
+        }
+        Pos++; // TVP_END_TOKEN
+        while (B() == 0x01) // TVP_ROW_TOKEN
+        {
+            var row = new object[v.Columns.Count];
+            for (int i = 0; i < row.Length; i++)
+                row[i] = v.Columns[i].skip ? DBNull.Value : Value(new TdsType { Code = v.Columns[i].type.Code, Len = v.Columns[i].type.Len, Prec = v.Columns[i].type.Prec, Scale = v.Columns[i].type.Scale });
+            v.Rows.Add(row);
+        }
+        return v;
+    }
+
+    TdsType TypeInfo()
+    {
+        var t = new TdsType { Code = B() };
         switch (t.Code)
         {
             case 0x26: case 0x68: case 0x6D: case 0x6E: case 0x6F: case 0x24:
@@ -382,11 +429,9 @@ public sealed class TdsReader
             case 0x38: t.Len = 4; break; case 0x7F: t.Len = 8; break; case 0x3E: t.Len = 8; break;
             case 0x3B: t.Len = 4; break; case 0x3D: t.Len = 8; break; case 0x3A: t.Len = 4; break;
             case 0x3C: t.Len = 8; break; case 0x7A: t.Len = 4; break;
-            case 0xF3: throw new NotSupportedException("table-valued parameters");
             default: throw new NotSupportedException("parameter type 0x" + t.Code.ToString("X2"));
         }
-        p.Value = Value(t);
-        return p;
+        return t;
     }
 
     object Value(TdsType t)

@@ -127,6 +127,8 @@ public sealed class TryStmt : Stmt { public BlockStmt Try, Catch; }
 public sealed class RaiseStmt : Stmt { public List<List<Tok>> Args; public bool Throw; }
 public sealed class PrintStmt : Stmt { public List<Tok> Expr; }
 public sealed class CreateProcStmt : Stmt { public string Name; public string Source; public bool Alter; }
+/// <summary>CREATE TYPE name AS TABLE (...) (Def = "TABLE(...)"; other types are kept as no table type) and DROP TYPE.</summary>
+public sealed class TypeStmt : Stmt { public string Name; public string Def; public bool Drop, IfExists; }
 public sealed class UseStmt : Stmt { public string Db; }
 public sealed class BackupStmt : Stmt { public string Db; public List<Tok> Path; }
 public sealed class LoopCtlStmt : Stmt { public bool Break; }
@@ -282,6 +284,14 @@ public sealed class Parser
                     if (AtWord("WITH")) { _p++; while (Cur != null && Cur.Kind != K.Semi && !(Cur.Kind == K.Word && StartKw.Contains(Cur.Text))) _p++; }
                     return new BackupStmt { Db = db, Path = path };
                 }
+            case "DROP" when Peek()?.U == "TYPE":
+                {
+                    int at = _p + 2; bool ifExists = false;
+                    if (_t.Count > at + 1 && _t[at].Is("IF") && _t[at + 1].Is("EXISTS")) { at += 2; ifExists = true; }
+                    var name = ObjName(ref at);
+                    _p = at;
+                    return new TypeStmt { Name = name, Drop = true, IfExists = ifExists };
+                }
             case "CREATE": case "ALTER":
                 {
                     int k = 1;
@@ -294,6 +304,15 @@ public sealed class Parser
                         var src = _src[t.Start..];
                         _p = _t.Count;
                         return new CreateProcStmt { Name = name, Source = src, Alter = u == "ALTER" || k == 3 };
+                    }
+                    if (what == "TYPE" && u == "CREATE")
+                    {
+                        int nameAt = _p + k + 1;
+                        var name = ObjName(ref nameAt);
+                        _p = nameAt;
+                        if (AtWord("AS")) _p++;
+                        var def = TypeName();
+                        return new TypeStmt { Name = name, Def = def.StartsWith("TABLE(", StringComparison.OrdinalIgnoreCase) ? def : null };
                     }
                     if (what is "VIEW" or "TRIGGER")
                     {
@@ -353,6 +372,7 @@ public sealed class Parser
     {
         if (Cur == null) return "sql_variant";
         var sb = new StringBuilder(Cur.Text); _p++;
+        while (Cur?.Kind == K.Dot && Peek() != null) { sb.Append('.').Append(Peek().Text); _p += 2; } // schema.type
         if (sb.ToString().Equals("TABLE", StringComparison.OrdinalIgnoreCase) && Cur?.Kind == K.LP)
         { var inner = GroupTokens(); return "TABLE(" + string.Join(" ", inner.Select(x => x.Kind == K.QIdent ? "[" + x.Text + "]" : x.Text)) + ")"; }
         if (Cur?.Kind == K.Word && (Cur.Is("VARYING") || Cur.Is("PRECISION"))) _p++;

@@ -1,0 +1,213 @@
+-- 011_ValtaRel, operations ("Betrieb" menu): work orders (Auftragsmanager), resources and stock issues
+-- (Ressourcenmanager 1/2), day reports and the PWC time-clock import (TB_*), inspection dates (Prüftermine),
+-- telematics (Einsatzmanager, Fahrzeugortung, Schadenmanager, Schadkatalog, Straßen-/Tourenzuweisung) and the
+-- Aufmaß overview. Tables that 003's code names (tblAuftragserinnerung, tblTele*, tblObject* ...) are in
+-- 003_cynerenbase.sql, master data (tblMaterial, tblKunden ...) in 011_ValtaRel_1_Stammdaten.sql.
+-- The booking procedures answer in rows of (msgNumber, msgType, msgText): msgType 'ok' carries the ID in msgText,
+-- 'warning' asks the user, 'error' stops the save.
+
+-- ===================================================================================================
+-- Day reports ([tbl Nachkalkulation], made by 001's file): the order, the read-in run and the cost sums the
+-- operations pages write and read.
+-- ===================================================================================================
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachkalkulation' AND COLUMN_NAME = N'AuftrErinnID')
+ALTER TABLE dbo.[tbl Nachkalkulation] ADD AuftrErinnID int NULL, NKAbschnittID int NULL, LBID int NULL, KalkID int NULL,
+    EinleseVorgang nvarchar(255) NULL, [User] nvarchar(255) NULL, PersonalEuro decimal(18,2) NULL, MaterialEuro decimal(18,2) NULL,
+    FremdEuro decimal(18,2) NULL, MTWEuro decimal(18,2) NULL, UniEuro decimal(18,2) NULL, LKWEuro decimal(18,2) NULL
+GO
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachk Personal' AND COLUMN_NAME = N'bis')
+ALTER TABLE dbo.[tbl Nachk Personal] ADD bis datetime NULL, Pause float NULL, GesamtPersonal decimal(18,2) NULL, Euro decimal(18,2) NULL,
+    Zuschläge decimal(18,2) NULL, Zuschlagsstunden float NULL
+GO
+
+-- ===================================================================================================
+-- Auftragsmanager (67): approval departments and who belongs to them, order targets, the order views and the
+-- booking procedures. Column names in the value tables are the tblSQLBuColumn names of the page's fields.
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tblAuftrGenehmAbteil') IS NULL
+CREATE TABLE dbo.tblAuftrGenehmAbteil (
+    AbteilID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    AbteilName nvarchar(255) NULL,
+    AbteilLevel int NOT NULL DEFAULT (0),
+    ClientID int NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblAuftrBerechtigung') IS NULL
+CREATE TABLE dbo.tblAuftrBerechtigung (
+    BerechtID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    PersNr nvarchar(20) NULL,
+    AbteilID int NULL,
+    GenehmVerantwortlicher bit NOT NULL DEFAULT (0),
+    ClientID int NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblAuftragFür') IS NULL
+CREATE TABLE dbo.[tblAuftragFür] (
+    AuftrFuerID int NOT NULL PRIMARY KEY,
+    AuftragFuer nvarchar(100) NULL
+)
+GO
+
+-- The department of a user (by Windows user name) that routes orders on.
+IF OBJECT_ID(N'dbo.vw_AuftragsGenehmigungPersonal') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_AuftragsGenehmigungPersonal AS
+SELECT b.BerechtID, b.PersNr, b.AbteilID, a.AbteilName, a.AbteilLevel, b.GenehmVerantwortlicher, d.NTUser, d.ClientID
+FROM dbo.tblAuftrBerechtigung b
+    INNER JOIN dbo.tblAuftrGenehmAbteil a ON a.AbteilID = b.AbteilID
+    INNER JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = b.PersNr')
+GO
+
+-- Orders with their routing between approval departments: Status 1 = passed on (to a higher department),
+-- 2 = handed back.
+IF OBJECT_ID(N'dbo.vw_Aufträge_ohne_Prüftermine_Berechtigt') IS NULL
+EXEC(N'CREATE VIEW dbo.[vw_Aufträge_ohne_Prüftermine_Berechtigt] AS
+SELECT v.*, a.VonAbteilID, a.ZuAbteilID, a.GenehmBemerk, ISNULL(a.GenehmStatus, 0) AS Status
+FROM dbo.[vw_Aufträge_ohne_Prüftermine] v
+    INNER JOIN dbo.tblAuftragserinnerung a ON a.AuftragsErinnID = v.AuftragsErinnID')
+GO
+
+-- Sets the named columns of a new order (rows of column name and value) and answers with its ID.
+IF TYPE_ID(N'dbo.tblt_Auftrag_ValuesToInsert') IS NULL
+CREATE TYPE dbo.tblt_Auftrag_ValuesToInsert AS TABLE (auftragColumnName nvarchar(128) NOT NULL, auftragValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Auftrag_Values') IS NULL
+CREATE TYPE dbo.tblt_Auftrag_Values AS TABLE (AuftragsErinnID int NOT NULL, auftragColumnName nvarchar(128) NOT NULL, auftragValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Auftrag_AuftragsErinnID') IS NULL
+CREATE TYPE dbo.tblt_Auftrag_AuftragsErinnID AS TABLE (AuftragsErinnID int NOT NULL)
+GO
+
+-- Writes one column of one order from its text value (NULL for an empty value).
+IF OBJECT_ID(N'dbo.Auftrag_SetColumn') IS NOT NULL DROP PROCEDURE dbo.Auftrag_SetColumn
+GO
+CREATE PROCEDURE dbo.Auftrag_SetColumn @AuftragsErinnID int, @ColumnName nvarchar(128), @Value nvarchar(max)
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @sql nvarchar(max) = N'UPDATE dbo.tblAuftragserinnerung SET [' + REPLACE(@ColumnName, N']', N']]') + N'] = NULLIF(@v, N'''') WHERE AuftragsErinnID = @id';
+    EXEC sp_executesql @sql, N'@v nvarchar(max), @id int', @v = @Value, @id = @AuftragsErinnID;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Auftrag_INSERT') IS NOT NULL DROP PROCEDURE dbo.Auftrag_INSERT
+GO
+CREATE PROCEDURE dbo.Auftrag_INSERT @auftValuesToInsert dbo.tblt_Auftrag_ValuesToInsert READONLY, @userID int = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF NOT EXISTS (SELECT 1 FROM @auftValuesToInsert)
+    BEGIN
+        SELECT 1 AS msgNumber, N'error' AS msgType, N'Es wurden keine Werte übergeben.' AS msgText;
+        RETURN;
+    END
+    INSERT INTO dbo.tblAuftragserinnerung (ClientID, [Timestamp]) VALUES (0, GETDATE());
+    DECLARE @id int = SCOPE_IDENTITY();
+    DECLARE @work TABLE (nr int IDENTITY(1,1), col nvarchar(128), val nvarchar(max));
+    INSERT INTO @work (col, val) SELECT auftragColumnName, auftragValue FROM @auftValuesToInsert;
+    DECLARE @nr int = 0, @col nvarchar(128), @val nvarchar(max);
+    WHILE EXISTS (SELECT 1 FROM @work WHERE nr > @nr)
+    BEGIN
+        SELECT TOP 1 @nr = nr, @col = col, @val = val FROM @work WHERE nr > @nr ORDER BY nr;
+        EXEC dbo.Auftrag_SetColumn @id, @col, @val;
+    END
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(@id AS nvarchar(20)) AS msgText;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Auftrag_Update') IS NOT NULL DROP PROCEDURE dbo.Auftrag_Update
+GO
+CREATE PROCEDURE dbo.Auftrag_Update @auftValuesToUpdate dbo.tblt_Auftrag_Values READONLY, @userID int = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @work TABLE (nr int IDENTITY(1,1), id int, col nvarchar(128), val nvarchar(max));
+    INSERT INTO @work (id, col, val) SELECT AuftragsErinnID, auftragColumnName, auftragValue FROM @auftValuesToUpdate;
+    DECLARE @missing int = (SELECT MIN(w.id) FROM @work w WHERE NOT EXISTS (SELECT 1 FROM dbo.tblAuftragserinnerung a WHERE a.AuftragsErinnID = w.id));
+    IF @missing IS NOT NULL
+    BEGIN
+        SELECT 1 AS msgNumber, N'error' AS msgType, N'Der Auftrag ' + CAST(@missing AS nvarchar(20)) + N' wurde nicht gefunden.' AS msgText;
+        RETURN;
+    END
+    DECLARE @nr int = 0, @id int, @col nvarchar(128), @val nvarchar(max);
+    WHILE EXISTS (SELECT 1 FROM @work WHERE nr > @nr)
+    BEGIN
+        SELECT TOP 1 @nr = nr, @id = id, @col = col, @val = val FROM @work WHERE nr > @nr ORDER BY nr;
+        EXEC dbo.Auftrag_SetColumn @id, @col, @val;
+    END
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(MAX(id) AS nvarchar(20)) AS msgText FROM @work;
+END
+GO
+
+-- An order booked in day reports keeps its accounting data (customer, cost unit/centre, account, VAT,
+-- pre-costs, target): a change of those columns is an error.
+IF OBJECT_ID(N'dbo.Auftrag_checkForDependencies') IS NOT NULL DROP PROCEDURE dbo.Auftrag_checkForDependencies
+GO
+CREATE PROCEDURE dbo.Auftrag_checkForDependencies @auftValuesToCheckForDepend dbo.tblt_Auftrag_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT 1 AS msgNumber, N'error' AS msgType,
+           N'Der Auftrag ' + CAST(v.AuftragsErinnID AS nvarchar(20)) + N' ist bereits bebucht, ' + v.auftragColumnName + N' kann nicht mehr geändert werden.' AS msgText
+    FROM @auftValuesToCheckForDepend v
+    WHERE v.auftragColumnName IN (N'Kundennummer', N'VerwHauhsID', N'VerwKostenstID', N'SachkontoID', N'MWSt', N'Vorkkosten', N'AuftragFür')
+      AND EXISTS (SELECT 1 FROM dbo.[tbl Nachkalkulation] n WHERE n.AuftrErinnID = v.AuftragsErinnID);
+END
+GO
+
+IF OBJECT_ID(N'dbo.Auftrag_Delete') IS NOT NULL DROP PROCEDURE dbo.Auftrag_Delete
+GO
+CREATE PROCEDURE dbo.Auftrag_Delete @auftIdsToDelete dbo.tblt_Auftrag_AuftragsErinnID READONLY, @userID int = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF EXISTS (SELECT 1 FROM @auftIdsToDelete d INNER JOIN dbo.[tbl Nachkalkulation] n ON n.AuftrErinnID = d.AuftragsErinnID)
+    BEGIN
+        SELECT 1 AS msgNumber, N'error' AS msgType, N'Der Auftrag ist in Tagesberichten gebucht und kann nicht gelöscht werden.' AS msgText;
+        RETURN;
+    END
+    DELETE FROM dbo.tblAuftragserinnerung WHERE AuftragsErinnID IN (SELECT AuftragsErinnID FROM @auftIdsToDelete);
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(@@ROWCOUNT AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- @tintUpdDel 4 copies an order (without its bookings); answers (new ID, message, type).
+IF OBJECT_ID(N'dbo.Auftrag_Buchung') IS NOT NULL DROP PROCEDURE dbo.Auftrag_Buchung
+GO
+CREATE PROCEDURE dbo.Auftrag_Buchung @tintUpdDel tinyint, @intAuftragsErinnID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF @tintUpdDel <> 4 OR NOT EXISTS (SELECT 1 FROM dbo.tblAuftragserinnerung WHERE AuftragsErinnID = @intAuftragsErinnID)
+    BEGIN
+        SELECT 0 AS ID, N'Der Auftrag wurde nicht gefunden.' AS Meldung, N'error' AS Typ;
+        RETURN;
+    END
+    INSERT INTO dbo.tblAuftragserinnerung (ClientID, Auftrag, Kategorie, KatKontrID, Status, Name, Kundennummer, VerwHauhsID,
+        VerwKostenstID, SachkontoID, BearbeiterID, Priorität, AuftrUnterscheid, AuftragFür, MWSt, Vorkkosten, ProbNr,
+        AusfuehrDurch, MerkDatum, ErledigungsTermin, X, Y, [User], [Timestamp])
+    SELECT ClientID, Auftrag, Kategorie, KatKontrID, Status, Name, Kundennummer, VerwHauhsID,
+        VerwKostenstID, SachkontoID, BearbeiterID, Priorität, AuftrUnterscheid, AuftragFür, MWSt, Vorkkosten, ProbNr,
+        AusfuehrDurch, MerkDatum, ErledigungsTermin, X, Y, [User], GETDATE()
+    FROM dbo.tblAuftragserinnerung WHERE AuftragsErinnID = @intAuftragsErinnID;
+    DECLARE @id int = SCOPE_IDENTITY();
+    SELECT @id AS ID, N'Auftrag ' + CAST(@id AS nvarchar(20)) + N' angelegt' AS Meldung, N'ok' AS Typ;
+END
+GO
+
+-- Which fields of an order are fixed: 1 = made by another module (its description stays), 2 = booked in day
+-- reports (its accounting data stay); no row when the order is free.
+IF OBJECT_ID(N'dbo.Check_Auftrag_Stammdaten') IS NOT NULL DROP PROCEDURE dbo.Check_Auftrag_Stammdaten
+GO
+CREATE PROCEDURE dbo.Check_Auftrag_Stammdaten @AuftragsID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF EXISTS (SELECT 1 FROM dbo.[tbl Nachkalkulation] WHERE AuftrErinnID = @AuftragsID)
+        SELECT N'2' AS Sperre, N'Der Auftrag ist bereits in Tagesberichten gebucht.' AS Hinweis;
+    ELSE IF EXISTS (SELECT 1 FROM dbo.tblAuftragserinnerung WHERE AuftragsErinnID = @AuftragsID
+                    AND (ISNULL(QuelleDBObjectID, 0) > 0 OR ISNULL(KatObjGen, N'') <> N'' OR TeleEinsatzID IS NOT NULL))
+        SELECT N'1' AS Sperre, N'Der Auftrag wurde aus einem anderen Modul erzeugt.' AS Hinweis;
+END
+GO

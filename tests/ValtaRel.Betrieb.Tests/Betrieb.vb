@@ -1,0 +1,91 @@
+' Shared by the page tests: one SQL Server stand-in for the assembly (the page globals point at it), the rows a
+' test makes, and the grid sources of the shipped Base.db as UC_Flexi reads them (GetFlexiTableSource).
+Imports System.Data.SqlClient
+Imports System.Data.SQLite
+Imports System.IO
+
+<CollectionDefinition("Betrieb")>
+Public Class BetriebCollection
+    Implements ICollectionFixture(Of SqlServerFixture)
+End Class
+
+Public MustInherit Class BetriebTest
+    Protected ReadOnly Db As SqlServerFixture
+
+    Protected Sub New(Fixture As SqlServerFixture)
+        Db = Fixture
+        strActServer = Db.Server : strActDatabase = SqlServerFixture.Database : strActSQLUser = "sa" : strActSQLPassword = ""
+        lngActUserID = 7 : strActUsername = "mmuster" : lngActYear = 2026
+        lstMessages.Clear() : lstStatusInfos.Clear()
+    End Sub
+
+    ''' <summary>A new client number for each test, so the rows of one test never meet those of another.</summary>
+    Protected Shared Function NeuerMandant() As Long
+        Static n As Long = 5000
+        n += 1
+        lngActClientID = n
+        Return n
+    End Function
+
+    Protected Function Verbindung() As SqlConnection
+        Return SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, "sa", "", 5, True, True)
+    End Function
+
+    ''' <summary>Runs T-SQL with @name parameters (values in pairs: "@name", value) and gives the first result set.</summary>
+    Protected Function Abfrage(strSQL As String, ParamArray Werte() As Object) As DataTable
+        Using conn = Verbindung(), cmd As New SqlCommand(strSQL, conn)
+            For i = 0 To Werte.Length - 1 Step 2
+                cmd.Parameters.AddWithValue(CStr(Werte(i)), If(Werte(i + 1), DBNull.Value))
+            Next
+            Dim dt As New DataTable
+            Using da As New SqlDataAdapter(cmd)
+                da.Fill(dt)
+            End Using
+            Return dt
+        End Using
+    End Function
+
+    Protected Function Wert(strSQL As String, ParamArray Werte() As Object) As Object
+        Dim dt = Abfrage(strSQL, Werte)
+        Return If(dt.Rows.Count = 0, Nothing, dt.Rows(0)(0))
+    End Function
+
+    ''' <summary>Inserts one row ("Spalte", value pairs) and gives its identity.</summary>
+    Protected Function Zeile(Tabelle As String, ParamArray Werte() As Object) As Long
+        Dim cols As New List(Of String), pars As New List(Of Object)
+        For i = 0 To Werte.Length - 1 Step 2
+            cols.Add("[" & CStr(Werte(i)) & "]")
+            pars.Add("@p" & (i \ 2)) : pars.Add(Werte(i + 1))
+        Next
+        Dim r = Wert("INSERT INTO " & Tabelle & " (" & String.Join(", ", cols) & ") VALUES (" &
+                     String.Join(", ", Enumerable.Range(0, cols.Count).Select(Function(k) "@p" & k)) & "); SELECT CAST(SCOPE_IDENTITY() AS bigint)", pars.ToArray)
+        Return If(IsDBNull(r) OrElse r Is Nothing, 0L, CLng(r))
+    End Function
+
+    ''' <summary>The grid statement of a page: the Source of its tblFlexiSource row in Base.db with @ClientID,
+    ''' @Year, @UserID and @DBObjectID put in as GetFlexiTableSource does.</summary>
+    Protected Shared Function GridSource(SourceID As Long, DBObjectID As Long) As String
+        Dim strSource As String
+        Using conn As New SQLiteConnection("Data Source=" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Base.db") & ";Read Only=True")
+            conn.Open()
+            Using cmd As New SQLiteCommand("SELECT Source FROM tblFlexiSource WHERE FlexiSourceID = @id", conn)
+                cmd.Parameters.AddWithValue("@id", SourceID)
+                strSource = CStr(cmd.ExecuteScalar())
+            End Using
+        End Using
+        strSource = Replace(Replace(strSource, "@ClientID", lngActClientID), "@Year", lngActYear)
+        Return Replace(Replace(strSource, "@UserID", lngActUserID), "@DBObjectID", DBObjectID)
+    End Function
+
+    ''' <summary>Calls a private member of a compiled page (an Async Function is awaited).</summary>
+    Protected Shared Function Rufe(Ziel As Object, Name As String, ParamArray Args() As Object) As Object
+        Dim m = Ziel.GetType().GetMethod(Name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
+        Dim r = m.Invoke(Ziel, Args)
+        If TypeOf r Is Task Then
+            CType(r, Task).Wait()
+            Dim p = r.GetType().GetProperty("Result")
+            Return If(p Is Nothing, Nothing, p.GetValue(r))
+        End If
+        Return r
+    End Function
+End Class

@@ -1,0 +1,194 @@
+' Test-only stand-ins for the 011 names the compiled operations pages touch beyond their own files: the
+' user controls of the pages (plain holders), the XAML-named fields of each page, and the members of
+' Mod_Funktionen and the other page modules (state the tests set; dialogs answer "yes" at once).
+Imports System.Windows
+Imports System.Windows.Controls
+
+Public Class UC_Flexi
+    Inherits UserControl
+    Public DGMain As New DataGrid
+    Public Function GetDGMain() As DataGrid
+        Return DGMain
+    End Function
+    Public Function GetDT() As DataTable
+        Return New DataTable
+    End Function
+    Public Sub BuildGrid(Modul As String, SourceID As Long, DBObjectID As Long, Optional a As Boolean = True, Optional b As Long = -1, Optional c As Long = -1, Optional d As Long = 0, Optional e As Boolean = False)
+    End Sub
+    Public Sub SetFocusonID(ID As Long, Optional i As Integer = 0, Optional s As String = "", Optional b As Boolean = False)
+    End Sub
+    Public Sub ReloadMerkliste()
+    End Sub
+    Public Sub RefreshUCFlexi()
+    End Sub
+    Public Function GetActFlexiSource() As String
+        Return ""
+    End Function
+    Public Sub RefreshDataTable(IDField As String, ID As Long, SourceSQL As String, dt As DataTable, boolNew As Boolean, Conn As Object, Filter As Object)
+    End Sub
+    Public Sub ResizeDatagridColumns()
+    End Sub
+End Class
+
+Public Class UC_Map
+    Inherits UserControl
+    Public boolDontMakeView As Boolean
+    Public Sub ShowGeodatenWithFlexi(a As String, b As Object, c As String)
+    End Sub
+End Class
+
+Public Module Mod_Funktionen
+    Public strActServer, strActDatabase, strActSQLUser, strActSQLPassword, strActSQLiteDatabase As String
+    Public strActUsername As String = "mmuster"
+    Public lngActClientID As Long, lngActUserID As Long, lngActDBObjectID As Long, lngActSourceID As Long
+    Public lngActYear As Long = 2026
+    Public strActModul As String = ""
+    Public boolAdminMode As Boolean = True
+    Public boolSingleMode As Boolean
+    Public CurrentWindow As Object
+    Public DicClsMainBUColumnDetails As New Dictionary(Of Long, BUColumnDetails)
+    Public DicMainPages As New Dictionary(Of Long, Object)
+    Public boolAllowWriteHistory, boolLockRefreshDG As Boolean
+    ''' <summary>Every dialog the pages show: its text, answered "yes"/"Ok".</summary>
+    Public lstMessages As New List(Of String)
+    Public lstStatusInfos As New List(Of String)
+
+    Public Function ShowMessageBox(w As Object, Title As String, Text As String, Optional AffirmativeText As String = "Ok", Optional NegativeText As String = "", Optional a As String = "", Optional b As String = "", Optional c As Integer = 0) As Task(Of Boolean)
+        lstMessages.Add(Title & ": " & Text)
+        Return Task.FromResult(True)
+    End Function
+    Public Sub ShowStatusInfo(Text As String, Optional Farbe As String = "", Optional Sekunden As Double = 1, Optional b As Boolean = False)
+        lstStatusInfos.Add(Text)
+    End Sub
+    Public Sub SetLoadingMainWindow(b As Boolean, Optional s As String = "", Optional i As Integer = 0, Optional b2 As Boolean = False, Optional d As Double = 0, Optional b3 As Boolean = True)
+    End Sub
+    Public Sub SetLoadingMainWindowMini(b As Boolean, Optional s As String = "", Optional i As Integer = 0, Optional b2 As Boolean = False)
+    End Sub
+    Public Function GetBUColumnID(UC As UserControl) As Long
+        Return CType(UC.Parent, StackPanel).Children(0).UC_ColumnID
+    End Function
+    Public Function FindModulname(ByVal lngDBObjectID As Object) As String
+        Return ""
+    End Function
+    ' page framework (Mod_PageSettings, Mod_Fields, Mod_LockScreen ...): nothing to show here
+    Public lstUC As New List(Of String) From {"UC_TextboxText", "UC_TextboxNumbers", "UC_Combobox", "UC_DatePicker"}
+    Public Sub SwitchLockScreen(ModulName As String, strUri As String, Optional OpenPage As Boolean? = Nothing)
+    End Sub
+    Public Sub ShowPageSaveButton(Show As Boolean, depObject As Object, Optional a As Object = Nothing, Optional b As Object = Nothing, Optional c As Object = Nothing, Optional d As Object = Nothing, Optional e As Object = Nothing, Optional f As Object = Nothing, Optional OldID As Long = 0)
+    End Sub
+    Public Iterator Function FindLogicalChildren(Of T)(depObj As Object) As IEnumerable(Of T)
+    End Function
+    Public Sub SetFields_ToNew(depObject As Object, Optional a As Object = Nothing, Optional b As Object = Nothing, Optional c As Object = Nothing, Optional d As Object = Nothing)
+    End Sub
+    Public Sub SetFields_LockVisibility(v As Visibility, depObject As Object)
+    End Sub
+    Public Function SetFields_NoticeLockFields(depObject As Object) As List(Of Object)
+        Return New List(Of Object)
+    End Function
+    Public Sub SetFields(IDField As String, depObject As Object, Optional a As String = "", Optional ID As Long = 0, Optional b As String = "", Optional c As Boolean = True)
+    End Sub
+    Public Sub PageLoadStartParameter(ParamArray a() As Object)
+    End Sub
+    Public Sub PageVisibleChange_ToVisible(p As clsMainPagePropertys)
+    End Sub
+    Public Sub SetPagePrecedureTimer(t As Object)
+    End Sub
+    Public Sub MakeFunction(DBObjectID As Long, Optional OpenArgs As String = "")
+    End Sub
+    Public Sub LockObjects(lst As List(Of Object), depObject As Object)
+    End Sub
+    Public Function LoadPageSettings(Modul As String) As Dictionary(Of String, String)
+        Return New Dictionary(Of String, String)
+    End Function
+    Public Function GetJumpToID(Optional StringID As Boolean = False) As String
+        Return "0"
+    End Function
+    Public Function CopyMedia(a As Long, b As Long, c As Long, d As Object) As Task
+        Return Task.CompletedTask
+    End Function
+    Public Function CheckAndShowMassenänderung(DG As Object, lst As List(Of Object)) As Boolean
+        Return True
+    End Function
+    Public Function CheckBeforeSave(depObject As Object, Optional AllowSave As Boolean = False, Optional CheckSelectedItems As Boolean = True) As String
+        Return ""
+    End Function
+End Module
+
+Public Module Mod_PageSettings
+    Public Function CheckBeforeSave(depObject As Object, Optional AllowSave As Boolean = False, Optional CheckSelectedItems As Boolean = True) As String
+        Return ""
+    End Function
+End Module
+
+Public Module Mod_Ressourcenmanager_Funktionen
+    Public strSQL As String = ""
+    Public strType As Object = "M"
+End Module
+
+Public Class UC_TextblockTitle
+    Inherits UserControl
+    Public Property UC_ColumnID As Long
+    Public Property UC_Text As String
+    Public Property UC_Title As String
+    Public Property UC_IsAllowNullVisibility As Visibility
+End Class
+Public Class UC_Combobox
+    Inherits UserControl
+    Public Property UC_OnlyListValues As Boolean
+End Class
+Public Class UC_DatePicker : Inherits UserControl : End Class
+Public Class UC_TextboxNumbers : Inherits UserControl : End Class
+Public Class UC_TextboxCurrency : Inherits UserControl : End Class
+Public Class UC_TextboxText : Inherits UserControl : End Class
+Public Class UC_TextboxLabel : Inherits UserControl : End Class
+Public Class UC_TextboxMail : Inherits UserControl : End Class
+Public Class UC_TextboxTextAutosize : Inherits UserControl : End Class
+Public Class UC_ToggleSwitch : Inherits UserControl : End Class
+''' <summary>Chart controls: the last statement they were given.</summary>
+Public Class UC_Statistik
+    Inherits UserControl
+    Public strSQL As String
+    Public Sub SetStatistik(SQL As String, ParamArray rest() As Object)
+        strSQL = SQL
+    End Sub
+End Class
+Public Class UC_TabItemHaeder
+    Inherits UserControl
+    Public Property UC_Title As String
+End Class
+Public Class UC_ElementAssigned
+    Inherits UserControl
+    Public Property UC_Title As String
+    Public Property UC_SubTitle As String
+    Public Property UC_SubTitleRight As String
+    Public Property UC_ElementBackground As Object
+    Public Property UC_SubTitleRightForeground As Object
+    Public Property UC_BorderThickness As Object
+    Public Property UC_SubTitleWrap As TextWrapping
+    Public Property UC_IsEditDDBVisibility As Visibility
+    Public Property UC_ShowMouseOverEffect As Boolean
+    Public Property ObjDDB As New ItemsControl
+End Class
+
+''' <summary>Colours of the theme (plain values here).</summary>
+Public Class clsThememanager
+    Public Shared Property Default_Green As Object = "Green"
+    Public Shared Property Default_Red As Object = "Red"
+    Public Shared Property Default_Yellow_Dark As Object = "YellowDark"
+    Public Shared Property Default_SlateGray As Object = "SlateGray"
+    Public Shared Property Default_Transparent As Object = "Transparent"
+    Public Shared Property Default_Blue As Object = "Blue"
+    Public Shared Property BorderLine_GrayLight As Object = "GrayLight"
+    Public Shared Property Color_Default_Yellow As Object = "Yellow"
+End Class
+
+Namespace Global.cyneren.base
+    ''' <summary>Stand-in for 003's Colors where it hands out WPF brushes (the order status colours).</summary>
+    Public Class Colors
+        Public Shared Sub ResetDicAuftragsColors()
+        End Sub
+        Public Shared Function GetAuftragsColors(Status As String, Optional ClientID As Long = 1001001, Optional Conn As Object = Nothing) As System.Windows.Media.SolidColorBrush
+            Return New System.Windows.Media.SolidColorBrush
+        End Function
+    End Class
+End Namespace
