@@ -88,6 +88,7 @@ CREATE TABLE dbo.tblAuftragserinnerung (
     ZuAbteilID int NULL,
     GenehmBemerk nvarchar(max) NULL,
     GenehmStatus int NULL,
+    KeinSchaden bit NOT NULL DEFAULT (0),
     X bigint NULL,
     Y bigint NULL,
     Geography varbinary(max) NULL,
@@ -128,4 +129,73 @@ FROM dbo.tblAuftragserinnerung a
     LEFT JOIN dbo.tblAuftragserinnerungKategorien k ON k.KatKontrID = a.KatKontrID
     LEFT JOIN dbo.[tblPrioritäten] p ON p.ZustandsID = a.Priorität
 WHERE ISNULL(k.Bauwerk, N'''') <> N''Prüftermine''')
+GO
+
+-- needed by 011 Betrieb (Ressourcenmanager, Aufmaß): stores, vehicles/devices, customers, cost units and centres,
+-- and the stock of a material per store and year (opening stock less the year's free issues from that store).
+IF OBJECT_ID(N'dbo.tblLagerart') IS NULL
+CREATE TABLE dbo.tblLagerart (
+    LagerArtID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Lagerart nvarchar(255) NULL,
+    Farbe nvarchar(20) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblFahrzeugeundGeräte') IS NULL
+CREATE TABLE dbo.[tblFahrzeugeundGeräte] (
+    FuGID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    Kennzeichen nvarchar(50) NULL,
+    Fahrzeugbeschreibung nvarchar(255) NULL,
+    GeräteGrID int NULL,
+    Preis decimal(18,4) NULL,
+    Extern decimal(18,4) NULL,
+    Löschen bit NOT NULL DEFAULT (0)
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblKunden') IS NULL
+CREATE TABLE dbo.tblKunden (
+    Kundennummer int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Name nvarchar(255) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblVerwKategorie') IS NULL
+CREATE TABLE dbo.tblVerwKategorie (
+    VerwHauhsID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    VerwCode nvarchar(50) NULL,
+    VerwBeschreib nvarchar(255) NULL,
+    VerwEbene int NULL,
+    isDeleted bit NOT NULL DEFAULT (0)
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblVerwKostenstelle') IS NULL
+CREATE TABLE dbo.tblVerwKostenstelle (
+    VerwKostenstID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    VerwKostenstCode nvarchar(50) NULL,
+    VerwKostenstBeschreib nvarchar(255) NULL,
+    Art int NULL,
+    IsDeleted bit NOT NULL DEFAULT (0)
+)
+GO
+
+IF OBJECT_ID(N'dbo.vw_LagerMaterialJahressummen') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_LagerMaterialJahressummen AS
+SELECT lm.LagerMatID, lm.LagerID, lm.ClientID, lm.Material, y.[Year], m.Einheit, ISNULL(m.KraftstoffID, 0) AS KraftstoffID,
+    ISNULL(m.[Delete], 0) AS isDeleted, lm.Material + N'' ('' + ISNULL(l.Lagerart, N'''') + N'')'' AS Kombo,
+    lm.Bestand - ISNULL((SELECT SUM(f.Menge) FROM dbo.tblfreieLagerausgabe f
+        WHERE f.ClientID = lm.ClientID AND f.Material = lm.Material AND f.LagerArtID = lm.LagerID AND f.[Year] = y.[Year]), 0) AS Restmeng
+FROM dbo.tblLagerMaterial lm
+    CROSS JOIN dbo.tblYear y
+    LEFT JOIN dbo.tblMaterial m ON m.ClientID = lm.ClientID AND m.Material = lm.Material
+    LEFT JOIN dbo.tblLagerart l ON l.LagerArtID = lm.LagerID')
 GO

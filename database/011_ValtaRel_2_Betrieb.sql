@@ -211,3 +211,97 @@ BEGIN
         SELECT N'1' AS Sperre, N'Der Auftrag wurde aus einem anderen Modul erzeugt.' AS Hinweis;
 END
 GO
+
+-- ===================================================================================================
+-- Ressourcenmanager (1) and Ressourcen buchen (106): free stock issues of material, vehicles/devices and
+-- articles, the billing reports that lock them, the stores of a material, and the price of an issue.
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tblfreieLagerausgabe') IS NULL
+CREATE TABLE dbo.tblfreieLagerausgabe (
+    FreieLagerID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    Datum datetime NULL,
+    Material nvarchar(255) NULL,
+    Kennzeichen nvarchar(50) NULL,
+    Artikel nvarchar(255) NULL,
+    LagerArtID int NOT NULL DEFAULT (0),
+    Menge float NULL,
+    RückstellMenge float NULL,
+    Einheit nvarchar(50) NULL,
+    EPreis decimal(18,4) NULL,
+    Herausgeber nvarchar(20) NULL,
+    Empfänger int NULL,
+    Auftrag int NULL,
+    SollZurück bit NOT NULL DEFAULT (0),
+    geplRückgabeDatum datetime NULL,
+    geplRückgabeTermin nvarchar(255) NULL,
+    Rückgabe datetime NULL,
+    VerwHausID int NULL,
+    VerwKostenstID int NULL,
+    DeleteTimeStampArtikel datetime NULL,
+    [User] nvarchar(255) NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
+-- Stock issues billed in a cost statement (Kostenaufstellung); such an issue is locked ("gebl").
+IF OBJECT_ID(N'dbo.tblAbrechnBerichte') IS NULL
+CREATE TABLE dbo.tblAbrechnBerichte (
+    AbrechnBerichtID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    FreieLagerID int NULL,
+    AuftragsErinnID int NULL,
+    RechnNr nvarchar(50) NULL,
+    ClientID int NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
+-- A material in a store (tblLagerart): its opening stock and buffer.
+IF OBJECT_ID(N'dbo.tblLagerMaterial') IS NULL
+CREATE TABLE dbo.tblLagerMaterial (
+    LagerMatID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    LagerID int NOT NULL,
+    Material nvarchar(255) NOT NULL,
+    Bestand float NOT NULL DEFAULT (0),
+    LagerMatPuffer float NULL
+)
+GO
+
+-- The price of a material issue on @dateDatum: the internal price of tblEPreisHistorie valid then, else the
+-- material's price. With @nurPreisErmittlung = 1 only the price is given back (one value).
+IF OBJECT_ID(N'dbo.MaterialAbgang') IS NOT NULL DROP PROCEDURE dbo.MaterialAbgang
+GO
+CREATE PROCEDURE dbo.MaterialAbgang @strMaterial nvarchar(255), @strHerkunft nvarchar(50), @dateDatum datetime, @intClientID int,
+    @dblBuchMenge float, @nurPreisErmittlung bit = 0, @intUserID int = NULL, @intBuchPK int = 0, @dblaktEPreis float = 0
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @EPreis decimal(18,4) = (SELECT TOP 1 h.InternEPreis FROM dbo.tblEPreisHistorie h
+        WHERE h.ClientID = @intClientID AND h.Material = @strMaterial AND h.GueltigVon <= @dateDatum ORDER BY h.GueltigVon DESC);
+    IF @EPreis IS NULL SET @EPreis = (SELECT TOP 1 EPreis FROM dbo.tblMaterial WHERE ClientID = @intClientID AND Material = @strMaterial);
+    IF @nurPreisErmittlung = 0 AND @intBuchPK > 0 AND @strHerkunft = N'Freie_Lagerausgabe'
+        UPDATE dbo.tblfreieLagerausgabe SET EPreis = @EPreis, Menge = @dblBuchMenge WHERE FreieLagerID = @intBuchPK;
+    SELECT ISNULL(@EPreis, 0) AS EPreis;
+END
+GO
+
+-- After an issue of a material was saved or deleted: the issues from @dateInitDatum on get the price valid
+-- on their date again; gives back how many were priced.
+IF OBJECT_ID(N'dbo.MaterialRecalc') IS NOT NULL DROP PROCEDURE dbo.MaterialRecalc
+GO
+CREATE PROCEDURE dbo.MaterialRecalc @strMaterial nvarchar(255), @dateInitDatum datetime, @intClientID int, @intUserID int = NULL,
+    @strHerkunft nvarchar(50) = N'Freie_Lagerausgabe'
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE dbo.tblfreieLagerausgabe
+    SET EPreis = ISNULL((SELECT TOP 1 h.InternEPreis FROM dbo.tblEPreisHistorie h
+                         WHERE h.ClientID = tblfreieLagerausgabe.ClientID AND h.Material = tblfreieLagerausgabe.Material
+                           AND h.GueltigVon <= tblfreieLagerausgabe.Datum ORDER BY h.GueltigVon DESC),
+                        (SELECT TOP 1 m.EPreis FROM dbo.tblMaterial m WHERE m.ClientID = tblfreieLagerausgabe.ClientID AND m.Material = tblfreieLagerausgabe.Material))
+    WHERE ClientID = @intClientID AND Material = @strMaterial AND Datum >= @dateInitDatum;
+    SELECT CAST(@@ROWCOUNT AS nvarchar(20));
+END
+GO

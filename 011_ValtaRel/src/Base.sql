@@ -415,3 +415,24 @@ INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCap
  (2004, 2, 'AuftrKategorie', 'Kategorie', 'Text', 4, 100, 0),
  (2005, 2, 'MerkDatum', 'Merkdatum', 'Datum', 5, 90, 0),
  (2006, 2, 'ErledigtAm', 'Erledigt am', 'Datum', 6, 90, 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
+ (1, 'Ressourcenmanager', 'SELECT * FROM tmptblFreieLagerausgabe ORDER BY RealDate DESC'),
+ (35, 'Ressourcen buchen', 'SELECT f.FreieLagerID, f.Datum, CASE WHEN f.Material IS NOT NULL THEN ''Material'' WHEN f.Kennzeichen IS NOT NULL THEN ''Fahrzeuge'' ELSE ''Artikel'' END AS ResKat, COALESCE(f.Material, f.Kennzeichen, f.Artikel) AS Ressource, f.Material, f.Kennzeichen, f.Artikel, f.Menge, f.Einheit, f.EPreis, f.Menge * f.EPreis AS Gesamt, f.Herausgeber, f.Empfänger, f.Auftrag AS AuftragsErinnID, CASE WHEN EXISTS (SELECT 1 FROM tblAbrechnBerichte b WHERE b.FreieLagerID = f.FreieLagerID) THEN ''Ja'' ELSE ''Nein'' END AS Abgerechnet FROM tblfreieLagerausgabe f WHERE f.ClientID=@ClientID AND f.[Year]=@Year ORDER BY f.Datum DESC');
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
+ (1001, 1, 'FreieLagerID', 'Nr.', 'Zahl', 1, 60, 1),
+ (1002, 1, 'DatDate', 'Datum', 'Text', 2, 90, 0),
+ (1003, 1, 'Ressource', 'Ressource', 'Text', 3, 200, 0),
+ (1004, 1, 'Menge', 'Menge', 'Zahl', 4, 70, 0),
+ (1005, 1, 'Einheit', 'Einheit', 'Text', 5, 60, 0),
+ (1006, 1, 'EPreis', 'E-Preis', 'Zahl', 6, 70, 0),
+ (1007, 1, 'Kostenträger', 'Kostenträger', 'Text', 7, 100, 0),
+ (1008, 1, 'Kostenstelle', 'Kostenstelle', 'Text', 8, 100, 0),
+ (1009, 1, 'blockedFlag', 'blockedFlag', 'Text', 9, 50, 0),
+ (35001, 35, 'FreieLagerID', 'Nr.', 'Zahl', 1, 60, 1),
+ (35002, 35, 'Datum', 'Datum', 'Datum', 2, 90, 0),
+ (35003, 35, 'ResKat', 'Art', 'Text', 3, 80, 0),
+ (35004, 35, 'Ressource', 'Ressource', 'Text', 4, 200, 0),
+ (35005, 35, 'Menge', 'Menge', 'Zahl', 5, 70, 0),
+ (35006, 35, 'EPreis', 'E-Preis', 'Zahl', 6, 70, 0),
+ (35007, 35, 'Gesamt', 'Gesamt', 'Zahl', 7, 80, 0),
+ (35008, 35, 'Abgerechnet', 'Abgerechnet', 'Text', 8, 70, 0);

@@ -186,7 +186,7 @@ Partial Public Class MainPage_Ressourcenmanager
         strSQL += " FROM dbo.tmptblFreieLagerausgabe"
 
         ' Execute the SQL command
-        Dim SQLCon As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+        Dim SQLCon As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
         Try
             Dim objCmd As New SqlCommand(strSQL, SQLCon)
             Dim objDR As SqlDataReader = objCmd.ExecuteReader
@@ -217,7 +217,7 @@ Partial Public Class MainPage_Ressourcenmanager
         End Select
 
         Try
-            Using SQLCon = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+            Using SQLCon = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using objCmd = New SqlCommand(strSQL, SQLCon)
                     Using objDR = objCmd.ExecuteReader
                         dtRessource = New DataTable
@@ -238,7 +238,7 @@ Partial Public Class MainPage_Ressourcenmanager
 
             strSQL = "SELECT AuftragsErinnID,CONCAT(AuftragsErinnID,' | ',Auftrag) AS Beschreibung FROM dbo.tblAuftragserinnerung WHERE ClientID = " & lngActClientID & " AND AuftrUnterscheid  = 1000"
 
-            Using SQLCon = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+            Using SQLCon = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using objCmd = New SqlCommand(strSQL, SQLCon)
                     Using objDR = objCmd.ExecuteReader
                         dtAuftrID = New DataTable
@@ -257,7 +257,7 @@ Partial Public Class MainPage_Ressourcenmanager
 
     Public Sub LoadFields()
         ' L?dt die Daten aus der Datenbank und setzt sie in die entsprechenden Felder
-        Dim SQLCon As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+        Dim SQLCon As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
         Try
 

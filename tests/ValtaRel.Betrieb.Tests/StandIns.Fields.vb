@@ -1,5 +1,7 @@
-' The XAML-named fields of the compiled pages (generated from each page's .xaml; late-bound where the code allows).
+' The XAML-named fields of the compiled pages, generated from each page's .xaml (element names, and a Tag the XAML
+' sets); late-bound (Object) where the code allows, typed where it handles an event or casts.
 Imports System.Windows.Controls
+
 Partial Public Class MainPage_Auftragsmanager
     Inherits Page
     Friend Grid_Page As Object
@@ -75,10 +77,10 @@ Partial Public Class MainPage_Auftragsmanager
     Friend UC_Search As Object
     Friend GrZusatz As Object
     Friend TeBloInfo_Neu As Object
-    Friend UC_Flexi As UC_Flexi = New UC_Flexi
+    Friend UC_Flexi As New UC_Flexi
     Friend TabControl_More As Object
     Friend mti_Karte As Object
-    Friend UC_Map As UC_Map = New UC_Map
+    Friend UC_Map As New UC_Map
     Friend mti_Buchungen As Object
     Friend UC_Search_Buchungen As Object
     Friend SP_Buchungen As Object
@@ -110,4 +112,147 @@ Partial Public Class MainPage_Auftragsmanager
     Friend brdLoadData As Object
     Friend TeBloLoadData As Object
     Friend brdDeletePanel As Object
+End Class
+
+Partial Public Class MainPage_Ressourcenmanager2
+    Inherits Page
+    Friend Grid_Page As Object
+    Friend Row_Title As Object
+    Friend Row_Page As Object
+    Friend Row_Flexi As Object
+    Friend Col_1 As Object
+    Friend Col_2 As Object
+    Friend brdUeberschrift As Object
+    Friend ImgPage As Object
+    Friend txtStartmenuUser As Object
+    Friend SPPageNotch As Object
+    Friend btnFavorite As Object
+    Friend DDB_Help As Object
+    Friend MI_Help_Notes As Object
+    Friend MI_Helpcenter As Object
+    Friend MI_CreateAsStandAlone As Object
+    Friend btnPageSettings As Object
+    Friend btnRefresh As Object
+    Friend btnNotchOut As Object
+    Friend btnNotchIn As Object
+    Friend btnClosePage As Object
+    Friend MTC As Object
+    Friend MTI_Basis As Object
+    Friend WP_Basis As Object
+    Friend UC_Datum As Object
+    Friend SP_Kennzeichen As Object
+    Friend UC_Kennzeichen As Object
+    Friend SP_Material As Object
+    Friend UC_Material As Object
+    Friend SP_Artikel As Object
+    Friend UC_Artikel As Object
+    Friend SP_ChooseRessource As Object
+    Friend UC_ChooseRessource As New UC_Combobox
+    Friend DDB_Help2 As Object
+    Friend DDB_Fahrzeuge As Object
+    Friend DDB_Material As Object
+    Friend DDB_Artikel As Object
+    Friend UC_Einheit As Object
+    Friend UC_Menge As Object
+    Friend UC_EPreis As Object
+    Friend UC_Gesamt As Object
+    Friend UC_RueckstellMenge_Title As Object
+    Friend UC_RueckstellMenge As Object
+    Friend UC_Herausgeber As Object
+    Friend UC_Empfänger As Object
+    Friend UC_SollZurück As Object
+    Friend UC_geplRückgabeDatum As Object
+    Friend UC_Rückgabe As Object
+    Friend UC_AuftragserinnID As Object
+    Friend UC_geplRückgabeTermin As Object
+    Friend UC_LagerArtID As Object
+    Friend UC_isChecked As Object
+    Friend UC_Auftrag As Object
+    Friend UC_RechnID As Object
+    Friend UC_FreieLagerID As Object
+    Friend UC_Timestamp As Object
+    Friend UC_Zweck As Object
+    Friend UC_Abschnitt As Object
+    Friend UC_DeleteTimeStampArtikel As Object
+    Friend UC_ClientID As Object
+    Friend UC_Year As Object
+    Friend UC_DeleteUserIDArtikel As Object
+    Friend UC_User As Object
+    Friend btnNew As Object
+    Friend btnAbort As Object
+    Friend btnSave As Object
+    Friend btnSaveAndNext As Object
+    Friend UC_Search As Object
+    Friend brd_Blocked As Object
+    Friend GrZusatz As Object
+    Friend TeBloInfo_1 As Object
+    Friend TeBloInfo_2 As Object
+    Friend TeBloInfo_3 As Object
+    Friend TeBloInfo_4 As Object
+    Friend TeBloInfo_5 As Object
+    Friend UC_Flexi As New UC_Flexi
+    Friend TabControl_More As Object
+    Friend mti_Media As Object
+    Friend UC_Media As Object
+    Friend mti_Materiallager As Object
+    Friend SP_Materiallager As Object
+    Friend UC_NoData As Object
+    Friend mti_Statistik As Object
+    Friend TeBloChartTitle As Object
+    Friend UCChart As Object
+    Friend GrSplit_Horizontal As Object
+    Friend GrSplit_Vertical As Object
+    Friend brdLoadData As Object
+    Friend TeBloLoadData As Object
+End Class
+
+Partial Public Class MainPage_Ressourcenmanager
+    Inherits Page
+    Friend WithEvents Grid_Page As New Grid
+    Friend Row_Flexi As Object
+    Friend brdUeberschrift As Object
+    Friend ImgPage As Object
+    Friend txtStartmenuUser As Object
+    Friend SPPageNotch As Object
+    Friend btnNotchOut As Object
+    Friend DDB_Help As Object
+    Friend MI_Help_Notes As Object
+    Friend MI_Helpcenter As Object
+    Friend MI_CreateAsStandAlone As Object
+    Friend btnRefresh As Object
+    Friend btnNotchIn As Object
+    Friend btnClosePage As Object
+    Friend MTC As Object
+    Friend mti_Fakturierung As Object
+    Friend SP_Größe As Object
+    Friend SP_Größen_Buttons1 As Object
+    Friend btnNew As Object
+    Friend btnAbort As Object
+    Friend btnSave As Object
+    Friend Grid_Main As Object
+    Friend UC_Date As Object
+    Friend WithEvents RB_M As New RadioButton With {.Tag = "M"}
+    Friend WithEvents RB_F As New RadioButton With {.Tag = "F"}
+    Friend WithEvents RB_A As New RadioButton With {.Tag = "A"}
+    Friend cb_Ressource As Object
+    Friend tb_Einheit As Object
+    Friend tb_Menge As Object
+    Friend tb_EPreis As Object
+    Friend btnEditAuftrag As Object
+    Friend cb_Auftrag As Object
+    Friend cb_Empfänger As Object
+    Friend cb_Herausgeber As Object
+    Friend Grid_Rückgabe As Object
+    Friend check_SollZurück As Object
+    Friend tb_geplRückgabeDatum As Object
+    Friend WithEvents cb_RückgabeAm As New UC_DatePicker
+    Friend tb_geplRückgabe As Object
+    Friend tb_rMenge As Object
+    Friend UC_Search As Object
+    Friend UC_Flexi As New UC_Flexi
+    Friend TabControl_More As Object
+    Friend mti_Media As Object
+    Friend UC_Media As Object
+    Friend GrSplit_Horizontal As Object
+    Friend GrSplit_Vertical As Object
 End Class

@@ -28,6 +28,8 @@ Public Class UC_Flexi
     End Sub
     Public Sub ResizeDatagridColumns()
     End Sub
+    Public Sub ReloadTable(ParamArray a() As Object)
+    End Sub
 End Class
 
 Public Class UC_Map
@@ -38,6 +40,22 @@ Public Class UC_Map
 End Class
 
 Public Module Mod_Funktionen
+    Public strActFrontendPath As String = ""
+    Public strActTemplatepath, strActUserTemplatepath As String
+    Public strActApplicationPath As String = AppDomain.CurrentDomain.BaseDirectory
+    Public boolOpenOnlyOne As Boolean
+    Public ActBorderLock, ActBorderSmallCenter As Border
+    Public ActFrameSmallCenter As Frame
+    Public MainWindow_Global As New MainWindow
+    Public MainPage_Global_Ressourcenmanager As MainPage_Ressourcenmanager
+    Public Sub SetMTCForecolor(sender As Object, e As Object)
+    End Sub
+    Public Sub RemoveTabItem()
+    End Sub
+    Public Sub NotchPageIn(sender As Object, e As Object)
+    End Sub
+    Public Sub NotchPageOut(sender As Object, e As Object)
+    End Sub
     Public strActServer, strActDatabase, strActSQLUser, strActSQLPassword, strActSQLiteDatabase As String
     Public strActUsername As String = "mmuster"
     Public lngActClientID As Long, lngActUserID As Long, lngActDBObjectID As Long, lngActSourceID As Long
@@ -72,8 +90,6 @@ Public Module Mod_Funktionen
     End Function
     ' page framework (Mod_PageSettings, Mod_Fields, Mod_LockScreen ...): nothing to show here
     Public lstUC As New List(Of String) From {"UC_TextboxText", "UC_TextboxNumbers", "UC_Combobox", "UC_DatePicker"}
-    Public Sub SwitchLockScreen(ModulName As String, strUri As String, Optional OpenPage As Boolean? = Nothing)
-    End Sub
     Public Sub ShowPageSaveButton(Show As Boolean, depObject As Object, Optional a As Object = Nothing, Optional b As Object = Nothing, Optional c As Object = Nothing, Optional d As Object = Nothing, Optional e As Object = Nothing, Optional f As Object = Nothing, Optional OldID As Long = 0)
     End Sub
     Public Iterator Function FindLogicalChildren(Of T)(depObj As Object) As IEnumerable(Of T)
@@ -109,10 +125,27 @@ Public Module Mod_Funktionen
     Public Function CheckAndShowMassenänderung(DG As Object, lst As List(Of Object)) As Boolean
         Return True
     End Function
-    Public Function CheckBeforeSave(depObject As Object, Optional AllowSave As Boolean = False, Optional CheckSelectedItems As Boolean = True) As String
-        Return ""
-    End Function
+    Public Sub SetDDB_OwnNotes(sender As Object)
+    End Sub
+    Public Sub ResetFieldsForErrors(depObject As Object)
+    End Sub
 End Module
+
+Public Module Mod_LockScreen
+    Public Sub SwitchLockScreen(ModulName As String, strUri As String, Optional OpenPage As Boolean? = Nothing)
+    End Sub
+End Module
+
+Public Module ModExcel
+    Public Sub ExportFlexiToExcelHelper(f As UC_Flexi)
+    End Sub
+End Module
+
+Public Class MainWindow
+    Inherits Window
+    Public Property Cursor As Object
+    Public Property TabControl_Main As New ComboBox
+End Class
 
 Public Module Mod_PageSettings
     Public Function CheckBeforeSave(depObject As Object, Optional AllowSave As Boolean = False, Optional CheckSelectedItems As Boolean = True) As String
@@ -120,10 +153,6 @@ Public Module Mod_PageSettings
     End Function
 End Module
 
-Public Module Mod_Ressourcenmanager_Funktionen
-    Public strSQL As String = ""
-    Public strType As Object = "M"
-End Module
 
 Public Class UC_TextblockTitle
     Inherits UserControl
@@ -150,6 +179,11 @@ Public Class UC_Statistik
     Public strSQL As String
     Public Sub SetStatistik(SQL As String, ParamArray rest() As Object)
         strSQL = SQL
+    End Sub
+End Class
+Public Class UC_Media
+    Inherits UserControl
+    Public Sub SearchMedia(ParamArray a() As Object)
     End Sub
 End Class
 Public Class UC_TabItemHaeder

@@ -74,13 +74,38 @@ Namespace Global.System.Windows
         End Sub
         Public Sub UpdateLayout()
         End Sub
-        Public Event MouseDoubleClick(sender As Object, e As RoutedEventArgs)
+        Public Event MouseDoubleClick(sender As Object, e As Input.MouseButtonEventArgs)
+        Public Event Initialized(sender As Object, e As EventArgs)
+        Public Event Loaded(sender As Object, e As RoutedEventArgs)
         Public Event PreviewMouseDown(sender As Object, e As RoutedEventArgs)
     End Class
     Public Class Window
         Inherits FrameworkElement
     End Class
     Public Class Style
+    End Class
+    Public Enum MessageBoxButton
+        OK
+        OKCancel
+        YesNo
+    End Enum
+    Public Enum MessageBoxImage
+        None
+        [Error]
+        Information
+    End Enum
+    Public Enum MessageBoxResult
+        None
+        OK
+        Yes
+        No
+    End Enum
+    ''' <summary>The WPF message box: the text goes to the dialogs the test reads, answered OK.</summary>
+    Public Class MessageBox
+        Public Shared Function Show(Text As String, Optional Caption As String = "", Optional b As MessageBoxButton = MessageBoxButton.OK, Optional i As MessageBoxImage = MessageBoxImage.None) As MessageBoxResult
+            Global.ValtaRel.Betrieb.Tests.Mod_Funktionen.lstMessages.Add(Caption & ": " & Text)
+            Return MessageBoxResult.OK
+        End Function
     End Class
     Public Class Application
         Public Shared Property Current As New Application
@@ -172,6 +197,13 @@ Namespace Global.System.Windows.Controls
         Inherits Panel
         Public Shared ColumnProperty As Object, RowProperty As Object, ColumnSpanProperty As Object
     End Class
+    Public Class ColumnDefinition
+        Public Property Tag As Object
+    End Class
+    Public Class Image
+        Inherits FrameworkElement
+        Public Property Source As Object
+    End Class
     Public Class Border
         Inherits FrameworkElement
         Public Property Child As Object
@@ -201,12 +233,21 @@ Namespace Global.System.Windows.Controls
     Public Class Label : Inherits ContentControl : End Class
     Public Class CheckBox
         Inherits ContentControl
-        Public Property IsChecked As Boolean?
-    End Class
-    Public Class RadioButton
-        Inherits CheckBox
         Public Event Checked(sender As Object, e As RoutedEventArgs)
+        Private _IsChecked As Boolean?
+        ''' <summary>Raises Checked when it turns True, as WPF does.</summary>
+        Public Property IsChecked As Boolean?
+            Get
+                Return _IsChecked
+            End Get
+            Set(value As Boolean?)
+                Dim wasChecked = _IsChecked.GetValueOrDefault
+                _IsChecked = value
+                If value.GetValueOrDefault AndAlso Not wasChecked Then RaiseEvent Checked(Me, New RoutedEventArgs)
+            End Set
+        End Property
     End Class
+    Public Class RadioButton : Inherits CheckBox : End Class
     Public Class TextBlock
         Inherits FrameworkElement
         Public Property Text As String
@@ -218,6 +259,7 @@ Namespace Global.System.Windows.Controls
         Inherits FrameworkElement
         Public Property Text As String
         Public Event TextChanged(sender As Object, e As TextChangedEventArgs)
+        Public Event PreviewTextInput(sender As Object, e As Input.TextCompositionEventArgs)
     End Class
     Public Class TextChangedEventArgs : Inherits RoutedEventArgs : End Class
     Public Class SelectionChangedEventArgs : Inherits RoutedEventArgs : End Class
@@ -225,6 +267,7 @@ Namespace Global.System.Windows.Controls
         Inherits FrameworkElement
         Public Property SelectedDate As Date?
         Public Property Text As String
+        Public Event SelectedDateChanged(sender As Object, e As SelectionChangedEventArgs)
     End Class
     Public Class ItemsControl
         Inherits FrameworkElement
@@ -257,6 +300,11 @@ Namespace Global.System.Windows.Controls
         Public Property SelectedItem As Object
         Public ReadOnly Property SelectedItems As New List(Of Object)
         Public ReadOnly Property Columns As New List(Of DataGridColumn)
+        Public Sub UnselectAll()
+            SelectedItems.Clear()
+        End Sub
+        Public Sub ScrollIntoView(a As Object, Optional b As Object = Nothing)
+        End Sub
         Public Event SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
     End Class
 End Namespace
