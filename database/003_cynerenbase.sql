@@ -199,3 +199,33 @@ FROM dbo.tblLagerMaterial lm
     LEFT JOIN dbo.tblMaterial m ON m.ClientID = lm.ClientID AND m.Material = lm.Material
     LEFT JOIN dbo.tblLagerart l ON l.LagerArtID = lm.LagerID')
 GO
+
+-- needed by 011 Betrieb (PWC, Leistungserfassung, Telematik): road sections, the ID of a service area, and the
+-- staff ID and time-clock transponder of a person (vw_Personaldaten gives them with the name).
+IF OBJECT_ID(N'dbo.tbl NK Abschnitte') IS NULL
+CREATE TABLE dbo.[tbl NK Abschnitte] (
+    NKAbschnittID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Abschnitt nvarchar(50) NULL,
+    STRABS_NR nvarchar(50) NULL,
+    VerwKostStellID int NULL,
+    IsDeleted bit NOT NULL DEFAULT (0)
+)
+GO
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Leistungsbereiche' AND COLUMN_NAME = N'LBID')
+ALTER TABLE dbo.[tbl Leistungsbereiche] ADD LBID int NULL, Tätigkeit nvarchar(255) NULL
+GO
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblPersonaldetails' AND COLUMN_NAME = N'PersID')
+ALTER TABLE dbo.tblPersonaldetails ADD PersID int NULL, Transponder nvarchar(50) NULL
+GO
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'vw_Personaldaten' AND COLUMN_NAME = N'PersID')
+BEGIN
+    DROP VIEW dbo.vw_Personaldaten;
+    EXEC(N'CREATE VIEW dbo.vw_Personaldaten AS
+SELECT p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], p.Name, p.Vorname, p.EMail_geschaeftlich, p.Löschen, d.NTUser, u.UserID,
+    d.PersID, ISNULL(p.Name, N'''') + N'' '' + ISNULL(p.Vorname, N'''') AS NameVorname, d.Personengruppe
+FROM dbo.[tbl Personaldaten] p
+    LEFT JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = p.[Pers Nr] AND d.ClientID = p.ClientID AND d.[Year] = p.[Year]
+    LEFT JOIN dbo.tblUser u ON u.NTUser = d.NTUser');
+END
+GO

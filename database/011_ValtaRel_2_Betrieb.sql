@@ -305,3 +305,186 @@ BEGIN
     SELECT CAST(@@ROWCOUNT AS nvarchar(20));
 END
 GO
+
+-- ===================================================================================================
+-- Day reports in the making (tblKalkulation, KalkArtID 99 while being written) and their staff bookings;
+-- TB_Save turns one into a day report ([tbl Nachkalkulation] with its [tbl Nachk Personal] rows), TB_Delete
+-- removes it again. Callers: 011 Mod_PWC (PWC time-clock import) and 012's mobile day-report import.
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tblKalkulation') IS NULL
+CREATE TABLE dbo.tblKalkulation (
+    KalkID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [TimeStamp] datetime NULL,
+    BestPflID int NULL,
+    LBID int NULL,
+    Bemerk nvarchar(max) NULL,
+    KalkArtID int NULL,
+    VerwKostID int NULL,
+    KalkStatus int NULL,
+    AuftrErinnID int NULL,
+    VerantwID int NULL,
+    VerwSachkID int NULL,
+    Datum datetime NULL,
+    VerwKTRID int NULL,
+    NKAbschnittID int NULL,
+    ClientID int NOT NULL,
+    Leistung float NULL,
+    UserID int NULL,
+    [Year] int NULL,
+    QuelleDBObjectID int NULL,
+    EinleseVorgang nvarchar(255) NULL,
+    InternBemerk nvarchar(255) NULL,
+    TBStatus int NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblKalkPersonal') IS NULL
+CREATE TABLE dbo.tblKalkPersonal (
+    KalkPersID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    KalkID int NOT NULL,
+    PersID int NULL,
+    von datetime NULL,
+    bis datetime NULL,
+    Pause float NULL,
+    Std float NULL
+)
+GO
+
+-- A person's time from a PWC booking (@dtVon/@dtBis as yyyyMMdd HH:mm:ss, @Pause in minutes).
+IF OBJECT_ID(N'dbo.TB_Insert_Pers_PWC') IS NOT NULL DROP PROCEDURE dbo.TB_Insert_Pers_PWC
+GO
+CREATE PROCEDURE dbo.TB_Insert_Pers_PWC @KalkID int, @PersID int, @dtVon datetime, @dtBis datetime, @Pause float = 0
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO dbo.tblKalkPersonal (KalkID, PersID, von, bis, Pause, Std)
+    VALUES (@KalkID, @PersID, @dtVon, @dtBis, @Pause, ROUND((DATEDIFF(minute, @dtVon, @dtBis) - ISNULL(@Pause, 0)) / 60.0, 2));
+    SELECT CAST(SCOPE_IDENTITY() AS int) AS KalkPersID, N'' AS Meldung;
+END
+GO
+
+-- Writes the day report of one tblKalkulation row (header and staff rows) and marks the row as written
+-- (KalkArtID 1); gives back the sheet number.
+IF OBJECT_ID(N'dbo.TB_Save') IS NOT NULL DROP PROCEDURE dbo.TB_Save
+GO
+CREATE PROCEDURE dbo.TB_Save @KalkID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO dbo.[tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum, [TimeStamp], Benutzer, Bemerkung, AuftrErinnID,
+        NKAbschnittID, LBID, KalkID, EinleseVorgang)
+    SELECT k.ClientID, ISNULL(k.[Year], YEAR(k.Datum)), l.ProbNr, k.Datum, GETDATE(), u.NTUser, LEFT(k.Bemerk, 255), NULLIF(k.AuftrErinnID, 0),
+        k.NKAbschnittID, k.LBID, k.KalkID, k.EinleseVorgang
+    FROM dbo.tblKalkulation k
+        LEFT JOIN dbo.[tbl Leistungsbereiche] l ON l.LBID = k.LBID
+        LEFT JOIN dbo.tblUser u ON u.UserID = k.UserID
+    WHERE k.KalkID = @KalkID;
+    DECLARE @BlattNr int = SCOPE_IDENTITY();
+    INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std, von, bis, Pause)
+    SELECT @BlattNr, d.[Pers Nr], p.Std, p.von, p.bis, p.Pause
+    FROM dbo.tblKalkPersonal p
+        INNER JOIN dbo.tblKalkulation k ON k.KalkID = p.KalkID
+        INNER JOIN dbo.tblPersonaldetails d ON d.PersID = p.PersID AND d.ClientID = k.ClientID
+    WHERE p.KalkID = @KalkID;
+    UPDATE dbo.tblKalkulation SET KalkArtID = 1 WHERE KalkID = @KalkID;
+    SELECT @BlattNr AS [Blatt Nr];
+END
+GO
+
+-- Removes a day report in the making with its bookings, and a day report written from it.
+IF OBJECT_ID(N'dbo.TB_Delete') IS NOT NULL DROP PROCEDURE dbo.TB_Delete
+GO
+CREATE PROCEDURE dbo.TB_Delete @KalkID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DELETE FROM dbo.[tbl Nachk Personal] WHERE [Blatt Nr] IN (SELECT [Blatt Nr] FROM dbo.[tbl Nachkalkulation] WHERE KalkID = @KalkID);
+    DELETE FROM dbo.[tbl Nachkalkulation] WHERE KalkID = @KalkID;
+    DELETE FROM dbo.tblKalkPersonal WHERE KalkID = @KalkID;
+    DELETE FROM dbo.tblKalkulation WHERE KalkID = @KalkID;
+END
+GO
+
+-- ===================================================================================================
+-- PWC (96): the time-clock bookings (tblPZE_Zeiten: transponder, time, K kommen / G gehen, IP "Ort|ProbNr") and
+-- per person, day and work number the first coming and last leaving time; TB_Bezug 1 once a day report was
+-- written from it (EinleseVorgang = ID).
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tblPZE_Zeiten') IS NULL
+CREATE TABLE dbo.tblPZE_Zeiten (
+    PZEID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Transponder nvarchar(50) NULL,
+    Date_Time datetime NULL,
+    Kennung nvarchar(1) NULL,
+    IP nvarchar(100) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.vw_PZEZeiten') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_PZEZeiten AS
+SELECT g.*, CASE WHEN EXISTS (SELECT 1 FROM dbo.[tbl Nachkalkulation] n WHERE n.EinleseVorgang = CAST(g.ID AS nvarchar(20))) THEN 1 ELSE 0 END AS TB_Bezug
+FROM (SELECT d.[Pers Nr], d.ClientID, MIN(z.PZEID) AS ID, CAST(CAST(z.Date_Time AS date) AS datetime) AS PZEDatum,
+        MIN(CASE WHEN z.Kennung = ''K'' THEN z.Date_Time END) AS PZE_K, MAX(CASE WHEN z.Kennung = ''G'' THEN z.Date_Time END) AS PZE_G,
+        ROUND(DATEDIFF(minute, MIN(CASE WHEN z.Kennung = ''K'' THEN z.Date_Time END), MAX(CASE WHEN z.Kennung = ''G'' THEN z.Date_Time END)) / 60.0, 2) AS BruttoStd,
+        ISNULL(MIN(CASE WHEN z.Kennung = ''K'' THEN LEFT(z.IP, CHARINDEX(''|'', z.IP) - 1) END), MIN(LEFT(z.IP, CHARINDEX(''|'', z.IP) - 1))) AS PWC_Ort,
+        SUBSTRING(z.IP, CHARINDEX(''|'', z.IP) + 1, 100) AS PWC_ArbNr
+    FROM dbo.tblPZE_Zeiten z
+        INNER JOIN dbo.tblPersonaldetails d ON d.Transponder = z.Transponder AND d.[Year] = YEAR(z.Date_Time)
+    GROUP BY d.[Pers Nr], d.ClientID, CAST(z.Date_Time AS date), SUBSTRING(z.IP, CHARINDEX(''|'', z.IP) + 1, 100)) g')
+GO
+
+-- ===================================================================================================
+-- Leistungserfassung (10): the vehicles, third-party devices and material of a day report, and per person and
+-- day the booked hours against the target hours (tblArbeitszeitTypPersNr).
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tbl Nachk Geräte') IS NULL
+CREATE TABLE dbo.[tbl Nachk Geräte] (
+    ID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [Blatt Nr] int NOT NULL,
+    Kennzeichen nvarchar(50) NULL,
+    Stunden float NULL,
+    KM float NULL,
+    Euro decimal(18,4) NULL,
+    Gesamt decimal(18,2) NULL,
+    Repariert bit NOT NULL DEFAULT (0),
+    Ersatzteile nvarchar(255) NULL,
+    Ersatzteilkosten decimal(18,2) NULL,
+    Reparaturbeschreibung nvarchar(max) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblNachkFremdgeräte') IS NULL
+CREATE TABLE dbo.[tblNachkFremdgeräte] (
+    ID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [Blatt Nr] int NOT NULL,
+    Kennzeichen nvarchar(50) NULL,
+    [FremdGeräte Std] float NULL,
+    Euro decimal(18,4) NULL,
+    GesamtFremdGeräte decimal(18,2) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tbl Nachk Material') IS NULL
+CREATE TABLE dbo.[tbl Nachk Material] (
+    ID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [Blatt Nr] int NOT NULL,
+    Material nvarchar(255) NULL,
+    LagerArtID int NULL,
+    Menge float NULL,
+    Euro decimal(18,4) NULL,
+    GesamtMaterial decimal(18,2) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.vw_PersTagSollIst') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_PersTagSollIst AS
+SELECT i.Nam, i.PersNr, i.ClientID, i.[Date], i.SummevonStd, i.SummevonStd AS GesamtIstStd, ISNULL(s.NettoStd, 0) AS NettoStd,
+    i.SummevonStd - ISNULL(s.NettoStd, 0) AS Diff, CASE WHEN i.SummevonStd > ISNULL(s.NettoStd, 0) THEN i.SummevonStd - ISNULL(s.NettoStd, 0) ELSE 0 END AS ÜStunden
+FROM (SELECT np.Name AS PersNr, n.ClientID, n.Datum AS [Date], MAX(ISNULL(p.Name, N'''') + N'' '' + ISNULL(p.Vorname, N'''')) AS Nam, SUM(np.Std) AS SummevonStd
+      FROM dbo.[tbl Nachk Personal] np
+          INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = np.[Blatt Nr]
+          LEFT JOIN dbo.[tbl Personaldaten] p ON p.[Pers Nr] = np.Name AND p.ClientID = n.ClientID AND p.[Year] = n.[Year]
+      GROUP BY np.Name, n.ClientID, n.Datum) i
+    LEFT JOIN (SELECT PersNr, Datum, SUM(NettoStd) AS NettoStd FROM dbo.tblArbeitszeitTypPersNr GROUP BY PersNr, Datum) s
+        ON s.PersNr = i.PersNr AND s.Datum = i.[Date]')
+GO

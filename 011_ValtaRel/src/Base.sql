@@ -436,3 +436,22 @@ INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCap
  (35006, 35, 'EPreis', 'E-Preis', 'Zahl', 6, 70, 0),
  (35007, 35, 'Gesamt', 'Gesamt', 'Zahl', 7, 80, 0),
  (35008, 35, 'Abgerechnet', 'Abgerechnet', 'Text', 8, 70, 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
+ (49, 'PWC', 'SELECT * FROM vw_PZEZeiten WHERE ClientID=@ClientID ORDER BY PZEDatum DESC'),
+ (7, 'Leistungserfassung', 'SELECT n.[Blatt Nr], n.Datum, n.ProbNr, l.Leistungsbereich, n.AuftrErinnID, n.NKAbschnittID, n.Bemerkung, n.EinleseVorgang, n.PersonalEuro, n.MaterialEuro, n.FremdEuro FROM [tbl Nachkalkulation] n LEFT JOIN [tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year] WHERE n.ClientID=@ClientID AND n.[Year]=@Year ORDER BY n.Datum DESC');
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
+ (49001, 49, 'ID', 'ID', 'Zahl', 1, 60, 1),
+ (49002, 49, 'Pers Nr', 'Pers.-Nr.', 'Text', 2, 70, 0),
+ (49003, 49, 'PZEDatum', 'Datum', 'Datum', 3, 90, 0),
+ (49004, 49, 'PZE_K', 'Kommen', 'Text', 4, 120, 0),
+ (49005, 49, 'PZE_G', 'Gehen', 'Text', 5, 120, 0),
+ (49006, 49, 'BruttoStd', 'Std.', 'Zahl', 6, 60, 0),
+ (49007, 49, 'PWC_Ort', 'Ort', 'Text', 7, 80, 0),
+ (49008, 49, 'PWC_ArbNr', 'Arbeitsnr.', 'Text', 8, 80, 0),
+ (49009, 49, 'TB_Bezug', 'Tagesbericht', 'Zahl', 9, 70, 0),
+ (7001, 7, 'Blatt Nr', 'Blatt-Nr.', 'Zahl', 1, 70, 1),
+ (7002, 7, 'Datum', 'Datum', 'Datum', 2, 90, 0),
+ (7003, 7, 'ProbNr', 'Prob.-Nr.', 'Zahl', 3, 70, 0),
+ (7004, 7, 'Leistungsbereich', 'Leistungsbereich', 'Text', 4, 200, 0),
+ (7005, 7, 'AuftrErinnID', 'Auftrag', 'Zahl', 5, 70, 0),
+ (7006, 7, 'Bemerkung', 'Bemerkung', 'Text', 6, 200, 0);

@@ -48,9 +48,9 @@ Public Class MainPage_Leistungserfassung
                 FROM tblFahrzeugeundGeräte
                 WHERE Kennzeichen=@Kennzeichen and [Year]=@Year"
 
-                ' No Open call follows, so the command relies on this helper returning an open
-                ' connection; the loaders below rely on it the same way.
-                Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                ' The helper opens the connection only when asked to (OpenSQLConnection), so the
+                ' commands here and in the loaders below ask for an open one.
+                Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                     Using newCMD As New SqlCommand(strSQL, SQLConn)
                         newCMD.Parameters.AddWithValue("@Kennzeichen", strActOpenArgs)
                         newCMD.Parameters.Add("@Year", SqlDbType.Int).Value = lngActYear
@@ -282,7 +282,7 @@ Public Class MainPage_Leistungserfassung
             WHERE ((([tbl Nachkalkulation].Datum)=@Dat) AND (([tbl Nachk Personal].Name)=@PersNr) AND ((vw_Personaldaten.ClientID)=@ClientID) AND ((vw_Personaldaten.Year)=@Year))
             ORDER BY [tbl Nachk Personal].von"
 
-            Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using newCMD As New SqlCommand(strSQL, SQLConn)
                     newCMD.Parameters.AddWithValue("@Dat", cyneren.base.Functions.FormatDateToSQLDate(CDate(UC_Datum.Content.children(0).text)))
                     newCMD.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
@@ -328,7 +328,7 @@ Public Class MainPage_Leistungserfassung
         FROM vw_PersTagSollIst
         WHERE (((vw_PersTagSollIst.Date)=@Dat) AND ((vw_PersTagSollIst.PersNr)=@PersNr) AND ((vw_PersTagSollIst.ClientID)=@ClientID))"
 
-        Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using newCMD As New SqlCommand(strSQL, SQLConn)
                 newCMD.Parameters.AddWithValue("@Dat", cyneren.base.Functions.FormatDateToSQLDate(CDate(UC_Datum.Content.children(0).text)))
                 newCMD.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
@@ -337,7 +337,7 @@ Public Class MainPage_Leistungserfassung
 
                 Using reader = Await newCMD.ExecuteReaderAsync()
                     While Await reader.ReadAsync()
-                        strPerson = reader("NameVorname")
+                        strPerson = reader("Nam")
                     End While
                 End Using
             End Using
@@ -365,7 +365,7 @@ Public Class MainPage_Leistungserfassung
         FROM [tbl Nachkalkulation]
         WHERE [tbl Nachkalkulation].[Blatt Nr] = @BlattNr"
 
-        Using SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using newCMD As New SqlClient.SqlCommand(strSQL, SQLConn)
                 newCMD.Parameters.AddWithValue("@BlattNr", MainPagePropertys.lngActID)
 
@@ -409,7 +409,7 @@ Public Class MainPage_Leistungserfassung
 		HAVING (((vw_Personaldaten.Year)=@Year))"
 
         'SQLSELECT=======================================================================================================
-        Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using newCMD As New SqlCommand(strSQL, SQLConn)
                 newCMD.Parameters.AddWithValue("@BlattNr", MainPagePropertys.lngActID)
 
@@ -488,7 +488,7 @@ Public Class MainPage_Leistungserfassung
         HAVING ((([tbl Nachk Geräte].[Blatt Nr])=@BlattNr))"
 
         'SQLSELECT=======================================================================================================
-        Using SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using newCMD As New SqlClient.SqlCommand(strSQL, SQLConn)
                 newCMD.Parameters.AddWithValue("@BlattNr", MainPagePropertys.lngActID)
 
@@ -553,7 +553,7 @@ Public Class MainPage_Leistungserfassung
         GROUP BY tblNachkFremdgeräte.Kennzeichen, tblNachkFremdgeräte.[FremdGeräte Std], tblNachkFremdgeräte.Euro, tblNachkFremdgeräte.GesamtFremdGeräte"
 
         'SQLSELECT=======================================================================================================
-        Using SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using newCMD As New SqlClient.SqlCommand(strSQL, SQLConn)
                 newCMD.Parameters.AddWithValue("@BlattNr", MainPagePropertys.lngActID)
 
@@ -620,7 +620,7 @@ Public Class MainPage_Leistungserfassung
         GROUP BY [tbl Nachk Material].Material, [tbl Nachk Material].Menge, [tbl Nachk Material].GesamtMaterial, [tbl Nachk Material].Euro, tblLagerart.Lagerart"
 
         'SQLSELECT=======================================================================================================
-        Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using newCMD As New SqlCommand(strSQL, SQLConn)
                 newCMD.Parameters.AddWithValue("@BlattNr", MainPagePropertys.lngActID)
 

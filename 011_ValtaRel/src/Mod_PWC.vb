@@ -181,7 +181,7 @@ Module Mod_PWC
 
             strExe = "INSERT INTO tblPZE_Zeiten ( Transponder, Date_Time, Kennung, IP ) SELECT @Transponder, @DateTime, @Kennung, @IP"
 
-            Using tmpCon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using tmpCon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using cmd As New SqlCommand(strExe, tmpCon)
                     cmd.Parameters.AddWithValue("@Transponder", strPersonenKennung)
                     cmd.Parameters.AddWithValue("@DateTime", strTrans)
@@ -241,7 +241,7 @@ Module Mod_PWC
         WHERE [InternBemerk] = '{cmdDelRows}'
         AND [ClientID] = {lngActClientID};"
         Dim strCmd As String
-        Using tCon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using tCon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Dim tblDel As DataTable = SQL.GetValuesFromSQLDT(strSQL, tCon)
             If Not IsNothing(tblDel) Then
                 strCmd = ""
@@ -269,7 +269,7 @@ Module Mod_PWC
         INNER JOIN [dbo].[tbl NK Abschnitte] ON [tbl NK Abschnitte].[STRABS_NR] = [vw_PZEZeiten].[PWC_Ort]
         WHERE CAST([vw_PZEZeiten].[PZEDatum] AS DATE) < CAST(GETDATE() AS DATE) AND [vw_PZEZeiten].[TB_Bezug] = 0"
 
-        Using tmpCon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using tmpCon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using cmd As New SqlClient.SqlCommand(strSQL, tmpCon)
                 Using dr As SqlClient.SqlDataReader = cmd.ExecuteReader()
                     If dr.Read() Then
@@ -331,7 +331,7 @@ Module Mod_PWC
                     strEinleseVorgangTB = drPWC("ID").ToString()
                 End If
 
-                Using tmpCon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                Using tmpCon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                     lngCouplePersID = GetPersIDFromPersNr(strPers_NR, lngEntityID, lngActYear, tmpCon)
                     lngNKAbschnittsID = GetNKAbschnittsIDByStrabsNr(strPWC_Ort, lngEntityID, tmpCon)
                     lngLBID = GetLBIDByProbNr(strPWC_ArbNr, lngEntityID, lngActYear, tmpCon)
@@ -511,7 +511,7 @@ Module Mod_PWC
             SET [tbl Nachk Personal].[Zuschlagsstunden] = 1
             FROM [dbo].[tbl Nachkalkulation] INNER JOIN [dbo].[tbl Nachk Personal] ON [tbl Nachk Personal].[Blatt Nr] = [tbl Nachkalkulation].[Blatt Nr]"
 
-            Using tmpCon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using tmpCon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using cmd As New SqlCommand(strSQL, tmpCon)
                     cmd.ExecuteNonQuery()
                 End Using

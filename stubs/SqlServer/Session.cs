@@ -634,7 +634,10 @@ public sealed class Session : IDisposable
         {
             if (v.StartsWith("@__seq")) continue;
             if (!f.Vars.TryGetValue(v, out var var)) { cmd.Dispose(); throw new TsqlException(137, $"Must declare the scalar variable \"{v}\".", 15); }
-            cmd.Parameters.AddWithValue(v, Conv.ToSqlite(var.Value));
+            var val = Conv.ToSqlite(var.Value);
+            // a date sent as text ('20260302', '2026-03-02 10:00') compares and stores as a date literal of that form does
+            if (val is string s && Translator.NormalizeDateLiteral(s) is string d) val = d;
+            cmd.Parameters.AddWithValue(v, val);
         }
         foreach (var (p, seq) in tr.Sequences)
         {

@@ -623,6 +623,26 @@ public sealed class Translator
         var tail = ret >= 0 ? ns.GetRange(ret, ns.Count - ret) : new List<Node>();
         if (fromNodes.Count == 1 && string.Equals(fromNodes[0].T?.Text, target, StringComparison.OrdinalIgnoreCase))
         { ns.RemoveRange(from, fromEnd - from); return; }
+        // the target inner-joined further on (UPDATE t SET ... FROM a INNER JOIN t ON c): the join goes, c goes to WHERE
+        int tj = fromNodes.FindIndex(1, n => IsName(n) && string.Equals(n.T.Text, real, StringComparison.OrdinalIgnoreCase) && alias == null);
+        if (tj > 1 && fromNodes[tj - 1].Word("JOIN") && !(tj > 2 && (fromNodes[tj - 2].Word("LEFT") || fromNodes[tj - 2].Word("RIGHT") || fromNodes[tj - 2].Word("FULL") || fromNodes[tj - 2].Word("OUTER") || fromNodes[tj - 2].Word("CROSS"))))
+        {
+            int js = fromNodes[tj - 2].Word("INNER") ? tj - 2 : tj - 1;
+            int on = fromNodes.FindIndex(tj, n => n.Word("ON"));
+            int next = on < 0 ? -1 : fromNodes.FindIndex(on + 1, n => n.Word("INNER") || n.Word("LEFT") || n.Word("RIGHT") || n.Word("JOIN") || n.Word("CROSS") || n.Word("FULL"));
+            if (on > 0)
+            {
+                if (next < 0) next = fromNodes.Count;
+                var jcond = fromNodes.GetRange(on + 1, next - on - 1);
+                var others = fromNodes.Take(js).Concat(fromNodes.Skip(next)).ToList();
+                ns.RemoveRange(from, ns.Count - from);
+                ns.Add(Node.Raw("FROM")); ns.AddRange(others);
+                ns.Add(Node.Raw("WHERE")); ns.Add(new Node { Kids = jcond });
+                if (whereNodes.Count > 0) { ns.Add(Node.Raw("AND")); ns.Add(new Node { Kids = whereNodes }); }
+                ns.AddRange(tail);
+                return;
+            }
+        }
         // first FROM item is the target itself: take it out, its join condition goes to WHERE (SQLite UPDATE ... FROM)
         if (!(IsName(fromNodes[0]) && (string.Equals(fromNodes[0].T.Text, real, StringComparison.OrdinalIgnoreCase)))) return;
         int i = 1;

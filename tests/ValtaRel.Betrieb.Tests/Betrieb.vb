@@ -77,6 +77,24 @@ Public MustInherit Class BetriebTest
         Return Replace(Replace(strSource, "@UserID", lngActUserID), "@DBObjectID", DBObjectID)
     End Function
 
+    ''' <summary>An input field of a page: the user control whose Content panel holds the inner control.</summary>
+    Protected Shared Function Eingabe(Of T As {System.Windows.Controls.UserControl, New})(Inhalt As Object) As T
+        Dim uc As New T
+        Dim g As New System.Windows.Controls.Grid
+        g.Children.Add(Inhalt)
+        uc.Content = g
+        Return uc
+    End Function
+
+    ''' <summary>Waits for what an Async Sub of a page does after its awaits (10 s at most).</summary>
+    Protected Shared Sub Warte(Bedingung As Func(Of Boolean))
+        Dim bis = Date.Now.AddSeconds(10)
+        Do Until Bedingung() OrElse Date.Now > bis
+            Threading.Thread.Sleep(20)
+        Loop
+        Assert.True(Bedingung())
+    End Sub
+
     ''' <summary>Calls a private member of a compiled page (an Async Function is awaited).</summary>
     Protected Shared Function Rufe(Ziel As Object, Name As String, ParamArray Args() As Object) As Object
         Dim m = Ziel.GetType().GetMethod(Name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)

@@ -256,3 +256,93 @@ Partial Public Class MainPage_Ressourcenmanager
     Friend GrSplit_Horizontal As Object
     Friend GrSplit_Vertical As Object
 End Class
+
+Partial Public Class MainPage_Leistungserfassung
+    Inherits Page
+    Friend Grid_Page As Object
+    Friend Row_Title As Object
+    Friend Row_Page As Object
+    Friend Row_Flexi As Object
+    Friend Col_1 As Object
+    Friend Col_2 As Object
+    Friend brdUeberschrift As Object
+    Friend ImgPage As Object
+    Friend txtStartmenuUser As Object
+    Friend SPPageNotch As Object
+    Friend btnFavorite As Object
+    Friend DDB_Help As Object
+    Friend MI_Help_Notes As Object
+    Friend btnPageSettings As Object
+    Friend btnRefresh As Object
+    Friend btnNotchOut As Object
+    Friend btnNotchIn As Object
+    Friend btnClosePage As Object
+    Friend btnNew As Object
+    Friend btnAbort As Object
+    Friend btnSave As Object
+    Friend btnSaveAndNext As Object
+    Friend MTC As Object
+    Friend MTI_Basis As Object
+    Friend WP_Basis As Object
+    Friend UC_Datum As Object
+    Friend UC_Verantwortlicher As Object
+    Friend UC_Tätigkeit As Object
+    Friend UC_Auftrag As Object
+    Friend UC_Ort As Object
+    Friend TebloTÜTitle As Object
+    Friend SP_TÜ_01 As Object
+    Friend SP_TÜ_02 As Object
+    Friend SP_TÜ_03 As Object
+    Friend SP_TÜ_04 As Object
+    Friend MTI_Details As Object
+    Friend WP_Details As Object
+    Friend UC_Kolonne As Object
+    Friend UC_Pflegestufe As Object
+    Friend UC_Wetter As Object
+    Friend UC_Search As Object
+    Friend GrZusatz As Object
+    Friend TeBloInfo_1 As Object
+    Friend TeBloInfo_2 As Object
+    Friend TeBloInfo_3 As Object
+    Friend TeBloInfo_4 As Object
+    Friend TeBloInfo_5 As Object
+    Friend UC_Flexi As New UC_Flexi
+    Friend TabControl_More As Object
+    Friend mti_DetAll As Object
+    Friend TeBlo_Personal As Object
+    Friend brd_DetPersonal As Object
+    Friend SP_DetPersonal As Object
+    Friend TeBlo_Personal_Summe As Object
+    Friend UC_NoData_Personal As Object
+    Friend FlyoutAdd_Personal As Object
+    Friend TeBlo_Fahrzeuge As Object
+    Friend brd_DetFahrzeuge As Object
+    Friend SP_DetFahrzeuge As Object
+    Friend TeBlo_Fahrzeuge_Summe As Object
+    Friend UC_NoData_Fahrzeuge As Object
+    Friend FlyoutAdd_Fahrzeuge As Object
+    Friend TeBlo_Fremdgeräte As Object
+    Friend brd_DetFremdgeräte As Object
+    Friend SP_DetFremdgeräte As Object
+    Friend TeBlo_Fremdgeräte_Summe As Object
+    Friend UC_NoData_Fremdgeräte As Object
+    Friend FlyoutAdd_Fremdgeräte As Object
+    Friend TeBlo_Material As Object
+    Friend brd_DetMaterial As Object
+    Friend SP_DetMaterial As Object
+    Friend TeBlo_Material_Summe As Object
+    Friend UC_NoData_Material As Object
+    Friend FlyoutAdd_Material As Object
+    Friend TeBloGesamt As Object
+    Friend TebloGesamtSumme As Object
+    Friend mti_Aufträge As Object
+    Friend UC_Aufträge As Object
+    Friend mti_Media As Object
+    Friend UC_Media As Object
+    Friend mti_Map As Object
+    Friend UC_Map As New UC_Map
+    Friend GrSplit_Horizontal As Object
+    Friend GrSplit_Vertical As Object
+    Friend brdLoadData As Object
+    Friend TeBloLoadData As Object
+End Class

@@ -30,6 +30,8 @@ Public Class UC_Flexi
     End Sub
     Public Sub ReloadTable(ParamArray a() As Object)
     End Sub
+    Public Sub SetOpenArgsFilter(f As String)
+    End Sub
 End Class
 
 Public Class UC_Map
@@ -41,7 +43,13 @@ End Class
 
 Public Module Mod_Funktionen
     Public strActFrontendPath As String = ""
-    Public strActTemplatepath, strActUserTemplatepath As String
+    Public strActOpenArgs As String = ""
+    Public Function LoadInputWindow(Page As Object, Optional b As Boolean = False) As List(Of String)
+        Return Nothing
+    End Function
+    Public Sub UpdateTabItemHeader(ParamArray a() As Object)
+    End Sub
+    Public strActTemplatepath, strActUserTemplatepath, strActBackendPath, strActPWCPath As String
     Public strActApplicationPath As String = AppDomain.CurrentDomain.BaseDirectory
     Public boolOpenOnlyOne As Boolean
     Public ActBorderLock, ActBorderSmallCenter As Border
@@ -186,6 +194,11 @@ Public Class UC_Media
     Public Sub SearchMedia(ParamArray a() As Object)
     End Sub
 End Class
+Public Class UC_Aufträge : Inherits UserControl : End Class
+Public Class SubPage_Leistungserfassung_Fahrzeuge : End Class
+Public Class SubPage_Leistungserfassung_Fremdgeräte : End Class
+Public Class SubPage_Leistungserfassung_Material : End Class
+Public Class SubPage_Leistungserfassung_Personal : End Class
 Public Class UC_TabItemHaeder
     Inherits UserControl
     Public Property UC_Title As String
@@ -201,6 +214,10 @@ Public Class UC_ElementAssigned
     Public Property UC_SubTitleWrap As TextWrapping
     Public Property UC_IsEditDDBVisibility As Visibility
     Public Property UC_ShowMouseOverEffect As Boolean
+    Public Property UC_ImageSource As String
+    Public Property UC_ImageHeight As Double
+    Public Property UC_IsBorderVisibility As Visibility
+    Public Property UC_IsImageVisibility As Visibility
     Public Property ObjDDB As New ItemsControl
 End Class
 

@@ -153,8 +153,9 @@ Namespace Global.System.Windows.Media
 End Namespace
 
 Namespace Global.System.Windows.Input
+    Public Class MouseEventArgs : Inherits RoutedEventArgs : End Class
     Public Class MouseButtonEventArgs
-        Inherits RoutedEventArgs
+        Inherits MouseEventArgs
         Public Property ClickCount As Integer
     End Class
     Public Class Cursors
