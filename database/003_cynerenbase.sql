@@ -150,6 +150,9 @@ CREATE TABLE dbo.[tblFahrzeugeundGeräte] (
     Kennzeichen nvarchar(50) NULL,
     Fahrzeugbeschreibung nvarchar(255) NULL,
     GeräteGrID int NULL,
+    BetriebsID int NULL,
+    aktKMStand int NULL,
+    aktBetrStand int NULL,
     Preis decimal(18,4) NULL,
     Extern decimal(18,4) NULL,
     Löschen bit NOT NULL DEFAULT (0)

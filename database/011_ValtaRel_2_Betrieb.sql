@@ -488,3 +488,192 @@ FROM (SELECT np.Name AS PersNr, n.ClientID, n.Datum AS [Date], MAX(ISNULL(p.Name
     LEFT JOIN (SELECT PersNr, Datum, SUM(NettoStd) AS NettoStd FROM dbo.tblArbeitszeitTypPersNr GROUP BY PersNr, Datum) s
         ON s.PersNr = i.PersNr AND s.Datum = i.[Date]')
 GO
+
+-- ===================================================================================================
+-- Prüftermine (132): inspection types and the inspection dates of vehicles/devices. PrüfStatusID 1 = open,
+-- 2 = done; nächsterPrüftermin is the month due as MMYY. Prueftermine_Buchung answers rows of (ID or -1/-99,
+-- text); mode @tintUpdDel 0 new, 1 change, 2 delete, 3 done and the next date written.
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tblPrüfarten') IS NULL
+CREATE TABLE dbo.[tblPrüfarten] (
+    PrüfID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Prüfart nvarchar(255) NULL,
+    alle int NOT NULL DEFAULT (1),
+    Intervall nvarchar(20) NULL,
+    KMService int NULL,
+    BetrStdService int NULL,
+    Farbe nvarchar(20) NULL,
+    Vorlauftage int NOT NULL DEFAULT (30)
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblFahrzeugPrüfTermine') IS NULL
+CREATE TABLE dbo.[tblFahrzeugPrüfTermine] (
+    PrüfTerminID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Kennzeichen nvarchar(50) NULL,
+    PrüfID int NULL,
+    PrüfTermin datetime NULL,
+    nächsterPrüftermin nvarchar(4) NULL,
+    PrüfStatusID int NOT NULL DEFAULT (1),
+    BetrStd int NULL,
+    KM int NULL,
+    Notiz nvarchar(max) NULL,
+    ErledigtVon nvarchar(20) NULL,
+    ErledigtAm datetime NULL,
+    [User] nvarchar(255) NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.vw_Prüftermine') IS NULL
+EXEC(N'CREATE VIEW dbo.[vw_Prüftermine] AS
+SELECT t.PrüfTerminID, t.ClientID, t.Kennzeichen, f.Fahrzeugbeschreibung, f.BetriebsID, ISNULL(f.Löschen, 0) AS FZGelöscht,
+    t.PrüfID, a.Prüfart, a.alle AS IntervallinJahren, a.KMService, a.BetrStdService, a.Farbe,
+    t.PrüfStatusID, CASE t.PrüfStatusID WHEN 1 THEN N''offen'' ELSE N''erledigt'' END AS Prüfstatus,
+    t.PrüfTermin AS AktPrüftermin, t.PrüfTermin AS AktPrüfDatum, t.PrüfTermin AS NächstPrüfdatum,
+    MONTH(t.PrüfTermin) AS PrüfMon, YEAR(t.PrüfTermin) AS PrüfJahr, DATENAME(month, t.PrüfTermin) AS Monat,
+    DATEDIFF(day, GETDATE(), t.PrüfTermin) AS TagebisTermin,
+    CASE WHEN t.PrüfStatusID = 1 AND t.PrüfTermin < GETDATE() THEN N''überfällig''
+         WHEN t.PrüfStatusID = 1 AND DATEDIFF(day, GETDATE(), t.PrüfTermin) <= a.Vorlauftage THEN N''fällig in '' + CAST(DATEDIFF(day, GETDATE(), t.PrüfTermin) AS nvarchar(10)) + N'' Tagen'' END AS Warnung,
+    t.KM, t.BetrStd, f.aktKMStand, f.aktBetrStand, t.KM - f.aktKMStand AS KMBisTermin, t.BetrStd - f.aktBetrStand AS BetrStdBisTermin,
+    t.ErledigtVon, t.ErledigtAm, t.Notiz, t.nächsterPrüftermin, 18 AS DBObjectID
+FROM dbo.[tblFahrzeugPrüfTermine] t
+    LEFT JOIN dbo.[tblPrüfarten] a ON a.PrüfID = t.PrüfID
+    LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.Kennzeichen = t.Kennzeichen AND f.ClientID = t.ClientID AND f.[Year] = YEAR(GETDATE())')
+GO
+
+IF TYPE_ID(N'dbo.tblt_Prueftermine_Buchung_Parameter_ValidationResult') IS NULL
+CREATE TYPE dbo.tblt_Prueftermine_Buchung_Parameter_ValidationResult AS TABLE (errorNumber int NOT NULL, errorText nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Prueftermine_getUnresolvedMaintenenceEntriesResult') IS NULL
+CREATE TYPE dbo.tblt_Prueftermine_getUnresolvedMaintenenceEntriesResult AS TABLE (PrüfTerminID int, Kennzeichen nvarchar(50),
+    Fahrzeugbeschreibung nvarchar(255), aktKMStand int, aktBetrStand int, KMBisTermin int, BetrStdBisTermin int, dataMissing bit)
+GO
+
+-- The findings on a booking (rows of number and text into the caller's #Prueftermine_Buchung_Parameter_ValidationResults,
+-- made from the table type); @throwError 1 raises the first one instead.
+IF OBJECT_ID(N'dbo.Prueftermine_Buchung_Parameter_Validation') IS NOT NULL DROP PROCEDURE dbo.Prueftermine_Buchung_Parameter_Validation
+GO
+CREATE PROCEDURE dbo.Prueftermine_Buchung_Parameter_Validation @intPrüfTerminID int = 0, @tintUpdDel tinyint, @strKennzeichen nvarchar(255) = NULL,
+    @datPrüfTermin date = NULL, @intPrüfID int = 0, @intPrüfstatusID int = 1, @intBetrStd int = NULL, @intkm int = NULL, @intClientID int = NULL,
+    @throwError bit = 0
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @found TABLE (errorNumber int, errorText nvarchar(max));
+    IF @tintUpdDel IN (0, 1)
+    BEGIN
+        IF ISNULL(@strKennzeichen, N'') = N''
+            INSERT INTO @found VALUES (1, N'Bitte wählen Sie ein Fahrzeug/Gerät.');
+        IF NOT EXISTS (SELECT 1 FROM dbo.[tblPrüfarten] WHERE PrüfID = @intPrüfID)
+            INSERT INTO @found VALUES (2, N'Bitte wählen Sie eine Prüfart.');
+        IF @datPrüfTermin IS NULL AND @intBetrStd IS NULL AND @intkm IS NULL
+            INSERT INTO @found VALUES (3, N'Bitte geben Sie einen Termin, Kilometer oder Betriebsstunden an.');
+        IF EXISTS (SELECT 1 FROM dbo.[tblFahrzeugPrüfTermine] WHERE ClientID = @intClientID AND Kennzeichen = @strKennzeichen AND PrüfID = @intPrüfID
+                   AND PrüfStatusID = 1 AND PrüfTerminID <> @intPrüfTerminID)
+            INSERT INTO @found VALUES (4, N'Für ' + ISNULL(@strKennzeichen, N'') + N' gibt es bereits einen offenen Prüftermin dieser Prüfart.');
+    END
+    IF @tintUpdDel = 2 AND EXISTS (SELECT 1 FROM dbo.[tblFahrzeugPrüfTermine] WHERE PrüfTerminID = @intPrüfTerminID AND PrüfStatusID = 2)
+        INSERT INTO @found VALUES (5, N'Erledigte Prüftermine können nicht gelöscht werden.');
+    IF @throwError = 1 AND EXISTS (SELECT 1 FROM @found)
+    BEGIN
+        DECLARE @text nvarchar(max) = (SELECT TOP 1 errorText FROM @found ORDER BY errorNumber);
+        RAISERROR(@text, 16, 1);
+        RETURN;
+    END
+    INSERT INTO #Prueftermine_Buchung_Parameter_ValidationResults (errorNumber, errorText) SELECT errorNumber, errorText FROM @found;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Prueftermine_Buchung') IS NOT NULL DROP PROCEDURE dbo.Prueftermine_Buchung
+GO
+CREATE PROCEDURE dbo.Prueftermine_Buchung @intPrüfTerminID int, @tintUpdDel tinyint, @strKennzeichen nvarchar(255) = NULL,
+    @datPrüfTermin date = NULL, @intPrüfID int = 0, @intPrüfstatusID int = 1, @intBetrStd int = NULL, @intkm int = NULL,
+    @strNotiz nvarchar(max) = NULL, @intClientID int = NULL, @strUsername nvarchar(255) = NULL,
+    @erledigtPersNr nvarchar(20) = NULL, @erledigtDatum date = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF @tintUpdDel = 0
+    BEGIN
+        INSERT INTO dbo.[tblFahrzeugPrüfTermine] (ClientID, Kennzeichen, PrüfID, PrüfTermin, nächsterPrüftermin, PrüfStatusID, BetrStd, KM, Notiz, [User], [Timestamp])
+        VALUES (@intClientID, @strKennzeichen, @intPrüfID, @datPrüfTermin, RIGHT(N'0' + CAST(MONTH(@datPrüfTermin) AS nvarchar(2)), 2) + RIGHT(CAST(YEAR(@datPrüfTermin) AS nvarchar(4)), 2),
+            ISNULL(@intPrüfstatusID, 1), @intBetrStd, @intkm, @strNotiz, @strUsername, GETDATE());
+        SELECT CAST(SCOPE_IDENTITY() AS int) AS ID, N'Prüftermin angelegt' AS Meldung;
+        RETURN;
+    END
+    IF NOT EXISTS (SELECT 1 FROM dbo.[tblFahrzeugPrüfTermine] WHERE PrüfTerminID = @intPrüfTerminID)
+    BEGIN
+        SELECT -99 AS ID, N'Der Prüftermin wurde nicht gefunden.' AS Meldung;
+        RETURN;
+    END
+    IF @tintUpdDel = 1
+    BEGIN
+        UPDATE dbo.[tblFahrzeugPrüfTermine]
+        SET Kennzeichen = @strKennzeichen, PrüfID = @intPrüfID, PrüfTermin = @datPrüfTermin, PrüfStatusID = ISNULL(@intPrüfstatusID, PrüfStatusID),
+            nächsterPrüftermin = RIGHT(N'0' + CAST(MONTH(@datPrüfTermin) AS nvarchar(2)), 2) + RIGHT(CAST(YEAR(@datPrüfTermin) AS nvarchar(4)), 2),
+            BetrStd = @intBetrStd, KM = @intkm, Notiz = @strNotiz, [User] = @strUsername, [Timestamp] = GETDATE()
+        WHERE PrüfTerminID = @intPrüfTerminID;
+        SELECT @intPrüfTerminID AS ID, N'Prüftermin gespeichert' AS Meldung;
+        RETURN;
+    END
+    IF @tintUpdDel = 2
+    BEGIN
+        IF EXISTS (SELECT 1 FROM dbo.[tblFahrzeugPrüfTermine] WHERE PrüfTerminID = @intPrüfTerminID AND PrüfStatusID = 2)
+        BEGIN
+            SELECT -1 AS ID, N'Erledigte Prüftermine können nicht gelöscht werden.' AS Meldung;
+            RETURN;
+        END
+        DELETE FROM dbo.[tblFahrzeugPrüfTermine] WHERE PrüfTerminID = @intPrüfTerminID;
+        SELECT 0 AS ID, N'Prüftermin gelöscht' AS Meldung;
+        RETURN;
+    END
+    IF @tintUpdDel = 3
+    BEGIN
+        -- done on @erledigtDatum; the next date follows after the interval of the inspection type (years)
+        DECLARE @alle int = (SELECT a.alle FROM dbo.[tblFahrzeugPrüfTermine] t INNER JOIN dbo.[tblPrüfarten] a ON a.PrüfID = t.PrüfID WHERE t.PrüfTerminID = @intPrüfTerminID);
+        DECLARE @next date = DATEADD(year, ISNULL(@alle, 1), ISNULL(@erledigtDatum, CAST(GETDATE() AS date)));
+        UPDATE dbo.[tblFahrzeugPrüfTermine] SET PrüfStatusID = 2, ErledigtVon = @erledigtPersNr, ErledigtAm = @erledigtDatum,
+            BetrStd = ISNULL(@intBetrStd, BetrStd), KM = ISNULL(@intkm, KM), [User] = @strUsername, [Timestamp] = GETDATE()
+        WHERE PrüfTerminID = @intPrüfTerminID;
+        INSERT INTO dbo.[tblFahrzeugPrüfTermine] (ClientID, Kennzeichen, PrüfID, PrüfTermin, nächsterPrüftermin, PrüfStatusID, Notiz, [User], [Timestamp])
+        SELECT ClientID, Kennzeichen, PrüfID, @next, RIGHT(N'0' + CAST(MONTH(@next) AS nvarchar(2)), 2) + RIGHT(CAST(YEAR(@next) AS nvarchar(4)), 2), 1, Notiz, @strUsername, GETDATE()
+        FROM dbo.[tblFahrzeugPrüfTermine] WHERE PrüfTerminID = @intPrüfTerminID;
+        SELECT CAST(SCOPE_IDENTITY() AS int) AS ID, N'Prüftermin fortgeschrieben' AS Meldung;
+        RETURN;
+    END
+    SELECT -1 AS ID, N'Unbekannte Buchungsart.' AS Meldung;
+END
+GO
+
+-- Whether writing an inspection as done needs the current operating hours (column 0) and mileage (column 1).
+IF OBJECT_ID(N'dbo.Prueftermine_Buchung_getNeededFortschreibenInfo') IS NOT NULL DROP PROCEDURE dbo.Prueftermine_Buchung_getNeededFortschreibenInfo
+GO
+CREATE PROCEDURE dbo.Prueftermine_Buchung_getNeededFortschreibenInfo @intPrüfTerminID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT ISNULL(a.BetrStdService, 0) AS BetrStdNeeded, ISNULL(a.KMService, 0) AS KMNeeded
+    FROM dbo.[tblFahrzeugPrüfTermine] t INNER JOIN dbo.[tblPrüfarten] a ON a.PrüfID = t.PrüfID
+    WHERE t.PrüfTerminID = @intPrüfTerminID;
+END
+GO
+
+-- Open km/hour based inspections of a client (and business line) into the caller's
+-- #Prueftermine_getUnresolvedMaintenenceEntriesResults; dataMissing when the vehicle has no current reading.
+IF OBJECT_ID(N'dbo.Prueftermine_getUnresolvedMaintenenceEntries') IS NOT NULL DROP PROCEDURE dbo.Prueftermine_getUnresolvedMaintenenceEntries
+GO
+CREATE PROCEDURE dbo.Prueftermine_getUnresolvedMaintenenceEntries @intClientID int, @intBetriebsID int = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO #Prueftermine_getUnresolvedMaintenenceEntriesResults (PrüfTerminID, Kennzeichen, Fahrzeugbeschreibung, aktKMStand, aktBetrStand, KMBisTermin, BetrStdBisTermin, dataMissing)
+    SELECT PrüfTerminID, Kennzeichen, Fahrzeugbeschreibung, aktKMStand, aktBetrStand, KMBisTermin, BetrStdBisTermin,
+        CASE WHEN (KMService > 0 AND aktKMStand IS NULL) OR (BetrStdService > 0 AND aktBetrStand IS NULL) THEN 1 ELSE 0 END
+    FROM dbo.[vw_Prüftermine]
+    WHERE ClientID = @intClientID AND PrüfStatusID = 1 AND (ISNULL(KMService, 0) > 0 OR ISNULL(BetrStdService, 0) > 0)
+      AND (@intBetriebsID IS NULL OR BetriebsID = @intBetriebsID);
+END
+GO

@@ -455,3 +455,12 @@ INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCap
  (7004, 7, 'Leistungsbereich', 'Leistungsbereich', 'Text', 4, 200, 0),
  (7005, 7, 'AuftrErinnID', 'Auftrag', 'Zahl', 5, 70, 0),
  (7006, 7, 'Bemerkung', 'Bemerkung', 'Text', 6, 200, 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
+ (40, 'Prüftermine', 'SELECT * FROM [vw_Prüftermine] WHERE ClientID=@ClientID AND FZGelöscht=0 ORDER BY PrüfStatusID, AktPrüfDatum');
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
+ (40001, 40, 'PrüfTerminID', 'ID', 'Zahl', 1, 60, 1),
+ (40002, 40, 'Kennzeichen', 'Kennzeichen', 'Text', 2, 100, 0),
+ (40003, 40, 'Prüfart', 'Prüfart', 'Text', 3, 150, 0),
+ (40004, 40, 'AktPrüfDatum', 'Termin', 'Datum', 4, 90, 0),
+ (40005, 40, 'Prüfstatus', 'Status', 'Text', 5, 70, 0),
+ (40006, 40, 'Warnung', 'Warnung', 'Text', 6, 120, 0);

@@ -289,7 +289,7 @@ public sealed class Session : IDisposable
     /// caller's table variable or from the rows sent with the RPC.</summary>
     void FillTableParam(string pname, string tableDef, object value, Frame f, TokenWriter w)
     {
-        var target = "#" + pname.TrimStart('@');
+        var target = "#" + pname;
         TableVars.Add(pname);
         if (value is TableRef tr && tr.Name.Equals(target, StringComparison.OrdinalIgnoreCase)) return;
         Raw($"DROP TABLE IF EXISTS temp.\"{target}\"");
@@ -457,10 +457,10 @@ public sealed class Session : IDisposable
                     var type = TableTypeDef(declType) ?? declType;
                     if (type.StartsWith("TABLE(", StringComparison.OrdinalIgnoreCase))
                     {
-                        // a table variable is a temp table "#name" for the session
+                        // a table variable is a temp table "#@name" for the session (apart from a temp table #name)
                         TableVars.Add(name);
-                        Raw($"DROP TABLE IF EXISTS temp.\"#{name.TrimStart('@')}\"");
-                        var ddl = "CREATE TABLE [#" + name.TrimStart('@') + "] " + type[5..];
+                        Raw($"DROP TABLE IF EXISTS temp.\"#{name}\"");
+                        var ddl = "CREATE TABLE [#" + name + "] " + type[5..];
                         RunSql(new SqlStmt { Toks = Lexer.Lex(ddl) }, f, w);
                         continue;
                     }
@@ -585,7 +585,7 @@ public sealed class Session : IDisposable
         foreach (var (name, expr, output) in e.Args)
         {
             if (expr.Count == 1 && expr[0].Is("DEFAULT")) { args.Add((name, new DefaultMarker(), output)); continue; }
-            if (expr.Count == 1 && expr[0].Kind == K.Var && TableVars.Contains(expr[0].Text)) { args.Add((name, new TableRef { Name = "#" + expr[0].Text.ToLowerInvariant().TrimStart('@') }, output)); continue; }
+            if (expr.Count == 1 && expr[0].Kind == K.Var && TableVars.Contains(expr[0].Text)) { args.Add((name, new TableRef { Name = "#" + expr[0].Text.ToLowerInvariant() }, output)); continue; }
             args.Add((name, Eval(expr, f), output));
         }
         var (status, outs) = CallProc(e.Proc, args, w, f);

@@ -89,7 +89,7 @@ public sealed class Translator
                 r.Add(new Tok { Kind = K.Var, Text = p });
                 i = j; continue;
             }
-            if (x.Kind == K.Var && _s.TableVars.Contains(x.Text)) { r.Add(new Tok { Kind = K.QIdent, Text = "#" + x.Text.ToLowerInvariant().TrimStart('@') }); continue; }
+            if (x.Kind == K.Var && _s.TableVars.Contains(x.Text)) { r.Add(new Tok { Kind = K.QIdent, Text = "#" + x.Text.ToLowerInvariant() }); continue; }
             if (x.Kind == K.Var) { x.Text = x.Text.ToLowerInvariant(); UsedVars.Add(x.Text); }
             r.Add(x);
         }

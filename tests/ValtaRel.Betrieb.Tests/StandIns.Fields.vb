@@ -346,3 +346,94 @@ Partial Public Class MainPage_Leistungserfassung
     Friend brdLoadData As Object
     Friend TeBloLoadData As Object
 End Class
+
+Partial Public Class MainPage_Prueftermine
+    Inherits Page
+    Friend Grid_Page As Object
+    Friend Row_Title As Object
+    Friend Row_Page As Object
+    Friend Row_Flexi As Object
+    Friend Col_1 As Object
+    Friend Col_2 As Object
+    Friend brdUeberschrift As Object
+    Friend ImgPage As Object
+    Friend txtStartmenuUser As Object
+    Friend brdAuftragsstatus As Object
+    Friend DDB As Object
+    Friend SPPageNotch As Object
+    Friend btnFavorite As Object
+    Friend DDB_Help As Object
+    Friend MI_Help_Notes As Object
+    Friend MI_Helpcenter As Object
+    Friend MI_CreateAsStandAlone As Object
+    Friend btnPageSettings As Object
+    Friend btnRefresh As Object
+    Friend btnNotchOut As Object
+    Friend btnNotchIn As Object
+    Friend btnClosePage As Object
+    Friend AdminInfos As Object
+    Friend DDB_Offen As Object
+    Friend DDB_Erledigt As Object
+    Friend MTC As Object
+    Friend MTI_Basis As Object
+    Friend WP_Basis As Object
+    Friend TeBloErledigtInfos As Object
+    Friend UC_WarningInfos As Object
+    Friend SP_Changes_01 As Object
+    Friend UC_PrüfterminID As Object
+    Friend UC_AuftragsErinnID As Object
+    Friend SP_KFZ As Object
+    Friend UC_Kennzeichen As Object
+    Friend UC_Prüfart As Object
+    Friend UC_Auftragsstatus As Object
+    Friend SP_Changes_02 As Object
+    Friend UC_NextDate As Object
+    Friend btnOpenCalendar As Object
+    Friend TeBloSelectedMonth As Object
+    Friend btnDeleteCalendar As Object
+    Friend UC_NextKM As Object
+    Friend UC_NextStd As Object
+    Friend SP_Changes_03 As Object
+    Friend UC_Kurznotiz As Object
+    Friend SP_Hinweis As Object
+    Friend ImgHinweis As Object
+    Friend TeBloHinweis As Object
+    Friend UC_Info As Object
+    Friend UC_InfoHasFolgeTermin As Object
+    Friend btnNew As Object
+    Friend btnAbort As Object
+    Friend btnSave As Object
+    Friend btnSaveAndNext As Object
+    Friend ConGradStop1 As Object
+    Friend ConGradStop2 As Object
+    Friend ForBorder As Object
+    Friend BeginGradStagger As Object
+    Friend BeginGradStagger_Copy As Object
+    Friend GrZusatz As Object
+    Friend TeBloInfo_1 As Object
+    Friend TeBloInfo_2 As Object
+    Friend TeBloInfo_3 As Object
+    Friend TeBloInfo_4 As Object
+    Friend TeBloInfo_5 As Object
+    Friend UC_Flexi As New UC_Flexi
+    Friend UC_Search As Object
+    Friend TabControl_More As Object
+    Friend mti_Jahresübersicht As Object
+    Friend UC_Search_Jahresübersicht As Object
+    Friend DDB_Jahre As Object
+    Friend DDB_Betriebszweig As Object
+    Friend UC_NoData As Object
+    Friend SP_Elements As Object
+    Friend mti_Service As Object
+    Friend DDB_BetriebszweigService As Object
+    Friend chkNoMaintenenceEntries As Object
+    Friend UC_NoData_KM As Object
+    Friend SP_Elements_KM As Object
+    Friend UC_NoData_Std As Object
+    Friend SP_Elements_Std As Object
+    Friend mti_Media As Object
+    Friend UC_Media As Object
+    Friend GrSplit_Horizontal As Object
+    Friend GrSplit_Vertical As Object
+    Friend brdDeletePanel As Object
+End Class

@@ -44,8 +44,11 @@ End Class
 Public Module Mod_Funktionen
     Public strActFrontendPath As String = ""
     Public strActOpenArgs As String = ""
+    Public lngActAuftragsErinnID As Long
+    ''' <summary>What the input windows answer (Nothing: cancelled).</summary>
+    Public lstInputWindow As List(Of String)
     Public Function LoadInputWindow(Page As Object, Optional b As Boolean = False) As List(Of String)
-        Return Nothing
+        Return lstInputWindow
     End Function
     Public Sub UpdateTabItemHeader(ParamArray a() As Object)
     End Sub
@@ -195,6 +198,11 @@ Public Class UC_Media
     End Sub
 End Class
 Public Class UC_Aufträge : Inherits UserControl : End Class
+Public Class UC_InfoLabel
+    Inherits UserControl
+    Public Property UC_Title As String
+End Class
+Public Class SubPage_Prueftermine_SetHistoryValues : End Class
 Public Class SubPage_Leistungserfassung_Fahrzeuge : End Class
 Public Class SubPage_Leistungserfassung_Fremdgeräte : End Class
 Public Class SubPage_Leistungserfassung_Material : End Class
@@ -230,6 +238,12 @@ Public Class clsThememanager
     Public Shared Property Default_Transparent As Object = "Transparent"
     Public Shared Property Default_Blue As Object = "Blue"
     Public Shared Property BorderLine_GrayLight As Object = "GrayLight"
+    Public Shared Property Default_Yellow As Object = "Yellow"
+    Public Shared Property Color_Default_Blue_Light3 As Object = "BlueLight3"
+    Public Shared Property Color_Default_Yellow_Dark As Object = "YellowDark"
+    Public Shared Property Color_Default_SlateGray As Object = "SlateGray"
+    Public Shared Property Color_Default_Red As Object = "Red"
+    Public Shared Property Color_Default_Green As Object = "Green"
     Public Shared Property Color_Default_Yellow As Object = "Yellow"
 End Class
 
@@ -243,3 +257,24 @@ Namespace Global.cyneren.base
         End Function
     End Class
 End Namespace
+
+''' <summary>The members of MainPage_Prueftermine from its files not compiled here (.2/.3 are).</summary>
+Partial Public Class MainPage_Prueftermine
+    Public Shadows MainPagePropertys As New clsMainPagePropertys(132) With {.lngSourceID = 40, .lngAreaID = 3, .strTableIDField = "PrüfTerminID", .ObjPage = Me}
+    Private TimerSetData As New System.Windows.Threading.DispatcherTimer With {.Tag = "Start"}
+    Dim TxtSearch_Jahresübersicht As TextBox
+    Private TimerSearch_Jahresübersicht As New System.Windows.Threading.DispatcherTimer
+    Private Sub SetDDB_Year()
+    End Sub
+    Private Sub SetDDB_Betriebszweig()
+    End Sub
+    Public Sub SetComboboxen(SQLConn As SqlClient.SqlConnection)
+    End Sub
+    Private Function SaveWithoutLockScreen() As Task
+        Return Task.CompletedTask
+    End Function
+    Public Sub LoadElements_Monthly()
+    End Sub
+    Public Sub LoadElements_KM()
+    End Sub
+End Class

@@ -46,8 +46,13 @@ Namespace Global.System.Windows
         Public Sub New(a As Double)
         End Sub
     End Structure
+    Public Enum GridUnitType
+        Auto
+        Pixel
+        Star
+    End Enum
     Public Structure GridLength
-        Public Sub New(v As Double)
+        Public Sub New(v As Double, Optional t As GridUnitType = GridUnitType.Pixel)
         End Sub
     End Structure
     Public Class FrameworkElement
@@ -63,6 +68,7 @@ Namespace Global.System.Windows
         Public Property Background As Object
         Public Property Foreground As Object
         Public Property IsHitTestVisible As Boolean = True
+        Public Property Cursor As Object
         Public Property Dispatcher As New Threading.Dispatcher
         Public Function FindResource(key As Object) As Object
             Return Nothing
@@ -73,6 +79,8 @@ Namespace Global.System.Windows
         Public Sub Focus()
         End Sub
         Public Sub UpdateLayout()
+        End Sub
+        Public Sub SetValue(p As Object, v As Object)
         End Sub
         Public Event MouseDoubleClick(sender As Object, e As Input.MouseButtonEventArgs)
         Public Event Initialized(sender As Object, e As EventArgs)
@@ -144,7 +152,12 @@ End Namespace
 
 Namespace Global.System.Windows.Media
     Public Class SolidColorBrush
+        Public Shared ColorProperty As Object
+        Public Sub BeginAnimation(p As Object, a As Object)
+        End Sub
     End Class
+    Public Structure Color
+    End Structure
     Public Class BrushConverter
         Public Function ConvertFromString(s As String) As Object
             Return New SolidColorBrush
@@ -157,10 +170,12 @@ Namespace Global.System.Windows.Input
     Public Class MouseButtonEventArgs
         Inherits MouseEventArgs
         Public Property ClickCount As Integer
+        Public Property ChangedButton As Integer
     End Class
     Public Class Cursors
         Public Shared ReadOnly Property Wait As Object = "Wait"
         Public Shared ReadOnly Property Arrow As Object = "Arrow"
+        Public Shared ReadOnly Property Hand As Object = "Hand"
     End Class
     Public Class TextCompositionEventArgs
         Inherits RoutedEventArgs
@@ -196,10 +211,12 @@ Namespace Global.System.Windows.Controls
     Public Class WrapPanel : Inherits Panel : End Class
     Public Class Grid
         Inherits Panel
+        Public ReadOnly Property ColumnDefinitions As New List(Of ColumnDefinition)
         Public Shared ColumnProperty As Object, RowProperty As Object, ColumnSpanProperty As Object
     End Class
     Public Class ColumnDefinition
         Public Property Tag As Object
+        Public Property Width As GridLength
     End Class
     Public Class Image
         Inherits FrameworkElement
@@ -230,6 +247,7 @@ Namespace Global.System.Windows.Controls
         Inherits UserControl
     End Class
     Public Class Frame : Inherits ContentControl : End Class
+    Public Class Expander : Inherits ContentControl : End Class
     Public Class Button : Inherits ContentControl : End Class
     Public Class Label : Inherits ContentControl : End Class
     Public Class CheckBox
