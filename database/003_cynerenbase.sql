@@ -58,7 +58,6 @@ CREATE TABLE dbo.tblAuftragserinnerung (
     Auftrag nvarchar(max) NULL,
     AuftragsDatum datetime NULL,
     Kategorie nvarchar(255) NULL,
-    KatKontrID int NULL,
     Status int NULL,
     Erledigt bit NOT NULL DEFAULT (0),
     ErledigtAm datetime NULL,
@@ -80,6 +79,7 @@ CREATE TABLE dbo.tblAuftragserinnerung (
     Kostenträger nvarchar(255) NULL,
     FreiAuftNr nvarchar(50) NULL,
     StraßenID nvarchar(50) NULL,
+    Ortsbeschr nvarchar(255) NULL,
     UnfallKM float NULL,
     KatObjGen nvarchar(255) NULL,
     TeleEinsatzID bigint NULL,
@@ -118,15 +118,15 @@ GO
 IF OBJECT_ID(N'dbo.vw_Aufträge_ohne_Prüftermine') IS NULL
 EXEC(N'CREATE VIEW dbo.[vw_Aufträge_ohne_Prüftermine] AS
 SELECT a.AuftragsErinnID, a.ClientID, a.[Year], a.Auftrag, s.FieldValue AS Auftragsstatus, a.Status AS AuftragsstatusID,
-    k.Bauwerk AS AuftrKategorie, a.KatKontrID, a.Erledigt, a.ErledigtAm, a.ErledigungsTermin, a.MerkDatum,
+    k.Bauwerk AS AuftrKategorie, a.Kategorie, a.Erledigt, a.ErledigtAm, a.ErledigungsTermin, a.MerkDatum,
     ISNULL(a.AuftragsDatum, a.[Timestamp]) AS AuftragsDatum, p.Priorität AS PrioText, p.PrioZahl, a.FreiAuftNr,
-    a.StraßenID AS Abschnitt, a.Name, a.ProbNr, a.Kundennummer, a.VerwHauhsID, a.VerwKostenstID, a.SachkontoID,
+    a.StraßenID AS Abschnitt, a.Ortsbeschr, a.Name, a.ProbNr, a.Kundennummer, a.VerwHauhsID, a.VerwKostenstID, a.SachkontoID,
     a.AuftrUnterscheid, a.AuftragFür, a.MWSt, a.Vorkkosten, a.KatObjGen, a.TeleEinsatzID, a.[User] AS ErstelltVon,
     a.[User] AS ErstelltName, a.X, a.Y,
     CAST(a.AuftragsErinnID AS nvarchar(20)) + N'' | '' + ISNULL(a.Auftrag, N'''') AS Kombo
 FROM dbo.tblAuftragserinnerung a
     LEFT JOIN dbo.tblFieldValue s ON s.[Group] = N''Auftragsstatus'' AND s.ClientID = a.ClientID AND s.FieldIdentity = a.Status
-    LEFT JOIN dbo.tblAuftragserinnerungKategorien k ON k.KatKontrID = a.KatKontrID
+    LEFT JOIN dbo.tblAuftragserinnerungKategorien k ON CAST(k.KatKontrID AS nvarchar(20)) = a.Kategorie
     LEFT JOIN dbo.[tblPrioritäten] p ON p.ZustandsID = a.Priorität
 WHERE ISNULL(k.Bauwerk, N'''') <> N''Prüftermine''')
 GO
@@ -231,4 +231,190 @@ FROM dbo.[tbl Personaldaten] p
     LEFT JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = p.[Pers Nr] AND d.ClientID = p.ClientID AND d.[Year] = p.[Year]
     LEFT JOIN dbo.tblUser u ON u.NTUser = d.NTUser');
 END
+GO
+
+-- needed by 011 Betrieb (Einsatzmanager, Fahrzeugortung, Schadenmanager, Schadkatalog): deployments and their GPS
+-- points, the device readings of a point (sensor 158: a damage catalogue entry, 159: a remark), the damage catalogue
+-- (levels 0..5 by group), deployment remarks and their procedures, and the damage points with their catalogue path.
+IF OBJECT_ID(N'dbo.tblTeleEinsatzTypStatic') IS NULL
+CREATE TABLE dbo.tblTeleEinsatzTypStatic (
+    TeleEinsatzTypID int NOT NULL PRIMARY KEY,
+    TeleEinsatzTyp nvarchar(100) NULL,
+    Farbe nvarchar(20) NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblTeleEinsatzStatusTypStatic') IS NULL
+CREATE TABLE dbo.tblTeleEinsatzStatusTypStatic (
+    TeleEinsatzStatusTypID int NOT NULL PRIMARY KEY,
+    TeleEinsatzStatusTyp nvarchar(100) NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblTeleEinsatz') IS NULL
+CREATE TABLE dbo.tblTeleEinsatz (
+    TeleEinsatzID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    TeleEinsatzTypID int NULL,
+    TeleEinsatzStatusTypID int NULL,
+    FUGID int NULL,
+    Kennzeichen nvarchar(50) NULL,
+    Personal nvarchar(255) NULL,
+    Strassen nvarchar(max) NULL,
+    Datum datetime NULL,
+    Von datetime NULL,
+    Bis datetime NULL,
+    Dist float NULL,
+    Sole float NULL,
+    Salz float NULL,
+    Dateiname nvarchar(255) NULL,
+    InternStatus int NULL,
+    ExportStatus int NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblTeleGPS') IS NULL
+CREATE TABLE dbo.tblTeleGPS (
+    TeleGPSID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    TeleEinsatzID int NULL,
+    Zeit datetime NULL,
+    X bigint NULL,
+    Y bigint NULL,
+    KMh float NULL,
+    Höhe float NULL,
+    NKAbschnittID int NULL,
+    Ortsbezeichnung nvarchar(255) NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblTeleGPSGeraet') IS NULL
+CREATE TABLE dbo.tblTeleGPSGeraet (
+    TeleGPSGeraetID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    TeleGPSID int NOT NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblTeleSensorWert') IS NULL
+CREATE TABLE dbo.tblTeleSensorWert (
+    TeleSensorWertID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    TeleGPSGeraetID int NOT NULL,
+    TeleSensorID int NOT NULL,
+    SensorWert bigint NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblTeleBemerkungen') IS NULL
+CREATE TABLE dbo.tblTeleBemerkungen (
+    TeleBemerkID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    TeleBemerkung nvarchar(max) NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblTeleEinsatzBemerkungen') IS NULL
+CREATE TABLE dbo.tblTeleEinsatzBemerkungen (
+    TeleEinsatzBemerkungenID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    TeleEinsatzID int NOT NULL,
+    TeleEinsatzBemerkungen nvarchar(max) NULL,
+    UserID int NULL,
+    [Timestamp] datetime NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblTeleKatalogGruppe') IS NULL
+CREATE TABLE dbo.tblTeleKatalogGruppe (
+    TeleKatalogGruppeID int NOT NULL PRIMARY KEY,
+    TeleKatalogGruppe nvarchar(100) NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblTeleKatalog') IS NULL
+CREATE TABLE dbo.tblTeleKatalog (
+    TeleKatalogID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ProbNr nvarchar(20) NULL,
+    TeleKatalogParentID int NOT NULL DEFAULT (-1),
+    TeleKatalogGruppeID int NOT NULL DEFAULT (0),
+    Name nvarchar(255) NULL,
+    Kurzname nvarchar(255) NULL,
+    TeleKatalogHash nvarchar(max) NULL,
+    Verarbeitung int NULL,
+    IsDeleted bit NOT NULL DEFAULT (0),
+    GueltigAb datetime NULL
+)
+GO
+
+IF TYPE_ID(N'dbo.tblt_teleEinsatzIds') IS NULL
+CREATE TYPE dbo.tblt_teleEinsatzIds AS TABLE (TeleEinsatzID int NOT NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_tele_ValuesEinsatzBemerkungen') IS NULL
+CREATE TYPE dbo.tblt_tele_ValuesEinsatzBemerkungen AS TABLE (teleEinsatzId int NOT NULL, einsatzBemerkungenColumnName nvarchar(128) NOT NULL, einsatzBemerkungenValue nvarchar(max) NULL)
+GO
+-- The remark of a deployment: insert, change (only the column TeleEinsatzBemerkungen) and delete; @throwError 1
+-- raises a problem as an error, else it is answered as a row (msgNumber, msgType, msgText).
+IF OBJECT_ID(N'dbo.tele_insert_EinsatzBemerkungen') IS NOT NULL DROP PROCEDURE dbo.tele_insert_EinsatzBemerkungen
+GO
+CREATE PROCEDURE dbo.tele_insert_EinsatzBemerkungen @bemerkValuesToInsert dbo.tblt_tele_ValuesEinsatzBemerkungen READONLY, @userId int = NULL, @throwError bit = 0
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF EXISTS (SELECT 1 FROM @bemerkValuesToInsert v INNER JOIN dbo.tblTeleEinsatzBemerkungen b ON b.TeleEinsatzID = v.teleEinsatzId)
+    BEGIN
+        IF @throwError = 1 RAISERROR(N'Der Einsatz hat bereits eine Bemerkung.', 16, 1);
+        ELSE SELECT 1 AS msgNumber, N'error' AS msgType, N'Der Einsatz hat bereits eine Bemerkung.' AS msgText;
+        RETURN;
+    END
+    INSERT INTO dbo.tblTeleEinsatzBemerkungen (TeleEinsatzID, TeleEinsatzBemerkungen, UserID, [Timestamp])
+    SELECT teleEinsatzId, einsatzBemerkungenValue, @userId, GETDATE() FROM @bemerkValuesToInsert WHERE einsatzBemerkungenColumnName = N'TeleEinsatzBemerkungen';
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(SCOPE_IDENTITY() AS nvarchar(20)) AS msgText;
+END
+GO
+IF OBJECT_ID(N'dbo.tele_update_EinsatzBemerkungen') IS NOT NULL DROP PROCEDURE dbo.tele_update_EinsatzBemerkungen
+GO
+CREATE PROCEDURE dbo.tele_update_EinsatzBemerkungen @bemerkValuesToUpdate dbo.tblt_tele_ValuesEinsatzBemerkungen READONLY, @userId int = NULL, @throwError bit = 0
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE dbo.tblTeleEinsatzBemerkungen
+    SET TeleEinsatzBemerkungen = (SELECT TOP 1 v.einsatzBemerkungenValue FROM @bemerkValuesToUpdate v
+                                  WHERE v.teleEinsatzId = tblTeleEinsatzBemerkungen.TeleEinsatzID AND v.einsatzBemerkungenColumnName = N'TeleEinsatzBemerkungen'),
+        UserID = @userId, [Timestamp] = GETDATE()
+    WHERE TeleEinsatzID IN (SELECT teleEinsatzId FROM @bemerkValuesToUpdate WHERE einsatzBemerkungenColumnName = N'TeleEinsatzBemerkungen');
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(@@ROWCOUNT AS nvarchar(20)) AS msgText;
+END
+GO
+IF OBJECT_ID(N'dbo.tele_delete_EinsatzBemerkungen') IS NOT NULL DROP PROCEDURE dbo.tele_delete_EinsatzBemerkungen
+GO
+CREATE PROCEDURE dbo.tele_delete_EinsatzBemerkungen @bemerkIdsToDelete dbo.tblt_teleEinsatzIds READONLY, @userId int = NULL, @throwError bit = 0
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DELETE FROM dbo.tblTeleEinsatzBemerkungen WHERE TeleEinsatzID IN (SELECT TeleEinsatzID FROM @bemerkIdsToDelete);
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(@@ROWCOUNT AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- A damage point: a GPS point with a catalogue reading (sensor 158); Gruppe0..5 are the names of the entry and its
+-- parents by catalogue level, TeleBemerkung the remark (sensor 159), the order made from it (TeleEinsatzID = point).
+IF OBJECT_ID(N'dbo.vw_TeleSchaeden') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_TeleSchaeden AS
+SELECT e.TeleEinsatzID, g.TeleGPSID, g.TeleGPSID AS BisTeleGPSID, e.ClientID, ISNULL(e.[Year], YEAR(g.Zeit)) AS [Year],
+    g.Zeit AS VonSchadenZeit, g.Zeit AS BisSchadenZeit, g.Ortsbezeichnung, g.X, g.Y,
+    CASE WHEN k.TeleKatalogGruppeID < 5 THEN 1 ELSE 0 END AS SchadpunktFehlerhaft,
+    COALESCE(CASE WHEN k.TeleKatalogGruppeID = 0 THEN k.Name END, CASE WHEN p1.TeleKatalogGruppeID = 0 THEN p1.Name END, CASE WHEN p2.TeleKatalogGruppeID = 0 THEN p2.Name END, CASE WHEN p3.TeleKatalogGruppeID = 0 THEN p3.Name END, CASE WHEN p4.TeleKatalogGruppeID = 0 THEN p4.Name END, CASE WHEN p5.TeleKatalogGruppeID = 0 THEN p5.Name END) AS Gruppe0,
+    COALESCE(CASE WHEN k.TeleKatalogGruppeID = 1 THEN k.Name END, CASE WHEN p1.TeleKatalogGruppeID = 1 THEN p1.Name END, CASE WHEN p2.TeleKatalogGruppeID = 1 THEN p2.Name END, CASE WHEN p3.TeleKatalogGruppeID = 1 THEN p3.Name END, CASE WHEN p4.TeleKatalogGruppeID = 1 THEN p4.Name END) AS Gruppe1,
+    COALESCE(CASE WHEN k.TeleKatalogGruppeID = 2 THEN k.Name END, CASE WHEN p1.TeleKatalogGruppeID = 2 THEN p1.Name END, CASE WHEN p2.TeleKatalogGruppeID = 2 THEN p2.Name END, CASE WHEN p3.TeleKatalogGruppeID = 2 THEN p3.Name END) AS Gruppe2,
+    COALESCE(CASE WHEN k.TeleKatalogGruppeID = 3 THEN k.Name END, CASE WHEN p1.TeleKatalogGruppeID = 3 THEN p1.Name END, CASE WHEN p2.TeleKatalogGruppeID = 3 THEN p2.Name END) AS Gruppe3,
+    COALESCE(CASE WHEN k.TeleKatalogGruppeID = 4 THEN k.Name END, CASE WHEN p1.TeleKatalogGruppeID = 4 THEN p1.Name END) AS Gruppe4,
+    CASE WHEN k.TeleKatalogGruppeID = 5 THEN k.Name END AS Gruppe5,
+    (SELECT TOP 1 b.TeleBemerkung FROM dbo.tblTeleGPSGeraet gb INNER JOIN dbo.tblTeleSensorWert wb ON wb.TeleGPSGeraetID = gb.TeleGPSGeraetID
+        INNER JOIN dbo.tblTeleBemerkungen b ON b.TeleBemerkID = wb.SensorWert WHERE gb.TeleGPSID = g.TeleGPSID AND wb.TeleSensorID = 159) AS TeleBemerkung,
+    a.AuftragsErinnID, s.FieldValue AS AuftrStatus
+FROM dbo.tblTeleGPS g
+    INNER JOIN dbo.tblTeleEinsatz e ON e.TeleEinsatzID = g.TeleEinsatzID
+    INNER JOIN dbo.tblTeleGPSGeraet gg ON gg.TeleGPSID = g.TeleGPSID
+    INNER JOIN dbo.tblTeleSensorWert w ON w.TeleGPSGeraetID = gg.TeleGPSGeraetID AND w.TeleSensorID = 158
+    INNER JOIN dbo.tblTeleKatalog k ON k.TeleKatalogID = w.SensorWert
+    LEFT JOIN dbo.tblTeleKatalog p1 ON p1.TeleKatalogID = k.TeleKatalogParentID
+    LEFT JOIN dbo.tblTeleKatalog p2 ON p2.TeleKatalogID = p1.TeleKatalogParentID
+    LEFT JOIN dbo.tblTeleKatalog p3 ON p3.TeleKatalogID = p2.TeleKatalogParentID
+    LEFT JOIN dbo.tblTeleKatalog p4 ON p4.TeleKatalogID = p3.TeleKatalogParentID
+    LEFT JOIN dbo.tblTeleKatalog p5 ON p5.TeleKatalogID = p4.TeleKatalogParentID
+    LEFT JOIN dbo.tblAuftragserinnerung a ON a.TeleEinsatzID = g.TeleGPSID
+    LEFT JOIN dbo.tblFieldValue s ON s.[Group] = N''Auftragsstatus'' AND s.ClientID = a.ClientID AND s.FieldIdentity = a.Status')
+GO
+
+IF OBJECT_ID(N'dbo.vw_NKAbschnitte') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_NKAbschnitte AS
+SELECT NKAbschnittID, ClientID, Abschnitt, STRABS_NR, VerwKostStellID, IsDeleted FROM dbo.[tbl NK Abschnitte]')
 GO

@@ -53,3 +53,13 @@ CREATE TABLE dbo.tblUpdateHistory (
     [Timestamp] datetime NULL
 )
 GO
+
+-- needed by 011 Betrieb (Einsatzmanager, Flexi filter): the rows of a module a user has picked (filtered) in the grid.
+IF OBJECT_ID(N'dbo.tmptblFlexiFilterIDUser') IS NULL
+CREATE TABLE dbo.tmptblFlexiFilterIDUser (
+    FlexiFilterIDUserID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    UserID int NOT NULL,
+    FlexiFilterPK bigint NOT NULL,
+    FlexiFilterModulID int NULL
+)
+GO

@@ -184,10 +184,10 @@ BEGIN
         SELECT 0 AS ID, N'Der Auftrag wurde nicht gefunden.' AS Meldung, N'error' AS Typ;
         RETURN;
     END
-    INSERT INTO dbo.tblAuftragserinnerung (ClientID, Auftrag, Kategorie, KatKontrID, Status, Name, Kundennummer, VerwHauhsID,
+    INSERT INTO dbo.tblAuftragserinnerung (ClientID, Auftrag, Kategorie, Status, Name, Kundennummer, VerwHauhsID,
         VerwKostenstID, SachkontoID, BearbeiterID, Priorität, AuftrUnterscheid, AuftragFür, MWSt, Vorkkosten, ProbNr,
         AusfuehrDurch, MerkDatum, ErledigungsTermin, X, Y, [User], [Timestamp])
-    SELECT ClientID, Auftrag, Kategorie, KatKontrID, Status, Name, Kundennummer, VerwHauhsID,
+    SELECT ClientID, Auftrag, Kategorie, Status, Name, Kundennummer, VerwHauhsID,
         VerwKostenstID, SachkontoID, BearbeiterID, Priorität, AuftrUnterscheid, AuftragFür, MWSt, Vorkkosten, ProbNr,
         AusfuehrDurch, MerkDatum, ErledigungsTermin, X, Y, [User], GETDATE()
     FROM dbo.tblAuftragserinnerung WHERE AuftragsErinnID = @intAuftragsErinnID;
@@ -676,4 +676,248 @@ BEGIN
     WHERE ClientID = @intClientID AND PrüfStatusID = 1 AND (ISNULL(KMService, 0) > 0 OR ISNULL(BetrStdService, 0) > 0)
       AND (@intBetriebsID IS NULL OR BetriebsID = @intBetriebsID);
 END
+GO
+
+-- ===================================================================================================
+-- Telematics (Einsatzmanager 64 Telematik / 73 Streckenkontrolle, Fahrzeugortung 65, Schadenmanager 169):
+-- deployments with their vehicle, the driver, the GPS points, the tracking of a day, the kinds of work done.
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.vw_TeleEinsatzDaten') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_TeleEinsatzDaten AS
+SELECT e.TeleEinsatzID, e.Datum, e.Von, e.Bis, CAST(NULL AS float) AS Standz, e.Dist, DATEDIFF(minute, e.Von, e.Bis) AS GesamtDauer,
+    e.Sole, CAST(NULL AS float) AS SolemengeInLiter, e.Salz, CAST(NULL AS nvarchar(50)) AS Güte, CAST(NULL AS nvarchar(255)) AS Geraete,
+    CAST(NULL AS nvarchar(255)) AS SonstGeometrien, e.Strassen, CAST(NULL AS nvarchar(255)) AS Subunternehmer, e.Personal, e.Kennzeichen,
+    f.Fahrzeugbeschreibung, CAST(NULL AS nvarchar(50)) AS FzMedesNr, e.InternStatus, e.Dateiname, CAST(NULL AS nvarchar(255)) AS DauArchiveFile,
+    CAST(NULL AS datetime) AS DauCreated, CAST(NULL AS datetime) AS DauExported, CAST(NULL AS nvarchar(255)) AS DauReasonNotExported,
+    e.TeleEinsatzTypID, t.TeleEinsatzTyp, CAST(NULL AS nvarchar(255)) AS ClientDescription, CAST(NULL AS nvarchar(50)) AS StellenNr, e.ClientID,
+    e.[Year], CAST(NULL AS nvarchar(50)) AS Baulast, CAST(NULL AS int) AS TeleVersionID, CAST(NULL AS nvarchar(50)) AS SNMobilteil, e.ExportStatus,
+    e.Dist AS CalcDist, e.FUGID,
+    (SELECT COUNT(*) FROM dbo.vw_TeleSchaeden s WHERE s.TeleEinsatzID = e.TeleEinsatzID) AS Anz_Schadpunkte
+FROM dbo.tblTeleEinsatz e
+    LEFT JOIN dbo.tblTeleEinsatzTypStatic t ON t.TeleEinsatzTypID = e.TeleEinsatzTypID
+    LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.FuGID = e.FUGID')
+GO
+
+IF OBJECT_ID(N'dbo.vw_TeleEinsatzPersonal') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_TeleEinsatzPersonal AS
+SELECT TeleEinsatzID, Personal AS FahrerName, ClientID FROM dbo.tblTeleEinsatz')
+GO
+
+IF OBJECT_ID(N'dbo.vw_TeleEinsatzPunktDaten') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_TeleEinsatzPunktDaten AS
+SELECT g.TeleGPSID, g.TeleEinsatzID, g.Zeit AS von, g.Zeit AS bis, g.X, g.Y, g.KMh, g.Ortsbezeichnung, e.ClientID
+FROM dbo.tblTeleGPS g INNER JOIN dbo.tblTeleEinsatz e ON e.TeleEinsatzID = g.TeleEinsatzID')
+GO
+
+IF OBJECT_ID(N'dbo.vw_TeleEinsatzArtenMengen') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_TeleEinsatzArtenMengen AS
+SELECT e.TeleEinsatzID, t.TeleEinsatzTyp AS EinsatzTyp, g.TeleGPSID
+FROM dbo.tblTeleGPS g
+    INNER JOIN dbo.tblTeleEinsatz e ON e.TeleEinsatzID = g.TeleEinsatzID
+    LEFT JOIN dbo.tblTeleEinsatzTypStatic t ON t.TeleEinsatzTypID = e.TeleEinsatzTypID')
+GO
+
+-- The track of the vehicles: their GPS points by day.
+IF OBJECT_ID(N'dbo.vw_TeleTracking') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_TeleTracking AS
+SELECT g.TeleGPSID AS TeleTrackingID, g.Zeit, CAST(CAST(g.Zeit AS date) AS datetime) AS Datum, g.X AS x, g.Y AS y, g.KMh, g.Höhe,
+    e.Kennzeichen, e.FUGID AS FuGID, e.TeleEinsatzTypID, n.Abschnitt AS [NK-Abschnitt], g.Ortsbezeichnung AS Zusatzinfo,
+    t.TeleEinsatzTyp AS Einsatztyp, e.ClientID, ISNULL(e.[Year], YEAR(g.Zeit)) AS [Year]
+FROM dbo.tblTeleGPS g
+    INNER JOIN dbo.tblTeleEinsatz e ON e.TeleEinsatzID = g.TeleEinsatzID
+    LEFT JOIN dbo.tblTeleEinsatzTypStatic t ON t.TeleEinsatzTypID = e.TeleEinsatzTypID
+    LEFT JOIN dbo.[tbl NK Abschnitte] n ON n.NKAbschnittID = g.NKAbschnittID')
+GO
+
+-- A remark on a damage point (and the points up to it): stored once in tblTeleBemerkungen and read on the point as
+-- sensor 159 (a point keeps one remark, a new one replaces it).
+IF OBJECT_ID(N'dbo.Create_Streck_Bemerkungen') IS NOT NULL DROP PROCEDURE dbo.Create_Streck_Bemerkungen
+GO
+CREATE PROCEDURE dbo.Create_Streck_Bemerkungen @BisTeleGPSID int, @Bemerkung nvarchar(max), @intUserID int = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @geraet int = (SELECT TOP 1 TeleGPSGeraetID FROM dbo.tblTeleGPSGeraet WHERE TeleGPSID = @BisTeleGPSID ORDER BY TeleGPSGeraetID);
+    IF @geraet IS NULL
+    BEGIN
+        INSERT INTO dbo.tblTeleGPSGeraet (TeleGPSID) VALUES (@BisTeleGPSID);
+        SET @geraet = SCOPE_IDENTITY();
+    END
+    DELETE FROM dbo.tblTeleSensorWert WHERE TeleSensorID = 159 AND TeleGPSGeraetID IN (SELECT TeleGPSGeraetID FROM dbo.tblTeleGPSGeraet WHERE TeleGPSID = @BisTeleGPSID);
+    IF ISNULL(@Bemerkung, N'') <> N''
+    BEGIN
+        INSERT INTO dbo.tblTeleBemerkungen (TeleBemerkung) VALUES (@Bemerkung);
+        INSERT INTO dbo.tblTeleSensorWert (TeleGPSGeraetID, TeleSensorID, SensorWert) VALUES (@geraet, 159, SCOPE_IDENTITY());
+    END
+END
+GO
+
+-- After orders were made from damage points ("SK" route checks): the orders of the client without a position get
+-- the position of their point, without a section the section of their point.
+IF OBJECT_ID(N'dbo.Auftrag_SK_Update') IS NOT NULL DROP PROCEDURE dbo.Auftrag_SK_Update
+GO
+CREATE PROCEDURE dbo.Auftrag_SK_Update @intClientID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE dbo.tblAuftragserinnerung
+    SET X = (SELECT g.X FROM dbo.tblTeleGPS g WHERE g.TeleGPSID = tblAuftragserinnerung.TeleEinsatzID),
+        Y = (SELECT g.Y FROM dbo.tblTeleGPS g WHERE g.TeleGPSID = tblAuftragserinnerung.TeleEinsatzID)
+    WHERE ClientID = @intClientID AND TeleEinsatzID IS NOT NULL AND ISNULL(X, 0) = 0 AND ISNULL(Y, 0) = 0;
+    UPDATE dbo.tblAuftragserinnerung
+    SET StraßenID = (SELECT n.Abschnitt FROM dbo.tblTeleGPS g INNER JOIN dbo.[tbl NK Abschnitte] n ON n.NKAbschnittID = g.NKAbschnittID
+                     WHERE g.TeleGPSID = tblAuftragserinnerung.TeleEinsatzID)
+    WHERE ClientID = @intClientID AND TeleEinsatzID IS NOT NULL AND ISNULL(StraßenID, N'') = N'';
+END
+GO
+
+-- ===================================================================================================
+-- Schadkatalog (95): the damage catalogue (levels 0..5) edited through value tables; rows (msgNumber, msgType,
+-- msgText) with msgType 'Ok'/'ok' and the ID in msgText.
+-- ===================================================================================================
+IF TYPE_ID(N'dbo.tblt_Stramot_teleKat_ValuesToInsert') IS NULL
+CREATE TYPE dbo.tblt_Stramot_teleKat_ValuesToInsert AS TABLE (teleKatColumnName nvarchar(128) NOT NULL, telekatValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Stramot_teleKat_Values') IS NULL
+CREATE TYPE dbo.tblt_Stramot_teleKat_Values AS TABLE (telekatalogId int NOT NULL, teleKatColumnName nvarchar(128) NOT NULL, telekatValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Stramot_teleKatIds') IS NULL
+CREATE TYPE dbo.tblt_Stramot_teleKatIds AS TABLE (telekatalogId int NOT NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Stramot_getKatalogResult') IS NULL
+CREATE TYPE dbo.tblt_Stramot_getKatalogResult AS TABLE (TeleKatalogID int, ProbNr nvarchar(20), TeleKatalogParentID int, TeleKatalogGruppeID int,
+    Name nvarchar(255), Kurzname nvarchar(255), GueltigAb datetime)
+GO
+
+IF OBJECT_ID(N'dbo.Stramot_SetColumn') IS NOT NULL DROP PROCEDURE dbo.Stramot_SetColumn
+GO
+CREATE PROCEDURE dbo.Stramot_SetColumn @TeleKatalogID int, @ColumnName nvarchar(128), @Value nvarchar(max)
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @sql nvarchar(max) = N'UPDATE dbo.tblTeleKatalog SET [' + REPLACE(@ColumnName, N']', N']]') + N'] = @v WHERE TeleKatalogID = @id';
+    EXEC sp_executesql @sql, N'@v nvarchar(max), @id int', @v = @Value, @id = @TeleKatalogID;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Stramot_insertKatalog') IS NOT NULL DROP PROCEDURE dbo.Stramot_insertKatalog
+GO
+CREATE PROCEDURE dbo.Stramot_insertKatalog @teleKatToInsert dbo.tblt_Stramot_teleKat_ValuesToInsert READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO dbo.tblTeleKatalog (GueltigAb) VALUES (CAST(GETDATE() AS date));
+    DECLARE @id int = SCOPE_IDENTITY();
+    DECLARE @work TABLE (nr int IDENTITY(1,1), col nvarchar(128), val nvarchar(max));
+    INSERT INTO @work (col, val) SELECT teleKatColumnName, telekatValue FROM @teleKatToInsert;
+    DECLARE @nr int = 0, @col nvarchar(128), @val nvarchar(max);
+    WHILE EXISTS (SELECT 1 FROM @work WHERE nr > @nr)
+    BEGIN
+        SELECT TOP 1 @nr = nr, @col = col, @val = val FROM @work WHERE nr > @nr ORDER BY nr;
+        EXEC dbo.Stramot_SetColumn @id, @col, @val;
+    END
+    UPDATE dbo.tblTeleKatalog SET TeleKatalogHash = CAST(TeleKatalogParentID AS nvarchar(20)) + N'|' + ISNULL(Name, N'') WHERE TeleKatalogID = @id;
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(@id AS nvarchar(20)) AS msgText;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Stramot_updateKatalog') IS NOT NULL DROP PROCEDURE dbo.Stramot_updateKatalog
+GO
+CREATE PROCEDURE dbo.Stramot_updateKatalog @ToUpdate dbo.tblt_Stramot_teleKat_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @work TABLE (nr int IDENTITY(1,1), id int, col nvarchar(128), val nvarchar(max));
+    INSERT INTO @work (id, col, val) SELECT telekatalogId, teleKatColumnName, telekatValue FROM @ToUpdate;
+    DECLARE @nr int = 0, @id int, @col nvarchar(128), @val nvarchar(max);
+    WHILE EXISTS (SELECT 1 FROM @work WHERE nr > @nr)
+    BEGIN
+        SELECT TOP 1 @nr = nr, @id = id, @col = col, @val = val FROM @work WHERE nr > @nr ORDER BY nr;
+        EXEC dbo.Stramot_SetColumn @id, @col, @val;
+    END
+    SELECT 0 AS msgNumber, N'Ok' AS msgType, CAST(MAX(id) AS nvarchar(20)) AS msgText FROM @work;
+END
+GO
+
+-- A copy of an entry (without its children) beside it; one row with the new ID.
+IF OBJECT_ID(N'dbo.Stramot_copyKatalog') IS NOT NULL DROP PROCEDURE dbo.Stramot_copyKatalog
+GO
+CREATE PROCEDURE dbo.Stramot_copyKatalog @ToCopy dbo.tblt_Stramot_teleKatIds READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO dbo.tblTeleKatalog (ProbNr, TeleKatalogParentID, TeleKatalogGruppeID, Name, Kurzname, TeleKatalogHash, Verarbeitung, IsDeleted, GueltigAb)
+    SELECT ProbNr, TeleKatalogParentID, TeleKatalogGruppeID, Name + N' (Kopie)', Kurzname, TeleKatalogHash, Verarbeitung, 0, CAST(GETDATE() AS date)
+    FROM dbo.tblTeleKatalog WHERE TeleKatalogID IN (SELECT telekatalogId FROM @ToCopy);
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(SCOPE_IDENTITY() AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- Deletes the entries and everything below them.
+IF OBJECT_ID(N'dbo.Stramot_deleteKatalog') IS NOT NULL DROP PROCEDURE dbo.Stramot_deleteKatalog
+GO
+CREATE PROCEDURE dbo.Stramot_deleteKatalog @toDelete dbo.tblt_Stramot_teleKatIds READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DELETE FROM dbo.tblTeleKatalog WHERE TeleKatalogID IN (SELECT telekatalogId FROM @toDelete);
+    WHILE EXISTS (SELECT 1 FROM dbo.tblTeleKatalog c WHERE c.TeleKatalogParentID <> -1
+                  AND NOT EXISTS (SELECT 1 FROM dbo.tblTeleKatalog p WHERE p.TeleKatalogID = c.TeleKatalogParentID))
+        DELETE FROM dbo.tblTeleKatalog WHERE TeleKatalogParentID <> -1
+            AND TeleKatalogParentID NOT IN (SELECT TeleKatalogID FROM dbo.tblTeleKatalog);
+END
+GO
+
+-- The entries valid on @validForDate (not deleted, valid from then or earlier) into the caller's
+-- #Stramot_getKatalogValidForDateResults.
+IF OBJECT_ID(N'dbo.Stramot_getKatalogValidForDate') IS NOT NULL DROP PROCEDURE dbo.Stramot_getKatalogValidForDate
+GO
+CREATE PROCEDURE dbo.Stramot_getKatalogValidForDate @validForDate datetime
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO #Stramot_getKatalogValidForDateResults (TeleKatalogID, ProbNr, TeleKatalogParentID, TeleKatalogGruppeID, Name, Kurzname, GueltigAb)
+    SELECT TeleKatalogID, ProbNr, TeleKatalogParentID, TeleKatalogGruppeID, Name, Kurzname, GueltigAb
+    FROM dbo.tblTeleKatalog WHERE IsDeleted = 0 AND (GueltigAb IS NULL OR GueltigAb <= @validForDate);
+END
+GO
+
+-- Entries that end above the last level (@maxRank) without an entry below them.
+IF OBJECT_ID(N'dbo.Stramot_getIncompleteKatalogEntries') IS NOT NULL DROP PROCEDURE dbo.Stramot_getIncompleteKatalogEntries
+GO
+CREATE PROCEDURE dbo.Stramot_getIncompleteKatalogEntries @maxRank int = 5, @validForDate datetime = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT k.TeleKatalogID, k.Name, k.TeleKatalogGruppeID
+    FROM dbo.tblTeleKatalog k
+    WHERE k.IsDeleted = 0 AND k.TeleKatalogGruppeID < @maxRank AND (@validForDate IS NULL OR k.GueltigAb IS NULL OR k.GueltigAb <= @validForDate)
+      AND NOT EXISTS (SELECT 1 FROM dbo.tblTeleKatalog c WHERE c.TeleKatalogParentID = k.TeleKatalogID AND c.IsDeleted = 0)
+    ORDER BY k.TeleKatalogID;
+END
+GO
+
+-- ===================================================================================================
+-- Tourenzuweisung (98): winter-service tours and the road sections assigned to them in order.
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tblWDTouren') IS NULL
+CREATE TABLE dbo.tblWDTouren (
+    TourID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    TourNr int NULL,
+    TourName nvarchar(255) NULL,
+    TourBemerk nvarchar(max) NULL,
+    TourKM float NULL,
+    Farbe nvarchar(20) NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblWDTourenStrecken') IS NULL
+CREATE TABLE dbo.tblWDTourenStrecken (
+    TStreckID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    TourID int NOT NULL,
+    Abschnitt nvarchar(50) NULL,
+    Einheit nvarchar(50) NULL,
+    Sorting int NULL,
+    ClientID int NULL
+)
 GO

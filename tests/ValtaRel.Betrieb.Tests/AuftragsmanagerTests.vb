@@ -35,7 +35,7 @@ Public Class AuftragsmanagerTests
     End Function
 
     Private Function Auftrag(Client As Long, Text As String, Optional Kategorie As Long = 0) As Long
-        Return Zeile("dbo.tblAuftragserinnerung", "ClientID", Client, "Auftrag", Text, "Status", 1, "KatKontrID", If(Kategorie = 0, CObj(DBNull.Value), Kategorie))
+        Return Zeile("dbo.tblAuftragserinnerung", "ClientID", Client, "Auftrag", Text, "Status", 1, "Kategorie", If(Kategorie = 0, CObj(DBNull.Value), CStr(Kategorie)))
     End Function
 
     Private Sub Bebuchen(AuftragsErinnID As Long)

@@ -437,3 +437,49 @@ Partial Public Class MainPage_Prueftermine
     Friend GrSplit_Vertical As Object
     Friend brdDeletePanel As Object
 End Class
+
+Partial Public Class MainPage_Schadkatalog
+    Inherits Page
+    Friend Grid_Page As Object
+    Friend Row_Title As Object
+    Friend brdUeberschrift As Object
+    Friend ImgPage As Object
+    Friend txtStartmenuUser As Object
+    Friend SPPageNotch As Object
+    Friend btnFavorite As Object
+    Friend DDB_Help As Object
+    Friend MI_Help_Notes As Object
+    Friend MI_Helpcenter As Object
+    Friend MI_CreateAsStandAlone As Object
+    Friend btnPageSettings As Object
+    Friend btnRefresh As Object
+    Friend btnNotchOut As Object
+    Friend btnNotchIn As Object
+    Friend btnClosePage As Object
+    Friend AdminInfos As Object
+    Friend UC_Gruppe0 As Object
+    Friend CB_ShowDeleted As Object
+    Friend TeBloGruppe_1 As Object
+    Friend btnAddEintrag_1 As Object
+    Friend TeBloGruppe_2 As Object
+    Friend btnAddEintrag_2 As Object
+    Friend TeBloGruppe_3 As Object
+    Friend btnAddEintrag_3 As Object
+    Friend TeBloGruppe_4 As Object
+    Friend btnAddEintrag_4 As Object
+    Friend TeBloGruppe_5 As Object
+    Friend btnAddEintrag_5 As Object
+    Friend SP_Gruppe1 As Object
+    Friend SP_Gruppe2 As Object
+    Friend SP_Gruppe3 As Object
+    Friend SP_Gruppe4 As Object
+    Friend SP_Gruppe5 As Object
+    Friend Anzahl_1 As Object
+    Friend Anzahl_2 As Object
+    Friend Anzahl_3 As Object
+    Friend Anzahl_4 As Object
+    Friend Anzahl_5 As Object
+    Friend UC_infoBorder As Object
+    Friend brdLoadData As Object
+    Friend TeBloLoadData As Object
+End Class

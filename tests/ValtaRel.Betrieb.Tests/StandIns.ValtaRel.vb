@@ -226,6 +226,13 @@ Public Class UC_ElementAssigned
     Public Property UC_ImageHeight As Double
     Public Property UC_IsBorderVisibility As Visibility
     Public Property UC_IsImageVisibility As Visibility
+    Public Property UC_TitleForeground As Object
+    Public Property UC_SubTitleForeground As Object
+    Public Property UC_MouseOverColor As Object
+    Public Property UC_IsLeftHinweisBorderVisibility As Visibility
+    Public Property UC_LeftHinweisBorderBackground As Object
+    Public Property Opacity As Double
+    Public Event MouseDown(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
     Public Property ObjDDB As New ItemsControl
 End Class
 
@@ -239,6 +246,8 @@ Public Class clsThememanager
     Public Shared Property Default_Blue As Object = "Blue"
     Public Shared Property BorderLine_GrayLight As Object = "GrayLight"
     Public Shared Property Default_Yellow As Object = "Yellow"
+    Public Shared Property White As Object = "White"
+    Public Shared Property Default_Black As Object = "Black"
     Public Shared Property Color_Default_Blue_Light3 As Object = "BlueLight3"
     Public Shared Property Color_Default_Yellow_Dark As Object = "YellowDark"
     Public Shared Property Color_Default_SlateGray As Object = "SlateGray"
@@ -248,6 +257,39 @@ Public Class clsThememanager
 End Class
 
 Namespace Global.cyneren.base
+    ''' <summary>Stand-in for 003's SetValues where it fills WPF combo boxes: SetComboSource runs the statement and
+    ''' gives the rows to the (stand-in) combo box; the named fillers of the other pages fill nothing.</summary>
+    Public Class SetValues
+        Public Shared Sub SetComboSource(cbo As Object, strSQL As String, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, Conn_SQL As SqlClient.SqlConnection)
+            Dim dt As New DataTable
+            Using da As New SqlClient.SqlDataAdapter(strSQL, Conn_SQL)
+                da.Fill(dt)
+            End Using
+            cbo.Items.Clear()
+            For Each r As DataRowView In dt.DefaultView
+                cbo.Items.Add(r)
+            Next
+            cbo.ItemsSource = dt.DefaultView
+        End Sub
+        Public Shared Sub SetComboSource_Auftragsart(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Auftragsstatus(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Aufträge(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Aufträge_Ressourcenmanager(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_FahrzeugeUndGeräte(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Kostenstellen(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Kostenstellen2(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Kostentraeger(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Kunden(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Leistungsbereiche(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Material(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_NKAbschnitte(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Personaldaten(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Personalkolonne(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Prioritäten(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Sachkonto(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Wetter(ParamArray a() As Object) : End Sub
+    End Class
+
     ''' <summary>Stand-in for 003's Colors where it hands out WPF brushes (the order status colours).</summary>
     Public Class Colors
         Public Shared Sub ResetDicAuftragsColors()

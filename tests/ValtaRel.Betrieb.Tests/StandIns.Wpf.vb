@@ -305,6 +305,7 @@ Namespace Global.System.Windows.Controls
     Public Class MenuItem
         Inherits ItemsControl
         Public Property Header As Object
+        Public Property Icon As Object
         Public Property Template As Object
         Public Event Click(sender As Object, e As RoutedEventArgs)
     End Class
@@ -344,5 +345,26 @@ Namespace Global.MahApps.Metro.Controls
     Public Class ToggleSwitch
         Inherits System.Windows.FrameworkElement
         Public Property IsOn As Boolean
+    End Class
+End Namespace
+
+Namespace Global.MahApps.Metro.Controls.Dialogs
+    ''' <summary>The MahApps input dialog: answers the text the test sets (Nothing: cancelled).</summary>
+    Public Class DialogManager
+        Public Shared Antwort As String
+        Public Shared Function ShowInputAsync(w As Object, Title As String, Text As String, Optional s As Object = Nothing) As Task(Of String)
+            Return Task.FromResult(Antwort)
+        End Function
+    End Class
+    Public Class MetroDialogSettings
+        Public Property AffirmativeButtonText As String
+        Public Property NegativeButtonText As String
+        Public Property DefaultText As String
+        Public Property AnimateHide As Boolean
+        Public Property AnimateShow As Boolean
+    End Class
+    Public Class LoginDialogSettings
+        Inherits MetroDialogSettings
+        Public Property NegativeButtonVisibility As Boolean
     End Class
 End Namespace
