@@ -219,7 +219,7 @@ IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl
 ALTER TABLE dbo.[tbl Leistungsbereiche] ADD LBID int NULL, Tätigkeit nvarchar(255) NULL
 GO
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblPersonaldetails' AND COLUMN_NAME = N'PersID')
-ALTER TABLE dbo.tblPersonaldetails ADD PersID int NULL, Transponder nvarchar(50) NULL
+ALTER TABLE dbo.tblPersonaldetails ADD PersID int NULL, Transponder nvarchar(50) NULL, Euro decimal(18,2) NULL
 GO
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'vw_Personaldaten' AND COLUMN_NAME = N'PersID')
 BEGIN
@@ -417,4 +417,23 @@ GO
 IF OBJECT_ID(N'dbo.vw_NKAbschnitte') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_NKAbschnitte AS
 SELECT NKAbschnittID, ClientID, Abschnitt, STRABS_NR, VerwKostStellID, IsDeleted FROM dbo.[tbl NK Abschnitte]')
+GO
+
+-- needed by 011 Betrieb (Kataster): a register per client (its standard ID) and the register's fields by name
+IF OBJECT_ID(N'dbo.tblObjectKataster') IS NULL
+CREATE TABLE dbo.tblObjectKataster (
+    ObjectKatasterID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ObjectKatasterStandardID int NOT NULL,
+    ClientID int NOT NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblObjectServerKontrollField') IS NULL
+CREATE TABLE dbo.tblObjectServerKontrollField (
+    ObjectKontrollFieldID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    KatasterName nvarchar(100) NOT NULL,
+    ObjectKatasterStandardID int NOT NULL,
+    OwnEObjectID bit NOT NULL DEFAULT (0)
+)
 GO

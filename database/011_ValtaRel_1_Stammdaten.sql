@@ -28,3 +28,18 @@ CREATE TABLE dbo.tblEPreisHistorie (
     ProzZuschlag float NULL
 )
 GO
+
+-- needed by 011 Betrieb (Aufmaßübersicht): device groups with their kind of work and rate, and the code of a
+-- department (the personnel rate group of the Aufmaß workbook).
+IF OBJECT_ID(N'dbo.tblGerätegruppe') IS NULL
+CREATE TABLE dbo.[tblGerätegruppe] (
+    GeräteGrID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Gerätegruppe nvarchar(255) NULL,
+    GerätegruppeEinsatzart nvarchar(255) NULL,
+    GeraeteGruppenEuro decimal(18,2) NULL
+)
+GO
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblVerwFachbereiche' AND COLUMN_NAME = N'VerwFachberCode')
+ALTER TABLE dbo.tblVerwFachbereiche ADD VerwFachberCode nvarchar(50) NULL
+GO

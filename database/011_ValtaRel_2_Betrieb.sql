@@ -921,3 +921,40 @@ CREATE TABLE dbo.tblWDTourenStrecken (
     ClientID int NULL
 )
 GO
+
+-- ===================================================================================================
+-- Aufmaßübersicht (185): the quantities of the day reports booked on orders, by what they are billed on (the kind of
+-- work of a device group, the department code of the staff, 'Sonst. Kosten' for material with its price).
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.vw_LVKosten_Wasser_Brandenburg') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_LVKosten_Wasser_Brandenburg AS
+SELECT ROW_NUMBER() OVER (ORDER BY x.Zeitraum, x.AuftragserinnID, x.Art, x.ID) AS LaufendeNr, x.*
+FROM (
+    SELECT 1 AS Art, g.ID, n.AuftrErinnID AS AuftragserinnID, ks.VerwKostenstCode, a.FreiAuftNr AS LVPosition_A, gg.GerätegruppeEinsatzart AS LVPosition_B,
+        ISNULL(a.Ortsbeschr, a.StraßenID) AS Ort, n.Bemerkung, n.Datum AS Zeitraum, gg.GerätegruppeEinsatzart AS Abrechnungsgrundlage, N''Std.'' AS Einheit,
+        g.Stunden AS Menge, CAST(NULL AS decimal(18,4)) AS Eur, g.Gesamt AS RechnKosten, CAST(NULL AS nvarchar(50)) AS RechnNr, n.[Year], n.ClientID
+    FROM dbo.[tbl Nachk Geräte] g
+        INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = g.[Blatt Nr]
+        INNER JOIN dbo.tblAuftragserinnerung a ON a.AuftragsErinnID = n.AuftrErinnID
+        LEFT JOIN dbo.tblVerwKostenstelle ks ON ks.VerwKostenstID = a.VerwKostenstID
+        LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.Kennzeichen = g.Kennzeichen AND f.ClientID = n.ClientID AND f.[Year] = n.[Year]
+        LEFT JOIN dbo.[tblGerätegruppe] gg ON gg.GeräteGrID = f.GeräteGrID
+    UNION ALL
+    SELECT 2, p.ID, n.AuftrErinnID, ks.VerwKostenstCode, a.FreiAuftNr, vb.VerwFachberCode, ISNULL(a.Ortsbeschr, a.StraßenID), n.Bemerkung, n.Datum,
+        vb.VerwFachberCode, N''Std.'', p.Std, NULL, p.GesamtPersonal, NULL, n.[Year], n.ClientID
+    FROM dbo.[tbl Nachk Personal] p
+        INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = p.[Blatt Nr]
+        INNER JOIN dbo.tblAuftragserinnerung a ON a.AuftragsErinnID = n.AuftrErinnID
+        LEFT JOIN dbo.tblVerwKostenstelle ks ON ks.VerwKostenstID = a.VerwKostenstID
+        LEFT JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = p.Name AND d.ClientID = n.ClientID AND d.[Year] = n.[Year]
+        LEFT JOIN dbo.tblVerwFachbereiche vb ON vb.VerwFachberID = d.VerwFachberID AND vb.ClientID = n.ClientID
+    UNION ALL
+    SELECT 3, m.ID, n.AuftrErinnID, ks.VerwKostenstCode, a.FreiAuftNr, m.Material, ISNULL(a.Ortsbeschr, a.StraßenID), n.Bemerkung, n.Datum,
+        N''Sonst. Kosten'', mt.Einheit, m.Menge, m.Euro, m.GesamtMaterial, NULL, n.[Year], n.ClientID
+    FROM dbo.[tbl Nachk Material] m
+        INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = m.[Blatt Nr]
+        INNER JOIN dbo.tblAuftragserinnerung a ON a.AuftragsErinnID = n.AuftrErinnID
+        LEFT JOIN dbo.tblVerwKostenstelle ks ON ks.VerwKostenstID = a.VerwKostenstID
+        LEFT JOIN dbo.tblMaterial mt ON mt.ClientID = n.ClientID AND mt.Material = m.Material
+) x')
+GO

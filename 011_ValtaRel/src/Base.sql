@@ -497,3 +497,25 @@ INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCap
  (29002, 29, 'TourName', 'Tour', 'Text', 2, 150, 0),
  (29003, 29, 'Abschnitt', 'Abschnitt', 'Text', 3, 120, 0),
  (29004, 29, 'Sorting', 'Reihenfolge', 'Zahl', 4, 70, 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
+ (47, 'Aufmaßübersicht', 'SELECT LaufendeNr, AuftragserinnID, VerwKostenstCode, LVPosition_A, LVPosition_B, Ort, Bemerkung, Zeitraum, Abrechnungsgrundlage, Einheit, Menge, Eur, RechnKosten, RechnNr FROM vw_LVKosten_Wasser_Brandenburg WHERE ClientID=@ClientID AND [Year]=@Year ORDER BY Zeitraum, LVPosition_B');
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
+ (47001, 47, 'LaufendeNr', 'Nr.', 'Zahl', 1, 50, 1),
+ (47002, 47, 'AuftragserinnID', 'Auftrag', 'Zahl', 2, 60, 0),
+ (47003, 47, 'Zeitraum', 'Datum', 'Datum', 3, 90, 0),
+ (47004, 47, 'Abrechnungsgrundlage', 'Abrechnungsgrundlage', 'Text', 4, 150, 0),
+ (47005, 47, 'Einheit', 'Einheit', 'Text', 5, 60, 0),
+ (47006, 47, 'Menge', 'Menge', 'Zahl', 6, 70, 0),
+ (47007, 47, 'RechnKosten', 'Kosten', 'Zahl', 7, 80, 0);
+-- MainPage_Einsatzmanager takes its grid (6 or 21) and module from the DBObjectID it is opened with (64/73);
+-- MainPage_Kataster finds its register by the menu name ("Kataster-" + KatasterName of tblObjectServerKontrollField)
+-- and its grid source by the register (ObjectKatasterStandardID + ClientID, set up with the register).
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (64, 'Modul', 'OpenPage(Telematik, /ValtaRel;component/MainPage_Einsatzmanager.xaml|64)', 'Telematik', 'Telematik', 'Betrieb Telematik', 0, 0, 64);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1540, 1500, 64, 'Telematik', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (73, 'Modul', 'OpenPage(Streckenkontrolle, /ValtaRel;component/MainPage_Einsatzmanager.xaml|73)', 'Streckenkontrolle', 'Streckenkontrolle', 'Betrieb Streckenkontrolle', 0, 0, 73);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1541, 1500, 73, 'Streckenkontrolle', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (1542, 'Modul', 'OpenPage(Kataster-Baum, /ValtaRel;component/MainPage_Kataster.xaml|1542)', 'Kataster-Baum', 'Kataster-Baum', 'Betrieb Kataster Baum', 0, 0, 1542);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1542, 1500, 1542, 'Kataster-Baum', 1, 0);

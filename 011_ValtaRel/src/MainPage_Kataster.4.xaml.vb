@@ -153,6 +153,23 @@ Partial Public Class MainPage_Kataster
 
     End Sub
 
+    ''' <summary>
+    ''' Focus leaving the master data tab while its changes are unsaved makes the save button blink.
+    ''' LostFocus also comes from each control inside the tab, so only a focus outside it counts.
+    ''' </summary>
+    Private Sub KP_Leave(sender As Object, e As RoutedEventArgs)
+        If MTI_Kopfdaten.IsKeyboardFocusWithin OrElse Not boolChangeKopfdaten Then Exit Sub
+        SetBlinkObject(clsThememanager.Color_Default_Red, btnSave, 1)
+    End Sub
+
+    ''' <summary>
+    ''' The same for the control data tab and its unsaved field changes (DicCheckChanges).
+    ''' </summary>
+    Private Sub F2_Leave(sender As Object, e As RoutedEventArgs)
+        If MTI_Kontrolldaten.IsKeyboardFocusWithin OrElse DicCheckChanges.Count = 0 Then Exit Sub
+        SetBlinkObject(clsThememanager.Color_Default_Red, btnSave, 1)
+    End Sub
+
     Private Sub DP_SelectedDateChanged(sender As Object, e As SelectionChangedEventArgs)
         If MainPagePropertys.boolAllowChanges Then Exit Sub
         Dim changedObject As Object = sender

@@ -594,6 +594,14 @@ public sealed class Translator
             if (ns[k].Word("AS")) k++;
             if (k < ns.Count && IsName(ns[k]) && !JoinWords.Contains(ns[k].T.Text) && string.Equals(ns[k].T.Text, target, StringComparison.OrdinalIgnoreCase))
             { real = ns[from + 1].T.Text; alias = target; }
+            // or joined further on: UPDATE t1 SET ... FROM a INNER JOIN tbl t1 ON ...
+            int end = where > 0 ? where : ns.Count;
+            for (int j = from + 2; alias == null && j + 1 < end; j++)
+            {
+                int m = ns[j + 1].Word("AS") ? j + 2 : j + 1;
+                if (ns[j - 1].Word("JOIN") && IsName(ns[j]) && m < end && IsName(ns[m]) && string.Equals(ns[m].T.Text, target, StringComparison.OrdinalIgnoreCase))
+                { real = ns[j].T.Text; alias = target; }
+            }
         }
         var types = real != null ? _s.ColumnTypes(real) : new();
         // SET col = value: no qualifier on the left (SQLite), date/bit values in their stored form
@@ -624,7 +632,8 @@ public sealed class Translator
         if (fromNodes.Count == 1 && string.Equals(fromNodes[0].T?.Text, target, StringComparison.OrdinalIgnoreCase))
         { ns.RemoveRange(from, fromEnd - from); return; }
         // the target inner-joined further on (UPDATE t SET ... FROM a INNER JOIN t ON c): the join goes, c goes to WHERE
-        int tj = fromNodes.FindIndex(1, n => IsName(n) && string.Equals(n.T.Text, real, StringComparison.OrdinalIgnoreCase) && alias == null);
+        int tj = fromNodes.FindIndex(1, n => IsName(n) && string.Equals(n.T.Text, real, StringComparison.OrdinalIgnoreCase));
+        if (alias != null && tj > 0 && !(tj + 1 < fromNodes.Count && string.Equals((fromNodes[tj + 1].Word("AS") && tj + 2 < fromNodes.Count ? fromNodes[tj + 2] : fromNodes[tj + 1]).T?.Text, alias, StringComparison.OrdinalIgnoreCase))) tj = -1;
         if (tj > 1 && fromNodes[tj - 1].Word("JOIN") && !(tj > 2 && (fromNodes[tj - 2].Word("LEFT") || fromNodes[tj - 2].Word("RIGHT") || fromNodes[tj - 2].Word("FULL") || fromNodes[tj - 2].Word("OUTER") || fromNodes[tj - 2].Word("CROSS"))))
         {
             int js = fromNodes[tj - 2].Word("INNER") ? tj - 2 : tj - 1;
@@ -636,6 +645,7 @@ public sealed class Translator
                 var jcond = fromNodes.GetRange(on + 1, next - on - 1);
                 var others = fromNodes.Take(js).Concat(fromNodes.Skip(next)).ToList();
                 ns.RemoveRange(from, ns.Count - from);
+                if (alias != null) ns[1] = Node.Raw(QI(real) + " AS " + QI(alias));
                 ns.Add(Node.Raw("FROM")); ns.AddRange(others);
                 ns.Add(Node.Raw("WHERE")); ns.Add(new Node { Kids = jcond });
                 if (whereNodes.Count > 0) { ns.Add(Node.Raw("AND")); ns.Add(new Node { Kids = whereNodes }); }

@@ -483,3 +483,35 @@ Partial Public Class MainPage_Schadkatalog
     Friend brdLoadData As Object
     Friend TeBloLoadData As Object
 End Class
+Partial Public Class MainPage_Aufmassübersicht
+    Inherits Page
+    Friend Grid_Page As Object
+    Friend Row_Title As Object
+    Friend Row_Page As Object
+    Friend Col_1 As Object
+    Friend brdUeberschrift As Object
+    Friend ImgPage As Object
+    Friend txtStartmenuUser As Object
+    Friend SPPageNotch As Object
+    Friend btnFavorite As Object
+    Friend DDB_Help As Object
+    Friend MI_Help_Notes As Object
+    Friend MI_Helpcenter As Object
+    Friend MI_CreateAsStandAlone As Object
+    Friend btnPageSettings As Object
+    Friend btnRefresh As New Button
+    Friend btnNotchOut As Object
+    Friend btnNotchIn As Object
+    Friend btnClosePage As Object
+    Friend UC_Flexi As Object
+    Friend brdLoadData As Object
+    Friend TeBloLoadData As Object
+    Friend btnRestore As Object
+    Friend brdDeletePanel As Object
+End Class
+
+' MainPage_Kataster: only its register's short name (Page_Kataster.xaml.vb) for CreateFlexiEinträge
+Partial Public Class MainPage_Kataster
+    Inherits Page
+    Public strActKatasterShortName As String
+End Class

@@ -86,6 +86,11 @@ Public Module Mod_Funktionen
         lstMessages.Add(Title & ": " & Text)
         Return Task.FromResult(True)
     End Function
+    ''' <summary>MsgBox of the pages (before Microsoft.VisualBasic's, which would wait for a click): its text.</summary>
+    Public Function MsgBox(Prompt As Object, Optional Buttons As MsgBoxStyle = MsgBoxStyle.OkOnly, Optional Title As Object = Nothing) As MsgBoxResult
+        lstMessages.Add(CStr(Prompt))
+        Return MsgBoxResult.Ok
+    End Function
     Public Sub ShowStatusInfo(Text As String, Optional Farbe As String = "", Optional Sekunden As Double = 1, Optional b As Boolean = False)
         lstStatusInfos.Add(Text)
     End Sub
@@ -112,11 +117,11 @@ Public Module Mod_Funktionen
     Public Function SetFields_NoticeLockFields(depObject As Object) As List(Of Object)
         Return New List(Of Object)
     End Function
-    Public Sub SetFields(IDField As String, depObject As Object, Optional a As String = "", Optional ID As Long = 0, Optional b As String = "", Optional c As Boolean = True)
-    End Sub
     Public Sub PageLoadStartParameter(ParamArray a() As Object)
     End Sub
     Public Sub PageVisibleChange_ToVisible(p As clsMainPagePropertys)
+    End Sub
+    Public Sub RefreshUCFlexi(sender As Object, e As RoutedEventArgs)
     End Sub
     Public Sub SetPagePrecedureTimer(t As Object)
     End Sub
@@ -139,6 +144,11 @@ Public Module Mod_Funktionen
     Public Sub SetDDB_OwnNotes(sender As Object)
     End Sub
     Public Sub ResetFieldsForErrors(depObject As Object)
+    End Sub
+End Module
+
+Public Module Mod_Fields
+    Public Sub SetFields(IDField As String, depObject As Object, Optional a As String = "", Optional ID As Long = 0, Optional b As String = "", Optional c As Boolean = True)
     End Sub
 End Module
 

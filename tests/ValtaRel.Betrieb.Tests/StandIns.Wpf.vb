@@ -248,7 +248,10 @@ Namespace Global.System.Windows.Controls
     End Class
     Public Class Frame : Inherits ContentControl : End Class
     Public Class Expander : Inherits ContentControl : End Class
-    Public Class Button : Inherits ContentControl : End Class
+    Public Class Button
+        Inherits ContentControl
+        Public Event Click(sender As Object, e As RoutedEventArgs)
+    End Class
     Public Class Label : Inherits ContentControl : End Class
     Public Class CheckBox
         Inherits ContentControl

@@ -1,6 +1,8 @@
 ' Telematics pages: Einsatzmanager (64 Telematik, 73 Streckenkontrolle), Schadenmanager (169), Fahrzeugortung (65),
 ' Straßen- and Tourenzuweisung (79, 98) with their grids and the statements their pages send (remarks, route-check
 ' remarks, orders made from damage points), and the Schadkatalog (95) through the page's own code.
+Imports System.Data.SQLite
+Imports System.IO
 Imports System.Windows.Controls
 
 <Collection("Betrieb")>
@@ -40,6 +42,10 @@ Public Class TelematikTests
 
     <Fact>
     Public Sub Einsatzmanager_Grid_und_Einsatzdaten_der_Auswahl()
+        ' the Betrieb menu opens the page with the DBObjectID it switches on (OpenPage takes the ID's menu name)
+        Using conn As SQLiteConnection = SQLite.MakeNewSQLiteConnection(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Base.db"), "", True)
+            Assert.Equal({"Telematik", "Streckenkontrolle"}, {SQLite.GetModulName(64, conn), SQLite.GetModulName(73, conn)})
+        End Using
         Dim c = NeuerMandant()
         Dim t = Einsatz(c, Katalog("e" & c))
         Assert.Equal(t.Einsatz, CLng(Abfrage(GridSource(6, 64)).Rows(0)("TeleEinsatzID")))
