@@ -1,36 +1,47 @@
--- needed by 006 GalriTix (order layer: customer name)
-IF OBJECT_ID(N'dbo.tblKunden') IS NULL
-CREATE TABLE dbo.tblKunden (
-    Kundennummer int NOT NULL PRIMARY KEY,
+-- 011_ValtaRel master data (owner: helper t23). The sections below were added by other parts under
+-- "-- needed by"; the owner unions them with its own definitions.
+
+-- needed by 011 Betrieb (Ressourcenmanager, PWC/Leistungserfassung, Aufmaß): materials and their price history.
+IF OBJECT_ID(N'dbo.tblMaterial') IS NULL
+CREATE TABLE dbo.tblMaterial (
+    TBID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     ClientID int NOT NULL,
-    Name nvarchar(255) NULL,
-    IsDeleted bit NOT NULL DEFAULT (0)
+    Material nvarchar(255) NOT NULL,
+    Einheit nvarchar(50) NULL,
+    EPreis decimal(18,4) NULL,
+    KraftstoffID int NOT NULL DEFAULT (0),
+    [Delete] bit NOT NULL DEFAULT (0)
 )
 GO
 
--- needed by 011 admin buttons Recalc_Personalkosten / Recalc_Fahrzeugkosten (PersonalCostsRecalc,
--- FahrzeugCostsRecalc): the internal price valid from a day, per staff number or number plate
 IF OBJECT_ID(N'dbo.tblEPreisHistorie') IS NULL
 CREATE TABLE dbo.tblEPreisHistorie (
     HistID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     ClientID int NOT NULL,
-    PersNr nvarchar(20) NULL,
-    Kennzeichen nvarchar(50) NULL,
     Material nvarchar(255) NULL,
-    GueltigVon datetime NOT NULL,
+    Kennzeichen nvarchar(50) NULL,
+    PersNr nvarchar(20) NULL,
+    InternEPreis decimal(18,4) NULL,
+    ExternEPreis decimal(18,4) NULL,
+    GueltigVon datetime NULL,
     GueltigBis datetime NULL,
-    InternEPreis float NULL,
-    ExternEPreis float NULL
+    ProzZuschlag float NULL
 )
 GO
 
--- needed by 006 GalriTix (device group of a vehicle in the sensor view vw_TeleEinsatzPunktSensorDaten)
+-- needed by 011 Betrieb (Aufmaßübersicht): device groups with their kind of work and rate, and the code of a
+-- department (the personnel rate group of the Aufmaß workbook).
 IF OBJECT_ID(N'dbo.tblGerätegruppe') IS NULL
 CREATE TABLE dbo.[tblGerätegruppe] (
     GeräteGrID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
-    ClientID int NULL,
+    ClientID int NOT NULL,
     Gerätegruppe nvarchar(255) NULL,
-    TeleEinsatzTypID int NULL,
+    GerätegruppeEinsatzart nvarchar(255) NULL,
+    GeraeteGruppenEuro decimal(18,2) NULL,
+    TeleEinsatzTypID int NULL, -- 006: the device group's kind of Einsatz in the sensor view
     TeleRefGeräteGruppen int NULL
 )
+GO
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblVerwFachbereiche' AND COLUMN_NAME = N'VerwFachberCode')
+ALTER TABLE dbo.tblVerwFachbereiche ADD VerwFachberCode nvarchar(50) NULL
 GO

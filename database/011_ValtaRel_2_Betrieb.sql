@@ -1,15 +1,967 @@
--- needed by 011 admin buttons Recalc_Personalkosten / Recalc_Fahrzeugkosten (PersonalCostsRecalc,
--- FahrzeugCostsRecalc): the costs of the staff and vehicle bookings of a sheet of [tbl Nachkalkulation]
-ALTER TABLE dbo.[tbl Nachk Personal] ADD Euro float NULL
+-- 011_ValtaRel, operations ("Betrieb" menu): work orders (Auftragsmanager), resources and stock issues
+-- (Ressourcenmanager 1/2), day reports and the PWC time-clock import (TB_*), inspection dates (Prüftermine),
+-- telematics (Einsatzmanager, Fahrzeugortung, Schadenmanager, Schadkatalog, Straßen-/Tourenzuweisung) and the
+-- Aufmaß overview. Tables that 003's code names (tblAuftragserinnerung, tblTele*, tblObject* ...) are in
+-- 003_cynerenbase.sql, master data (tblMaterial, tblKunden ...) in 011_ValtaRel_1_Stammdaten.sql.
+-- The booking procedures answer in rows of (msgNumber, msgType, msgText): msgType 'ok' carries the ID in msgText,
+-- 'warning' asks the user, 'error' stops the save.
+
+-- ===================================================================================================
+-- Day reports ([tbl Nachkalkulation], made by 001's file): the order, the read-in run and the cost sums the
+-- operations pages write and read.
+-- ===================================================================================================
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachkalkulation' AND COLUMN_NAME = N'AuftrErinnID')
+ALTER TABLE dbo.[tbl Nachkalkulation] ADD AuftrErinnID int NULL, NKAbschnittID int NULL, LBID int NULL, KalkID int NULL,
+    EinleseVorgang nvarchar(255) NULL, [User] nvarchar(255) NULL, PersonalEuro decimal(18,2) NULL, MaterialEuro decimal(18,2) NULL,
+    FremdEuro decimal(18,2) NULL, MTWEuro decimal(18,2) NULL, UniEuro decimal(18,2) NULL, LKWEuro decimal(18,2) NULL
 GO
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachk Personal' AND COLUMN_NAME = N'bis')
+ALTER TABLE dbo.[tbl Nachk Personal] ADD bis datetime NULL, Pause float NULL, GesamtPersonal decimal(18,2) NULL, Euro decimal(18,2) NULL,
+    Zuschläge decimal(18,2) NULL, Zuschlagsstunden float NULL
+GO
+
+-- ===================================================================================================
+-- Auftragsmanager (67): approval departments and who belongs to them, order targets, the order views and the
+-- booking procedures. Column names in the value tables are the tblSQLBuColumn names of the page's fields.
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tblAuftrGenehmAbteil') IS NULL
+CREATE TABLE dbo.tblAuftrGenehmAbteil (
+    AbteilID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    AbteilName nvarchar(255) NULL,
+    AbteilLevel int NOT NULL DEFAULT (0),
+    ClientID int NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblAuftrBerechtigung') IS NULL
+CREATE TABLE dbo.tblAuftrBerechtigung (
+    BerechtID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    PersNr nvarchar(20) NULL,
+    AbteilID int NULL,
+    GenehmVerantwortlicher bit NOT NULL DEFAULT (0),
+    ClientID int NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblAuftragFür') IS NULL
+CREATE TABLE dbo.[tblAuftragFür] (
+    AuftrFuerID int NOT NULL PRIMARY KEY,
+    AuftragFuer nvarchar(100) NULL
+)
+GO
+
+-- The department of a user (by Windows user name) that routes orders on.
+IF OBJECT_ID(N'dbo.vw_AuftragsGenehmigungPersonal') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_AuftragsGenehmigungPersonal AS
+SELECT b.BerechtID, b.PersNr, b.AbteilID, a.AbteilName, a.AbteilLevel, b.GenehmVerantwortlicher, d.NTUser, d.ClientID
+FROM dbo.tblAuftrBerechtigung b
+    INNER JOIN dbo.tblAuftrGenehmAbteil a ON a.AbteilID = b.AbteilID
+    INNER JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = b.PersNr')
+GO
+
+-- Orders with their routing between approval departments: Status 1 = passed on (to a higher department),
+-- 2 = handed back.
+IF OBJECT_ID(N'dbo.vw_Aufträge_ohne_Prüftermine_Berechtigt') IS NULL
+EXEC(N'CREATE VIEW dbo.[vw_Aufträge_ohne_Prüftermine_Berechtigt] AS
+SELECT v.*, a.VonAbteilID, a.ZuAbteilID, a.GenehmBemerk, ISNULL(a.GenehmStatus, 0) AS Status
+FROM dbo.[vw_Aufträge_ohne_Prüftermine] v
+    INNER JOIN dbo.tblAuftragserinnerung a ON a.AuftragsErinnID = v.AuftragsErinnID')
+GO
+
+-- Sets the named columns of a new order (rows of column name and value) and answers with its ID.
+IF TYPE_ID(N'dbo.tblt_Auftrag_ValuesToInsert') IS NULL
+CREATE TYPE dbo.tblt_Auftrag_ValuesToInsert AS TABLE (auftragColumnName nvarchar(128) NOT NULL, auftragValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Auftrag_Values') IS NULL
+CREATE TYPE dbo.tblt_Auftrag_Values AS TABLE (AuftragsErinnID int NOT NULL, auftragColumnName nvarchar(128) NOT NULL, auftragValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Auftrag_AuftragsErinnID') IS NULL
+CREATE TYPE dbo.tblt_Auftrag_AuftragsErinnID AS TABLE (AuftragsErinnID int NOT NULL)
+GO
+
+-- Writes one column of one order from its text value (NULL for an empty value).
+IF OBJECT_ID(N'dbo.Auftrag_SetColumn') IS NOT NULL DROP PROCEDURE dbo.Auftrag_SetColumn
+GO
+CREATE PROCEDURE dbo.Auftrag_SetColumn @AuftragsErinnID int, @ColumnName nvarchar(128), @Value nvarchar(max)
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @sql nvarchar(max) = N'UPDATE dbo.tblAuftragserinnerung SET [' + REPLACE(@ColumnName, N']', N']]') + N'] = NULLIF(@v, N'''') WHERE AuftragsErinnID = @id';
+    EXEC sp_executesql @sql, N'@v nvarchar(max), @id int', @v = @Value, @id = @AuftragsErinnID;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Auftrag_INSERT') IS NOT NULL DROP PROCEDURE dbo.Auftrag_INSERT
+GO
+CREATE PROCEDURE dbo.Auftrag_INSERT @auftValuesToInsert dbo.tblt_Auftrag_ValuesToInsert READONLY, @userID int = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF NOT EXISTS (SELECT 1 FROM @auftValuesToInsert)
+    BEGIN
+        SELECT 1 AS msgNumber, N'error' AS msgType, N'Es wurden keine Werte übergeben.' AS msgText;
+        RETURN;
+    END
+    INSERT INTO dbo.tblAuftragserinnerung (ClientID, [Timestamp]) VALUES (0, GETDATE());
+    DECLARE @id int = SCOPE_IDENTITY();
+    DECLARE @work TABLE (nr int IDENTITY(1,1), col nvarchar(128), val nvarchar(max));
+    INSERT INTO @work (col, val) SELECT auftragColumnName, auftragValue FROM @auftValuesToInsert;
+    DECLARE @nr int = 0, @col nvarchar(128), @val nvarchar(max);
+    WHILE EXISTS (SELECT 1 FROM @work WHERE nr > @nr)
+    BEGIN
+        SELECT TOP 1 @nr = nr, @col = col, @val = val FROM @work WHERE nr > @nr ORDER BY nr;
+        EXEC dbo.Auftrag_SetColumn @id, @col, @val;
+    END
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(@id AS nvarchar(20)) AS msgText;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Auftrag_Update') IS NOT NULL DROP PROCEDURE dbo.Auftrag_Update
+GO
+CREATE PROCEDURE dbo.Auftrag_Update @auftValuesToUpdate dbo.tblt_Auftrag_Values READONLY, @userID int = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @work TABLE (nr int IDENTITY(1,1), id int, col nvarchar(128), val nvarchar(max));
+    INSERT INTO @work (id, col, val) SELECT AuftragsErinnID, auftragColumnName, auftragValue FROM @auftValuesToUpdate;
+    DECLARE @missing int = (SELECT MIN(w.id) FROM @work w WHERE NOT EXISTS (SELECT 1 FROM dbo.tblAuftragserinnerung a WHERE a.AuftragsErinnID = w.id));
+    IF @missing IS NOT NULL
+    BEGIN
+        SELECT 1 AS msgNumber, N'error' AS msgType, N'Der Auftrag ' + CAST(@missing AS nvarchar(20)) + N' wurde nicht gefunden.' AS msgText;
+        RETURN;
+    END
+    DECLARE @nr int = 0, @id int, @col nvarchar(128), @val nvarchar(max);
+    WHILE EXISTS (SELECT 1 FROM @work WHERE nr > @nr)
+    BEGIN
+        SELECT TOP 1 @nr = nr, @id = id, @col = col, @val = val FROM @work WHERE nr > @nr ORDER BY nr;
+        EXEC dbo.Auftrag_SetColumn @id, @col, @val;
+    END
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(MAX(id) AS nvarchar(20)) AS msgText FROM @work;
+END
+GO
+
+-- An order booked in day reports keeps its accounting data (customer, cost unit/centre, account, VAT,
+-- pre-costs, target): a change of those columns is an error.
+IF OBJECT_ID(N'dbo.Auftrag_checkForDependencies') IS NOT NULL DROP PROCEDURE dbo.Auftrag_checkForDependencies
+GO
+CREATE PROCEDURE dbo.Auftrag_checkForDependencies @auftValuesToCheckForDepend dbo.tblt_Auftrag_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT 1 AS msgNumber, N'error' AS msgType,
+           N'Der Auftrag ' + CAST(v.AuftragsErinnID AS nvarchar(20)) + N' ist bereits bebucht, ' + v.auftragColumnName + N' kann nicht mehr geändert werden.' AS msgText
+    FROM @auftValuesToCheckForDepend v
+    WHERE v.auftragColumnName IN (N'Kundennummer', N'VerwHauhsID', N'VerwKostenstID', N'SachkontoID', N'MWSt', N'Vorkkosten', N'AuftragFür')
+      AND EXISTS (SELECT 1 FROM dbo.[tbl Nachkalkulation] n WHERE n.AuftrErinnID = v.AuftragsErinnID);
+END
+GO
+
+IF OBJECT_ID(N'dbo.Auftrag_Delete') IS NOT NULL DROP PROCEDURE dbo.Auftrag_Delete
+GO
+CREATE PROCEDURE dbo.Auftrag_Delete @auftIdsToDelete dbo.tblt_Auftrag_AuftragsErinnID READONLY, @userID int = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF EXISTS (SELECT 1 FROM @auftIdsToDelete d INNER JOIN dbo.[tbl Nachkalkulation] n ON n.AuftrErinnID = d.AuftragsErinnID)
+    BEGIN
+        SELECT 1 AS msgNumber, N'error' AS msgType, N'Der Auftrag ist in Tagesberichten gebucht und kann nicht gelöscht werden.' AS msgText;
+        RETURN;
+    END
+    DELETE FROM dbo.tblAuftragserinnerung WHERE AuftragsErinnID IN (SELECT AuftragsErinnID FROM @auftIdsToDelete);
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(@@ROWCOUNT AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- @tintUpdDel 4 copies an order (without its bookings); answers (new ID, message, type).
+IF OBJECT_ID(N'dbo.Auftrag_Buchung') IS NOT NULL DROP PROCEDURE dbo.Auftrag_Buchung
+GO
+CREATE PROCEDURE dbo.Auftrag_Buchung @tintUpdDel tinyint, @intAuftragsErinnID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF @tintUpdDel <> 4 OR NOT EXISTS (SELECT 1 FROM dbo.tblAuftragserinnerung WHERE AuftragsErinnID = @intAuftragsErinnID)
+    BEGIN
+        SELECT 0 AS ID, N'Der Auftrag wurde nicht gefunden.' AS Meldung, N'error' AS Typ;
+        RETURN;
+    END
+    INSERT INTO dbo.tblAuftragserinnerung (ClientID, Auftrag, Kategorie, Status, Name, Kundennummer, VerwHauhsID,
+        VerwKostenstID, SachkontoID, BearbeiterID, Priorität, AuftrUnterscheid, AuftragFür, MWSt, Vorkkosten, ProbNr,
+        AusfuehrDurch, MerkDatum, ErledigungsTermin, X, Y, [User], [Timestamp])
+    SELECT ClientID, Auftrag, Kategorie, Status, Name, Kundennummer, VerwHauhsID,
+        VerwKostenstID, SachkontoID, BearbeiterID, Priorität, AuftrUnterscheid, AuftragFür, MWSt, Vorkkosten, ProbNr,
+        AusfuehrDurch, MerkDatum, ErledigungsTermin, X, Y, [User], GETDATE()
+    FROM dbo.tblAuftragserinnerung WHERE AuftragsErinnID = @intAuftragsErinnID;
+    DECLARE @id int = SCOPE_IDENTITY();
+    SELECT @id AS ID, N'Auftrag ' + CAST(@id AS nvarchar(20)) + N' angelegt' AS Meldung, N'ok' AS Typ;
+END
+GO
+
+-- Which fields of an order are fixed: 1 = made by another module (its description stays), 2 = booked in day
+-- reports (its accounting data stay); no row when the order is free.
+IF OBJECT_ID(N'dbo.Check_Auftrag_Stammdaten') IS NOT NULL DROP PROCEDURE dbo.Check_Auftrag_Stammdaten
+GO
+CREATE PROCEDURE dbo.Check_Auftrag_Stammdaten @AuftragsID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF EXISTS (SELECT 1 FROM dbo.[tbl Nachkalkulation] WHERE AuftrErinnID = @AuftragsID)
+        SELECT N'2' AS Sperre, N'Der Auftrag ist bereits in Tagesberichten gebucht.' AS Hinweis;
+    ELSE IF EXISTS (SELECT 1 FROM dbo.tblAuftragserinnerung WHERE AuftragsErinnID = @AuftragsID
+                    AND (ISNULL(QuelleDBObjectID, 0) > 0 OR ISNULL(KatObjGen, N'') <> N'' OR TeleEinsatzID IS NOT NULL))
+        SELECT N'1' AS Sperre, N'Der Auftrag wurde aus einem anderen Modul erzeugt.' AS Hinweis;
+END
+GO
+
+-- ===================================================================================================
+-- Ressourcenmanager (1) and Ressourcen buchen (106): free stock issues of material, vehicles/devices and
+-- articles, the billing reports that lock them, the stores of a material, and the price of an issue.
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tblfreieLagerausgabe') IS NULL
+CREATE TABLE dbo.tblfreieLagerausgabe (
+    FreieLagerID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    Datum datetime NULL,
+    Material nvarchar(255) NULL,
+    Kennzeichen nvarchar(50) NULL,
+    Artikel nvarchar(255) NULL,
+    LagerArtID int NOT NULL DEFAULT (0),
+    Menge float NULL,
+    RückstellMenge float NULL,
+    Einheit nvarchar(50) NULL,
+    EPreis decimal(18,4) NULL,
+    Herausgeber nvarchar(20) NULL,
+    Empfänger int NULL,
+    Auftrag int NULL,
+    SollZurück bit NOT NULL DEFAULT (0),
+    geplRückgabeDatum datetime NULL,
+    geplRückgabeTermin nvarchar(255) NULL,
+    Rückgabe datetime NULL,
+    VerwHausID int NULL,
+    VerwKostenstID int NULL,
+    DeleteTimeStampArtikel datetime NULL,
+    [User] nvarchar(255) NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
+-- Stock issues billed in a cost statement (Kostenaufstellung); such an issue is locked ("gebl").
+IF OBJECT_ID(N'dbo.tblAbrechnBerichte') IS NULL
+CREATE TABLE dbo.tblAbrechnBerichte (
+    AbrechnBerichtID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    FreieLagerID int NULL,
+    AuftragsErinnID int NULL,
+    RechnNr nvarchar(50) NULL,
+    ClientID int NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
+-- A material in a store (tblLagerart): its opening stock and buffer.
+IF OBJECT_ID(N'dbo.tblLagerMaterial') IS NULL
+CREATE TABLE dbo.tblLagerMaterial (
+    LagerMatID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    LagerID int NOT NULL,
+    Material nvarchar(255) NOT NULL,
+    Bestand float NOT NULL DEFAULT (0),
+    LagerMatPuffer float NULL
+)
+GO
+
+-- The price of a material issue on @dateDatum: the internal price of tblEPreisHistorie valid then, else the
+-- material's price. With @nurPreisErmittlung = 1 only the price is given back (one value).
+IF OBJECT_ID(N'dbo.MaterialAbgang') IS NOT NULL DROP PROCEDURE dbo.MaterialAbgang
+GO
+CREATE PROCEDURE dbo.MaterialAbgang @strMaterial nvarchar(255), @strHerkunft nvarchar(50), @dateDatum datetime, @intClientID int,
+    @dblBuchMenge float, @nurPreisErmittlung bit = 0, @intUserID int = NULL, @intBuchPK int = 0, @dblaktEPreis float = 0
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @EPreis decimal(18,4) = (SELECT TOP 1 h.InternEPreis FROM dbo.tblEPreisHistorie h
+        WHERE h.ClientID = @intClientID AND h.Material = @strMaterial AND h.GueltigVon <= @dateDatum ORDER BY h.GueltigVon DESC);
+    IF @EPreis IS NULL SET @EPreis = (SELECT TOP 1 EPreis FROM dbo.tblMaterial WHERE ClientID = @intClientID AND Material = @strMaterial);
+    IF @nurPreisErmittlung = 0 AND @intBuchPK > 0 AND @strHerkunft = N'Freie_Lagerausgabe'
+        UPDATE dbo.tblfreieLagerausgabe SET EPreis = @EPreis, Menge = @dblBuchMenge WHERE FreieLagerID = @intBuchPK;
+    SELECT ISNULL(@EPreis, 0) AS EPreis;
+END
+GO
+
+-- After an issue of a material was saved or deleted: the issues from @dateInitDatum on get the price valid
+-- on their date again; gives back how many were priced.
+IF OBJECT_ID(N'dbo.MaterialRecalc') IS NOT NULL DROP PROCEDURE dbo.MaterialRecalc
+GO
+CREATE PROCEDURE dbo.MaterialRecalc @strMaterial nvarchar(255), @dateInitDatum datetime, @intClientID int, @intUserID int = NULL,
+    @strHerkunft nvarchar(50) = N'Freie_Lagerausgabe'
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE dbo.tblfreieLagerausgabe
+    SET EPreis = ISNULL((SELECT TOP 1 h.InternEPreis FROM dbo.tblEPreisHistorie h
+                         WHERE h.ClientID = tblfreieLagerausgabe.ClientID AND h.Material = tblfreieLagerausgabe.Material
+                           AND h.GueltigVon <= tblfreieLagerausgabe.Datum ORDER BY h.GueltigVon DESC),
+                        (SELECT TOP 1 m.EPreis FROM dbo.tblMaterial m WHERE m.ClientID = tblfreieLagerausgabe.ClientID AND m.Material = tblfreieLagerausgabe.Material))
+    WHERE ClientID = @intClientID AND Material = @strMaterial AND Datum >= @dateInitDatum;
+    SELECT CAST(@@ROWCOUNT AS nvarchar(20));
+END
+GO
+
+-- ===================================================================================================
+-- Day reports in the making (tblKalkulation, KalkArtID 99 while being written) and their staff bookings;
+-- TB_Save turns one into a day report ([tbl Nachkalkulation] with its [tbl Nachk Personal] rows), TB_Delete
+-- removes it again. Callers: 011 Mod_PWC (PWC time-clock import) and 012's mobile day-report import.
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tblKalkulation') IS NULL
+CREATE TABLE dbo.tblKalkulation (
+    KalkID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [TimeStamp] datetime NULL,
+    BestPflID int NULL,
+    LBID int NULL,
+    Bemerk nvarchar(max) NULL,
+    KalkArtID int NULL,
+    VerwKostID int NULL,
+    KalkStatus int NULL,
+    AuftrErinnID int NULL,
+    VerantwID int NULL,
+    VerwSachkID int NULL,
+    Datum datetime NULL,
+    VerwKTRID int NULL,
+    NKAbschnittID int NULL,
+    ClientID int NOT NULL,
+    Leistung float NULL,
+    UserID int NULL,
+    [Year] int NULL,
+    QuelleDBObjectID int NULL,
+    EinleseVorgang nvarchar(255) NULL,
+    InternBemerk nvarchar(255) NULL,
+    TBStatus int NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblKalkPersonal') IS NULL
+CREATE TABLE dbo.tblKalkPersonal (
+    KalkPersID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    KalkID int NOT NULL,
+    PersID int NULL,
+    von datetime NULL,
+    bis datetime NULL,
+    Pause float NULL,
+    Std float NULL
+)
+GO
+
+-- A person's time from a PWC booking (@dtVon/@dtBis as yyyyMMdd HH:mm:ss, @Pause in minutes).
+IF OBJECT_ID(N'dbo.TB_Insert_Pers_PWC') IS NOT NULL DROP PROCEDURE dbo.TB_Insert_Pers_PWC
+GO
+CREATE PROCEDURE dbo.TB_Insert_Pers_PWC @KalkID int, @PersID int, @dtVon datetime, @dtBis datetime, @Pause float = 0
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO dbo.tblKalkPersonal (KalkID, PersID, von, bis, Pause, Std)
+    VALUES (@KalkID, @PersID, @dtVon, @dtBis, @Pause, ROUND((DATEDIFF(minute, @dtVon, @dtBis) - ISNULL(@Pause, 0)) / 60.0, 2));
+    SELECT CAST(SCOPE_IDENTITY() AS int) AS KalkPersID, N'' AS Meldung;
+END
+GO
+
+-- Writes the day report of one tblKalkulation row (header and staff rows) and marks the row as written
+-- (KalkArtID 1); gives back the sheet number.
+IF OBJECT_ID(N'dbo.TB_Save') IS NOT NULL DROP PROCEDURE dbo.TB_Save
+GO
+CREATE PROCEDURE dbo.TB_Save @KalkID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO dbo.[tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum, [TimeStamp], Benutzer, Bemerkung, AuftrErinnID,
+        NKAbschnittID, LBID, KalkID, EinleseVorgang)
+    SELECT k.ClientID, ISNULL(k.[Year], YEAR(k.Datum)), l.ProbNr, k.Datum, GETDATE(), u.NTUser, LEFT(k.Bemerk, 255), NULLIF(k.AuftrErinnID, 0),
+        k.NKAbschnittID, k.LBID, k.KalkID, k.EinleseVorgang
+    FROM dbo.tblKalkulation k
+        LEFT JOIN dbo.[tbl Leistungsbereiche] l ON l.LBID = k.LBID
+        LEFT JOIN dbo.tblUser u ON u.UserID = k.UserID
+    WHERE k.KalkID = @KalkID;
+    DECLARE @BlattNr int = SCOPE_IDENTITY();
+    INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std, von, bis, Pause)
+    SELECT @BlattNr, d.[Pers Nr], p.Std, p.von, p.bis, p.Pause
+    FROM dbo.tblKalkPersonal p
+        INNER JOIN dbo.tblKalkulation k ON k.KalkID = p.KalkID
+        INNER JOIN dbo.tblPersonaldetails d ON d.PersID = p.PersID AND d.ClientID = k.ClientID
+    WHERE p.KalkID = @KalkID;
+    UPDATE dbo.tblKalkulation SET KalkArtID = 1 WHERE KalkID = @KalkID;
+    SELECT @BlattNr AS [Blatt Nr];
+END
+GO
+
+-- Removes a day report in the making with its bookings, and a day report written from it.
+IF OBJECT_ID(N'dbo.TB_Delete') IS NOT NULL DROP PROCEDURE dbo.TB_Delete
+GO
+CREATE PROCEDURE dbo.TB_Delete @KalkID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DELETE FROM dbo.[tbl Nachk Personal] WHERE [Blatt Nr] IN (SELECT [Blatt Nr] FROM dbo.[tbl Nachkalkulation] WHERE KalkID = @KalkID);
+    DELETE FROM dbo.[tbl Nachkalkulation] WHERE KalkID = @KalkID;
+    DELETE FROM dbo.tblKalkPersonal WHERE KalkID = @KalkID;
+    DELETE FROM dbo.tblKalkulation WHERE KalkID = @KalkID;
+END
+GO
+
+-- ===================================================================================================
+-- PWC (96): the time-clock bookings (tblPZE_Zeiten: transponder, time, K kommen / G gehen, IP "Ort|ProbNr") and
+-- per person, day and work number the first coming and last leaving time; TB_Bezug 1 once a day report was
+-- written from it (EinleseVorgang = ID).
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tblPZE_Zeiten') IS NULL
+CREATE TABLE dbo.tblPZE_Zeiten (
+    PZEID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Transponder nvarchar(50) NULL,
+    Date_Time datetime NULL,
+    Kennung nvarchar(1) NULL,
+    IP nvarchar(100) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.vw_PZEZeiten') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_PZEZeiten AS
+SELECT g.*, CASE WHEN EXISTS (SELECT 1 FROM dbo.[tbl Nachkalkulation] n WHERE n.EinleseVorgang = CAST(g.ID AS nvarchar(20))) THEN 1 ELSE 0 END AS TB_Bezug
+FROM (SELECT d.[Pers Nr], d.ClientID, MIN(z.PZEID) AS ID, CAST(CAST(z.Date_Time AS date) AS datetime) AS PZEDatum,
+        MIN(CASE WHEN z.Kennung = ''K'' THEN z.Date_Time END) AS PZE_K, MAX(CASE WHEN z.Kennung = ''G'' THEN z.Date_Time END) AS PZE_G,
+        ROUND(DATEDIFF(minute, MIN(CASE WHEN z.Kennung = ''K'' THEN z.Date_Time END), MAX(CASE WHEN z.Kennung = ''G'' THEN z.Date_Time END)) / 60.0, 2) AS BruttoStd,
+        ISNULL(MIN(CASE WHEN z.Kennung = ''K'' THEN LEFT(z.IP, CHARINDEX(''|'', z.IP) - 1) END), MIN(LEFT(z.IP, CHARINDEX(''|'', z.IP) - 1))) AS PWC_Ort,
+        SUBSTRING(z.IP, CHARINDEX(''|'', z.IP) + 1, 100) AS PWC_ArbNr
+    FROM dbo.tblPZE_Zeiten z
+        INNER JOIN dbo.tblPersonaldetails d ON d.Transponder = z.Transponder AND d.[Year] = YEAR(z.Date_Time)
+    GROUP BY d.[Pers Nr], d.ClientID, CAST(z.Date_Time AS date), SUBSTRING(z.IP, CHARINDEX(''|'', z.IP) + 1, 100)) g')
+GO
+
+-- ===================================================================================================
+-- Leistungserfassung (10): the vehicles, third-party devices and material of a day report, and per person and
+-- day the booked hours against the target hours (tblArbeitszeitTypPersNr).
+-- ===================================================================================================
 IF OBJECT_ID(N'dbo.tbl Nachk Geräte') IS NULL
 CREATE TABLE dbo.[tbl Nachk Geräte] (
     ID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     [Blatt Nr] int NOT NULL,
     Kennzeichen nvarchar(50) NULL,
     Stunden float NULL,
-    Euro float NULL
+    KM float NULL,
+    Euro decimal(18,4) NULL,
+    Gesamt decimal(18,2) NULL,
+    Repariert bit NOT NULL DEFAULT (0),
+    Ersatzteile nvarchar(255) NULL,
+    Ersatzteilkosten decimal(18,2) NULL,
+    Reparaturbeschreibung nvarchar(max) NULL
 )
+GO
+
+IF OBJECT_ID(N'dbo.tblNachkFremdgeräte') IS NULL
+CREATE TABLE dbo.[tblNachkFremdgeräte] (
+    ID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [Blatt Nr] int NOT NULL,
+    Kennzeichen nvarchar(50) NULL,
+    [FremdGeräte Std] float NULL,
+    Euro decimal(18,4) NULL,
+    GesamtFremdGeräte decimal(18,2) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tbl Nachk Material') IS NULL
+CREATE TABLE dbo.[tbl Nachk Material] (
+    ID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [Blatt Nr] int NOT NULL,
+    Material nvarchar(255) NULL,
+    LagerArtID int NULL,
+    Menge float NULL,
+    Euro decimal(18,4) NULL,
+    GesamtMaterial decimal(18,2) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.vw_PersTagSollIst') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_PersTagSollIst AS
+SELECT i.Nam, i.PersNr, i.ClientID, i.[Date], i.SummevonStd, i.SummevonStd AS GesamtIstStd, ISNULL(s.NettoStd, 0) AS NettoStd,
+    i.SummevonStd - ISNULL(s.NettoStd, 0) AS Diff, CASE WHEN i.SummevonStd > ISNULL(s.NettoStd, 0) THEN i.SummevonStd - ISNULL(s.NettoStd, 0) ELSE 0 END AS ÜStunden
+FROM (SELECT np.Name AS PersNr, n.ClientID, n.Datum AS [Date], MAX(ISNULL(p.Name, N'''') + N'' '' + ISNULL(p.Vorname, N'''')) AS Nam, SUM(np.Std) AS SummevonStd
+      FROM dbo.[tbl Nachk Personal] np
+          INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = np.[Blatt Nr]
+          LEFT JOIN dbo.[tbl Personaldaten] p ON p.[Pers Nr] = np.Name AND p.ClientID = n.ClientID AND p.[Year] = n.[Year]
+      GROUP BY np.Name, n.ClientID, n.Datum) i
+    LEFT JOIN (SELECT PersNr, Datum, SUM(NettoStd) AS NettoStd FROM dbo.tblArbeitszeitTypPersNr GROUP BY PersNr, Datum) s
+        ON s.PersNr = i.PersNr AND s.Datum = i.[Date]')
+GO
+
+-- ===================================================================================================
+-- Prüftermine (132): inspection types and the inspection dates of vehicles/devices. PrüfStatusID 1 = open,
+-- 2 = done; nächsterPrüftermin is the month due as MMYY. Prueftermine_Buchung answers rows of (ID or -1/-99,
+-- text); mode @tintUpdDel 0 new, 1 change, 2 delete, 3 done and the next date written.
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tblPrüfarten') IS NULL
+CREATE TABLE dbo.[tblPrüfarten] (
+    PrüfID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Prüfart nvarchar(255) NULL,
+    alle int NOT NULL DEFAULT (1),
+    Intervall nvarchar(20) NULL,
+    KMService int NULL,
+    BetrStdService int NULL,
+    Farbe nvarchar(20) NULL,
+    Vorlauftage int NOT NULL DEFAULT (30)
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblFahrzeugPrüfTermine') IS NULL
+CREATE TABLE dbo.[tblFahrzeugPrüfTermine] (
+    PrüfTerminID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Kennzeichen nvarchar(50) NULL,
+    PrüfID int NULL,
+    PrüfTermin datetime NULL,
+    nächsterPrüftermin nvarchar(4) NULL,
+    PrüfStatusID int NOT NULL DEFAULT (1),
+    BetrStd int NULL,
+    KM int NULL,
+    Notiz nvarchar(max) NULL,
+    ErledigtVon nvarchar(20) NULL,
+    ErledigtAm datetime NULL,
+    [User] nvarchar(255) NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.vw_Prüftermine') IS NULL
+EXEC(N'CREATE VIEW dbo.[vw_Prüftermine] AS
+SELECT t.PrüfTerminID, t.ClientID, t.Kennzeichen, f.Fahrzeugbeschreibung, f.BetriebsID, ISNULL(f.Löschen, 0) AS FZGelöscht,
+    t.PrüfID, a.Prüfart, a.alle AS IntervallinJahren, a.KMService, a.BetrStdService, a.Farbe,
+    t.PrüfStatusID, CASE t.PrüfStatusID WHEN 1 THEN N''offen'' ELSE N''erledigt'' END AS Prüfstatus,
+    t.PrüfTermin AS AktPrüftermin, t.PrüfTermin AS AktPrüfDatum, t.PrüfTermin AS NächstPrüfdatum,
+    MONTH(t.PrüfTermin) AS PrüfMon, YEAR(t.PrüfTermin) AS PrüfJahr, DATENAME(month, t.PrüfTermin) AS Monat,
+    DATEDIFF(day, GETDATE(), t.PrüfTermin) AS TagebisTermin,
+    CASE WHEN t.PrüfStatusID = 1 AND t.PrüfTermin < GETDATE() THEN N''überfällig''
+         WHEN t.PrüfStatusID = 1 AND DATEDIFF(day, GETDATE(), t.PrüfTermin) <= a.Vorlauftage THEN N''fällig in '' + CAST(DATEDIFF(day, GETDATE(), t.PrüfTermin) AS nvarchar(10)) + N'' Tagen'' END AS Warnung,
+    t.KM, t.BetrStd, f.aktKMStand, f.aktBetrStand, t.KM - f.aktKMStand AS KMBisTermin, t.BetrStd - f.aktBetrStand AS BetrStdBisTermin,
+    t.ErledigtVon, t.ErledigtAm, t.Notiz, t.nächsterPrüftermin, 18 AS DBObjectID
+FROM dbo.[tblFahrzeugPrüfTermine] t
+    LEFT JOIN dbo.[tblPrüfarten] a ON a.PrüfID = t.PrüfID
+    LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.Kennzeichen = t.Kennzeichen AND f.ClientID = t.ClientID AND f.[Year] = YEAR(GETDATE())')
+GO
+
+IF TYPE_ID(N'dbo.tblt_Prueftermine_Buchung_Parameter_ValidationResult') IS NULL
+CREATE TYPE dbo.tblt_Prueftermine_Buchung_Parameter_ValidationResult AS TABLE (errorNumber int NOT NULL, errorText nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Prueftermine_getUnresolvedMaintenenceEntriesResult') IS NULL
+CREATE TYPE dbo.tblt_Prueftermine_getUnresolvedMaintenenceEntriesResult AS TABLE (PrüfTerminID int, Kennzeichen nvarchar(50),
+    Fahrzeugbeschreibung nvarchar(255), aktKMStand int, aktBetrStand int, KMBisTermin int, BetrStdBisTermin int, dataMissing bit)
+GO
+
+-- The findings on a booking (rows of number and text into the caller's #Prueftermine_Buchung_Parameter_ValidationResults,
+-- made from the table type); @throwError 1 raises the first one instead.
+IF OBJECT_ID(N'dbo.Prueftermine_Buchung_Parameter_Validation') IS NOT NULL DROP PROCEDURE dbo.Prueftermine_Buchung_Parameter_Validation
+GO
+CREATE PROCEDURE dbo.Prueftermine_Buchung_Parameter_Validation @intPrüfTerminID int = 0, @tintUpdDel tinyint, @strKennzeichen nvarchar(255) = NULL,
+    @datPrüfTermin date = NULL, @intPrüfID int = 0, @intPrüfstatusID int = 1, @intBetrStd int = NULL, @intkm int = NULL, @intClientID int = NULL,
+    @throwError bit = 0
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @found TABLE (errorNumber int, errorText nvarchar(max));
+    IF @tintUpdDel IN (0, 1)
+    BEGIN
+        IF ISNULL(@strKennzeichen, N'') = N''
+            INSERT INTO @found VALUES (1, N'Bitte wählen Sie ein Fahrzeug/Gerät.');
+        IF NOT EXISTS (SELECT 1 FROM dbo.[tblPrüfarten] WHERE PrüfID = @intPrüfID)
+            INSERT INTO @found VALUES (2, N'Bitte wählen Sie eine Prüfart.');
+        IF @datPrüfTermin IS NULL AND @intBetrStd IS NULL AND @intkm IS NULL
+            INSERT INTO @found VALUES (3, N'Bitte geben Sie einen Termin, Kilometer oder Betriebsstunden an.');
+        IF EXISTS (SELECT 1 FROM dbo.[tblFahrzeugPrüfTermine] WHERE ClientID = @intClientID AND Kennzeichen = @strKennzeichen AND PrüfID = @intPrüfID
+                   AND PrüfStatusID = 1 AND PrüfTerminID <> @intPrüfTerminID)
+            INSERT INTO @found VALUES (4, N'Für ' + ISNULL(@strKennzeichen, N'') + N' gibt es bereits einen offenen Prüftermin dieser Prüfart.');
+    END
+    IF @tintUpdDel = 2 AND EXISTS (SELECT 1 FROM dbo.[tblFahrzeugPrüfTermine] WHERE PrüfTerminID = @intPrüfTerminID AND PrüfStatusID = 2)
+        INSERT INTO @found VALUES (5, N'Erledigte Prüftermine können nicht gelöscht werden.');
+    IF @throwError = 1 AND EXISTS (SELECT 1 FROM @found)
+    BEGIN
+        DECLARE @text nvarchar(max) = (SELECT TOP 1 errorText FROM @found ORDER BY errorNumber);
+        RAISERROR(@text, 16, 1);
+        RETURN;
+    END
+    INSERT INTO #Prueftermine_Buchung_Parameter_ValidationResults (errorNumber, errorText) SELECT errorNumber, errorText FROM @found;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Prueftermine_Buchung') IS NOT NULL DROP PROCEDURE dbo.Prueftermine_Buchung
+GO
+CREATE PROCEDURE dbo.Prueftermine_Buchung @intPrüfTerminID int, @tintUpdDel tinyint, @strKennzeichen nvarchar(255) = NULL,
+    @datPrüfTermin date = NULL, @intPrüfID int = 0, @intPrüfstatusID int = 1, @intBetrStd int = NULL, @intkm int = NULL,
+    @strNotiz nvarchar(max) = NULL, @intClientID int = NULL, @strUsername nvarchar(255) = NULL,
+    @erledigtPersNr nvarchar(20) = NULL, @erledigtDatum date = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF @tintUpdDel = 0
+    BEGIN
+        INSERT INTO dbo.[tblFahrzeugPrüfTermine] (ClientID, Kennzeichen, PrüfID, PrüfTermin, nächsterPrüftermin, PrüfStatusID, BetrStd, KM, Notiz, [User], [Timestamp])
+        VALUES (@intClientID, @strKennzeichen, @intPrüfID, @datPrüfTermin, RIGHT(N'0' + CAST(MONTH(@datPrüfTermin) AS nvarchar(2)), 2) + RIGHT(CAST(YEAR(@datPrüfTermin) AS nvarchar(4)), 2),
+            ISNULL(@intPrüfstatusID, 1), @intBetrStd, @intkm, @strNotiz, @strUsername, GETDATE());
+        SELECT CAST(SCOPE_IDENTITY() AS int) AS ID, N'Prüftermin angelegt' AS Meldung;
+        RETURN;
+    END
+    IF NOT EXISTS (SELECT 1 FROM dbo.[tblFahrzeugPrüfTermine] WHERE PrüfTerminID = @intPrüfTerminID)
+    BEGIN
+        SELECT -99 AS ID, N'Der Prüftermin wurde nicht gefunden.' AS Meldung;
+        RETURN;
+    END
+    IF @tintUpdDel = 1
+    BEGIN
+        UPDATE dbo.[tblFahrzeugPrüfTermine]
+        SET Kennzeichen = @strKennzeichen, PrüfID = @intPrüfID, PrüfTermin = @datPrüfTermin, PrüfStatusID = ISNULL(@intPrüfstatusID, PrüfStatusID),
+            nächsterPrüftermin = RIGHT(N'0' + CAST(MONTH(@datPrüfTermin) AS nvarchar(2)), 2) + RIGHT(CAST(YEAR(@datPrüfTermin) AS nvarchar(4)), 2),
+            BetrStd = @intBetrStd, KM = @intkm, Notiz = @strNotiz, [User] = @strUsername, [Timestamp] = GETDATE()
+        WHERE PrüfTerminID = @intPrüfTerminID;
+        SELECT @intPrüfTerminID AS ID, N'Prüftermin gespeichert' AS Meldung;
+        RETURN;
+    END
+    IF @tintUpdDel = 2
+    BEGIN
+        IF EXISTS (SELECT 1 FROM dbo.[tblFahrzeugPrüfTermine] WHERE PrüfTerminID = @intPrüfTerminID AND PrüfStatusID = 2)
+        BEGIN
+            SELECT -1 AS ID, N'Erledigte Prüftermine können nicht gelöscht werden.' AS Meldung;
+            RETURN;
+        END
+        DELETE FROM dbo.[tblFahrzeugPrüfTermine] WHERE PrüfTerminID = @intPrüfTerminID;
+        SELECT 0 AS ID, N'Prüftermin gelöscht' AS Meldung;
+        RETURN;
+    END
+    IF @tintUpdDel = 3
+    BEGIN
+        -- done on @erledigtDatum; the next date follows after the interval of the inspection type (years)
+        DECLARE @alle int = (SELECT a.alle FROM dbo.[tblFahrzeugPrüfTermine] t INNER JOIN dbo.[tblPrüfarten] a ON a.PrüfID = t.PrüfID WHERE t.PrüfTerminID = @intPrüfTerminID);
+        DECLARE @next date = DATEADD(year, ISNULL(@alle, 1), ISNULL(@erledigtDatum, CAST(GETDATE() AS date)));
+        UPDATE dbo.[tblFahrzeugPrüfTermine] SET PrüfStatusID = 2, ErledigtVon = @erledigtPersNr, ErledigtAm = @erledigtDatum,
+            BetrStd = ISNULL(@intBetrStd, BetrStd), KM = ISNULL(@intkm, KM), [User] = @strUsername, [Timestamp] = GETDATE()
+        WHERE PrüfTerminID = @intPrüfTerminID;
+        INSERT INTO dbo.[tblFahrzeugPrüfTermine] (ClientID, Kennzeichen, PrüfID, PrüfTermin, nächsterPrüftermin, PrüfStatusID, Notiz, [User], [Timestamp])
+        SELECT ClientID, Kennzeichen, PrüfID, @next, RIGHT(N'0' + CAST(MONTH(@next) AS nvarchar(2)), 2) + RIGHT(CAST(YEAR(@next) AS nvarchar(4)), 2), 1, Notiz, @strUsername, GETDATE()
+        FROM dbo.[tblFahrzeugPrüfTermine] WHERE PrüfTerminID = @intPrüfTerminID;
+        SELECT CAST(SCOPE_IDENTITY() AS int) AS ID, N'Prüftermin fortgeschrieben' AS Meldung;
+        RETURN;
+    END
+    SELECT -1 AS ID, N'Unbekannte Buchungsart.' AS Meldung;
+END
+GO
+
+-- Whether writing an inspection as done needs the current operating hours (column 0) and mileage (column 1).
+IF OBJECT_ID(N'dbo.Prueftermine_Buchung_getNeededFortschreibenInfo') IS NOT NULL DROP PROCEDURE dbo.Prueftermine_Buchung_getNeededFortschreibenInfo
+GO
+CREATE PROCEDURE dbo.Prueftermine_Buchung_getNeededFortschreibenInfo @intPrüfTerminID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT ISNULL(a.BetrStdService, 0) AS BetrStdNeeded, ISNULL(a.KMService, 0) AS KMNeeded
+    FROM dbo.[tblFahrzeugPrüfTermine] t INNER JOIN dbo.[tblPrüfarten] a ON a.PrüfID = t.PrüfID
+    WHERE t.PrüfTerminID = @intPrüfTerminID;
+END
+GO
+
+-- Open km/hour based inspections of a client (and business line) into the caller's
+-- #Prueftermine_getUnresolvedMaintenenceEntriesResults; dataMissing when the vehicle has no current reading.
+IF OBJECT_ID(N'dbo.Prueftermine_getUnresolvedMaintenenceEntries') IS NOT NULL DROP PROCEDURE dbo.Prueftermine_getUnresolvedMaintenenceEntries
+GO
+CREATE PROCEDURE dbo.Prueftermine_getUnresolvedMaintenenceEntries @intClientID int, @intBetriebsID int = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO #Prueftermine_getUnresolvedMaintenenceEntriesResults (PrüfTerminID, Kennzeichen, Fahrzeugbeschreibung, aktKMStand, aktBetrStand, KMBisTermin, BetrStdBisTermin, dataMissing)
+    SELECT PrüfTerminID, Kennzeichen, Fahrzeugbeschreibung, aktKMStand, aktBetrStand, KMBisTermin, BetrStdBisTermin,
+        CASE WHEN (KMService > 0 AND aktKMStand IS NULL) OR (BetrStdService > 0 AND aktBetrStand IS NULL) THEN 1 ELSE 0 END
+    FROM dbo.[vw_Prüftermine]
+    WHERE ClientID = @intClientID AND PrüfStatusID = 1 AND (ISNULL(KMService, 0) > 0 OR ISNULL(BetrStdService, 0) > 0)
+      AND (@intBetriebsID IS NULL OR BetriebsID = @intBetriebsID);
+END
+GO
+
+-- ===================================================================================================
+-- Telematics (Einsatzmanager 64 Telematik / 73 Streckenkontrolle, Fahrzeugortung 65, Schadenmanager 169):
+-- deployments with their vehicle, the driver, the GPS points, the tracking of a day, the kinds of work done.
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.vw_TeleEinsatzDaten') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_TeleEinsatzDaten AS
+SELECT e.TeleEinsatzID, e.Datum, e.Von, e.Bis, CAST(NULL AS float) AS Standz, e.Dist, DATEDIFF(minute, e.Von, e.Bis) AS GesamtDauer,
+    e.Sole, CAST(NULL AS float) AS SolemengeInLiter, e.Salz, CAST(NULL AS nvarchar(50)) AS Güte, CAST(NULL AS nvarchar(255)) AS Geraete,
+    CAST(NULL AS nvarchar(255)) AS SonstGeometrien, e.Strassen, CAST(NULL AS nvarchar(255)) AS Subunternehmer, e.Personal, e.Kennzeichen,
+    f.Fahrzeugbeschreibung, CAST(NULL AS nvarchar(50)) AS FzMedesNr, e.InternStatus, e.Dateiname, CAST(NULL AS nvarchar(255)) AS DauArchiveFile,
+    CAST(NULL AS datetime) AS DauCreated, CAST(NULL AS datetime) AS DauExported, CAST(NULL AS nvarchar(255)) AS DauReasonNotExported,
+    e.TeleEinsatzTypID, t.EinsatzTyp AS TeleEinsatzTyp, CAST(NULL AS nvarchar(255)) AS ClientDescription, CAST(NULL AS nvarchar(50)) AS StellenNr, e.ClientID,
+    e.[Year], CAST(NULL AS nvarchar(50)) AS Baulast, CAST(NULL AS int) AS TeleVersionID, CAST(NULL AS nvarchar(50)) AS SNMobilteil, e.ExportStatus,
+    e.Dist AS CalcDist, e.FUGID,
+    (SELECT COUNT(*) FROM dbo.vw_TeleSchaeden s WHERE s.TeleEinsatzID = e.TeleEinsatzID) AS Anz_Schadpunkte
+FROM dbo.tblTeleEinsatz e
+    LEFT JOIN dbo.tblTeleEinsatzTypStatic t ON t.TeleEinsatzTyp = e.TeleEinsatzTypID
+    LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.FuGID = e.FUGID')
+GO
+
+IF OBJECT_ID(N'dbo.vw_TeleEinsatzPersonal') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_TeleEinsatzPersonal AS
+SELECT TeleEinsatzID, Personal AS FahrerName, ClientID FROM dbo.tblTeleEinsatz')
+GO
+
+-- One row per GPS point of an Einsatz with its type and road section (also 006's Telematik points).
+IF OBJECT_ID(N'dbo.vw_TeleEinsatzPunktDaten') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_TeleEinsatzPunktDaten AS
+SELECT g.TeleGPSID, g.TeleEinsatzID, g.Zeitstempel, g.Zeitstempel AS von, g.Zeitstempel AS bis, t.EinsatzTyp, g.Hoehe AS HöheNN,
+       g.Geschwindigkeit AS KMh, g.KM, g.Station, g.X, g.Y, g.Ortsbezeichnung, e.ClientID, a.Klasse, a.Zwischen, a.[NK-Abschnitt]
+FROM dbo.tblTeleGPS g
+    INNER JOIN dbo.tblTeleEinsatz e ON e.TeleEinsatzID = g.TeleEinsatzID
+    LEFT JOIN dbo.tblTeleEinsatzTypStatic t ON t.TeleEinsatzTyp = g.TeleEinsatzTypID
+    LEFT JOIN dbo.[tbl NK Abschnitte] a ON a.SchnittID = g.StrassenID AND a.IsDeleted = 0')
+GO
+
+IF OBJECT_ID(N'dbo.vw_TeleEinsatzArtenMengen') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_TeleEinsatzArtenMengen AS
+SELECT e.TeleEinsatzID, t.EinsatzTyp, g.TeleGPSID
+FROM dbo.tblTeleGPS g
+    INNER JOIN dbo.tblTeleEinsatz e ON e.TeleEinsatzID = g.TeleEinsatzID
+    LEFT JOIN dbo.tblTeleEinsatzTypStatic t ON t.TeleEinsatzTyp = e.TeleEinsatzTypID')
+GO
+
+-- The track of the vehicles: their GPS points by day.
+IF OBJECT_ID(N'dbo.vw_TeleTracking') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_TeleTracking AS
+SELECT g.TeleGPSID AS TeleTrackingID, g.Zeitstempel AS Zeit, CAST(CAST(g.Zeitstempel AS date) AS datetime) AS Datum, g.X AS x, g.Y AS y, g.Geschwindigkeit AS KMh, g.Hoehe AS Höhe,
+    e.Kennzeichen, e.FUGID AS FuGID, e.TeleEinsatzTypID, n.Abschnitt AS [NK-Abschnitt], g.Ortsbezeichnung AS Zusatzinfo,
+    t.EinsatzTyp AS Einsatztyp, e.ClientID, ISNULL(e.[Year], YEAR(g.Zeitstempel)) AS [Year]
+FROM dbo.tblTeleGPS g
+    INNER JOIN dbo.tblTeleEinsatz e ON e.TeleEinsatzID = g.TeleEinsatzID
+    LEFT JOIN dbo.tblTeleEinsatzTypStatic t ON t.TeleEinsatzTyp = e.TeleEinsatzTypID
+    LEFT JOIN dbo.[tbl NK Abschnitte] n ON n.NKAbschnittID = g.NKAbschnittID')
+GO
+
+-- A remark on a damage point (and the points up to it): stored once in tblTeleBemerkungen and read on the point as
+-- sensor 159 (a point keeps one remark, a new one replaces it).
+IF OBJECT_ID(N'dbo.Create_Streck_Bemerkungen') IS NOT NULL DROP PROCEDURE dbo.Create_Streck_Bemerkungen
+GO
+CREATE PROCEDURE dbo.Create_Streck_Bemerkungen @BisTeleGPSID int, @Bemerkung nvarchar(max), @intUserID int = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @geraet int = (SELECT TOP 1 TeleGPSGeraetID FROM dbo.tblTeleGPSGeraet WHERE TeleGPSID = @BisTeleGPSID ORDER BY TeleGPSGeraetID);
+    IF @geraet IS NULL
+    BEGIN
+        INSERT INTO dbo.tblTeleGPSGeraet (TeleGPSID) VALUES (@BisTeleGPSID);
+        SET @geraet = SCOPE_IDENTITY();
+    END
+    DELETE FROM dbo.tblTeleSensorWert WHERE TeleSensorID = 159 AND TeleGPSGeraetID IN (SELECT TeleGPSGeraetID FROM dbo.tblTeleGPSGeraet WHERE TeleGPSID = @BisTeleGPSID);
+    IF ISNULL(@Bemerkung, N'') <> N''
+    BEGIN
+        INSERT INTO dbo.tblTeleBemerkungen (TeleBemerkung) VALUES (@Bemerkung);
+        INSERT INTO dbo.tblTeleSensorWert (TeleGPSGeraetID, TeleSensorID, SensorWert) VALUES (@geraet, 159, SCOPE_IDENTITY());
+    END
+END
+GO
+
+-- After orders were made from damage points ("SK" route checks): the orders of the client without a position get
+-- the position of their point, without a section the section of their point.
+IF OBJECT_ID(N'dbo.Auftrag_SK_Update') IS NOT NULL DROP PROCEDURE dbo.Auftrag_SK_Update
+GO
+CREATE PROCEDURE dbo.Auftrag_SK_Update @intClientID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE dbo.tblAuftragserinnerung
+    SET X = (SELECT g.X FROM dbo.tblTeleGPS g WHERE g.TeleGPSID = tblAuftragserinnerung.TeleEinsatzID),
+        Y = (SELECT g.Y FROM dbo.tblTeleGPS g WHERE g.TeleGPSID = tblAuftragserinnerung.TeleEinsatzID)
+    WHERE ClientID = @intClientID AND TeleEinsatzID IS NOT NULL AND ISNULL(X, 0) = 0 AND ISNULL(Y, 0) = 0;
+    UPDATE dbo.tblAuftragserinnerung
+    SET StraßenID = (SELECT n.Abschnitt FROM dbo.tblTeleGPS g INNER JOIN dbo.[tbl NK Abschnitte] n ON n.NKAbschnittID = g.NKAbschnittID
+                     WHERE g.TeleGPSID = tblAuftragserinnerung.TeleEinsatzID)
+    WHERE ClientID = @intClientID AND TeleEinsatzID IS NOT NULL AND ISNULL(StraßenID, N'') = N'';
+END
+GO
+
+-- ===================================================================================================
+-- Schadkatalog (95): the damage catalogue (levels 0..5) edited through value tables; rows (msgNumber, msgType,
+-- msgText) with msgType 'Ok'/'ok' and the ID in msgText.
+-- ===================================================================================================
+IF TYPE_ID(N'dbo.tblt_Stramot_teleKat_ValuesToInsert') IS NULL
+CREATE TYPE dbo.tblt_Stramot_teleKat_ValuesToInsert AS TABLE (teleKatColumnName nvarchar(128) NOT NULL, telekatValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Stramot_teleKat_Values') IS NULL
+CREATE TYPE dbo.tblt_Stramot_teleKat_Values AS TABLE (telekatalogId int NOT NULL, teleKatColumnName nvarchar(128) NOT NULL, telekatValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Stramot_teleKatIds') IS NULL
+CREATE TYPE dbo.tblt_Stramot_teleKatIds AS TABLE (telekatalogId int NOT NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Stramot_getKatalogResult') IS NULL
+CREATE TYPE dbo.tblt_Stramot_getKatalogResult AS TABLE (TeleKatalogID int, ProbNr nvarchar(20), TeleKatalogParentID int, TeleKatalogGruppeID int,
+    Name nvarchar(255), Kurzname nvarchar(255), GueltigAb datetime)
+GO
+
+IF OBJECT_ID(N'dbo.Stramot_SetColumn') IS NOT NULL DROP PROCEDURE dbo.Stramot_SetColumn
+GO
+CREATE PROCEDURE dbo.Stramot_SetColumn @TeleKatalogID int, @ColumnName nvarchar(128), @Value nvarchar(max)
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @sql nvarchar(max) = N'UPDATE dbo.tblTeleKatalog SET [' + REPLACE(@ColumnName, N']', N']]') + N'] = @v WHERE TeleKatalogID = @id';
+    EXEC sp_executesql @sql, N'@v nvarchar(max), @id int', @v = @Value, @id = @TeleKatalogID;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Stramot_insertKatalog') IS NOT NULL DROP PROCEDURE dbo.Stramot_insertKatalog
+GO
+CREATE PROCEDURE dbo.Stramot_insertKatalog @teleKatToInsert dbo.tblt_Stramot_teleKat_ValuesToInsert READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO dbo.tblTeleKatalog (GueltigAb) VALUES (CAST(GETDATE() AS date));
+    DECLARE @id int = SCOPE_IDENTITY();
+    DECLARE @work TABLE (nr int IDENTITY(1,1), col nvarchar(128), val nvarchar(max));
+    INSERT INTO @work (col, val) SELECT teleKatColumnName, telekatValue FROM @teleKatToInsert;
+    DECLARE @nr int = 0, @col nvarchar(128), @val nvarchar(max);
+    WHILE EXISTS (SELECT 1 FROM @work WHERE nr > @nr)
+    BEGIN
+        SELECT TOP 1 @nr = nr, @col = col, @val = val FROM @work WHERE nr > @nr ORDER BY nr;
+        EXEC dbo.Stramot_SetColumn @id, @col, @val;
+    END
+    UPDATE dbo.tblTeleKatalog SET TeleKatalogHash = CAST(TeleKatalogParentID AS nvarchar(20)) + N'|' + ISNULL(Name, N'') WHERE TeleKatalogID = @id;
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(@id AS nvarchar(20)) AS msgText;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Stramot_updateKatalog') IS NOT NULL DROP PROCEDURE dbo.Stramot_updateKatalog
+GO
+CREATE PROCEDURE dbo.Stramot_updateKatalog @ToUpdate dbo.tblt_Stramot_teleKat_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @work TABLE (nr int IDENTITY(1,1), id int, col nvarchar(128), val nvarchar(max));
+    INSERT INTO @work (id, col, val) SELECT telekatalogId, teleKatColumnName, telekatValue FROM @ToUpdate;
+    DECLARE @nr int = 0, @id int, @col nvarchar(128), @val nvarchar(max);
+    WHILE EXISTS (SELECT 1 FROM @work WHERE nr > @nr)
+    BEGIN
+        SELECT TOP 1 @nr = nr, @id = id, @col = col, @val = val FROM @work WHERE nr > @nr ORDER BY nr;
+        EXEC dbo.Stramot_SetColumn @id, @col, @val;
+    END
+    SELECT 0 AS msgNumber, N'Ok' AS msgType, CAST(MAX(id) AS nvarchar(20)) AS msgText FROM @work;
+END
+GO
+
+-- A copy of an entry (without its children) beside it; one row with the new ID.
+IF OBJECT_ID(N'dbo.Stramot_copyKatalog') IS NOT NULL DROP PROCEDURE dbo.Stramot_copyKatalog
+GO
+CREATE PROCEDURE dbo.Stramot_copyKatalog @ToCopy dbo.tblt_Stramot_teleKatIds READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO dbo.tblTeleKatalog (ProbNr, TeleKatalogParentID, TeleKatalogGruppeID, Name, Kurzname, TeleKatalogHash, Verarbeitung, IsDeleted, GueltigAb)
+    SELECT ProbNr, TeleKatalogParentID, TeleKatalogGruppeID, Name + N' (Kopie)', Kurzname, TeleKatalogHash, Verarbeitung, 0, CAST(GETDATE() AS date)
+    FROM dbo.tblTeleKatalog WHERE TeleKatalogID IN (SELECT telekatalogId FROM @ToCopy);
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(SCOPE_IDENTITY() AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- Deletes the entries and everything below them.
+IF OBJECT_ID(N'dbo.Stramot_deleteKatalog') IS NOT NULL DROP PROCEDURE dbo.Stramot_deleteKatalog
+GO
+CREATE PROCEDURE dbo.Stramot_deleteKatalog @toDelete dbo.tblt_Stramot_teleKatIds READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DELETE FROM dbo.tblTeleKatalog WHERE TeleKatalogID IN (SELECT telekatalogId FROM @toDelete);
+    WHILE EXISTS (SELECT 1 FROM dbo.tblTeleKatalog c WHERE c.TeleKatalogParentID <> -1
+                  AND NOT EXISTS (SELECT 1 FROM dbo.tblTeleKatalog p WHERE p.TeleKatalogID = c.TeleKatalogParentID))
+        DELETE FROM dbo.tblTeleKatalog WHERE TeleKatalogParentID <> -1
+            AND TeleKatalogParentID NOT IN (SELECT TeleKatalogID FROM dbo.tblTeleKatalog);
+END
+GO
+
+-- The entries valid on @validForDate (not deleted, valid from then or earlier) into the caller's
+-- #Stramot_getKatalogValidForDateResults.
+IF OBJECT_ID(N'dbo.Stramot_getKatalogValidForDate') IS NOT NULL DROP PROCEDURE dbo.Stramot_getKatalogValidForDate
+GO
+CREATE PROCEDURE dbo.Stramot_getKatalogValidForDate @validForDate datetime
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO #Stramot_getKatalogValidForDateResults (TeleKatalogID, ProbNr, TeleKatalogParentID, TeleKatalogGruppeID, Name, Kurzname, GueltigAb)
+    SELECT TeleKatalogID, ProbNr, TeleKatalogParentID, TeleKatalogGruppeID, Name, Kurzname, GueltigAb
+    FROM dbo.tblTeleKatalog WHERE IsDeleted = 0 AND (GueltigAb IS NULL OR GueltigAb <= @validForDate);
+END
+GO
+
+-- Entries that end above the last level (@maxRank) without an entry below them.
+IF OBJECT_ID(N'dbo.Stramot_getIncompleteKatalogEntries') IS NOT NULL DROP PROCEDURE dbo.Stramot_getIncompleteKatalogEntries
+GO
+CREATE PROCEDURE dbo.Stramot_getIncompleteKatalogEntries @maxRank int = 5, @validForDate datetime = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT k.TeleKatalogID, k.Name, k.TeleKatalogGruppeID
+    FROM dbo.tblTeleKatalog k
+    WHERE k.IsDeleted = 0 AND k.TeleKatalogGruppeID < @maxRank AND (@validForDate IS NULL OR k.GueltigAb IS NULL OR k.GueltigAb <= @validForDate)
+      AND NOT EXISTS (SELECT 1 FROM dbo.tblTeleKatalog c WHERE c.TeleKatalogParentID = k.TeleKatalogID AND c.IsDeleted = 0)
+    ORDER BY k.TeleKatalogID;
+END
+GO
+
+-- ===================================================================================================
+-- Tourenzuweisung (98): winter-service tours and the road sections assigned to them in order.
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tblWDTouren') IS NULL
+CREATE TABLE dbo.tblWDTouren (
+    TourID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    TourNr int NULL,
+    TourName nvarchar(255) NULL,
+    TourBemerk nvarchar(max) NULL,
+    TourKM float NULL,
+    Farbe nvarchar(20) NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblWDTourenStrecken') IS NULL
+CREATE TABLE dbo.tblWDTourenStrecken (
+    TStreckID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    TourID int NOT NULL,
+    Abschnitt nvarchar(50) NULL,
+    Einheit nvarchar(50) NULL,
+    Sorting int NULL,
+    ClientID int NULL
+)
+GO
+
+-- ===================================================================================================
+-- Aufmaßübersicht (185): the quantities of the day reports booked on orders, by what they are billed on (the kind of
+-- work of a device group, the department code of the staff, 'Sonst. Kosten' for material with its price).
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.vw_LVKosten_Wasser_Brandenburg') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_LVKosten_Wasser_Brandenburg AS
+SELECT ROW_NUMBER() OVER (ORDER BY x.Zeitraum, x.AuftragserinnID, x.Art, x.ID) AS LaufendeNr, x.*
+FROM (
+    SELECT 1 AS Art, g.ID, n.AuftrErinnID AS AuftragserinnID, ks.VerwKostenstCode, a.FreiAuftNr AS LVPosition_A, gg.GerätegruppeEinsatzart AS LVPosition_B,
+        ISNULL(a.Ortsbeschr, a.StraßenID) AS Ort, n.Bemerkung, n.Datum AS Zeitraum, gg.GerätegruppeEinsatzart AS Abrechnungsgrundlage, N''Std.'' AS Einheit,
+        g.Stunden AS Menge, CAST(NULL AS decimal(18,4)) AS Eur, g.Gesamt AS RechnKosten, CAST(NULL AS nvarchar(50)) AS RechnNr, n.[Year], n.ClientID
+    FROM dbo.[tbl Nachk Geräte] g
+        INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = g.[Blatt Nr]
+        INNER JOIN dbo.tblAuftragserinnerung a ON a.AuftragsErinnID = n.AuftrErinnID
+        LEFT JOIN dbo.tblVerwKostenstelle ks ON ks.VerwKostenstID = a.VerwKostenstID
+        LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.Kennzeichen = g.Kennzeichen AND f.ClientID = n.ClientID AND f.[Year] = n.[Year]
+        LEFT JOIN dbo.[tblGerätegruppe] gg ON gg.GeräteGrID = f.GeräteGrID
+    UNION ALL
+    SELECT 2, p.ID, n.AuftrErinnID, ks.VerwKostenstCode, a.FreiAuftNr, vb.VerwFachberCode, ISNULL(a.Ortsbeschr, a.StraßenID), n.Bemerkung, n.Datum,
+        vb.VerwFachberCode, N''Std.'', p.Std, NULL, p.GesamtPersonal, NULL, n.[Year], n.ClientID
+    FROM dbo.[tbl Nachk Personal] p
+        INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = p.[Blatt Nr]
+        INNER JOIN dbo.tblAuftragserinnerung a ON a.AuftragsErinnID = n.AuftrErinnID
+        LEFT JOIN dbo.tblVerwKostenstelle ks ON ks.VerwKostenstID = a.VerwKostenstID
+        LEFT JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = p.Name AND d.ClientID = n.ClientID AND d.[Year] = n.[Year]
+        LEFT JOIN dbo.tblVerwFachbereiche vb ON vb.VerwFachberID = d.VerwFachberID AND vb.ClientID = n.ClientID
+    UNION ALL
+    SELECT 3, m.ID, n.AuftrErinnID, ks.VerwKostenstCode, a.FreiAuftNr, m.Material, ISNULL(a.Ortsbeschr, a.StraßenID), n.Bemerkung, n.Datum,
+        N''Sonst. Kosten'', mt.Einheit, m.Menge, m.Euro, m.GesamtMaterial, NULL, n.[Year], n.ClientID
+    FROM dbo.[tbl Nachk Material] m
+        INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = m.[Blatt Nr]
+        INNER JOIN dbo.tblAuftragserinnerung a ON a.AuftragsErinnID = n.AuftrErinnID
+        LEFT JOIN dbo.tblVerwKostenstelle ks ON ks.VerwKostenstID = a.VerwKostenstID
+        LEFT JOIN dbo.tblMaterial mt ON mt.ClientID = n.ClientID AND mt.Material = m.Material
+) x')
 GO
 
 -- needed by 006 GalriTix (TelePOI info, Telematik points of an Einsatz)
@@ -22,14 +974,4 @@ SELECT n.SchnittID AS Schnitt, n.NKAbschnittID, n.ClientID, n.Klasse, n.Zwischen
 FROM dbo.[tbl NK Abschnitte] n
     LEFT JOIN dbo.[tbl NK Abschnitte] r ON r.NKAbschnittID = n.RefNKAbschnID AND r.NKAbschnittID <> n.NKAbschnittID
 WHERE n.SchnittID IS NOT NULL AND n.IsDeleted = 0')
-GO
-
--- One row per GPS point of an Einsatz with its type and road section.
-IF OBJECT_ID(N'dbo.vw_TeleEinsatzPunktDaten') IS NULL
-EXEC(N'CREATE VIEW dbo.vw_TeleEinsatzPunktDaten AS
-SELECT g.TeleGPSID, g.TeleEinsatzID, g.Zeitstempel, t.EinsatzTyp, g.Hoehe AS HöheNN, g.Geschwindigkeit AS KMh, g.KM, g.Station,
-       a.Klasse, a.Zwischen, a.[NK-Abschnitt]
-FROM dbo.tblTeleGPS g
-    LEFT JOIN dbo.tblTeleEinsatzTypStatic t ON t.TeleEinsatzTyp = g.TeleEinsatzTypID
-    LEFT JOIN dbo.[tbl NK Abschnitte] a ON a.SchnittID = g.StrassenID AND a.IsDeleted = 0')
 GO

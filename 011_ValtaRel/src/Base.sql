@@ -475,3 +475,133 @@ INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, M
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
 VALUES (154, 'Funktion', 'OpenChildPage(PZE-Korrekturanträge, /ValtaRel;component/MainPage_PZE_Korrekturantrag.xaml)', 'PZE-Korrekturanträge', 'PZE-Korrekturanträge', 'Betrieb Planen PZE Korrektur', 0, 0, 154);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1528, 1520, 154, 'PZE-Korrekturanträge', 1, 0);
+-- Operations (issue 24): the grid sources of the Betrieb pages, and the telematics (64 Telematik, 73
+-- Streckenkontrolle: MainPage_Einsatzmanager) and object register (MainPage_Kataster, opened by its menu name
+-- "Kataster-<register>") pages in the Betrieb menu. tblFlexiSource/tblFlexiSourceZusatz are made here only as far
+-- as UC_Flexi reads them (GetFlexiTableSource: Source with @ClientID/@Year/@UserID/@DBObjectID, DeletedSource).
+CREATE TABLE IF NOT EXISTS tblFlexiSource (
+    FlexiSourceID INTEGER PRIMARY KEY,
+    Modul TEXT,
+    Source TEXT,
+    DeletedSource TEXT,
+    SourceFromSP BOOLEAN NOT NULL DEFAULT 0
+);
+CREATE TABLE IF NOT EXISTS tblFlexiSourceZusatz (
+    FlexiSourceZusatzID INTEGER PRIMARY KEY,
+    FlexiSourceID INTEGER NOT NULL,
+    Title TEXT,
+    Source TEXT
+);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
+ (2, 'Auftragsmanager', 'SELECT * FROM [vw_Aufträge_ohne_Prüftermine_Berechtigt] WHERE ClientID=@ClientID ORDER BY AuftragsErinnID DESC');
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
+ (2001, 2, 'AuftragsErinnID', 'Nr.', 'Zahl', 1, 60, 1),
+ (2002, 2, 'Auftrag', 'Auftrag', 'Text', 2, 250, 0),
+ (2003, 2, 'Auftragsstatus', 'Status', 'Text', 3, 100, 0),
+ (2004, 2, 'AuftrKategorie', 'Kategorie', 'Text', 4, 100, 0),
+ (2005, 2, 'MerkDatum', 'Merkdatum', 'Datum', 5, 90, 0),
+ (2006, 2, 'ErledigtAm', 'Erledigt am', 'Datum', 6, 90, 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
+ (1, 'Ressourcenmanager', 'SELECT * FROM tmptblFreieLagerausgabe ORDER BY RealDate DESC'),
+ (35, 'Ressourcen buchen', 'SELECT f.FreieLagerID, f.Datum, CASE WHEN f.Material IS NOT NULL THEN ''Material'' WHEN f.Kennzeichen IS NOT NULL THEN ''Fahrzeuge'' ELSE ''Artikel'' END AS ResKat, COALESCE(f.Material, f.Kennzeichen, f.Artikel) AS Ressource, f.Material, f.Kennzeichen, f.Artikel, f.Menge, f.Einheit, f.EPreis, f.Menge * f.EPreis AS Gesamt, f.Herausgeber, f.Empfänger, f.Auftrag AS AuftragsErinnID, CASE WHEN EXISTS (SELECT 1 FROM tblAbrechnBerichte b WHERE b.FreieLagerID = f.FreieLagerID) THEN ''Ja'' ELSE ''Nein'' END AS Abgerechnet FROM tblfreieLagerausgabe f WHERE f.ClientID=@ClientID AND f.[Year]=@Year ORDER BY f.Datum DESC');
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
+ (1001, 1, 'FreieLagerID', 'Nr.', 'Zahl', 1, 60, 1),
+ (1002, 1, 'DatDate', 'Datum', 'Text', 2, 90, 0),
+ (1003, 1, 'Ressource', 'Ressource', 'Text', 3, 200, 0),
+ (1004, 1, 'Menge', 'Menge', 'Zahl', 4, 70, 0),
+ (1005, 1, 'Einheit', 'Einheit', 'Text', 5, 60, 0),
+ (1006, 1, 'EPreis', 'E-Preis', 'Zahl', 6, 70, 0),
+ (1007, 1, 'Kostenträger', 'Kostenträger', 'Text', 7, 100, 0),
+ (1008, 1, 'Kostenstelle', 'Kostenstelle', 'Text', 8, 100, 0),
+ (1009, 1, 'blockedFlag', 'blockedFlag', 'Text', 9, 50, 0),
+ (35001, 35, 'FreieLagerID', 'Nr.', 'Zahl', 1, 60, 1),
+ (35002, 35, 'Datum', 'Datum', 'Datum', 2, 90, 0),
+ (35003, 35, 'ResKat', 'Art', 'Text', 3, 80, 0),
+ (35004, 35, 'Ressource', 'Ressource', 'Text', 4, 200, 0),
+ (35005, 35, 'Menge', 'Menge', 'Zahl', 5, 70, 0),
+ (35006, 35, 'EPreis', 'E-Preis', 'Zahl', 6, 70, 0),
+ (35007, 35, 'Gesamt', 'Gesamt', 'Zahl', 7, 80, 0),
+ (35008, 35, 'Abgerechnet', 'Abgerechnet', 'Text', 8, 70, 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
+ (49, 'PWC', 'SELECT * FROM vw_PZEZeiten WHERE ClientID=@ClientID ORDER BY PZEDatum DESC'),
+ (7, 'Leistungserfassung', 'SELECT n.[Blatt Nr], n.Datum, n.ProbNr, l.Leistungsbereich, n.AuftrErinnID, n.NKAbschnittID, n.Bemerkung, n.EinleseVorgang, n.PersonalEuro, n.MaterialEuro, n.FremdEuro FROM [tbl Nachkalkulation] n LEFT JOIN [tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year] WHERE n.ClientID=@ClientID AND n.[Year]=@Year ORDER BY n.Datum DESC');
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
+ (49001, 49, 'ID', 'ID', 'Zahl', 1, 60, 1),
+ (49002, 49, 'Pers Nr', 'Pers.-Nr.', 'Text', 2, 70, 0),
+ (49003, 49, 'PZEDatum', 'Datum', 'Datum', 3, 90, 0),
+ (49004, 49, 'PZE_K', 'Kommen', 'Text', 4, 120, 0),
+ (49005, 49, 'PZE_G', 'Gehen', 'Text', 5, 120, 0),
+ (49006, 49, 'BruttoStd', 'Std.', 'Zahl', 6, 60, 0),
+ (49007, 49, 'PWC_Ort', 'Ort', 'Text', 7, 80, 0),
+ (49008, 49, 'PWC_ArbNr', 'Arbeitsnr.', 'Text', 8, 80, 0),
+ (49009, 49, 'TB_Bezug', 'Tagesbericht', 'Zahl', 9, 70, 0),
+ (7001, 7, 'Blatt Nr', 'Blatt-Nr.', 'Zahl', 1, 70, 1),
+ (7002, 7, 'Datum', 'Datum', 'Datum', 2, 90, 0),
+ (7003, 7, 'ProbNr', 'Prob.-Nr.', 'Zahl', 3, 70, 0),
+ (7004, 7, 'Leistungsbereich', 'Leistungsbereich', 'Text', 4, 200, 0),
+ (7005, 7, 'AuftrErinnID', 'Auftrag', 'Zahl', 5, 70, 0),
+ (7006, 7, 'Bemerkung', 'Bemerkung', 'Text', 6, 200, 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
+ (40, 'Prüftermine', 'SELECT * FROM [vw_Prüftermine] WHERE ClientID=@ClientID AND FZGelöscht=0 ORDER BY PrüfStatusID, AktPrüfDatum');
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
+ (40001, 40, 'PrüfTerminID', 'ID', 'Zahl', 1, 60, 1),
+ (40002, 40, 'Kennzeichen', 'Kennzeichen', 'Text', 2, 100, 0),
+ (40003, 40, 'Prüfart', 'Prüfart', 'Text', 3, 150, 0),
+ (40004, 40, 'AktPrüfDatum', 'Termin', 'Datum', 4, 90, 0),
+ (40005, 40, 'Prüfstatus', 'Status', 'Text', 5, 70, 0),
+ (40006, 40, 'Warnung', 'Warnung', 'Text', 6, 120, 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
+ (6, 'Telematik', 'SELECT TeleEinsatzID, Datum, Von, Bis, Kennzeichen, Fahrzeugbeschreibung, Personal, TeleEinsatzTyp, Dist, Strassen, ClientID, [Year] FROM vw_TeleEinsatzDaten WHERE ClientID=@ClientID AND [Year]=@Year ORDER BY Datum DESC'),
+ (21, 'Streckenkontrolle', 'SELECT TeleEinsatzID, Datum, Von, Bis, Kennzeichen, Personal, Anz_Schadpunkte, ClientID, [Year] FROM vw_TeleEinsatzDaten WHERE ClientID=@ClientID AND [Year]=@Year ORDER BY Datum DESC'),
+ (12, 'Fahrzeugortung', 'SELECT Kennzeichen, FuGID, Datum, MIN(Zeit) AS ErsteZeit, MAX(Zeit) AS LetzteZeit FROM vw_TeleTracking WHERE ClientID=@ClientID AND [Year]=@Year GROUP BY Kennzeichen, FuGID, Datum ORDER BY Datum DESC, Kennzeichen'),
+ (46, 'Schadenmanager', 'SELECT TeleGPSID, TeleEinsatzID, VonSchadenZeit, Gruppe0, Gruppe1, Gruppe2, Gruppe3, Gruppe4, Gruppe5, TeleBemerkung, Ortsbezeichnung, AuftragsErinnID, AuftrStatus, SchadpunktFehlerhaft FROM vw_TeleSchaeden WHERE ClientID=@ClientID AND [Year]>=@Year - 1 ORDER BY VonSchadenZeit DESC'),
+ (23, 'Straßenzuweisung', 'SELECT * FROM vw_NKAbschnitte WHERE ClientID=@ClientID AND IsDeleted=0 ORDER BY Abschnitt'),
+ (29, 'Tourenzuweisung', 'SELECT s.TStreckID, t.TourNr, t.TourName, s.Abschnitt, s.Einheit, s.Sorting FROM tblWDTourenStrecken s INNER JOIN tblWDTouren t ON t.TourID = s.TourID WHERE t.ClientID=@ClientID ORDER BY t.TourNr, s.Sorting');
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
+ (6001, 6, 'TeleEinsatzID', 'Einsatz', 'Zahl', 1, 60, 1),
+ (6002, 6, 'Datum', 'Datum', 'Datum', 2, 90, 0),
+ (6003, 6, 'Kennzeichen', 'Kennzeichen', 'Text', 3, 100, 0),
+ (6004, 6, 'Personal', 'Personal', 'Text', 4, 150, 0),
+ (6005, 6, 'TeleEinsatzTyp', 'Einsatzart', 'Text', 5, 100, 0),
+ (21001, 21, 'TeleEinsatzID', 'Einsatz', 'Zahl', 1, 60, 1),
+ (21002, 21, 'Datum', 'Datum', 'Datum', 2, 90, 0),
+ (21003, 21, 'Kennzeichen', 'Kennzeichen', 'Text', 3, 100, 0),
+ (21004, 21, 'Anz_Schadpunkte', 'Schadpunkte', 'Zahl', 4, 80, 0),
+ (12001, 12, 'Kennzeichen', 'Kennzeichen', 'Text', 1, 100, 1),
+ (12002, 12, 'Datum', 'Datum', 'Datum', 2, 90, 0),
+ (12003, 12, 'ErsteZeit', 'von', 'Text', 3, 120, 0),
+ (12004, 12, 'LetzteZeit', 'bis', 'Text', 4, 120, 0),
+ (46001, 46, 'TeleGPSID', 'Punkt', 'Zahl', 1, 60, 1),
+ (46002, 46, 'VonSchadenZeit', 'Zeit', 'Text', 2, 120, 0),
+ (46003, 46, 'Gruppe0', 'Schadensgruppe 0', 'Text', 3, 100, 0),
+ (46004, 46, 'Gruppe5', 'Schadensgruppe 5', 'Text', 4, 100, 0),
+ (46005, 46, 'AuftrStatus', 'Auftragsstatus', 'Text', 5, 100, 0),
+ (23001, 23, 'NKAbschnittID', 'ID', 'Zahl', 1, 60, 1),
+ (23002, 23, 'Abschnitt', 'Abschnitt', 'Text', 2, 120, 0),
+ (23003, 23, 'STRABS_NR', 'Straßenabschnitt', 'Text', 3, 120, 0),
+ (29001, 29, 'TStreckID', 'ID', 'Zahl', 1, 60, 1),
+ (29002, 29, 'TourName', 'Tour', 'Text', 2, 150, 0),
+ (29003, 29, 'Abschnitt', 'Abschnitt', 'Text', 3, 120, 0),
+ (29004, 29, 'Sorting', 'Reihenfolge', 'Zahl', 4, 70, 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
+ (47, 'Aufmaßübersicht', 'SELECT LaufendeNr, AuftragserinnID, VerwKostenstCode, LVPosition_A, LVPosition_B, Ort, Bemerkung, Zeitraum, Abrechnungsgrundlage, Einheit, Menge, Eur, RechnKosten, RechnNr FROM vw_LVKosten_Wasser_Brandenburg WHERE ClientID=@ClientID AND [Year]=@Year ORDER BY Zeitraum, LVPosition_B');
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
+ (47001, 47, 'LaufendeNr', 'Nr.', 'Zahl', 1, 50, 1),
+ (47002, 47, 'AuftragserinnID', 'Auftrag', 'Zahl', 2, 60, 0),
+ (47003, 47, 'Zeitraum', 'Datum', 'Datum', 3, 90, 0),
+ (47004, 47, 'Abrechnungsgrundlage', 'Abrechnungsgrundlage', 'Text', 4, 150, 0),
+ (47005, 47, 'Einheit', 'Einheit', 'Text', 5, 60, 0),
+ (47006, 47, 'Menge', 'Menge', 'Zahl', 6, 70, 0),
+ (47007, 47, 'RechnKosten', 'Kosten', 'Zahl', 7, 80, 0);
+-- MainPage_Einsatzmanager takes its grid (6 or 21) and module from the DBObjectID it is opened with (64/73);
+-- MainPage_Kataster finds its register by the menu name ("Kataster-" + KatasterName of tblObjectServerKontrollField)
+-- and its grid source by the register (ObjectKatasterStandardID + ClientID, set up with the register).
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (64, 'Modul', 'OpenPage(Telematik, /ValtaRel;component/MainPage_Einsatzmanager.xaml|64)', 'Telematik', 'Telematik', 'Betrieb Telematik', 0, 0, 64);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1540, 1500, 64, 'Telematik', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (73, 'Modul', 'OpenPage(Streckenkontrolle, /ValtaRel;component/MainPage_Einsatzmanager.xaml|73)', 'Streckenkontrolle', 'Streckenkontrolle', 'Betrieb Streckenkontrolle', 0, 0, 73);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1541, 1500, 73, 'Streckenkontrolle', 1, 0);
+INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
+VALUES (1542, 'Modul', 'OpenPage(Kataster-Baum, /ValtaRel;component/MainPage_Kataster.xaml|1542)', 'Kataster-Baum', 'Kataster-Baum', 'Betrieb Kataster Baum', 0, 0, 1542);
+INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1542, 1500, 1542, 'Kataster-Baum', 1, 0);
