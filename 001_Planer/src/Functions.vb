@@ -197,7 +197,8 @@ Module Functions
     End Sub
 
     Public Sub FocusGrid(ByVal grid As DataGridView)
-        Dim dateFirstSearchDay As Date = Date.Today
+        ' The picked day: the start date of the command line, else today.
+        Dim dateFirstSearchDay As Date = datePicked
         arraySchichtenWhiteList.Sort()
         Dim strFirstDayToSearch As String = Format(dateFirstSearchDay, "yyyy-MM-dd")
 
@@ -205,7 +206,7 @@ Module Functions
             If grid.Columns.Contains(strFirstDayToSearch) Then
 
                 Dim intColumnIndex As Integer = grid.Columns(strFirstDayToSearch).Index
-                ' Today is shown with 15 columns of lead, but never left of the first date column.
+                ' The day is shown with 15 columns of lead, but never left of the first date column.
                 If intColumnIndex - 15 < intFirstColumnIndex Then
                     grid.FirstDisplayedScrollingColumnIndex = intFirstColumnIndex
                 Else

@@ -89,9 +89,9 @@ Partial Public Class Personalplaner
             ContextGrid.Items.Add(ClickOptionDel)
 
             intContextHeight = ContextGrid.Height
-            ' ClickContextModi compares its computed row position against this value to recognise
-            ' the delete entry.
-            intContextDeleteIndex = ContextGrid.Items.Count - 2
+            ' ClickContextModi compares the clicked entry's position in the menu against this value
+            ' to recognise the delete entry.
+            intContextDeleteIndex = ContextGrid.Items.IndexOf(ClickOptionDel)
 
             If strKunde = "Landkreis Raltanor" Then
                 ContextGrid.Items.Add("-")
@@ -173,10 +173,9 @@ Partial Public Class Personalplaner
     End Sub
     Public Sub ClickContextModi(ByVal sender As Object, ByVal e As EventArgs)
         Dim item As ToolStripMenuItem = sender
-        ' The row number is derived from the clicked item's Y offset divided by its own height.
-        ' The Double result is rounded on assignment, e.g. Y 250 with height 25 gives 10. Only
-        ' this value decides whether the delete path runs.
-        Dim index As Integer = item.Bounds.Location.Y / item.Height
+        ' The clicked entry's position in the menu. Only this value decides whether the delete
+        ' path runs; it lies past the absence lists, so the IDs come from the cells.
+        Dim index As Integer = item.Owner.Items.IndexOf(item)
         If Not index = intContextDeleteIndex Then
             ' Tag is the position in the absence code list, not the row in the menu.
             changeGrid.FillSelected(item.Tag, Nothing)

@@ -297,6 +297,9 @@ Partial Public Class Personalplaner
 
             lbl_RowHighlight.Visible = False
 
+            ' Mono raises CellClick on mouse-down, before the grid selects the clicked cell itself;
+            ' the column is selected once that is done, so the selection stands.
+            BeginInvoke(New MethodInvoker(Sub()
             ' boolSelecting is True only while this loop changes the selection.
             boolSelecting = True
             grid.ClearSelection()
@@ -315,6 +318,7 @@ Partial Public Class Personalplaner
             Next
 
             boolSelecting = False
+                                          End Sub))
 
         Else
 

@@ -479,11 +479,17 @@ WHERE [vw_Arbeitszeiten].[Date] >= @von
     Private Sub gridPlaner_CellMouseDown(sender As Object, e As DataGridViewCellMouseEventArgs) Handles gridPlaner.CellMouseDown
         If e.Button = Windows.Forms.MouseButtons.Right Then
 
-            ' With several cells selected a right-click keeps that selection. Otherwise the
+            ' With several cells selected a right-click keeps that selection (Mono selects the
+            ' clicked cell after this event, so the range is put back once it has). Otherwise the
             ' clicked cell becomes the only selection so the menu acts on it.
             If grid.SelectedCells.Count > 1 Then
-
-
+                Dim listRange As List(Of DataGridViewCell) = grid.SelectedCells.Cast(Of DataGridViewCell).ToList()
+                BeginInvoke(New MethodInvoker(Sub()
+                                                  boolSelecting = True
+                                                  grid.ClearSelection()
+                                                  listRange.ForEach(Sub(c) c.Selected = True)
+                                                  boolSelecting = False
+                                              End Sub))
             Else
                 grid.ClearSelection()
                 grid(e.ColumnIndex, e.RowIndex).Selected = True

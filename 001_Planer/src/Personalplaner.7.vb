@@ -365,6 +365,7 @@ Partial Public Class Personalplaner
     Private Sub focusToday()
 
         boolMonthChosen = False
+        datePicked = Date.Today
         Dim strDate As String = Format(Date.Today, "yyyy-MM-dd")
         ' If today's column is already loaded, only the focus moves. Otherwise the range is
         ' rebuilt around today.

@@ -244,7 +244,8 @@ Public Class frmCrypt
         Next
 
         DragDropElementeGesamt = TryCast(e.Data, DataObject)
-        For Each itemDragDrop In DragDropElementeGesamt.GetFileDropList()
+        ' The drop list as a string array: Mono hands it over in this form only (GetFileDropList throws there).
+        For Each itemDragDrop In CType(DragDropElementeGesamt.GetData(DataFormats.FileDrop), String())
 
             'Addiere aktuelkl bestehende ListviewItems + 1 - bei leer ist alles ok ds die Schleife nicht ausgefüpt wird
             If lvwDateien.Items.Count = 0 Then

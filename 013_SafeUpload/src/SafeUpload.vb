@@ -83,7 +83,7 @@ Public Class SafeUpload
         Try
             intMode = -1
             Dim strCommandLine As String = Environment.CommandLine
-            strCommandLine = strCommandLine.Substring(strCommandLine.IndexOf(".exe") + 4).TrimStart(""""c, " "c)
+            strCommandLine = strCommandLine.Substring(strCommandLine.IndexOf(".exe") + 4).Trim(""""c, " "c)
             intMode = strCommandLine.Split(";")(0)
             dictSettings("Name") = strCommandLine.Split(";")(1)
 
@@ -457,6 +457,7 @@ Public Class SafeUpload
             btnDateienUebertragen.BackColor = Color.FromArgb(242, 142, 0)
             btnDateienUebertragen.ForeColor = Color.FromArgb(248, 247, 250)
             btnDateienUebertragen.Enabled = True
+            btnDateienUebertragen.BringToFront()
 
             startUpload()
             Do Until boolUploadFinished = True
@@ -509,8 +510,8 @@ Public Class SafeUpload
 
     Public Sub AbortUpload()
         Try
-            If IO.Directory.Exists(strUploadFolder) Then
-                IO.Directory.Delete(strUploadFolder, True)
+            If IO.Directory.Exists(strUploadDirectory) Then
+                IO.Directory.Delete(strUploadDirectory, True)
                 WriteToLog("--- Datenübertragung wurde vom Nutzer abgebrochen ---")
             End If
 

@@ -2,6 +2,8 @@
 ' workbook model in memory: an application with workbooks and sheets, sheets holding cell texts,
 ' Paste taking the HTML table that the caller put on the clipboard, SpecialCells giving the last
 ' used cell, and ranges holding the formats set on them. Only the members 001_Planer calls.
+' A host made visible shows its workbook: when Visible becomes True the active workbook is saved
+' as .xlsx into the temp folder and that file's path is written to the console.
 Imports System.Runtime.InteropServices
 Imports System.Text.RegularExpressions
 
@@ -35,7 +37,26 @@ Namespace Microsoft.Office.Interop.Excel
         Public Property ActiveWorkbook As Workbook
         Public ReadOnly Property ActiveWindow As New Window()
         Public Property ScreenUpdating As Boolean = True
+        Private _visible As Boolean
         Public Property Visible As Boolean
+            Get
+                Return _visible
+            End Get
+            Set(value As Boolean)
+                If value AndAlso Not _visible AndAlso ActiveWorkbook IsNot Nothing Then
+                    Dim strFullName = ActiveWorkbook.FullName
+                    Dim strPath = IO.Path.Combine(IO.Path.GetTempPath(), "Excel_" & Date.Now.ToString("yyyyMMdd_HHmmss_fff") & ".xlsx")
+                    Try
+                        ActiveWorkbook.SaveAs(strPath)
+                        Console.WriteLine(strPath)
+                    Catch ex As Exception ' showing never fails in the host
+                        Console.WriteLine("Excel stand-in: " & strPath & " not saved: " & ex.Message)
+                    End Try
+                    ActiveWorkbook.FullName = strFullName ' the shown copy is not where a later Save writes
+                End If
+                _visible = value
+            End Set
+        End Property
         Public Property DisplayAlerts As Boolean = True
 
         Public ReadOnly Property Worksheets As Sheets

@@ -139,7 +139,17 @@ Public NotInheritable Class Session
                     End If
                 End Using
             Next
-        Catch ex As OperationCanceledException
+        Catch ex As Exception When TypeOf ex Is OperationCanceledException OrElse TypeOf ex.InnerException Is OperationCanceledException
+            ' A transfer cancelled from FileTransferProgress ends the batch without an error and leaves the session
+            ' usable, as in WinSCP. FluentFTP wraps the cancel in an FtpException and leaves the aborted transfer's
+            ' reply unread on the control connection; a new login (the old connection dropped without waiting for
+            ' a reply to QUIT) puts the session back in step.
+            If ftp IsNot Nothing Then
+                ftp.Config.DisconnectWithQuit = False
+                ftp.Disconnect()
+                ftp.Config.DisconnectWithQuit = True
+                ftp.Connect()
+            End If
             Return New TransferOperationResult()
         End Try
         If remove Then

@@ -198,13 +198,23 @@ Public Class PlanerJobTests
     End Sub
 
     <Fact>
-    Public Sub C_ExcelExport_WritesNamesAndDays()
+    Public Sub C_ExcelExport_ShowsTheWorkbookWithNamesAndDays()
+        ' Excel made visible shows the workbook: the stand-in saves it and writes its path.
         boolTimeframeYear = True
-        exportGridToExcel()
-        Dim sheet = CType(GetType(ExportToExcel).GetField("Worksheet", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), Microsoft.Office.Interop.Excel._Worksheet)
-        Dim texte = sheet.Values.Values.Select(Function(t) t.Trim()).ToList()
-        Assert.Contains("Muster Max", texte)
-        Assert.Contains(texte, Function(t) t.Contains("02.03"))
+        Dim konsole As New StringWriter, alt = Console.Out
+        Console.SetOut(konsole)
+        Try
+            exportGridToExcel()
+        Finally
+            Console.SetOut(alt)
+        End Try
+        Dim strXlsx = konsole.ToString().Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Last(Function(l) l.EndsWith(".xlsx"))
+        Using wb As New ClosedXML.Excel.XLWorkbook(strXlsx)
+            Dim texte = wb.Worksheet(1).CellsUsed().Select(Function(c) c.GetString().Trim()).ToList()
+            Assert.Contains("Muster Max", texte)
+            Assert.Contains(texte, Function(t) t.Contains("02.03"))
+        End Using
+        File.Delete(strXlsx)
     End Sub
 
     <Fact>

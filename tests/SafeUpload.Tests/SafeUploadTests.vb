@@ -56,9 +56,10 @@ Public Class SafeUploadTests
         clsCrypt.AES_Encrypt(strFile)
         Assert.False(File.Exists(strFile))
 
+        ' The README's form: a name with a space, so the argument comes in quotes up to the last file's end.
         Dim strExe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SafeUpload.exe")
-        Dim psi As New ProcessStartInfo(strExe, """1;Test;" & strFile & ".cyneren""") With {.UseShellExecute = False}
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then psi = New ProcessStartInfo("mono", """" & strExe & """ ""1;Test;" & strFile & ".cyneren""") With {.UseShellExecute = False}
+        Dim psi As New ProcessStartInfo(strExe, """1;Max Muster;" & strFile & ".cyneren""") With {.UseShellExecute = False}
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then psi = New ProcessStartInfo("mono", """" & strExe & """ ""1;Max Muster;" & strFile & ".cyneren""") With {.UseShellExecute = False}
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
         Using p = Process.Start(psi)
             If Not p.WaitForExit(60000) Then p.Kill()
