@@ -310,7 +310,8 @@ CREATE TABLE dbo.tblAuftragserinnerung (
     Y bigint NULL,
     Geography geography NULL,
     [User] nvarchar(255) NULL,
-    [Timestamp] datetime NULL
+    [Timestamp] datetime NULL,
+    Ortsbeschr nvarchar(255) NULL
 )
 GO
 
@@ -466,7 +467,18 @@ CREATE TABLE dbo.tblTeleEinsatz (
     TeleEinsatzStatusTypID int NULL,
     TeleVersionID int NULL,
     [Timestamp] datetime NULL,
-    [User] nvarchar(100) NULL
+    [User] nvarchar(100) NULL,
+    TeleEinsatzTypID int NULL,
+    Kennzeichen nvarchar(50) NULL,
+    Personal nvarchar(255) NULL,
+    Strassen nvarchar(max) NULL,
+    Datum datetime NULL,
+    Dist float NULL,
+    Sole float NULL,
+    Salz float NULL,
+    Dateiname nvarchar(255) NULL,
+    InternStatus int NULL,
+    ExportStatus int NULL
 )
 GO
 
@@ -494,7 +506,9 @@ CREATE TABLE dbo.tblTeleGPS (
     POIID int NULL,
     Dauer int NULL,
     Distanz float NULL,
-    GeographyPoint geography NULL
+    GeographyPoint geography NULL,
+    NKAbschnittID int NULL,
+    Ortsbezeichnung nvarchar(255) NULL
 )
 GO
 
@@ -544,7 +558,8 @@ CREATE TABLE dbo.tblTeleKatalog (
     ProbNr nvarchar(20) NULL,
     TeleKatalogHash nvarchar(100) NULL,
     GueltigAb datetime NULL,
-    IsDeleted bit NOT NULL DEFAULT (0)
+    IsDeleted bit NOT NULL DEFAULT (0),
+    Verarbeitung int NULL
 )
 GO
 
@@ -822,7 +837,10 @@ CREATE TABLE dbo.[tblFahrzeugeundGeräte] (
     Preis decimal(18,2) NULL,
     Extern decimal(18,2) NULL,
     txtProzente decimal(9,2) NULL,
-    Löschen bit NOT NULL DEFAULT (0)
+    Löschen bit NOT NULL DEFAULT (0),
+    BetriebsID int NULL,
+    aktKMStand int NULL,
+    aktBetrStand int NULL
 )
 GO
 
@@ -968,5 +986,162 @@ CREATE TABLE dbo.tblTeleTrackingGeraet (
     TeleTrackingID int NOT NULL,
     FuGID int NULL,
     Zusatzinfo nvarchar(255) NULL
+)
+GO
+
+-- needed by 011 Betrieb (Auftragsmanager, Ressourcenmanager, Prüftermine, Einsatzmanager)
+IF OBJECT_ID(N'dbo.tblPrioritäten') IS NULL
+CREATE TABLE dbo.[tblPrioritäten] (
+    ZustandsID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Priorität nvarchar(100) NULL,
+    PrioZahl int NULL,
+    ClientID int NULL
+)
+GO
+
+-- Orders apart from the inspection dates (category 'Prüftermine'), with their status, category and priority texts.
+IF OBJECT_ID(N'dbo.vw_Aufträge_ohne_Prüftermine') IS NULL
+EXEC(N'CREATE VIEW dbo.[vw_Aufträge_ohne_Prüftermine] AS
+SELECT a.AuftragsErinnID, a.ClientID, a.[Year], a.Auftrag, s.FieldValue AS Auftragsstatus, a.Status AS AuftragsstatusID,
+    k.Bauwerk AS AuftrKategorie, a.Kategorie, a.Erledigt, a.ErledigtAm, a.ErledigungsTermin, a.MerkDatum,
+    ISNULL(a.AuftragsDatum, a.[Timestamp]) AS AuftragsDatum, p.Priorität AS PrioText, p.PrioZahl, a.FreiAuftNr,
+    a.StraßenID AS Abschnitt, a.Ortsbeschr, a.Name, a.ProbNr, a.Kundennummer, a.VerwHauhsID, a.VerwKostenstID, a.SachkontoID,
+    a.AuftrUnterscheid, a.AuftragFür, a.MWSt, a.Vorkkosten, a.KatObjGen, a.TeleEinsatzID, a.[User] AS ErstelltVon,
+    a.[User] AS ErstelltName, a.X, a.Y,
+    CAST(a.AuftragsErinnID AS nvarchar(20)) + N'' | '' + ISNULL(a.Auftrag, N'''') AS Kombo
+FROM dbo.tblAuftragserinnerung a
+    LEFT JOIN dbo.tblFieldValue s ON s.[Group] = N''Auftragsstatus'' AND s.ClientID = a.ClientID AND s.FieldIdentity = a.Status
+    LEFT JOIN dbo.tblAuftragserinnerungKategorien k ON CAST(k.KatKontrID AS nvarchar(20)) = a.Kategorie
+    LEFT JOIN dbo.[tblPrioritäten] p ON p.ZustandsID = a.Priorität
+WHERE ISNULL(k.Bauwerk, N'''') <> N''Prüftermine''')
+GO
+
+-- needed by 011 Betrieb (Ressourcenmanager, Aufmaß): stores, vehicles/devices, customers, cost units and centres,
+-- and the stock of a material per store and year (opening stock less the year's free issues from that store).
+IF OBJECT_ID(N'dbo.tblLagerart') IS NULL
+CREATE TABLE dbo.tblLagerart (
+    LagerArtID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Lagerart nvarchar(255) NULL,
+    Farbe nvarchar(20) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblVerwKategorie') IS NULL
+CREATE TABLE dbo.tblVerwKategorie (
+    VerwHauhsID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    VerwCode nvarchar(50) NULL,
+    VerwBeschreib nvarchar(255) NULL,
+    VerwEbene int NULL,
+    isDeleted bit NOT NULL DEFAULT (0)
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblVerwKostenstelle') IS NULL
+CREATE TABLE dbo.tblVerwKostenstelle (
+    VerwKostenstID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    VerwKostenstCode nvarchar(50) NULL,
+    VerwKostenstBeschreib nvarchar(255) NULL,
+    Art int NULL,
+    IsDeleted bit NOT NULL DEFAULT (0)
+)
+GO
+
+IF OBJECT_ID(N'dbo.vw_LagerMaterialJahressummen') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_LagerMaterialJahressummen AS
+SELECT lm.LagerMatID, lm.LagerID, lm.ClientID, lm.Material, y.[Year], m.Einheit, ISNULL(m.KraftstoffID, 0) AS KraftstoffID,
+    ISNULL(m.[Delete], 0) AS isDeleted, lm.Material + N'' ('' + ISNULL(l.Lagerart, N'''') + N'')'' AS Kombo,
+    lm.Bestand - ISNULL((SELECT SUM(f.Menge) FROM dbo.tblfreieLagerausgabe f
+        WHERE f.ClientID = lm.ClientID AND f.Material = lm.Material AND f.LagerArtID = lm.LagerID AND f.[Year] = y.[Year]), 0) AS Restmeng
+FROM dbo.tblLagerMaterial lm
+    CROSS JOIN dbo.tblYear y
+    LEFT JOIN dbo.tblMaterial m ON m.ClientID = lm.ClientID AND m.Material = lm.Material
+    LEFT JOIN dbo.tblLagerart l ON l.LagerArtID = lm.LagerID')
+GO
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Leistungsbereiche' AND COLUMN_NAME = N'LBID')
+ALTER TABLE dbo.[tbl Leistungsbereiche] ADD LBID int NULL, Tätigkeit nvarchar(255) NULL
+GO
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblPersonaldetails' AND COLUMN_NAME = N'PersID')
+ALTER TABLE dbo.tblPersonaldetails ADD PersID int NULL, Transponder nvarchar(50) NULL, Euro decimal(18,2) NULL
+GO
+IF OBJECT_ID(N'dbo.tblTeleEinsatzStatusTypStatic') IS NULL
+CREATE TABLE dbo.tblTeleEinsatzStatusTypStatic (
+    TeleEinsatzStatusTypID int NOT NULL PRIMARY KEY,
+    TeleEinsatzStatusTyp nvarchar(100) NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblTeleEinsatzBemerkungen') IS NULL
+CREATE TABLE dbo.tblTeleEinsatzBemerkungen (
+    TeleEinsatzBemerkungenID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    TeleEinsatzID int NOT NULL,
+    TeleEinsatzBemerkungen nvarchar(max) NULL,
+    UserID int NULL,
+    [Timestamp] datetime NULL
+)
+GO
+IF OBJECT_ID(N'dbo.tblTeleKatalogGruppe') IS NULL
+CREATE TABLE dbo.tblTeleKatalogGruppe (
+    TeleKatalogGruppeID int NOT NULL PRIMARY KEY,
+    TeleKatalogGruppe nvarchar(100) NULL
+)
+GO
+IF TYPE_ID(N'dbo.tblt_tele_ValuesEinsatzBemerkungen') IS NULL
+CREATE TYPE dbo.tblt_tele_ValuesEinsatzBemerkungen AS TABLE (teleEinsatzId int NOT NULL, einsatzBemerkungenColumnName nvarchar(128) NOT NULL, einsatzBemerkungenValue nvarchar(max) NULL)
+GO
+-- The remark of a deployment: insert, change (only the column TeleEinsatzBemerkungen) and delete; @throwError 1
+-- raises a problem as an error, else it is answered as a row (msgNumber, msgType, msgText).
+IF OBJECT_ID(N'dbo.tele_insert_EinsatzBemerkungen') IS NOT NULL DROP PROCEDURE dbo.tele_insert_EinsatzBemerkungen
+GO
+CREATE PROCEDURE dbo.tele_insert_EinsatzBemerkungen @bemerkValuesToInsert dbo.tblt_tele_ValuesEinsatzBemerkungen READONLY, @userId int = NULL, @throwError bit = 0
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF EXISTS (SELECT 1 FROM @bemerkValuesToInsert v INNER JOIN dbo.tblTeleEinsatzBemerkungen b ON b.TeleEinsatzID = v.teleEinsatzId)
+    BEGIN
+        IF @throwError = 1 RAISERROR(N'Der Einsatz hat bereits eine Bemerkung.', 16, 1);
+        ELSE SELECT 1 AS msgNumber, N'error' AS msgType, N'Der Einsatz hat bereits eine Bemerkung.' AS msgText;
+        RETURN;
+    END
+    INSERT INTO dbo.tblTeleEinsatzBemerkungen (TeleEinsatzID, TeleEinsatzBemerkungen, UserID, [Timestamp])
+    SELECT teleEinsatzId, einsatzBemerkungenValue, @userId, GETDATE() FROM @bemerkValuesToInsert WHERE einsatzBemerkungenColumnName = N'TeleEinsatzBemerkungen';
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(SCOPE_IDENTITY() AS nvarchar(20)) AS msgText;
+END
+GO
+IF OBJECT_ID(N'dbo.tele_update_EinsatzBemerkungen') IS NOT NULL DROP PROCEDURE dbo.tele_update_EinsatzBemerkungen
+GO
+CREATE PROCEDURE dbo.tele_update_EinsatzBemerkungen @bemerkValuesToUpdate dbo.tblt_tele_ValuesEinsatzBemerkungen READONLY, @userId int = NULL, @throwError bit = 0
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE dbo.tblTeleEinsatzBemerkungen
+    SET TeleEinsatzBemerkungen = (SELECT TOP 1 v.einsatzBemerkungenValue FROM @bemerkValuesToUpdate v
+                                  WHERE v.teleEinsatzId = tblTeleEinsatzBemerkungen.TeleEinsatzID AND v.einsatzBemerkungenColumnName = N'TeleEinsatzBemerkungen'),
+        UserID = @userId, [Timestamp] = GETDATE()
+    WHERE TeleEinsatzID IN (SELECT teleEinsatzId FROM @bemerkValuesToUpdate WHERE einsatzBemerkungenColumnName = N'TeleEinsatzBemerkungen');
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(@@ROWCOUNT AS nvarchar(20)) AS msgText;
+END
+GO
+IF OBJECT_ID(N'dbo.tele_delete_EinsatzBemerkungen') IS NOT NULL DROP PROCEDURE dbo.tele_delete_EinsatzBemerkungen
+GO
+CREATE PROCEDURE dbo.tele_delete_EinsatzBemerkungen @bemerkIdsToDelete dbo.tblt_teleEinsatzIds READONLY, @userId int = NULL, @throwError bit = 0
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DELETE FROM dbo.tblTeleEinsatzBemerkungen WHERE TeleEinsatzID IN (SELECT TeleEinsatzID FROM @bemerkIdsToDelete);
+    SELECT 0 AS msgNumber, N'ok' AS msgType, CAST(@@ROWCOUNT AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- needed by 006 GalriTix (order layer: customer name) and 011 Betrieb (orders)
+IF OBJECT_ID(N'dbo.tblKunden') IS NULL
+CREATE TABLE dbo.tblKunden (
+    Kundennummer int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Name nvarchar(255) NULL,
+    IsDeleted bit NOT NULL DEFAULT (0)
 )
 GO

@@ -141,16 +141,6 @@ BEGIN
 END
 GO
 
--- Persons (001's columns, and the person's ID, "Name, Vorname" and deletion flag the planning pages read).
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'vw_Personaldaten' AND COLUMN_NAME = N'NameVorname')
-EXEC(N'ALTER VIEW dbo.vw_Personaldaten AS
-SELECT p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], p.Name, p.Vorname, p.EMail_geschaeftlich, p.Löschen, d.NTUser, u.UserID,
-       p.PersID, p.Name + N'', '' + p.Vorname AS NameVorname, ISNULL(p.Löschen, 0) AS IsDeleted
-FROM dbo.[tbl Personaldaten] p
-    LEFT JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = p.[Pers Nr] AND d.ClientID = p.ClientID AND d.[Year] = p.[Year]
-    LEFT JOIN dbo.tblUser u ON u.NTUser = d.NTUser')
-GO
-
 -- Working time per person and day (001's columns, and the model's times and pause).
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'vw_Arbeitszeiten' AND COLUMN_NAME = N'TypID')
 EXEC(N'ALTER VIEW dbo.vw_Arbeitszeiten AS
