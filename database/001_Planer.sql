@@ -85,7 +85,7 @@ GO
 
 IF OBJECT_ID(N'dbo.tblBetriebszweige') IS NULL
 CREATE TABLE dbo.tblBetriebszweige (
-    BetriebsID int NOT NULL,
+    BetriebsID int IDENTITY(1,1) NOT NULL PRIMARY KEY, -- 011's lookup editors insert without it
     ClientID int NOT NULL,
     NameVorname nvarchar(100) NULL
 )
@@ -93,7 +93,7 @@ GO
 
 IF OBJECT_ID(N'dbo.tblPersonalKolonne') IS NULL
 CREATE TABLE dbo.tblPersonalKolonne (
-    KolID int NOT NULL,
+    KolID int IDENTITY(1,1) NOT NULL PRIMARY KEY, -- 011's lookup editors insert without it
     ClientID int NOT NULL,
     Kolonne nvarchar(100) NULL
 )
@@ -101,7 +101,7 @@ GO
 
 IF OBJECT_ID(N'dbo.tblVerwFachbereiche') IS NULL
 CREATE TABLE dbo.tblVerwFachbereiche (
-    VerwFachberID int NOT NULL,
+    VerwFachberID int IDENTITY(1,1) NOT NULL PRIMARY KEY, -- 011's lookup editors insert without it
     ClientID int NOT NULL,
     VerwFachberBeschreib nvarchar(100) NULL
 )

@@ -53,3 +53,61 @@ CREATE TABLE dbo.tblUpdateHistory (
     [Timestamp] datetime NULL
 )
 GO
+
+-- needed by 011 Stammdaten (the Flexi grids of the master-data pages): UC_Flexi.CreateList copies a source's
+-- columns from Base.db (Mod_Flexi.RefreshFlexiColumnsForSQL) and joins them with the users' own column settings;
+-- the users' saved filters (SearchAndGetAutoFilter, page_flexifilter).
+IF OBJECT_ID(N'dbo.tblFlexiColumns') IS NULL
+CREATE TABLE dbo.tblFlexiColumns (
+    FlexiColIDPK int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ColumnName nvarchar(255) NOT NULL,
+    MaxWidth int NULL,
+    OrderPosition int NULL,
+    Format nvarchar(100) NULL,
+    DefaultWidth int NULL,
+    Foreground nvarchar(50) NULL,
+    FlexiColumnID int NOT NULL,
+    ColumnCaption nvarchar(255) NULL,
+    ColumnType nvarchar(50) NULL,
+    [Check] bit NOT NULL DEFAULT (0),
+    Show bit NOT NULL DEFAULT (1),
+    PrimaryKey bit NOT NULL DEFAULT (0),
+    Locked bit NOT NULL DEFAULT (0),
+    Visible bit NOT NULL DEFAULT (1),
+    MinWidth int NULL,
+    FontWeight nvarchar(50) NULL,
+    FlexiSourceID int NOT NULL,
+    ColumnAlignment int NULL,
+    FromTableName nvarchar(255) NULL,
+    [Function] nvarchar(255) NULL,
+    AllowChangeVisibility bit NOT NULL DEFAULT (1),
+    Formel nvarchar(max) NULL,
+    BUColumnID int NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblFlexiColumnUserSettings') IS NULL
+CREATE TABLE dbo.tblFlexiColumnUserSettings (
+    FlexiColumnUserSettingID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    UserID int NOT NULL,
+    FlexiColumnID int NOT NULL,
+    OrderPosition int NULL,
+    DefaultWidth int NULL,
+    Show int NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblFlexiFilter') IS NULL
+CREATE TABLE dbo.tblFlexiFilter (
+    FlexiFilterID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NULL,
+    UserID int NULL,
+    DBObjectID int NULL,
+    Modul nvarchar(255) NULL,
+    Filtername nvarchar(255) NULL,
+    FilterDetails nvarchar(max) NULL,
+    FilterComplete nvarchar(max) NULL,
+    SortString nvarchar(max) NULL,
+    Enabled bit NOT NULL DEFAULT (0)
+)
+GO

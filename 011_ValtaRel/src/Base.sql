@@ -80,31 +80,33 @@ CREATE TABLE tblServices (
     Servicename TEXT PRIMARY KEY,
     ValidFrom DATETIME
 );
+-- Mod_Flexi.RefreshFlexiColumnsForSQL copies the rows to SQL Server reading them by position (SELECT *), so the
+-- columns stand in the order it reads them.
 CREATE TABLE tblFlexiColumns (
     FlexiColIDPK INTEGER PRIMARY KEY,
-    FlexiColumnID INTEGER,
-    FlexiSourceID INTEGER NOT NULL,
-    BUColumnID INTEGER,
     ColumnName TEXT NOT NULL,
+    MaxWidth REAL NOT NULL DEFAULT 0,
+    OrderPosition INTEGER NOT NULL DEFAULT 0,
+    Format TEXT,
+    DefaultWidth REAL NOT NULL DEFAULT 100,
+    Foreground TEXT,
+    FlexiColumnID INTEGER NOT NULL,
     ColumnCaption TEXT,
     ColumnType TEXT,
-    ColumnAlignment TEXT,
-    Format TEXT,
-    Formel TEXT,
-    [Function] TEXT,
     [Check] BOOLEAN NOT NULL DEFAULT 0,
-    FromTableName TEXT,
-    OrderPosition INTEGER NOT NULL DEFAULT 0,
-    DefaultWidth REAL,
-    MinWidth REAL,
-    MaxWidth REAL,
-    FontWeight TEXT,
-    Foreground TEXT,
+    Show BOOLEAN NOT NULL DEFAULT 1,
     PrimaryKey BOOLEAN NOT NULL DEFAULT 0,
     Locked BOOLEAN NOT NULL DEFAULT 0,
-    Show BOOLEAN NOT NULL DEFAULT 1,
     Visible BOOLEAN NOT NULL DEFAULT 1,
-    AllowChangeVisibility BOOLEAN NOT NULL DEFAULT 1
+    MinWidth REAL NOT NULL DEFAULT 0,
+    FontWeight TEXT,
+    FlexiSourceID INTEGER NOT NULL,
+    ColumnAlignment INTEGER NOT NULL DEFAULT 0,
+    FromTableName TEXT,
+    [Function] TEXT,
+    AllowChangeVisibility BOOLEAN NOT NULL DEFAULT 1,
+    Formel TEXT,
+    BUColumnID INTEGER NOT NULL DEFAULT 0
 );
 -- The start menu (portal); the other modules' rows come with their areas.
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
@@ -389,3 +391,182 @@ INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, M
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
 VALUES (154, 'Funktion', 'OpenChildPage(PZE-Korrekturanträge, /ValtaRel;component/MainPage_PZE_Korrekturantrag.xaml)', 'PZE-Korrekturanträge', 'PZE-Korrekturanträge', 'Betrieb Planen PZE Korrektur', 0, 0, 154);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1528, 1520, 154, 'PZE-Korrekturanträge', 1, 0);
+-- Master data (issue 23): the Flexi grids' sources (tblFlexiSource, run on SQL Server after @ClientID, @Year, @UserID
+-- and @DBObjectID are replaced; DeletedSource for the deactivated rows), their columns (tblFlexiColumns, the key
+-- column marked PrimaryKey), the supplementary sources and context menus of a grid, the Excel export layouts and
+-- the business-term texts of the e-invoice export.
+CREATE TABLE tblFlexiSource (
+    FlexiSourceID INTEGER PRIMARY KEY,
+    Modul TEXT,
+    Source TEXT,
+    DeletedSource TEXT,
+    SourceFromSP BOOLEAN NOT NULL DEFAULT 0
+);
+CREATE TABLE tblFlexiSourceZusatz (
+    FlexiSourceZusatzID INTEGER PRIMARY KEY,
+    FlexiSourceID INTEGER NOT NULL REFERENCES tblFlexiSource (FlexiSourceID),
+    Title TEXT,
+    Source TEXT
+);
+CREATE TABLE tblFlexiContextMenu (
+    FlexiContextMenuID INTEGER PRIMARY KEY,
+    FlexiSourceID INTEGER NOT NULL,
+    MenuName TEXT,
+    [Function] TEXT,
+    Separator BOOLEAN NOT NULL DEFAULT 0,
+    MenuPosition INTEGER NOT NULL DEFAULT 0,
+    MenuParentID INTEGER NOT NULL DEFAULT 0,
+    Icon TEXT,
+    DBObjectID INTEGER,
+    OnlyAdminMode BOOLEAN NOT NULL DEFAULT 0,
+    ShowWhenDeletedSource BOOLEAN NOT NULL DEFAULT 1,
+    ShowWhenFlexiSource BOOLEAN NOT NULL DEFAULT 1,
+    ShowWhenFlexiZusatzSource BOOLEAN NOT NULL DEFAULT 1,
+    ShowWhenMerkliste BOOLEAN NOT NULL DEFAULT 1,
+    CheckModulAccess BOOLEAN NOT NULL DEFAULT 0
+);
+CREATE TABLE tblDBExcelSource (
+    ExcelSourceID INTEGER PRIMARY KEY,
+    DBObjectID INTEGER NOT NULL,
+    OrderPosition INTEGER NOT NULL DEFAULT 0,
+    Source TEXT NOT NULL,
+    Überschrift TEXT,
+    RegisterName TEXT NOT NULL,
+    FixiertColumn INTEGER
+);
+CREATE TABLE tblDBExcelColumns (
+    ExcelColumnID INTEGER PRIMARY KEY,
+    ExcelSourceID INTEGER NOT NULL REFERENCES tblDBExcelSource (ExcelSourceID),
+    ColumnName TEXT NOT NULL,
+    ColumnCaption TEXT,
+    DefaultWidth REAL NOT NULL DEFAULT 100,
+    OrderPosition INTEGER NOT NULL DEFAULT 0,
+    ColumnType TEXT,
+    ColumnAlignment INTEGER NOT NULL DEFAULT 0,
+    Format TEXT,
+    Spaltenformel TEXT,
+    Spaltenformelkommentar TEXT,
+    Zellenformel TEXT,
+    Spaltenkommentar TEXT,
+    Visible BOOLEAN NOT NULL DEFAULT 1
+);
+CREATE TABLE tblDBBusinessTerms (
+    BusinessTerm TEXT PRIMARY KEY,
+    Ausgabe TEXT NOT NULL
+);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source, DeletedSource, SourceFromSP) VALUES (4, 'Personaldaten', 'SELECT * FROM vw_PersonaldatenStammdaten WHERE ClientID=@ClientID AND Year=@Year AND Löschen=0 ORDER BY Name, Vorname', 'SELECT * FROM vw_PersonaldatenStammdaten WHERE ClientID=@ClientID AND Year=@Year AND Löschen=1 ORDER BY Name, Vorname', 0);
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, MinWidth, MaxWidth, PrimaryKey, ColumnAlignment, Format, Foreground, FontWeight, FromTableName, [Function], Formel, BUColumnID) VALUES
+ (401, 4, 'PersID', 'ID', 'Zahl', 1, 50, 30, 400, 1, 0, '', '', '', '', '', '', 0),
+ (402, 4, 'PersNr', 'Pers.-Nr.', 'Text', 2, 80, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (403, 4, 'Name', 'Name', 'Text', 3, 150, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (404, 4, 'Vorname', 'Vorname', 'Text', 4, 150, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (405, 4, 'Personengruppe', 'Personengruppe', 'Text', 5, 120, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (406, 4, 'Euro', 'Preis', 'Währung', 6, 80, 30, 400, 0, 0, '', '', '', '', '', '', 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source, DeletedSource, SourceFromSP) VALUES (5, 'Fahrzeuge und Geräte', 'SELECT * FROM vw_FahrzeugundGeräte WHERE ClientID=@ClientID AND Year=@Year AND Löschen=0 ORDER BY Kennzeichen', 'SELECT * FROM vw_FahrzeugundGeräte WHERE ClientID=@ClientID AND Year=@Year AND Löschen=1 ORDER BY Kennzeichen', 0);
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, MinWidth, MaxWidth, PrimaryKey, ColumnAlignment, Format, Foreground, FontWeight, FromTableName, [Function], Formel, BUColumnID) VALUES
+ (501, 5, 'FuGID', 'ID', 'Zahl', 1, 50, 30, 400, 1, 0, '', '', '', '', '', '', 0),
+ (502, 5, 'Kennzeichen', 'Kennzeichen', 'Text', 2, 100, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (503, 5, 'Fahrzeugbeschreibung', 'Beschreibung', 'Text', 3, 200, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (504, 5, 'Gerätegruppe', 'Gerätegruppe', 'Text', 4, 120, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (505, 5, 'Preis', 'Preis intern', 'Währung', 5, 80, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (506, 5, 'Extern', 'Preis extern', 'Währung', 6, 80, 30, 400, 0, 0, '', '', '', '', '', '', 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source, DeletedSource, SourceFromSP) VALUES (8, 'Leistungsbereiche', 'SELECT * FROM [tbl Leistungsbereiche] WHERE ClientID=@ClientID AND Year=@Year AND IsDeleted=0 ORDER BY ProbNr', 'SELECT * FROM [tbl Leistungsbereiche] WHERE ClientID=@ClientID AND Year=@Year AND IsDeleted=1 ORDER BY ProbNr', 0);
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, MinWidth, MaxWidth, PrimaryKey, ColumnAlignment, Format, Foreground, FontWeight, FromTableName, [Function], Formel, BUColumnID) VALUES
+ (801, 8, 'LBID', 'ID', 'Zahl', 1, 50, 30, 400, 1, 0, '', '', '', '', '', '', 0),
+ (802, 8, 'ProbNr', 'Nr.', 'Zahl', 2, 60, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (803, 8, 'Leistungsbereich', 'Leistungsbereich', 'Text', 3, 250, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (804, 8, 'Budget', 'Budget', 'Währung', 4, 100, 30, 400, 0, 0, '', '', '', '', '', '', 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source, DeletedSource, SourceFromSP) VALUES (9, 'Material', 'SELECT * FROM tblMaterial WHERE ClientID=@ClientID AND [Delete]=0 ORDER BY Material', 'SELECT * FROM tblMaterial WHERE ClientID=@ClientID AND [Delete]=1 ORDER BY Material', 0);
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, MinWidth, MaxWidth, PrimaryKey, ColumnAlignment, Format, Foreground, FontWeight, FromTableName, [Function], Formel, BUColumnID) VALUES
+ (901, 9, 'TBID', 'ID', 'Zahl', 1, 50, 30, 400, 1, 0, '', '', '', '', '', '', 0),
+ (902, 9, 'Material', 'Material', 'Text', 2, 200, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (903, 9, 'Artikelnummer', 'Artikelnummer', 'Text', 3, 100, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (904, 9, 'Einheit', 'Einheit', 'Text', 4, 60, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (905, 9, 'Euro', 'Preis netto', 'Währung', 5, 80, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (906, 9, 'BruttoEuro', 'Preis brutto', 'Währung', 6, 80, 30, 400, 0, 0, '', '', '', '', '', '', 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source, DeletedSource, SourceFromSP) VALUES (10, 'Orte', 'SELECT * FROM [tbl NK Abschnitte] WHERE ClientID=@ClientID AND IsDeleted=0 ORDER BY Abschnitt', 'SELECT * FROM [tbl NK Abschnitte] WHERE ClientID=@ClientID AND IsDeleted=1 ORDER BY Abschnitt', 0);
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, MinWidth, MaxWidth, PrimaryKey, ColumnAlignment, Format, Foreground, FontWeight, FromTableName, [Function], Formel, BUColumnID) VALUES
+ (1001, 10, 'NKAbschnittID', 'ID', 'Zahl', 1, 50, 30, 400, 1, 0, '', '', '', '', '', '', 0),
+ (1002, 10, 'Abschnitt', 'Abschnitt', 'Text', 2, 200, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1003, 10, 'Klasse', 'Klasse', 'Text', 3, 100, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1004, 10, 'Menge', 'Menge', 'Zahl', 4, 80, 30, 400, 0, 0, '', '', '', '', '', '', 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source, DeletedSource, SourceFromSP) VALUES (11, 'Lohnzuschläge', 'SELECT * FROM tblLohnzuschläge WHERE ClientID=@ClientID AND Year=@Year ORDER BY Lohnzuschlag', NULL, 0);
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, MinWidth, MaxWidth, PrimaryKey, ColumnAlignment, Format, Foreground, FontWeight, FromTableName, [Function], Formel, BUColumnID) VALUES
+ (1101, 11, 'LohnzuschlagID', 'ID', 'Zahl', 1, 50, 30, 400, 1, 0, '', '', '', '', '', '', 0),
+ (1102, 11, 'Lohnzuschlag', 'Lohnzuschlag', 'Text', 2, 250, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1103, 11, 'Verarbeitung', 'Verarbeitung', 'Zahl', 3, 80, 30, 400, 0, 0, '', '', '', '', '', '', 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source, DeletedSource, SourceFromSP) VALUES (14, 'Kunden', 'SELECT * FROM tblKunden WHERE ClientID=@ClientID AND IsDeleted=0 ORDER BY Name', 'SELECT * FROM tblKunden WHERE ClientID=@ClientID AND IsDeleted=1 ORDER BY Name', 0);
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, MinWidth, MaxWidth, PrimaryKey, ColumnAlignment, Format, Foreground, FontWeight, FromTableName, [Function], Formel, BUColumnID) VALUES
+ (1401, 14, 'Kundennummer', 'Kd.-Nr.', 'Zahl', 1, 60, 30, 400, 1, 0, '', '', '', '', '', '', 0),
+ (1402, 14, 'Name', 'Name', 'Text', 2, 250, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1403, 14, 'Straße', 'Straße', 'Text', 3, 150, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1404, 14, 'PLZ und Ort', 'PLZ und Ort', 'Text', 4, 150, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1405, 14, 'Telefon', 'Telefon', 'Text', 5, 100, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1406, 14, 'Mail', 'Mail', 'Text', 6, 150, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1407, 14, 'Debitor', 'Debitor', 'Text', 7, 80, 30, 400, 0, 0, '', '', '', '', '', '', 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source, DeletedSource, SourceFromSP) VALUES (15, 'Lieferanten', 'SELECT * FROM tblLieferanten WHERE ClientID=@ClientID AND isdeleted=0 ORDER BY NameVorname', 'SELECT * FROM tblLieferanten WHERE ClientID=@ClientID AND isdeleted=1 ORDER BY NameVorname', 0);
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, MinWidth, MaxWidth, PrimaryKey, ColumnAlignment, Format, Foreground, FontWeight, FromTableName, [Function], Formel, BUColumnID) VALUES
+ (1501, 15, 'LieferantJD', 'ID', 'Zahl', 1, 50, 30, 400, 1, 0, '', '', '', '', '', '', 0),
+ (1502, 15, 'NameVorname', 'Name', 'Text', 2, 250, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1503, 15, 'Straße', 'Straße', 'Text', 3, 150, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1504, 15, 'PLZ', 'PLZ', 'Text', 4, 60, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1505, 15, 'Ort', 'Ort', 'Text', 5, 120, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1506, 15, 'Tel', 'Telefon', 'Text', 6, 100, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1507, 15, 'Kreditor', 'Kreditor', 'Text', 7, 80, 30, 400, 0, 0, '', '', '', '', '', '', 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source, DeletedSource, SourceFromSP) VALUES (16, 'Fremdgeräte', 'SELECT * FROM tblFremdgeräte WHERE ClientID=@ClientID AND Year=@Year AND isdeleted=0 ORDER BY Kennzeichen', 'SELECT * FROM tblFremdgeräte WHERE ClientID=@ClientID AND Year=@Year AND isdeleted=1 ORDER BY Kennzeichen', 0);
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, MinWidth, MaxWidth, PrimaryKey, ColumnAlignment, Format, Foreground, FontWeight, FromTableName, [Function], Formel, BUColumnID) VALUES
+ (1601, 16, 'IDFremd', 'ID', 'Zahl', 1, 50, 30, 400, 1, 0, '', '', '', '', '', '', 0),
+ (1602, 16, 'Kennzeichen', 'Kennzeichen', 'Text', 2, 100, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1603, 16, 'Fahrzeugbeschreibung', 'Beschreibung', 'Text', 3, 200, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1604, 16, 'JAP', 'Einheit', 'Text', 4, 60, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1605, 16, 'Preis', 'Preis', 'Währung', 5, 80, 30, 400, 0, 0, '', '', '', '', '', '', 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source, DeletedSource, SourceFromSP) VALUES (17, 'Sachbearbeiter', 'SELECT * FROM tblSachbearbeiter WHERE ClientID=@ClientID AND isdeleted=0 ORDER BY Name', 'SELECT * FROM tblSachbearbeiter WHERE ClientID=@ClientID AND isdeleted=1 ORDER BY Name', 0);
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, MinWidth, MaxWidth, PrimaryKey, ColumnAlignment, Format, Foreground, FontWeight, FromTableName, [Function], Formel, BUColumnID) VALUES
+ (1701, 17, 'BearbeiterID', 'ID', 'Zahl', 1, 50, 30, 400, 1, 0, '', '', '', '', '', '', 0),
+ (1702, 17, 'Anrede', 'Anrede', 'Text', 2, 80, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1703, 17, 'Name', 'Name', 'Text', 3, 200, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1704, 17, 'Telefon', 'Telefon', 'Text', 4, 100, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (1705, 17, 'Mail', 'Mail', 'Text', 5, 150, 30, 400, 0, 0, '', '', '', '', '', '', 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source, DeletedSource, SourceFromSP) VALUES (32, 'Spezialitäten', 'SELECT f.FzErsatzDetID, f.ClientID, f.Kennzeichen, f.Datum, f.Besonderheiten, f.FzErsatzDetail, g.Ersatzteilgruppe, d.Langtext, d.ArtNr FROM tblFahrzeugeErsatzteile f INNER JOIN tblErsatzteilDetails d ON d.ErsatzDetID = f.FzErsatzDetail INNER JOIN tblErsatzteilGruppe g ON g.ErsatzGrID = d.ErsatzGrID WHERE f.ClientID=@ClientID ORDER BY f.Kennzeichen', NULL, 0);
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, MinWidth, MaxWidth, PrimaryKey, ColumnAlignment, Format, Foreground, FontWeight, FromTableName, [Function], Formel, BUColumnID) VALUES
+ (3201, 32, 'FzErsatzDetID', 'ID', 'Zahl', 1, 50, 30, 400, 1, 0, '', '', '', '', '', '', 0),
+ (3202, 32, 'Kennzeichen', 'Kennzeichen / Pers.-Nr.', 'Text', 2, 120, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (3203, 32, 'Ersatzteilgruppe', 'Gruppe', 'Text', 3, 150, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (3204, 32, 'Langtext', 'Spezialität', 'Text', 4, 200, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (3205, 32, 'Datum', 'Datum', 'Datum', 5, 90, 30, 400, 0, 0, '', '', '', '', '', '', 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source, DeletedSource, SourceFromSP) VALUES (34, 'Kreditorenrechnungen', 'SELECT r.*, l.NameVorname AS Lieferant FROM tblRechnungen r LEFT JOIN tblLieferanten l ON l.LieferantJD = r.LieferantJD WHERE r.ClientID=@ClientID AND r.Year=@Year ORDER BY r.Datum DESC', NULL, 0);
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, MinWidth, MaxWidth, PrimaryKey, ColumnAlignment, Format, Foreground, FontWeight, FromTableName, [Function], Formel, BUColumnID) VALUES
+ (3401, 34, 'RechnID', 'ID', 'Zahl', 1, 50, 30, 400, 1, 0, '', '', '', '', '', '', 0),
+ (3402, 34, 'Datum', 'Datum', 'Datum', 2, 90, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (3403, 34, 'Lieferant', 'Lieferant', 'Text', 3, 200, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (3404, 34, 'FremdID', 'Rechnungsnr.', 'Text', 4, 120, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (3405, 34, 'Artikel', 'Artikel', 'Text', 5, 200, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (3406, 34, 'Preis', 'Netto', 'Währung', 6, 90, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (3407, 34, 'Art', 'Art', 'Text', 7, 90, 30, 400, 0, 0, '', '', '', '', '', '', 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source, DeletedSource, SourceFromSP) VALUES (43, 'E-Rechnung (Export)', 'SELECT a.AbrechnID, a.RechnNr, a.Datum, k.Name AS Kunde, a.Netto, a.ExImport FROM tblAbrechnDaten a INNER JOIN tblKunden k ON k.Kundennummer = a.Kundennummer WHERE a.ClientID=@ClientID AND a.Year=@Year ORDER BY a.Datum DESC', NULL, 0);
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, MinWidth, MaxWidth, PrimaryKey, ColumnAlignment, Format, Foreground, FontWeight, FromTableName, [Function], Formel, BUColumnID) VALUES
+ (4301, 43, 'AbrechnID', 'ID', 'Zahl', 1, 50, 30, 400, 1, 0, '', '', '', '', '', '', 0),
+ (4302, 43, 'RechnNr', 'Rechnungsnr.', 'Text', 2, 120, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (4303, 43, 'Datum', 'Datum', 'Datum', 3, 90, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (4304, 43, 'Kunde', 'Kunde', 'Text', 4, 250, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (4305, 43, 'Netto', 'Netto', 'Währung', 5, 90, 30, 400, 0, 0, '', '', '', '', '', '', 0);
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source, DeletedSource, SourceFromSP) VALUES (44, 'Lieferant wählen', 'SELECT LieferantJD AS ID, NameVorname, PLZ, Ort FROM tblLieferanten WHERE ClientID=@ClientID AND isdeleted=0 ORDER BY NameVorname', NULL, 0);
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, MinWidth, MaxWidth, PrimaryKey, ColumnAlignment, Format, Foreground, FontWeight, FromTableName, [Function], Formel, BUColumnID) VALUES
+ (4401, 44, 'ID', 'ID', 'Zahl', 1, 50, 30, 400, 1, 0, '', '', '', '', '', '', 0),
+ (4402, 44, 'NameVorname', 'Lieferant', 'Text', 2, 250, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (4403, 44, 'PLZ', 'PLZ', 'Text', 3, 60, 30, 400, 0, 0, '', '', '', '', '', '', 0),
+ (4404, 44, 'Ort', 'Ort', 'Text', 4, 150, 30, 400, 0, 0, '', '', '', '', '', '', 0);
+INSERT INTO tblDBBusinessTerms (BusinessTerm, Ausgabe) VALUES
+ ('BT-1', 'Rechnungsnummer'),
+ ('BT-2', 'Rechnungsdatum'),
+ ('BT-10', 'Leitweg-ID (Käuferreferenz) des Kunden'),
+ ('BT-27', 'Name des Verkäufers (Mandanteninfos)'),
+ ('BT-31', 'Umsatzsteuer-ID des Verkäufers (Mandanteninfos)'),
+ ('BT-35', 'Straße des Verkäufers (Mandanteninfos)'),
+ ('BT-37', 'Ort des Verkäufers (Mandanteninfos)'),
+ ('BT-38', 'PLZ des Verkäufers (Mandanteninfos)'),
+ ('BT-44', 'Name des Kunden'),
+ ('BT-50', 'Straße des Kunden'),
+ ('BT-52', 'Ort des Kunden'),
+ ('BT-53', 'PLZ des Kunden'),
+ ('BT-84', 'IBAN des Verkäufers (Mandanteninfos)');

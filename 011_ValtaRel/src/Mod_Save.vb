@@ -8,10 +8,10 @@ Module Mod_Save
 #Region "Functions"
 #Region "Data"
     Public Function CheckIsDeleted(prop As clsMainPagePropertys, deletedName As String) As Boolean
-        ' With ID 0 and boolWithoutSigns each entry reads "Column|value". This tests whether any
-        ' entry starts with deletedName, ignoring case. Appended ClientID, Year, User and
+        ' With ID 0 and boolWithoutSigns each entry reads "0|Column|value". This tests whether any
+        ' entry's column starts with deletedName, ignoring case. Appended ClientID, Year, User and
         ' Timestamp entries can match too. No changed fields gives False.
-        Return GetSaveValues(prop.lstCheckChanges, 0, lngActClientID, lngActYear, strActUsername, Now, True).Any(Function(x) x.StartsWith(deletedName, StringComparison.OrdinalIgnoreCase))
+        Return GetSaveValues(prop.lstCheckChanges, 0, lngActClientID, lngActYear, strActUsername, Now, True).Any(Function(x) x.StartsWith("0|" & deletedName, StringComparison.OrdinalIgnoreCase))
     End Function
 
     ''' <summary>
@@ -373,9 +373,10 @@ Module Mod_Save
     End Function
 
     ''' <summary>
-    ''' With boolWithoutSigns, entries are "ID|Column|value". Otherwise they are SQL tuples ending
-    ''' in a comma, the last one included. Example with ID 7: "(7,'Name','it''s'),". With ID 0 the
-    ''' ID part is left out.
+    ''' With boolWithoutSigns, entries are "ID|Column|value", ID 0 for a new record (the callers
+    ''' split them into ID, column and value). Otherwise they are SQL tuples ending in a comma, the
+    ''' last one included. Example with ID 7: "(7,'Name','it''s'),". With ID 0 the tuples leave
+    ''' the ID part out.
     ''' </summary>
     Public Function GetSaveValues(ByVal lstCheckChanges As List(Of Object), Optional ID As Long = 0, Optional ClientID As Long = 0, Optional Year As Long = 0, Optional NTUser As String = "", Optional Timestamp As Date = Nothing, Optional boolWithoutSigns As Boolean = False) As List(Of String)
         Dim SaveValues As New List(Of String)
@@ -526,6 +527,7 @@ Module Mod_Save
             End If
         End If
 
+        If boolWithoutSigns AndAlso ID = 0 Then SaveValues = SaveValues.Select(Function(x) "0|" & x).ToList()
         Return SaveValues
     End Function
 

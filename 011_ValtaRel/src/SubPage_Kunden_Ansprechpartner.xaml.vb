@@ -131,9 +131,9 @@ Public Class SubPage_Kunden_Ansprechpartner
         Dim lngResultSet As Long
         Dim strToCheckList As List(Of String)
         If lngID = 0 Then
-            strToCheckList = GetSaveValues(lstCheckChanges, lngID)
+            strToCheckList = GetSaveValues(lstCheckChanges, lngID, , , , , True)
         Else
-            strToCheckList = GetSaveValues(lstCheckChanges, lngID)
+            strToCheckList = GetSaveValues(lstCheckChanges, lngID, , , , , True)
         End If
         Try
             Dim Proc As New clsSQL_Proc
@@ -193,9 +193,9 @@ Public Class SubPage_Kunden_Ansprechpartner
         Dim strSQL As String = ""
         Dim strToInsertList As List(Of String)
         If lngID = 0 Then
-            strToInsertList = GetSaveValues(lstCheckChanges, lngID)
+            strToInsertList = GetSaveValues(lstCheckChanges, lngID, , , , , True)
         Else
-            strToInsertList = GetSaveValues(lstCheckChanges, lngID)
+            strToInsertList = GetSaveValues(lstCheckChanges, lngID, , , , , True)
         End If
 
         Dim Proc As New clsSQL_Proc

@@ -125,9 +125,9 @@ Public Class SubPage_Lieferanten_Ansprechpartner
         Dim lstChanges As List(Of String)
 
         If lngID = 0 Then
-            lstChanges = GetSaveValues(lstCheckChanges, lngID)
+            lstChanges = GetSaveValues(lstCheckChanges, lngID, , , , , True)
         Else
-            lstChanges = GetSaveValues(lstCheckChanges, lngID)
+            lstChanges = GetSaveValues(lstCheckChanges, lngID, , , , , True)
         End If
 
         Try
@@ -194,9 +194,9 @@ Public Class SubPage_Lieferanten_Ansprechpartner
         Dim lstChanges As List(Of String)
 
         If lngID = 0 Then
-            lstChanges = GetSaveValues(lstCheckChanges, lngID)
+            lstChanges = GetSaveValues(lstCheckChanges, lngID, , , , , True)
         Else
-            lstChanges = GetSaveValues(lstCheckChanges, lngID)
+            lstChanges = GetSaveValues(lstCheckChanges, lngID, , , , , True)
         End If
 
         Dim objSQLProc As New clsSQL_Proc

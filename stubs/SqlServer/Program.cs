@@ -86,7 +86,7 @@ public sealed class Server
                 _initialised.Add(db);
                 using (var cmd = c.CreateCommand())
                 {
-                    cmd.CommandText = "CREATE TABLE IF NOT EXISTS __procs(name TEXT PRIMARY KEY COLLATE NOCASE, src TEXT); CREATE TABLE IF NOT EXISTS __seq(name TEXT PRIMARY KEY COLLATE NOCASE, nextval INTEGER, inc INTEGER);";
+                    cmd.CommandText = "CREATE TABLE IF NOT EXISTS __procs(name TEXT PRIMARY KEY COLLATE NOCASE, src TEXT); CREATE TABLE IF NOT EXISTS __seq(name TEXT PRIMARY KEY COLLATE NOCASE, nextval INTEGER, inc INTEGER); CREATE TABLE IF NOT EXISTS __types(name TEXT PRIMARY KEY COLLATE NOCASE, def TEXT);";
                     cmd.ExecuteNonQuery();
                 }
                 LoadSchema(db);
@@ -102,7 +102,7 @@ public sealed class Server
         using (var cmd = c.CreateCommand())
         {
             cmd.CommandText = "PRAGMA journal_mode=WAL; PRAGMA busy_timeout=30000; " +
-                "CREATE TABLE IF NOT EXISTS __procs(name TEXT PRIMARY KEY COLLATE NOCASE, src TEXT); CREATE TABLE IF NOT EXISTS __seq(name TEXT PRIMARY KEY COLLATE NOCASE, nextval INTEGER, inc INTEGER);" +
+                "CREATE TABLE IF NOT EXISTS __procs(name TEXT PRIMARY KEY COLLATE NOCASE, src TEXT); CREATE TABLE IF NOT EXISTS __seq(name TEXT PRIMARY KEY COLLATE NOCASE, nextval INTEGER, inc INTEGER); CREATE TABLE IF NOT EXISTS __types(name TEXT PRIMARY KEY COLLATE NOCASE, def TEXT);" +
                 "CREATE TEMP VIEW \"sys.objects\" AS SELECT name COLLATE NOCASE AS name, CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' ELSE 'X' END AS type, rowid AS object_id FROM sqlite_master WHERE type IN ('table','view') AND name NOT LIKE '\\_\\_%' ESCAPE '\\' UNION ALL SELECT name, 'P', -rowid FROM __procs;" +
                 "CREATE TEMP VIEW \"sys.tables\" AS SELECT name COLLATE NOCASE AS name, rowid AS object_id FROM sqlite_master WHERE type = 'table' AND name NOT LIKE '\\_\\_%' ESCAPE '\\';" +
                 "CREATE TEMP VIEW \"sys.views\" AS SELECT name COLLATE NOCASE AS name, rowid AS object_id FROM sqlite_master WHERE type = 'view';" +

@@ -185,6 +185,7 @@ public sealed class Session : IDisposable
             if (i < part.Count && part[i].Is("AS")) i++;
             var type = new StringBuilder();
             if (i < part.Count) { type.Append(part[i].Text); i++; }
+            while (i + 1 < part.Count && part[i].Kind == K.Dot) { type.Append('.').Append(part[i + 1].Text); i += 2; }
             if (i < part.Count && part[i].Kind == K.LP)
             {
                 type.Append('(');
@@ -254,6 +255,8 @@ public sealed class Session : IDisposable
             var a = args.FirstOrDefault(x => x.name == pn);
             object v;
             if (a.name == null && i < args.Count && string.IsNullOrEmpty(args[i].name)) a = args[i];
+            var tableDef = TableTypeDef(type);
+            if (tableDef != null) { TableParam(pn, tableDef, a.value); continue; }
             if (a.name != null || (i < args.Count && string.IsNullOrEmpty(args[i].name) && a.value != null))
                 v = a.value is DefaultMarker ? (dflt != null ? Eval(dflt, frame) : DBNull.Value) : Conv.Coerce(a.value, type);
             else if (dflt != null) v = Conv.Coerce(Eval(dflt, frame), type);
@@ -269,6 +272,36 @@ public sealed class Session : IDisposable
         return (status, outs);
     }
 
+    /// <summary>The column list "TABLE(...)" of a user-defined table type (CREATE TYPE ... AS TABLE), else null.</summary>
+    string TableTypeDef(string type)
+    {
+        if (string.IsNullOrEmpty(type) || type.StartsWith("TABLE(", StringComparison.OrdinalIgnoreCase)) return null;
+        using var cmd = _c.CreateCommand();
+        cmd.CommandText = "SELECT def FROM __types WHERE name = tsql_objname($n) COLLATE NOCASE";
+        cmd.Parameters.AddWithValue("$n", type);
+        return cmd.ExecuteScalar() as string;
+    }
+
+    /// <summary>A table-valued parameter of a procedure: the table variable "#name" of the session, filled from
+    /// the caller's table variable or from the rows of an RPC parameter.</summary>
+    void TableParam(string name, string def, object value)
+    {
+        var table = "#" + name.TrimStart('@');
+        if (value is TableRef tr && string.Equals(tr.Name, name, StringComparison.OrdinalIgnoreCase)) return;
+        TableVars.Add(name);
+        Raw($"DROP TABLE IF EXISTS temp.\"{table}\"");
+        RunSql(new SqlStmt { Toks = Lexer.Lex("CREATE TABLE [" + table + "] " + def[5..]) }, new Frame { InProc = true }, new TokenWriter());
+        if (value is TableRef src) Raw($"INSERT INTO temp.\"{table}\" SELECT * FROM temp.\"#{src.Name.TrimStart('@')}\"");
+        else if (value is TvpValue tv)
+            foreach (var row in tv.Rows)
+            {
+                using var cmd = _c.CreateCommand();
+                cmd.CommandText = $"INSERT INTO temp.\"{table}\" VALUES (" + string.Join(", ", row.Select((_, k) => "$p" + k)) + ")";
+                for (int k = 0; k < row.Length; k++) cmd.Parameters.AddWithValue("$p" + k, Conv.ToSqlite(row[k]));
+                cmd.ExecuteNonQuery();
+            }
+    }
+
     void ExecuteBatchInner(string sql, TokenWriter w, Frame f)
     {
         var stmts = new Parser(sql).ParseAll();
@@ -279,6 +312,7 @@ public sealed class Session : IDisposable
 
     ProcDef LoadProc(string name)
     {
+        name = name.Split('.')[^1].Trim('[', ']'); // an RPC names it with its schema: dbo.Proc, [dbo].[Proc]
         string src = null;
         using (var cmd = _c.CreateCommand())
         {
@@ -410,8 +444,9 @@ public sealed class Session : IDisposable
                 break;
             case LoopCtlStmt lc: throw new LoopSignal(lc.Break);
             case DeclareStmt d:
-                foreach (var (name, type, init) in d.Vars)
+                foreach (var (name, declared, init) in d.Vars)
                 {
+                    var type = TableTypeDef(declared) ?? declared;
                     if (type.StartsWith("TABLE(", StringComparison.OrdinalIgnoreCase))
                     {
                         // a table variable is a temp table "#name" for the session
@@ -488,6 +523,16 @@ public sealed class Session : IDisposable
                     if (!f.InProc) w.Done(0xFD, 0, 0, 0);
                     break;
                 }
+            case CreateTypeStmt ct:
+                {
+                    using var cmd = _c.CreateCommand();
+                    cmd.CommandText = "INSERT INTO __types(name, def) VALUES ($n, $d)";
+                    cmd.Parameters.AddWithValue("$n", ct.Name); cmd.Parameters.AddWithValue("$d", ct.Def);
+                    try { cmd.ExecuteNonQuery(); }
+                    catch (SqliteException) { throw new TsqlException(219, $"The type '{ct.Name}' already exists, or you do not have permission to create it."); }
+                    if (!f.InProc) w.Done(0xFD, 0, 0, 0);
+                    break;
+                }
             case UseStmt u:
                 Open(u.Db);
                 w.EnvChangeStr(1, u.Db, Database);
@@ -530,6 +575,7 @@ public sealed class Session : IDisposable
         foreach (var (name, expr, output) in e.Args)
         {
             if (expr.Count == 1 && expr[0].Is("DEFAULT")) { args.Add((name, new DefaultMarker(), output)); continue; }
+            if (expr.Count == 1 && expr[0].Kind == K.Var && TableVars.Contains(expr[0].Text)) { args.Add((name, new TableRef { Name = expr[0].Text.ToLowerInvariant() }, output)); continue; }
             args.Add((name, Eval(expr, f), output));
         }
         var (status, outs) = CallProc(e.Proc, args, w, f);

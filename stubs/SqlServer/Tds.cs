@@ -341,6 +341,12 @@ public sealed class TdsConnection
     }
 }
 
+/// <summary>The rows of a table-valued parameter (columns in the order of the table type).</summary>
+public sealed class TvpValue { public string TypeName; public List<object[]> Rows = new(); }
+
+/// <summary>A table variable handed to a procedure (EXEC p @t = @tablevar).</summary>
+public sealed class TableRef { public string Name; }
+
 public sealed class RpcParam
 {
     public string Name = "";
@@ -366,8 +372,40 @@ public sealed class TdsReader
     {
         var p = new RpcParam { Name = Str(B()) };
         p.Status = B();
-        var t = new TdsType { Code = B() };
+        if (_d[Pos] == 0xF3) { Pos++; p.Type = new TdsType { Code = 0xF3, SqlName = "table" }; p.Value = Tvp(); return p; }
+        var t = TypeInfo();
         p.Type = t;
+        p.Value = Value(t);
+        if (t.SqlName == "xml" && p.Value is string x) p.Value = x.TrimStart('\uFEFF');
+        return p;
+    }
+
+    /// <summary>A table-valued parameter: TVP_TYPENAME, column metadata, optional order tokens, then TVP_ROWs.</summary>
+    TvpValue Tvp()
+    {
+        Str(B()); Str(B()); // database, schema
+        var tv = new TvpValue { TypeName = Str(B()) };
+        var cols = new List<TdsType>();
+        int n = U16();
+        if (n != 0xFFFF)
+            for (int i = 0; i < n; i++) { I32(); U16(); cols.Add(TypeInfo()); Str(B()); }
+        for (byte tok = B(); tok != 0; tok = B()) Pos += U16() * (tok == 0x10 ? 3 : 2); // TVP_ORDER_UNIQUE / TVP_COLUMN_ORDERING
+        while (B() == 0x01)
+        {
+            var row = new object[cols.Count];
+            for (int i = 0; i < cols.Count; i++)
+            {
+                var c = cols[i];
+                row[i] = Value(new TdsType { Code = c.Code, Len = c.Len, Prec = c.Prec, Scale = c.Scale });
+            }
+            tv.Rows.Add(row);
+        }
+        return tv;
+    }
+
+    TdsType TypeInfo()
+    {
+        var t = new TdsType { Code = B() };
         switch (t.Code)
         {
             case 0x26: case 0x68: case 0x6D: case 0x6E: case 0x6F: case 0x24:
@@ -377,16 +415,17 @@ public sealed class TdsReader
             case 0x29: case 0x2A: case 0x2B: t.Scale = B(); break;
             case 0xE7: case 0xA7: case 0xEF: case 0xAF: t.Len = U16(); Pos += 5; break;
             case 0xA5: case 0xAD: t.Len = U16(); break;
+            case 0xF1: // xml: taken as nvarchar(max) (UTF-16 in PLP chunks); a schema collection is not checked
+                if (B() != 0) { Str(B()); Str(B()); Str(U16()); }
+                t.Code = 0xE7; t.Len = 0xFFFF; t.SqlName = "xml"; break;
             case 0x63: case 0x23: case 0x22: t.Len = I32(); if (t.Code != 0x22) Pos += 5; break;
             case 0x30: t.Len = 1; break; case 0x32: t.Len = 1; break; case 0x34: t.Len = 2; break;
             case 0x38: t.Len = 4; break; case 0x7F: t.Len = 8; break; case 0x3E: t.Len = 8; break;
             case 0x3B: t.Len = 4; break; case 0x3D: t.Len = 8; break; case 0x3A: t.Len = 4; break;
             case 0x3C: t.Len = 8; break; case 0x7A: t.Len = 4; break;
-            case 0xF3: throw new NotSupportedException("table-valued parameters");
             default: throw new NotSupportedException("parameter type 0x" + t.Code.ToString("X2"));
         }
-        p.Value = Value(t);
-        return p;
+        return t;
     }
 
     object Value(TdsType t)

@@ -358,6 +358,7 @@ public sealed class Translator
             case "SCOPE_IDENTITY": return "last_insert_rowid()";
             case "IDENT_CURRENT": return $"(SELECT seq FROM sqlite_sequence WHERE name = tsql_objname({A(0)}) COLLATE NOCASE)";
             case "OBJECT_ID": return $"(SELECT id FROM (SELECT name, rowid AS id FROM sqlite_master WHERE type IN ('table','view') UNION ALL SELECT name, 1000000 + rowid FROM sqlite_temp_master WHERE type = 'table' UNION ALL SELECT name, -rowid FROM __procs) WHERE name = tsql_objname({A(0)}) COLLATE NOCASE LIMIT 1)";
+            case "TYPE_ID": return $"(SELECT rowid FROM __types WHERE name = tsql_objname({A(0)}) COLLATE NOCASE)";
             case "DB_NAME": return Q(_s.Database);
             case "DB_ID": return "1";
             case "SERVERPROPERTY": return $"tsql_serverproperty({A(0)})";
@@ -723,6 +724,7 @@ public sealed class Translator
             int nameAt = ifExists ? 4 : 2;
             var names = Args(ns.GetRange(nameAt, ns.Count - nameAt)).Select(a => a.Last().T.Text).ToList();
             if (what is "PROCEDURE" or "PROC" or "FUNCTION") return string.Join("; ", names.Select(n => $"DELETE FROM __procs WHERE name = {Q(n)} COLLATE NOCASE"));
+            if (what == "TYPE") return string.Join("; ", names.Select(n => $"DELETE FROM __types WHERE name = {Q(n)} COLLATE NOCASE"));
             if (what == "SEQUENCE") return string.Join("; ", names.Select(n => $"DELETE FROM __seq WHERE name = {Q(n)} COLLATE NOCASE"));
             if (what == "INDEX") return string.Join("; ", names.Select(n => $"DROP INDEX IF EXISTS {QI(n)}"));
             return string.Join("; ", names.Select(n => $"DROP {what} {(ifExists ? "IF EXISTS " : "")}{QI(n)}"));

@@ -127,6 +127,7 @@ public sealed class TryStmt : Stmt { public BlockStmt Try, Catch; }
 public sealed class RaiseStmt : Stmt { public List<List<Tok>> Args; public bool Throw; }
 public sealed class PrintStmt : Stmt { public List<Tok> Expr; }
 public sealed class CreateProcStmt : Stmt { public string Name; public string Source; public bool Alter; }
+public sealed class CreateTypeStmt : Stmt { public string Name; public string Def; }
 public sealed class UseStmt : Stmt { public string Db; }
 public sealed class BackupStmt : Stmt { public string Db; public List<Tok> Path; }
 public sealed class LoopCtlStmt : Stmt { public bool Break; }
@@ -295,6 +296,16 @@ public sealed class Parser
                         _p = _t.Count;
                         return new CreateProcStmt { Name = name, Source = src, Alter = u == "ALTER" || k == 3 };
                     }
+                    if (what == "TYPE" && u == "CREATE")
+                    {
+                        int at = _p + k + 1;
+                        var name = ObjName(ref at);
+                        _p = at;
+                        if (AtWord("AS")) _p++;
+                        if (AtWord("TABLE") && Peek()?.Kind == K.LP) { _p++; return new CreateTypeStmt { Name = name, Def = "TABLE(" + JoinToks(GroupTokens()) + ")" }; }
+                        while (Cur != null && Cur.Kind != K.Semi && !(Cur.Kind == K.Word && StartKw.Contains(Cur.Text))) _p++; // alias types: nothing to keep
+                        return new BlockStmt();
+                    }
                     if (what is "VIEW" or "TRIGGER")
                     {
                         int st = _p; _p = _t.Count;
@@ -349,12 +360,15 @@ public sealed class Parser
         return r;
     }
 
+    static string JoinToks(List<Tok> toks) => string.Join(" ", toks.Select(x => x.Kind == K.QIdent ? "[" + x.Text + "]" : x.Kind == K.Str ? "'" + x.Text.Replace("'", "''") + "'" : x.Text));
+
     string TypeName()
     {
         if (Cur == null) return "sql_variant";
         var sb = new StringBuilder(Cur.Text); _p++;
         if (sb.ToString().Equals("TABLE", StringComparison.OrdinalIgnoreCase) && Cur?.Kind == K.LP)
-        { var inner = GroupTokens(); return "TABLE(" + string.Join(" ", inner.Select(x => x.Kind == K.QIdent ? "[" + x.Text + "]" : x.Text)) + ")"; }
+        { var inner = GroupTokens(); return "TABLE(" + JoinToks(inner) + ")"; }
+        while (Cur?.Kind == K.Dot && Peek() != null) { sb.Append('.').Append(Peek().Text); _p += 2; } // schema-qualified (table) type
         if (Cur?.Kind == K.Word && (Cur.Is("VARYING") || Cur.Is("PRECISION"))) _p++;
         if (Cur?.Kind == K.LP)
         {

@@ -10,7 +10,9 @@ INSERT INTO tblFehlzeiten (FehlzeitenID, ClientID, Fehlzeiten, Farbe, HexFarbe, 
 INSERT INTO [tbl Leistungsbereiche] (ProbNr, ClientID, [Year], Leistungsbereich, Besonderheiten) VALUES
  (100, 1001001, 2026, N'Bauhof', 0), (901, 1001001, 2026, N'Krankheit', 1), (902, 1001001, 2026, N'Urlaub', 2), (903, 1001001, 2026, N'Überstunden', 3),
  (912, 1001001, 2026, N'Gleitzeit', 12), (914, 1001001, 2026, N'Sonderurlaub', 14), (920, 1001001, 2026, N'Zeiterfassung', 20)
+SET IDENTITY_INSERT dbo.tblPersonalKolonne ON
 INSERT INTO tblPersonalKolonne (KolID, ClientID, Kolonne) VALUES (1, 1001001, N'Kolonne Nord')
+SET IDENTITY_INSERT dbo.tblPersonalKolonne OFF
 INSERT INTO [tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname, EMail_geschaeftlich, Löschen) VALUES
  (N'123', 1001001, 2026, N'Muster', N'Max', N'max@example.org', 0), (N'124', 1001001, 2026, N'Beispiel', N'Erika', NULL, 0),
  (N'125', 1001001, 2026, N'Test', N'Otto', NULL, 0)

@@ -1,0 +1,1815 @@
+-- 011_ValtaRel master data (Stammdaten menu): the tables, views, table types and procedures of the pages
+-- Kunden (70), Lieferanten (69), Kreditorenrechnungen (104), E-Rechnung importieren (501) / exportieren (502),
+-- Personaldaten (9), Fahrzeuge und Geräte (18), Fremdgeräte (71), Material (21), Leistungsbereiche (20),
+-- Sachbearbeiter (72) and the lookup tables of Stammdaten > Tabellen. The grids' sources are in Base.db
+-- (011_ValtaRel/src/Base.sql, tblFlexiSource).
+--
+-- The pages save through procedures that take "column | value" rows (table types tblt_<page>_Values with the
+-- record's ID, tblt_<page>_ValuesToInsert without it). Every such procedure answers with rows
+-- msgType ('ok' / 'warning' / 'error'), msgNumber, msgText; an 'ok' row carries the record's ID in msgText.
+-- The ...checkForDependenciesWithValidation procedures answer with two result sets: the validation messages,
+-- then the rows that other records hold of a changed value (the page asks, then hands each row to
+-- ...updateDependencies).
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Shared: writes "column | value" rows into one record of a table (ID 0 or NULL: a new record). Columns the
+-- table does not have (a page may send ClientID, Year, User, Timestamp for every table) are left out; an
+-- empty value is stored as NULL. @newID: the ID of the record written.
+IF TYPE_ID(N'dbo.tblt_Stammdaten_Values') IS NULL
+CREATE TYPE dbo.tblt_Stammdaten_Values AS TABLE (ID int NULL, ColumnName nvarchar(128) NOT NULL, Value nvarchar(max) NULL)
+GO
+
+IF OBJECT_ID(N'dbo.Stammdaten_writeValues') IS NOT NULL DROP PROCEDURE dbo.Stammdaten_writeValues
+GO
+CREATE PROCEDURE dbo.Stammdaten_writeValues
+    @tableName sysname,
+    @idColumn sysname,
+    @values dbo.tblt_Stammdaten_Values READONLY,
+    @newID int = NULL OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @list nvarchar(max), @vals nvarchar(max), @sql nvarchar(max), @id int;
+
+    IF EXISTS (SELECT 1 FROM @values WHERE ISNULL(ID, 0) = 0)
+    BEGIN
+        SELECT @list = STRING_AGG(N'[' + v.ColumnName + N']', N', '),
+               @vals = STRING_AGG(CASE WHEN NULLIF(v.Value, N'') IS NULL THEN N'NULL' ELSE N'N''' + REPLACE(v.Value, N'''', N'''''') + N'''' END, N', ')
+        FROM @values v
+            INNER JOIN INFORMATION_SCHEMA.COLUMNS c ON c.TABLE_NAME = @tableName AND c.COLUMN_NAME = v.ColumnName
+        WHERE ISNULL(v.ID, 0) = 0 AND v.ColumnName <> @idColumn;
+        IF @list IS NOT NULL
+        BEGIN
+            SET @sql = N'INSERT INTO dbo.[' + @tableName + N'] (' + @list + N') VALUES (' + @vals + N')';
+            EXEC (@sql);
+            SET @newID = @@IDENTITY;
+        END
+    END
+
+    SET @id = (SELECT MIN(ID) FROM @values WHERE ID > 0);
+    WHILE @id IS NOT NULL
+    BEGIN
+        SET @list = NULL;
+        SELECT @list = STRING_AGG(N'[' + v.ColumnName + N'] = ' + CASE WHEN NULLIF(v.Value, N'') IS NULL THEN N'NULL' ELSE N'N''' + REPLACE(v.Value, N'''', N'''''') + N'''' END, N', ')
+        FROM @values v
+            INNER JOIN INFORMATION_SCHEMA.COLUMNS c ON c.TABLE_NAME = @tableName AND c.COLUMN_NAME = v.ColumnName
+        WHERE v.ID = @id AND v.ColumnName <> @idColumn;
+        IF @list IS NOT NULL
+        BEGIN
+            SET @sql = N'UPDATE dbo.[' + @tableName + N'] SET ' + @list + N' WHERE [' + @idColumn + N'] = ' + CAST(@id AS nvarchar(20));
+            EXEC (@sql);
+        END
+        SET @newID = @id;
+        SET @id = (SELECT MIN(ID) FROM @values WHERE ID > @id);
+    END
+END
+GO
+
+-- Shared: hands a dependent value on (a row that a ...checkForDependenciesWithValidation returned): the column
+-- dependentColumnName of the table dependentTableName takes newValue where it holds currentValue.
+IF OBJECT_ID(N'dbo.Stammdaten_updateDependency') IS NOT NULL DROP PROCEDURE dbo.Stammdaten_updateDependency
+GO
+CREATE PROCEDURE dbo.Stammdaten_updateDependency
+    @tableName sysname,
+    @columnName sysname,
+    @currentValue nvarchar(max),
+    @newValue nvarchar(max)
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = @tableName AND COLUMN_NAME = @columnName)
+        RETURN;
+    DECLARE @sql nvarchar(max) = N'UPDATE dbo.[' + @tableName + N'] SET [' + @columnName + N'] = @newValue WHERE [' + @columnName + N'] = @currentValue';
+    EXEC sp_executesql @sql, N'@currentValue nvarchar(max), @newValue nvarchar(max)', @currentValue = @currentValue, @newValue = @newValue;
+END
+GO
+
+-- Shared: the dependency rows of a page, each handed on by Stammdaten_updateDependency.
+IF TYPE_ID(N'dbo.tblt_Stammdaten_Dependencies') IS NULL
+CREATE TYPE dbo.tblt_Stammdaten_Dependencies AS TABLE (ID int NULL, tableName nvarchar(128) NULL, ColumnName nvarchar(128) NULL,
+    dependentTableName nvarchar(128) NULL, dependentColumnName nvarchar(128) NULL, currentValue nvarchar(max) NULL, newValue nvarchar(max) NULL)
+GO
+
+IF OBJECT_ID(N'dbo.Stammdaten_updateDependencies') IS NOT NULL DROP PROCEDURE dbo.Stammdaten_updateDependencies
+GO
+CREATE PROCEDURE dbo.Stammdaten_updateDependencies
+    @dependencies dbo.tblt_Stammdaten_Dependencies READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @n int = 1, @count int, @table sysname, @column sysname, @current nvarchar(max), @new nvarchar(max);
+    DECLARE @rows TABLE (RowNr int IDENTITY(1,1), dependentTableName nvarchar(128), dependentColumnName nvarchar(128), currentValue nvarchar(max), newValue nvarchar(max));
+    INSERT INTO @rows (dependentTableName, dependentColumnName, currentValue, newValue)
+    SELECT dependentTableName, dependentColumnName, currentValue, newValue FROM @dependencies;
+    SET @count = (SELECT COUNT(*) FROM @rows);
+    WHILE @n <= @count
+    BEGIN
+        SELECT @table = dependentTableName, @column = dependentColumnName, @current = currentValue, @new = newValue FROM @rows WHERE RowNr = @n;
+        EXEC dbo.Stammdaten_updateDependency @tableName = @table, @columnName = @column, @currentValue = @current, @newValue = @new;
+        SET @n = @n + 1;
+    END
+END
+GO
+
+-- =========================================================================================================
+-- Kunden (DBObjectID 70, Flexi source 14): customers (tblKunden, in 003_cynerenbase.sql as 003 names it), their
+-- contacts (tblLieferantenAnsprech.KundenID) and the customer side of the e-invoice. The page refuses to open for
+-- the cemetery module (a row of ObjectID 2147359593 in tblSQLDinobKundenObject).
+
+IF OBJECT_ID(N'dbo.tblSQLDinobKundenObject') IS NULL
+CREATE TABLE dbo.tblSQLDinobKundenObject (
+    DinobKundenObjectID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ObjectID int NOT NULL
+)
+GO
+
+-- Contacts of a supplier (LieferantJD) or of a customer (KundenID).
+IF OBJECT_ID(N'dbo.tblLieferantenAnsprech') IS NULL
+CREATE TABLE dbo.tblLieferantenAnsprech (
+    AnsprechJD int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    LieferantJD int NULL,
+    KundenID int NULL,
+    AnsprechAnrede nvarchar(100) NULL,
+    AnsprechPartner nvarchar(255) NULL,
+    AnsprechAbteilung nvarchar(255) NULL,
+    AnsprechTel nvarchar(100) NULL,
+    AnsprechTel2 nvarchar(100) NULL,
+    AnsprechMail nvarchar(255) NULL,
+    AnsprechFax nvarchar(100) NULL
+)
+GO
+
+IF TYPE_ID(N'dbo.tblt_Kunden_Values') IS NULL
+CREATE TYPE dbo.tblt_Kunden_Values AS TABLE (Kundennummer int NULL, KundeColumnName nvarchar(128) NOT NULL, KundeValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Kunden_ValuesToInsert') IS NULL
+CREATE TYPE dbo.tblt_Kunden_ValuesToInsert AS TABLE (kundeColumnName nvarchar(128) NOT NULL, kundeValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Kunden_checkForDependenciesResult') IS NULL
+CREATE TYPE dbo.tblt_Kunden_checkForDependenciesResult AS TABLE (Kundennummer int NULL, tableName nvarchar(128) NULL, ColumnName nvarchar(128) NULL,
+    dependentTableName nvarchar(128) NULL, dependentColumnName nvarchar(128) NULL, currentValue nvarchar(max) NULL, newValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Kunden_ansprechJds') IS NULL
+CREATE TYPE dbo.tblt_Kunden_ansprechJds AS TABLE (ansprechJD int NOT NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Kunden_ValuesAnsprech') IS NULL
+CREATE TYPE dbo.tblt_Kunden_ValuesAnsprech AS TABLE (AnsprechJD int NULL, KundenAnsprechColumnName nvarchar(128) NOT NULL, KundenAnsprechValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Kunden_ValuesToInsertAnsprech') IS NULL
+CREATE TYPE dbo.tblt_Kunden_ValuesToInsertAnsprech AS TABLE (KundenAnsprechColumnName nvarchar(128) NOT NULL, KundenAnsprechValue nvarchar(max) NULL)
+GO
+
+-- A new customer needs a name (the page composes it from first and last name for persons).
+IF OBJECT_ID(N'dbo.Kunden_Insert') IS NOT NULL DROP PROCEDURE dbo.Kunden_Insert
+GO
+CREATE PROCEDURE dbo.Kunden_Insert
+    @kundenValuesToInsert dbo.tblt_Kunden_ValuesToInsert READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF NOT EXISTS (SELECT 1 FROM @kundenValuesToInsert WHERE kundeColumnName = N'Name' AND NULLIF(LTRIM(RTRIM(kundeValue)), N'') IS NOT NULL)
+    BEGIN
+        SELECT N'error' AS msgType, 1 AS msgNumber, N'Der Kunde braucht einen Namen.' AS msgText;
+        RETURN;
+    END
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT 0, kundeColumnName, kundeValue FROM @kundenValuesToInsert;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tblKunden', @idColumn = N'Kundennummer', @values = @values, @newID = @newID OUTPUT;
+    UPDATE dbo.tblKunden SET Username = (SELECT NTUser FROM dbo.tblUser WHERE UserID = @userID) WHERE Kundennummer = @newID AND Username IS NULL;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Kunden_Update') IS NOT NULL DROP PROCEDURE dbo.Kunden_Update
+GO
+CREATE PROCEDURE dbo.Kunden_Update
+    @kundenValuesToUpdate dbo.tblt_Kunden_Values READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF EXISTS (SELECT 1 FROM @kundenValuesToUpdate v WHERE NOT EXISTS (SELECT 1 FROM dbo.tblKunden k WHERE k.Kundennummer = v.Kundennummer))
+    BEGIN
+        SELECT N'error' AS msgType, 2 AS msgNumber, N'Der Kunde wurde nicht gefunden.' AS msgText;
+        RETURN;
+    END
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT Kundennummer, KundeColumnName, KundeValue FROM @kundenValuesToUpdate;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tblKunden', @idColumn = N'Kundennummer', @values = @values, @newID = @newID OUTPUT;
+    UPDATE dbo.tblKunden SET Username = (SELECT NTUser FROM dbo.tblUser WHERE UserID = @userID), [Timestamp] = GETDATE()
+    WHERE Kundennummer IN (SELECT Kundennummer FROM @kundenValuesToUpdate);
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- Validation (first result set): a customer's name may not be emptied. Dependencies (second result set):
+-- the name and address a customer's contacts and e-invoice buyer terms do not copy, so the set stays empty
+-- unless another table holds the old value under the same column (none in this schema).
+IF OBJECT_ID(N'dbo.Kunden_checkForDependenciesWithValidation') IS NOT NULL DROP PROCEDURE dbo.Kunden_checkForDependenciesWithValidation
+GO
+CREATE PROCEDURE dbo.Kunden_checkForDependenciesWithValidation
+    @KundenValuesToValidateAndCheckForDepend dbo.tblt_Kunden_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT N'error' AS msgType, 1 AS msgNumber, N'Der Kunde braucht einen Namen.' AS msgText
+    FROM @KundenValuesToValidateAndCheckForDepend
+    WHERE KundeColumnName = N'Name' AND NULLIF(LTRIM(RTRIM(KundeValue)), N'') IS NULL;
+
+    SELECT v.Kundennummer, N'tblKunden' AS tableName, v.KundeColumnName AS ColumnName, N'tblKunden' AS dependentTableName,
+        v.KundeColumnName AS dependentColumnName, CAST(NULL AS nvarchar(max)) AS currentValue, v.KundeValue AS newValue
+    FROM @KundenValuesToValidateAndCheckForDepend v
+    WHERE 1 = 0;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Kunden_updateDependencies') IS NOT NULL DROP PROCEDURE dbo.Kunden_updateDependencies
+GO
+CREATE PROCEDURE dbo.Kunden_updateDependencies
+    @dependenciesToUpdate dbo.tblt_Kunden_checkForDependenciesResult READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @rows dbo.tblt_Stammdaten_Dependencies;
+    INSERT INTO @rows SELECT * FROM @dependenciesToUpdate;
+    EXEC dbo.Stammdaten_updateDependencies @dependencies = @rows;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Kunden_InsertAnsprech') IS NOT NULL DROP PROCEDURE dbo.Kunden_InsertAnsprech
+GO
+CREATE PROCEDURE dbo.Kunden_InsertAnsprech
+    @KundenAnsprechValuesToInsert dbo.tblt_Kunden_ValuesToInsertAnsprech READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF NOT EXISTS (SELECT 1 FROM @KundenAnsprechValuesToInsert a INNER JOIN dbo.tblKunden k ON CAST(k.Kundennummer AS nvarchar(20)) = a.KundenAnsprechValue
+                   WHERE a.KundenAnsprechColumnName = N'KundenID')
+    BEGIN
+        SELECT N'error' AS msgType, 1 AS msgNumber, N'Der Ansprechpartner gehört zu keinem Kunden.' AS msgText;
+        RETURN;
+    END
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT 0, KundenAnsprechColumnName, KundenAnsprechValue FROM @KundenAnsprechValuesToInsert;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tblLieferantenAnsprech', @idColumn = N'AnsprechJD', @values = @values, @newID = @newID OUTPUT;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Kunden_UpdateAnsprech') IS NOT NULL DROP PROCEDURE dbo.Kunden_UpdateAnsprech
+GO
+CREATE PROCEDURE dbo.Kunden_UpdateAnsprech
+    @KundenAnsprechValuesToUpdate dbo.tblt_Kunden_ValuesAnsprech READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT AnsprechJD, KundenAnsprechColumnName, KundenAnsprechValue FROM @KundenAnsprechValuesToUpdate;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tblLieferantenAnsprech', @idColumn = N'AnsprechJD', @values = @values, @newID = @newID OUTPUT;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- A contact must keep its name.
+IF OBJECT_ID(N'dbo.Kunden_checkForDependenciesAnsprech') IS NOT NULL DROP PROCEDURE dbo.Kunden_checkForDependenciesAnsprech
+GO
+CREATE PROCEDURE dbo.Kunden_checkForDependenciesAnsprech
+    @KundenAnsprechValuesToCheckForDepend dbo.tblt_Kunden_ValuesAnsprech READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT N'error' AS msgType, 1 AS msgNumber, N'Der Ansprechpartner braucht einen Namen.' AS msgText
+    FROM @KundenAnsprechValuesToCheckForDepend
+    WHERE KundenAnsprechColumnName = N'AnsprechPartner' AND NULLIF(LTRIM(RTRIM(KundenAnsprechValue)), N'') IS NULL;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Kunden_DeleteAnsprech') IS NOT NULL DROP PROCEDURE dbo.Kunden_DeleteAnsprech
+GO
+CREATE PROCEDURE dbo.Kunden_DeleteAnsprech
+    @ansprechJdsToDelete dbo.tblt_Kunden_ansprechJds READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DELETE FROM dbo.tblLieferantenAnsprech WHERE AnsprechJD IN (SELECT ansprechJD FROM @ansprechJdsToDelete) AND KundenID IS NOT NULL;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@@ROWCOUNT AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- =========================================================================================================
+-- Lieferanten (DBObjectID 69, Flexi source 15): suppliers (tblLieferanten, in 003_cynerenbase.sql) and their
+-- contacts; the e-invoice import adds suppliers through Lieferanten_INSERT.
+
+-- Supplier invoices (Kreditorenrechnungen, DBObjectID 104, Flexi source 34; e-invoice import).
+IF OBJECT_ID(N'dbo.tblRechnungen') IS NULL
+CREATE TABLE dbo.tblRechnungen (
+    RechnID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NOT NULL,
+    LieferantJD int NULL,
+    Datum datetime NULL,
+    ExImDatum datetime NULL,
+    Art nvarchar(50) NULL, -- 'Auszahlung' (invoice) / 'Gutschrift' (credit note)
+    Bemerk nvarchar(max) NULL,
+    Artikel nvarchar(255) NULL,
+    Kennzeichen nvarchar(50) NULL,
+    Preis float NULL, -- net amount
+    MWST float NULL, -- VAT rate in percent
+    Faelligkeit datetime NULL,
+    SkontoProz float NULL,
+    SkontierfaehigerBertrag float NULL,
+    AuftragsErinnID int NULL,
+    FremdID nvarchar(100) NULL, -- the supplier's invoice number
+    ProbNr int NULL,
+    LiefereingangsID int NULL,
+    ExImport int NULL,
+    BestellID int NULL,
+    SachkontoID int NULL,
+    isChecked bit NOT NULL DEFAULT (0),
+    gebucht bit NOT NULL DEFAULT (0),
+    KostenstDetID int NULL,
+    VerwHauhsID int NULL,
+    VerwKostenstID int NULL,
+    [User] nvarchar(100) NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
+-- Invoices of the supplier's own booking (gross amounts), summed on the supplier page.
+IF OBJECT_ID(N'dbo.tblMWRechnungen') IS NULL
+CREATE TABLE dbo.tblMWRechnungen (
+    MWRechnID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NOT NULL,
+    LieferantJD int NULL,
+    Datum datetime NULL,
+    Brutto float NULL
+)
+GO
+
+IF TYPE_ID(N'dbo.tblt_Lieferanten_Values') IS NULL
+CREATE TYPE dbo.tblt_Lieferanten_Values AS TABLE (LieferantJD int NULL, lieferColumnName nvarchar(128) NOT NULL, lieferValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Lieferanten_ValuesToInsert') IS NULL
+CREATE TYPE dbo.tblt_Lieferanten_ValuesToInsert AS TABLE (lieferColumnName nvarchar(128) NOT NULL, lieferValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Lieferanten_lieferantenJds') IS NULL
+CREATE TYPE dbo.tblt_Lieferanten_lieferantenJds AS TABLE (lieferantJD int NOT NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Lieferanten_ansprechJds') IS NULL
+CREATE TYPE dbo.tblt_Lieferanten_ansprechJds AS TABLE (ansprechJD int NOT NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Lieferanten_ValuesAnsprech') IS NULL
+CREATE TYPE dbo.tblt_Lieferanten_ValuesAnsprech AS TABLE (AnsprechJD int NULL, lieferAnsprechColumnName nvarchar(128) NOT NULL, lieferAnsprechValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Lieferanten_ValuesToInsertAnsprech') IS NULL
+CREATE TYPE dbo.tblt_Lieferanten_ValuesToInsertAnsprech AS TABLE (lieferAnsprechColumnName nvarchar(128) NOT NULL, lieferAnsprechValue nvarchar(max) NULL)
+GO
+
+-- A new supplier needs a name.
+IF OBJECT_ID(N'dbo.Lieferanten_INSERT') IS NOT NULL DROP PROCEDURE dbo.Lieferanten_INSERT
+GO
+CREATE PROCEDURE dbo.Lieferanten_INSERT
+    @lieferValuesToInsert dbo.tblt_Lieferanten_ValuesToInsert READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF NOT EXISTS (SELECT 1 FROM @lieferValuesToInsert WHERE lieferColumnName = N'NameVorname' AND NULLIF(LTRIM(RTRIM(lieferValue)), N'') IS NOT NULL)
+    BEGIN
+        SELECT N'error' AS msgType, 1 AS msgNumber, N'Der Lieferant braucht einen Namen.' AS msgText;
+        RETURN;
+    END
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT 0, lieferColumnName, lieferValue FROM @lieferValuesToInsert;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tblLieferanten', @idColumn = N'LieferantJD', @values = @values, @newID = @newID OUTPUT;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Lieferanten_Update') IS NOT NULL DROP PROCEDURE dbo.Lieferanten_Update
+GO
+CREATE PROCEDURE dbo.Lieferanten_Update
+    @lieferValuesToUpdate dbo.tblt_Lieferanten_Values READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF EXISTS (SELECT 1 FROM @lieferValuesToUpdate v WHERE NOT EXISTS (SELECT 1 FROM dbo.tblLieferanten l WHERE l.LieferantJD = v.LieferantJD))
+    BEGIN
+        SELECT N'error' AS msgType, 2 AS msgNumber, N'Der Lieferant wurde nicht gefunden.' AS msgText;
+        RETURN;
+    END
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT LieferantJD, lieferColumnName, lieferValue FROM @lieferValuesToUpdate;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tblLieferanten', @idColumn = N'LieferantJD', @values = @values, @newID = @newID OUTPUT;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- The name may not be emptied (error); deactivating a supplier with invoices of the year asks first (warning).
+IF OBJECT_ID(N'dbo.Lieferanten_checkForDependenciesWithValidation') IS NOT NULL DROP PROCEDURE dbo.Lieferanten_checkForDependenciesWithValidation
+GO
+CREATE PROCEDURE dbo.Lieferanten_checkForDependenciesWithValidation
+    @lieferValuesToValidateAndCheckForDepend dbo.tblt_Lieferanten_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT N'error' AS msgType, 1 AS msgNumber, N'Der Lieferant braucht einen Namen.' AS msgText
+    FROM @lieferValuesToValidateAndCheckForDepend
+    WHERE lieferColumnName = N'NameVorname' AND NULLIF(LTRIM(RTRIM(lieferValue)), N'') IS NULL
+    UNION ALL
+    SELECT N'warning', 2, N'Der Lieferant hat ' + CAST(COUNT(*) AS nvarchar(20)) + N' Rechnung(en). Soll er trotzdem deaktiviert werden?'
+    FROM @lieferValuesToValidateAndCheckForDepend v
+        INNER JOIN dbo.tblRechnungen r ON r.LieferantJD = v.LieferantJD
+    WHERE v.lieferColumnName = N'isdeleted' AND v.lieferValue = N'1'
+    HAVING COUNT(*) > 0;
+
+    SELECT v.LieferantJD, N'tblLieferanten' AS tableName, v.lieferColumnName AS ColumnName, N'tblLieferanten' AS dependentTableName,
+        v.lieferColumnName AS dependentColumnName, CAST(NULL AS nvarchar(max)) AS currentValue, v.lieferValue AS newValue
+    FROM @lieferValuesToValidateAndCheckForDepend v
+    WHERE 1 = 0;
+END
+GO
+
+-- A supplier with invoices is kept (error); otherwise it is deleted with its contacts.
+IF OBJECT_ID(N'dbo.Lieferanten_Delete') IS NOT NULL DROP PROCEDURE dbo.Lieferanten_Delete
+GO
+CREATE PROCEDURE dbo.Lieferanten_Delete
+    @lieferJDsToDelete dbo.tblt_Lieferanten_lieferantenJds READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF EXISTS (SELECT 1 FROM dbo.tblRechnungen WHERE LieferantJD IN (SELECT lieferantJD FROM @lieferJDsToDelete))
+    BEGIN
+        SELECT N'error' AS msgType, 3 AS msgNumber, N'Der Lieferant hat Rechnungen und kann nicht gelöscht werden.' AS msgText;
+        RETURN;
+    END
+    DELETE FROM dbo.tblLieferantenAnsprech WHERE LieferantJD IN (SELECT lieferantJD FROM @lieferJDsToDelete);
+    DELETE FROM dbo.tblLieferanten WHERE LieferantJD IN (SELECT lieferantJD FROM @lieferJDsToDelete);
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@@ROWCOUNT AS nvarchar(20)) AS msgText;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Lieferanten_InsertAnsprech') IS NOT NULL DROP PROCEDURE dbo.Lieferanten_InsertAnsprech
+GO
+CREATE PROCEDURE dbo.Lieferanten_InsertAnsprech
+    @lieferAnsprechValuesToInsert dbo.tblt_Lieferanten_ValuesToInsertAnsprech READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF NOT EXISTS (SELECT 1 FROM @lieferAnsprechValuesToInsert a INNER JOIN dbo.tblLieferanten l ON CAST(l.LieferantJD AS nvarchar(20)) = a.lieferAnsprechValue
+                   WHERE a.lieferAnsprechColumnName = N'LieferantJD')
+    BEGIN
+        SELECT N'error' AS msgType, 1 AS msgNumber, N'Der Ansprechpartner gehört zu keinem Lieferanten.' AS msgText;
+        RETURN;
+    END
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT 0, lieferAnsprechColumnName, lieferAnsprechValue FROM @lieferAnsprechValuesToInsert;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tblLieferantenAnsprech', @idColumn = N'AnsprechJD', @values = @values, @newID = @newID OUTPUT;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Lieferanten_UpdateAnsprech') IS NOT NULL DROP PROCEDURE dbo.Lieferanten_UpdateAnsprech
+GO
+CREATE PROCEDURE dbo.Lieferanten_UpdateAnsprech
+    @lieferAnsprechValuesToUpdate dbo.tblt_Lieferanten_ValuesAnsprech READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT AnsprechJD, lieferAnsprechColumnName, lieferAnsprechValue FROM @lieferAnsprechValuesToUpdate;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tblLieferantenAnsprech', @idColumn = N'AnsprechJD', @values = @values, @newID = @newID OUTPUT;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Lieferanten_checkForDependenciesAnsprech') IS NOT NULL DROP PROCEDURE dbo.Lieferanten_checkForDependenciesAnsprech
+GO
+CREATE PROCEDURE dbo.Lieferanten_checkForDependenciesAnsprech
+    @lieferAnsprechValuesToCheckForDepend dbo.tblt_Lieferanten_ValuesAnsprech READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT N'error' AS msgType, 1 AS msgNumber, N'Der Ansprechpartner braucht einen Namen.' AS msgText
+    FROM @lieferAnsprechValuesToCheckForDepend
+    WHERE lieferAnsprechColumnName = N'AnsprechPartner' AND NULLIF(LTRIM(RTRIM(lieferAnsprechValue)), N'') IS NULL;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Lieferanten_DeleteAnsprech') IS NOT NULL DROP PROCEDURE dbo.Lieferanten_DeleteAnsprech
+GO
+CREATE PROCEDURE dbo.Lieferanten_DeleteAnsprech
+    @ansprechJdsToDelete dbo.tblt_Lieferanten_ansprechJds READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DELETE FROM dbo.tblLieferantenAnsprech WHERE AnsprechJD IN (SELECT ansprechJD FROM @ansprechJdsToDelete) AND LieferantJD IS NOT NULL;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@@ROWCOUNT AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- =========================================================================================================
+-- E-Rechnung importieren (501, SubPage_ImportERechnung): a supplier's invoice (XRechnung/UBL or ZUGFeRD/CII),
+-- validated by 010 first, is staged by Invoice_readXml (its business terms, BT-n), matched to a supplier by
+-- Invoice_getSellerDetails and booked into tblRechnungen by Invoice_processInvoice; Invoice_cleanup drops a
+-- staged invoice that was not booked.
+IF OBJECT_ID(N'dbo.tbl_Invoice_invoiceXml') IS NULL
+CREATE TABLE dbo.tbl_Invoice_invoiceXml (
+    invoiceXmlId int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    invoiceXml nvarchar(max) NULL,
+    syntax nvarchar(10) NULL, -- 'UBL' / 'CII'
+    ClientID int NULL,
+    lieferantJD int NULL,
+    rechnId int NULL, -- set when the invoice is booked
+    [Timestamp] datetime NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tbl_Invoice_invoiceBusinessTerms') IS NULL
+CREATE TABLE dbo.tbl_Invoice_invoiceBusinessTerms (
+    invoiceBusinessTermId int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    invoiceXmlId int NOT NULL,
+    businessTerm nvarchar(20) NOT NULL,
+    businessTermValue nvarchar(max) NULL
+)
+GO
+
+IF TYPE_ID(N'dbo.tblt_Invoice_readXmlResult') IS NULL
+CREATE TYPE dbo.tblt_Invoice_readXmlResult AS TABLE (invoiceXmlId int NULL, msgType nvarchar(20) NULL, msgText nvarchar(max) NULL)
+GO
+
+-- The text of the first element @element (with its prefix as written, e.g. 'cbc:ID') inside the first element
+-- @parent (NULL: the whole document), entities decoded; NULL when there is none.
+IF OBJECT_ID(N'dbo.Invoice_xmlValue') IS NOT NULL DROP FUNCTION dbo.Invoice_xmlValue
+GO
+CREATE FUNCTION dbo.Invoice_xmlValue (@xml nvarchar(max), @parent nvarchar(100), @element nvarchar(100))
+RETURNS nvarchar(max)
+AS
+BEGIN
+    DECLARE @from int = 1, @to int = LEN(@xml) + 1, @s int, @s2 int, @close int;
+    IF @parent IS NOT NULL
+    BEGIN
+        SET @from = CHARINDEX(N'<' + @parent + N'>', @xml);
+        SET @s2 = CHARINDEX(N'<' + @parent + N' ', @xml);
+        IF @from = 0 OR (@s2 > 0 AND @s2 < @from) SET @from = @s2;
+        IF @from = 0 RETURN NULL;
+        SET @to = CHARINDEX(N'</' + @parent + N'>', @xml, @from);
+        IF @to = 0 SET @to = LEN(@xml) + 1;
+    END
+    SET @s = CHARINDEX(N'<' + @element + N'>', @xml, @from);
+    SET @s2 = CHARINDEX(N'<' + @element + N' ', @xml, @from);
+    IF @s = 0 OR (@s2 > 0 AND @s2 < @s) SET @s = @s2;
+    IF @s = 0 OR @s > @to RETURN NULL;
+    SET @s = CHARINDEX(N'>', @xml, @s) + 1;
+    SET @close = CHARINDEX(N'</' + @element + N'>', @xml, @s);
+    IF @close = 0 RETURN NULL;
+    RETURN REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(SUBSTRING(@xml, @s, @close - @s), N'&lt;', N'<'), N'&gt;', N'>'), N'&quot;', N'"'), N'&apos;', N''''), N'&amp;', N'&');
+END
+GO
+
+IF OBJECT_ID(N'dbo.Invoice_xmlEscape') IS NOT NULL DROP FUNCTION dbo.Invoice_xmlEscape
+GO
+CREATE FUNCTION dbo.Invoice_xmlEscape (@text nvarchar(max))
+RETURNS nvarchar(max)
+AS
+BEGIN
+    RETURN REPLACE(REPLACE(REPLACE(REPLACE(@text, N'&', N'&amp;'), N'<', N'&lt;'), N'>', N'&gt;'), N'"', N'&quot;');
+END
+GO
+
+-- Stages an invoice: its XML and the business terms read from it. The id goes into the caller's
+-- #Invoice_readXmlResults (made from tblt_Invoice_readXmlResult), else it is selected.
+IF OBJECT_ID(N'dbo.Invoice_readXml') IS NOT NULL DROP PROCEDURE dbo.Invoice_readXml
+GO
+CREATE PROCEDURE dbo.Invoice_readXml
+    @invoice xml
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @x nvarchar(max) = CAST(@invoice AS nvarchar(max)), @syntax nvarchar(10), @id int;
+    SET @syntax = CASE WHEN CHARINDEX(N'urn:oasis:names:specification:ubl:schema:xsd:Invoice-2', @x) > 0 THEN N'UBL'
+                       WHEN CHARINDEX(N'urn:un:unece:uncefact:data:standard:CrossIndustryInvoice:100', @x) > 0 THEN N'CII' END;
+    IF @syntax IS NULL RETURN;
+
+    INSERT INTO dbo.tbl_Invoice_invoiceXml (invoiceXml, syntax, [Timestamp]) VALUES (@x, @syntax, GETDATE());
+    SET @id = SCOPE_IDENTITY();
+
+    DECLARE @terms TABLE (businessTerm nvarchar(20), parent nvarchar(100), element nvarchar(100));
+    IF @syntax = N'UBL'
+        INSERT INTO @terms (businessTerm, parent, element) VALUES
+            (N'BT-1', NULL, N'cbc:ID'), (N'BT-2', NULL, N'cbc:IssueDate'), (N'BT-3', NULL, N'cbc:InvoiceTypeCode'),
+            (N'BT-5', NULL, N'cbc:DocumentCurrencyCode'), (N'BT-9', NULL, N'cbc:DueDate'), (N'BT-10', NULL, N'cbc:BuyerReference'),
+            (N'BT-27', N'cac:AccountingSupplierParty', N'cbc:RegistrationName'), (N'BT-31', N'cac:PartyTaxScheme', N'cbc:CompanyID'),
+            (N'BT-35', N'cac:AccountingSupplierParty', N'cbc:StreetName'), (N'BT-37', N'cac:AccountingSupplierParty', N'cbc:CityName'),
+            (N'BT-38', N'cac:AccountingSupplierParty', N'cbc:PostalZone'), (N'BT-41', N'cac:Contact', N'cbc:Name'),
+            (N'BT-42', N'cac:AccountingSupplierParty', N'cbc:Telephone'), (N'BT-43', N'cac:AccountingSupplierParty', N'cbc:ElectronicMail'),
+            (N'BT-44', N'cac:AccountingCustomerParty', N'cbc:RegistrationName'),
+            (N'BT-84', N'cac:PayeeFinancialAccount', N'cbc:ID'), (N'BT-85', N'cac:PayeeFinancialAccount', N'cbc:Name'),
+            (N'BT-86', N'cac:FinancialInstitutionBranch', N'cbc:ID'),
+            (N'BT-106', N'cac:LegalMonetaryTotal', N'cbc:LineExtensionAmount'), (N'BT-109', N'cac:LegalMonetaryTotal', N'cbc:TaxExclusiveAmount'),
+            (N'BT-110', N'cac:TaxTotal', N'cbc:TaxAmount'), (N'BT-112', N'cac:LegalMonetaryTotal', N'cbc:TaxInclusiveAmount'),
+            (N'BT-115', N'cac:LegalMonetaryTotal', N'cbc:PayableAmount'), (N'BT-152', N'cac:ClassifiedTaxCategory', N'cbc:Percent'),
+            (N'BT-153', N'cac:Item', N'cbc:Name');
+    ELSE
+        INSERT INTO @terms (businessTerm, parent, element) VALUES
+            (N'BT-1', N'rsm:ExchangedDocument', N'ram:ID'), (N'BT-2', N'ram:IssueDateTime', N'udt:DateTimeString'),
+            (N'BT-3', N'rsm:ExchangedDocument', N'ram:TypeCode'), (N'BT-5', N'ram:ApplicableHeaderTradeSettlement', N'ram:InvoiceCurrencyCode'),
+            (N'BT-9', N'ram:DueDateDateTime', N'udt:DateTimeString'), (N'BT-10', N'ram:ApplicableHeaderTradeAgreement', N'ram:BuyerReference'),
+            (N'BT-27', N'ram:SellerTradeParty', N'ram:Name'), (N'BT-31', N'ram:SpecifiedTaxRegistration', N'ram:ID'),
+            (N'BT-35', N'ram:SellerTradeParty', N'ram:LineOne'), (N'BT-37', N'ram:SellerTradeParty', N'ram:CityName'),
+            (N'BT-38', N'ram:SellerTradeParty', N'ram:PostcodeCode'), (N'BT-41', N'ram:DefinedTradeContact', N'ram:PersonName'),
+            (N'BT-42', N'ram:SellerTradeParty', N'ram:CompleteNumber'), (N'BT-43', N'ram:EmailURIUniversalCommunication', N'ram:URIID'),
+            (N'BT-44', N'ram:BuyerTradeParty', N'ram:Name'),
+            (N'BT-84', N'ram:PayeePartyCreditorFinancialAccount', N'ram:IBANID'), (N'BT-85', N'ram:PayeePartyCreditorFinancialAccount', N'ram:AccountName'),
+            (N'BT-86', N'ram:PayeeSpecifiedCreditorFinancialInstitution', N'ram:BICID'),
+            (N'BT-106', N'ram:SpecifiedTradeSettlementHeaderMonetarySummation', N'ram:LineTotalAmount'),
+            (N'BT-109', N'ram:SpecifiedTradeSettlementHeaderMonetarySummation', N'ram:TaxBasisTotalAmount'),
+            (N'BT-110', N'ram:SpecifiedTradeSettlementHeaderMonetarySummation', N'ram:TaxTotalAmount'),
+            (N'BT-112', N'ram:SpecifiedTradeSettlementHeaderMonetarySummation', N'ram:GrandTotalAmount'),
+            (N'BT-115', N'ram:SpecifiedTradeSettlementHeaderMonetarySummation', N'ram:DuePayableAmount'),
+            (N'BT-152', N'ram:ApplicableTradeTax', N'ram:RateApplicablePercent'), (N'BT-153', N'ram:SpecifiedTradeProduct', N'ram:Name');
+
+    INSERT INTO dbo.tbl_Invoice_invoiceBusinessTerms (invoiceXmlId, businessTerm, businessTermValue)
+    SELECT @id, businessTerm, LTRIM(RTRIM(dbo.Invoice_xmlValue(@x, parent, element)))
+    FROM @terms
+    WHERE dbo.Invoice_xmlValue(@x, parent, element) IS NOT NULL;
+
+    -- CII dates (format 102, yyyyMMdd) as yyyy-MM-dd, as UBL writes them.
+    UPDATE dbo.tbl_Invoice_invoiceBusinessTerms
+    SET businessTermValue = LEFT(businessTermValue, 4) + N'-' + SUBSTRING(businessTermValue, 5, 2) + N'-' + SUBSTRING(businessTermValue, 7, 2)
+    WHERE invoiceXmlId = @id AND businessTerm IN (N'BT-2', N'BT-9') AND LEN(businessTermValue) = 8;
+
+    IF OBJECT_ID(N'tempdb..#Invoice_readXmlResults') IS NOT NULL
+        INSERT INTO #Invoice_readXmlResults (invoiceXmlId, msgType, msgText) VALUES (@id, N'ok', NULL);
+    ELSE
+        SELECT @id AS invoiceXmlId, N'ok' AS msgType, CAST(NULL AS nvarchar(max)) AS msgText;
+END
+GO
+
+-- The seller of a staged invoice and the client's supplier it is: the one with the invoice's IBAN (BT-84), else
+-- the one with its name and post code (LieferantJDMappingUncertain 1); LieferantJD 0 when none.
+IF OBJECT_ID(N'dbo.Invoice_getSellerDetails') IS NOT NULL DROP PROCEDURE dbo.Invoice_getSellerDetails
+GO
+CREATE PROCEDURE dbo.Invoice_getSellerDetails
+    @invoiceXmlId int,
+    @clientId int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @name nvarchar(255), @street nvarchar(255), @city nvarchar(100), @zip nvarchar(20), @mail nvarchar(255), @phone nvarchar(100),
+        @iban nvarchar(50), @bic nvarchar(20), @accountName nvarchar(255), @lieferantJD int, @uncertain int = 0;
+    SELECT @name = MAX(CASE WHEN businessTerm = N'BT-27' THEN businessTermValue END),
+           @street = MAX(CASE WHEN businessTerm = N'BT-35' THEN businessTermValue END),
+           @city = MAX(CASE WHEN businessTerm = N'BT-37' THEN businessTermValue END),
+           @zip = MAX(CASE WHEN businessTerm = N'BT-38' THEN businessTermValue END),
+           @phone = MAX(CASE WHEN businessTerm = N'BT-42' THEN businessTermValue END),
+           @mail = MAX(CASE WHEN businessTerm = N'BT-43' THEN businessTermValue END),
+           @iban = MAX(CASE WHEN businessTerm = N'BT-84' THEN businessTermValue END),
+           @accountName = MAX(CASE WHEN businessTerm = N'BT-85' THEN businessTermValue END),
+           @bic = MAX(CASE WHEN businessTerm = N'BT-86' THEN businessTermValue END)
+    FROM dbo.tbl_Invoice_invoiceBusinessTerms
+    WHERE invoiceXmlId = @invoiceXmlId;
+
+    UPDATE dbo.tbl_Invoice_invoiceXml SET ClientID = @clientId WHERE invoiceXmlId = @invoiceXmlId;
+
+    IF @iban IS NOT NULL
+        SELECT TOP 1 @lieferantJD = LieferantJD FROM dbo.tblLieferanten
+        WHERE ClientID = @clientId AND isdeleted = 0 AND REPLACE(IBAN, N' ', N'') = REPLACE(@iban, N' ', N'')
+        ORDER BY LieferantJD;
+    IF @lieferantJD IS NULL
+    BEGIN
+        SELECT TOP 1 @lieferantJD = LieferantJD FROM dbo.tblLieferanten
+        WHERE ClientID = @clientId AND isdeleted = 0 AND NameVorname = @name AND (@zip IS NULL OR PLZ = @zip)
+        ORDER BY LieferantJD;
+        IF @lieferantJD IS NOT NULL SET @uncertain = 1;
+    END
+
+    SELECT ISNULL(@lieferantJD, 0) AS LieferantJD, @uncertain AS LieferantJDMappingUncertain, @name AS sellerName, @street AS sellerStreet1,
+        @city AS sellerCity, @zip AS SellerZipCode, @mail AS sellerContactEmailAdress, @phone AS sellerContactPhoneNumber,
+        @iban AS sellerPaymentAccountIdentifier, @bic AS sellerPaymentServiceProviderIdentifier, @accountName AS sellerPaymentAccountName;
+END
+GO
+
+-- Books a staged invoice of the supplier @lieferantJD into tblRechnungen (client of the supplier, year of the
+-- invoice date, net amount, VAT rate, due date, the supplier's invoice number as FremdID) and answers its
+-- rechnId. An unknown supplier or an invoice number already booked for the supplier is refused (error).
+IF OBJECT_ID(N'dbo.Invoice_processInvoice') IS NOT NULL DROP PROCEDURE dbo.Invoice_processInvoice
+GO
+CREATE PROCEDURE dbo.Invoice_processInvoice
+    @invoiceXmlId int,
+    @lieferantJD int,
+    @userId int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF NOT EXISTS (SELECT 1 FROM dbo.tblLieferanten WHERE LieferantJD = @lieferantJD)
+    BEGIN
+        RAISERROR(N'''@lieferantJd'' contains an unknown liefrantJD', 16, 1);
+        RETURN;
+    END
+    IF NOT EXISTS (SELECT 1 FROM dbo.tbl_Invoice_invoiceXml WHERE invoiceXmlId = @invoiceXmlId)
+    BEGIN
+        RAISERROR(N'''@invoiceXmlId'' contains an unknown invoiceXmlId', 16, 1);
+        RETURN;
+    END
+
+    DECLARE @nr nvarchar(100), @date nvarchar(30), @type nvarchar(10), @due nvarchar(30), @net nvarchar(50), @rate nvarchar(20), @item nvarchar(255), @rechnId int;
+    SELECT @nr = MAX(CASE WHEN businessTerm = N'BT-1' THEN businessTermValue END),
+           @date = MAX(CASE WHEN businessTerm = N'BT-2' THEN businessTermValue END),
+           @type = MAX(CASE WHEN businessTerm = N'BT-3' THEN businessTermValue END),
+           @due = MAX(CASE WHEN businessTerm = N'BT-9' THEN businessTermValue END),
+           @net = MAX(CASE WHEN businessTerm = N'BT-109' THEN businessTermValue END),
+           @rate = MAX(CASE WHEN businessTerm = N'BT-152' THEN businessTermValue END),
+           @item = MAX(CASE WHEN businessTerm = N'BT-153' THEN businessTermValue END)
+    FROM dbo.tbl_Invoice_invoiceBusinessTerms
+    WHERE invoiceXmlId = @invoiceXmlId;
+
+    IF EXISTS (SELECT 1 FROM dbo.tblRechnungen WHERE LieferantJD = @lieferantJD AND FremdID = @nr)
+    BEGIN
+        RAISERROR(N'Invoice with same invoice number and seller has already been processed.', 16, 1);
+        RETURN;
+    END
+
+    INSERT INTO dbo.tblRechnungen (ClientID, [Year], LieferantJD, Datum, ExImDatum, Art, Bemerk, Artikel, Preis, MWST, Faelligkeit, FremdID, ExImport, [User], [Timestamp])
+    SELECT l.ClientID, YEAR(CAST(@date AS datetime)), @lieferantJD, CAST(@date AS datetime), GETDATE(),
+        CASE WHEN @type = N'381' THEN N'Gutschrift' ELSE N'Auszahlung' END, N'E-Rechnung ' + @nr, @item,
+        CAST(@net AS float), CAST(@rate AS float), CAST(@due AS datetime), @nr, 1, u.NTUser, GETDATE()
+    FROM dbo.tblLieferanten l
+        LEFT JOIN dbo.tblUser u ON u.UserID = @userId
+    WHERE l.LieferantJD = @lieferantJD;
+    SET @rechnId = SCOPE_IDENTITY();
+
+    UPDATE dbo.tbl_Invoice_invoiceXml SET rechnId = @rechnId, lieferantJD = @lieferantJD WHERE invoiceXmlId = @invoiceXmlId;
+    SELECT @rechnId AS rechnId;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Invoice_cleanup') IS NOT NULL DROP PROCEDURE dbo.Invoice_cleanup
+GO
+CREATE PROCEDURE dbo.Invoice_cleanup
+    @invoiceXmlId int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DELETE FROM dbo.tbl_Invoice_invoiceBusinessTerms
+    WHERE invoiceXmlId = @invoiceXmlId AND invoiceXmlId IN (SELECT invoiceXmlId FROM dbo.tbl_Invoice_invoiceXml WHERE rechnId IS NULL);
+    DELETE FROM dbo.tbl_Invoice_invoiceXml WHERE invoiceXmlId = @invoiceXmlId AND rechnId IS NULL;
+END
+GO
+
+-- =========================================================================================================
+-- E-Rechnung exportieren (502, SubPage_ExportERechnung, Flexi source 43): the client's own invoices to
+-- customers; Invoice_getInvoiceForExport writes one as XRechnung (UBL). The seller is the client
+-- (tbl_CynerenKunde_businessTerms, Mandanteninfos), the buyer the customer (tbl_Kunden_businessTerms, else
+-- tblKunden). ExImport 1000: exported.
+IF OBJECT_ID(N'dbo.tblAbrechnDaten') IS NULL
+CREATE TABLE dbo.tblAbrechnDaten (
+    AbrechnID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NOT NULL,
+    RechnNr nvarchar(50) NULL,
+    Datum datetime NULL,
+    Faelligkeit datetime NULL,
+    Kundennummer int NULL,
+    Leistung nvarchar(255) NULL, -- the invoiced service (one invoice line)
+    Menge float NULL,
+    Netto float NULL, -- net amount of the invoice
+    MWSTSatz float NULL, -- VAT rate in percent
+    ExImport int NULL,
+    Bemerkung nvarchar(max) NULL,
+    [User] nvarchar(100) NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
+-- Business terms of a customer (buyer BT-10 Leitweg-ID, BT-44 name, BT-50 street, BT-52 city, BT-53 post code,
+-- BT-55 country, BT-49 electronic address, ...), each valid from/to a date.
+IF OBJECT_ID(N'dbo.tbl_Kunden_businessTerms') IS NULL
+CREATE TABLE dbo.tbl_Kunden_businessTerms (
+    KundenBusinessTermID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Kundennummer int NOT NULL,
+    btId hierarchyid NULL,
+    businessTerm nvarchar(20) NOT NULL,
+    businessTermValue nvarchar(max) NULL,
+    validFrom datetime NOT NULL,
+    validTo datetime NOT NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.Invoice_getInvoiceForExport') IS NOT NULL DROP PROCEDURE dbo.Invoice_getInvoiceForExport
+GO
+CREATE PROCEDURE dbo.Invoice_getInvoiceForExport
+    @abrechnID int,
+    @isAdministrationCustomer bit = 0,
+    @invoiceOut xml = NULL OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @clientID int, @kundennummer int, @nr nvarchar(50), @date datetime, @due datetime, @item nvarchar(255), @qty float, @net float, @rate float,
+        @vat float, @today datetime = CAST(GETDATE() AS date), @x nvarchar(max);
+    SELECT @clientID = ClientID, @kundennummer = Kundennummer, @nr = RechnNr, @date = Datum, @due = Faelligkeit, @item = ISNULL(Leistung, N'Leistung'),
+        @qty = ISNULL(NULLIF(Menge, 0), 1), @net = ISNULL(Netto, 0), @rate = ISNULL(MWSTSatz, 19)
+    FROM dbo.tblAbrechnDaten WHERE AbrechnID = @abrechnID;
+    SET @vat = ROUND(@net * @rate / 100, 2);
+
+    DECLARE @bt TABLE (businessTerm nvarchar(20), val nvarchar(max));
+    INSERT INTO @bt (businessTerm, val)
+    SELECT businessTerm, businessTermValue FROM dbo.tbl_CynerenKunde_businessTerms
+    WHERE ClientID = @clientID AND validFrom <= @today AND validTo >= @today AND businessTerm IN
+        (N'BT-27', N'BT-31', N'BT-34', N'BT-35', N'BT-37', N'BT-38', N'BT-40', N'BT-41', N'BT-42', N'BT-43', N'BT-84', N'BT-85');
+    INSERT INTO @bt (businessTerm, val)
+    SELECT businessTerm, businessTermValue FROM dbo.tbl_Kunden_businessTerms
+    WHERE Kundennummer = @kundennummer AND validFrom <= @today AND validTo >= @today AND businessTerm IN
+        (N'BT-10', N'BT-44', N'BT-49', N'BT-50', N'BT-52', N'BT-53', N'BT-55');
+    -- the customer's master data where no business term is kept; a customer that is no administration has its
+    -- customer number as buyer reference when it has no Leitweg-ID
+    INSERT INTO @bt (businessTerm, val)
+    SELECT t.businessTerm, t.val
+    FROM (SELECT N'BT-44' AS businessTerm, k.Name AS val FROM dbo.tblKunden k WHERE k.Kundennummer = @kundennummer
+          UNION ALL SELECT N'BT-10', ISNULL(NULLIF(k.LeitwegID, N''), CASE WHEN @isAdministrationCustomer = 1 THEN NULL ELSE CAST(k.Kundennummer AS nvarchar(20)) END)
+          FROM dbo.tblKunden k WHERE k.Kundennummer = @kundennummer
+          UNION ALL SELECT N'BT-50', k.Straße FROM dbo.tblKunden k WHERE k.Kundennummer = @kundennummer
+          UNION ALL SELECT N'BT-53', LEFT(k.[PLZ und Ort], CHARINDEX(N' ', k.[PLZ und Ort] + N' ') - 1) FROM dbo.tblKunden k WHERE k.Kundennummer = @kundennummer
+          UNION ALL SELECT N'BT-52', LTRIM(SUBSTRING(k.[PLZ und Ort], CHARINDEX(N' ', k.[PLZ und Ort] + N' ') + 1, 255)) FROM dbo.tblKunden k WHERE k.Kundennummer = @kundennummer
+          UNION ALL SELECT N'BT-49', k.Mail FROM dbo.tblKunden k WHERE k.Kundennummer = @kundennummer) t
+    WHERE NULLIF(t.val, N'') IS NOT NULL AND NOT EXISTS (SELECT 1 FROM @bt b WHERE b.businessTerm = t.businessTerm AND NULLIF(b.val, N'') IS NOT NULL);
+    INSERT INTO @bt (businessTerm, val) VALUES (N'BT-1', @nr), (N'BT-2', CONVERT(nvarchar(10), @date, 23));
+
+    DECLARE @required TABLE (businessTerm nvarchar(20));
+    INSERT INTO @required (businessTerm) VALUES (N'BT-1'), (N'BT-2'), (N'BT-10'), (N'BT-27'), (N'BT-35'), (N'BT-37'), (N'BT-38'), (N'BT-44'), (N'BT-52'), (N'BT-53');
+    SELECT N'error' AS msgType, r.businessTerm + N' is missing.' AS msgText, r.businessTerm AS businessTerm
+    FROM @required r
+    WHERE NOT EXISTS (SELECT 1 FROM @bt b WHERE b.businessTerm = r.businessTerm AND NULLIF(b.val, N'') IS NOT NULL);
+    IF @@ROWCOUNT > 0 RETURN;
+
+    DECLARE @v TABLE (businessTerm nvarchar(20) PRIMARY KEY, val nvarchar(max));
+    INSERT INTO @v (businessTerm, val) SELECT businessTerm, dbo.Invoice_xmlEscape(MAX(val)) FROM @bt WHERE NULLIF(val, N'') IS NOT NULL GROUP BY businessTerm;
+
+    DECLARE @seller nvarchar(max), @buyer nvarchar(max), @payment nvarchar(max) = N'', @netText nvarchar(30) = FORMAT(@net, 'F2', 'en-US'),
+        @vatText nvarchar(30) = FORMAT(@vat, 'F2', 'en-US'), @grossText nvarchar(30) = FORMAT(@net + @vat, 'F2', 'en-US'),
+        @rateText nvarchar(30) = FORMAT(@rate, '0.##', 'en-US'), @tax nvarchar(max);
+    SET @tax = N'<cac:ClassifiedTaxCategory><cbc:ID>S</cbc:ID><cbc:Percent>' + @rateText + N'</cbc:Percent><cac:TaxScheme><cbc:ID>VAT</cbc:ID></cac:TaxScheme></cac:ClassifiedTaxCategory>';
+    SET @seller = N'<cac:AccountingSupplierParty><cac:Party>'
+        + ISNULL(N'<cbc:EndpointID schemeID="EM">' + (SELECT val FROM @v WHERE businessTerm = N'BT-34') + N'</cbc:EndpointID>', N'')
+        + N'<cac:PostalAddress><cbc:StreetName>' + (SELECT val FROM @v WHERE businessTerm = N'BT-35') + N'</cbc:StreetName><cbc:CityName>'
+        + (SELECT val FROM @v WHERE businessTerm = N'BT-37') + N'</cbc:CityName><cbc:PostalZone>' + (SELECT val FROM @v WHERE businessTerm = N'BT-38')
+        + N'</cbc:PostalZone><cac:Country><cbc:IdentificationCode>' + ISNULL((SELECT val FROM @v WHERE businessTerm = N'BT-40'), N'DE')
+        + N'</cbc:IdentificationCode></cac:Country></cac:PostalAddress>'
+        + ISNULL(N'<cac:PartyTaxScheme><cbc:CompanyID>' + (SELECT val FROM @v WHERE businessTerm = N'BT-31') + N'</cbc:CompanyID><cac:TaxScheme><cbc:ID>VAT</cbc:ID></cac:TaxScheme></cac:PartyTaxScheme>', N'')
+        + N'<cac:PartyLegalEntity><cbc:RegistrationName>' + (SELECT val FROM @v WHERE businessTerm = N'BT-27') + N'</cbc:RegistrationName></cac:PartyLegalEntity>'
+        + N'<cac:Contact>' + ISNULL(N'<cbc:Name>' + (SELECT val FROM @v WHERE businessTerm = N'BT-41') + N'</cbc:Name>', N'')
+        + ISNULL(N'<cbc:Telephone>' + (SELECT val FROM @v WHERE businessTerm = N'BT-42') + N'</cbc:Telephone>', N'')
+        + ISNULL(N'<cbc:ElectronicMail>' + (SELECT val FROM @v WHERE businessTerm = N'BT-43') + N'</cbc:ElectronicMail>', N'')
+        + N'</cac:Contact></cac:Party></cac:AccountingSupplierParty>';
+    SET @buyer = N'<cac:AccountingCustomerParty><cac:Party>'
+        + ISNULL(N'<cbc:EndpointID schemeID="EM">' + (SELECT val FROM @v WHERE businessTerm = N'BT-49') + N'</cbc:EndpointID>', N'')
+        + N'<cac:PostalAddress>' + ISNULL(N'<cbc:StreetName>' + (SELECT val FROM @v WHERE businessTerm = N'BT-50') + N'</cbc:StreetName>', N'')
+        + N'<cbc:CityName>' + (SELECT val FROM @v WHERE businessTerm = N'BT-52') + N'</cbc:CityName><cbc:PostalZone>' + (SELECT val FROM @v WHERE businessTerm = N'BT-53')
+        + N'</cbc:PostalZone><cac:Country><cbc:IdentificationCode>' + ISNULL((SELECT val FROM @v WHERE businessTerm = N'BT-55'), N'DE')
+        + N'</cbc:IdentificationCode></cac:Country></cac:PostalAddress>'
+        + N'<cac:PartyLegalEntity><cbc:RegistrationName>' + (SELECT val FROM @v WHERE businessTerm = N'BT-44') + N'</cbc:RegistrationName></cac:PartyLegalEntity>'
+        + N'</cac:Party></cac:AccountingCustomerParty>';
+    IF EXISTS (SELECT 1 FROM @v WHERE businessTerm = N'BT-84')
+        SET @payment = N'<cac:PaymentMeans><cbc:PaymentMeansCode>58</cbc:PaymentMeansCode><cac:PayeeFinancialAccount><cbc:ID>' + (SELECT val FROM @v WHERE businessTerm = N'BT-84')
+            + N'</cbc:ID>' + ISNULL(N'<cbc:Name>' + (SELECT val FROM @v WHERE businessTerm = N'BT-85') + N'</cbc:Name>', N'') + N'</cac:PayeeFinancialAccount></cac:PaymentMeans>';
+
+    SET @x = N'<ubl:Invoice xmlns:ubl="urn:oasis:names:specification:ubl:schema:xsd:Invoice-2" xmlns:cac="urn:oasis:names:specification:ubl:schema:xsd:CommonAggregateComponents-2" xmlns:cbc="urn:oasis:names:specification:ubl:schema:xsd:CommonBasicComponents-2">'
+        + N'<cbc:CustomizationID>urn:cen.eu:en16931:2017#compliant#urn:xeinkauf.de:kosit:xrechnung_3.0</cbc:CustomizationID>'
+        + N'<cbc:ProfileID>urn:fdc:peppol.eu:2017:poacc:billing:01:1.0</cbc:ProfileID>'
+        + N'<cbc:ID>' + (SELECT val FROM @v WHERE businessTerm = N'BT-1') + N'</cbc:ID>'
+        + N'<cbc:IssueDate>' + (SELECT val FROM @v WHERE businessTerm = N'BT-2') + N'</cbc:IssueDate>'
+        + ISNULL(N'<cbc:DueDate>' + CONVERT(nvarchar(10), @due, 23) + N'</cbc:DueDate>', N'')
+        + N'<cbc:InvoiceTypeCode>380</cbc:InvoiceTypeCode><cbc:DocumentCurrencyCode>EUR</cbc:DocumentCurrencyCode>'
+        + N'<cbc:BuyerReference>' + (SELECT val FROM @v WHERE businessTerm = N'BT-10') + N'</cbc:BuyerReference>'
+        + @seller + @buyer + @payment
+        + N'<cac:TaxTotal><cbc:TaxAmount currencyID="EUR">' + @vatText + N'</cbc:TaxAmount><cac:TaxSubtotal><cbc:TaxableAmount currencyID="EUR">' + @netText
+        + N'</cbc:TaxableAmount><cbc:TaxAmount currencyID="EUR">' + @vatText + N'</cbc:TaxAmount><cac:TaxCategory><cbc:ID>S</cbc:ID><cbc:Percent>' + @rateText
+        + N'</cbc:Percent><cac:TaxScheme><cbc:ID>VAT</cbc:ID></cac:TaxScheme></cac:TaxCategory></cac:TaxSubtotal></cac:TaxTotal>'
+        + N'<cac:LegalMonetaryTotal><cbc:LineExtensionAmount currencyID="EUR">' + @netText + N'</cbc:LineExtensionAmount><cbc:TaxExclusiveAmount currencyID="EUR">' + @netText
+        + N'</cbc:TaxExclusiveAmount><cbc:TaxInclusiveAmount currencyID="EUR">' + @grossText + N'</cbc:TaxInclusiveAmount><cbc:PayableAmount currencyID="EUR">' + @grossText
+        + N'</cbc:PayableAmount></cac:LegalMonetaryTotal>'
+        + N'<cac:InvoiceLine><cbc:ID>1</cbc:ID><cbc:InvoicedQuantity unitCode="C62">' + FORMAT(@qty, '0.###', 'en-US') + N'</cbc:InvoicedQuantity>'
+        + N'<cbc:LineExtensionAmount currencyID="EUR">' + @netText + N'</cbc:LineExtensionAmount><cac:Item><cbc:Name>' + dbo.Invoice_xmlEscape(@item) + N'</cbc:Name>' + @tax
+        + N'</cac:Item><cac:Price><cbc:PriceAmount currencyID="EUR">' + FORMAT(@net / @qty, 'F2', 'en-US') + N'</cbc:PriceAmount></cac:Price></cac:InvoiceLine>'
+        + N'</ubl:Invoice>';
+    SET @invoiceOut = @x;
+END
+GO
+
+-- =========================================================================================================
+-- Stammdaten > Tabellen: the lookup tables the editors list (SELECT * ... per client [and year]), insert
+-- (003's SQL.InsertInto without the key), update (SQL.UpdateTable by the key) and delete. Kostenstellen/Sachkonten
+-- (tblVerwKostenstelle), Klassen (Klasse), Kraftstoffe, Leistungsgruppen (tblGrobeinteilung) and the store places
+-- (tblLagerart) are in 003_cynerenbase.sql, as 003 names them.
+-- Einheiten (504); Fremdgeräte keep their unit as text (tblFremdgeräte.JAP).
+IF OBJECT_ID(N'dbo.tblEinheiten') IS NULL
+CREATE TABLE dbo.tblEinheiten (
+    EinhID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Einheit nvarchar(50) NULL,
+    isFixiert bit NOT NULL DEFAULT (0)
+)
+GO
+
+-- Kostenträger (513).
+IF OBJECT_ID(N'dbo.tblKostenträger') IS NULL
+CREATE TABLE dbo.[tblKostenträger] (
+    KtrID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    Kostenträger nvarchar(255) NULL,
+    Kostenträgerdetail nvarchar(255) NULL,
+    Budget float NULL,
+    IsDeleted bit NOT NULL DEFAULT (0)
+)
+GO
+
+-- Gerätegruppen (511): TeleRefGeräteGruppen is set to the new GeräteGrID after the insert.
+IF OBJECT_ID(N'dbo.tblGerätegruppe') IS NULL
+CREATE TABLE dbo.[tblGerätegruppe] (
+    GeräteGrID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Gerätegruppe nvarchar(100) NULL,
+    GeraeteGruppenEuro float NULL,
+    TeleRefGeräteGruppen int NULL
+)
+GO
+
+-- Ersatzteile (137) / Spezialitäten (Gruppen, 521): groups per resource ('Fahrzeuge', 'Personal', ...), their
+-- parts, and the parts of a vehicle or the specialities of a person (Spezialitäten page 102, Flexi source 32).
+IF OBJECT_ID(N'dbo.tblErsatzteilGruppe') IS NULL
+CREATE TABLE dbo.tblErsatzteilGruppe (
+    ErsatzGrID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Ressource nvarchar(50) NULL,
+    Ersatzteilgruppe nvarchar(255) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblErsatzteilDetails') IS NULL
+CREATE TABLE dbo.tblErsatzteilDetails (
+    ErsatzDetID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ErsatzGrID int NOT NULL,
+    Langtext nvarchar(255) NULL,
+    Sonstiges nvarchar(255) NULL,
+    ArtNr nvarchar(100) NULL,
+    Intervall nvarchar(100) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblFahrzeugeErsatzteile') IS NULL
+CREATE TABLE dbo.tblFahrzeugeErsatzteile (
+    FzErsatzDetID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Kennzeichen nvarchar(50) NULL, -- a vehicle's Kennzeichen, or a person's Pers Nr (groups of Ressource 'Personal')
+    FzErsatzDetail int NULL, -- tblErsatzteilDetails.ErsatzDetID
+    Datum datetime NULL,
+    Besonderheiten nvarchar(255) NULL,
+    [User] nvarchar(100) NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
+-- Produkte (518, ProdID; the key comes from GetNextMaxIDFromTable).
+
+IF OBJECT_ID(N'dbo.tbl Leistungsgruppen') IS NULL
+CREATE TABLE dbo.[tbl Leistungsgruppen] (
+    ProdID int NOT NULL,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    Produkt nvarchar(255) NULL,
+    Budget float NULL
+)
+GO
+
+-- =========================================================================================================
+-- Material (DBObjectID 21, Flexi source 9, saved by Mod_Save.SaveData): materials, stock places and receipts.
+IF OBJECT_ID(N'dbo.tblMaterial') IS NULL
+CREATE TABLE dbo.tblMaterial (
+    TBID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    Material nvarchar(255) NULL,
+    Artikelnummer nvarchar(100) NULL,
+    MatGruppID int NULL,
+    KraftstoffID int NULL,
+    Einheit nvarchar(50) NULL,
+    Euro float NULL,
+    MWStSatz float NULL,
+    BruttoEuro float NULL,
+    Abschreib bit NOT NULL DEFAULT (0),
+    PreisMethode nvarchar(50) NULL,
+    [Delete] bit NOT NULL DEFAULT (0),
+    NotMWBerechnen bit NOT NULL DEFAULT (0),
+    [User] nvarchar(100) NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
+
+IF OBJECT_ID(N'dbo.tblLagerMaterial') IS NULL
+CREATE TABLE dbo.tblLagerMaterial (
+    LagerMatID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    LagerID int NOT NULL, -- tblLagerart.LagerArtID
+    Material nvarchar(255) NULL,
+    LagerMatPuffer float NULL
+)
+GO
+
+-- Stock receipts (Menge > 0) and issues (Menge < 0) of a material in a store.
+IF OBJECT_ID(N'dbo.tblLager') IS NULL
+CREATE TABLE dbo.tblLager (
+    LagerID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NOT NULL,
+    LagerArtID int NOT NULL,
+    Material nvarchar(255) NULL,
+    Datum datetime NULL,
+    Menge float NULL,
+    [User] nvarchar(100) NULL
+)
+GO
+
+-- The stock of each store place and year: receipts less issues, in the material's unit.
+IF OBJECT_ID(N'dbo.vw_LagerMaterialJahressummen') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_LagerMaterialJahressummen AS
+SELECT lm.LagerMatID, lm.ClientID, y.[Year], lm.Material, ISNULL(SUM(l.Menge), 0) AS Restmeng, MAX(m.Einheit) AS Einheit
+FROM dbo.tblLagerMaterial lm
+    CROSS JOIN dbo.tblYear y
+    LEFT JOIN dbo.tblLager l ON l.ClientID = lm.ClientID AND l.LagerArtID = lm.LagerID AND l.Material = lm.Material AND l.[Year] = y.[Year]
+    LEFT JOIN dbo.tblMaterial m ON m.ClientID = lm.ClientID AND m.Material = lm.Material
+GROUP BY lm.LagerMatID, lm.ClientID, y.[Year], lm.Material')
+GO
+
+-- Price history of materials, vehicles and staff (UC_Preishistorie); Set_EPreisHistory starts a price on a
+-- date and ends the one before.
+IF OBJECT_ID(N'dbo.tblEPreisHistorie') IS NULL
+CREATE TABLE dbo.tblEPreisHistorie (
+    HistID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Material nvarchar(255) NULL,
+    Kennzeichen nvarchar(50) NULL,
+    PersNr nvarchar(20) NULL,
+    InternEPreis float NULL,
+    ExternEPreis float NULL,
+    GueltigVon datetime NOT NULL,
+    GueltigBis datetime NULL,
+    ProzZuschlag float NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.Set_EPreisHistory') IS NOT NULL DROP PROCEDURE dbo.Set_EPreisHistory
+GO
+CREATE PROCEDURE dbo.Set_EPreisHistory
+    @strKennzeichen nvarchar(50) = NULL,
+    @strMaterial nvarchar(255) = NULL,
+    @strPersNr nvarchar(20) = NULL,
+    @dateDatum datetime,
+    @intClientID int,
+    @dblInternPreis float,
+    @dblExternPreis float
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE dbo.tblEPreisHistorie SET GueltigBis = DATEADD(day, -1, @dateDatum)
+    WHERE ClientID = @intClientID AND GueltigBis IS NULL AND GueltigVon < @dateDatum
+        AND ((@strKennzeichen IS NOT NULL AND Kennzeichen = @strKennzeichen) OR (@strMaterial IS NOT NULL AND Material = @strMaterial) OR (@strPersNr IS NOT NULL AND PersNr = @strPersNr));
+    DELETE FROM dbo.tblEPreisHistorie
+    WHERE ClientID = @intClientID AND GueltigVon >= @dateDatum
+        AND ((@strKennzeichen IS NOT NULL AND Kennzeichen = @strKennzeichen) OR (@strMaterial IS NOT NULL AND Material = @strMaterial) OR (@strPersNr IS NOT NULL AND PersNr = @strPersNr));
+    INSERT INTO dbo.tblEPreisHistorie (ClientID, Material, Kennzeichen, PersNr, InternEPreis, ExternEPreis, GueltigVon)
+    VALUES (@intClientID, @strMaterial, @strKennzeichen, @strPersNr, @dblInternPreis, @dblExternPreis, @dateDatum);
+    SELECT CAST(SCOPE_IDENTITY() AS nvarchar(20));
+END
+GO
+
+-- =========================================================================================================
+-- Sachbearbeiter (DBObjectID 72, Flexi source 17): the administrative staff orders name.
+IF OBJECT_ID(N'dbo.tblSachbearbeiter') IS NULL
+CREATE TABLE dbo.tblSachbearbeiter (
+    BearbeiterID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Anrede nvarchar(100) NULL,
+    Name nvarchar(255) NULL,
+    Mail nvarchar(255) NULL,
+    UserID int NULL,
+    ZimmerNr nvarchar(50) NULL,
+    Aktenzeichen nvarchar(100) NULL,
+    Telefon nvarchar(100) NULL,
+    Durchwahl nvarchar(50) NULL,
+    Fax nvarchar(100) NULL,
+    isdeleted bit NOT NULL DEFAULT (0),
+    Username nvarchar(100) NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
+IF TYPE_ID(N'dbo.tblt_Sachbearbeiter_Values') IS NULL
+CREATE TYPE dbo.tblt_Sachbearbeiter_Values AS TABLE (bearbeiterId int NULL, sachBearbColumnName nvarchar(128) NOT NULL, sachBearbValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Sachbearbeiter_ValuesToInsert') IS NULL
+CREATE TYPE dbo.tblt_Sachbearbeiter_ValuesToInsert AS TABLE (sachBearbColumnName nvarchar(128) NOT NULL, sachBearbValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Sachbearbeiter_bearbeiterIds') IS NULL
+CREATE TYPE dbo.tblt_Sachbearbeiter_bearbeiterIds AS TABLE (bearbeiterId int NOT NULL)
+GO
+
+IF OBJECT_ID(N'dbo.Sachbearbeiter_INSERT') IS NOT NULL DROP PROCEDURE dbo.Sachbearbeiter_INSERT
+GO
+CREATE PROCEDURE dbo.Sachbearbeiter_INSERT
+    @sachBearbValuesToInsert dbo.tblt_Sachbearbeiter_ValuesToInsert READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF NOT EXISTS (SELECT 1 FROM @sachBearbValuesToInsert WHERE sachBearbColumnName = N'Name' AND NULLIF(LTRIM(RTRIM(sachBearbValue)), N'') IS NOT NULL)
+    BEGIN
+        SELECT N'error' AS msgType, 1 AS msgNumber, N'Der Sachbearbeiter braucht einen Namen.' AS msgText;
+        RETURN;
+    END
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT 0, sachBearbColumnName, sachBearbValue FROM @sachBearbValuesToInsert;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tblSachbearbeiter', @idColumn = N'BearbeiterID', @values = @values, @newID = @newID OUTPUT;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Sachbearbeiter_Update') IS NOT NULL DROP PROCEDURE dbo.Sachbearbeiter_Update
+GO
+CREATE PROCEDURE dbo.Sachbearbeiter_Update
+    @sachBearbValuesToUpdate dbo.tblt_Sachbearbeiter_Values READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT bearbeiterId, sachBearbColumnName, sachBearbValue FROM @sachBearbValuesToUpdate;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tblSachbearbeiter', @idColumn = N'BearbeiterID', @values = @values, @newID = @newID OUTPUT;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- The name may not be emptied (error).
+IF OBJECT_ID(N'dbo.Sachbearbeiter_checkForDependenciesWithValidation') IS NOT NULL DROP PROCEDURE dbo.Sachbearbeiter_checkForDependenciesWithValidation
+GO
+CREATE PROCEDURE dbo.Sachbearbeiter_checkForDependenciesWithValidation
+    @sachBearbValuesToValidateAndCheckForDepend dbo.tblt_Sachbearbeiter_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT N'error' AS msgType, 1 AS msgNumber, N'Der Sachbearbeiter braucht einen Namen.' AS msgText
+    FROM @sachBearbValuesToValidateAndCheckForDepend
+    WHERE sachBearbColumnName = N'Name' AND NULLIF(LTRIM(RTRIM(sachBearbValue)), N'') IS NULL;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Sachbearbeiter_Delete') IS NOT NULL DROP PROCEDURE dbo.Sachbearbeiter_Delete
+GO
+CREATE PROCEDURE dbo.Sachbearbeiter_Delete
+    @BearbeiterIdsToDelete dbo.tblt_Sachbearbeiter_bearbeiterIds READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DELETE FROM dbo.tblSachbearbeiter WHERE BearbeiterID IN (SELECT bearbeiterId FROM @BearbeiterIdsToDelete);
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@@ROWCOUNT AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- =========================================================================================================
+-- Fremdgeräte (DBObjectID 71, Flexi source 16): third-party equipment per year (unit JAP, price). The
+-- recorded hours (tblNachkFremdgeräte) hold the Kennzeichen: a changed Kennzeichen is handed on to them.
+
+IF TYPE_ID(N'dbo.tblt_Fremdgeraete_Values') IS NULL
+CREATE TYPE dbo.tblt_Fremdgeraete_Values AS TABLE (IDFremd int NULL, fremdgeraeteColumnName nvarchar(128) NOT NULL, fremdgeraeteValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Fremdgeraete_ValuesToInsert') IS NULL
+CREATE TYPE dbo.tblt_Fremdgeraete_ValuesToInsert AS TABLE (fremdgeraeteColumnName nvarchar(128) NOT NULL, fremdgeraeteValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Fremdgeraete_checkForDependenciesResult') IS NULL
+CREATE TYPE dbo.tblt_Fremdgeraete_checkForDependenciesResult AS TABLE (IDFremd int NULL, tableName nvarchar(128) NULL, ColumnName nvarchar(128) NULL,
+    dependentTableName nvarchar(128) NULL, dependentColumnName nvarchar(128) NULL, currentValue nvarchar(max) NULL, newValue nvarchar(max) NULL)
+GO
+
+-- A new one needs a Kennzeichen not used in its client and year.
+IF OBJECT_ID(N'dbo.Fremdgeraete_Insert') IS NOT NULL DROP PROCEDURE dbo.Fremdgeraete_Insert
+GO
+CREATE PROCEDURE dbo.Fremdgeraete_Insert
+    @fremdgeraeteValuesToInsert dbo.tblt_Fremdgeraete_ValuesToInsert READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @kennzeichen nvarchar(50) = (SELECT MAX(fremdgeraeteValue) FROM @fremdgeraeteValuesToInsert WHERE fremdgeraeteColumnName = N'Kennzeichen'),
+        @client nvarchar(20) = (SELECT MAX(fremdgeraeteValue) FROM @fremdgeraeteValuesToInsert WHERE fremdgeraeteColumnName = N'ClientID'),
+        @year nvarchar(20) = (SELECT MAX(fremdgeraeteValue) FROM @fremdgeraeteValuesToInsert WHERE fremdgeraeteColumnName = N'Year');
+    IF NULLIF(LTRIM(RTRIM(@kennzeichen)), N'') IS NULL
+    BEGIN
+        SELECT N'error' AS msgType, 1 AS msgNumber, N'Das Fremdgerät braucht ein Kennzeichen.' AS msgText;
+        RETURN;
+    END
+    IF EXISTS (SELECT 1 FROM dbo.[tblFremdgeräte] WHERE Kennzeichen = @kennzeichen AND CAST(ClientID AS nvarchar(20)) = @client AND CAST([Year] AS nvarchar(20)) = @year)
+    BEGIN
+        SELECT N'error' AS msgType, 2 AS msgNumber, N'Das Kennzeichen ' + @kennzeichen + N' gibt es schon.' AS msgText;
+        RETURN;
+    END
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT 0, fremdgeraeteColumnName, fremdgeraeteValue FROM @fremdgeraeteValuesToInsert;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tblFremdgeräte', @idColumn = N'IDFremd', @values = @values, @newID = @newID OUTPUT;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Fremdgeraete_Update') IS NOT NULL DROP PROCEDURE dbo.Fremdgeraete_Update
+GO
+CREATE PROCEDURE dbo.Fremdgeraete_Update
+    @fremdgeraeteValuesToUpdate dbo.tblt_Fremdgeraete_Values READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT IDFremd, fremdgeraeteColumnName, fremdgeraeteValue FROM @fremdgeraeteValuesToUpdate;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tblFremdgeräte', @idColumn = N'IDFremd', @values = @values, @newID = @newID OUTPUT;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- Kennzeichen may not be emptied (error); a changed Kennzeichen still held by recorded hours is a dependency.
+IF OBJECT_ID(N'dbo.Fremdgeraete_checkForDependenciesWithValidation') IS NOT NULL DROP PROCEDURE dbo.Fremdgeraete_checkForDependenciesWithValidation
+GO
+CREATE PROCEDURE dbo.Fremdgeraete_checkForDependenciesWithValidation
+    @fremdgeraeteValuesToValidateAndCheckForDepend dbo.tblt_Fremdgeraete_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT N'error' AS msgType, 1 AS msgNumber, N'Das Fremdgerät braucht ein Kennzeichen.' AS msgText
+    FROM @fremdgeraeteValuesToValidateAndCheckForDepend
+    WHERE fremdgeraeteColumnName = N'Kennzeichen' AND NULLIF(LTRIM(RTRIM(fremdgeraeteValue)), N'') IS NULL;
+
+    DECLARE @dependencies dbo.tblt_Stammdaten_Dependencies;
+    IF OBJECT_ID(N'dbo.tblNachkFremdgeräte') IS NOT NULL
+        INSERT INTO @dependencies (ID, tableName, ColumnName, dependentTableName, dependentColumnName, currentValue, newValue)
+        SELECT v.IDFremd, N'tblFremdgeräte', N'Kennzeichen', N'tblNachkFremdgeräte', N'Kennzeichen', f.Kennzeichen, v.fremdgeraeteValue
+        FROM @fremdgeraeteValuesToValidateAndCheckForDepend v
+            INNER JOIN dbo.[tblFremdgeräte] f ON f.IDFremd = v.IDFremd
+        WHERE v.fremdgeraeteColumnName = N'Kennzeichen' AND NULLIF(v.fremdgeraeteValue, N'') IS NOT NULL AND v.fremdgeraeteValue <> f.Kennzeichen
+            AND EXISTS (SELECT 1 FROM dbo.[tblNachkFremdgeräte] n WHERE n.Kennzeichen = f.Kennzeichen);
+    SELECT ID AS IDFremd, tableName, ColumnName, dependentTableName, dependentColumnName, currentValue, newValue FROM @dependencies;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Fremdgeraete_updateDependencies') IS NOT NULL DROP PROCEDURE dbo.Fremdgeraete_updateDependencies
+GO
+CREATE PROCEDURE dbo.Fremdgeraete_updateDependencies
+    @dependenciesToUpdate dbo.tblt_Fremdgeraete_checkForDependenciesResult READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @rows dbo.tblt_Stammdaten_Dependencies;
+    INSERT INTO @rows SELECT * FROM @dependenciesToUpdate;
+    EXEC dbo.Stammdaten_updateDependencies @dependencies = @rows;
+END
+GO
+
+-- =========================================================================================================
+-- Leistungsbereiche (DBObjectID 20, Flexi source 8): the performance areas of [tbl Leistungsbereiche]
+-- (001_Planer.sql) per year, with the page's columns. The recorded work ([tbl Nachkalkulation].ProbNr) holds
+-- the area's ProbNr: a changed ProbNr is handed on to it.
+ALTER TABLE dbo.[tbl Leistungsbereiche] ADD LBID int NULL, IsDeleted bit NOT NULL DEFAULT (0), GrobNr int NULL, ProdID int NULL, LE nvarchar(50) NULL,
+    InTBBuch bit NOT NULL DEFAULT (0), Abschnitt nvarchar(255) NULL, AllgemeinPos bit NOT NULL DEFAULT (0), Nr nvarchar(50) NULL, Budget float NULL,
+    VordefKosten float NULL, VerwHauhsID int NULL, LohnzuschlID int NULL, RaeumStreu int NULL, [User] nvarchar(100) NULL, [Timestamp] datetime NULL
+GO
+
+-- Wage supplements: Verarbeitung (how payroll takes it) limits the ones a performance area may carry.
+ALTER TABLE dbo.[tblLohnzuschläge] ADD Verarbeitung int NULL
+GO
+
+-- The areas offered in combo boxes (Fehlzeiten): "ProbNr Leistungsbereich".
+IF OBJECT_ID(N'dbo.vw_Leistungsbereiche') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_Leistungsbereiche AS
+SELECT l.LBID, l.ProbNr, l.ClientID, l.[Year], l.Leistungsbereich, CAST(l.ProbNr AS nvarchar(20)) + N'' '' + ISNULL(l.Leistungsbereich, N'''') AS Kombo,
+    l.IsDeleted, l.GrobNr, l.ProdID, l.Besonderheiten
+FROM dbo.[tbl Leistungsbereiche] l')
+GO
+
+IF TYPE_ID(N'dbo.tblt_Leistungsbereiche_Values') IS NULL
+CREATE TYPE dbo.tblt_Leistungsbereiche_Values AS TABLE (LBID int NULL, leistungsbereicheColumnName nvarchar(128) NOT NULL, leistungsbereicheValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Leistungsbereiche_ValuesToInsert') IS NULL
+CREATE TYPE dbo.tblt_Leistungsbereiche_ValuesToInsert AS TABLE (leistungsbereicheColumnName nvarchar(128) NOT NULL, leistungsbereicheValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Leistungsbereiche_checkForDependenciesResult') IS NULL
+CREATE TYPE dbo.tblt_Leistungsbereiche_checkForDependenciesResult AS TABLE (LBID int NULL, tableName nvarchar(128) NULL, ColumnName nvarchar(128) NULL,
+    dependentTableName nvarchar(128) NULL, dependentColumnName nvarchar(128) NULL, currentValue nvarchar(max) NULL, newValue nvarchar(max) NULL)
+GO
+
+-- A new area gets the next LBID, and the next ProbNr of its client when none is given; a ProbNr may be used
+-- once per client and year.
+IF OBJECT_ID(N'dbo.Leistungsbereiche_Insert') IS NOT NULL DROP PROCEDURE dbo.Leistungsbereiche_Insert
+GO
+CREATE PROCEDURE dbo.Leistungsbereiche_Insert
+    @leistBeValuesToInsert dbo.tblt_Leistungsbereiche_ValuesToInsert READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @client int = (SELECT MAX(CAST(leistungsbereicheValue AS int)) FROM @leistBeValuesToInsert WHERE leistungsbereicheColumnName = N'ClientID'),
+        @year int = (SELECT MAX(CAST(leistungsbereicheValue AS int)) FROM @leistBeValuesToInsert WHERE leistungsbereicheColumnName = N'Year'),
+        @probNr int = (SELECT MAX(CAST(NULLIF(leistungsbereicheValue, N'') AS int)) FROM @leistBeValuesToInsert WHERE leistungsbereicheColumnName = N'ProbNr'),
+        @lbid int = (SELECT ISNULL(MAX(LBID), 0) + 1 FROM dbo.[tbl Leistungsbereiche]);
+    IF NOT EXISTS (SELECT 1 FROM @leistBeValuesToInsert WHERE leistungsbereicheColumnName = N'Leistungsbereich' AND NULLIF(LTRIM(RTRIM(leistungsbereicheValue)), N'') IS NOT NULL)
+    BEGIN
+        SELECT N'error' AS msgType, 1 AS msgNumber, N'Der Leistungsbereich braucht eine Bezeichnung.' AS msgText;
+        RETURN;
+    END
+    IF @probNr IS NULL SET @probNr = (SELECT ISNULL(MAX(ProbNr), 0) + 1 FROM dbo.[tbl Leistungsbereiche] WHERE ClientID = @client);
+    IF EXISTS (SELECT 1 FROM dbo.[tbl Leistungsbereiche] WHERE ClientID = @client AND [Year] = @year AND ProbNr = @probNr)
+    BEGIN
+        SELECT N'error' AS msgType, 2 AS msgNumber, N'Die Nummer ' + CAST(@probNr AS nvarchar(20)) + N' gibt es schon.' AS msgText;
+        RETURN;
+    END
+    INSERT INTO dbo.[tbl Leistungsbereiche] (ProbNr, ClientID, [Year], LBID) VALUES (@probNr, @client, @year, @lbid);
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value)
+    SELECT @lbid, leistungsbereicheColumnName, leistungsbereicheValue FROM @leistBeValuesToInsert WHERE leistungsbereicheColumnName NOT IN (N'ProbNr', N'ClientID', N'Year');
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tbl Leistungsbereiche', @idColumn = N'LBID', @values = @values, @newID = @newID OUTPUT;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@lbid AS nvarchar(20)) AS msgText;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Leistungsbereiche_Update') IS NOT NULL DROP PROCEDURE dbo.Leistungsbereiche_Update
+GO
+CREATE PROCEDURE dbo.Leistungsbereiche_Update
+    @leistBeValuesToUpdate dbo.tblt_Leistungsbereiche_Values READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT LBID, leistungsbereicheColumnName, leistungsbereicheValue FROM @leistBeValuesToUpdate;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tbl Leistungsbereiche', @idColumn = N'LBID', @values = @values, @newID = @newID OUTPUT;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- Name and ProbNr may not be emptied, a ProbNr not taken twice in client and year (errors); a changed ProbNr
+-- of recorded work is a dependency.
+IF OBJECT_ID(N'dbo.Leistungsbereiche_checkForDependenciesWithValidation') IS NOT NULL DROP PROCEDURE dbo.Leistungsbereiche_checkForDependenciesWithValidation
+GO
+CREATE PROCEDURE dbo.Leistungsbereiche_checkForDependenciesWithValidation
+    @leistBeValuesToValidateAndCheckForDepend dbo.tblt_Leistungsbereiche_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT N'error' AS msgType, 1 AS msgNumber, N'Der Leistungsbereich braucht eine Bezeichnung und eine Nummer.' AS msgText
+    FROM @leistBeValuesToValidateAndCheckForDepend
+    WHERE leistungsbereicheColumnName IN (N'Leistungsbereich', N'ProbNr') AND NULLIF(LTRIM(RTRIM(leistungsbereicheValue)), N'') IS NULL
+    UNION ALL
+    SELECT N'error', 2, N'Die Nummer ' + v.leistungsbereicheValue + N' gibt es schon.'
+    FROM @leistBeValuesToValidateAndCheckForDepend v
+        INNER JOIN dbo.[tbl Leistungsbereiche] l ON l.LBID = v.LBID
+    WHERE v.leistungsbereicheColumnName = N'ProbNr'
+        AND EXISTS (SELECT 1 FROM dbo.[tbl Leistungsbereiche] o WHERE o.ClientID = l.ClientID AND o.[Year] = l.[Year] AND o.LBID <> l.LBID
+                    AND CAST(o.ProbNr AS nvarchar(20)) = v.leistungsbereicheValue);
+
+    SELECT v.LBID, N'tbl Leistungsbereiche' AS tableName, N'ProbNr' AS ColumnName, N'tbl Nachkalkulation' AS dependentTableName,
+        N'ProbNr' AS dependentColumnName, CAST(l.ProbNr AS nvarchar(20)) AS currentValue, v.leistungsbereicheValue AS newValue
+    FROM @leistBeValuesToValidateAndCheckForDepend v
+        INNER JOIN dbo.[tbl Leistungsbereiche] l ON l.LBID = v.LBID
+    WHERE v.leistungsbereicheColumnName = N'ProbNr' AND NULLIF(v.leistungsbereicheValue, N'') IS NOT NULL
+        AND v.leistungsbereicheValue <> CAST(l.ProbNr AS nvarchar(20))
+        AND EXISTS (SELECT 1 FROM dbo.[tbl Nachkalkulation] n WHERE n.ProbNr = l.ProbNr AND n.ClientID = l.ClientID AND n.[Year] = l.[Year]);
+END
+GO
+
+IF OBJECT_ID(N'dbo.Leistungsbereiche_updateDependencies') IS NOT NULL DROP PROCEDURE dbo.Leistungsbereiche_updateDependencies
+GO
+CREATE PROCEDURE dbo.Leistungsbereiche_updateDependencies
+    @dependenciesToUpdate dbo.tblt_Leistungsbereiche_checkForDependenciesResult READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @rows dbo.tblt_Stammdaten_Dependencies;
+    INSERT INTO @rows SELECT * FROM @dependenciesToUpdate;
+    EXEC dbo.Stammdaten_updateDependencies @dependencies = @rows;
+END
+GO
+
+-- =========================================================================================================
+-- Personaldaten (DBObjectID 9, Flexi source 4): a person is one row of [tbl Personaldaten] and one of
+-- tblPersonaldetails per client and year (001_Planer.sql), joined by PersID. The recorded work
+-- ([tbl Nachk Personal].Name) holds the Pers Nr: a changed Pers Nr is handed on to it.
+ALTER TABLE dbo.[tbl Personaldaten] ADD PersID int NULL, PLZ nvarchar(20) NULL, Wohnort nvarchar(100) NULL, Telefonprivat nvarchar(100) NULL,
+    Mobiltelefonprivat nvarchar(100) NULL, Mail nvarchar(255) NULL, Familienstand nvarchar(50) NULL, Kinder int NULL, [User] nvarchar(100) NULL, [Timestamp] datetime NULL
+GO
+ALTER TABLE dbo.tblPersonaldetails ADD PersID int NULL, Euro float NULL, PersExtern float NULL, SchwerbehindertenUrlaub float NULL, VerwKostenstID int NULL,
+    SaisonVon datetime NULL, SaisonBis datetime NULL, Dienstzeitseit datetime NULL, BeginnATZ datetime NULL, Freisetzung datetime NULL, ModellID int NULL,
+    RAZMin float NULL, RAZMax float NULL, Lohngruppe nvarchar(50) NULL, LohngruppeZuschlagsrelevant bit NOT NULL DEFAULT (0), WochenAZ float NULL,
+    Lohnverarbeitung bit NOT NULL DEFAULT (0), IsTagegeld bit NOT NULL DEFAULT (0), SchnittID int NULL, TBID int NULL, RessourceGruppe nvarchar(50) NULL,
+    RessourceNr int NULL, RepPin nvarchar(20) NULL, Transponder nvarchar(50) NULL, PZELogik int NULL, KommtRundung int NULL, GehtRundung int NULL,
+    KommtPuffer int NULL, GehtPuffer int NULL, PZEVerarbeitung bit NOT NULL DEFAULT (0), Pausenregel int NULL
+GO
+
+-- The staff grid (Flexi source 4) and the page's fields: a person with its details of the year.
+IF OBJECT_ID(N'dbo.vw_PersonaldatenStammdaten') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_PersonaldatenStammdaten AS
+SELECT p.*, p.[Pers Nr] AS PersNr, p.Name + N'', '' + ISNULL(p.Vorname, N'''') AS NameVorname, d.NTUser, d.KolID, d.BetriebsID, d.VerwFachberID,
+    d.Tätigkeit, d.Kostenstelle, d.Personengruppe, d.Kommentar, d.Kennzeichen, d.PersSpecialSchalter, d.Geburtstag, d.[beschäftigt seit],
+    d.Urlaubsanspruch, d.Resturlaub, d.ÜStdVortrag, d.Euro, d.PersExtern, d.SchwerbehindertenUrlaub, d.VerwKostenstID, d.SaisonVon, d.SaisonBis,
+    d.Dienstzeitseit, d.BeginnATZ, d.Freisetzung, d.ModellID, d.RAZMin, d.RAZMax, d.Lohngruppe, d.LohngruppeZuschlagsrelevant, d.WochenAZ,
+    d.Lohnverarbeitung, d.IsTagegeld, d.SchnittID, d.TBID, d.RessourceGruppe, d.RessourceNr, d.RepPin, d.Transponder, d.PZELogik,
+    d.KommtRundung, d.GehtRundung, d.KommtPuffer, d.GehtPuffer, d.PZEVerarbeitung, d.Pausenregel
+FROM dbo.[tbl Personaldaten] p
+    LEFT JOIN dbo.tblPersonaldetails d ON d.PersID = p.PersID')
+GO
+
+IF TYPE_ID(N'dbo.tblt_Personaldaten_Values') IS NULL
+CREATE TYPE dbo.tblt_Personaldaten_Values AS TABLE (persId int NULL, persColumnName nvarchar(128) NOT NULL, persValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Personaldaten_ValuesToInsert') IS NULL
+CREATE TYPE dbo.tblt_Personaldaten_ValuesToInsert AS TABLE (persColumnName nvarchar(128) NOT NULL, persValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Personaldaten_checkForDependenciesResult') IS NULL
+CREATE TYPE dbo.tblt_Personaldaten_checkForDependenciesResult AS TABLE (persId int NULL, tableName nvarchar(128) NULL, ColumnName nvarchar(128) NULL,
+    dependentTableName nvarchar(128) NULL, dependentColumnName nvarchar(128) NULL, currentValue nvarchar(max) NULL, newValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Personaldaten_persIdsFromTo') IS NULL
+CREATE TYPE dbo.tblt_Personaldaten_persIdsFromTo AS TABLE (persId int NOT NULL, fromDate nvarchar(30) NULL, toDate nvarchar(30) NULL)
+GO
+
+-- Writes the values of one person into both tables (each takes the columns it has); 'PersNr' is [Pers Nr].
+IF OBJECT_ID(N'dbo.Personaldaten_writeValues') IS NOT NULL DROP PROCEDURE dbo.Personaldaten_writeValues
+GO
+CREATE PROCEDURE dbo.Personaldaten_writeValues
+    @values dbo.tblt_Stammdaten_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @v dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @v (ID, ColumnName, Value)
+    SELECT ID, CASE WHEN ColumnName = N'PersNr' THEN N'Pers Nr' ELSE ColumnName END, Value FROM @values WHERE ColumnName NOT IN (N'ClientID', N'Year');
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tbl Personaldaten', @idColumn = N'PersID', @values = @v, @newID = @newID OUTPUT;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tblPersonaldetails', @idColumn = N'PersID', @values = @v, @newID = @newID OUTPUT;
+END
+GO
+
+-- A new person needs a name and a Pers Nr not used in its client and year.
+IF OBJECT_ID(N'dbo.Personaldaten_Insert') IS NOT NULL DROP PROCEDURE dbo.Personaldaten_Insert
+GO
+CREATE PROCEDURE dbo.Personaldaten_Insert
+    @persValuesToInsert dbo.tblt_Personaldaten_ValuesToInsert READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @persNr nvarchar(20) = (SELECT MAX(persValue) FROM @persValuesToInsert WHERE persColumnName IN (N'PersNr', N'Pers Nr')),
+        @client int = (SELECT MAX(CAST(persValue AS int)) FROM @persValuesToInsert WHERE persColumnName = N'ClientID'),
+        @year int = (SELECT MAX(CAST(persValue AS int)) FROM @persValuesToInsert WHERE persColumnName = N'Year'),
+        @persID int = (SELECT ISNULL(MAX(PersID), 0) + 1 FROM dbo.[tbl Personaldaten]);
+    IF NULLIF(LTRIM(RTRIM(@persNr)), N'') IS NULL OR NOT EXISTS (SELECT 1 FROM @persValuesToInsert WHERE persColumnName = N'Name' AND NULLIF(LTRIM(RTRIM(persValue)), N'') IS NOT NULL)
+    BEGIN
+        SELECT N'error' AS msgType, 1 AS msgNumber, N'Die Person braucht einen Namen und eine Pers.-Nr.' AS msgText;
+        RETURN;
+    END
+    IF EXISTS (SELECT 1 FROM dbo.[tbl Personaldaten] WHERE [Pers Nr] = @persNr AND ClientID = @client AND [Year] = @year)
+    BEGIN
+        SELECT N'error' AS msgType, 2 AS msgNumber, N'Die Pers.-Nr. ' + @persNr + N' gibt es schon.' AS msgText;
+        RETURN;
+    END
+    INSERT INTO dbo.[tbl Personaldaten] ([Pers Nr], ClientID, [Year], PersID, Löschen) VALUES (@persNr, @client, @year, @persID, 0);
+    INSERT INTO dbo.tblPersonaldetails ([Pers Nr], ClientID, [Year], PersID) VALUES (@persNr, @client, @year, @persID);
+    DECLARE @values dbo.tblt_Stammdaten_Values;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT @persID, persColumnName, persValue FROM @persValuesToInsert;
+    EXEC dbo.Personaldaten_writeValues @values = @values;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@persID AS nvarchar(20)) AS msgText;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Personaldaten_Update') IS NOT NULL DROP PROCEDURE dbo.Personaldaten_Update
+GO
+CREATE PROCEDURE dbo.Personaldaten_Update
+    @persValuesToUpdate dbo.tblt_Personaldaten_Values READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @values dbo.tblt_Stammdaten_Values, @persID int = (SELECT MAX(persId) FROM @persValuesToUpdate);
+    INSERT INTO @values (ID, ColumnName, Value) SELECT persId, persColumnName, persValue FROM @persValuesToUpdate;
+    EXEC dbo.Personaldaten_writeValues @values = @values;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@persID AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- Name and Pers Nr may not be emptied, a Pers Nr not taken twice in client and year (errors); deactivating a
+-- person asks first (warning); a changed Pers Nr of recorded work is a dependency.
+IF OBJECT_ID(N'dbo.Personaldaten_checkForDependenciesWithValidation') IS NOT NULL DROP PROCEDURE dbo.Personaldaten_checkForDependenciesWithValidation
+GO
+CREATE PROCEDURE dbo.Personaldaten_checkForDependenciesWithValidation
+    @persValuesToValidateAndCheckForDepend dbo.tblt_Personaldaten_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT N'error' AS msgType, 1 AS msgNumber, N'Die Person braucht einen Namen und eine Pers.-Nr.' AS msgText
+    FROM @persValuesToValidateAndCheckForDepend
+    WHERE persColumnName IN (N'Name', N'PersNr', N'Pers Nr') AND NULLIF(LTRIM(RTRIM(persValue)), N'') IS NULL
+    UNION ALL
+    SELECT N'error', 2, N'Die Pers.-Nr. ' + v.persValue + N' gibt es schon.'
+    FROM @persValuesToValidateAndCheckForDepend v
+        INNER JOIN dbo.[tbl Personaldaten] p ON p.PersID = v.persId
+    WHERE v.persColumnName IN (N'PersNr', N'Pers Nr')
+        AND EXISTS (SELECT 1 FROM dbo.[tbl Personaldaten] o WHERE o.ClientID = p.ClientID AND o.[Year] = p.[Year] AND o.PersID <> p.PersID AND o.[Pers Nr] = v.persValue)
+    UNION ALL
+    SELECT N'warning', 3, N'Soll die Person wirklich deaktiviert werden?'
+    FROM @persValuesToValidateAndCheckForDepend
+    WHERE persColumnName = N'Löschen' AND persValue IN (N'1', N'True');
+
+    SELECT v.persId, N'tbl Personaldaten' AS tableName, N'Pers Nr' AS ColumnName, N'tbl Nachk Personal' AS dependentTableName,
+        N'Name' AS dependentColumnName, p.[Pers Nr] AS currentValue, v.persValue AS newValue
+    FROM @persValuesToValidateAndCheckForDepend v
+        INNER JOIN dbo.[tbl Personaldaten] p ON p.PersID = v.persId
+    WHERE v.persColumnName IN (N'PersNr', N'Pers Nr') AND NULLIF(v.persValue, N'') IS NOT NULL AND v.persValue <> p.[Pers Nr]
+        AND EXISTS (SELECT 1 FROM dbo.[tbl Nachk Personal] n WHERE n.Name = p.[Pers Nr]);
+END
+GO
+
+IF OBJECT_ID(N'dbo.Personaldaten_updateDependencies') IS NOT NULL DROP PROCEDURE dbo.Personaldaten_updateDependencies
+GO
+CREATE PROCEDURE dbo.Personaldaten_updateDependencies
+    @dependenciesToUpdate dbo.tblt_Personaldaten_checkForDependenciesResult READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @rows dbo.tblt_Stammdaten_Dependencies;
+    INSERT INTO @rows SELECT * FROM @dependenciesToUpdate;
+    EXEC dbo.Stammdaten_updateDependencies @dependencies = @rows;
+END
+GO
+
+-- Fehlzeiten (SubPage_Personaldaten_EditFehlzeiten): a new absence type (tblFehlzeiten) with its special
+-- (tblBesonderheiten, Typ 'Fehlzeit') under the next free ID of the client, colour and every-day booking taken
+-- from the reference type @intAntragFehlzeitID; the performance area @strProbNr of the year books it.
+IF OBJECT_ID(N'dbo.Planer_Create_Fehlzeit') IS NOT NULL DROP PROCEDURE dbo.Planer_Create_Fehlzeit
+GO
+CREATE PROCEDURE dbo.Planer_Create_Fehlzeit
+    @strFehlzeit nvarchar(100),
+    @strProbNr nvarchar(20),
+    @intCLientID int,
+    @intYear int,
+    @strKurzBez nvarchar(10),
+    @bitOhneLohnfortzahlung bit,
+    @intAntragFehlzeitID int,
+    @strUserName nvarchar(100)
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @id int = (SELECT ISNULL(MAX(FehlzeitenID), 0) + 1 FROM dbo.tblFehlzeiten WHERE ClientID = @intCLientID);
+    INSERT INTO dbo.tblFehlzeiten (FehlzeitenID, ClientID, Fehlzeiten, Farbe, HexFarbe, Kurzbez, bookEveryDay, isAntragTyp, Schnittstelle)
+    SELECT @id, @intCLientID, @strFehlzeit, r.Farbe, r.HexFarbe, @strKurzBez, ISNULL(r.bookEveryDay, 0), 0, 0
+    FROM (SELECT 1 AS x) one LEFT JOIN dbo.tblFehlzeiten r ON r.FehlzeitenID = @intAntragFehlzeitID AND r.ClientID = @intCLientID;
+    INSERT INTO dbo.tblBesonderheiten (BesonderheitenID, ClientID, Besonderheiten, Typ, ohneLohnFortz)
+    VALUES (@id, @intCLientID, @strFehlzeit, N'Fehlzeit', @bitOhneLohnfortzahlung);
+    UPDATE dbo.[tbl Leistungsbereiche] SET Besonderheiten = @id
+    WHERE ClientID = @intCLientID AND [Year] = @intYear AND CAST(ProbNr AS nvarchar(20)) = @strProbNr;
+    SELECT @id AS FehlzeitenID;
+END
+GO
+
+-- =========================================================================================================
+-- Fahrzeuge und Geräte (DBObjectID 18, Flexi source 5): vehicles and equipment per year
+-- (tblFahrzeugeundGeräte, in 003_cynerenbase.sql), their device groups and the devices a vehicle carries
+-- for a performance area (tblWDFzZuordnung). The recorded work ([tbl Nachk Geräte].Kennzeichen) holds the
+-- Kennzeichen: a changed Kennzeichen is handed on to it.
+IF OBJECT_ID(N'dbo.tblWDFzZuordnung') IS NULL
+CREATE TABLE dbo.tblWDFzZuordnung (
+    WDFzZuordID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Fahrzeug nvarchar(50) NULL, -- Kennzeichen of the vehicle
+    ProbNr int NULL,
+    Geräte nvarchar(50) NULL, -- Kennzeichen of a device on it
+    Frontgerät nvarchar(50) NULL,
+    Aufbaugerät nvarchar(50) NULL
+)
+GO
+
+-- The vehicles with their group and the plausibility notes on their prices (none when a price is set).
+IF OBJECT_ID(N'dbo.vw_FahrzeugundGeräte') IS NULL
+EXEC(N'CREATE VIEW dbo.[vw_FahrzeugundGeräte] AS
+SELECT f.*, g.Gerätegruppe,
+    CASE WHEN ISNULL(f.Preis, 0) = 0 THEN N''Kein interner Preis'' END AS PlausiInternPreis,
+    CASE WHEN ISNULL(f.Extern, 0) = 0 THEN N''Kein externer Preis'' END AS PlausiExternPreis
+FROM dbo.[tblFahrzeugeundGeräte] f
+    LEFT JOIN dbo.[tblGerätegruppe] g ON g.GeräteGrID = f.GeräteGrID AND g.ClientID = f.ClientID')
+GO
+
+IF TYPE_ID(N'dbo.tblt_FahrzeugUndGeraete_Values') IS NULL
+CREATE TYPE dbo.tblt_FahrzeugUndGeraete_Values AS TABLE (FuGID int NULL, fugColumnName nvarchar(128) NOT NULL, fugValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_FahrzeugUndGeraete_ValuesToInsert') IS NULL
+CREATE TYPE dbo.tblt_FahrzeugUndGeraete_ValuesToInsert AS TABLE (fugColumnName nvarchar(128) NOT NULL, fugValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_FahrzeugUndGeraete_checkForDependenciesResult') IS NULL
+CREATE TYPE dbo.tblt_FahrzeugUndGeraete_checkForDependenciesResult AS TABLE (FuGID int NULL, tableName nvarchar(128) NULL, ColumnName nvarchar(128) NULL,
+    dependentTableName nvarchar(128) NULL, dependentColumnName nvarchar(128) NULL, currentValue nvarchar(max) NULL, newValue nvarchar(max) NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_FahrzeugUndGeraete_fugIdsFromTo') IS NULL
+CREATE TYPE dbo.tblt_FahrzeugUndGeraete_fugIdsFromTo AS TABLE (fugId int NOT NULL, fromDate nvarchar(30) NULL, toDate nvarchar(30) NULL)
+GO
+
+-- A new vehicle needs a Kennzeichen not used in its client and year.
+IF OBJECT_ID(N'dbo.FahrzeugUndGeraete_INSERT') IS NOT NULL DROP PROCEDURE dbo.FahrzeugUndGeraete_INSERT
+GO
+CREATE PROCEDURE dbo.FahrzeugUndGeraete_INSERT
+    @fugValuesToInsert dbo.tblt_FahrzeugUndGeraete_ValuesToInsert READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @kennzeichen nvarchar(50) = (SELECT MAX(fugValue) FROM @fugValuesToInsert WHERE fugColumnName = N'Kennzeichen'),
+        @client nvarchar(20) = (SELECT MAX(fugValue) FROM @fugValuesToInsert WHERE fugColumnName = N'ClientID'),
+        @year nvarchar(20) = (SELECT MAX(fugValue) FROM @fugValuesToInsert WHERE fugColumnName = N'Year');
+    IF NULLIF(LTRIM(RTRIM(@kennzeichen)), N'') IS NULL
+    BEGIN
+        SELECT N'error' AS msgType, 1 AS msgNumber, N'Das Fahrzeug braucht ein Kennzeichen.' AS msgText;
+        RETURN;
+    END
+    IF EXISTS (SELECT 1 FROM dbo.[tblFahrzeugeundGeräte] WHERE Kennzeichen = @kennzeichen AND CAST(ClientID AS nvarchar(20)) = @client AND CAST([Year] AS nvarchar(20)) = @year)
+    BEGIN
+        SELECT N'error' AS msgType, 2 AS msgNumber, N'Das Kennzeichen ' + @kennzeichen + N' gibt es schon.' AS msgText;
+        RETURN;
+    END
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT 0, fugColumnName, fugValue FROM @fugValuesToInsert;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tblFahrzeugeundGeräte', @idColumn = N'FuGID', @values = @values, @newID = @newID OUTPUT;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
+END
+GO
+
+IF OBJECT_ID(N'dbo.FahrzeugUndGeraete_Update') IS NOT NULL DROP PROCEDURE dbo.FahrzeugUndGeraete_Update
+GO
+CREATE PROCEDURE dbo.FahrzeugUndGeraete_Update
+    @fugValuesToUpdate dbo.tblt_FahrzeugUndGeraete_Values READONLY,
+    @userID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
+    INSERT INTO @values (ID, ColumnName, Value) SELECT FuGID, fugColumnName, fugValue FROM @fugValuesToUpdate;
+    EXEC dbo.Stammdaten_writeValues @tableName = N'tblFahrzeugeundGeräte', @idColumn = N'FuGID', @values = @values, @newID = @newID OUTPUT;
+    SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
+END
+GO
+
+-- Kennzeichen may not be emptied nor taken twice in client and year (errors, with the column they concern);
+-- deactivating asks first (warning); a changed Kennzeichen of recorded work is a dependency.
+IF OBJECT_ID(N'dbo.FahrzeugUndGeraete_checkForDependenciesWithValidation') IS NOT NULL DROP PROCEDURE dbo.FahrzeugUndGeraete_checkForDependenciesWithValidation
+GO
+CREATE PROCEDURE dbo.FahrzeugUndGeraete_checkForDependenciesWithValidation
+    @fugValuesToValidateAndCheckForDepend dbo.tblt_FahrzeugUndGeraete_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT N'error' AS msgType, 1 AS msgNumber, N'Das Fahrzeug braucht ein Kennzeichen.' AS msgText, fugColumnName
+    FROM @fugValuesToValidateAndCheckForDepend
+    WHERE fugColumnName = N'Kennzeichen' AND NULLIF(LTRIM(RTRIM(fugValue)), N'') IS NULL
+    UNION ALL
+    SELECT N'error', 2, N'Das Kennzeichen ' + v.fugValue + N' gibt es schon.', v.fugColumnName
+    FROM @fugValuesToValidateAndCheckForDepend v
+        INNER JOIN dbo.[tblFahrzeugeundGeräte] f ON f.FuGID = v.FuGID
+    WHERE v.fugColumnName = N'Kennzeichen'
+        AND EXISTS (SELECT 1 FROM dbo.[tblFahrzeugeundGeräte] o WHERE o.ClientID = f.ClientID AND o.[Year] = f.[Year] AND o.FuGID <> f.FuGID AND o.Kennzeichen = v.fugValue)
+    UNION ALL
+    SELECT N'warning', 3, N'Soll das Fahrzeug wirklich deaktiviert werden?', fugColumnName
+    FROM @fugValuesToValidateAndCheckForDepend
+    WHERE fugColumnName = N'Löschen' AND fugValue IN (N'1', N'True');
+
+    DECLARE @dependencies dbo.tblt_Stammdaten_Dependencies;
+    IF OBJECT_ID(N'dbo.tbl Nachk Geräte') IS NOT NULL
+        INSERT INTO @dependencies (ID, tableName, ColumnName, dependentTableName, dependentColumnName, currentValue, newValue)
+        SELECT v.FuGID, N'tblFahrzeugeundGeräte', N'Kennzeichen', N'tbl Nachk Geräte', N'Kennzeichen', f.Kennzeichen, v.fugValue
+        FROM @fugValuesToValidateAndCheckForDepend v
+            INNER JOIN dbo.[tblFahrzeugeundGeräte] f ON f.FuGID = v.FuGID
+        WHERE v.fugColumnName = N'Kennzeichen' AND NULLIF(v.fugValue, N'') IS NOT NULL AND v.fugValue <> f.Kennzeichen
+            AND EXISTS (SELECT 1 FROM dbo.[tbl Nachk Geräte] n WHERE n.Kennzeichen = f.Kennzeichen);
+    SELECT ID AS FuGID, tableName, ColumnName, dependentTableName, dependentColumnName, currentValue, newValue FROM @dependencies;
+END
+GO
+
+IF OBJECT_ID(N'dbo.FahrzeugUndGeraete_updateDependencies') IS NOT NULL DROP PROCEDURE dbo.FahrzeugUndGeraete_updateDependencies
+GO
+CREATE PROCEDURE dbo.FahrzeugUndGeraete_updateDependencies
+    @dependenciesToUpdate dbo.tblt_FahrzeugUndGeraete_checkForDependenciesResult READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @rows dbo.tblt_Stammdaten_Dependencies;
+    INSERT INTO @rows SELECT * FROM @dependenciesToUpdate;
+    EXEC dbo.Stammdaten_updateDependencies @dependencies = @rows;
+END
+GO
+
+-- Linear write-off of a purchase: price / years in each year of the useful life from the purchase year.
+IF OBJECT_ID(N'dbo.getFzAbschreibung') IS NOT NULL DROP FUNCTION dbo.getFzAbschreibung
+GO
+CREATE FUNCTION dbo.getFzAbschreibung (@Preis float, @Jahre float, @Datum datetime, @Year int)
+RETURNS TABLE
+AS
+RETURN (SELECT CASE WHEN @Jahre > 0 AND @Year >= YEAR(@Datum) AND @Year < YEAR(@Datum) + @Jahre THEN ROUND(@Preis / @Jahre, 2) ELSE 0 END AS Abschreibung)
+GO
+
+-- The write-off of a vehicle (by Kennzeichen) in each year it is kept.
+IF OBJECT_ID(N'dbo.FahrzeugUndGeraete_getYearlyWriteOff') IS NOT NULL DROP PROCEDURE dbo.FahrzeugUndGeraete_getYearlyWriteOff
+GO
+CREATE PROCEDURE dbo.FahrzeugUndGeraete_getYearlyWriteOff
+    @ClientID int,
+    @kennzeichen nvarchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT [Year],
+        CASE WHEN ISNULL(NutzungsdauerJahre, 0) > 0 AND [Year] >= YEAR(Anschaffungsdatum) AND [Year] < YEAR(Anschaffungsdatum) + NutzungsdauerJahre
+             THEN ROUND(Anschaffungspreis / NutzungsdauerJahre, 2) ELSE 0 END AS writeOff
+    FROM dbo.[tblFahrzeugeundGeräte]
+    WHERE ClientID = @ClientID AND Kennzeichen = @kennzeichen
+    ORDER BY [Year];
+END
+GO
+
+-- The repair costs of a vehicle (recorded repairs with their spare parts) in each year.
+IF OBJECT_ID(N'dbo.FahrzeugUndGeraete_getYearlyRepairCosts') IS NOT NULL DROP PROCEDURE dbo.FahrzeugUndGeraete_getYearlyRepairCosts
+GO
+CREATE PROCEDURE dbo.FahrzeugUndGeraete_getYearlyRepairCosts
+    @ClientID int,
+    @kennzeichen nvarchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF OBJECT_ID(N'dbo.tbl Nachk Geräte') IS NULL
+    BEGIN
+        SELECT [Year], CAST(0 AS float) AS repairCosts FROM dbo.[tblFahrzeugeundGeräte] WHERE 1 = 0;
+        RETURN;
+    END
+    SELECT n.[Year], SUM(ISNULL(g.Euro, 0) + ISNULL(g.Ersatzteilkosten, 0)) AS repairCosts
+    FROM dbo.[tbl Nachk Geräte] g
+        INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = g.[Blatt Nr]
+    WHERE n.ClientID = @ClientID AND g.Kennzeichen = @kennzeichen AND g.Repariert = 1
+    GROUP BY n.[Year]
+    ORDER BY n.[Year];
+END
+GO
+
+-- The prices of the price history valid today become the vehicles' prices of the current year.
+IF OBJECT_ID(N'dbo.FahrzeugUndGeraete_updatePrices') IS NOT NULL DROP PROCEDURE dbo.FahrzeugUndGeraete_updatePrices
+GO
+CREATE PROCEDURE dbo.FahrzeugUndGeraete_updatePrices
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE f SET Preis = h.InternEPreis, Extern = h.ExternEPreis
+    FROM dbo.[tblFahrzeugeundGeräte] f
+        INNER JOIN dbo.tblEPreisHistorie h ON h.ClientID = f.ClientID AND h.Kennzeichen = f.Kennzeichen
+    WHERE f.[Year] = YEAR(GETDATE()) AND h.GueltigVon <= GETDATE() AND (h.GueltigBis IS NULL OR h.GueltigBis >= CAST(GETDATE() AS date));
+END
+GO
+
+-- Sonstiges (other notes) of a vehicle is taken into its Kommentar and emptied.
+IF OBJECT_ID(N'dbo.FahrzeugUndGeraete_aggregateKommentarAndSonstiges') IS NOT NULL DROP PROCEDURE dbo.FahrzeugUndGeraete_aggregateKommentarAndSonstiges
+GO
+CREATE PROCEDURE dbo.FahrzeugUndGeraete_aggregateKommentarAndSonstiges
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE dbo.[tblFahrzeugeundGeräte]
+    SET Kommentar = CASE WHEN NULLIF(Kommentar, N'') IS NULL THEN Sonstiges ELSE Kommentar + CHAR(13) + CHAR(10) + Sonstiges END, Sonstiges = NULL
+    WHERE NULLIF(LTRIM(RTRIM(Sonstiges)), N'') IS NOT NULL;
+END
+GO
+
+-- Recorded work of the given vehicles between the dates is charged again at the vehicles' current prices.
+IF OBJECT_ID(N'dbo.FahrzeugUndGeraete_updateReportCosts') IS NOT NULL DROP PROCEDURE dbo.FahrzeugUndGeraete_updateReportCosts
+GO
+CREATE PROCEDURE dbo.FahrzeugUndGeraete_updateReportCosts
+    @fugIdsToUpdate dbo.tblt_FahrzeugUndGeraete_fugIdsFromTo READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF OBJECT_ID(N'dbo.tbl Nachk Geräte') IS NULL RETURN;
+    UPDATE g SET Euro = ROUND(ISNULL(g.Stunden, 0) * ISNULL(f.Preis, 0), 2)
+    FROM dbo.[tbl Nachk Geräte] g
+        INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = g.[Blatt Nr]
+        INNER JOIN dbo.[tblFahrzeugeundGeräte] f ON f.Kennzeichen = g.Kennzeichen AND f.ClientID = n.ClientID AND f.[Year] = n.[Year]
+        INNER JOIN @fugIdsToUpdate u ON u.fugId = f.FuGID
+    WHERE n.Datum >= CAST(u.fromDate AS datetime) AND n.Datum <= CAST(u.toDate AS datetime);
+END
+GO
