@@ -963,7 +963,8 @@ CREATE TABLE dbo.tblErsatzteilDetails (
     Langtext nvarchar(255) NULL,
     Sonstiges nvarchar(255) NULL,
     ArtNr nvarchar(100) NULL,
-    Intervall nvarchar(100) NULL
+    Intervall nvarchar(100) NULL,
+    Kennzeichen nvarchar(50) NULL
 )
 GO
 

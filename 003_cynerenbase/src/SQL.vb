@@ -599,7 +599,7 @@ Public Class SQL
             Using SQLCmd As New SqlClient.SqlCommand(strSQL, Conn_SQL)
                 Using drSQL As SqlClient.SqlDataReader = SQLCmd.ExecuteReader
                     If drSQL.Read() Then
-                        objReturn = drSQL("IDMax") + 1
+                        objReturn = Functions.Nz(drSQL("IDMax"), 0) + 1
                     End If
                 End Using
             End Using

@@ -143,6 +143,8 @@ public sealed class Session : IDisposable
                 {
                     var (name, type, _, _) = defs[i];
                     var p = pars.Skip(2).FirstOrDefault(x => x.Name.Equals(name, StringComparison.OrdinalIgnoreCase)) ?? (i + 2 < pars.Count && pars[i + 2].Name == "" ? pars[i + 2] : null);
+                    var tableDef = TableTypeDef(type);
+                    if (tableDef != null) { TableParam(name, tableDef, p?.Value); continue; }
                     var v = new Var { Type = type, Value = p == null ? DBNull.Value : Conv.Coerce(Conv.ToSqlite(p.Value), type) };
                     frame.Vars[name] = v;
                     if (p != null && p.IsOutput) outputs.Add((pars.IndexOf(p), p, () => v.Value));
@@ -164,6 +166,7 @@ public sealed class Session : IDisposable
             }
         }
         catch (TsqlException ex) { Fail(w, frame, ex); w.ReturnStatus(-6); w.Done(0xFE, 0x02, 0, 0); return; }
+        catch (BatchAbort) { w.ReturnStatus(-6); w.Done(0xFE, 0x02, 0, 0); return; } // an error raised in the procedure, already sent
         catch (SqliteException ex) { Fail(w, frame, Map(ex)); w.ReturnStatus(-6); w.Done(0xFE, 0x02, 0, 0); return; }
         w.ReturnStatus(status);
         foreach (var (ordinal, p, get) in outputs)

@@ -132,6 +132,8 @@ public sealed class Translator
         };
     }
 
+    static Node Comma() => Node.Leaf(new Tok { Kind = K.Comma, Text = "," });
+
     static bool IsName(Node n) => n.T != null && (n.T.Kind == K.Word || n.T.Kind == K.QIdent);
 
     // ---------- expressions ----------
@@ -547,7 +549,7 @@ public sealed class Translator
             var newKids = new List<Node>();
             for (int c = 0; c < args.Count; c++)
             {
-                if (c > 0) newKids.Add(Node.Raw(","));
+                if (c > 0) newKids.Add(Comma()); // a comma token: a sign after it stays a sign
                 var f = cols[c] != null && types.TryGetValue(cols[c], out var ty) ? Conv.StoreFunc(ty) : null;
                 if (f != null) { newKids.Add(Node.Raw(f + "(")); newKids.AddRange(args[c]); newKids.Add(Node.Raw(", NULL)")); }
                 else newKids.AddRange(args[c]);
@@ -602,7 +604,7 @@ public sealed class Translator
         var rebuilt = new List<Node>();
         foreach (var a in assigns)
         {
-            if (rebuilt.Count > 0) rebuilt.Add(Node.Raw(","));
+            if (rebuilt.Count > 0) rebuilt.Add(Comma());
             int eq = a.FindIndex(n => n.T != null && n.T.IsOp("="));
             if (eq >= 3 && a[eq - 2].T?.Kind == K.Dot) { a.RemoveRange(0, eq - 1); eq = 1; }
             var col = eq > 0 ? a[eq - 1].T?.Text : null;

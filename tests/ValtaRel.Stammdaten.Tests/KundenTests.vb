@@ -27,8 +27,8 @@ Public Class KundenTests
 
             Dim ID As Long = Aufruf(Of Long)(Seite, "SQL_SaveOrUpdate", 0)
             Assert.True(ID > 0)
-            Dim dt = Tabelle(14, "Kundennummer", conn)
-            Assert.Equal({"O'Neil GmbH", "12345 Beispielstadt", CStr(Mandant)}, {CStr(dt.Rows(0)("Name")), CStr(dt.Rows(0)("PLZ und Ort")), CStr(dt.Rows(0)("ClientID"))})
+            Dim r = Zeile(Tabelle(14, "Kundennummer", conn), "Kundennummer", ID)
+            Assert.Equal({"O'Neil GmbH", "12345 Beispielstadt", CStr(Mandant)}, {CStr(r("Name")), CStr(r("PLZ und Ort")), CStr(r("ClientID"))})
             Assert.Equal("O'Neil GmbH", Laden(14, "Kundennummer", ID, conn)("name"))
 
             ' a change passes the check and is saved
@@ -48,8 +48,8 @@ Public Class KundenTests
             Seite.MainPagePropertys.lstCheckChanges.Clear()
             Seite.MainPagePropertys.lstCheckChanges.Add(Textfeld(1003, "IsDeleted", "1"))
             Assert.Equal(ID, Aufruf(Of Long)(Seite, "SQL_SaveOrUpdate", ID))
-            Assert.Equal(0, Tabelle(14, "Kundennummer", conn).Rows.Count)
-            Assert.Equal(1, Tabelle(14, "Kundennummer", conn, True).Rows.Count)
+            Assert.Null(Zeile(Tabelle(14, "Kundennummer", conn), "Kundennummer", ID))
+            Assert.NotNull(Zeile(Tabelle(14, "Kundennummer", conn, True), "Kundennummer", ID))
         End Using
     End Sub
 
@@ -84,7 +84,7 @@ Public Class KundenTests
                 EXEC dbo.Kunden_DeleteAnsprech
                 @ansprechJdsToDelete  = @valToInsert, @userID  = " & lngActUserID, conn)(0)
             Assert.Equal("ok", Loeschen.Rows(0)("msgType"))
-            Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM tblLieferantenAnsprech", conn)))
+            Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM tblLieferantenAnsprech WHERE KundenID = @K", conn, "@K", Kunde)))
         End Using
     End Sub
 End Class

@@ -10,11 +10,18 @@ Public Module Stammdaten
     Public Const Mandant As Long = 5
     Public Const Jahr As Long = 2026
 
+    ''' <summary>
+    ''' A connection as 011 makes it, with the program's German culture and a German login language (dates in fields
+    ''' are written as the culture shows them).
+    ''' </summary>
     Public Function Verbinden(Db As SqlServerFixture) As SqlConnection
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.GetCultureInfo("de-DE")
         strActServer = Db.Server : strActDatabase = SqlServerFixture.Database : strActSQLUser = "sa" : strActSQLPassword = ""
         lngActClientID = Mandant : lngActYear = Jahr : lngActUserID = 7 : strActUsername = "mmuster"
         strActSQLiteDatabase = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Base.db")
-        Return SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
+        Dim conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
+        SQL.ExecuteSQLString("SET LANGUAGE Deutsch", conn)
+        Return conn
     End Function
 
     Public Function Wert(strSQL As String, conn As SqlConnection, ParamArray Parameter() As Object) As Object
@@ -46,8 +53,12 @@ Public Module Stammdaten
         Return lst
     End Function
 
-    Public Function Ergebnisse(strSQL As String, conn As SqlConnection) As List(Of DataTable)
+    ''' <summary>A statement with its parameters given as name, value, name, value ...</summary>
+    Public Function Ergebnisse(strSQL As String, conn As SqlConnection, ParamArray Parameter() As Object) As List(Of DataTable)
         Using cmd As New SqlCommand(strSQL, conn)
+            For i = 0 To Parameter.Length - 1 Step 2
+                cmd.Parameters.AddWithValue(CStr(Parameter(i)), Parameter(i + 1))
+            Next
             Return Ergebnisse(cmd)
         End Using
     End Function
@@ -62,11 +73,12 @@ Public Module Stammdaten
         For i = 0 To Spalten.Length - 1
             Proc.DT.Columns.Add(Proc.CreateColumn(Spalten(i), If(i = 0 AndAlso Spalten.Length = 3, GetType(Integer), GetType(String))))
         Next
+        Dim Teilzahl As Integer = Math.Max(3, Spalten.Length)
         For Each z In Zeilen
-            Dim Teile() As String = Split(z, "|", 3)
+            Dim Teile() As String = Split(z, "|", Teilzahl)
             Proc.CreateRow()
             For i = 0 To Spalten.Length - 1
-                Proc.SetRowValue(Spalten(i), Teile(i + 3 - Spalten.Length))
+                Proc.SetRowValue(Spalten(i), Teile(i + Teilzahl - Spalten.Length))
             Next
             Proc.AddRow(Proc.DataRow)
         Next
@@ -138,6 +150,11 @@ Public Module Stammdaten
             Assert.True(dt.Columns.Contains(s), "Spalte " & s & " fehlt in der Quelle " & SourceID)
         Next
         Return dt
+    End Function
+
+    ''' <summary>The grid row of a record (Nothing when the grid does not show it).</summary>
+    Public Function Zeile(dt As DataTable, IDField As String, ID As Long) As DataRow
+        Return dt.Rows.Cast(Of DataRow).FirstOrDefault(Function(r) CLng(r(IDField)) = ID)
     End Function
 
     ''' <summary>

@@ -1,0 +1,134 @@
+' Fahrzeuge und Geräte (DBObjectID 18, Flexi source 5) with the statements MainPage_FahrzeugeUndGeraete.8/.9 build:
+' a new vehicle (FahrzeugUndGeraete_INSERT), its write-off per year, a Kennzeichen taken twice refused with the
+' column named, a changed Kennzeichen handed on to its recorded work; the page's start procedures (prices of the price
+' history, notes merged). Fremdgeräte (71, source 16): a new one, the check naming the hours that follow a new
+' Kennzeichen.
+Imports System.Data.SqlClient
+
+Public Class FahrzeugeTests
+    Implements IClassFixture(Of SqlServerFixture)
+
+    Private ReadOnly Db As SqlServerFixture
+
+    Public Sub New(Fixture As SqlServerFixture)
+        Db = Fixture
+    End Sub
+
+    Private Shared ReadOnly Werte As String() = {"FuGID", "fugColumnName", "fugValue"}
+
+    ''' <summary>MainPage_FahrzeugeUndGeraete.9 SQL_SaveOrUpdate for a new vehicle.</summary>
+    Private Shared Function Anlegen(Felder As List(Of Object), conn As SqlConnection) As DataTable
+        Dim values As String = String.Concat(GetSaveValues(Felder, 0, lngActClientID, Jahr, strActUsername, Now()))
+        Return Ergebnisse("DECLARE @valToInsert dbo.tblt_FahrzeugUndGeraete_ValuesToInsert
+            INSERT INTO  @valToInsert(fugColumnName, fugValue)
+            VALUES " & Left(values, Len(values) - 1) & "
+            EXEC dbo.FahrzeugUndGeraete_INSERT 
+            @fugValuesToInsert  = @valToInsert, @userID  = " & lngActUserID, conn)(0)
+    End Function
+
+    <Fact>
+    Public Sub Fahrzeug_anlegen_abschreiben_Kennzeichen_aendern()
+        Using conn = Verbinden(Db)
+            Dim ID As Long = NeueID(Anlegen(New List(Of Object) From {Textfeld(4001, "Kennzeichen", "M-AB 1"), Textfeld(4002, "Fahrzeugbeschreibung", "Unimog"),
+                Feld(4003, "Anschaffungsdatum", New UC_DatePicker, New DatePicker With {.SelectedDate = New Date(2024, 2, 1)}, "8"),
+                Feld(4004, "Anschaffungspreis", New UC_TextboxCurrency, New TextBox With {.Text = "50000"}, "4"),
+                Feld(4005, "NutzungsdauerJahre", New UC_TextboxNumbers, New TextBox With {.Text = "5"}, "4")}, conn))
+            Assert.True(ID > 0)
+            Assert.Equal("Unimog", Laden(5, "FuGID", ID, conn)("fahrzeugbeschreibung"))
+            Assert.Equal("Kein interner Preis", Zeile(Tabelle(5, "FuGID", conn), "FuGID", ID)("PlausiInternPreis"))
+            Assert.Equal("error", Anlegen(New List(Of Object) From {Textfeld(4001, "Kennzeichen", "M-AB 1")}, conn).Rows(0)("msgType"))
+
+            ' SetAnalyse_Stunden
+            Using cmd As New SqlCommand("FahrzeugUndGeraete_getYearlyWriteOff", conn) With {.CommandType = CommandType.StoredProcedure}
+                cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
+                cmd.Parameters.AddWithValue("@kennzeichen", "M-AB 1")
+                Dim r = Ergebnisse(cmd)(0).Rows(0)
+                Assert.Equal({Jahr, 10000.0}, {CLng(r("Year")), CDbl(r("writeOff"))})
+            End Using
+
+            ' a second vehicle's Kennzeichen is refused, the column named for CheckAndOptimizeMessageText
+            Dim Zweites As Long = NeueID(Anlegen(New List(Of Object) From {Textfeld(4001, "Kennzeichen", "M-AB 2")}, conn))
+            Dim Pruefung = Prozedur(conn, "dbo.FahrzeugUndGeraete_checkForDependenciesWithValidation", "dbo.tblt_FahrzeugUndGeraete_Values", "@fugValuesToValidateAndCheckForDepend",
+                                    Werte, GetSaveValues(New List(Of Object) From {Textfeld(4001, "Kennzeichen", "M-AB 1")}, Zweites, lngActClientID, Jahr, , , True), False)
+            Assert.Equal({"error", "Kennzeichen"}, {CStr(Pruefung(0).Rows(0)("msgType")), CStr(Pruefung(0).Rows(0)("fugColumnName"))})
+
+            ' recorded work follows a new Kennzeichen
+            Wert("CREATE TABLE [tbl Nachk Geräte] ([Blatt Nr] int, Kennzeichen nvarchar(50), Stunden float, Euro float, Ersatzteilkosten float, Repariert bit)", conn)
+            Wert("INSERT INTO [tbl Nachk Geräte] ([Blatt Nr], Kennzeichen, Stunden) VALUES (1, N'M-AB 1', 3)", conn)
+            Dim Aenderung = GetSaveValues(New List(Of Object) From {Textfeld(4001, "Kennzeichen", "M-XY 9")}, ID, lngActClientID, Jahr, , , True)
+            Pruefung = Prozedur(conn, "dbo.FahrzeugUndGeraete_checkForDependenciesWithValidation", "dbo.tblt_FahrzeugUndGeraete_Values", "@fugValuesToValidateAndCheckForDepend", Werte, Aenderung, False)
+            Assert.Equal(0, Pruefung(0).Rows.Count)
+            Prozedur(conn, "dbo.FahrzeugUndGeraete_updateDependencies", "dbo.tblt_FahrzeugUndGeraete_checkForDependenciesResult", "@dependenciesToUpdate",
+                     {"FuGID", "tableName", "ColumnName", "dependentTableName", "dependentColumnName", "currentValue", "newValue"},
+                     {String.Join("|", Pruefung(1).Rows(0).ItemArray.Select(Function(x) CStr(x)))}, False)
+            Dim values As String = String.Concat(GetSaveValues(New List(Of Object) From {Textfeld(4001, "Kennzeichen", "M-XY 9")}, ID))
+            Assert.Equal(ID, NeueID(Ergebnisse("DECLARE @valToUpdate dbo.tblt_FahrzeugUndGeraete_Values;
+                INSERT INTO  @valToUpdate(FuGID, fugColumnName, fugValue)
+                VALUES " & Left(values, Len(values) - 1) & "
+                EXEC dbo.FahrzeugUndGeraete_Update 
+                @fugValuesToUpdate = @valToUpdate, @userID  = " & lngActUserID, conn)(0)))
+            Assert.Equal("M-XY 9", Wert("SELECT Kennzeichen FROM [tbl Nachk Geräte]", conn))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Startprozeduren_Preise_und_Notizen()
+        Using conn = Verbinden(Db)
+            Dim ID As Long = Wert("INSERT INTO tblFahrzeugeundGeräte (ClientID, [Year], Kennzeichen, Kommentar, Sonstiges) VALUES (@C, YEAR(GETDATE()), N'M-P 1', N'alt', N'neu'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
+            ' CheckEPreisHistory hands a new price to Set_EPreisHistory; the page's start takes the prices valid today
+            SQL.GetSingleStringFromSQL("EXECUTE Set_EPreisHistory @strKennzeichen = 'M-P 1', @dateDatum = '" & FormatDateToSQLDate(Today) & "', @intClientID = " & Mandant & ", @dblInternPreis = 40.5, @dblExternPreis = 55", conn, 0)
+            SQL.ExecuteSQLString("exec FahrzeugUndGeraete_aggregateKommentarAndSonstiges", conn, 0, Nothing)
+            SQL.ExecuteSQLString("exec FahrzeugUndGeraete_updatePrices", conn, 0, Nothing)
+            Dim r = Ergebnisse("SELECT Preis, Extern, Kommentar, Sonstiges FROM tblFahrzeugeundGeräte WHERE FuGID=" & ID, conn)(0).Rows(0)
+            Assert.Equal({40.5, 55.0}, {CDbl(r("Preis")), CDbl(r("Extern"))})
+            Assert.Equal("alt" & vbCrLf & "neu", r("Kommentar"))
+            Assert.True(IsDBNull(r("Sonstiges")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Fremdgeraet_anlegen_und_Kennzeichen_aendern()
+        Using conn = Verbinden(Db)
+            Dim Spalten = {"IDFremd", "fremdgeraeteColumnName", "fremdgeraeteValue"}
+            ' SQL_SaveOrUpdate: the pipe form into the table-valued parameter @values, the insert type filled from it
+            Dim Neu = GetSaveValues(New List(Of Object) From {Textfeld(4101, "Kennzeichen", "Bagger 7"), Textfeld(4102, "JAP", "Std"),
+                                                               Feld(4103, "Preis", New UC_TextboxCurrency, New TextBox With {.Text = "65,5"}, "4")}, 0, lngActClientID, Jahr, strActUsername, Now, True)
+            Dim dtValues As New clsSQL_Proc With {.TableTypeName = "dbo.tblt_Fremdgeraete_Values", .ProcParameterName = "@values"}
+            dtValues.DT.Columns.Add(dtValues.CreateColumn("IDFremd", GetType(Integer)))
+            dtValues.DT.Columns.Add(dtValues.CreateColumn("fremdgeraeteColumnName", GetType(String)))
+            dtValues.DT.Columns.Add(dtValues.CreateColumn("fremdgeraeteValue", GetType(String)))
+            For Each z In Neu
+                dtValues.CreateRow()
+                dtValues.SetRowValue("IDFremd", Split(z, "|")(0))
+                dtValues.SetRowValue("fremdgeraeteColumnName", Split(z, "|")(1))
+                dtValues.SetRowValue("fremdgeraeteValue", Split(z, "|")(2))
+                dtValues.AddRow(dtValues.DataRow)
+            Next
+            Dim ID As Long
+            Using cmd As New SqlCommand("DECLARE @valToInsert dbo.tblt_Fremdgeraete_ValuesToInsert
+            INSERT INTO  @valToInsert(fremdgeraeteColumnName, fremdgeraeteValue)
+            SELECT fremdgeraeteColumnName, fremdgeraeteValue FROM @values
+            EXEC dbo.Fremdgeraete_Insert
+            @fremdgeraeteValuesToInsert  = @valToInsert, @userID  = " & lngActUserID, conn)
+                Dim tvpValues As SqlParameter = cmd.Parameters.AddWithValue(dtValues.ProcParameterName, dtValues.DT)
+                tvpValues.SqlDbType = SqlDbType.Structured
+                tvpValues.TypeName = dtValues.TableTypeName
+                ID = NeueID(Ergebnisse(cmd)(0))
+            End Using
+            Assert.True(ID > 0)
+            Assert.Equal(65.5, CDbl(Laden(16, "IDFremd", ID, conn)("preis")))
+
+            Wert("CREATE TABLE tblNachkFremdgeräte ([Blatt Nr] int, Kennzeichen nvarchar(50), [FremdGeräte Std] float, Euro float)", conn)
+            Wert("INSERT INTO tblNachkFremdgeräte ([Blatt Nr], Kennzeichen, [FremdGeräte Std]) VALUES (1, N'Bagger 7', 4)", conn)
+            Dim Aenderung = {ID & "|Kennzeichen|Bagger 8"}
+            Dim Pruefung = Prozedur(conn, "dbo.Fremdgeraete_checkForDependenciesWithValidation", "dbo.tblt_Fremdgeraete_Values", "@fremdgeraeteValuesToValidateAndCheckForDepend", Spalten, Aenderung, False)
+            Assert.Equal("Bagger 7|Bagger 8", Pruefung(1).Rows(0)("currentValue") & "|" & Pruefung(1).Rows(0)("newValue"))
+            Prozedur(conn, "dbo.Fremdgeraete_updateDependencies", "dbo.tblt_Fremdgeraete_checkForDependenciesResult", "@dependenciesToUpdate",
+                     {"IDFremd", "tableName", "ColumnName", "dependentTableName", "dependentColumnName", "currentValue", "newValue"},
+                     {String.Join("|", Pruefung(1).Rows(0).ItemArray.Select(Function(x) CStr(x)))}, False)
+            Assert.Equal(ID, NeueID(Prozedur(conn, "dbo.Fremdgeraete_Update", "dbo.tblt_Fremdgeraete_Values", "@fremdgeraeteValuesToUpdate", Spalten, Aenderung)(0)))
+            Assert.Equal("Bagger 8", Wert("SELECT Kennzeichen FROM tblNachkFremdgeräte", conn))
+            Assert.Equal("Bagger 8", Zeile(Tabelle(16, "IDFremd", conn), "IDFremd", ID)("Kennzeichen"))
+        End Using
+    End Sub
+End Class
