@@ -806,6 +806,76 @@ CREATE TABLE dbo.tbl_Kunden_businessTerms (
 )
 GO
 
+-- The customer's e-invoice terms as the Kunden page keeps them (SaveBTs / FillBTsFirstTime): a term's value is
+-- inserted under the next btId of the customer and term, updated or deleted by its btId. The update and delete
+-- batches make #Kunden_update_businessTermsResults / #Kunden_delete_businessTermsResults from
+-- tblt_Kunden_businessTerms_ValidateResult, which get one row per term handled.
+IF TYPE_ID(N'dbo.tblt_Kunden_businessTerm_Values') IS NULL
+CREATE TYPE dbo.tblt_Kunden_businessTerm_Values AS TABLE (Kundennummer int NOT NULL, btId hierarchyid NULL, businessTerm nvarchar(20) NOT NULL,
+    businessTermValue nvarchar(max) NULL, validFrom datetime NULL, validTo datetime NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_Kunden_businessTerms_ValidateResult') IS NULL
+CREATE TYPE dbo.tblt_Kunden_businessTerms_ValidateResult AS TABLE (Kundennummer int NULL, businessTerm nvarchar(20) NULL, msgType nvarchar(20) NULL, msgText nvarchar(max) NULL)
+GO
+
+IF OBJECT_ID(N'dbo.Kunden_businessTerm_getNextBtId') IS NOT NULL DROP PROCEDURE dbo.Kunden_businessTerm_getNextBtId
+GO
+CREATE PROCEDURE dbo.Kunden_businessTerm_getNextBtId
+    @Kundennummer int,
+    @businessTerm nvarchar(20),
+    @nextBtId hierarchyid = NULL OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @n int = (SELECT COUNT(*) FROM dbo.tbl_Kunden_businessTerms WHERE Kundennummer = @Kundennummer AND businessTerm = @businessTerm) + 1;
+    SET @nextBtId = CAST(N'/' + CAST(@n AS nvarchar(20)) + N'/' AS hierarchyid);
+END
+GO
+
+IF OBJECT_ID(N'dbo.Kunden_insert_businessTerms') IS NOT NULL DROP PROCEDURE dbo.Kunden_insert_businessTerms
+GO
+CREATE PROCEDURE dbo.Kunden_insert_businessTerms
+    @KundenBusinessTermsToInsert dbo.tblt_Kunden_businessTerm_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO dbo.tbl_Kunden_businessTerms (Kundennummer, btId, businessTerm, businessTermValue, validFrom, validTo)
+    SELECT Kundennummer, btId, businessTerm, businessTermValue, ISNULL(validFrom, '19000101'), ISNULL(validTo, '99991231') FROM @KundenBusinessTermsToInsert;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Kunden_update_businessTerms') IS NOT NULL DROP PROCEDURE dbo.Kunden_update_businessTerms
+GO
+CREATE PROCEDURE dbo.Kunden_update_businessTerms
+    @KundenBusinessTermsToUpdate dbo.tblt_Kunden_businessTerm_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE t SET businessTermValue = v.businessTermValue, validFrom = ISNULL(v.validFrom, t.validFrom), validTo = ISNULL(v.validTo, t.validTo)
+    FROM dbo.tbl_Kunden_businessTerms t
+        INNER JOIN @KundenBusinessTermsToUpdate v ON v.Kundennummer = t.Kundennummer AND v.businessTerm = t.businessTerm AND v.btId = t.btId;
+    IF OBJECT_ID(N'tempdb..#Kunden_update_businessTermsResults') IS NOT NULL
+        INSERT INTO #Kunden_update_businessTermsResults (Kundennummer, businessTerm, msgType, msgText)
+        SELECT Kundennummer, businessTerm, N'ok', NULL FROM @KundenBusinessTermsToUpdate;
+END
+GO
+
+IF OBJECT_ID(N'dbo.Kunden_delete_businessTerms') IS NOT NULL DROP PROCEDURE dbo.Kunden_delete_businessTerms
+GO
+CREATE PROCEDURE dbo.Kunden_delete_businessTerms
+    @KundenBusinessTermsToDelete dbo.tblt_Kunden_businessTerm_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DELETE t
+    FROM dbo.tbl_Kunden_businessTerms t
+        INNER JOIN @KundenBusinessTermsToDelete v ON v.Kundennummer = t.Kundennummer AND v.businessTerm = t.businessTerm AND v.btId = t.btId;
+    IF OBJECT_ID(N'tempdb..#Kunden_delete_businessTermsResults') IS NOT NULL
+        INSERT INTO #Kunden_delete_businessTermsResults (Kundennummer, businessTerm, msgType, msgText)
+        SELECT Kundennummer, businessTerm, N'ok', NULL FROM @KundenBusinessTermsToDelete;
+END
+GO
+
 IF OBJECT_ID(N'dbo.Invoice_getInvoiceForExport') IS NOT NULL DROP PROCEDURE dbo.Invoice_getInvoiceForExport
 GO
 CREATE PROCEDURE dbo.Invoice_getInvoiceForExport
@@ -1806,11 +1876,32 @@ AS
 BEGIN
     SET NOCOUNT ON;
     IF OBJECT_ID(N'dbo.tbl Nachk Geräte') IS NULL RETURN;
-    UPDATE g SET Euro = ROUND(ISNULL(g.Stunden, 0) * ISNULL(f.Preis, 0), 2)
+    UPDATE g SET Euro = ROUND(ISNULL(g.Stunden, 0) * ISNULL(x.Preis, 0), 2)
     FROM dbo.[tbl Nachk Geräte] g
-        INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = g.[Blatt Nr]
-        INNER JOIN dbo.[tblFahrzeugeundGeräte] f ON f.Kennzeichen = g.Kennzeichen AND f.ClientID = n.ClientID AND f.[Year] = n.[Year]
-        INNER JOIN @fugIdsToUpdate u ON u.fugId = f.FuGID
-    WHERE n.Datum >= CAST(u.fromDate AS datetime) AND n.Datum <= CAST(u.toDate AS datetime);
+        INNER JOIN (SELECT n.[Blatt Nr], f.Kennzeichen, f.Preis
+                    FROM dbo.[tbl Nachkalkulation] n
+                        INNER JOIN dbo.[tblFahrzeugeundGeräte] f ON f.ClientID = n.ClientID AND f.[Year] = n.[Year]
+                        INNER JOIN @fugIdsToUpdate u ON u.fugId = f.FuGID
+                    WHERE n.Datum >= CAST(u.fromDate AS datetime) AND n.Datum <= CAST(u.toDate AS datetime)) x ON x.[Blatt Nr] = g.[Blatt Nr] AND x.Kennzeichen = g.Kennzeichen;
+END
+GO
+
+-- Preise nachrechnen (SubPage_Personaldaten_PreiseNachrechnen): the recorded work of the given persons between
+-- the dates is charged again at their current price.
+IF OBJECT_ID(N'dbo.Personaldaten_updateReportCosts') IS NOT NULL DROP PROCEDURE dbo.Personaldaten_updateReportCosts
+GO
+CREATE PROCEDURE dbo.Personaldaten_updateReportCosts
+    @persIdsToUpdate dbo.tblt_Personaldaten_persIdsFromTo READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE np SET Euro = ROUND(ISNULL(np.Std, 0) * ISNULL(x.Euro, 0), 2)
+    FROM dbo.[tbl Nachk Personal] np
+        INNER JOIN (SELECT n.[Blatt Nr], p.[Pers Nr], d.Euro
+                    FROM dbo.[tbl Nachkalkulation] n
+                        INNER JOIN dbo.[tbl Personaldaten] p ON p.ClientID = n.ClientID AND p.[Year] = n.[Year]
+                        INNER JOIN dbo.tblPersonaldetails d ON d.PersID = p.PersID
+                        INNER JOIN @persIdsToUpdate u ON u.persId = p.PersID
+                    WHERE n.Datum >= CAST(u.fromDate AS datetime) AND n.Datum <= CAST(u.toDate AS datetime)) x ON x.[Blatt Nr] = np.[Blatt Nr] AND x.[Pers Nr] = np.Name;
 END
 GO

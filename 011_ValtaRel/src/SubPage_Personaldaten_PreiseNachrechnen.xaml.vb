@@ -98,7 +98,7 @@ Public Class SubPage_Personaldaten_PreiseNachrechnen
 
         SetLoadingMainWindowMini(True, "Preise werden nachgerechnet...", 30, True)
 
-        Dim procedureExecuteName As String = "dbo.2026"
+        Dim procedureExecuteName As String = "dbo.Personaldaten_updateReportCosts"
         Dim procedureParamName As String = "dbo.tblt_Personaldaten_persIdsFromTo"
 
         Dim dateFrom As Date = UC_GültigVon.Content.children(0).selecteddate

@@ -95,6 +95,8 @@ Public Class ERechnungTests
                 LieferantID = NeueID(Ergebnisse(cmd)(0))
             End Using
             Assert.True(LieferantID > 0)
+            ' the supplier list of "Lieferant ändern" (SubPage_ImportERechnung_ChooseLieferant, Flexi source 44)
+            Assert.Equal("Grünpflege Schmidt GmbH", Zeile(Tabelle(44, "ID", conn), "ID", LieferantID)("NameVorname"))
 
             ' btnImport_Click
             Dim Buchen = Function() As DataTable
@@ -130,6 +132,32 @@ Public Class ERechnungTests
             Dim AbrechnID As Long = Wert("INSERT INTO tblAbrechnDaten (ClientID, [Year], RechnNr, Datum, Kundennummer, Leistung, Netto, MWSTSatz) VALUES (@C, @J, N'RE-2026-7', '20260301', @K, N'Winterdienst', 100, 19); SELECT SCOPE_IDENTITY()",
                                          conn, "@C", Mandant, "@J", Jahr, "@K", Kunde)
             Assert.Equal("Stadt Beispiel & Co", Zeile(Tabelle(43, "AbrechnID", conn), "AbrechnID", AbrechnID)("Kunde"))
+            ' the customer's Leitweg-ID kept as its business term (MainPage_Kunden InsertKundenBusinessTermValue) is the buyer reference
+            Using cmd As New SqlCommand("
+            DECLARE @btId HIERARCHYID;
+            DECLARE @KundenBusinessTermsToInsert [dbo].[tblt_Kunden_businessTerm_Values];
+
+            EXEC [dbo].Kunden_businessTerm_getNextBtId 
+            @Kundennummer = @Kundennummer,
+            @businessTerm = @businessTerm,
+            @nextBtId = @btId OUTPUT;
+
+            INSERT INTO @KundenBusinessTermsToInsert (
+                Kundennummer, btId, businessTerm, businessTermValue, validFrom, validTo
+            ) VALUES (
+                @Kundennummer, @btId, @businessTerm, @businessTermValue, @ValidFrom, @ValidTo
+            );
+
+            EXEC [dbo].Kunden_insert_businessTerms 
+            @KundenBusinessTermsToInsert = @KundenBusinessTermsToInsert;
+            ", conn)
+                cmd.Parameters.AddWithValue("@Kundennummer", Kunde)
+                cmd.Parameters.AddWithValue("@businessTerm", "BT-10")
+                cmd.Parameters.AddWithValue("@businessTermValue", "991-12345-67")
+                cmd.Parameters.AddWithValue("@ValidFrom", FormatDateToSQLDate(CDate("01.01.1900")))
+                cmd.Parameters.AddWithValue("@ValidTo", FormatDateToSQLDate(CDate("31.12.9999")))
+                cmd.ExecuteNonQuery()
+            End Using
 
             ' btnExport_Click
             Dim Exportieren = Function(ID As Long) As Tuple(Of DataTable, Object)
@@ -152,7 +180,7 @@ Public Class ERechnungTests
                 xml.Load(Datei)
                 Dim ns As New XmlNamespaceManager(xml.NameTable)
                 ns.AddNamespace("cbc", "urn:oasis:names:specification:ubl:schema:xsd:CommonBasicComponents-2")
-                Assert.Equal({"RE-2026-7", "2026-03-01", "04011000-12345-03", "119.00"},
+                Assert.Equal({"RE-2026-7", "2026-03-01", "991-12345-67", "119.00"},
                              {"/*/cbc:ID", "/*/cbc:IssueDate", "/*/cbc:BuyerReference", "//cbc:PayableAmount"}.Select(Function(x) xml.SelectSingleNode(x, ns).InnerText).ToArray())
             Finally
                 File.Delete(Datei)

@@ -68,6 +68,21 @@ Public Class FahrzeugeTests
                 EXEC dbo.FahrzeugUndGeraete_Update 
                 @fugValuesToUpdate = @valToUpdate, @userID  = " & lngActUserID, conn)(0)))
             Assert.Equal("M-XY 9", Wert("SELECT Kennzeichen FROM [tbl Nachk Geräte]", conn))
+
+            ' Preise nachrechnen: the vehicle's work of the period at its price
+            Wert("UPDATE tblFahrzeugeundGeräte SET Preis = 20 WHERE FuGID = @ID;
+                  INSERT INTO [tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (@C, @J, 100, '20260105');
+                  UPDATE [tbl Nachk Geräte] SET [Blatt Nr] = SCOPE_IDENTITY()", conn, "@ID", ID, "@C", Mandant, "@J", Jahr)
+            Dim Fahrzeuge As New DataTable("fugCostToUp")
+            Fahrzeuge.Columns.Add("fugId", GetType(Integer)) : Fahrzeuge.Columns.Add("fromDate", GetType(String)) : Fahrzeuge.Columns.Add("toDate", GetType(String))
+            Fahrzeuge.Rows.Add(ID, FormatDateToSQLDate(New Date(2026, 1, 1)), FormatDateToSQLDate(New Date(2026, 12, 31)))
+            Using cmd As New SqlCommand("dbo.FahrzeugUndGeraete_updateReportCosts", conn) With {.CommandType = CommandType.StoredProcedure}
+                Dim param = cmd.Parameters.AddWithValue("@fugIdsToUpdate", Fahrzeuge)
+                param.SqlDbType = SqlDbType.Structured
+                param.TypeName = "dbo.tblt_FahrzeugUndGeraete_fugIdsFromTo"
+                cmd.ExecuteNonQuery()
+            End Using
+            Assert.Equal(60.0, CDbl(Wert("SELECT Euro FROM [tbl Nachk Geräte]", conn)))
         End Using
     End Sub
 

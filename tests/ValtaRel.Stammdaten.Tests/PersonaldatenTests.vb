@@ -60,6 +60,19 @@ Public Class PersonaldatenTests
             Assert.Equal("777", Wert("SELECT Name FROM [tbl Nachk Personal]", conn))
             Assert.Equal("777", Wert("SELECT [Pers Nr] FROM tblPersonaldetails WHERE PersID = @ID", conn, "@ID", ID))
 
+            ' Preise nachrechnen: the person's work of the period at its price
+            Wert("ALTER TABLE [tbl Nachk Personal] ADD Euro float", conn)
+            Dim Personen As New DataTable("persIdsToUpdate")
+            Personen.Columns.Add("persId", GetType(Integer)) : Personen.Columns.Add("fromDate", GetType(String)) : Personen.Columns.Add("toDate", GetType(String))
+            Personen.Rows.Add(ID, FormatDateToSQLDate(New Date(2026, 1, 1)), FormatDateToSQLDate(New Date(2026, 1, 31)))
+            Using cmd As New SqlCommand("dbo.Personaldaten_updateReportCosts", conn) With {.CommandType = CommandType.StoredProcedure}
+                Dim procParam = cmd.Parameters.AddWithValue("@persIdsToUpdate", Personen)
+                procParam.SqlDbType = SqlDbType.Structured
+                procParam.TypeName = "dbo.tblt_Personaldaten_persIdsFromTo"
+                cmd.ExecuteNonQuery()
+            End Using
+            Assert.Equal(340.0, CDbl(Wert("SELECT Euro FROM [tbl Nachk Personal]", conn)))
+
             ' DeleteFlexiRow: Löschen 1 asks first, then the person is among the deleted rows
             Felder = New List(Of Object) From {Feld(3005, "Löschen", New UC_TextboxText, New TextBox With {.Text = "1"}, "1")}
             Assert.Equal("warning", Prozedur(conn, "dbo.Personaldaten_checkForDependenciesWithValidation", "dbo.tblt_Personaldaten_Values", "@persValuesToValidateAndCheckForDepend",
