@@ -165,7 +165,7 @@ GO
 
 IF OBJECT_ID(N'dbo.tblLohnzuschläge') IS NULL
 CREATE TABLE dbo.[tblLohnzuschläge] (
-    LohnzuschlagID int NOT NULL,
+    LohnzuschlagID int IDENTITY(1,1) NOT NULL PRIMARY KEY, -- 011's Lohnzuschläge page (Mod_Save.SaveData) inserts without it
     ClientID int NOT NULL,
     [Year] int NOT NULL,
     Lohnzuschlag nvarchar(100) NULL,

@@ -1,7 +1,7 @@
 ' Stammdaten > Tabellen: each lookup editor's list (its SELECT), a new entry (003's SQL.InsertInto with the page's
 ' values, no key), a change (SQL.UpdateTable by the key) and the page's delete (or deactivation). Keys the page sets
 ' after the insert (Kraftstoffe, Gerätegruppen) follow. The other pages' grids that the Stammdaten menu reaches with
-' a Base.db source: Lohnzuschläge (11) and Spezialitäten (32).
+' a Base.db source: Lohnzuschläge (11, saved by Mod_Save.SaveData) and Spezialitäten (32).
 Public Class TabellenTests
     Implements IClassFixture(Of SqlServerFixture)
 
@@ -85,9 +85,10 @@ Public Class TabellenTests
             Assert.Equal("Bremsscheibe", Zeile(Tabelle(32, "FzErsatzDetID", conn), "FzErsatzDetID", ID)("Langtext"))
             Assert.Equal("m-ab 1", CStr(Laden(32, "FzErsatzDetID", ID, conn)("kennzeichen")).ToLower)
 
-            ' Lohnzuschläge (11)
-            Wert("INSERT INTO tblLohnzuschläge (LohnzuschlagID, ClientID, [Year], Lohnzuschlag, Verarbeitung) VALUES (1, @C, @J, N'Nachtzuschlag', 1)", conn, "@C", Mandant, "@J", Jahr)
-            Assert.Equal("nachtzuschlag", CStr(Laden(11, "LohnzuschlagID", 1, conn)("lohnzuschlag")).ToLower)
+            ' Lohnzuschläge (11): the page saves through Mod_Save.SaveData
+            ID = SaveData("tblLohnzuschläge", "LohnzuschlagID", 0, True, False, 34, New List(Of Object) From {Textfeld(9001, "Lohnzuschlag", "Nachtzuschlag")},
+                          "Lohnzuschläge", 11, 23, False, False, conn, True)
+            Assert.Equal("nachtzuschlag", CStr(Laden(11, "LohnzuschlagID", ID, conn)("lohnzuschlag")).ToLower)
         End Using
     End Sub
 End Class
