@@ -86,7 +86,7 @@ GO
 
 IF OBJECT_ID(N'dbo.tblBetriebszweige') IS NULL
 CREATE TABLE dbo.tblBetriebszweige (
-    BetriebsID int NOT NULL,
+    BetriebsID int IDENTITY(1,1) NOT NULL PRIMARY KEY, -- 011's lookup editors insert without it
     ClientID int NOT NULL,
     NameVorname nvarchar(100) NULL
 )
@@ -94,7 +94,7 @@ GO
 
 IF OBJECT_ID(N'dbo.tblPersonalKolonne') IS NULL
 CREATE TABLE dbo.tblPersonalKolonne (
-    KolID int NOT NULL,
+    KolID int IDENTITY(1,1) NOT NULL PRIMARY KEY, -- 011's lookup editors insert without it
     ClientID int NOT NULL,
     Kolonne nvarchar(100) NULL
 )
@@ -102,7 +102,7 @@ GO
 
 IF OBJECT_ID(N'dbo.tblVerwFachbereiche') IS NULL
 CREATE TABLE dbo.tblVerwFachbereiche (
-    VerwFachberID int NOT NULL,
+    VerwFachberID int IDENTITY(1,1) NOT NULL PRIMARY KEY, -- 011's lookup editors insert without it
     ClientID int NOT NULL,
     VerwFachberBeschreib nvarchar(100) NULL
 )
@@ -169,7 +169,7 @@ GO
 
 IF OBJECT_ID(N'dbo.tblLohnzuschläge') IS NULL
 CREATE TABLE dbo.[tblLohnzuschläge] (
-    LohnzuschlagID int NOT NULL,
+    LohnzuschlagID int IDENTITY(1,1) NOT NULL PRIMARY KEY, -- 011's Lohnzuschläge page (Mod_Save.SaveData) inserts without it
     ClientID int NOT NULL,
     [Year] int NOT NULL,
     Lohnzuschlag nvarchar(100) NULL,

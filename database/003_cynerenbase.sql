@@ -237,7 +237,7 @@ CREATE TABLE dbo.Klasse (
     KlasseID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     ClientID int NOT NULL,
     [Year] int NOT NULL,
-    Klasse nvarchar(50) NULL,
+    Klasse nvarchar(255) NULL,
     Kunde nvarchar(255) NULL,
     Haushalt decimal(18,2) NULL DEFAULT (0),
     HausNr nvarchar(50) NULL,
@@ -247,6 +247,9 @@ CREATE TABLE dbo.Klasse (
 )
 GO
 
+-- Notes (Eigene Notizen and the pages' notes): GetValues.GetObjectNotesCount counts a client's rows, the
+-- pages delete a row by ObjectNotesID, MainPage_Notizen moves it to a page (DBObjectID); the other fields
+-- come through Mod_Save.SaveData.
 IF OBJECT_ID(N'dbo.tblObjectNotes') IS NULL
 CREATE TABLE dbo.tblObjectNotes (
     ObjectNotesID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
@@ -831,16 +834,40 @@ CREATE TABLE dbo.[tblFahrzeugeundGeräte] (
     [Year] int NOT NULL,
     Kennzeichen nvarchar(50) NULL,
     Fahrzeugbeschreibung nvarchar(255) NULL,
+    Hersteller nvarchar(100) NULL,
+    Zulassung datetime NULL,
+    Fahrgestellnummer nvarchar(100) NULL,
+    KENummer nvarchar(100) NULL,
+    JAP nvarchar(50) NULL,
+    Sonstiges nvarchar(max) NULL,
+    Kommentar nvarchar(max) NULL,
     GeräteGrID int NULL,
     Kostenstelle nvarchar(50) NULL,
     VerwKostenstID int NULL,
-    Preis decimal(18,2) NULL,
-    Extern decimal(18,2) NULL,
-    txtProzente decimal(9,2) NULL,
+    SchnittID int NULL,
+    TankID int NULL,
+    TBID int NULL,
+    RessourceGruppe nvarchar(50) NULL,
+    RessourceNr int NULL,
+    Breite float NULL,
+    heimTanker bit NOT NULL DEFAULT (0),
+    FuerReporter bit NOT NULL DEFAULT (0),
+    Anschaffungsdatum datetime NULL,
+    Anschaffungspreis float NULL,
+    NutzungsdauerJahre float NULL,
+    BetriebsstdJahr float NULL,
+    BetriebsstoffeStd float NULL,
+    ReparaturJahr float NULL,
+    Preis decimal(18,2) NULL, -- internal price per hour
+    Extern decimal(18,2) NULL, -- external price per hour
+    txtProzente decimal(9,2) NULL, -- surcharge in percent for the external price
+    Preishinweis nvarchar(255) NULL,
     Löschen bit NOT NULL DEFAULT (0),
     BetriebsID int NULL,
     aktKMStand int NULL,
-    aktBetrStand int NULL
+    aktBetrStand int NULL,
+    [User] nvarchar(100) NULL,
+    [Timestamp] datetime NULL
 )
 GO
 
@@ -856,12 +883,14 @@ CREATE TABLE dbo.tblWegegeldPersonal (
 )
 GO
 
--- Business terms of the customer's own e-invoice data (clsEinvoice), valid from/to.
+-- Business terms of the customer's own e-invoice data (clsEinvoice, Mandanteninfos), valid from/to; btId numbers
+-- the values of one term (/1/, /2/, ...).
 IF OBJECT_ID(N'dbo.tbl_CynerenKunde_businessTerms') IS NULL
 CREATE TABLE dbo.tbl_CynerenKunde_businessTerms (
-    btId hierarchyid NOT NULL PRIMARY KEY,
+    CynerenKundeBusinessTermID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     ClientID int NOT NULL,
-    businessterm nvarchar(20) NOT NULL, -- e.g. BT-27
+    btId hierarchyid NULL,
+    businessTerm nvarchar(20) NOT NULL,
     businessTermValue nvarchar(max) NULL,
     validFrom datetime NOT NULL,
     validTo datetime NOT NULL
@@ -878,7 +907,7 @@ CREATE TABLE dbo.tblFlexiColumns (
     ColumnName nvarchar(255) NOT NULL,
     ColumnCaption nvarchar(255) NULL,
     ColumnType nvarchar(50) NULL,
-    ColumnAlignment nvarchar(50) NULL,
+    ColumnAlignment int NULL,
     [Format] nvarchar(100) NULL,
     Formel nvarchar(max) NULL,
     [Function] nvarchar(255) NULL,
@@ -1016,14 +1045,83 @@ FROM dbo.tblAuftragserinnerung a
 WHERE ISNULL(k.Bauwerk, N'''') <> N''Prüftermine''')
 GO
 
--- needed by 011 Betrieb (Ressourcenmanager, Aufmaß): stores, vehicles/devices, customers, cost units and centres,
--- and the stock of a material per store and year (opening stock less the year's free issues from that store).
+-- needed by 011 Betrieb (Ressourcenmanager, Aufmaß) and 011 Stammdaten: stores, suppliers, fuels, rough groups,
+-- third-party equipment, cost units and centres, and the stock of a material per store and year.
 IF OBJECT_ID(N'dbo.tblLagerart') IS NULL
 CREATE TABLE dbo.tblLagerart (
     LagerArtID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     ClientID int NOT NULL,
     Lagerart nvarchar(255) NULL,
     Farbe nvarchar(20) NULL
+)
+GO
+
+-- Suppliers (011 Stammdaten Lieferanten, e-invoice import; 003 SetValues names them).
+IF OBJECT_ID(N'dbo.tblLieferanten') IS NULL
+CREATE TABLE dbo.tblLieferanten (
+    LieferantJD int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Anrede nvarchar(100) NULL,
+    NameVorname nvarchar(255) NULL,
+    Straße nvarchar(255) NULL,
+    PLZ nvarchar(20) NULL,
+    Ort nvarchar(100) NULL,
+    Mail nvarchar(255) NULL,
+    Kreditor nvarchar(50) NULL,
+    KDNummer nvarchar(50) NULL,
+    Tel nvarchar(100) NULL,
+    TelKurzwahl nvarchar(50) NULL,
+    Tel2 nvarchar(100) NULL,
+    Fax nvarchar(100) NULL,
+    LieferantUnterscheidID int NULL,
+    BankName nvarchar(100) NULL,
+    BankKonto nvarchar(50) NULL,
+    IBAN nvarchar(50) NULL,
+    BIC nvarchar(20) NULL,
+    Sonstiges nvarchar(max) NULL,
+    AnsprechPartner nvarchar(255) NULL, -- old single contact, moved into tblLieferantenAnsprech on page start
+    isdeleted bit NOT NULL DEFAULT (0),
+    Geography geography NULL,
+    [User] nvarchar(100) NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblKraftstoffe') IS NULL
+CREATE TABLE dbo.tblKraftstoffe (
+    KraftstoffID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    Kraftstoff nvarchar(100) NULL,
+    Literpreis float NULL,
+    MatVerbindID int NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblGrobeinteilung') IS NULL
+CREATE TABLE dbo.tblGrobeinteilung (
+    GrobNr int NOT NULL,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    Grobeinteilung nvarchar(255) NULL,
+    Budget float NULL,
+    Sort int NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblFremdgeräte') IS NULL
+CREATE TABLE dbo.[tblFremdgeräte] (
+    IDFremd int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NOT NULL,
+    Kennzeichen nvarchar(50) NULL,
+    Fahrzeugbeschreibung nvarchar(255) NULL,
+    JAP nvarchar(50) NULL, -- unit (tblEinheiten.Einheit)
+    Preis float NULL,
+    von nvarchar(255) NULL, -- lender
+    isdeleted bit NOT NULL DEFAULT (0),
+    [User] nvarchar(100) NULL,
+    [Timestamp] datetime NULL
 )
 GO
 
@@ -1046,24 +1144,30 @@ CREATE TABLE dbo.tblVerwKostenstelle (
     [Year] int NULL,
     VerwKostenstCode nvarchar(50) NULL,
     VerwKostenstBeschreib nvarchar(255) NULL,
+    Budget float NULL,
     Art int NULL,
+    MandantID int NULL,
     IsDeleted bit NOT NULL DEFAULT (0)
 )
 GO
 
+-- The stock of a material's store place per year: its receipts and issues (tblLager, "Zu/Abgänge") less the
+-- free issues from that store (tblfreieLagerausgabe).
 IF OBJECT_ID(N'dbo.vw_LagerMaterialJahressummen') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_LagerMaterialJahressummen AS
 SELECT lm.LagerMatID, lm.LagerID, lm.ClientID, lm.Material, y.[Year], m.Einheit, ISNULL(m.KraftstoffID, 0) AS KraftstoffID,
     ISNULL(m.[Delete], 0) AS isDeleted, lm.Material + N'' ('' + ISNULL(l.Lagerart, N'''') + N'')'' AS Kombo,
-    lm.Bestand - ISNULL((SELECT SUM(f.Menge) FROM dbo.tblfreieLagerausgabe f
+    ISNULL((SELECT SUM(z.Menge) FROM dbo.tblLager z
+        WHERE z.ClientID = lm.ClientID AND z.Material = lm.Material AND z.LagerArtID = lm.LagerID AND z.[Year] = y.[Year]), 0)
+    - ISNULL((SELECT SUM(f.Menge) FROM dbo.tblfreieLagerausgabe f
         WHERE f.ClientID = lm.ClientID AND f.Material = lm.Material AND f.LagerArtID = lm.LagerID AND f.[Year] = y.[Year]), 0) AS Restmeng
 FROM dbo.tblLagerMaterial lm
     CROSS JOIN dbo.tblYear y
     LEFT JOIN dbo.tblMaterial m ON m.ClientID = lm.ClientID AND m.Material = lm.Material
     LEFT JOIN dbo.tblLagerart l ON l.LagerArtID = lm.LagerID')
 GO
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Leistungsbereiche' AND COLUMN_NAME = N'LBID')
-ALTER TABLE dbo.[tbl Leistungsbereiche] ADD LBID int NULL, Tätigkeit nvarchar(255) NULL
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Leistungsbereiche' AND COLUMN_NAME = N'Tätigkeit')
+ALTER TABLE dbo.[tbl Leistungsbereiche] ADD Tätigkeit nvarchar(255) NULL
 GO
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblPersonaldetails' AND COLUMN_NAME = N'PersID')
 ALTER TABLE dbo.tblPersonaldetails ADD PersID int NULL, Transponder nvarchar(50) NULL, Euro decimal(18,2) NULL
@@ -1136,12 +1240,40 @@ BEGIN
 END
 GO
 
--- needed by 006 GalriTix (order layer: customer name) and 011 Betrieb (orders)
+-- Customers (006 order layer, 011 Betrieb orders, 011 Stammdaten Kunden; 003 SetValues names them)
 IF OBJECT_ID(N'dbo.tblKunden') IS NULL
 CREATE TABLE dbo.tblKunden (
     Kundennummer int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     ClientID int NOT NULL,
+    Anrede nvarchar(100) NULL,
+    Vorname nvarchar(100) NULL,
+    NachName nvarchar(100) NULL,
     Name nvarchar(255) NULL,
-    IsDeleted bit NOT NULL DEFAULT (0)
+    Straße nvarchar(255) NULL,
+    [PLZ und Ort] nvarchar(255) NULL,
+    Adresszusatz nvarchar(255) NULL,
+    Telefon nvarchar(100) NULL,
+    Fax nvarchar(100) NULL,
+    Mail nvarchar(255) NULL,
+    Bemerkungen nvarchar(max) NULL,
+    Debitor nvarchar(50) NULL,
+    IBAN nvarchar(50) NULL,
+    BankKonto nvarchar(50) NULL,
+    BIC nvarchar(20) NULL,
+    BankLZ nvarchar(20) NULL,
+    FriedGeburtsdatum datetime NULL,
+    FriedGeburtsname nvarchar(100) NULL,
+    FriedVerwandt nvarchar(100) NULL,
+    FriedGeburtsort nvarchar(100) NULL,
+    UnterscheidID int NULL,
+    Einwohnerzahl int NULL,
+    UserLizenzen int NULL,
+    Mandaten int NULL,
+    EinfachKM float NULL,
+    LeitwegID nvarchar(100) NULL,
+    IsDeleted bit NOT NULL DEFAULT (0),
+    Geography geography NULL,
+    Username nvarchar(100) NULL,
+    [Timestamp] datetime NULL
 )
 GO

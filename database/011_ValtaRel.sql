@@ -15,21 +15,6 @@ CREATE TABLE dbo.tblUserClientAccess (
 )
 GO
 
-IF OBJECT_ID(N'dbo.PW_set') IS NOT NULL DROP PROCEDURE dbo.PW_set
-GO
-CREATE PROCEDURE dbo.PW_set
-    @strNTUser nvarchar(100),
-    @strPassword nvarchar(128),
-    @responseMessage nvarchar(250) = NULL OUTPUT
-AS
-BEGIN
-    SET NOCOUNT ON;
-    UPDATE dbo.tblUser SET [Password] = @strPassword WHERE NTUser = @strNTUser;
-    IF @@ROWCOUNT = 0 SET @responseMessage = N'bad_user' ELSE SET @responseMessage = N'Success';
-    SELECT @responseMessage;
-END
-GO
-
 IF OBJECT_ID(N'dbo.PW_login_adv') IS NOT NULL DROP PROCEDURE dbo.PW_login_adv
 GO
 CREATE PROCEDURE dbo.PW_login_adv
@@ -292,17 +277,6 @@ CREATE TABLE dbo.tblCynerenUserObjectLog (
     ObjectID int NOT NULL,
     ClientID int NULL,
     [Timestamp] datetime NULL
-)
-GO
-
--- Notes (Eigene Notizen and the pages' notes): GetValues.GetObjectNotesCount counts a client's rows, the
--- pages delete a row by ObjectNotesID, MainPage_Notizen moves it to a page (DBObjectID); the other fields
--- come through Mod_Save.SaveData.
-IF OBJECT_ID(N'dbo.tblObjectNotes') IS NULL
-CREATE TABLE dbo.tblObjectNotes (
-    ObjectNotesID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
-    DBObjectID int NULL,
-    ClientID int NULL
 )
 GO
 

@@ -257,18 +257,6 @@ CREATE TABLE dbo.tblAbrechnBerichte (
 )
 GO
 
--- A material in a store (tblLagerart): its opening stock and buffer.
-IF OBJECT_ID(N'dbo.tblLagerMaterial') IS NULL
-CREATE TABLE dbo.tblLagerMaterial (
-    LagerMatID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
-    ClientID int NOT NULL,
-    LagerID int NOT NULL,
-    Material nvarchar(255) NOT NULL,
-    Bestand float NOT NULL DEFAULT (0),
-    LagerMatPuffer float NULL
-)
-GO
-
 -- The price of a material issue on @dateDatum: the internal price of tblEPreisHistorie valid then, else the
 -- material's price. With @nurPreisErmittlung = 1 only the price is given back (one value).
 IF OBJECT_ID(N'dbo.MaterialAbgang') IS NOT NULL DROP PROCEDURE dbo.MaterialAbgang
@@ -280,7 +268,7 @@ BEGIN
     SET NOCOUNT ON;
     DECLARE @EPreis decimal(18,4) = (SELECT TOP 1 h.InternEPreis FROM dbo.tblEPreisHistorie h
         WHERE h.ClientID = @intClientID AND h.Material = @strMaterial AND h.GueltigVon <= @dateDatum ORDER BY h.GueltigVon DESC);
-    IF @EPreis IS NULL SET @EPreis = (SELECT TOP 1 EPreis FROM dbo.tblMaterial WHERE ClientID = @intClientID AND Material = @strMaterial);
+    IF @EPreis IS NULL SET @EPreis = (SELECT TOP 1 Euro FROM dbo.tblMaterial WHERE ClientID = @intClientID AND Material = @strMaterial);
     IF @nurPreisErmittlung = 0 AND @intBuchPK > 0 AND @strHerkunft = N'Freie_Lagerausgabe'
         UPDATE dbo.tblfreieLagerausgabe SET EPreis = @EPreis, Menge = @dblBuchMenge WHERE FreieLagerID = @intBuchPK;
     SELECT ISNULL(@EPreis, 0) AS EPreis;
@@ -300,7 +288,7 @@ BEGIN
     SET EPreis = ISNULL((SELECT TOP 1 h.InternEPreis FROM dbo.tblEPreisHistorie h
                          WHERE h.ClientID = tblfreieLagerausgabe.ClientID AND h.Material = tblfreieLagerausgabe.Material
                            AND h.GueltigVon <= tblfreieLagerausgabe.Datum ORDER BY h.GueltigVon DESC),
-                        (SELECT TOP 1 m.EPreis FROM dbo.tblMaterial m WHERE m.ClientID = tblfreieLagerausgabe.ClientID AND m.Material = tblfreieLagerausgabe.Material))
+                        (SELECT TOP 1 m.Euro FROM dbo.tblMaterial m WHERE m.ClientID = tblfreieLagerausgabe.ClientID AND m.Material = tblfreieLagerausgabe.Material))
     WHERE ClientID = @intClientID AND Material = @strMaterial AND Datum >= @dateInitDatum;
     SELECT CAST(@@ROWCOUNT AS nvarchar(20));
 END

@@ -10,13 +10,7 @@ GO
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblHolidayCalendar' AND COLUMN_NAME = N'Ferien')
     ALTER TABLE dbo.tblHolidayCalendar ADD Ferien nvarchar(100) NULL
 GO
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblPersonaldetails' AND COLUMN_NAME = N'Transponder')
-    ALTER TABLE dbo.tblPersonaldetails ADD Transponder nvarchar(50) NULL
-GO
--- Daily report times: from/to of the day's entry, and the time clock's own from/to before a correction.
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachk Personal' AND COLUMN_NAME = N'bis')
-    ALTER TABLE dbo.[tbl Nachk Personal] ADD bis datetime NULL
-GO
+-- Daily report times: the time clock's own from/to before a correction (bis is added in 011_ValtaRel_2_Betrieb.sql).
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachk Personal' AND COLUMN_NAME = N'oldvon')
     ALTER TABLE dbo.[tbl Nachk Personal] ADD oldvon datetime NULL, oldbis datetime NULL
 GO

@@ -196,6 +196,8 @@ public sealed class Session : IDisposable
                 {
                     var (name, type, _, _) = defs[i];
                     var p = pars.Skip(2).FirstOrDefault(x => x.Name.Equals(name, StringComparison.OrdinalIgnoreCase)) ?? (i + 2 < pars.Count && pars[i + 2].Name == "" ? pars[i + 2] : null);
+                    var tableDef = TableTypeDef(type);
+                    if (tableDef != null) { FillTableParam(name, tableDef, p?.Value, frame, w); continue; }
                     // a date sent as text ('yyyyMMdd', as 003's FormatDateToSQLDate gives it) compares with date columns
                     // as SQL Server converts it: brought to the stored form, as date literals are
                     var v = new Var { Type = type, Value = p == null ? DBNull.Value : Conv.Coerce(Conv.ToSqlite(p.Value), type) };
@@ -220,6 +222,7 @@ public sealed class Session : IDisposable
             }
         }
         catch (TsqlException ex) { Fail(w, frame, ex); w.ReturnStatus(-6); w.Done(0xFE, 0x02, 0, 0); return; }
+        catch (BatchAbort) { w.ReturnStatus(-6); w.Done(0xFE, 0x02, 0, 0); return; } // an error raised in the procedure, already sent
         catch (SqliteException ex) { Fail(w, frame, Map(ex)); w.ReturnStatus(-6); w.Done(0xFE, 0x02, 0, 0); return; }
         w.ReturnStatus(status);
         foreach (var (ordinal, p, get) in outputs)
