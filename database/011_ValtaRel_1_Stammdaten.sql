@@ -1080,7 +1080,7 @@ CREATE TABLE dbo.tblMaterial (
     Material nvarchar(255) NULL,
     Artikelnummer nvarchar(100) NULL,
     MatGruppID int NULL,
-    KraftstoffID int NULL,
+    KraftstoffID int NULL DEFAULT (0), -- 0: no fuel (the resource lists take KraftstoffID=0)
     Einheit nvarchar(50) NULL,
     Euro float NULL,
     MWStSatz float NULL,
@@ -1544,7 +1544,7 @@ BEGIN
     DECLARE @persNr nvarchar(20) = (SELECT MAX(persValue) FROM @persValuesToInsert WHERE persColumnName IN (N'PersNr', N'Pers Nr')),
         @client int = (SELECT MAX(CAST(persValue AS int)) FROM @persValuesToInsert WHERE persColumnName = N'ClientID'),
         @year int = (SELECT MAX(CAST(persValue AS int)) FROM @persValuesToInsert WHERE persColumnName = N'Year'),
-        @persID int = (SELECT ISNULL(MAX(PersID), 0) + 1 FROM dbo.[tbl Personaldaten]);
+        @persID int;
     IF NULLIF(LTRIM(RTRIM(@persNr)), N'') IS NULL OR NOT EXISTS (SELECT 1 FROM @persValuesToInsert WHERE persColumnName = N'Name' AND NULLIF(LTRIM(RTRIM(persValue)), N'') IS NOT NULL)
     BEGIN
         SELECT N'error' AS msgType, 1 AS msgNumber, N'Die Person braucht einen Namen und eine Pers.-Nr.' AS msgText;
@@ -1555,7 +1555,8 @@ BEGIN
         SELECT N'error' AS msgType, 2 AS msgNumber, N'Die Pers.-Nr. ' + @persNr + N' gibt es schon.' AS msgText;
         RETURN;
     END
-    INSERT INTO dbo.[tbl Personaldaten] ([Pers Nr], ClientID, [Year], PersID, Löschen) VALUES (@persNr, @client, @year, @persID, 0);
+    INSERT INTO dbo.[tbl Personaldaten] ([Pers Nr], ClientID, [Year], Löschen) VALUES (@persNr, @client, @year, 0);
+    SET @persID = SCOPE_IDENTITY(); -- PersID is the person's identity (001_Planer.sql)
     INSERT INTO dbo.tblPersonaldetails ([Pers Nr], ClientID, [Year], PersID) VALUES (@persNr, @client, @year, @persID);
     DECLARE @values dbo.tblt_Stammdaten_Values;
     INSERT INTO @values (ID, ColumnName, Value) SELECT @persID, persColumnName, persValue FROM @persValuesToInsert;

@@ -643,18 +643,16 @@ Public Class MainPage_Auftragsmanager
         clsProc.DT.Columns.Add(clsProc.CreateColumn("auftragColumnName", GetType(String)))
         clsProc.DT.Columns.Add(clsProc.CreateColumn("auftragValue", GetType(String)))
 
-        ' Each entry is "ID|column|value" ("column|value" for a new order, GetSaveValues with ID 0,
-        ' so "0|" is put in front) and only the first three pipe-separated parts are sent.
+        ' Each entry is "ID|column|value" and only the first three pipe-separated parts are sent.
         ' Text after a further pipe inside a value is dropped. Example: "12|Auftrag|Rohr" gives ID
         ' 12, column Auftrag and value Rohr.
         For i = 0 To lstValues.Count - 1
-            Dim strEntry As String = If(lngID = 0, "0|", "") & lstValues(i)
             clsProc.CreateRow()
             If lngID <> 0 Then
-                clsProc.SetRowValue("AuftragsErinnID", Split(strEntry, "|")(0))
+                clsProc.SetRowValue("AuftragsErinnID", Split(lstValues(i), "|")(0))
             End If
-            clsProc.SetRowValue("auftragColumnName", Split(strEntry, "|")(1))
-            clsProc.SetRowValue("auftragValue", Split(strEntry, "|")(2))
+            clsProc.SetRowValue("auftragColumnName", Split(lstValues(i), "|")(1))
+            clsProc.SetRowValue("auftragValue", Split(lstValues(i), "|")(2))
             clsProc.AddRow(clsProc.DataRow)
         Next
 

@@ -810,8 +810,9 @@ public sealed class Session : IDisposable
             if (v.StartsWith("@__seq")) continue;
             if (!f.Vars.TryGetValue(v, out var var)) { cmd.Dispose(); throw new TsqlException(137, $"Must declare the scalar variable \"{v}\".", 15); }
             var val = Conv.ToSqlite(var.Value);
-            // a date sent as text ('20260302', '2026-03-02 10:00') compares and stores as a date literal of that form does
-            if (val is string s && Translator.NormalizeDateLiteral(s) is string d) val = d;
+            // a date sent as text ('20260302', '2026-03-02 10:00') compares and stores as a date literal of that form does;
+            // a (max) text variable holds text, not a date value (e.g. an XML fragment's '2026-03-01')
+            if (val is string s && !(var.Type ?? "").Replace(" ", "").EndsWith("(max)", StringComparison.OrdinalIgnoreCase) && Translator.NormalizeDateLiteral(s) is string d) val = d;
             cmd.Parameters.AddWithValue(v, val);
         }
         foreach (var (p, seq) in tr.Sequences)

@@ -53,7 +53,6 @@ Public Class FahrzeugeTests
             Assert.Equal({"error", "Kennzeichen"}, {CStr(Pruefung(0).Rows(0)("msgType")), CStr(Pruefung(0).Rows(0)("fugColumnName"))})
 
             ' recorded work follows a new Kennzeichen
-            Wert("CREATE TABLE [tbl Nachk Geräte] ([Blatt Nr] int, Kennzeichen nvarchar(50), Stunden float, Euro float, Ersatzteilkosten float, Repariert bit)", conn)
             Wert("INSERT INTO [tbl Nachk Geräte] ([Blatt Nr], Kennzeichen, Stunden) VALUES (1, N'M-AB 1', 3)", conn)
             Dim Aenderung = GetSaveValues(New List(Of Object) From {Textfeld(4001, "Kennzeichen", "M-XY 9")}, ID, lngActClientID, Jahr, , , True)
             Pruefung = Prozedur(conn, "dbo.FahrzeugUndGeraete_checkForDependenciesWithValidation", "dbo.tblt_FahrzeugUndGeraete_Values", "@fugValuesToValidateAndCheckForDepend", Werte, Aenderung, False)
@@ -133,7 +132,6 @@ Public Class FahrzeugeTests
             Assert.True(ID > 0)
             Assert.Equal(65.5, CDbl(Laden(16, "IDFremd", ID, conn)("preis")))
 
-            Wert("CREATE TABLE tblNachkFremdgeräte ([Blatt Nr] int, Kennzeichen nvarchar(50), [FremdGeräte Std] float, Euro float)", conn)
             Wert("INSERT INTO tblNachkFremdgeräte ([Blatt Nr], Kennzeichen, [FremdGeräte Std]) VALUES (1, N'Bagger 7', 4)", conn)
             Dim Aenderung = {ID & "|Kennzeichen|Bagger 8"}
             Dim Pruefung = Prozedur(conn, "dbo.Fremdgeraete_checkForDependenciesWithValidation", "dbo.tblt_Fremdgeraete_Values", "@fremdgeraeteValuesToValidateAndCheckForDepend", Spalten, Aenderung, False)

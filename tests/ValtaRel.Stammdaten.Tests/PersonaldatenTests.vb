@@ -61,7 +61,6 @@ Public Class PersonaldatenTests
             Assert.Equal("777", Wert("SELECT [Pers Nr] FROM tblPersonaldetails WHERE PersID = @ID", conn, "@ID", ID))
 
             ' Preise nachrechnen: the person's work of the period at its price
-            Wert("ALTER TABLE [tbl Nachk Personal] ADD Euro float", conn)
             Dim Personen As New DataTable("persIdsToUpdate")
             Personen.Columns.Add("persId", GetType(Integer)) : Personen.Columns.Add("fromDate", GetType(String)) : Personen.Columns.Add("toDate", GetType(String))
             Personen.Rows.Add(ID, FormatDateToSQLDate(New Date(2026, 1, 1)), FormatDateToSQLDate(New Date(2026, 1, 31)))
