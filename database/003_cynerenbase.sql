@@ -585,19 +585,25 @@ GO
 
 -- One row per damage recorded by the Stramot sensor: the damage point (TeleGPSID), the point that ends the
 -- stretch (BisTeleGPSID; the damage point itself and SchadpunktFehlerhaft 1 when no end was recorded), the
--- catalogue path from the damage upwards (Gruppe0 the damage), the remark, and the work order made from it.
+-- catalogue path of the damage by group (GruppeN: the entry of catalogue group N, Gruppe0 the catalogue,
+-- Gruppe4 the damage, Gruppe5 the entry that ended the stretch), the remark, and the work order made from it
+-- (AuftrStatus: the status text, which the pages show and colour by).
 IF OBJECT_ID(N'dbo.vw_TeleSchaeden') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_TeleSchaeden AS
 SELECT e.TeleEinsatzID, e.ClientID, e.[Year], d.TeleGPSID, ISNULL(d.EndeID, d.TeleGPSID) AS BisTeleGPSID,
     d.Zeitstempel AS VonSchadenZeit, ISNULL(gb.Zeitstempel, d.Zeitstempel) AS BisSchadenZeit,
     CAST(CASE WHEN d.EndeID IS NULL THEN 1 ELSE 0 END AS bit) AS SchadpunktFehlerhaft,
-    ISNULL(k0.Kurzname, '''') AS Gruppe0, ISNULL(k1.Kurzname, '''') AS Gruppe1, ISNULL(k2.Kurzname, '''') AS Gruppe2,
-    ISNULL(k3.Kurzname, '''') AS Gruppe3, ISNULL(k4.Kurzname, '''') AS Gruppe4, ISNULL(k5.Kurzname, '''') AS Gruppe5,
+    ISNULL(k4.Kurzname, '''') AS Gruppe0, ISNULL(k3.Kurzname, '''') AS Gruppe1, ISNULL(k2.Kurzname, '''') AS Gruppe2,
+    ISNULL(k1.Kurzname, '''') AS Gruppe3, ISNULL(k0.Kurzname, '''') AS Gruppe4,
+    ISNULL((SELECT TOP 1 k5.Kurzname FROM dbo.tblTeleGPSGeraet gr5
+        INNER JOIN dbo.tblTeleSensorWert sw5 ON sw5.TeleGPSGeraetID = gr5.TeleGPSGeraetID AND sw5.TeleSensorID = 158
+        INNER JOIN dbo.tblTeleKatalog k5 ON k5.TeleKatalogID = sw5.SensorWert AND k5.TeleKatalogGruppeID = 5
+     WHERE gr5.TeleGPSID = d.EndeID), '''') AS Gruppe5,
     (SELECT TOP 1 tb.TeleBemerkung FROM dbo.tblTeleGPSGeraet gr2
         INNER JOIN dbo.tblTeleSensorWert sw2 ON sw2.TeleGPSGeraetID = gr2.TeleGPSGeraetID AND sw2.TeleSensorID = 159
         INNER JOIN dbo.tblTeleBemerkungen tb ON tb.TeleBemerkID = sw2.SensorWert
      WHERE gr2.TeleGPSID = d.TeleGPSID) AS TeleBemerkung,
-    a.AuftragsErinnID, a.Status AS AuftrStatus,
+    a.AuftragsErinnID, st.FieldValue AS AuftrStatus,
     nk.Abschnitt AS Ortsbezeichnung, d.Station AS StationsBereich, d.Hoehe AS Höhe
 FROM (SELECT g.TeleGPSID, g.TeleEinsatzID, g.Zeitstempel, g.Station, g.Hoehe, g.StrassenID, sw.SensorWert AS KatalogID,
         (SELECT MIN(g3.TeleGPSID) FROM dbo.tblTeleGPS g3
@@ -614,9 +620,9 @@ FROM (SELECT g.TeleGPSID, g.TeleEinsatzID, g.Zeitstempel, g.Station, g.Hoehe, g.
     LEFT JOIN dbo.tblTeleKatalog k2 ON k2.TeleKatalogID = k1.TeleKatalogParentID
     LEFT JOIN dbo.tblTeleKatalog k3 ON k3.TeleKatalogID = k2.TeleKatalogParentID
     LEFT JOIN dbo.tblTeleKatalog k4 ON k4.TeleKatalogID = k3.TeleKatalogParentID
-    LEFT JOIN dbo.tblTeleKatalog k5 ON k5.TeleKatalogID = k4.TeleKatalogParentID
     LEFT JOIN dbo.tblTeleGPS gb ON gb.TeleGPSID = d.EndeID
     LEFT JOIN dbo.tblAuftragserinnerung a ON a.TeleEinsatzID = d.TeleGPSID AND a.ClientID = e.ClientID
+    LEFT JOIN dbo.tblFieldValue st ON st.[Group] = N''Auftragsstatus'' AND st.ClientID = a.ClientID AND st.FieldIdentity = a.Status
     LEFT JOIN dbo.[tbl NK Abschnitte] nk ON nk.SchnittID = CAST(d.StrassenID AS nvarchar(50)) AND nk.ClientID = e.ClientID')
 GO
 

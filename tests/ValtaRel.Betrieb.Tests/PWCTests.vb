@@ -28,8 +28,8 @@ Public Class PWCTests
     ''' <summary>Person 4711 with transponder 815, the client's road section B<client>05 (the terminal for coming,
     ''' B<client>12 the one for leaving) and work number 1200.</summary>
     Private Sub Stammdaten(c As Long)
-        Zeile("dbo.[tbl Personaldaten]", "Pers Nr", "4711", "ClientID", c, "Year", lngActYear, "Name", "Muster", "Vorname", "Max")
-        Zeile("dbo.tblPersonaldetails", "Pers Nr", "4711", "ClientID", c, "Year", lngActYear, "PersID", 31, "Transponder", "0000000000815")
+        Dim pers = Zeile("dbo.[tbl Personaldaten]", "Pers Nr", "4711", "ClientID", c, "Year", lngActYear, "Name", "Muster", "Vorname", "Max")
+        Zeile("dbo.tblPersonaldetails", "Pers Nr", "4711", "ClientID", c, "Year", lngActYear, "PersID", pers, "Transponder", "0000000000815")
         Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "STRABS_NR", "B" & c & "05")
         Zeile("dbo.[tbl Leistungsbereiche]", "ProbNr", 1200, "ClientID", c, "Year", lngActYear, "LBID", 77, "Leistungsbereich", "Winterdienst")
         Zeile("dbo.tblFieldValue", "Group", "ValtaRel_PWCDownloadPath", "ClientID", c, "FieldValue", Path.Combine(Ordner, "Download"))

@@ -13,19 +13,22 @@ Public Class TelematikTests
         MyBase.New(Fixture)
     End Sub
 
-    ''' <summary>A catalogue path of levels 0..5 (names L0..L5 with the suffix); gives the entry of level 5.</summary>
+    ''' <summary>A catalogue path of groups 0..5 (short names L0..L5 with the suffix): the damage is the entry of
+    ''' group 4, its child of group 5 ends a damage stretch; gives the damage entry.</summary>
     Private Function Katalog(Suffix As String) As Long
-        Dim parent As Long = -1
+        Dim parent As Long = -1, schaden As Long
         For g = 0 To 5
             If CInt(Wert("SELECT COUNT(*) FROM dbo.tblTeleKatalogGruppe WHERE TeleKatalogGruppeID = @g", "@g", g)) = 0 Then
                 Zeile("dbo.tblTeleKatalogGruppe", "TeleKatalogGruppeID", g, "TeleKatalogGruppe", "Ebene " & g)
             End If
-            parent = Zeile("dbo.tblTeleKatalog", "TeleKatalogParentID", parent, "TeleKatalogGruppeID", g, "Name", "L" & g & Suffix)
+            parent = Zeile("dbo.tblTeleKatalog", "TeleKatalogParentID", parent, "TeleKatalogGruppeID", g, "Name", "L" & g & Suffix, "Kurzname", "L" & g & Suffix)
+            If g = 4 Then schaden = parent
         Next
-        Return parent
+        Return schaden
     End Function
 
-    ''' <summary>A deployment of the client with one GPS point carrying a damage (catalogue entry); gives (Einsatz, Punkt).</summary>
+    ''' <summary>A deployment of the client with one GPS point carrying a damage (catalogue entry of group 4) and a
+    ''' later one ending its stretch (the entry's child of group 5); gives (Einsatz, Punkt of the damage).</summary>
     Private Function Einsatz(c As Long, Optional Eintrag As Long = 0) As (Einsatz As Long, Punkt As Long)
         If CInt(Wert("SELECT COUNT(*) FROM dbo.tblTeleEinsatzTypStatic WHERE TeleEinsatzTyp = 1")) = 0 Then
             Zeile("dbo.tblTeleEinsatzTypStatic", "TeleEinsatzTyp", 1, "EinsatzTyp", "Streuen")
@@ -36,6 +39,10 @@ Public Class TelematikTests
         If Eintrag > 0 Then
             Dim geraet = Zeile("dbo.tblTeleGPSGeraet", "TeleGPSID", g)
             Zeile("dbo.tblTeleSensorWert", "TeleGPSGeraetID", geraet, "TeleSensorID", 158, "SensorWert", Eintrag)
+            Dim ende = Zeile("dbo.tblTeleGPS", "TeleEinsatzID", e, "Zeitstempel", #2/3/2026 7:16:00 AM#, "X", 3010, "Y", 4010, "NKAbschnittID", abschnitt)
+            geraet = Zeile("dbo.tblTeleGPSGeraet", "TeleGPSID", ende)
+            Zeile("dbo.tblTeleSensorWert", "TeleGPSGeraetID", geraet, "TeleSensorID", 158, "SensorWert",
+                  Wert("SELECT TeleKatalogID FROM dbo.tblTeleKatalog WHERE TeleKatalogParentID = @k AND TeleKatalogGruppeID = 5", "@k", Eintrag))
         End If
         Return (e, g)
     End Function

@@ -195,7 +195,7 @@ Public Class SchemaJobTests
             Dim lngAuftrag = CInt(Wert(c, "INSERT INTO tblAuftragserinnerung (ClientID, TeleEinsatzID) OUTPUT Inserted.AuftragsErinnID VALUES (12, @p0)", lngSchaden))
 
             Dim strSchaden = Assert.Single(Telematik.GetStramotSchaden(lngEinsatz, lngSchaden, c))
-            Assert.Equal({"Dokumentation", "", "120", "0", "310", "Riss", "Fahrbahn", "", "", "", "", "tief"}, strSchaden.Split("|"c).Skip(1))
+            Assert.Equal({"Dokumentation", "", "120", "0", "310", "", "", "", "Fahrbahn", "Riss", "Ende", "tief"}, strSchaden.Split("|"c).Skip(1))
             Assert.Equal(lngEnde, CInt(Wert(c, "SELECT BisTeleGPSID FROM vw_TeleSchaeden WHERE TeleGPSID = @p0", lngSchaden)))
             Assert.Equal(CLng(lngSchaden), Telematik.GetTeleGPSIDFromAuftrag(lngEinsatz, lngAuftrag, c))
 
