@@ -1,7 +1,7 @@
 // Stand-in for DevExpress.DataAccess (Sql, ConnectionParameters, Expression, DataApi) and DevExpress.Data(.Filtering)
 // as 005_EvtaTix's reports build and call them. SqlDataSource.Fill really runs the queries on SQL Server through
 // System.Data.SqlClient (custom SQL, and a plain SELECT built from a SelectQuery's tables/columns/joins);
-// Result(name) gives the rows read.
+// Result(name) gives the rows read; the report renderer (Render.cs) fills a report's source when it prints it.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -269,6 +269,25 @@ namespace DevExpress.DataAccess.Sql
 
         public void Fill() => Fill(ReportParameters?.Invoke());
 
+        /// <summary>Parameter values of the last Fill; a report's renderer fills again when they have changed.</summary>
+        string filledWith;
+
+        static string ParameterKey(IEnumerable<object> ps) => ps == null ? "" : string.Join("\u0001", ps.Select(p =>
+            p?.GetType().GetProperty("Name")?.GetValue(p) + "=" + Convert.ToString(p?.GetType().GetProperty("Value")?.GetValue(p), System.Globalization.CultureInfo.InvariantCulture)));
+
+        internal void EnsureFilled()
+        {
+            var ps = ReportParameters?.Invoke();
+            if (results.Count == 0 || filledWith != ParameterKey(ps)) Fill(ps);
+        }
+
+        /// <summary>The rows of a query (the first one when no name is given).</summary>
+        internal DataTable Table(string queryName)
+        {
+            if (string.IsNullOrEmpty(queryName)) return Queries.Count == 0 ? null : results.TryGetValue(Queries[0].Name ?? "", out var f) ? f : null;
+            return results.TryGetValue(queryName, out var t) ? t : null;
+        }
+
         /// <summary>Runs every query and keeps its rows under the query name. Parameters whose value is an
         /// expression ("?name") take the value from the given report parameters (IParameter-like: Name/Value).</summary>
         public void Fill(IEnumerable<object> reportParameters)
@@ -282,6 +301,7 @@ namespace DevExpress.DataAccess.Sql
                     if (n != null) byName[n] = p.GetType().GetProperty("Value")?.GetValue(p);
                 }
             results.Clear();
+            filledWith = ParameterKey(reportParameters);
             using (var con = new SqlConnection(cs))
             {
                 con.Open();

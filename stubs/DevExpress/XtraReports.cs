@@ -1,12 +1,13 @@
 // Stand-in for DevExpress.XtraReports.UI (XtraReport, bands, XR controls, bindings, styles, summaries) and
 // DevExpress.XtraReports.DataSourceManager, with the members the 005_EvtaTix reports call. Plain stand-in: the layout the
 // designers build is held in the object tree (controls, bands, bindings, parameters) and can be walked and searched;
-// no document is rendered (CreateDocument makes no pages, ExportToPdf refuses).
+// CreateDocument and ExportToPdf hand on to the plain renderer in Render.cs (text lines per page, a plain PDF).
 using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
+using System.Linq;
 using System.Drawing;
 using DevExpress.Drawing;
 using DevExpress.Utils;
@@ -182,6 +183,9 @@ namespace DevExpress.XtraReports.UI
         protected virtual void OnBeforePrint(CancelEventArgs e) => BeforePrint?.Invoke(this, e);
         protected virtual void OnAfterPrint(EventArgs e) => AfterPrint?.Invoke(this, e);
         protected virtual void OnPrintOnPage(PrintOnPageEventArgs e) => PrintOnPage?.Invoke(this, e);
+        internal void RaiseBeforePrint(CancelEventArgs e) => OnBeforePrint(e);
+        internal void RaiseAfterPrint() => OnAfterPrint(EventArgs.Empty);
+        internal void RaisePrintOnPage(PrintOnPageEventArgs e) => OnPrintOnPage(e);
 
         /// <summary>Finds a control by name among the children (and, when deep, their descendants).</summary>
         public XRControl FindControl(string name, bool ignoreCase)
@@ -292,8 +296,16 @@ namespace DevExpress.XtraReports.UI
     {
         public XtraReport ReportSource { get; set; }
         public ParameterBindingCollection ParameterBindings { get; } = new ParameterBindingCollection();
-        /// <summary>Rows of the subreport's data; no rendering pass fills it in the stand-in.</summary>
-        public int ReportSourceRowCount => 0;
+        /// <summary>Rows of the subreport's data, read with the parameter values bound for the current row.</summary>
+        public int ReportSourceRowCount
+        {
+            get
+            {
+                if (ReportSource == null) return 0;
+                ReportRenderer.BindSubreportParameters(this);
+                return ReportRenderer.Rows(ReportSource, null).Count(r => r != null);
+            }
+        }
     }
 
     public class XRSummary
@@ -493,11 +505,22 @@ namespace DevExpress.XtraReports.UI
 
         public event EventHandler DataSourceDemanded;
         protected virtual void OnDataSourceDemanded(EventArgs e) => DataSourceDemanded?.Invoke(this, e);
+        internal void RaiseDataSourceDemanded() => OnDataSourceDemanded(EventArgs.Empty);
 
-        /// <summary>Value of a column in the current data row. No rendering pass runs in the stand-in, so there is no
-        /// current row and the value is Nothing.</summary>
-        public object GetCurrentColumnValue(string columnName) => null;
-        public int RowCount => 0;
+        /// <summary>The row being printed, and the rows of the group (or report) an aggregate runs over.</summary>
+        internal System.Data.DataRow CurrentRow { get; set; }
+        internal IList<System.Data.DataRow> ScopeRows { get; set; }
+
+        /// <summary>Value of a column in the row being printed (Nothing outside CreateDocument or for an unknown column).</summary>
+        public object GetCurrentColumnValue(string columnName)
+        {
+            var row = CurrentRow;
+            if (row == null || !row.Table.Columns.Contains(columnName)) return null;
+            return row[columnName] is DBNull ? null : row[columnName];
+        }
+
+        /// <summary>Rows of the report's data source (filled on first use).</summary>
+        public int RowCount => ReportRenderer.Rows(this, null).Count(r => r != null);
 
         public new XRControl FindControl(string name, bool ignoreCase)
         {
@@ -578,12 +601,16 @@ namespace DevExpress.XtraReports.UI
 
         public event EventHandler<ParametersRequestEventArgs> ParametersRequestSubmit;
 
-        /// <summary>No renderer stands behind this stand-in: the data-source event is raised, but no pages are made.</summary>
+        /// <summary>Runs the report (events, data, bands) into Pages; see Render.cs.</summary>
         public void CreateDocument() => CreateDocument(false);
-        public void CreateDocument(bool buildPagesInBackground) => OnDataSourceDemanded(EventArgs.Empty);
+        public void CreateDocument(bool buildPagesInBackground) => ReportRenderer.CreateDocument(this);
 
+        /// <summary>Writes the created pages (created first if there are none) as a plain PDF; see Render.cs.</summary>
         public void ExportToPdf(string path) => ExportToPdf(path, null);
         public void ExportToPdf(string path, PdfExportOptions options)
-            => throw new NotSupportedException("DevExpress stand-in: no report renderer, PDF export is not available (" + path + ").");
+        {
+            if (Pages.Count == 0) CreateDocument();
+            PdfOutput.Write(Pages, path);
+        }
     }
 }

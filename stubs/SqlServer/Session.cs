@@ -320,6 +320,27 @@ public sealed class Session : IDisposable
         return def;
     }
 
+    // ---------- inline table-valued functions (CREATE FUNCTION f(@p ...) RETURNS TABLE AS RETURN (SELECT ...)) ----------
+    /// <summary>The parameter names (lower case) and the SELECT of an inline table-valued function; null if name is none.</summary>
+    public (List<string> Params, string Select)? InlineTableFunction(string name)
+    {
+        string src;
+        using (var cmd = _c.CreateCommand())
+        {
+            cmd.CommandText = "SELECT src FROM __procs WHERE name = $n COLLATE NOCASE";
+            cmd.Parameters.AddWithValue("$n", name);
+            src = cmd.ExecuteScalar() as string;
+        }
+        if (src == null) return null;
+        var m = System.Text.RegularExpressions.Regex.Match(src, @"^\s*(?:CREATE|ALTER)\s+(?:OR\s+ALTER\s+)?FUNCTION\s+[^(]*\((?<p>.*?)\)\s*RETURNS\s+TABLE\s+(?:WITH\s+\w+\s+)?AS\s+RETURN\s*(?<b>.*)$",
+            System.Text.RegularExpressions.RegexOptions.IgnoreCase | System.Text.RegularExpressions.RegexOptions.Singleline);
+        if (!m.Success) return null;
+        var ps = System.Text.RegularExpressions.Regex.Matches(m.Groups["p"].Value, @"@\w+").Cast<System.Text.RegularExpressions.Match>().Select(x => x.Value.ToLowerInvariant()).ToList();
+        var body = m.Groups["b"].Value.Trim().TrimEnd(';').Trim();
+        if (body.StartsWith("(") && body.EndsWith(")")) body = body.Substring(1, body.Length - 2);
+        return (ps, body);
+    }
+
     // ---------- scalar user functions (CREATE FUNCTION ... RETURNS type) ----------
     readonly HashSet<string> _udfs = new(StringComparer.OrdinalIgnoreCase);
 

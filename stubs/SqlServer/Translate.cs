@@ -160,6 +160,24 @@ public sealed class Translator
                 continue;
             }
             if (t.Kind == K.GVar) { n.Out = GlobalVar(t.Text); continue; }
+            if ((t.Kind == K.QIdent || t.Kind == K.Word) && i > 0 && (ns[i - 1].Word("FROM") || ns[i - 1].Word("JOIN")) && i + 1 < ns.Count && ns[i + 1].IsGroup && !ns[i + 1].IsCase)
+            {
+                // inline table-valued function: FROM f(args) -> FROM (its SELECT with the arguments put in) AS f
+                var tvf = _s.InlineTableFunction(t.Text);
+                if (tvf != null)
+                {
+                    Transform(ns[i + 1].Kids);
+                    var args = Args(ns[i + 1].Kids);
+                    var body = new Translator(_s).Statement(Lexer.Lex(tvf.Value.Select), out _);
+                    for (int k = 0; k < tvf.Value.Params.Count; k++)
+                        body = System.Text.RegularExpressions.Regex.Replace(body, System.Text.RegularExpressions.Regex.Escape(tvf.Value.Params[k]) + @"(?![\w@#$])",
+                            "(" + (k < args.Count ? Emit(args[k]) : "NULL").Replace("$", "$$") + ")", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
+                    ns.RemoveAt(i + 1);
+                    bool alias = i + 1 < ns.Count && (ns[i + 1].Word("AS") || (IsName(ns[i + 1]) && !NonOperand.Contains(ns[i + 1].T.U)));
+                    n.Out = "(" + body + ")" + (alias ? "" : " AS " + QI(t.Text));
+                    continue;
+                }
+            }
             if (t.Kind == K.QIdent && i + 1 < ns.Count && ns[i + 1].IsGroup && !ns[i + 1].IsCase && (i == 0 || ns[i - 1].T == null || ns[i - 1].T.Kind != K.Dot))
             {
                 _s.EnsureUdf(t.Text);

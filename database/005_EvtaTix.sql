@@ -1,0 +1,327 @@
+-- Schema used only by 005 EvtaTix's reports: the monthly payroll summary (143), the order sheets (90/126/91) and their
+-- costs, the object sheet's values and pictures (89/160/161), the telematics reports (142, 173-175, 179-183, 188) and the
+-- e-invoice jobs (999). Orders, vehicles, objects, media and telematics deployments are 003_cynerenbase.sql's tables;
+-- persons, calendar and day reports 001_Planer.sql's; wage surcharges and working times 011_ValtaRel_3_Planen.sql's.
+
+-- ===================================================================================================
+-- Payroll summary (rptLohndatenzusammenfassung and its subreports). The report writes one row per user into
+-- tmptblMonatLohnPersNr_A (person, payroll month and its first/last day), then Lohn_Abrechnung works out that
+-- person's month into tmptblLohnMonatSummen (hours and leave by Thema) and tmptblLohnMonatRBBerechnung (absences).
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tmptblMonatLohnPersNr_A') IS NULL
+CREATE TABLE dbo.tmptblMonatLohnPersNr_A (
+    UserID int NOT NULL,
+    [Pers Nr] nvarchar(20) NULL,
+    [Nach u Vorname] nvarchar(255) NULL,
+    Monat nvarchar(50) NULL,
+    Mon int NULL,
+    ClientID int NULL,
+    [Year] int NULL,
+    VonDatum datetime NULL,
+    BisDatum datetime NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tmptblLohnMonatSummen') IS NULL
+CREATE TABLE dbo.tmptblLohnMonatSummen (
+    UserID int NOT NULL,
+    PersNr nvarchar(20) NULL,
+    Thema nvarchar(100) NULL,
+    Menge float NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tmptblLohnMonatRBBerechnung') IS NULL
+CREATE TABLE dbo.tmptblLohnMonatRBBerechnung (
+    UserID int NOT NULL,
+    PersNr nvarchar(20) NULL,
+    Thema nvarchar(100) NULL,
+    Menge float NULL
+)
+GO
+
+-- The payroll month of @month/@year: its first and last day and its name ("MM/yyyy").
+IF OBJECT_ID(N'dbo.getLohnAbrechnMonat') IS NOT NULL DROP FUNCTION dbo.getLohnAbrechnMonat
+GO
+CREATE FUNCTION dbo.getLohnAbrechnMonat (@month int, @year int, @clientID int)
+RETURNS TABLE
+AS
+RETURN (SELECT DATEFROMPARTS(@year, @month, 1) AS vonDatum, EOMONTH(DATEFROMPARTS(@year, @month, 1)) AS bisDatum,
+    RIGHT('0' + CAST(@month AS nvarchar(2)), 2) + '/' + CAST(@year AS nvarchar(4)) AS AbrechnMonat)
+GO
+
+-- Hours as "H:MM" (negative hours with a leading "-").
+IF OBJECT_ID(N'dbo.ConvertHoursToHHMM') IS NOT NULL DROP FUNCTION dbo.ConvertHoursToHHMM
+GO
+CREATE FUNCTION dbo.ConvertHoursToHHMM (@Stunden float)
+RETURNS nvarchar(20)
+AS
+BEGIN
+    DECLARE @Minuten int = ROUND(ABS(ISNULL(@Stunden, 0)) * 60, 0)
+    RETURN CASE WHEN @Stunden < 0 THEN '-' ELSE '' END + CAST(@Minuten / 60 AS nvarchar(10)) + ':' + RIGHT('0' + CAST(@Minuten % 60 AS nvarchar(2)), 2)
+END
+GO
+
+-- Works out the month of the user's row in tmptblMonatLohnPersNr_A: worked hours (IstStd, the day reports' staff
+-- hours), target hours (SollStd, the working-time model's hours), their difference, and the hours of each absence
+-- area (a Leistungsbereich with Besonderheiten) in the month.
+IF OBJECT_ID(N'dbo.Lohn_Abrechnung') IS NOT NULL DROP PROCEDURE dbo.Lohn_Abrechnung
+GO
+CREATE PROCEDURE dbo.Lohn_Abrechnung @intClientID int, @UserID int, @bitLohnweitergabe bit = 0
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @PersNr nvarchar(20), @Von datetime, @Bis datetime, @Ist float, @Soll float;
+    SELECT TOP 1 @PersNr = [Pers Nr], @Von = VonDatum, @Bis = BisDatum FROM dbo.tmptblMonatLohnPersNr_A WHERE UserID = @UserID;
+    DELETE FROM dbo.tmptblLohnMonatSummen WHERE UserID = @UserID;
+    DELETE FROM dbo.tmptblLohnMonatRBBerechnung WHERE UserID = @UserID;
+    SELECT @Ist = ISNULL(SUM(np.Std), 0)
+    FROM dbo.[tbl Nachk Personal] np INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = np.[Blatt Nr]
+    WHERE np.Name = @PersNr AND n.ClientID = @intClientID AND n.Datum BETWEEN @Von AND @Bis;
+    SELECT @Soll = ISNULL(SUM(NettoStd), 0) FROM dbo.vw_Arbeitszeiten
+    WHERE PersNr = @PersNr AND ClientID = @intClientID AND [Date] BETWEEN @Von AND @Bis;
+    INSERT INTO dbo.tmptblLohnMonatSummen (UserID, PersNr, Thema, Menge)
+    VALUES (@UserID, @PersNr, 'IstStd', @Ist), (@UserID, @PersNr, 'SollStd', @Soll), (@UserID, @PersNr, 'DiffStd', @Ist - @Soll);
+    INSERT INTO dbo.tmptblLohnMonatRBBerechnung (UserID, PersNr, Thema, Menge)
+    SELECT @UserID, @PersNr, l.Leistungsbereich, SUM(np.Std)
+    FROM dbo.[tbl Nachk Personal] np
+        INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = np.[Blatt Nr]
+        INNER JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]
+    WHERE np.Name = @PersNr AND n.ClientID = @intClientID AND n.Datum BETWEEN @Von AND @Bis AND ISNULL(l.Besonderheiten, 0) <> 0
+    GROUP BY l.Leistungsbereich;
+END
+GO
+
+-- Per person and day the hours between the first start and the last end that are not booked (breaks and
+-- interruptions), from the day reports' staff rows.
+IF OBJECT_ID(N'dbo.vw_TagesPauseUnterbrechung') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_TagesPauseUnterbrechung AS
+SELECT np.Name, n.ClientID, n.[Year], n.Datum,
+    ROUND(DATEDIFF(minute, MIN(np.von), MAX(np.bis)) / 60.0 - SUM(ISNULL(np.Std, 0)), 2) AS UnterbrechPause
+FROM dbo.[tbl Nachk Personal] np
+    INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = np.[Blatt Nr]
+WHERE np.von IS NOT NULL AND np.bis IS NOT NULL
+GROUP BY np.Name, n.ClientID, n.[Year], n.Datum')
+GO
+
+-- ===================================================================================================
+-- Orders: the booked staff hours of an order with their price (rptAuftragKostenaufstellung, the invoice
+-- tables), and the gross costs of an order per year (rptAuftragsblatt, rptUnfallblatt).
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.vw_AuftragsAbrechnBuchungen') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_AuftragsAbrechnBuchungen AS
+SELECT a.AuftragsErinnID, ISNULL(a.FreiAuftNr, CAST(a.AuftragsErinnID AS nvarchar(20))) AS Auftragsnummer, a.ClientID, n.[Year], n.Datum,
+    N''Personal'' AS Art, ISNULL(p.Name, N'''') + N'' '' + ISNULL(p.Vorname, N'''') AS Nam, N''Std'' AS Einheit, np.Std,
+    CASE WHEN ISNULL(np.Std, 0) <> 0 THEN ROUND(ISNULL(np.Euro, 0) / np.Std, 2) ELSE 0 END AS RabEPreis,
+    ISNULL(np.Euro, 0) AS RabGesamtPreis, ISNULL(a.MWSt, 0) AS AuftrMwSt,
+    n.ProbNr, l.Leistungsbereich AS ProbNrBeschreibung, l.Leistungsbereich AS Tätigkeit
+FROM dbo.[tbl Nachk Personal] np
+    INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = np.[Blatt Nr]
+    INNER JOIN dbo.tblAuftragserinnerung a ON a.AuftragsErinnID = n.AuftrErinnID
+    LEFT JOIN dbo.[tbl Personaldaten] p ON p.[Pers Nr] = np.Name AND p.ClientID = n.ClientID AND p.[Year] = n.[Year]
+    LEFT JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]')
+GO
+
+IF OBJECT_ID(N'dbo.vw_Auftragskosten') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_Auftragskosten AS
+SELECT AuftragsErinnID, [Year], SUM(RabGesamtPreis) AS NettoKosten,
+    ROUND(SUM(RabGesamtPreis * (1 + AuftrMwSt / 100.0)), 2) AS BruttoKosten
+FROM dbo.vw_AuftragsAbrechnBuchungen
+GROUP BY AuftragsErinnID, [Year]')
+GO
+
+-- ===================================================================================================
+-- Object register: the current values of an object's inspection with their captions (subrptObjectCurrent,
+-- subrptObjectDetails), and the photos of the inspections (subrptPictures, object sheet 89).
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.vw_ObjectValuesUebersetzt') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_ObjectValuesUebersetzt AS
+SELECT k.ObjectID, k.ObjectKontrollID, k.Generation, r.ObjectkontrollDetailID, r.isActual,
+    d.ObjectKatasterFieldID, d.[Value], f.FieldValue AS Feld
+FROM dbo.tblObjectKontrolle k
+    INNER JOIN dbo.tblObjectKontrollRelation r ON r.ObjectKontrollID = k.ObjectKontrollID
+    INNER JOIN dbo.tblObjectKontrollDetail d ON d.ObjectkontrollDetailID = r.ObjectkontrollDetailID
+    LEFT JOIN dbo.tblFieldValue f ON f.FieldValueID = d.ObjectKatasterFieldID')
+GO
+
+IF OBJECT_ID(N'dbo.vw_Kataster_Dokumente') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_Kataster_Dokumente AS
+SELECT d.ID AS ObjectKontrollID, d.FullPath AS ZusammengesetzteSpalte, d.FileType, d.[Note], ISNULL(d.isDeleted, 0) AS isDeleted
+FROM dbo.tblDragAndDrop d
+WHERE d.AreaID = 0')
+GO
+
+-- ===================================================================================================
+-- Telematics reports. Each tele_Report_getData_* procedure writes the deployments the user picked
+-- (tmptblFlexiFilterIDUser rows naming tblTeleEinsatz IDs) into the four tables whose names the report passes:
+-- one: the header per deployment, two: two rows of column texts (catalogue, unit) for the report's header,
+-- three: the rows of the report grouped as the procedure's name says, four: their sum.
+-- ===================================================================================================
+-- Column names handed to teleGetReportData by rptEinsatzbericht.
+IF TYPE_ID(N'dbo.tblt_columnNames') IS NULL
+CREATE TYPE dbo.tblt_columnNames AS TABLE (columnName nvarchar(255) NULL)
+GO
+
+IF OBJECT_ID(N'dbo.tele_Report_fill') IS NOT NULL DROP PROCEDURE dbo.tele_Report_fill
+GO
+CREATE PROCEDURE dbo.tele_Report_fill @userId int, @Gruppe nvarchar(255), @tmpTableResultSetOne nvarchar(255),
+    @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255)
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @sql nvarchar(max), @Quelle nvarchar(max);
+    SET @Quelle = N'FROM dbo.tblTeleEinsatz e INNER JOIN dbo.tmptblFlexiFilterIDUser f ON f.FlexiFilterPK = e.TeleEinsatzID AND f.UserID = '
+        + CAST(@userId AS nvarchar(20)) + N' LEFT JOIN dbo.[tblFahrzeugeundGeräte] g ON g.FuGID = e.FUGID';
+    SET @sql = N'DROP TABLE IF EXISTS ' + @tmpTableResultSetOne + N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetTwo
+        + N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetThree + N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetFour + N';';
+    EXEC (@sql);
+    SET @sql = N'SELECT e.TeleEinsatzID, g.Kennzeichen AS Fahrzeugname, e.Von AS startDatum, e.Von AS startZeit, e.Bis AS endZeit, '
+        + N'CAST(e.TeleEinsatzStatusTypID AS nvarchar(20)) AS Einsatzstatus, CAST(NULL AS nvarchar(20)) AS Streckenguete, '
+        + N'CAST(NULL AS nvarchar(255)) AS Personal, g.Fahrzeugbeschreibung AS Geraete, CAST(NULL AS nvarchar(255)) AS Produkte, '
+        + N'e.StreetString AS Stelle INTO ' + @tmpTableResultSetOne + N' ' + @Quelle;
+    EXEC (@sql);
+    SET @sql = N'SELECT ''' + REPLACE(@Gruppe, '''', '''''') + N''' AS [1], N''Strecke'' AS [2], N''Einsatz'' AS [3], N''Standzeit'' AS [4] INTO ' + @tmpTableResultSetTwo
+        + N'; INSERT INTO ' + @tmpTableResultSetTwo + N' VALUES (N''' + REPLACE(@Gruppe, '''', '''''') + N''', N''km'', N''min'', N''min'')';
+    EXEC (@sql);
+    SET @sql = N'SELECT ISNULL(e.StreetString, g.Kennzeichen) AS Gruppe, ROUND(SUM(ISNULL(e.Distanz, 0)), 2) AS Strecke, SUM(ISNULL(e.Dauer, 0)) AS Einsatz, '
+        + N'SUM(ISNULL(e.Standzeit, 0)) AS Standzeit INTO ' + @tmpTableResultSetThree + N' ' + @Quelle + N' GROUP BY ISNULL(e.StreetString, g.Kennzeichen)';
+    EXEC (@sql);
+    SET @sql = N'SELECT N''Gesamt'' AS Gruppe, ROUND(SUM(Strecke), 2) AS Strecke, SUM(Einsatz) AS Einsatz, SUM(Standzeit) AS Standzeit INTO '
+        + @tmpTableResultSetFour + N' FROM ' + @tmpTableResultSetThree;
+    EXEC (@sql);
+END
+GO
+
+IF OBJECT_ID(N'dbo.tele_Report_getData_detailReportByBaulastZwischenAndNkAbschnitt') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_detailReportByBaulastZwischenAndNkAbschnitt
+GO
+CREATE PROCEDURE dbo.tele_Report_getData_detailReportByBaulastZwischenAndNkAbschnitt @userId int, @tmpTableResultSetOne nvarchar(255),
+    @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255)
+AS
+EXEC dbo.tele_Report_fill @userId, N'Baulast / Zwischenwert / Abschnitt', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+GO
+IF OBJECT_ID(N'dbo.tele_Report_getData_detailReportByBaulast') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_detailReportByBaulast
+GO
+CREATE PROCEDURE dbo.tele_Report_getData_detailReportByBaulast @userId int, @tmpTableResultSetOne nvarchar(255),
+    @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255)
+AS
+EXEC dbo.tele_Report_fill @userId, N'Baulastträger', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+GO
+IF OBJECT_ID(N'dbo.tele_Report_getData_detailReportByBaulastAndZwischen') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_detailReportByBaulastAndZwischen
+GO
+CREATE PROCEDURE dbo.tele_Report_getData_detailReportByBaulastAndZwischen @userId int, @tmpTableResultSetOne nvarchar(255),
+    @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255)
+AS
+EXEC dbo.tele_Report_fill @userId, N'Baulast / Zwischenwert', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+GO
+IF OBJECT_ID(N'dbo.tele_Report_getData_detailReportByBaulastZwischenAndOD') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_detailReportByBaulastZwischenAndOD
+GO
+CREATE PROCEDURE dbo.tele_Report_getData_detailReportByBaulastZwischenAndOD @userId int, @tmpTableResultSetOne nvarchar(255),
+    @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255)
+AS
+EXEC dbo.tele_Report_fill @userId, N'Baulast / Zwischenwert / OD', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+GO
+IF OBJECT_ID(N'dbo.tele_Report_getData_detailReportGroupByBaulastAndStreet') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_detailReportGroupByBaulastAndStreet
+GO
+CREATE PROCEDURE dbo.tele_Report_getData_detailReportGroupByBaulastAndStreet @userId int, @tmpTableResultSetOne nvarchar(255),
+    @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255)
+AS
+EXEC dbo.tele_Report_fill @userId, N'Baulast / Straße', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+GO
+IF OBJECT_ID(N'dbo.tele_Report_getData_filterReportBystreet') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_filterReportBystreet
+GO
+CREATE PROCEDURE dbo.tele_Report_getData_filterReportBystreet @userId int, @tmpTableResultSetOne nvarchar(255),
+    @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255)
+AS
+EXEC dbo.tele_Report_fill @userId, N'Straße', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+GO
+IF OBJECT_ID(N'dbo.tele_Report_getData_summationReportByBaulast') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_summationReportByBaulast
+GO
+CREATE PROCEDURE dbo.tele_Report_getData_summationReportByBaulast @userId int, @tmpTableResultSetOne nvarchar(255),
+    @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255) = NULL
+AS
+EXEC dbo.tele_Report_fill @userId, N'Baulastträger', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+GO
+IF OBJECT_ID(N'dbo.tele_Report_getData_summationReportByVehicle') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_summationReportByVehicle
+GO
+CREATE PROCEDURE dbo.tele_Report_getData_summationReportByVehicle @userId int, @tmpTableResultSetOne nvarchar(255),
+    @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255) = NULL
+AS
+EXEC dbo.tele_Report_fill @userId, N'Fahrzeug', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+GO
+IF OBJECT_ID(N'dbo.tele_Report_getData_summationReportByStreet') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_summationReportByStreet
+GO
+CREATE PROCEDURE dbo.tele_Report_getData_summationReportByStreet @userId int, @tmpTableResultSetOne nvarchar(255),
+    @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255) = NULL
+AS
+EXEC dbo.tele_Report_fill @userId, N'Straße', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+GO
+IF OBJECT_ID(N'dbo.tele_Report_getData_summationReportByProduct') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_summationReportByProduct
+GO
+CREATE PROCEDURE dbo.tele_Report_getData_summationReportByProduct @userId int, @tmpTableResultSetOne nvarchar(255),
+    @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255) = NULL
+AS
+EXEC dbo.tele_Report_fill @userId, N'Produkt', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+GO
+
+-- ===================================================================================================
+-- E-invoice jobs (999): one job per invoice that 011 prepares for the report (OutputMode 2: PDF beside the
+-- e-invoice XML; JobStatus NULL/0 open, 1 exported, 2 failed), and the captions of the invoice's fields per
+-- report profile (branch).
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.Reporting_InvoiceReportJob') IS NULL
+CREATE TABLE dbo.Reporting_InvoiceReportJob (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    CreatedByUserId int NOT NULL,
+    CreatedAt datetime NULL,
+    ClientID int NULL,
+    InvoiceReportProfileId int NULL,
+    OutputMode int NULL,
+    JobStatus int NULL,
+    ErrorMessage nvarchar(max) NULL,
+    FinishedAt datetime NULL,
+    OutputPath nvarchar(1000) NULL,
+    EInvoiceXmlPath nvarchar(1000) NULL,
+    InvoiceNumber nvarchar(50) NULL,
+    OrderNumber nvarchar(50) NULL,
+    Auftrag nvarchar(max) NULL,
+    CustomerNameSnapshot nvarchar(255) NULL,
+    KundeKomplettName nvarchar(255) NULL,
+    KundeStrasse nvarchar(255) NULL,
+    KundePLZ_Ort nvarchar(255) NULL,
+    Name nvarchar(255) NULL,
+    Telefon nvarchar(100) NULL,
+    Mail nvarchar(255) NULL,
+    BillingMode int NULL,
+    CustomerBillingDetailMode int NULL,
+    InvoiceGroupId nvarchar(50) NULL,
+    InvoiceGroupName nvarchar(255) NULL,
+    OrderListSnapshot nvarchar(max) NULL,
+    ShowInvoiceQrCode int NULL,
+    PaymentDueDays int NULL,
+    VehicleDisplayMode int NULL,
+    PersonnelDisplayMode int NULL,
+    TableSubreportMode int NULL,
+    StaticPage2Mode int NULL,
+    StaticPage2Path nvarchar(1000) NULL,
+    StaticPage2Text nvarchar(max) NULL,
+    FooterMode int NULL,
+    FooterContent nvarchar(max) NULL,
+    LogoMode int NULL,
+    LogoPath nvarchar(1000) NULL,
+    FollowPageLogoMode int NULL,
+    FollowPageLogoPath nvarchar(1000) NULL,
+    TextAboveTable nvarchar(max) NULL,
+    TextBelowTable nvarchar(max) NULL,
+    FreeText1 nvarchar(max) NULL,
+    FreeText2 nvarchar(max) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.Reporting_InvoiceReportFieldCaption') IS NULL
+CREATE TABLE dbo.Reporting_InvoiceReportFieldCaption (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ReportProfileId int NOT NULL,
+    FieldType int NOT NULL,
+    Caption nvarchar(255) NULL
+)
+GO
