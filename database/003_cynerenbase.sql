@@ -290,6 +290,18 @@ GO
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblPersonaldetails' AND COLUMN_NAME = N'PersID')
 ALTER TABLE dbo.tblPersonaldetails ADD PersID int NULL, Transponder nvarchar(50) NULL
 GO
+-- a person's ID and "Name Vorname" (GetValues.GetPersNameVorname, the day reports' error texts)
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'vw_Personaldaten' AND COLUMN_NAME = N'PersID')
+BEGIN
+    DROP VIEW dbo.vw_Personaldaten;
+    EXEC(N'CREATE VIEW dbo.vw_Personaldaten AS
+SELECT p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], p.Name, p.Vorname, p.EMail_geschaeftlich, p.Löschen, d.NTUser, u.UserID,
+    d.PersID, ISNULL(p.Name, N'''') + N'' '' + ISNULL(p.Vorname, N'''') AS NameVorname, d.Personengruppe
+FROM dbo.[tbl Personaldaten] p
+    LEFT JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = p.[Pers Nr] AND d.ClientID = p.ClientID AND d.[Year] = p.[Year]
+    LEFT JOIN dbo.tblUser u ON u.NTUser = d.NTUser');
+END
+GO
 
 IF OBJECT_ID(N'dbo.tblWegegeldPersonal') IS NULL
 CREATE TABLE dbo.tblWegegeldPersonal (
@@ -314,4 +326,29 @@ BEGIN
         INNER JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = w.[Pers Nr] AND d.ClientID = w.ClientID
         WHERE d.PersID = @intPersID AND w.ClientID = @intClientID AND d.[Year] = YEAR(@datDate)), 0) AS WegegeldID;
 END
+GO
+
+-- needed by 005 EvtaTix (the pictures of order, object and vehicle sheets): files attached to a record (AreaID the
+-- area, ID or StrID the record).
+IF OBJECT_ID(N'dbo.tblDragAndDrop') IS NULL
+CREATE TABLE dbo.tblDragAndDrop (
+    PrimaryKey int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    AreaID int NOT NULL,
+    ID bigint NULL,
+    StrID nvarchar(100) NULL,
+    ClientID int NULL,
+    FullPath nvarchar(max) NULL,
+    relativPath nvarchar(500) NULL,
+    FileType nvarchar(20) NULL,
+    Extension nvarchar(10) NULL,
+    [Note] nvarchar(max) NULL,
+    FileSize bigint NULL,
+    Width int NULL,
+    Height int NULL,
+    IsReference bit NOT NULL DEFAULT (0),
+    VisibleReport bit NOT NULL DEFAULT (0),
+    DocCatID int NULL,
+    Username nvarchar(100) NULL,
+    createDate datetime NULL
+)
 GO

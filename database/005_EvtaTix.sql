@@ -146,7 +146,7 @@ GO
 
 IF OBJECT_ID(N'dbo.vw_Kataster_Dokumente') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_Kataster_Dokumente AS
-SELECT d.ID AS ObjectKontrollID, d.FullPath AS ZusammengesetzteSpalte, d.FileType, d.[Note], ISNULL(d.isDeleted, 0) AS isDeleted
+SELECT d.ID AS ObjectKontrollID, d.FullPath AS ZusammengesetzteSpalte, d.FileType, d.[Note], CAST(0 AS bit) AS isDeleted
 FROM dbo.tblDragAndDrop d
 WHERE d.AreaID = 0')
 GO

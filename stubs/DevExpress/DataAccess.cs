@@ -307,6 +307,7 @@ namespace DevExpress.DataAccess.Sql
                 con.Open();
                 foreach (var q in Queries)
                 {
+                    if (string.IsNullOrWhiteSpace(q.BuildCommandText())) { results[q.Name ?? ""] = new DataTable(q.Name); continue; }  // no SQL given: no rows
                     using (var cmd = new SqlCommand(q.BuildCommandText(), con) { CommandType = q.CommandType })
                     {
                         if (ConnectionOptions.DbCommandTimeout.HasValue) cmd.CommandTimeout = ConnectionOptions.DbCommandTimeout.Value;

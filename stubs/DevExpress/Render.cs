@@ -185,12 +185,28 @@ namespace DevExpress.XtraReports.UI
             else if (c is XRPageBreak) BreakPage();
             else if (c is XRLabel label)
             {
-                var text = label.Text;
+                var text = EmbeddedFields(label);
                 if (!string.IsNullOrWhiteSpace(text))
                     foreach (var line in text.Replace("\r\n", "\n").Split('\n')) CurrentPage.Lines.Add(line.Trim());
             }
             foreach (XRControl child in c.Controls.ToList()) PrintControl(child);
             c.RaiseAfterPrint();
+        }
+
+        /// <summary>A label's text with its embedded fields ("Nr. [AuftragsErinnID]") put in from the current row.</summary>
+        static string EmbeddedFields(XRLabel label)
+        {
+            var text = label.Text;
+            if (string.IsNullOrEmpty(text) || text.IndexOf('[') < 0 || label.ExpressionBindings.Any(b => b.PropertyName == "Text")) return text;
+            var report = label.Report;
+            var ctx = new ExprContext(report, report?.CurrentRow, report?.ScopeRows);
+            return System.Text.RegularExpressions.Regex.Replace(text, @"\[([^\[\]]+)\]", m =>
+            {
+                var parts = m.Groups[1].Value.Split('.');
+                var row = ctx.Row;
+                bool known = (parts.Length == 2 && parts[0] == "Parameters") || (row != null && (row.Table.Columns.Contains(m.Groups[1].Value) || row.Table.Columns.Contains(parts[parts.Length - 1])));
+                return known ? Expr.Format(ctx.Column(parts), null) : m.Value;
+            });
         }
 
         /// <summary>Parameter bindings of a subreport: a report parameter's value, or a column of the current row.</summary>

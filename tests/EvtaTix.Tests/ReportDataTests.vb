@@ -1,0 +1,108 @@
+Imports System.Data.SqlClient
+Imports System.IO
+
+' 005's reports on rows made here: each report's own SQL runs on the SQL Server stand-in when the DevExpress stand-in
+' creates the document, and the PDF export writes what the report printed (read back with pdftotext).
+Public Class ReportDataTests
+    Implements IClassFixture(Of SqlServerFixture), IDisposable
+
+    Private ReadOnly Db As SqlServerFixture
+    Private ReadOnly Ordner As String = Path.Combine(Path.GetTempPath(), "EvtaTix_" & Guid.NewGuid.ToString("N"))
+
+    Public Sub New(Fixture As SqlServerFixture)
+        Db = Fixture
+        Functions.strActServer = Db.Server
+        Functions.strActDatabase = SqlServerFixture.Database
+        Functions.strActSQLPassword = ""
+        Functions.ReportconnectionParameters = New DevExpress.DataAccess.ConnectionParameters.CustomStringConnectionParameters(
+            "XpoProvider=MSSqlServer;" & cyneren.base.SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, Functions.strActSQLUser, "").ConnectionString)
+        Functions.intPARClientID = 5
+        Functions.intPARYear = 2026
+        Functions.lngActUserID = 7
+        Functions.strPARReport = "Bericht"
+        Functions.bolDuplexdruck = False
+        Meldungen.Texte.Clear()
+        Directory.CreateDirectory(Ordner)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(Ordner, True)
+    End Sub
+
+    ''' <summary>Runs one statement with the values as parameters @p0, @p1 …</summary>
+    Private Sub Sql(text As String, ParamArray werte As Object())
+        Using conn As New SqlConnection(cyneren.base.SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, Functions.strActSQLUser, "").ConnectionString)
+            conn.Open()
+            Using cmd As New SqlCommand(text, conn)
+                For i = 0 To werte.Length - 1
+                    cmd.Parameters.AddWithValue("@p" & i, werte(i))
+                Next
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    Private Shared Function Bericht(lngID As Long, Optional strOpenArgs As String = "") As DevExpress.XtraReports.UI.XtraReport
+        Functions.lngDBObjectID = lngID
+        Functions.strOpenArgs = strOpenArgs
+        For Each dic In {Functions.DicMainReportsID, Functions.DicMainPictureReportsID, Functions.DicMainPDFReportsID,
+                         Functions.DicMainTimeReportsID, Functions.DicMainDrillDownReportsID, Functions.DicMainDuplexReportsID}
+            dic.Clear()
+        Next
+        Functions.FillDicReport()
+        Return Functions.DicMainReportsID(lngID)
+    End Function
+
+    Friend Shared Function PdfText(datei As String) As String
+        Dim psi As New ProcessStartInfo("pdftotext", """" & datei & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p = Process.Start(psi)
+            Dim text = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Assert.Equal(0, p.ExitCode)
+            Return text
+        End Using
+    End Function
+
+    Private Sub Auftrag(lngID As Integer, intArt As Integer, strText As String, strNr As String)
+        Sql("SET IDENTITY_INSERT dbo.tblAuftragserinnerung ON; INSERT INTO dbo.tblAuftragserinnerung (AuftragsErinnID, ClientID, [Year], Auftrag, FreiAuftNr, InterneAuftrArt, MWSt) VALUES (@p0, 5, 2026, @p1, @p2, @p3, 19); SET IDENTITY_INSERT dbo.tblAuftragserinnerung OFF",
+            lngID, strText, strNr, intArt)
+        Sql("INSERT INTO dbo.[tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum, AuftrErinnID) VALUES (5, 2026, 11, @p0, @p1)", New Date(2026, 3, 2), lngID)
+        Sql("INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std, Euro) VALUES ((SELECT MAX([Blatt Nr]) FROM dbo.[tbl Nachkalkulation]), 'P1', 4, 100)")
+    End Sub
+
+    ' Auftrag 126: the order sheet goes straight to PDF, as MainWindow.ExportReportDirectlyAsPdf calls it.
+    <Fact>
+    Public Sub Auftragsblatt_126_als_PDF_mit_Auftrag_und_Bruttokosten()
+        Auftrag(4711, 0, "Schlagloch Hauptstraße", "A-17")
+        Auftrag(4712, 1, "Unfall am Kreisel", "U-3")
+        Dim rpt = Bericht(126, "4711,4712")
+        Dim strPdf = Path.Combine(Ordner, "Auftrag.pdf")
+
+        rpt.CreateDocument(True)
+        rpt.ExportToPdf(strPdf, New DevExpress.XtraPrinting.PdfExportOptions With {.ShowPrintDialogOnOpen = False})
+
+        Dim strText = PdfText(strPdf)
+        Assert.Contains("Schlagloch Hauptstraße", strText)
+        Assert.Contains("A-17", strText)
+        Assert.Contains("119", strText)            ' 100 net + 19 % VAT
+        Assert.DoesNotContain("Unfall am Kreisel", strText)    ' an accident, not an order
+    End Sub
+
+    ' 91: the accident sheet reads the accidents (InterneAuftrArt 1) of the IDs it is given.
+    <Fact>
+    Public Sub Unfallblatt_91_liest_nur_Unfaelle()
+        Auftrag(4721, 1, "Leitplanke beschädigt", "U-9")
+        Auftrag(4722, 0, "Baum fällen", "A-9")
+        Dim rpt = Bericht(91, "4721,4722")
+
+        rpt.CreateDocument()
+
+        Dim strPdf = Path.Combine(Ordner, "Unfall.pdf")
+        rpt.ExportToPdf(strPdf)
+        Dim strText = PdfText(strPdf)
+        Assert.Contains("Unfall Nr. 4721", strText)
+        Assert.Contains("U-9", strText)
+        Assert.DoesNotContain("A-9", strText)
+    End Sub
+
+End Class
