@@ -105,4 +105,31 @@ Public Class ReportDataTests
         Assert.DoesNotContain("A-9", strText)
     End Sub
 
+    ' 143: the payroll summary prepares the user's month (getLohnAbrechnMonat, tmptblMonatLohnPersNr_A, Lohn_Abrechnung)
+    ' when its data is asked for; "Einzel-PDFs exportieren" then writes one PDF per person of that table.
+    <Fact>
+    Public Sub Lohndaten_143_und_Einzel_PDFs_je_Person()
+        Sql("INSERT INTO dbo.tblUser (UserID, NTUser) VALUES (7, 'mmuster')")
+        Sql("INSERT INTO dbo.[tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname) VALUES ('P1', 5, 2026, 'Muster', 'Max')")
+        Sql("INSERT INTO dbo.tblPersonaldetails ([Pers Nr], ClientID, [Year], NTUser) VALUES ('P1', 5, 2026, 'mmuster')")
+        For Each tag In {2, 3}
+            Sql("INSERT INTO dbo.tblKalenderdetails ([Date], DayName) VALUES (@p0, @p1)", New Date(2026, 3, tag), If(tag = 2, "Mo", "Di"))
+        Next
+        Sql("INSERT INTO dbo.tblArbeitszeitTypPersNr (PersNr, ClientID, Datum, NettoStd) VALUES ('P1', 5, @p0, 7.5)", New Date(2026, 3, 2))
+        Sql("INSERT INTO dbo.[tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (5, 2026, 11, @p0)", New Date(2026, 3, 2))
+        Sql("INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std) VALUES ((SELECT MAX([Blatt Nr]) FROM dbo.[tbl Nachkalkulation]), 'P1', 8.25)")
+
+        Dim rpt = Bericht(143, "0;3;2026")
+        rpt.CreateDocument(True)
+
+        ReportHelpers.ExportiereEinzelPdfsProPersId(7, cyneren.base.SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, Functions.strActSQLUser, "", 5, False), Ordner)
+
+        Dim strText = PdfText(Path.Combine(Ordner, "Muster Max_P1.pdf"))
+        Assert.Empty(Meldungen.Texte)
+        Assert.Contains("P1", strText)
+        Assert.Contains("Muster Max", strText)
+        Assert.Contains(CStr(8.25), strText)     ' IstStd of the month
+        Assert.Contains(CStr(7.5), strText)      ' SollStd
+    End Sub
+
 End Class
