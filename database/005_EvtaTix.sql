@@ -154,7 +154,7 @@ GO
 -- ===================================================================================================
 -- Telematics reports. Each tele_Report_getData_* procedure writes the deployments the user picked
 -- (tmptblFlexiFilterIDUser rows naming tblTeleEinsatz IDs) into the four tables whose names the report passes:
--- one: the header per deployment, two: two rows of column texts (catalogue, unit) for the report's header,
+-- one: the header per deployment, two: two rows of column texts (catalogue, unit; 40 columns) for the report's header,
 -- three: the rows of the report grouped as the procedure's name says, four: their sum.
 -- ===================================================================================================
 -- Column names handed to teleGetReportData by rptEinsatzbericht.
@@ -180,8 +180,16 @@ BEGIN
         + N'CAST(NULL AS nvarchar(255)) AS Personal, g.Fahrzeugbeschreibung AS Geraete, CAST(NULL AS nvarchar(255)) AS Produkte, '
         + N'e.StreetString AS Stelle INTO ' + @tmpTableResultSetOne + N' ' + @Quelle;
     EXEC (@sql);
-    SET @sql = N'SELECT ''' + REPLACE(@Gruppe, '''', '''''') + N''' AS [1], N''Strecke'' AS [2], N''Einsatz'' AS [3], N''Standzeit'' AS [4] INTO ' + @tmpTableResultSetTwo
-        + N'; INSERT INTO ' + @tmpTableResultSetTwo + N' VALUES (N''' + REPLACE(@Gruppe, '''', '''''') + N''', N''km'', N''min'', N''min'')';
+    -- the header texts of the report's columns (it has up to 40): group, distance, duration, standing time, then empty
+    DECLARE @i int = 5, @Titel nvarchar(max) = N'SELECT N''' + REPLACE(@Gruppe, '''', '''''') + N''' AS [1], N''Strecke'' AS [2], N''Einsatz'' AS [3], N''Standzeit'' AS [4]',
+        @Einheit nvarchar(max) = N'SELECT N''' + REPLACE(@Gruppe, '''', '''''') + N''', N''km'', N''min'', N''min''';
+    WHILE @i <= 40
+    BEGIN
+        SET @Titel = @Titel + N', N'''' AS [' + CAST(@i AS nvarchar(3)) + N']';
+        SET @Einheit = @Einheit + N', N''''';
+        SET @i = @i + 1;
+    END
+    SET @sql = @Titel + N' INTO ' + @tmpTableResultSetTwo + N'; INSERT INTO ' + @tmpTableResultSetTwo + N' ' + @Einheit;
     EXEC (@sql);
     SET @sql = N'SELECT ISNULL(e.StreetString, g.Kennzeichen) AS Gruppe, ROUND(SUM(ISNULL(e.Distanz, 0)), 2) AS Strecke, SUM(ISNULL(e.Dauer, 0)) AS Einsatz, '
         + N'SUM(ISNULL(e.Standzeit, 0)) AS Standzeit INTO ' + @tmpTableResultSetThree + N' ' + @Quelle + N' GROUP BY ISNULL(e.StreetString, g.Kennzeichen)';

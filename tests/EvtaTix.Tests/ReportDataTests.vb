@@ -132,4 +132,27 @@ Public Class ReportDataTests
         Assert.Contains(CStr(7.5), strText)      ' SollStd
     End Sub
 
+    ' 142: the telematics detail report has its procedure write the four tables named for report and user, reads them
+    ' (the third and fourth with numbered columns) and drops them after printing.
+    <Fact>
+    Public Sub Telematik_142_liest_die_Tabellen_der_Prozedur()
+        Sql("SET IDENTITY_INSERT dbo.[tblFahrzeugeundGeräte] ON; INSERT INTO dbo.[tblFahrzeugeundGeräte] (FuGID, ClientID, Kennzeichen) VALUES (31, 5, 'WE-XY 12'); SET IDENTITY_INSERT dbo.[tblFahrzeugeundGeräte] OFF")
+        Sql("SET IDENTITY_INSERT dbo.tblTeleEinsatz ON; INSERT INTO dbo.tblTeleEinsatz (TeleEinsatzID, ClientID, FUGID, Von, Bis, Dauer, Distanz, StreetString) VALUES (901, 5, 31, @p0, @p1, 90, 12.5, 'K 101'); SET IDENTITY_INSERT dbo.tblTeleEinsatz OFF",
+            New Date(2026, 1, 5, 4, 0, 0), New Date(2026, 1, 5, 5, 30, 0))
+        Sql("INSERT INTO dbo.tmptblFlexiFilterIDUser (UserID, FlexiFilterPK, FlexiFilterModulID) VALUES (7, 901, 64)")
+
+        Dim rpt = Bericht(142)
+        Dim strPdf = Path.Combine(Ordner, "Tele.pdf")
+        rpt.ExportToPdf(strPdf)
+
+        Dim strText = PdfText(strPdf)
+        Assert.Contains("Einsatzbericht im Detail", strText)
+        Assert.Contains("WE-XY 12", strText)
+        Assert.Contains("K 101", strText)
+        Assert.Contains(CStr(12.5), strText)
+        Using conn = cyneren.base.SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, Functions.strActSQLUser, "", 5, True)
+            Assert.Equal("", cyneren.base.SQL.GetSingleStringFromSQL("SELECT name FROM sys.objects WHERE name LIKE 'tmptblTeleReportBy%'", conn))
+        End Using
+    End Sub
+
 End Class
