@@ -202,10 +202,11 @@ namespace DevExpress.XtraReports.UI
             var ctx = new ExprContext(report, report?.CurrentRow, report?.ScopeRows);
             return System.Text.RegularExpressions.Regex.Replace(text, @"\[([^\[\]]+)\]", m =>
             {
-                var parts = m.Groups[1].Value.Split('.');
+                var field = m.Groups[1].Value.Split('!');           // [Name!format]
+                var parts = field[0].Split('.');
                 var row = ctx.Row;
-                bool known = (parts.Length == 2 && parts[0] == "Parameters") || (row != null && (row.Table.Columns.Contains(m.Groups[1].Value) || row.Table.Columns.Contains(parts[parts.Length - 1])));
-                return known ? Expr.Format(ctx.Column(parts), null) : m.Value;
+                bool known = (parts.Length == 2 && parts[0] == "Parameters") || (row != null && (row.Table.Columns.Contains(field[0]) || row.Table.Columns.Contains(parts[parts.Length - 1])));
+                return known ? Expr.Format(ctx.Column(parts), field.Length > 1 ? "{0:" + field[1] + "}" : null) : m.Value;
             });
         }
 

@@ -155,4 +155,26 @@ Public Class ReportDataTests
         End Using
     End Sub
 
+    ' 999: an e-invoice job's invoice as ExportEInvoiceJobs makes it (job ID as parameter, no parameter request, PDF).
+    <Fact>
+    Public Sub Rechnung_999_eines_Auftrags_als_PDF()
+        Auftrag(4731, 0, "Gehweg reinigen", "A-31")
+        Sql("INSERT INTO dbo.Reporting_InvoiceReportJob (CreatedByUserId, ClientID, OutputMode, InvoiceNumber, OrderNumber, KundeKomplettName, OrderListSnapshot, BillingMode, TableSubreportMode, InvoiceReportProfileId) VALUES (7, 5, 2, 'RE-2026-001', 'A-31', 'Stadtwerke Muster', '4731', 0, 0, 1)")
+        Sql("INSERT INTO dbo.Reporting_InvoiceReportFieldCaption (ReportProfileId, FieldType, Caption) VALUES (1, 1, 'Rechnungsnummer')")
+        Dim strPdf = Path.Combine(Ordner, "RE-2026-001.pdf")
+
+        Using rpt = Bericht(999)
+            rpt.Parameters("InvoiceReportJobId").Value = 1
+            rpt.RequestParameters = False
+            rpt.CreateDocument()
+            rpt.ExportToPdf(strPdf)
+        End Using
+
+        Dim strText = PdfText(strPdf)
+        Assert.Contains("Stadtwerke Muster", strText)
+        Assert.Contains("RE-2026-001", strText)
+        Assert.Contains("Rechnung Nr. RE-2026-001", strText)
+        Assert.Contains("4 Std", strText)           ' the order's booked hours in the table subreport
+    End Sub
+
 End Class
