@@ -77,7 +77,7 @@ CREATE TABLE dbo.tblObjectKontrolle (
     Generation int NULL
 )
 GO
--- (Log.WriteIntoCynerenErrorLog's columns; ErrorNumber for 011's Write_Log)
+-- (Log.WriteIntoCynerenErrorLog's columns; ErrorNumber, SQLStatement, ErrorOberflaeche for Write_Log)
 IF OBJECT_ID(N'dbo.tblCynerenErrorLog') IS NULL
 CREATE TABLE dbo.tblCynerenErrorLog (
     ErrorLogID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
@@ -89,7 +89,9 @@ CREATE TABLE dbo.tblCynerenErrorLog (
     UserID int NULL,
     SourceProcedure nvarchar(255) NULL,
     SourceModule nvarchar(255) NULL,
-    ObjectID int NULL
+    ObjectID int NULL,
+    SQLStatement nvarchar(max) NULL,
+    ErrorOberflaeche nvarchar(max) NULL -- the text the user sees (012's mobile day-report import: the sheet's data)
 )
 GO
 

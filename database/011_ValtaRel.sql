@@ -484,7 +484,7 @@ CREATE TABLE dbo.tblDBUserFavReports (
 )
 GO
 
--- The program's error log (Mod_Funktionen.WriteCynerenErrorLog, also for the start's background steps): one
+-- The program's error log (Mod_Funktionen.WriteCynerenErrorLog, also for the start's background steps, 012's day-report import): one
 -- row of tblCynerenErrorLog.
 IF OBJECT_ID(N'dbo.Write_Log') IS NOT NULL DROP PROCEDURE dbo.Write_Log
 GO
@@ -493,11 +493,13 @@ CREATE PROCEDURE dbo.Write_Log
     @UserInfo nvarchar(255) = N'',
     @ErrorState nvarchar(max) = N'',
     @ErrorInfo nvarchar(max) = N'',
-    @SourceProcedure nvarchar(255) = N''
+    @SourceProcedure nvarchar(255) = N'',
+    @SQLStatement nvarchar(max) = NULL,
+    @strErrorGUI nvarchar(max) = NULL
 AS
 BEGIN
     SET NOCOUNT ON;
-    INSERT INTO dbo.tblCynerenErrorLog (DateTimeOfError, ErrorNumber, NTUser, ErrorState, ErrorInfo, SourceProcedure)
-    VALUES (GETDATE(), @ErrorNumber, @UserInfo, @ErrorState, @ErrorInfo, @SourceProcedure);
+    INSERT INTO dbo.tblCynerenErrorLog (DateTimeOfError, ErrorNumber, NTUser, ErrorState, ErrorInfo, SourceProcedure, SQLStatement, ErrorOberflaeche)
+    VALUES (GETDATE(), @ErrorNumber, @UserInfo, @ErrorState, @ErrorInfo, @SourceProcedure, @SQLStatement, @strErrorGUI);
 END
 GO

@@ -493,7 +493,7 @@ public sealed class Translator
             r.Add(ns[i++]);
             // dotted names and function calls
             while (i + 1 < ns.Count && ns[i].T != null && ns[i].T.Kind == K.Dot) { r.Add(ns[i++]); r.Add(ns[i++]); }
-            if (i < ns.Count && ns[i].IsGroup && !ns[i].IsCase && r[^1].T != null && (r[^1].T.Kind == K.Word)) r.Add(ns[i++]);
+            if (i < ns.Count && ns[i].IsGroup && !ns[i].IsCase && r[^1].T != null && (r[^1].T.Kind == K.Word || r[^1].T.Kind == K.QIdent)) r.Add(ns[i++]);
             if (i < ns.Count && ns[i].T != null && ns[i].Out == null && (ns[i].T.IsOp("*") || ns[i].T.IsOp("/") || ns[i].T.IsOp("%"))) { r.Add(ns[i++]); continue; }
             return r;
         }
