@@ -354,3 +354,24 @@ CREATE TABLE dbo.tblDragAndDrop (
     createDate datetime NULL
 )
 GO
+
+-- needed by 005 EvtaTix (object sheet 89: the values of an inspection): the values and their link to the inspection.
+IF OBJECT_ID(N'dbo.tblObjectKontrollDetail') IS NULL
+CREATE TABLE dbo.tblObjectKontrollDetail (
+    ObjectKontrollDetailID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ObjectKontrollFieldID int NOT NULL,
+    [Value] nvarchar(max) NULL,
+    DeleteUserID int NULL,
+    DeleteTimeStamp datetime NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblObjectKontrollRelation') IS NULL
+CREATE TABLE dbo.tblObjectKontrollRelation (
+    ObjectKontrollRelationID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ObjectKontrollID int NOT NULL,
+    ObjectkontrollDetailID int NOT NULL,
+    isActual bit NOT NULL DEFAULT (1),
+    isMobile bit NOT NULL DEFAULT (0)
+)
+GO

@@ -136,12 +136,13 @@ GO
 -- ===================================================================================================
 IF OBJECT_ID(N'dbo.vw_ObjectValuesUebersetzt') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_ObjectValuesUebersetzt AS
-SELECT k.ObjectID, k.ObjectKontrollID, k.Generation, r.ObjectkontrollDetailID, r.isActual,
-    d.ObjectKatasterFieldID, d.[Value], f.FieldValue AS Feld
+SELECT k.ObjectID, k.ObjectKontrollID, k.Generation, r.ObjectkontrollDetailID AS ObjectKontrollDetailID, r.isActual, d.[Value],
+    d.ObjectKontrollFieldID, CAST(d.ObjectKontrollFieldID AS nvarchar(20)) AS LabelCaption, d.ObjectKontrollFieldID AS TabIndex,
+    CAST(NULL AS int) AS ObjectKontrollCategoryID, CAST(NULL AS nvarchar(255)) AS KatasterKategorie,
+    CAST(NULL AS nvarchar(255)) AS ObjectGroup, 0 AS SortCategory
 FROM dbo.tblObjectKontrolle k
     INNER JOIN dbo.tblObjectKontrollRelation r ON r.ObjectKontrollID = k.ObjectKontrollID
-    INNER JOIN dbo.tblObjectKontrollDetail d ON d.ObjectkontrollDetailID = r.ObjectkontrollDetailID
-    LEFT JOIN dbo.tblFieldValue f ON f.FieldValueID = d.ObjectKatasterFieldID')
+    INNER JOIN dbo.tblObjectKontrollDetail d ON d.ObjectKontrollDetailID = r.ObjectkontrollDetailID')
 GO
 
 IF OBJECT_ID(N'dbo.vw_Kataster_Dokumente') IS NULL
