@@ -269,7 +269,8 @@ CREATE TABLE dbo.tblAuftragserinnerungKategorien (
 GO
 
 -- Work orders. X/Y: degrees times 6000000; TeleEinsatzID holds the TeleGPSID of a damage point; KatObjGen
--- '<Kataster>|<ObjectID>|<Generation>' of an order made from a register control.
+-- '<Kataster>|<ObjectID>|<Generation>' of an order made from a register control. InterneAuftrArt 0 an order,
+-- 1 an accident (005's order and accident sheets); Auftragsart, Tätigkeit, Sonstiges, AnsprechPartner their texts.
 IF OBJECT_ID(N'dbo.tblAuftragserinnerung') IS NULL
 CREATE TABLE dbo.tblAuftragserinnerung (
     AuftragsErinnID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
@@ -314,7 +315,12 @@ CREATE TABLE dbo.tblAuftragserinnerung (
     Geography geography NULL,
     [User] nvarchar(255) NULL,
     [Timestamp] datetime NULL,
-    Ortsbeschr nvarchar(255) NULL
+    Ortsbeschr nvarchar(max) NULL,
+    InterneAuftrArt int NOT NULL DEFAULT (0),
+    Auftragsart nvarchar(255) NULL,
+    Tätigkeit nvarchar(255) NULL,
+    Sonstiges nvarchar(max) NULL,
+    AnsprechPartner nvarchar(255) NULL
 )
 GO
 
@@ -783,20 +789,22 @@ CREATE TABLE dbo.tblMailHistorie (
 )
 GO
 
--- Errors the parts log (Log.WriteIntoCynerenErrorLog; 012 reads its import errors back by ErrorState).
+-- Errors the parts log (Log.WriteIntoCynerenErrorLog; 012 reads its import errors back by ErrorState; Write_Log
+-- also keeps the statement and the text the user sees, e.g. 012's mobile day-report import: the sheet's data).
 IF OBJECT_ID(N'dbo.tblCynerenErrorLog') IS NULL
 CREATE TABLE dbo.tblCynerenErrorLog (
     ErrorLogID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     DateTimeOfError datetime NULL,
     ErrorState nvarchar(255) NULL,
     ErrorInfo nvarchar(max) NULL,
-    ErrorOberflaeche nvarchar(255) NULL,
+    ErrorOberflaeche nvarchar(max) NULL,
     NTUser nvarchar(100) NULL,
     UserID int NULL,
     SourceProcedure nvarchar(255) NULL,
     SourceModule nvarchar(255) NULL,
     ObjectID bigint NULL,
-    ErrorNumber int NULL
+    ErrorNumber int NULL,
+    SQLStatement nvarchar(max) NULL
 )
 GO
 
@@ -887,6 +895,20 @@ CREATE TABLE dbo.tblWegegeldPersonal (
     km float NULL,
     KMKosten decimal(18,2) NULL
 )
+GO
+
+-- The travel allowance (WegegeldID) of the person with @intPersID (tblPersonaldetails.PersID) on @datDate, 0 if the
+-- person has none. @strProbNr: the day report's area (not used to choose).
+IF OBJECT_ID(N'dbo.getWegegeldID') IS NOT NULL DROP PROCEDURE dbo.getWegegeldID
+GO
+CREATE PROCEDURE dbo.getWegegeldID @intPersID int, @intClientID int, @datDate datetime, @strProbNr nvarchar(50) = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT ISNULL((SELECT TOP 1 w.WegegeldID FROM dbo.tblWegegeldPersonal w
+        INNER JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = w.[Pers Nr] AND d.ClientID = w.ClientID
+        WHERE d.PersID = @intPersID AND w.ClientID = @intClientID AND d.[Year] = YEAR(@datDate)), 0) AS WegegeldID;
+END
 GO
 
 -- Business terms of the customer's own e-invoice data (clsEinvoice, Mandanteninfos), valid from/to; btId numbers
@@ -1034,20 +1056,33 @@ CREATE TABLE dbo.[tblPrioritäten] (
 )
 GO
 
--- Orders apart from the inspection dates (category 'Prüftermine'), with their status, category and priority texts.
+-- Orders apart from the inspection dates (category 'Prüftermine'), with their status, category and priority texts,
+-- and the texts of 005's order and accident sheets (customer, cost centre, done or not). Kategorie holds the
+-- category's KatKontrID (003 CreateTaskFromKataster, 011's Auftragsmanager).
 IF OBJECT_ID(N'dbo.vw_Aufträge_ohne_Prüftermine') IS NULL
 EXEC(N'CREATE VIEW dbo.[vw_Aufträge_ohne_Prüftermine] AS
 SELECT a.AuftragsErinnID, a.ClientID, a.[Year], a.Auftrag, s.FieldValue AS Auftragsstatus, a.Status AS AuftragsstatusID,
-    k.Bauwerk AS AuftrKategorie, a.Kategorie, a.Erledigt, a.ErledigtAm, a.ErledigungsTermin, a.MerkDatum,
+    k.Bauwerk AS AuftrKategorie, a.Kategorie, a.KatKontrID, a.Erledigt, a.ErledigtAm, a.ErledigungsTermin, a.MerkDatum,
     ISNULL(a.AuftragsDatum, a.[Timestamp]) AS AuftragsDatum, p.Priorität AS PrioText, p.PrioZahl, a.FreiAuftNr,
     a.StraßenID AS Abschnitt, a.Ortsbeschr, a.Name, a.ProbNr, a.Kundennummer, a.VerwHauhsID, a.VerwKostenstID, a.SachkontoID,
-    a.AuftrUnterscheid, a.AuftragFür, a.MWSt, a.Vorkkosten, a.KatObjGen, a.TeleEinsatzID, a.[User] AS ErstelltVon,
-    a.[User] AS ErstelltName, a.X, a.Y,
-    CAST(a.AuftragsErinnID AS nvarchar(20)) + N'' | '' + ISNULL(a.Auftrag, N'''') AS Kombo
+    a.AuftrUnterscheid, a.AuftragFür, a.AuftragFür AS AuftragFuer, a.MWSt, a.Vorkkosten, a.KatObjGen, a.TeleEinsatzID,
+    a.[User] AS ErstelltVon, a.[User] AS ErstelltName, a.X, a.Y,
+    CAST(a.AuftragsErinnID AS nvarchar(20)) + N'' | '' + ISNULL(a.Auftrag, N'''') AS Kombo,
+    a.InterneAuftrArt, a.Auftragsart, a.Tätigkeit, a.Sonstiges, a.AusfuehrDurch AS Ausführer,
+    a.Kostenträger, a.UnfallKM, a.AnsprechPartner, CAST(NULL AS nvarchar(20)) AS AnsprechAnrede,
+    CAST(NULL AS nvarchar(20)) AS SachbAnrede, a.Name AS SachbName, ku.Name AS KundeKomplettName,
+    a.Kostenträger AS KTR_Code, a.Kostenträger AS KTR_Beschreib,
+    ks.VerwKostenstCode AS VerwKST, ks.VerwKostenstBeschreib AS VerwKSTBeschreib,
+    vk.VerwCode AS Sachk, vk.VerwBeschreib AS SachkBeschreib,
+    CAST(NULL AS nvarchar(max)) AS BuchPers, CAST(NULL AS nvarchar(max)) AS BuchGerät, CAST(NULL AS nvarchar(max)) AS BuchMat,
+    CASE WHEN a.Erledigt = 1 THEN N''erledigt'' ELSE N''offen'' END AS strErledigt
 FROM dbo.tblAuftragserinnerung a
     LEFT JOIN dbo.tblFieldValue s ON s.[Group] = N''Auftragsstatus'' AND s.ClientID = a.ClientID AND s.FieldIdentity = a.Status
     LEFT JOIN dbo.tblAuftragserinnerungKategorien k ON CAST(k.KatKontrID AS nvarchar(20)) = a.Kategorie
     LEFT JOIN dbo.[tblPrioritäten] p ON p.ZustandsID = a.Priorität
+    LEFT JOIN dbo.tblKunden ku ON ku.Kundennummer = a.Kundennummer
+    LEFT JOIN dbo.tblVerwKostenstelle ks ON ks.VerwKostenstID = a.VerwKostenstID
+    LEFT JOIN dbo.tblVerwKategorie vk ON vk.VerwHauhsID = a.SachkontoID
 WHERE ISNULL(k.Bauwerk, N'''') <> N''Prüftermine''')
 GO
 

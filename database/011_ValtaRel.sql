@@ -458,7 +458,7 @@ CREATE TABLE dbo.tblDBUserFavReports (
 )
 GO
 
--- The program's error log (Mod_Funktionen.WriteCynerenErrorLog, also for the start's background steps): one
+-- The program's error log (Mod_Funktionen.WriteCynerenErrorLog, also for the start's background steps, 012's day-report import): one
 -- row of tblCynerenErrorLog.
 IF OBJECT_ID(N'dbo.Write_Log') IS NOT NULL DROP PROCEDURE dbo.Write_Log
 GO
@@ -467,11 +467,28 @@ CREATE PROCEDURE dbo.Write_Log
     @UserInfo nvarchar(255) = N'',
     @ErrorState nvarchar(max) = N'',
     @ErrorInfo nvarchar(max) = N'',
-    @SourceProcedure nvarchar(255) = N''
+    @SourceProcedure nvarchar(255) = N'',
+    @SQLStatement nvarchar(max) = NULL,
+    @strErrorGUI nvarchar(max) = NULL
 AS
 BEGIN
     SET NOCOUNT ON;
-    INSERT INTO dbo.tblCynerenErrorLog (DateTimeOfError, ErrorNumber, NTUser, ErrorState, ErrorInfo, SourceProcedure)
-    VALUES (GETDATE(), @ErrorNumber, @UserInfo, @ErrorState, @ErrorInfo, @SourceProcedure);
+    INSERT INTO dbo.tblCynerenErrorLog (DateTimeOfError, ErrorNumber, NTUser, ErrorState, ErrorInfo, SourceProcedure, SQLStatement, ErrorOberflaeche)
+    VALUES (GETDATE(), @ErrorNumber, @UserInfo, @ErrorState, @ErrorInfo, @SourceProcedure, @SQLStatement, @strErrorGUI);
 END
+GO
+
+-- needed by 011's Kataster export (ClsDynamicContextMenu: SonstLong the exported control, ExternAnwendung
+-- 'Kataster|<name>') and 012's text export (Cyneren_wirteQueryToTblSchnittJournal: SchnittKey, ExportDatum):
+-- the journal of exported rows.
+IF OBJECT_ID(N'dbo.tblSchnittJournal') IS NULL
+CREATE TABLE dbo.tblSchnittJournal (
+    JournalID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    SonstLong bigint NULL,
+    ExternAnwendung nvarchar(255) NULL,
+    SchnittKey nvarchar(255) NULL,
+    ExportDatum datetime NULL,
+    [Timestamp] datetime NULL,
+    [User] nvarchar(100) NULL
+)
 GO

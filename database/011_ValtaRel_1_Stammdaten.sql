@@ -1101,6 +1101,7 @@ CREATE TABLE dbo.tblLagerMaterial (
     ClientID int NOT NULL,
     LagerID int NOT NULL, -- tblLagerart.LagerArtID
     Material nvarchar(255) NULL,
+    Bestand float NOT NULL DEFAULT (0), -- the stock (012's mobile day reports: vw_StammdatenMaterialmitLager)
     LagerMatPuffer float NULL
 )
 GO
