@@ -124,10 +124,10 @@ Public Class ReportDataTests
 
         ReportHelpers.ExportiereEinzelPdfsProPersId(7, cyneren.base.SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, Functions.strActSQLUser, "", 5, False), Ordner)
 
-        Dim strText = PdfText(Path.Combine(Ordner, "Muster Max_P1.pdf"))
+        Dim strText = PdfText(Path.Combine(Ordner, "Muster_ Max_P1.pdf"))     ' vw_Personaldaten's "Name, Vorname", comma made "_"
         Assert.Empty(Meldungen.Texte)
         Assert.Contains("P1", strText)
-        Assert.Contains("Muster Max", strText)
+        Assert.Contains("Muster, Max", strText)
         Assert.Contains(CStr(8.25), strText)     ' IstStd of the month
         Assert.Contains(CStr(7.5), strText)      ' SollStd
     End Sub
@@ -136,7 +136,7 @@ Public Class ReportDataTests
     ' (the third and fourth with numbered columns) and drops them after printing.
     <Fact>
     Public Sub Telematik_142_liest_die_Tabellen_der_Prozedur()
-        Sql("SET IDENTITY_INSERT dbo.[tblFahrzeugeundGeräte] ON; INSERT INTO dbo.[tblFahrzeugeundGeräte] (FuGID, ClientID, Kennzeichen) VALUES (31, 5, 'WE-XY 12'); SET IDENTITY_INSERT dbo.[tblFahrzeugeundGeräte] OFF")
+        Sql("SET IDENTITY_INSERT dbo.[tblFahrzeugeundGeräte] ON; INSERT INTO dbo.[tblFahrzeugeundGeräte] (FuGID, ClientID, [Year], Kennzeichen) VALUES (31, 5, 2026, 'WE-XY 12'); SET IDENTITY_INSERT dbo.[tblFahrzeugeundGeräte] OFF")
         Sql("SET IDENTITY_INSERT dbo.tblTeleEinsatz ON; INSERT INTO dbo.tblTeleEinsatz (TeleEinsatzID, ClientID, FUGID, Von, Bis, Dauer, Distanz, StreetString) VALUES (901, 5, 31, @p0, @p1, 90, 12.5, 'K 101'); SET IDENTITY_INSERT dbo.tblTeleEinsatz OFF",
             New Date(2026, 1, 5, 4, 0, 0), New Date(2026, 1, 5, 5, 30, 0))
         Sql("INSERT INTO dbo.tmptblFlexiFilterIDUser (UserID, FlexiFilterPK, FlexiFilterModulID) VALUES (7, 901, 64)")
