@@ -237,7 +237,7 @@ CREATE TABLE dbo.Klasse (
     KlasseID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     ClientID int NOT NULL,
     [Year] int NOT NULL,
-    Klasse nvarchar(50) NULL,
+    Klasse nvarchar(255) NULL,
     Kunde nvarchar(255) NULL,
     Haushalt decimal(18,2) NULL DEFAULT (0),
     HausNr nvarchar(50) NULL,
@@ -247,6 +247,9 @@ CREATE TABLE dbo.Klasse (
 )
 GO
 
+-- Notes (Eigene Notizen and the pages' notes): GetValues.GetObjectNotesCount counts a client's rows, the
+-- pages delete a row by ObjectNotesID, MainPage_Notizen moves it to a page (DBObjectID); the other fields
+-- come through Mod_Save.SaveData.
 IF OBJECT_ID(N'dbo.tblObjectNotes') IS NULL
 CREATE TABLE dbo.tblObjectNotes (
     ObjectNotesID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
@@ -266,7 +269,8 @@ CREATE TABLE dbo.tblAuftragserinnerungKategorien (
 GO
 
 -- Work orders. X/Y: degrees times 6000000; TeleEinsatzID holds the TeleGPSID of a damage point; KatObjGen
--- '<Kataster>|<ObjectID>|<Generation>' of an order made from a register control.
+-- '<Kataster>|<ObjectID>|<Generation>' of an order made from a register control. InterneAuftrArt 0 an order,
+-- 1 an accident (005's order and accident sheets); Auftragsart, Tätigkeit, Sonstiges, AnsprechPartner their texts.
 IF OBJECT_ID(N'dbo.tblAuftragserinnerung') IS NULL
 CREATE TABLE dbo.tblAuftragserinnerung (
     AuftragsErinnID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
@@ -311,7 +315,12 @@ CREATE TABLE dbo.tblAuftragserinnerung (
     Geography geography NULL,
     [User] nvarchar(255) NULL,
     [Timestamp] datetime NULL,
-    Ortsbeschr nvarchar(255) NULL
+    Ortsbeschr nvarchar(max) NULL,
+    InterneAuftrArt int NOT NULL DEFAULT (0),
+    Auftragsart nvarchar(255) NULL,
+    Tätigkeit nvarchar(255) NULL,
+    Sonstiges nvarchar(max) NULL,
+    AnsprechPartner nvarchar(255) NULL
 )
 GO
 
@@ -582,19 +591,25 @@ GO
 
 -- One row per damage recorded by the Stramot sensor: the damage point (TeleGPSID), the point that ends the
 -- stretch (BisTeleGPSID; the damage point itself and SchadpunktFehlerhaft 1 when no end was recorded), the
--- catalogue path from the damage upwards (Gruppe0 the damage), the remark, and the work order made from it.
+-- catalogue path of the damage by group (GruppeN: the entry of catalogue group N, Gruppe0 the catalogue,
+-- Gruppe4 the damage, Gruppe5 the entry that ended the stretch), the remark, and the work order made from it
+-- (AuftrStatus: the status text, which the pages show and colour by).
 IF OBJECT_ID(N'dbo.vw_TeleSchaeden') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_TeleSchaeden AS
 SELECT e.TeleEinsatzID, e.ClientID, e.[Year], d.TeleGPSID, ISNULL(d.EndeID, d.TeleGPSID) AS BisTeleGPSID,
     d.Zeitstempel AS VonSchadenZeit, ISNULL(gb.Zeitstempel, d.Zeitstempel) AS BisSchadenZeit,
     CAST(CASE WHEN d.EndeID IS NULL THEN 1 ELSE 0 END AS bit) AS SchadpunktFehlerhaft,
-    ISNULL(k0.Kurzname, '''') AS Gruppe0, ISNULL(k1.Kurzname, '''') AS Gruppe1, ISNULL(k2.Kurzname, '''') AS Gruppe2,
-    ISNULL(k3.Kurzname, '''') AS Gruppe3, ISNULL(k4.Kurzname, '''') AS Gruppe4, ISNULL(k5.Kurzname, '''') AS Gruppe5,
+    ISNULL(k4.Kurzname, '''') AS Gruppe0, ISNULL(k3.Kurzname, '''') AS Gruppe1, ISNULL(k2.Kurzname, '''') AS Gruppe2,
+    ISNULL(k1.Kurzname, '''') AS Gruppe3, ISNULL(k0.Kurzname, '''') AS Gruppe4,
+    ISNULL((SELECT TOP 1 k5.Kurzname FROM dbo.tblTeleGPSGeraet gr5
+        INNER JOIN dbo.tblTeleSensorWert sw5 ON sw5.TeleGPSGeraetID = gr5.TeleGPSGeraetID AND sw5.TeleSensorID = 158
+        INNER JOIN dbo.tblTeleKatalog k5 ON k5.TeleKatalogID = sw5.SensorWert AND k5.TeleKatalogGruppeID = 5
+     WHERE gr5.TeleGPSID = d.EndeID), '''') AS Gruppe5,
     (SELECT TOP 1 tb.TeleBemerkung FROM dbo.tblTeleGPSGeraet gr2
         INNER JOIN dbo.tblTeleSensorWert sw2 ON sw2.TeleGPSGeraetID = gr2.TeleGPSGeraetID AND sw2.TeleSensorID = 159
         INNER JOIN dbo.tblTeleBemerkungen tb ON tb.TeleBemerkID = sw2.SensorWert
      WHERE gr2.TeleGPSID = d.TeleGPSID) AS TeleBemerkung,
-    a.AuftragsErinnID, a.Status AS AuftrStatus,
+    a.AuftragsErinnID, st.FieldValue AS AuftrStatus,
     nk.Abschnitt AS Ortsbezeichnung, d.Station AS StationsBereich, d.Hoehe AS Höhe
 FROM (SELECT g.TeleGPSID, g.TeleEinsatzID, g.Zeitstempel, g.Station, g.Hoehe, g.StrassenID, sw.SensorWert AS KatalogID,
         (SELECT MIN(g3.TeleGPSID) FROM dbo.tblTeleGPS g3
@@ -611,9 +626,9 @@ FROM (SELECT g.TeleGPSID, g.TeleEinsatzID, g.Zeitstempel, g.Station, g.Hoehe, g.
     LEFT JOIN dbo.tblTeleKatalog k2 ON k2.TeleKatalogID = k1.TeleKatalogParentID
     LEFT JOIN dbo.tblTeleKatalog k3 ON k3.TeleKatalogID = k2.TeleKatalogParentID
     LEFT JOIN dbo.tblTeleKatalog k4 ON k4.TeleKatalogID = k3.TeleKatalogParentID
-    LEFT JOIN dbo.tblTeleKatalog k5 ON k5.TeleKatalogID = k4.TeleKatalogParentID
     LEFT JOIN dbo.tblTeleGPS gb ON gb.TeleGPSID = d.EndeID
     LEFT JOIN dbo.tblAuftragserinnerung a ON a.TeleEinsatzID = d.TeleGPSID AND a.ClientID = e.ClientID
+    LEFT JOIN dbo.tblFieldValue st ON st.[Group] = N''Auftragsstatus'' AND st.ClientID = a.ClientID AND st.FieldIdentity = a.Status
     LEFT JOIN dbo.[tbl NK Abschnitte] nk ON nk.SchnittID = CAST(d.StrassenID AS nvarchar(50)) AND nk.ClientID = e.ClientID')
 GO
 
@@ -774,20 +789,22 @@ CREATE TABLE dbo.tblMailHistorie (
 )
 GO
 
--- Errors the parts log (Log.WriteIntoCynerenErrorLog; 012 reads its import errors back by ErrorState).
+-- Errors the parts log (Log.WriteIntoCynerenErrorLog; 012 reads its import errors back by ErrorState; Write_Log
+-- also keeps the statement and the text the user sees, e.g. 012's mobile day-report import: the sheet's data).
 IF OBJECT_ID(N'dbo.tblCynerenErrorLog') IS NULL
 CREATE TABLE dbo.tblCynerenErrorLog (
     ErrorLogID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     DateTimeOfError datetime NULL,
     ErrorState nvarchar(255) NULL,
     ErrorInfo nvarchar(max) NULL,
-    ErrorOberflaeche nvarchar(255) NULL,
+    ErrorOberflaeche nvarchar(max) NULL,
     NTUser nvarchar(100) NULL,
     UserID int NULL,
     SourceProcedure nvarchar(255) NULL,
     SourceModule nvarchar(255) NULL,
     ObjectID bigint NULL,
-    ErrorNumber int NULL
+    ErrorNumber int NULL,
+    SQLStatement nvarchar(max) NULL
 )
 GO
 
@@ -831,16 +848,40 @@ CREATE TABLE dbo.[tblFahrzeugeundGeräte] (
     [Year] int NOT NULL,
     Kennzeichen nvarchar(50) NULL,
     Fahrzeugbeschreibung nvarchar(255) NULL,
+    Hersteller nvarchar(100) NULL,
+    Zulassung datetime NULL,
+    Fahrgestellnummer nvarchar(100) NULL,
+    KENummer nvarchar(100) NULL,
+    JAP nvarchar(50) NULL,
+    Sonstiges nvarchar(max) NULL,
+    Kommentar nvarchar(max) NULL,
     GeräteGrID int NULL,
     Kostenstelle nvarchar(50) NULL,
     VerwKostenstID int NULL,
-    Preis decimal(18,2) NULL,
-    Extern decimal(18,2) NULL,
-    txtProzente decimal(9,2) NULL,
+    SchnittID int NULL,
+    TankID int NULL,
+    TBID int NULL,
+    RessourceGruppe nvarchar(50) NULL,
+    RessourceNr int NULL,
+    Breite float NULL,
+    heimTanker bit NOT NULL DEFAULT (0),
+    FuerReporter bit NOT NULL DEFAULT (0),
+    Anschaffungsdatum datetime NULL,
+    Anschaffungspreis float NULL,
+    NutzungsdauerJahre float NULL,
+    BetriebsstdJahr float NULL,
+    BetriebsstoffeStd float NULL,
+    ReparaturJahr float NULL,
+    Preis decimal(18,2) NULL, -- internal price per hour
+    Extern decimal(18,2) NULL, -- external price per hour
+    txtProzente decimal(9,2) NULL, -- surcharge in percent for the external price
+    Preishinweis nvarchar(255) NULL,
     Löschen bit NOT NULL DEFAULT (0),
     BetriebsID int NULL,
     aktKMStand int NULL,
-    aktBetrStand int NULL
+    aktBetrStand int NULL,
+    [User] nvarchar(100) NULL,
+    [Timestamp] datetime NULL
 )
 GO
 
@@ -856,12 +897,28 @@ CREATE TABLE dbo.tblWegegeldPersonal (
 )
 GO
 
--- Business terms of the customer's own e-invoice data (clsEinvoice), valid from/to.
+-- The travel allowance (WegegeldID) of the person with @intPersID (tblPersonaldetails.PersID) on @datDate, 0 if the
+-- person has none. @strProbNr: the day report's area (not used to choose).
+IF OBJECT_ID(N'dbo.getWegegeldID') IS NOT NULL DROP PROCEDURE dbo.getWegegeldID
+GO
+CREATE PROCEDURE dbo.getWegegeldID @intPersID int, @intClientID int, @datDate datetime, @strProbNr nvarchar(50) = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT ISNULL((SELECT TOP 1 w.WegegeldID FROM dbo.tblWegegeldPersonal w
+        INNER JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = w.[Pers Nr] AND d.ClientID = w.ClientID
+        WHERE d.PersID = @intPersID AND w.ClientID = @intClientID AND d.[Year] = YEAR(@datDate)), 0) AS WegegeldID;
+END
+GO
+
+-- Business terms of the customer's own e-invoice data (clsEinvoice, Mandanteninfos), valid from/to; btId numbers
+-- the values of one term (/1/, /2/, ...).
 IF OBJECT_ID(N'dbo.tbl_CynerenKunde_businessTerms') IS NULL
 CREATE TABLE dbo.tbl_CynerenKunde_businessTerms (
-    btId hierarchyid NOT NULL PRIMARY KEY,
+    CynerenKundeBusinessTermID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     ClientID int NOT NULL,
-    businessterm nvarchar(20) NOT NULL, -- e.g. BT-27
+    btId hierarchyid NULL,
+    businessTerm nvarchar(20) NOT NULL,
     businessTermValue nvarchar(max) NULL,
     validFrom datetime NOT NULL,
     validTo datetime NOT NULL
@@ -878,7 +935,7 @@ CREATE TABLE dbo.tblFlexiColumns (
     ColumnName nvarchar(255) NOT NULL,
     ColumnCaption nvarchar(255) NULL,
     ColumnType nvarchar(50) NULL,
-    ColumnAlignment nvarchar(50) NULL,
+    ColumnAlignment int NULL,
     [Format] nvarchar(100) NULL,
     Formel nvarchar(max) NULL,
     [Function] nvarchar(255) NULL,
@@ -999,31 +1056,113 @@ CREATE TABLE dbo.[tblPrioritäten] (
 )
 GO
 
--- Orders apart from the inspection dates (category 'Prüftermine'), with their status, category and priority texts.
+-- Orders apart from the inspection dates (category 'Prüftermine'), with their status, category and priority texts,
+-- and the texts of 005's order and accident sheets (customer, cost centre, done or not). Kategorie holds the
+-- category's KatKontrID (003 CreateTaskFromKataster, 011's Auftragsmanager).
 IF OBJECT_ID(N'dbo.vw_Aufträge_ohne_Prüftermine') IS NULL
 EXEC(N'CREATE VIEW dbo.[vw_Aufträge_ohne_Prüftermine] AS
 SELECT a.AuftragsErinnID, a.ClientID, a.[Year], a.Auftrag, s.FieldValue AS Auftragsstatus, a.Status AS AuftragsstatusID,
-    k.Bauwerk AS AuftrKategorie, a.Kategorie, a.Erledigt, a.ErledigtAm, a.ErledigungsTermin, a.MerkDatum,
+    k.Bauwerk AS AuftrKategorie, a.Kategorie, a.KatKontrID, a.Erledigt, a.ErledigtAm, a.ErledigungsTermin, a.MerkDatum,
     ISNULL(a.AuftragsDatum, a.[Timestamp]) AS AuftragsDatum, p.Priorität AS PrioText, p.PrioZahl, a.FreiAuftNr,
     a.StraßenID AS Abschnitt, a.Ortsbeschr, a.Name, a.ProbNr, a.Kundennummer, a.VerwHauhsID, a.VerwKostenstID, a.SachkontoID,
-    a.AuftrUnterscheid, a.AuftragFür, a.MWSt, a.Vorkkosten, a.KatObjGen, a.TeleEinsatzID, a.[User] AS ErstelltVon,
-    a.[User] AS ErstelltName, a.X, a.Y,
-    CAST(a.AuftragsErinnID AS nvarchar(20)) + N'' | '' + ISNULL(a.Auftrag, N'''') AS Kombo
+    a.AuftrUnterscheid, a.AuftragFür, a.AuftragFür AS AuftragFuer, a.MWSt, a.Vorkkosten, a.KatObjGen, a.TeleEinsatzID,
+    a.[User] AS ErstelltVon, a.[User] AS ErstelltName, a.X, a.Y,
+    CAST(a.AuftragsErinnID AS nvarchar(20)) + N'' | '' + ISNULL(a.Auftrag, N'''') AS Kombo,
+    a.InterneAuftrArt, a.Auftragsart, a.Tätigkeit, a.Sonstiges, a.AusfuehrDurch AS Ausführer,
+    a.Kostenträger, a.UnfallKM, a.AnsprechPartner, CAST(NULL AS nvarchar(20)) AS AnsprechAnrede,
+    CAST(NULL AS nvarchar(20)) AS SachbAnrede, a.Name AS SachbName, ku.Name AS KundeKomplettName,
+    a.Kostenträger AS KTR_Code, a.Kostenträger AS KTR_Beschreib,
+    ks.VerwKostenstCode AS VerwKST, ks.VerwKostenstBeschreib AS VerwKSTBeschreib,
+    vk.VerwCode AS Sachk, vk.VerwBeschreib AS SachkBeschreib,
+    CAST(NULL AS nvarchar(max)) AS BuchPers, CAST(NULL AS nvarchar(max)) AS BuchGerät, CAST(NULL AS nvarchar(max)) AS BuchMat,
+    CASE WHEN a.Erledigt = 1 THEN N''erledigt'' ELSE N''offen'' END AS strErledigt
 FROM dbo.tblAuftragserinnerung a
     LEFT JOIN dbo.tblFieldValue s ON s.[Group] = N''Auftragsstatus'' AND s.ClientID = a.ClientID AND s.FieldIdentity = a.Status
     LEFT JOIN dbo.tblAuftragserinnerungKategorien k ON CAST(k.KatKontrID AS nvarchar(20)) = a.Kategorie
     LEFT JOIN dbo.[tblPrioritäten] p ON p.ZustandsID = a.Priorität
+    LEFT JOIN dbo.tblKunden ku ON ku.Kundennummer = a.Kundennummer
+    LEFT JOIN dbo.tblVerwKostenstelle ks ON ks.VerwKostenstID = a.VerwKostenstID
+    LEFT JOIN dbo.tblVerwKategorie vk ON vk.VerwHauhsID = a.SachkontoID
 WHERE ISNULL(k.Bauwerk, N'''') <> N''Prüftermine''')
 GO
 
--- needed by 011 Betrieb (Ressourcenmanager, Aufmaß): stores, vehicles/devices, customers, cost units and centres,
--- and the stock of a material per store and year (opening stock less the year's free issues from that store).
+-- needed by 011 Betrieb (Ressourcenmanager, Aufmaß) and 011 Stammdaten: stores, suppliers, fuels, rough groups,
+-- third-party equipment, cost units and centres, and the stock of a material per store and year.
 IF OBJECT_ID(N'dbo.tblLagerart') IS NULL
 CREATE TABLE dbo.tblLagerart (
     LagerArtID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     ClientID int NOT NULL,
     Lagerart nvarchar(255) NULL,
     Farbe nvarchar(20) NULL
+)
+GO
+
+-- Suppliers (011 Stammdaten Lieferanten, e-invoice import; 003 SetValues names them).
+IF OBJECT_ID(N'dbo.tblLieferanten') IS NULL
+CREATE TABLE dbo.tblLieferanten (
+    LieferantJD int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Anrede nvarchar(100) NULL,
+    NameVorname nvarchar(255) NULL,
+    Straße nvarchar(255) NULL,
+    PLZ nvarchar(20) NULL,
+    Ort nvarchar(100) NULL,
+    Mail nvarchar(255) NULL,
+    Kreditor nvarchar(50) NULL,
+    KDNummer nvarchar(50) NULL,
+    Tel nvarchar(100) NULL,
+    TelKurzwahl nvarchar(50) NULL,
+    Tel2 nvarchar(100) NULL,
+    Fax nvarchar(100) NULL,
+    LieferantUnterscheidID int NULL,
+    BankName nvarchar(100) NULL,
+    BankKonto nvarchar(50) NULL,
+    IBAN nvarchar(50) NULL,
+    BIC nvarchar(20) NULL,
+    Sonstiges nvarchar(max) NULL,
+    AnsprechPartner nvarchar(255) NULL, -- old single contact, moved into tblLieferantenAnsprech on page start
+    isdeleted bit NOT NULL DEFAULT (0),
+    Geography geography NULL,
+    [User] nvarchar(100) NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblKraftstoffe') IS NULL
+CREATE TABLE dbo.tblKraftstoffe (
+    KraftstoffID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    Kraftstoff nvarchar(100) NULL,
+    Literpreis float NULL,
+    MatVerbindID int NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblGrobeinteilung') IS NULL
+CREATE TABLE dbo.tblGrobeinteilung (
+    GrobNr int NOT NULL,
+    ClientID int NOT NULL,
+    [Year] int NULL,
+    Grobeinteilung nvarchar(255) NULL,
+    Budget float NULL,
+    Sort int NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblFremdgeräte') IS NULL
+CREATE TABLE dbo.[tblFremdgeräte] (
+    IDFremd int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NOT NULL,
+    Kennzeichen nvarchar(50) NULL,
+    Fahrzeugbeschreibung nvarchar(255) NULL,
+    JAP nvarchar(50) NULL, -- unit (tblEinheiten.Einheit)
+    Preis float NULL,
+    von nvarchar(255) NULL, -- lender
+    isdeleted bit NOT NULL DEFAULT (0),
+    [User] nvarchar(100) NULL,
+    [Timestamp] datetime NULL
 )
 GO
 
@@ -1046,24 +1185,30 @@ CREATE TABLE dbo.tblVerwKostenstelle (
     [Year] int NULL,
     VerwKostenstCode nvarchar(50) NULL,
     VerwKostenstBeschreib nvarchar(255) NULL,
+    Budget float NULL,
     Art int NULL,
+    MandantID int NULL,
     IsDeleted bit NOT NULL DEFAULT (0)
 )
 GO
 
+-- The stock of a material's store place per year: its receipts and issues (tblLager, "Zu/Abgänge") less the
+-- free issues from that store (tblfreieLagerausgabe).
 IF OBJECT_ID(N'dbo.vw_LagerMaterialJahressummen') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_LagerMaterialJahressummen AS
 SELECT lm.LagerMatID, lm.LagerID, lm.ClientID, lm.Material, y.[Year], m.Einheit, ISNULL(m.KraftstoffID, 0) AS KraftstoffID,
     ISNULL(m.[Delete], 0) AS isDeleted, lm.Material + N'' ('' + ISNULL(l.Lagerart, N'''') + N'')'' AS Kombo,
-    lm.Bestand - ISNULL((SELECT SUM(f.Menge) FROM dbo.tblfreieLagerausgabe f
+    ISNULL((SELECT SUM(z.Menge) FROM dbo.tblLager z
+        WHERE z.ClientID = lm.ClientID AND z.Material = lm.Material AND z.LagerArtID = lm.LagerID AND z.[Year] = y.[Year]), 0)
+    - ISNULL((SELECT SUM(f.Menge) FROM dbo.tblfreieLagerausgabe f
         WHERE f.ClientID = lm.ClientID AND f.Material = lm.Material AND f.LagerArtID = lm.LagerID AND f.[Year] = y.[Year]), 0) AS Restmeng
 FROM dbo.tblLagerMaterial lm
     CROSS JOIN dbo.tblYear y
     LEFT JOIN dbo.tblMaterial m ON m.ClientID = lm.ClientID AND m.Material = lm.Material
     LEFT JOIN dbo.tblLagerart l ON l.LagerArtID = lm.LagerID')
 GO
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Leistungsbereiche' AND COLUMN_NAME = N'LBID')
-ALTER TABLE dbo.[tbl Leistungsbereiche] ADD LBID int NULL, Tätigkeit nvarchar(255) NULL
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Leistungsbereiche' AND COLUMN_NAME = N'Tätigkeit')
+ALTER TABLE dbo.[tbl Leistungsbereiche] ADD Tätigkeit nvarchar(255) NULL
 GO
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblPersonaldetails' AND COLUMN_NAME = N'PersID')
 ALTER TABLE dbo.tblPersonaldetails ADD PersID int NULL, Transponder nvarchar(50) NULL, Euro decimal(18,2) NULL
@@ -1136,12 +1281,40 @@ BEGIN
 END
 GO
 
--- needed by 006 GalriTix (order layer: customer name) and 011 Betrieb (orders)
+-- Customers (006 order layer, 011 Betrieb orders, 011 Stammdaten Kunden; 003 SetValues names them)
 IF OBJECT_ID(N'dbo.tblKunden') IS NULL
 CREATE TABLE dbo.tblKunden (
     Kundennummer int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     ClientID int NOT NULL,
+    Anrede nvarchar(100) NULL,
+    Vorname nvarchar(100) NULL,
+    NachName nvarchar(100) NULL,
     Name nvarchar(255) NULL,
-    IsDeleted bit NOT NULL DEFAULT (0)
+    Straße nvarchar(255) NULL,
+    [PLZ und Ort] nvarchar(255) NULL,
+    Adresszusatz nvarchar(255) NULL,
+    Telefon nvarchar(100) NULL,
+    Fax nvarchar(100) NULL,
+    Mail nvarchar(255) NULL,
+    Bemerkungen nvarchar(max) NULL,
+    Debitor nvarchar(50) NULL,
+    IBAN nvarchar(50) NULL,
+    BankKonto nvarchar(50) NULL,
+    BIC nvarchar(20) NULL,
+    BankLZ nvarchar(20) NULL,
+    FriedGeburtsdatum datetime NULL,
+    FriedGeburtsname nvarchar(100) NULL,
+    FriedVerwandt nvarchar(100) NULL,
+    FriedGeburtsort nvarchar(100) NULL,
+    UnterscheidID int NULL,
+    Einwohnerzahl int NULL,
+    UserLizenzen int NULL,
+    Mandaten int NULL,
+    EinfachKM float NULL,
+    LeitwegID nvarchar(100) NULL,
+    IsDeleted bit NOT NULL DEFAULT (0),
+    Geography geography NULL,
+    Username nvarchar(100) NULL,
+    [Timestamp] datetime NULL
 )
 GO

@@ -15,21 +15,6 @@ CREATE TABLE dbo.tblUserClientAccess (
 )
 GO
 
-IF OBJECT_ID(N'dbo.PW_set') IS NOT NULL DROP PROCEDURE dbo.PW_set
-GO
-CREATE PROCEDURE dbo.PW_set
-    @strNTUser nvarchar(100),
-    @strPassword nvarchar(128),
-    @responseMessage nvarchar(250) = NULL OUTPUT
-AS
-BEGIN
-    SET NOCOUNT ON;
-    UPDATE dbo.tblUser SET [Password] = @strPassword WHERE NTUser = @strNTUser;
-    IF @@ROWCOUNT = 0 SET @responseMessage = N'bad_user' ELSE SET @responseMessage = N'Success';
-    SELECT @responseMessage;
-END
-GO
-
 IF OBJECT_ID(N'dbo.PW_login_adv') IS NOT NULL DROP PROCEDURE dbo.PW_login_adv
 GO
 CREATE PROCEDURE dbo.PW_login_adv
@@ -295,17 +280,6 @@ CREATE TABLE dbo.tblCynerenUserObjectLog (
 )
 GO
 
--- Notes (Eigene Notizen and the pages' notes): GetValues.GetObjectNotesCount counts a client's rows, the
--- pages delete a row by ObjectNotesID, MainPage_Notizen moves it to a page (DBObjectID); the other fields
--- come through Mod_Save.SaveData.
-IF OBJECT_ID(N'dbo.tblObjectNotes') IS NULL
-CREATE TABLE dbo.tblObjectNotes (
-    ObjectNotesID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
-    DBObjectID int NULL,
-    ClientID int NULL
-)
-GO
-
 -- Run by Mod_PageSettings.PageLoadStartParameter for every page a non-admin opens: records the opening
 -- in tblCynerenUserObjectLog (the caller looks at no result).
 IF OBJECT_ID(N'dbo.Base_Modul_UserCheck') IS NOT NULL DROP PROCEDURE dbo.Base_Modul_UserCheck
@@ -484,7 +458,7 @@ CREATE TABLE dbo.tblDBUserFavReports (
 )
 GO
 
--- The program's error log (Mod_Funktionen.WriteCynerenErrorLog, also for the start's background steps): one
+-- The program's error log (Mod_Funktionen.WriteCynerenErrorLog, also for the start's background steps, 012's day-report import): one
 -- row of tblCynerenErrorLog.
 IF OBJECT_ID(N'dbo.Write_Log') IS NOT NULL DROP PROCEDURE dbo.Write_Log
 GO
@@ -493,11 +467,28 @@ CREATE PROCEDURE dbo.Write_Log
     @UserInfo nvarchar(255) = N'',
     @ErrorState nvarchar(max) = N'',
     @ErrorInfo nvarchar(max) = N'',
-    @SourceProcedure nvarchar(255) = N''
+    @SourceProcedure nvarchar(255) = N'',
+    @SQLStatement nvarchar(max) = NULL,
+    @strErrorGUI nvarchar(max) = NULL
 AS
 BEGIN
     SET NOCOUNT ON;
-    INSERT INTO dbo.tblCynerenErrorLog (DateTimeOfError, ErrorNumber, NTUser, ErrorState, ErrorInfo, SourceProcedure)
-    VALUES (GETDATE(), @ErrorNumber, @UserInfo, @ErrorState, @ErrorInfo, @SourceProcedure);
+    INSERT INTO dbo.tblCynerenErrorLog (DateTimeOfError, ErrorNumber, NTUser, ErrorState, ErrorInfo, SourceProcedure, SQLStatement, ErrorOberflaeche)
+    VALUES (GETDATE(), @ErrorNumber, @UserInfo, @ErrorState, @ErrorInfo, @SourceProcedure, @SQLStatement, @strErrorGUI);
 END
+GO
+
+-- needed by 011's Kataster export (ClsDynamicContextMenu: SonstLong the exported control, ExternAnwendung
+-- 'Kataster|<name>') and 012's text export (Cyneren_wirteQueryToTblSchnittJournal: SchnittKey, ExportDatum):
+-- the journal of exported rows.
+IF OBJECT_ID(N'dbo.tblSchnittJournal') IS NULL
+CREATE TABLE dbo.tblSchnittJournal (
+    JournalID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    SonstLong bigint NULL,
+    ExternAnwendung nvarchar(255) NULL,
+    SchnittKey nvarchar(255) NULL,
+    ExportDatum datetime NULL,
+    [Timestamp] datetime NULL,
+    [User] nvarchar(100) NULL
+)
 GO

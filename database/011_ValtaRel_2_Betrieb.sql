@@ -13,11 +13,16 @@
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachkalkulation' AND COLUMN_NAME = N'AuftrErinnID')
 ALTER TABLE dbo.[tbl Nachkalkulation] ADD AuftrErinnID int NULL, NKAbschnittID int NULL, LBID int NULL, KalkID int NULL,
     EinleseVorgang nvarchar(255) NULL, [User] nvarchar(255) NULL, PersonalEuro decimal(18,2) NULL, MaterialEuro decimal(18,2) NULL,
-    FremdEuro decimal(18,2) NULL, MTWEuro decimal(18,2) NULL, UniEuro decimal(18,2) NULL, LKWEuro decimal(18,2) NULL
+    FremdEuro decimal(18,2) NULL, MTWEuro decimal(18,2) NULL, UniEuro decimal(18,2) NULL, LKWEuro decimal(18,2) NULL,
+    VerwHauhsID int NULL, [erstellt von] nvarchar(20) NULL
 GO
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachk Personal' AND COLUMN_NAME = N'bis')
 ALTER TABLE dbo.[tbl Nachk Personal] ADD bis datetime NULL, Pause float NULL, GesamtPersonal decimal(18,2) NULL, Euro decimal(18,2) NULL,
-    Zuschläge decimal(18,2) NULL, Zuschlagsstunden float NULL
+    Zuschläge decimal(18,2) NULL, Zuschlagsstunden float NULL, KM float NULL
+GO
+-- a surcharge row's own ID and the staff booking in the making it came from (TB_Insert_Zuschl, TB_Save)
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblNachkLohnzuschläge' AND COLUMN_NAME = N'IDZuschlag')
+ALTER TABLE dbo.[tblNachkLohnzuschläge] ADD IDZuschlag int NULL, KalkPersID int NULL
 GO
 
 -- ===================================================================================================
@@ -257,18 +262,6 @@ CREATE TABLE dbo.tblAbrechnBerichte (
 )
 GO
 
--- A material in a store (tblLagerart): its opening stock and buffer.
-IF OBJECT_ID(N'dbo.tblLagerMaterial') IS NULL
-CREATE TABLE dbo.tblLagerMaterial (
-    LagerMatID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
-    ClientID int NOT NULL,
-    LagerID int NOT NULL,
-    Material nvarchar(255) NOT NULL,
-    Bestand float NOT NULL DEFAULT (0),
-    LagerMatPuffer float NULL
-)
-GO
-
 -- The price of a material issue on @dateDatum: the internal price of tblEPreisHistorie valid then, else the
 -- material's price. With @nurPreisErmittlung = 1 only the price is given back (one value).
 IF OBJECT_ID(N'dbo.MaterialAbgang') IS NOT NULL DROP PROCEDURE dbo.MaterialAbgang
@@ -280,7 +273,7 @@ BEGIN
     SET NOCOUNT ON;
     DECLARE @EPreis decimal(18,4) = (SELECT TOP 1 h.InternEPreis FROM dbo.tblEPreisHistorie h
         WHERE h.ClientID = @intClientID AND h.Material = @strMaterial AND h.GueltigVon <= @dateDatum ORDER BY h.GueltigVon DESC);
-    IF @EPreis IS NULL SET @EPreis = (SELECT TOP 1 EPreis FROM dbo.tblMaterial WHERE ClientID = @intClientID AND Material = @strMaterial);
+    IF @EPreis IS NULL SET @EPreis = (SELECT TOP 1 Euro FROM dbo.tblMaterial WHERE ClientID = @intClientID AND Material = @strMaterial);
     IF @nurPreisErmittlung = 0 AND @intBuchPK > 0 AND @strHerkunft = N'Freie_Lagerausgabe'
         UPDATE dbo.tblfreieLagerausgabe SET EPreis = @EPreis, Menge = @dblBuchMenge WHERE FreieLagerID = @intBuchPK;
     SELECT ISNULL(@EPreis, 0) AS EPreis;
@@ -300,16 +293,18 @@ BEGIN
     SET EPreis = ISNULL((SELECT TOP 1 h.InternEPreis FROM dbo.tblEPreisHistorie h
                          WHERE h.ClientID = tblfreieLagerausgabe.ClientID AND h.Material = tblfreieLagerausgabe.Material
                            AND h.GueltigVon <= tblfreieLagerausgabe.Datum ORDER BY h.GueltigVon DESC),
-                        (SELECT TOP 1 m.EPreis FROM dbo.tblMaterial m WHERE m.ClientID = tblfreieLagerausgabe.ClientID AND m.Material = tblfreieLagerausgabe.Material))
+                        (SELECT TOP 1 m.Euro FROM dbo.tblMaterial m WHERE m.ClientID = tblfreieLagerausgabe.ClientID AND m.Material = tblfreieLagerausgabe.Material))
     WHERE ClientID = @intClientID AND Material = @strMaterial AND Datum >= @dateInitDatum;
     SELECT CAST(@@ROWCOUNT AS nvarchar(20));
 END
 GO
 
 -- ===================================================================================================
--- Day reports in the making (tblKalkulation, KalkArtID 99 while being written) and their staff bookings;
--- TB_Save turns one into a day report ([tbl Nachkalkulation] with its [tbl Nachk Personal] rows), TB_Delete
--- removes it again. Callers: 011 Mod_PWC (PWC time-clock import) and 012's mobile day-report import.
+-- Day reports in the making (tblKalkulation, KalkArtID 99 while being written) with their staff, surcharge,
+-- vehicle/device and material bookings; TB_Save turns one into a day report ([tbl Nachkalkulation] with its
+-- [tbl Nachk Personal], surcharge and [tbl Nachk Geräte] rows), TB_Delete removes it again. Callers: 011 Mod_PWC
+-- (PWC time-clock import) and 012's mobile day-report import (ModImportTB). The TB_Insert_* procedures answer one
+-- row (new ID, message); ID 0 with the reason when nothing was booked.
 -- ===================================================================================================
 IF OBJECT_ID(N'dbo.tblKalkulation') IS NULL
 CREATE TABLE dbo.tblKalkulation (
@@ -346,7 +341,8 @@ CREATE TABLE dbo.tblKalkPersonal (
     von datetime NULL,
     bis datetime NULL,
     Pause float NULL,
-    Std float NULL
+    Std float NULL,
+    WegegeldID int NULL
 )
 GO
 
@@ -363,8 +359,102 @@ BEGIN
 END
 GO
 
--- Writes the day report of one tblKalkulation row (header and staff rows) and marks the row as written
--- (KalkArtID 1); gives back the sheet number.
+IF OBJECT_ID(N'dbo.tblKalkFuG') IS NULL
+CREATE TABLE dbo.tblKalkFuG (
+    KalkFuGID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    KalkID int NOT NULL,
+    FuGID int NULL,
+    FremdID int NULL,
+    Std float NULL,
+    RepBeschreibung nvarchar(255) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblKalkMaterial') IS NULL
+CREATE TABLE dbo.tblKalkMaterial (
+    KalkMatID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    KalkID int NOT NULL,
+    LagerMatID int NOT NULL,
+    Menge float NULL
+)
+GO
+
+-- A person's time on a day report in the making (@dtVon/@dtBis as yyyyMMdd HH:mm:ss, @Pause in hours):
+-- hours = returnDeciStd(von, bis) less the pause. @PersID is tblPersonaldetails.PersID.
+IF OBJECT_ID(N'dbo.TB_Insert_Pers') IS NOT NULL DROP PROCEDURE dbo.TB_Insert_Pers
+GO
+CREATE PROCEDURE dbo.TB_Insert_Pers @KalkID int, @PersID int, @dtVon datetime, @dtBis datetime, @Pause float = 0, @WegegeldID int = 0
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF NOT EXISTS (SELECT 1 FROM dbo.tblPersonaldetails d INNER JOIN dbo.tblKalkulation k ON k.ClientID = d.ClientID
+                   WHERE d.PersID = @PersID AND k.KalkID = @KalkID)
+    BEGIN
+        SELECT 0 AS KalkPersID, N'Person ' + ISNULL(CAST(@PersID AS nvarchar(20)), N'-') + N' nicht gefunden' AS Meldung;
+        RETURN;
+    END
+    INSERT INTO dbo.tblKalkPersonal (KalkID, PersID, von, bis, Pause, Std, WegegeldID)
+    VALUES (@KalkID, @PersID, @dtVon, @dtBis, @Pause, ROUND(dbo.returnDeciStd(@dtVon, @dtBis) - ISNULL(@Pause, 0), 2), NULLIF(@WegegeldID, 0));
+    SELECT CAST(SCOPE_IDENTITY() AS int) AS KalkPersID, N'' AS Meldung;
+END
+GO
+
+-- A wage surcharge (@LZ: tblLohnzuschläge.LohnzuschlagID) of @Std hours on a staff booking in the making.
+IF OBJECT_ID(N'dbo.TB_Insert_Zuschl') IS NOT NULL DROP PROCEDURE dbo.TB_Insert_Zuschl
+GO
+CREATE PROCEDURE dbo.TB_Insert_Zuschl @LZ int, @Std float, @KalkPersID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF NOT EXISTS (SELECT 1 FROM dbo.tblKalkPersonal WHERE KalkPersID = @KalkPersID)
+    BEGIN
+        SELECT 0 AS IDZuschlag, N'Personalbuchung ' + ISNULL(CAST(@KalkPersID AS nvarchar(20)), N'-') + N' nicht gefunden' AS Meldung;
+        RETURN;
+    END
+    DECLARE @ID int = (SELECT ISNULL(MAX(IDZuschlag), 0) + 1 FROM dbo.[tblNachkLohnzuschläge]);
+    INSERT INTO dbo.[tblNachkLohnzuschläge] (ID, Lohnzuschlag, InklUmgZuschläge, IDZuschlag, KalkPersID)
+    VALUES (0, @LZ, @Std, @ID, @KalkPersID);
+    SELECT @ID AS IDZuschlag, N'' AS Meldung;
+END
+GO
+
+-- A vehicle/device (@FUGID) or an external device (@FremdID) with its hours on a day report in the making.
+IF OBJECT_ID(N'dbo.TB_Insert_FuG') IS NOT NULL DROP PROCEDURE dbo.TB_Insert_FuG
+GO
+CREATE PROCEDURE dbo.TB_Insert_FuG @FUGID int = 0, @FremdID int = 0, @Std float, @KalkID int, @RepBeschreibung nvarchar(255) = N''
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF ISNULL(@FUGID, 0) <> 0 AND NOT EXISTS (SELECT 1 FROM dbo.[tblFahrzeugeundGeräte] WHERE FuGID = @FUGID)
+    BEGIN
+        SELECT 0 AS KalkFuGID, N'Fahrzeug ' + CAST(@FUGID AS nvarchar(20)) + N' nicht gefunden' AS Meldung;
+        RETURN;
+    END
+    INSERT INTO dbo.tblKalkFuG (KalkID, FuGID, FremdID, Std, RepBeschreibung)
+    VALUES (@KalkID, NULLIF(@FUGID, 0), NULLIF(@FremdID, 0), @Std, @RepBeschreibung);
+    SELECT CAST(SCOPE_IDENTITY() AS int) AS KalkFuGID, N'' AS Meldung;
+END
+GO
+
+-- A material of a store (@LagerMatID, see vw_StammdatenMaterialmitLager) and its amount on a day report in the making.
+IF OBJECT_ID(N'dbo.TB_Insert_Mat') IS NOT NULL DROP PROCEDURE dbo.TB_Insert_Mat
+GO
+CREATE PROCEDURE dbo.TB_Insert_Mat @LagerMatID int, @KalkID int, @amount float
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF ISNULL(@LagerMatID, 0) = 0
+    BEGIN
+        SELECT 0 AS KalkMatID, N'Material nicht gefunden' AS Meldung;
+        RETURN;
+    END
+    INSERT INTO dbo.tblKalkMaterial (KalkID, LagerMatID, Menge) VALUES (@KalkID, @LagerMatID, @amount);
+    SELECT CAST(SCOPE_IDENTITY() AS int) AS KalkMatID, N'' AS Meldung;
+END
+GO
+
+-- Writes the day report of one tblKalkulation row (header, staff rows with their surcharges, vehicles) and marks
+-- the row as written (KalkArtID 1); gives back the sheet number.
 IF OBJECT_ID(N'dbo.TB_Save') IS NOT NULL DROP PROCEDURE dbo.TB_Save
 GO
 CREATE PROCEDURE dbo.TB_Save @KalkID int
@@ -380,12 +470,21 @@ BEGIN
         LEFT JOIN dbo.tblUser u ON u.UserID = k.UserID
     WHERE k.KalkID = @KalkID;
     DECLARE @BlattNr int = SCOPE_IDENTITY();
-    INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std, von, bis, Pause)
-    SELECT @BlattNr, d.[Pers Nr], p.Std, p.von, p.bis, p.Pause
+    INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std, von, bis, Pause, WegegeldID)
+    SELECT @BlattNr, d.[Pers Nr], p.Std, p.von, p.bis, p.Pause, p.WegegeldID
     FROM dbo.tblKalkPersonal p
         INNER JOIN dbo.tblKalkulation k ON k.KalkID = p.KalkID
-        INNER JOIN dbo.tblPersonaldetails d ON d.PersID = p.PersID AND d.ClientID = k.ClientID
+        INNER JOIN dbo.tblPersonaldetails d ON d.PersID = p.PersID AND d.ClientID = k.ClientID AND d.[Year] = ISNULL(k.[Year], YEAR(k.Datum))
     WHERE p.KalkID = @KalkID;
+    UPDATE dbo.[tblNachkLohnzuschläge] SET ID = (SELECT MAX(np.ID) FROM dbo.[tbl Nachk Personal] np
+            INNER JOIN dbo.tblKalkPersonal p ON p.von = np.von AND p.bis = np.bis
+            INNER JOIN dbo.tblPersonaldetails d ON d.PersID = p.PersID AND d.[Pers Nr] = np.Name
+        WHERE np.[Blatt Nr] = @BlattNr AND p.KalkPersID = [tblNachkLohnzuschläge].KalkPersID)
+    WHERE KalkPersID IN (SELECT KalkPersID FROM dbo.tblKalkPersonal WHERE KalkID = @KalkID);
+    INSERT INTO dbo.[tbl Nachk Geräte] ([Blatt Nr], Kennzeichen, Stunden)
+    SELECT @BlattNr, g.Kennzeichen, f.Std
+    FROM dbo.tblKalkFuG f INNER JOIN dbo.[tblFahrzeugeundGeräte] g ON g.FuGID = f.FuGID
+    WHERE f.KalkID = @KalkID;
     UPDATE dbo.tblKalkulation SET KalkArtID = 1 WHERE KalkID = @KalkID;
     SELECT @BlattNr AS [Blatt Nr];
 END
@@ -398,8 +497,12 @@ CREATE PROCEDURE dbo.TB_Delete @KalkID int
 AS
 BEGIN
     SET NOCOUNT ON;
+    DELETE FROM dbo.[tblNachkLohnzuschläge] WHERE KalkPersID IN (SELECT KalkPersID FROM dbo.tblKalkPersonal WHERE KalkID = @KalkID);
+    DELETE FROM dbo.[tbl Nachk Geräte] WHERE [Blatt Nr] IN (SELECT [Blatt Nr] FROM dbo.[tbl Nachkalkulation] WHERE KalkID = @KalkID);
     DELETE FROM dbo.[tbl Nachk Personal] WHERE [Blatt Nr] IN (SELECT [Blatt Nr] FROM dbo.[tbl Nachkalkulation] WHERE KalkID = @KalkID);
     DELETE FROM dbo.[tbl Nachkalkulation] WHERE KalkID = @KalkID;
+    DELETE FROM dbo.tblKalkMaterial WHERE KalkID = @KalkID;
+    DELETE FROM dbo.tblKalkFuG WHERE KalkID = @KalkID;
     DELETE FROM dbo.tblKalkPersonal WHERE KalkID = @KalkID;
     DELETE FROM dbo.tblKalkulation WHERE KalkID = @KalkID;
 END

@@ -10,13 +10,7 @@ GO
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblHolidayCalendar' AND COLUMN_NAME = N'Ferien')
     ALTER TABLE dbo.tblHolidayCalendar ADD Ferien nvarchar(100) NULL
 GO
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblPersonaldetails' AND COLUMN_NAME = N'Transponder')
-    ALTER TABLE dbo.tblPersonaldetails ADD Transponder nvarchar(50) NULL
-GO
--- Daily report times: from/to of the day's entry, and the time clock's own from/to before a correction.
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachk Personal' AND COLUMN_NAME = N'bis')
-    ALTER TABLE dbo.[tbl Nachk Personal] ADD bis datetime NULL
-GO
+-- Daily report times: the time clock's own from/to before a correction (bis is added in 011_ValtaRel_2_Betrieb.sql).
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachk Personal' AND COLUMN_NAME = N'oldvon')
     ALTER TABLE dbo.[tbl Nachk Personal] ADD oldvon datetime NULL, oldbis datetime NULL
 GO
@@ -565,4 +559,16 @@ FROM (SELECT p.PersID, p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], m.[Month], I
       FROM dbo.[tbl Personaldaten] p
           LEFT JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = p.[Pers Nr] AND d.ClientID = p.ClientID AND d.[Year] = p.[Year]
           INNER JOIN (SELECT DISTINCT YEAR([Date]) AS [Year], MONTH([Date]) AS [Month] FROM dbo.tblKalenderdetails) m ON m.[Year] = p.[Year]) s
+GO
+
+-- needed by 005 EvtaTix (payroll summary 143, wage types) and 011 (Lohnzuschläge page): the wage surcharges booked
+-- on the day reports' staff rows, per person and day.
+IF OBJECT_ID(N'dbo.vw_Lohnzuschlagsbuchungen') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_Lohnzuschlagsbuchungen AS
+SELECT np.Name AS PersNr, n.ClientID, n.[Year], n.Datum, n.[Blatt Nr], z.Lohnzuschlag, z.Lohnzuschlag AS LohnzuschlagID,
+    l.Lohnzuschlag AS Ansicht, l.Lohnzuschlag AS Zuschlagsart, N''Std'' AS Einheit, z.InklUmgZuschläge, z.InklUmgZuschläge AS Stunden
+FROM dbo.[tblNachkLohnzuschläge] z
+    INNER JOIN dbo.[tbl Nachk Personal] np ON np.ID = z.ID
+    INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = np.[Blatt Nr]
+    LEFT JOIN dbo.[tblLohnzuschläge] l ON l.LohnzuschlagID = z.Lohnzuschlag AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]')
 GO

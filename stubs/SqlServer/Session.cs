@@ -199,7 +199,8 @@ public sealed class Session : IDisposable
                 {
                     var (name, type, _, _) = defs[i];
                     var p = pars.Skip(2).FirstOrDefault(x => x.Name.Equals(name, StringComparison.OrdinalIgnoreCase)) ?? (i + 2 < pars.Count && pars[i + 2].Name == "" ? pars[i + 2] : null);
-                    if (TableTypeDef(type) is string tableDef) { FillTableParam(name, tableDef, p?.Value, frame, w); continue; } // a table-valued parameter
+                    var tableDef = TableTypeDef(type);
+                    if (tableDef != null) { FillTableParam(name, tableDef, p?.Value, frame, w); continue; }
                     // a date sent as text ('yyyyMMdd', as 003's FormatDateToSQLDate gives it) compares with date columns
                     // as SQL Server converts it: brought to the stored form, as date literals are
                     var v = new Var { Type = type, Value = p == null ? DBNull.Value : Conv.Coerce(Conv.ToSqlite(p.Value), type) };
@@ -450,6 +451,27 @@ public sealed class Session : IDisposable
         def.Body = new Parser(body).ParseAll();
         lock (ProcCache) ProcCache[src] = def;
         return def;
+    }
+
+    // ---------- inline table-valued functions (CREATE FUNCTION f(@p ...) RETURNS TABLE AS RETURN (SELECT ...)) ----------
+    /// <summary>The parameter names (lower case) and the SELECT of an inline table-valued function; null if name is none.</summary>
+    public (List<string> Params, string Select)? InlineTableFunction(string name)
+    {
+        string src;
+        using (var cmd = _c.CreateCommand())
+        {
+            cmd.CommandText = "SELECT src FROM __procs WHERE name = $n COLLATE NOCASE";
+            cmd.Parameters.AddWithValue("$n", name);
+            src = cmd.ExecuteScalar() as string;
+        }
+        if (src == null) return null;
+        var m = System.Text.RegularExpressions.Regex.Match(src, @"^\s*(?:CREATE|ALTER)\s+(?:OR\s+ALTER\s+)?FUNCTION\s+[^(]*\((?<p>.*?)\)\s*RETURNS\s+TABLE\s+(?:WITH\s+\w+\s+)?AS\s+RETURN\s*(?<b>.*)$",
+            System.Text.RegularExpressions.RegexOptions.IgnoreCase | System.Text.RegularExpressions.RegexOptions.Singleline);
+        if (!m.Success) return null;
+        var ps = System.Text.RegularExpressions.Regex.Matches(m.Groups["p"].Value, @"@\w+").Cast<System.Text.RegularExpressions.Match>().Select(x => x.Value.ToLowerInvariant()).ToList();
+        var body = m.Groups["b"].Value.Trim().TrimEnd(';').Trim();
+        if (body.StartsWith("(") && body.EndsWith(")")) body = body.Substring(1, body.Length - 2);
+        return (ps, body);
     }
 
     // ---------- scalar user functions (CREATE FUNCTION ... RETURNS type) ----------
@@ -814,8 +836,9 @@ public sealed class Session : IDisposable
             if (v.StartsWith("@__seq")) continue;
             if (!f.Vars.TryGetValue(v, out var var)) { cmd.Dispose(); throw new TsqlException(137, $"Must declare the scalar variable \"{v}\".", 15); }
             var val = Conv.ToSqlite(var.Value);
-            // a date sent as text ('20260302', '2026-03-02 10:00') compares and stores as a date literal of that form does
-            if (val is string s && Translator.NormalizeDateLiteral(s) is string d) val = d;
+            // a date sent as text ('20260302', '2026-03-02 10:00') compares and stores as a date literal of that form does;
+            // a (max) text variable holds text, not a date value (e.g. an XML fragment's '2026-03-01')
+            if (val is string s && !(var.Type ?? "").Replace(" ", "").EndsWith("(max)", StringComparison.OrdinalIgnoreCase) && Translator.NormalizeDateLiteral(s) is string d) val = d;
             cmd.Parameters.AddWithValue(v, val);
         }
         foreach (var (p, seq) in tr.Sequences)

@@ -394,7 +394,7 @@ public sealed class Parser
         var sb = new StringBuilder(Cur.Text); _p++;
         while (Cur?.Kind == K.Dot && Peek() != null) { sb.Append('.').Append(Peek().Text); _p += 2; } // schema.type
         if (sb.ToString().Equals("TABLE", StringComparison.OrdinalIgnoreCase) && Cur?.Kind == K.LP)
-        { var inner = GroupTokens(); return "TABLE(" + string.Join(" ", inner.Select(x => x.Kind == K.QIdent ? "[" + x.Text + "]" : x.Text)) + ")"; }
+        { var inner = GroupTokens(); return "TABLE(" + string.Join(" ", inner.Select(x => x.Kind == K.QIdent ? "[" + x.Text + "]" : x.Kind == K.Str ? "'" + x.Text.Replace("'", "''") + "'" : x.Text)) + ")"; } // a string keeps its quotes
         if (Cur?.Kind == K.Word && (Cur.Is("VARYING") || Cur.Is("PRECISION"))) _p++;
         if (Cur?.Kind == K.LP)
         {

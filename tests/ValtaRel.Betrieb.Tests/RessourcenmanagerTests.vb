@@ -57,7 +57,7 @@ Public Class RessourcenmanagerTests
     <Fact>
     Public Sub Materialpreis_gilt_ab_seinem_Datum()
         Dim c = NeuerMandant()
-        Zeile("dbo.tblMaterial", "ClientID", c, "Material", "Splitt", "EPreis", 10D)
+        Zeile("dbo.tblMaterial", "ClientID", c, "Material", "Splitt", "Euro", 10D)
         Zeile("dbo.tblEPreisHistorie", "ClientID", c, "Material", "Splitt", "InternEPreis", 12.5D, "GueltigVon", #2/1/2026#)
         Dim p As New MainPage_Ressourcenmanager2
         Assert.Equal(10.0, CDbl(Rufe(p, "GetMatEPreis", "Splitt", #1/15/2026#, 3.0)))
@@ -67,7 +67,7 @@ Public Class RessourcenmanagerTests
     <Fact>
     Public Sub Loeschen_rechnet_die_spaeteren_Ausgaben_neu()
         Dim c = NeuerMandant()
-        Zeile("dbo.tblMaterial", "ClientID", c, "Material", "Splitt", "EPreis", 10D)
+        Zeile("dbo.tblMaterial", "ClientID", c, "Material", "Splitt", "Euro", 10D)
         Dim weg = Ausgabe("Splitt", #2/10/2026#, 1)
         Dim spaeter = Ausgabe("Splitt", #2/20/2026#, 1)
         Dim dt = Abfrage(GridSource(35, 106))

@@ -1,0 +1,180 @@
+Imports System.Data.SqlClient
+Imports System.IO
+
+' 005's reports on rows made here: each report's own SQL runs on the SQL Server stand-in when the DevExpress stand-in
+' creates the document, and the PDF export writes what the report printed (read back with pdftotext).
+Public Class ReportDataTests
+    Implements IClassFixture(Of SqlServerFixture), IDisposable
+
+    Private ReadOnly Db As SqlServerFixture
+    Private ReadOnly Ordner As String = Path.Combine(Path.GetTempPath(), "EvtaTix_" & Guid.NewGuid.ToString("N"))
+
+    Public Sub New(Fixture As SqlServerFixture)
+        Db = Fixture
+        Functions.strActServer = Db.Server
+        Functions.strActDatabase = SqlServerFixture.Database
+        Functions.strActSQLPassword = ""
+        Functions.ReportconnectionParameters = New DevExpress.DataAccess.ConnectionParameters.CustomStringConnectionParameters(
+            "XpoProvider=MSSqlServer;" & cyneren.base.SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, Functions.strActSQLUser, "").ConnectionString)
+        Functions.intPARClientID = 5
+        Functions.intPARYear = 2026
+        Functions.lngActUserID = 7
+        Functions.strPARReport = "Bericht"
+        Functions.bolDuplexdruck = False
+        Meldungen.Texte.Clear()
+        Directory.CreateDirectory(Ordner)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(Ordner, True)
+    End Sub
+
+    ''' <summary>Runs one statement with the values as parameters @p0, @p1 …</summary>
+    Private Sub Sql(text As String, ParamArray werte As Object())
+        Using conn As New SqlConnection(cyneren.base.SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, Functions.strActSQLUser, "").ConnectionString)
+            conn.Open()
+            Using cmd As New SqlCommand(text, conn)
+                For i = 0 To werte.Length - 1
+                    cmd.Parameters.AddWithValue("@p" & i, werte(i))
+                Next
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    Private Shared Function Bericht(lngID As Long, Optional strOpenArgs As String = "") As DevExpress.XtraReports.UI.XtraReport
+        Functions.lngDBObjectID = lngID
+        Functions.strOpenArgs = strOpenArgs
+        For Each dic In {Functions.DicMainReportsID, Functions.DicMainPictureReportsID, Functions.DicMainPDFReportsID,
+                         Functions.DicMainTimeReportsID, Functions.DicMainDrillDownReportsID, Functions.DicMainDuplexReportsID}
+            dic.Clear()
+        Next
+        Functions.FillDicReport()
+        Return Functions.DicMainReportsID(lngID)
+    End Function
+
+    Friend Shared Function PdfText(datei As String) As String
+        Dim psi As New ProcessStartInfo("pdftotext", """" & datei & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p = Process.Start(psi)
+            Dim text = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Assert.Equal(0, p.ExitCode)
+            Return text
+        End Using
+    End Function
+
+    Private Sub Auftrag(lngID As Integer, intArt As Integer, strText As String, strNr As String)
+        Sql("SET IDENTITY_INSERT dbo.tblAuftragserinnerung ON; INSERT INTO dbo.tblAuftragserinnerung (AuftragsErinnID, ClientID, [Year], Auftrag, FreiAuftNr, InterneAuftrArt, MWSt) VALUES (@p0, 5, 2026, @p1, @p2, @p3, 19); SET IDENTITY_INSERT dbo.tblAuftragserinnerung OFF",
+            lngID, strText, strNr, intArt)
+        Sql("INSERT INTO dbo.[tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum, AuftrErinnID) VALUES (5, 2026, 11, @p0, @p1)", New Date(2026, 3, 2), lngID)
+        Sql("INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std, Euro) VALUES ((SELECT MAX([Blatt Nr]) FROM dbo.[tbl Nachkalkulation]), 'P1', 4, 100)")
+    End Sub
+
+    ' Auftrag 126: the order sheet goes straight to PDF, as MainWindow.ExportReportDirectlyAsPdf calls it.
+    <Fact>
+    Public Sub Auftragsblatt_126_als_PDF_mit_Auftrag_und_Bruttokosten()
+        Auftrag(4711, 0, "Schlagloch Hauptstraße", "A-17")
+        Auftrag(4712, 1, "Unfall am Kreisel", "U-3")
+        Dim rpt = Bericht(126, "4711,4712")
+        Dim strPdf = Path.Combine(Ordner, "Auftrag.pdf")
+
+        rpt.CreateDocument(True)
+        rpt.ExportToPdf(strPdf, New DevExpress.XtraPrinting.PdfExportOptions With {.ShowPrintDialogOnOpen = False})
+
+        Dim strText = PdfText(strPdf)
+        Assert.Contains("Schlagloch Hauptstraße", strText)
+        Assert.Contains("A-17", strText)
+        Assert.Contains("119", strText)            ' 100 net + 19 % VAT
+        Assert.DoesNotContain("Unfall am Kreisel", strText)    ' an accident, not an order
+    End Sub
+
+    ' 91: the accident sheet reads the accidents (InterneAuftrArt 1) of the IDs it is given.
+    <Fact>
+    Public Sub Unfallblatt_91_liest_nur_Unfaelle()
+        Auftrag(4721, 1, "Leitplanke beschädigt", "U-9")
+        Auftrag(4722, 0, "Baum fällen", "A-9")
+        Dim rpt = Bericht(91, "4721,4722")
+
+        rpt.CreateDocument()
+
+        Dim strPdf = Path.Combine(Ordner, "Unfall.pdf")
+        rpt.ExportToPdf(strPdf)
+        Dim strText = PdfText(strPdf)
+        Assert.Contains("Unfall Nr. 4721", strText)
+        Assert.Contains("U-9", strText)
+        Assert.DoesNotContain("A-9", strText)
+    End Sub
+
+    ' 143: the payroll summary prepares the user's month (getLohnAbrechnMonat, tmptblMonatLohnPersNr_A, Lohn_Abrechnung)
+    ' when its data is asked for; "Einzel-PDFs exportieren" then writes one PDF per person of that table.
+    <Fact>
+    Public Sub Lohndaten_143_und_Einzel_PDFs_je_Person()
+        Sql("INSERT INTO dbo.tblUser (UserID, NTUser) VALUES (7, 'mmuster')")
+        Sql("INSERT INTO dbo.[tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname) VALUES ('P1', 5, 2026, 'Muster', 'Max')")
+        Sql("INSERT INTO dbo.tblPersonaldetails ([Pers Nr], ClientID, [Year], NTUser) VALUES ('P1', 5, 2026, 'mmuster')")
+        For Each tag In {2, 3}
+            Sql("INSERT INTO dbo.tblKalenderdetails ([Date], DayName) VALUES (@p0, @p1)", New Date(2026, 3, tag), If(tag = 2, "Mo", "Di"))
+        Next
+        Sql("INSERT INTO dbo.tblArbeitszeitTypPersNr (PersNr, ClientID, Datum, NettoStd) VALUES ('P1', 5, @p0, 7.5)", New Date(2026, 3, 2))
+        Sql("INSERT INTO dbo.[tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (5, 2026, 11, @p0)", New Date(2026, 3, 2))
+        Sql("INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std) VALUES ((SELECT MAX([Blatt Nr]) FROM dbo.[tbl Nachkalkulation]), 'P1', 8.25)")
+
+        Dim rpt = Bericht(143, "0;3;2026")
+        rpt.CreateDocument(True)
+
+        ReportHelpers.ExportiereEinzelPdfsProPersId(7, cyneren.base.SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, Functions.strActSQLUser, "", 5, False), Ordner)
+
+        Dim strText = PdfText(Path.Combine(Ordner, "Muster_ Max_P1.pdf"))     ' vw_Personaldaten's "Name, Vorname", comma made "_"
+        Assert.Empty(Meldungen.Texte)
+        Assert.Contains("P1", strText)
+        Assert.Contains("Muster, Max", strText)
+        Assert.Contains(CStr(8.25), strText)     ' IstStd of the month
+        Assert.Contains(CStr(7.5), strText)      ' SollStd
+    End Sub
+
+    ' 142: the telematics detail report has its procedure write the four tables named for report and user, reads them
+    ' (the third and fourth with numbered columns) and drops them after printing.
+    <Fact>
+    Public Sub Telematik_142_liest_die_Tabellen_der_Prozedur()
+        Sql("SET IDENTITY_INSERT dbo.[tblFahrzeugeundGeräte] ON; INSERT INTO dbo.[tblFahrzeugeundGeräte] (FuGID, ClientID, [Year], Kennzeichen) VALUES (31, 5, 2026, 'WE-XY 12'); SET IDENTITY_INSERT dbo.[tblFahrzeugeundGeräte] OFF")
+        Sql("SET IDENTITY_INSERT dbo.tblTeleEinsatz ON; INSERT INTO dbo.tblTeleEinsatz (TeleEinsatzID, ClientID, FUGID, Von, Bis, Dauer, Distanz, StreetString) VALUES (901, 5, 31, @p0, @p1, 90, 12.5, 'K 101'); SET IDENTITY_INSERT dbo.tblTeleEinsatz OFF",
+            New Date(2026, 1, 5, 4, 0, 0), New Date(2026, 1, 5, 5, 30, 0))
+        Sql("INSERT INTO dbo.tmptblFlexiFilterIDUser (UserID, FlexiFilterPK, FlexiFilterModulID) VALUES (7, 901, 64)")
+
+        Dim rpt = Bericht(142)
+        Dim strPdf = Path.Combine(Ordner, "Tele.pdf")
+        rpt.ExportToPdf(strPdf)
+
+        Dim strText = PdfText(strPdf)
+        Assert.Contains("Einsatzbericht im Detail", strText)
+        Assert.Contains("WE-XY 12", strText)
+        Assert.Contains("K 101", strText)
+        Assert.Contains(CStr(12.5), strText)
+        Using conn = cyneren.base.SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, Functions.strActSQLUser, "", 5, True)
+            Assert.Equal("", cyneren.base.SQL.GetSingleStringFromSQL("SELECT name FROM sys.objects WHERE name LIKE 'tmptblTeleReportBy%'", conn))
+        End Using
+    End Sub
+
+    ' 999: an e-invoice job's invoice as ExportEInvoiceJobs makes it (job ID as parameter, no parameter request, PDF).
+    <Fact>
+    Public Sub Rechnung_999_eines_Auftrags_als_PDF()
+        Auftrag(4731, 0, "Gehweg reinigen", "A-31")
+        Sql("INSERT INTO dbo.Reporting_InvoiceReportJob (CreatedByUserId, ClientID, OutputMode, InvoiceNumber, OrderNumber, KundeKomplettName, OrderListSnapshot, BillingMode, TableSubreportMode, InvoiceReportProfileId) VALUES (7, 5, 2, 'RE-2026-001', 'A-31', 'Stadtwerke Muster', '4731', 0, 0, 1)")
+        Sql("INSERT INTO dbo.Reporting_InvoiceReportFieldCaption (ReportProfileId, FieldType, Caption) VALUES (1, 1, 'Rechnungsnummer')")
+        Dim strPdf = Path.Combine(Ordner, "RE-2026-001.pdf")
+
+        Using rpt = Bericht(999)
+            rpt.Parameters("InvoiceReportJobId").Value = 1
+            rpt.RequestParameters = False
+            rpt.CreateDocument()
+            rpt.ExportToPdf(strPdf)
+        End Using
+
+        Dim strText = PdfText(strPdf)
+        Assert.Contains("Stadtwerke Muster", strText)
+        Assert.Contains("RE-2026-001", strText)
+        Assert.Contains("Rechnung Nr. RE-2026-001", strText)
+        Assert.Contains("4 Std", strText)           ' the order's booked hours in the table subreport
+    End Sub
+
+End Class
