@@ -386,6 +386,19 @@ CREATE TABLE dbo.tblDragAndDropDocCategory (
 )
 GO
 
+-- The media files with their category and their path (011 Dokumentenmanager, 005's picture sheets; DragAndDrop
+-- compares its source with this name): FilePath the stored file, Note its name (SaveMedia), relativPath its
+-- area's folder, Bezeichnung the record it belongs to (StrID, else ID).
+IF OBJECT_ID(N'dbo.vw_DragAndDrop') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_DragAndDrop AS
+SELECT d.PrimaryKey, d.AreaID, d.ID, d.StrID, d.ClientID, d.FullPath, d.FullPath AS FilePath, d.relativPath,
+    ISNULL(NULLIF(d.StrID, N''''), CAST(d.ID AS nvarchar(20))) AS Bezeichnung,
+    d.FileType, d.Extension, d.[Note], d.FileSize, d.Width, d.Height, d.IsReference, d.VisibleReport, d.DocCatID, c.DocCatName,
+    d.Username, d.createDate
+FROM dbo.tblDragAndDrop d
+    LEFT JOIN dbo.tblDragAndDropDocCategory c ON c.DocCatID = d.DocCatID')
+GO
+
 -- Telematics (Telematik.vb). POIs: roads/areas imported from OSM or drawn by the customer (TelePOIID: customer
 -- POIs count up from 2, imported ones down from -2 through the sequence TelePOIID_down). geomString is the
 -- '|'-separated coordinate text the geography is built from.
@@ -1058,10 +1071,11 @@ GO
 
 -- Orders apart from the inspection dates (category 'Prüftermine'), with their status, category and priority texts,
 -- and the texts of 005's order and accident sheets (customer, cost centre, done or not). Kategorie holds the
--- category's KatKontrID (003 CreateTaskFromKataster, 011's Auftragsmanager).
+-- category's KatKontrID (003 CreateTaskFromKataster, 011's Auftragsmanager). Farbe: the status colour (tblFieldValue
+-- Auftragsstatus.secondFieldValue, as Colors.GetAuftragsColors reads it).
 IF OBJECT_ID(N'dbo.vw_Aufträge_ohne_Prüftermine') IS NULL
 EXEC(N'CREATE VIEW dbo.[vw_Aufträge_ohne_Prüftermine] AS
-SELECT a.AuftragsErinnID, a.ClientID, a.[Year], a.Auftrag, s.FieldValue AS Auftragsstatus, a.Status AS AuftragsstatusID,
+SELECT a.AuftragsErinnID, a.ClientID, a.[Year], a.Auftrag, s.FieldValue AS Auftragsstatus, a.Status AS AuftragsstatusID, s.secondFieldValue AS Farbe,
     k.Bauwerk AS AuftrKategorie, a.Kategorie, a.KatKontrID, a.Erledigt, a.ErledigtAm, a.ErledigungsTermin, a.MerkDatum,
     ISNULL(a.AuftragsDatum, a.[Timestamp]) AS AuftragsDatum, p.Priorität AS PrioText, p.PrioZahl, a.FreiAuftNr,
     a.StraßenID AS Abschnitt, a.Ortsbeschr, a.Name, a.ProbNr, a.Kundennummer, a.VerwHauhsID, a.VerwKostenstID, a.SachkontoID,
@@ -1094,6 +1108,26 @@ CREATE TABLE dbo.tblLagerart (
     ClientID int NOT NULL,
     Lagerart nvarchar(255) NULL,
     Farbe nvarchar(20) NULL
+)
+GO
+
+-- Material groups (SetValues.SetComboSource_Materialgruppe; 011 Materialgruppen editor, tblMaterial.MatGruppID).
+IF OBJECT_ID(N'dbo.tblMaterialgruppe') IS NULL
+CREATE TABLE dbo.tblMaterialgruppe (
+    MatGruppID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Materialgruppe nvarchar(255) NULL
+)
+GO
+
+-- Kinds of building objects with their unit (SetValues.SetComboSource_Bauwerke; 011 Bauobjekte editor,
+-- Bestandszuweisung).
+IF OBJECT_ID(N'dbo.tblBauwerke') IS NULL
+CREATE TABLE dbo.tblBauwerke (
+    BauwID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Bauwerk nvarchar(255) NULL,
+    Einheit nvarchar(50) NULL
 )
 GO
 

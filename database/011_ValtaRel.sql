@@ -195,6 +195,46 @@ CREATE TABLE dbo.tblSQLObjectMenu (
 )
 GO
 
+-- The dates of the Infocenter (MainPage_Infocenter, Widget_Infocenter): open orders by their due date (else
+-- their reminder date), open inspection dates, and the client's own dates (group InfoCenter of tblFieldValue,
+-- SubPage_Infocenter_Neu: secondFieldValue the date as dd.MM.yyyy, FieldValue the text). Modul is the category
+-- the settings page lists, DinobObjectID the page a user needs access to (tblUserObjectAccess.ObjectID).
+IF OBJECT_ID(N'dbo.vw_Infocenter') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_Infocenter AS
+SELECT ISNULL(a.ErledigungsTermin, a.MerkDatum) AS Termin, N''Offene Aufträge'' AS Modul, a.Auftrag, 1 AS Sort, 67 AS DinobObjectID,
+    a.ClientID, YEAR(ISNULL(a.ErledigungsTermin, a.MerkDatum)) AS [Year]
+FROM dbo.tblAuftragserinnerung a
+WHERE a.Erledigt = 0 AND ISNULL(a.ErledigungsTermin, a.MerkDatum) IS NOT NULL
+UNION ALL
+SELECT p.AktPrüfDatum, N''Prüftermine'', p.Kennzeichen + N'': '' + ISNULL(p.Prüfart, N''''), 2, 132, p.ClientID, YEAR(p.AktPrüfDatum)
+FROM dbo.[vw_Prüftermine] p
+WHERE p.PrüfStatusID = 1 AND p.AktPrüfDatum IS NOT NULL
+UNION ALL
+SELECT TRY_CONVERT(datetime, f.secondFieldValue, 104), N''Termine'', f.FieldValue, 3, 76, f.ClientID, YEAR(TRY_CONVERT(datetime, f.secondFieldValue, 104))
+FROM dbo.tblFieldValue f
+WHERE f.[Group] = N''InfoCenter'' AND TRY_CONVERT(datetime, f.secondFieldValue, 104) IS NOT NULL')
+GO
+
+-- The day reports with their work place (the performance area) and their staff hours (widget
+-- HeatmapLeistungen: the hours of the year by weekday, without the area "Allgemein Fehlzeiten").
+IF OBJECT_ID(N'dbo.vw_Tagesberichtübersicht') IS NULL
+EXEC(N'CREATE VIEW dbo.[vw_Tagesberichtübersicht] AS
+SELECT n.[Blatt Nr], n.ClientID, n.[Year], n.Datum, n.ProbNr, ISNULL(l.Leistungsbereich, N'''') AS Arbeitsort,
+    (SELECT SUM(np.Std) FROM dbo.[tbl Nachk Personal] np WHERE np.[Blatt Nr] = n.[Blatt Nr]) AS Leistung
+FROM dbo.[tbl Nachkalkulation] n
+    LEFT JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]')
+GO
+
+-- The rows of a saved grid filter (page_flexifilter): one "field|choice|condition|value1|value2|sort|check|and/or"
+-- text per row of the filter (tblFlexiFilter).
+IF OBJECT_ID(N'dbo.tblFlexiFilterDetails') IS NULL
+CREATE TABLE dbo.tblFlexiFilterDetails (
+    FlexiFilterDetailID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    FlexiFilterID int NOT NULL,
+    FilterDetail nvarchar(max) NULL
+)
+GO
+
 -- ===== Admin area (Verwaltung: Einstellungen, Benutzerverwaltung, Benutzerberichte, Berichte, Benutzerprotokoll) =====
 
 -- Licensed modules of the customer (MainSettings.12): the module names come from Base.db's
@@ -434,6 +474,58 @@ BEGIN
     UPDATE dbo.tblObject
     SET ActualGeneration = ISNULL((SELECT MAX(k.Generation) FROM dbo.tblObjectKontrolle AS k WHERE k.ObjectID = tblObject.ObjectID), 1)
     WHERE ActualGeneration IS NULL OR ActualGeneration = 0;
+END
+GO
+
+-- The change log of master data (MainPage_Admin_ChangeLog, opened from a page's context menu): one row per change,
+-- ChangeContext the procedure that made it (for vehicles FahrzeugUndGeraete_Insert/_Update), changeAction
+-- i (new), u (changed) or d (deleted), the value before and after.
+IF OBJECT_ID(N'dbo.tbl_Cyneren_changelog') IS NULL
+CREATE TABLE dbo.tbl_Cyneren_changelog (
+    ChangeLogID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    changeTimestamp datetime NOT NULL DEFAULT (GETDATE()),
+    userId int NULL,
+    ChangeContext nvarchar(128) NOT NULL,
+    changeAction nchar(1) NOT NULL,
+    oldValue nvarchar(max) NULL,
+    newValue nvarchar(max) NULL
+)
+GO
+
+-- "Daten löschen (Telematik/Streckenkontrolle)" (clsDynamicAdminFunctions.DeleteTeleData): the deployments up to
+-- and including @DeleteDateTo with their GPS points, devices, sensor values and remarks, and the tracking points
+-- up to then. Deployments with damage points (Stramot sensor 158, the route checks) go only with @withSK = 1.
+IF OBJECT_ID(N'dbo.Tele_Delete_OldData') IS NOT NULL DROP PROCEDURE dbo.Tele_Delete_OldData
+GO
+CREATE PROCEDURE dbo.Tele_Delete_OldData
+    @DeleteDateTo datetime,
+    @withSK int = 0
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @bis datetime = DATEADD(day, 1, CAST(@DeleteDateTo AS date));
+    DECLARE @einsatz TABLE (TeleEinsatzID int PRIMARY KEY);
+    INSERT INTO @einsatz (TeleEinsatzID)
+    SELECT e.TeleEinsatzID FROM dbo.tblTeleEinsatz e
+    WHERE ISNULL(e.Bis, ISNULL(e.Von, e.Datum)) < @bis
+      AND (@withSK = 1 OR NOT EXISTS (SELECT 1 FROM dbo.tblTeleGPS g
+            INNER JOIN dbo.tblTeleGPSGeraet gr ON gr.TeleGPSID = g.TeleGPSID
+            INNER JOIN dbo.tblTeleSensorWert sw ON sw.TeleGPSGeraetID = gr.TeleGPSGeraetID AND sw.TeleSensorID = 158
+            WHERE g.TeleEinsatzID = e.TeleEinsatzID));
+
+    DELETE FROM dbo.tblTeleBemerkungen WHERE TeleBemerkID IN (SELECT sw.SensorWert FROM dbo.tblTeleSensorWert sw
+        INNER JOIN dbo.tblTeleGPSGeraet gr ON gr.TeleGPSGeraetID = sw.TeleGPSGeraetID
+        INNER JOIN dbo.tblTeleGPS g ON g.TeleGPSID = gr.TeleGPSID
+        WHERE sw.TeleSensorID = 159 AND g.TeleEinsatzID IN (SELECT TeleEinsatzID FROM @einsatz));
+    DELETE FROM dbo.tblTeleSensorWert WHERE TeleGPSGeraetID IN (SELECT gr.TeleGPSGeraetID FROM dbo.tblTeleGPSGeraet gr
+        INNER JOIN dbo.tblTeleGPS g ON g.TeleGPSID = gr.TeleGPSID WHERE g.TeleEinsatzID IN (SELECT TeleEinsatzID FROM @einsatz));
+    DELETE FROM dbo.tblTeleGPSGeraet WHERE TeleGPSID IN (SELECT TeleGPSID FROM dbo.tblTeleGPS WHERE TeleEinsatzID IN (SELECT TeleEinsatzID FROM @einsatz));
+    DELETE FROM dbo.tblTeleGPS WHERE TeleEinsatzID IN (SELECT TeleEinsatzID FROM @einsatz);
+    DELETE FROM dbo.tblTeleEinsatzBemerkungen WHERE TeleEinsatzID IN (SELECT TeleEinsatzID FROM @einsatz);
+    DELETE FROM dbo.tblTeleEinsatz WHERE TeleEinsatzID IN (SELECT TeleEinsatzID FROM @einsatz);
+
+    DELETE FROM dbo.tblTeleTrackingGeraet WHERE TeleTrackingID IN (SELECT TeleTrackingID FROM dbo.tblTeleTracking WHERE Zeitstempel < @bis);
+    DELETE FROM dbo.tblTeleTracking WHERE Zeitstempel < @bis;
 END
 GO
 

@@ -1490,6 +1490,43 @@ ALTER TABLE dbo.tblPersonaldetails ADD PersExtern float NULL, SchwerbehindertenU
     KommtPuffer int NULL, GehtPuffer int NULL, PZEVerarbeitung bit NOT NULL DEFAULT (0), Pausenregel int NULL
 GO
 
+-- Working-time models (SubPage_Personaldaten_AbweichendeArbeitszeit; the page's ModellID list shows
+-- "von - bis = Std Std."): the times of day (datetime; the pages read the time only), hours and break hours.
+IF OBJECT_ID(N'dbo.tblArbeitszeit') IS NULL
+CREATE TABLE dbo.tblArbeitszeit (
+    ID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    von datetime NULL,
+    bis datetime NULL,
+    Std float NULL,
+    PauseStd float NULL
+)
+GO
+
+-- The choices of the time-clock fields of a person (PZELogik, PausenRegel, PZEVerarbeitung, GehtPuffer,
+-- KommtPuffer, GehtRundung, KommtRundung, Lohnverarbeitung): the value stored in tblPersonaldetails and its text.
+IF OBJECT_ID(N'dbo.tblPZE_Einstellungen') IS NULL
+CREATE TABLE dbo.tblPZE_Einstellungen (
+    PZE_EinstellungID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    PZE_Kategorie nvarchar(50) NOT NULL,
+    PZE_Buch_Wert int NOT NULL,
+    PZE_Wert_Erläuterung nvarchar(255) NULL
+)
+GO
+
+-- Kinds of travel allowance per client (SubPage_Personaldaten_Wegegeldtypen): the route, private or company
+-- vehicle (tblFieldValue group Wegegeld|Kategorie) and the rate per km; a person's allowance is
+-- tblWegegeldPersonal.WegegeldID.
+IF OBJECT_ID(N'dbo.tblWegegeld') IS NULL
+CREATE TABLE dbo.tblWegegeld (
+    WegegeldID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Strecke nvarchar(255) NULL,
+    PrivDienstKFZ nvarchar(100) NULL,
+    Vergütung decimal(18,2) NULL
+)
+GO
+
 -- The staff grid (Flexi source 4) and the page's fields: a person with its details of the year.
 IF OBJECT_ID(N'dbo.vw_PersonaldatenStammdaten') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_PersonaldatenStammdaten AS
@@ -1672,6 +1709,126 @@ CREATE TABLE dbo.tblWDFzZuordnung (
 )
 GO
 
+-- The choices of a vehicle's JAP field (the page lists "JAP (JAPBeschreibung)" of the client).
+IF OBJECT_ID(N'dbo.tblJAP') IS NULL
+CREATE TABLE dbo.tblJAP (
+    JAPID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    JAP nvarchar(50) NOT NULL,
+    JAPBeschreibung nvarchar(255) NULL
+)
+GO
+
+-- Fuel stores (Tanklager editor) and the refuellings of a vehicle (tab Tankungen, fuel costs per year): the
+-- fuel is tblKraftstoffe.MatVerbindID of the year, Name the Pers Nr of who refuelled.
+IF OBJECT_ID(N'dbo.tblTanklagerOrt') IS NULL
+CREATE TABLE dbo.tblTanklagerOrt (
+    TankLagerID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Tanklager nvarchar(255) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblTanken') IS NULL
+CREATE TABLE dbo.tblTanken (
+    TankID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NOT NULL,
+    Kennzeichen nvarchar(50) NULL,
+    Datum datetime NULL,
+    KraftstoffID int NULL,
+    TankLagerID int NULL,
+    Liter float NULL,
+    Kosten decimal(18,2) NULL,
+    BetrStd float NULL,
+    km float NULL,
+    Name nvarchar(20) NULL
+)
+GO
+
+-- The spare parts of a vehicle by group (tab Ersatzteile): the parts given to its Kennzeichen in each year the
+-- vehicle is kept.
+IF OBJECT_ID(N'dbo.vw_Fahrzeuge_Spezialitäten') IS NULL
+EXEC(N'CREATE VIEW dbo.[vw_Fahrzeuge_Spezialitäten] AS
+SELECT e.FzErsatzDetID, f.ClientID, f.[Year], f.Kennzeichen, f.FuGID, g.Ersatzteilgruppe AS Ersatzeilart, d.Langtext AS Ersatzteil,
+    d.ArtNr AS ArtikelNr, d.Sonstiges, e.Datum, e.Besonderheiten
+FROM dbo.tblFahrzeugeErsatzteile e
+    INNER JOIN dbo.tblErsatzteilDetails d ON d.ErsatzDetID = e.FzErsatzDetail
+    INNER JOIN dbo.tblErsatzteilGruppe g ON g.ErsatzGrID = d.ErsatzGrID
+    INNER JOIN dbo.[tblFahrzeugeundGeräte] f ON f.ClientID = e.ClientID AND f.Kennzeichen = e.Kennzeichen
+WHERE g.Ressource = N''Fahrzeuge''')
+GO
+
+-- Repairs of a vehicle: a day report's device row marked Repariert is a repair in the own workshop; its staff
+-- (hours and costs), spare parts and the report's material are its lines. A supplier invoice for the
+-- Kennzeichen (tblRechnungen) is a repair by others (gross amount). Refuellings are listed as well (Kategorie
+-- Tanken) for 005's vehicle sheet.
+-- vw_Fahrzeugreparaturen: one row per repair report with its staff hours and costs.
+IF OBJECT_ID(N'dbo.vw_Fahrzeugreparaturen') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_Fahrzeugreparaturen AS
+SELECT n.[Blatt Nr], n.Datum, n.ClientID, n.[Year], g.Kennzeichen, f.FuGID AS FUGID, g.Reparaturbeschreibung,
+    ISNULL((SELECT SUM(np.Std) FROM dbo.[tbl Nachk Personal] np WHERE np.[Blatt Nr] = n.[Blatt Nr]), 0) AS [Personal Std],
+    ISNULL((SELECT SUM(np.Euro) FROM dbo.[tbl Nachk Personal] np WHERE np.[Blatt Nr] = n.[Blatt Nr]), 0) AS PersonalEuro
+FROM dbo.[tbl Nachk Geräte] g
+    INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = g.[Blatt Nr]
+    LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.ClientID = n.ClientID AND f.[Year] = n.[Year] AND f.Kennzeichen = g.Kennzeichen
+WHERE g.Repariert = 1')
+GO
+
+-- vw_FahrzeugreparaturenZusatz: the other costs of a repair report: the report's material (net Euro/GesamtMaterial,
+-- Brutto with the material's VAT rate) and the spare parts of the device row.
+IF OBJECT_ID(N'dbo.vw_FahrzeugreparaturenZusatz') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_FahrzeugreparaturenZusatz AS
+SELECT r.[Blatt Nr], r.Datum, r.ClientID, r.[Year], r.Kennzeichen, r.FUGID, m.Material, m.Menge, mt.Einheit,
+    m.GesamtMaterial, m.GesamtMaterial AS Euro, ROUND(ISNULL(m.GesamtMaterial, 0) * (1 + ISNULL(mt.MWStSatz, 0) / 100), 2) AS Brutto
+FROM dbo.vw_Fahrzeugreparaturen r
+    INNER JOIN dbo.[tbl Nachk Material] m ON m.[Blatt Nr] = r.[Blatt Nr]
+    LEFT JOIN dbo.tblMaterial mt ON mt.TBID = (SELECT MIN(x.TBID) FROM dbo.tblMaterial x WHERE x.ClientID = r.ClientID AND x.Material = m.Material)
+UNION ALL
+SELECT n.[Blatt Nr], n.Datum, n.ClientID, n.[Year], g.Kennzeichen, f.FuGID, g.Ersatzteile, 1, N''Stk'',
+    g.Ersatzteilkosten, g.Ersatzteilkosten, g.Ersatzteilkosten
+FROM dbo.[tbl Nachk Geräte] g
+    INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = g.[Blatt Nr]
+    LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.ClientID = n.ClientID AND f.[Year] = n.[Year] AND f.Kennzeichen = g.Kennzeichen
+WHERE g.Repariert = 1 AND ISNULL(g.Ersatzteilkosten, 0) <> 0')
+GO
+
+-- vw_FahrzeugreparaturenDetail: the lines of the repairs (Art: own workshop / suppliers; Sort orders the lines of
+-- a report: staff, material and parts) and of the refuellings (Art Tankungen, Kategorie Tanken).
+IF OBJECT_ID(N'dbo.vw_FahrzeugreparaturenDetail') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_FahrzeugreparaturenDetail AS
+SELECT N''Brutto-Kosten durch eigene Werkstatt'' AS Art, N''Personal'' AS Kategorie, 1 AS Sort, r.[Blatt Nr], r.Datum, r.ClientID, r.[Year],
+    r.Kennzeichen, r.FUGID, f.Fahrzeugbeschreibung, f.KENummer AS [KE-Nummer], n.Bemerkung AS Arbeitsbeschreibung, r.Reparaturbeschreibung,
+    np.Std AS Menge, N''Std'' AS Einheit, ISNULL(p.Name + N'', '' + p.Vorname, np.Name) AS Beschreib, np.Euro AS BruttoKosten,
+    np.Std AS [Personal Std], np.Euro AS PersonalEuro
+FROM dbo.vw_Fahrzeugreparaturen r
+    INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = r.[Blatt Nr]
+    INNER JOIN dbo.[tbl Nachk Personal] np ON np.[Blatt Nr] = r.[Blatt Nr]
+    LEFT JOIN dbo.[tbl Personaldaten] p ON p.[Pers Nr] = np.Name AND p.ClientID = r.ClientID AND p.[Year] = r.[Year]
+    LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.FuGID = r.FUGID
+UNION ALL
+SELECT N''Brutto-Kosten durch eigene Werkstatt'', N''Material'', 2, z.[Blatt Nr], z.Datum, z.ClientID, z.[Year], z.Kennzeichen, z.FUGID,
+    f.Fahrzeugbeschreibung, f.KENummer, n.Bemerkung, r.Reparaturbeschreibung, z.Menge, z.Einheit, z.Material, z.Brutto, 0, 0
+FROM dbo.vw_FahrzeugreparaturenZusatz z
+    INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = z.[Blatt Nr]
+    INNER JOIN dbo.vw_Fahrzeugreparaturen r ON r.[Blatt Nr] = z.[Blatt Nr] AND r.Kennzeichen = z.Kennzeichen
+    LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.FuGID = z.FUGID
+UNION ALL
+SELECT N''Brutto-Kosten durch Fremdwerkstätten/Lieferanten'', N''Rechnung'', 1, b.RechnID, b.Datum, b.ClientID, b.[Year], b.Kennzeichen, f.FuGID,
+    f.Fahrzeugbeschreibung, f.KENummer, l.NameVorname, b.Bemerk, NULL, NULL, ISNULL(b.Artikel, l.NameVorname),
+    ROUND(ISNULL(b.Preis, 0) * (1 + ISNULL(b.MWST, 0) / 100), 2), 0, 0
+FROM dbo.tblRechnungen b
+    LEFT JOIN dbo.tblLieferanten l ON l.LieferantJD = b.LieferantJD
+    LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.ClientID = b.ClientID AND f.[Year] = b.[Year] AND f.Kennzeichen = b.Kennzeichen
+WHERE NULLIF(b.Kennzeichen, N'''') IS NOT NULL
+UNION ALL
+SELECT N''Tankungen'', N''Tanken'', 1, t.TankID, t.Datum, t.ClientID, t.[Year], t.Kennzeichen, f.FuGID,
+    f.Fahrzeugbeschreibung, f.KENummer, NULL, NULL, t.Liter, N''Liter'', k.Kraftstoff, t.Kosten, 0, 0
+FROM dbo.tblTanken t
+    LEFT JOIN dbo.tblKraftstoffe k ON k.ClientID = t.ClientID AND k.[Year] = t.[Year] AND k.MatVerbindID = t.KraftstoffID
+    LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.ClientID = t.ClientID AND f.[Year] = t.[Year] AND f.Kennzeichen = t.Kennzeichen')
+GO
+
 -- The vehicles with their group and the plausibility notes on their prices (none when a price is set).
 IF OBJECT_ID(N'dbo.vw_FahrzeugundGeräte') IS NULL
 EXEC(N'CREATE VIEW dbo.[vw_FahrzeugundGeräte] AS
@@ -1696,7 +1853,8 @@ IF TYPE_ID(N'dbo.tblt_FahrzeugUndGeraete_fugIdsFromTo') IS NULL
 CREATE TYPE dbo.tblt_FahrzeugUndGeraete_fugIdsFromTo AS TABLE (fugId int NOT NULL, fromDate nvarchar(30) NULL, toDate nvarchar(30) NULL)
 GO
 
--- A new vehicle needs a Kennzeichen not used in its client and year.
+-- A new vehicle needs a Kennzeichen not used in its client and year. A new vehicle and each changed value are
+-- written to the change log (tbl_Cyneren_changelog, MainPage_Admin_ChangeLog).
 IF OBJECT_ID(N'dbo.FahrzeugUndGeraete_INSERT') IS NOT NULL DROP PROCEDURE dbo.FahrzeugUndGeraete_INSERT
 GO
 CREATE PROCEDURE dbo.FahrzeugUndGeraete_INSERT
@@ -1721,6 +1879,8 @@ BEGIN
     DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
     INSERT INTO @values (ID, ColumnName, Value) SELECT 0, fugColumnName, fugValue FROM @fugValuesToInsert;
     EXEC dbo.Stammdaten_writeValues @tableName = N'tblFahrzeugeundGeräte', @idColumn = N'FuGID', @values = @values, @newID = @newID OUTPUT;
+    INSERT INTO dbo.tbl_Cyneren_changelog (changeTimestamp, userId, ChangeContext, changeAction, oldValue, newValue)
+    VALUES (GETDATE(), @userID, N'FahrzeugUndGeraete_Insert', N'i', NULL, N'Kennzeichen: ' + @kennzeichen);
     SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
 END
 GO
@@ -1735,7 +1895,38 @@ BEGIN
     SET NOCOUNT ON;
     DECLARE @values dbo.tblt_Stammdaten_Values, @newID int;
     INSERT INTO @values (ID, ColumnName, Value) SELECT FuGID, fugColumnName, fugValue FROM @fugValuesToUpdate;
-    EXEC dbo.Stammdaten_writeValues @tableName = N'tblFahrzeugeundGeräte', @idColumn = N'FuGID', @values = @values, @newID = @newID OUTPUT;
+
+    -- the change log (tbl_Cyneren_changelog): each written column whose stored value changed, read before and after
+    DECLARE @log TABLE (RowNr int IDENTITY(1,1), FuGID int, ColumnName nvarchar(128), OldValue nvarchar(max), NewValue nvarchar(max));
+    INSERT INTO @log (FuGID, ColumnName)
+    SELECT v.FuGID, v.fugColumnName FROM @fugValuesToUpdate v
+        INNER JOIN INFORMATION_SCHEMA.COLUMNS c ON c.TABLE_NAME = N'tblFahrzeugeundGeräte' AND c.COLUMN_NAME = v.fugColumnName
+    WHERE v.FuGID > 0 AND v.fugColumnName NOT IN (N'FuGID', N'User', N'Timestamp');
+    DECLARE @n int, @count int = (SELECT COUNT(*) FROM @log), @pass int = 1, @id int, @column sysname, @value nvarchar(max), @sql nvarchar(max);
+    WHILE @pass <= 2
+    BEGIN
+        SET @n = 1;
+        WHILE @n <= @count
+        BEGIN
+            SELECT @id = FuGID, @column = ColumnName FROM @log WHERE RowNr = @n;
+            SET @value = NULL;
+            SET @sql = N'SELECT @value = CAST([' + @column + N'] AS nvarchar(max)) FROM dbo.[tblFahrzeugeundGeräte] WHERE FuGID = @id';
+            EXEC sp_executesql @sql, N'@id int, @value nvarchar(max) OUTPUT', @id = @id, @value = @value OUTPUT;
+            IF @pass = 1 UPDATE @log SET OldValue = @value WHERE RowNr = @n;
+            ELSE UPDATE @log SET NewValue = @value WHERE RowNr = @n;
+            SET @n = @n + 1;
+        END
+        IF @pass = 1
+            EXEC dbo.Stammdaten_writeValues @tableName = N'tblFahrzeugeundGeräte', @idColumn = N'FuGID', @values = @values, @newID = @newID OUTPUT;
+        SET @pass = @pass + 1;
+    END
+    INSERT INTO dbo.tbl_Cyneren_changelog (changeTimestamp, userId, ChangeContext, changeAction, oldValue, newValue)
+    SELECT GETDATE(), @userID, N'FahrzeugUndGeraete_Update', N'u',
+        ISNULL(f.Kennzeichen, N'') + N' | ' + l.ColumnName + N': ' + ISNULL(l.OldValue, N''),
+        ISNULL(f.Kennzeichen, N'') + N' | ' + l.ColumnName + N': ' + ISNULL(l.NewValue, N'')
+    FROM @log l LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.FuGID = l.FuGID
+    WHERE ISNULL(l.OldValue, N'') <> ISNULL(l.NewValue, N'')
+    ORDER BY l.RowNr;
     SELECT N'ok' AS msgType, 0 AS msgNumber, CAST(@newID AS nvarchar(20)) AS msgText;
 END
 GO

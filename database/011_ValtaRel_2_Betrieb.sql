@@ -217,6 +217,33 @@ BEGIN
 END
 GO
 
+-- Discounts and surcharges of an order (Page_Rabatte, opened from the Auftragsmanager; RabRessourceArt
+-- 'Auftrag'): the resources they can apply to, and per order (RabKategoriePK) and resource the percentage
+-- (negative: discount) and whether it is shown on the invoice.
+IF OBJECT_ID(N'dbo.tblRabattRessourcen') IS NULL
+CREATE TABLE dbo.tblRabattRessourcen (
+    RabResID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    RabRessourceArt nvarchar(50) NOT NULL,
+    RabRessource nvarchar(50) NOT NULL
+)
+GO
+IF NOT EXISTS (SELECT 1 FROM dbo.tblRabattRessourcen)
+INSERT INTO dbo.tblRabattRessourcen (RabRessourceArt, RabRessource) VALUES
+    (N'Auftrag', N'Personal'), (N'Auftrag', N'Fahrzeuge'), (N'Auftrag', N'Material'),
+    (N'Auftrag', N'Fremdkosten'), (N'Auftrag', N'Sonstiges'), (N'Auftrag', N'FreiLager')
+GO
+
+IF OBJECT_ID(N'dbo.tblRabattZuschlag') IS NULL
+CREATE TABLE dbo.tblRabattZuschlag (
+    RabZuschlID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    RabResID int NOT NULL,
+    RabKategorie nvarchar(50) NOT NULL,
+    RabKategoriePK int NOT NULL,
+    RabZuschlProz float NOT NULL DEFAULT (0),
+    VisibleInRechnung bit NOT NULL DEFAULT (1)
+)
+GO
+
 -- ===================================================================================================
 -- Ressourcenmanager (1) and Ressourcen buchen (106): free stock issues of material, vehicles/devices and
 -- articles, the billing reports that lock them, the stores of a material, and the price of an issue.
@@ -879,6 +906,15 @@ BEGIN
 END
 GO
 
+-- The road sections a user picked for a report (SubPage_Einsatzmanager_Strassenfilter, bulk copied):
+-- StrassenFilterPK the section's Schnitt (TelePOIID).
+IF OBJECT_ID(N'dbo.tmptblTeleStrassenFilterIDUser') IS NULL
+CREATE TABLE dbo.tmptblTeleStrassenFilterIDUser (
+    UserID int NOT NULL,
+    StrassenFilterPK int NOT NULL
+)
+GO
+
 -- ===================================================================================================
 -- Schadkatalog (95): the damage catalogue (levels 0..5) edited through value tables; rows (msgNumber, msgType,
 -- msgText) with msgType 'Ok'/'ok' and the ID in msgText.
@@ -1077,4 +1113,90 @@ SELECT n.SchnittID AS Schnitt, n.NKAbschnittID, n.ClientID, n.Klasse, n.Zwischen
 FROM dbo.[tbl NK Abschnitte] n
     LEFT JOIN dbo.[tbl NK Abschnitte] r ON r.NKAbschnittID = n.RefNKAbschnID AND r.NKAbschnittID <> n.NKAbschnittID
 WHERE n.SchnittID IS NOT NULL AND n.IsDeleted = 0')
+GO
+
+-- ===================================================================================================
+-- Kataster (the register's page, "Kataster-<register>"): the grid of all generations and the older filter
+-- model of the page's own next-visit rule.
+-- ===================================================================================================
+-- The grid of all generations (UC_Flexi, FlexiStatus 3) reads [tmptblFlexi<KatasterName>_<ClientID>] in place
+-- of the register's grid table [vw_Flexi<KatasterName>_<ClientID>] (003 KatasterFlexi_Update): the same columns,
+-- one row per object and generation, Akt_Generation the row's generation, the control and field values those of
+-- that generation. It is built anew each time.
+IF OBJECT_ID(N'dbo.KatasterFlexi_GenerationsDetails') IS NOT NULL DROP PROCEDURE dbo.KatasterFlexi_GenerationsDetails
+GO
+CREATE PROCEDURE dbo.KatasterFlexi_GenerationsDetails
+    @strKatasterName nvarchar(100),
+    @intClientID int
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @KatasterID int, @StandardID int;
+    SELECT TOP 1 @KatasterID = k.ObjectKatasterID, @StandardID = k.ObjectKatasterStandardID
+    FROM dbo.tblObjectServerKontrollField f
+        INNER JOIN dbo.tblObjectKataster k ON k.ClientID = f.ClientID AND k.ObjectKatasterStandardID = f.ObjectKatasterStandardID
+    WHERE f.KatasterName = @strKatasterName AND f.ClientID = @intClientID;
+    IF @KatasterID IS NULL RETURN;
+
+    DECLARE @Client nvarchar(20) = CAST(@intClientID AS nvarchar(20));
+    DECLARE @Table nvarchar(300) = QUOTENAME(N'tmptblFlexi' + @strKatasterName + N'_' + @Client);
+    DECLARE @Cols nvarchar(max) = N'', @FieldID int = 0, @Field nvarchar(20);
+    WHILE 1 = 1
+    BEGIN
+        SET @FieldID = (SELECT MIN(ObjectKontrollFieldID) FROM dbo.tblObjectServerKontrollField
+                        WHERE ObjectKatasterStandardID = @StandardID AND ClientID = @intClientID AND ObjectKontrollFieldID > @FieldID);
+        IF @FieldID IS NULL BREAK;
+        SET @Field = CAST(@FieldID AS nvarchar(20));
+        SET @Cols = @Cols + N', (SELECT TOP 1 CASE WHEN d.[Value] IN (N''Wahr'', N''True'') THEN N''Ja''
+                WHEN d.[Value] IN (N''Falsch'', N''False'') THEN N''Nein'' ELSE d.[Value] END
+            FROM dbo.tblObjectKontrolle c2
+                INNER JOIN dbo.tblObjectKontrollRelation r ON r.ObjectKontrollID = c2.ObjectKontrollID AND r.isActual = 1
+                INNER JOIN dbo.tblObjectKontrollDetail d ON d.ObjectKontrollDetailID = r.ObjectkontrollDetailID
+            WHERE c2.ObjectID = o.ObjectID AND c2.Generation = g.Generation AND d.ObjectKontrollFieldID = ' + @Field + N'
+            ORDER BY c2.ObjectKontrollID DESC) AS [ID' + @Field + N']';
+    END
+
+    IF OBJECT_ID(N'dbo.' + @Table) IS NOT NULL EXEC(N'DROP TABLE dbo.' + @Table);
+    EXEC(N'SELECT o.ObjectID, o.externObjectID, art.FieldValue AS Objectart, nk.Abschnitt, o.Kilometer,
+        o.Laenge, o.Breite, o.Rechts, o.Hoch, g.Generation AS Akt_Generation, c.KontrollDatum AS Letzte_Kontrolle,
+        o.NextVisitDate AS Nächste_Kontrolle, p.Name + N'', '' + p.Vorname AS Kontrolleur, ka.FieldValue AS KontrollArt,
+        c.createDate, u.NTUser AS CreateUser, o.deleteDate' + @Cols + N'
+    INTO dbo.' + @Table + N'
+    FROM dbo.tblObject o
+        INNER JOIN (SELECT ObjectID, Generation FROM dbo.tblObjectKontrolle
+                    UNION SELECT ObjectID, ActualGeneration FROM dbo.tblObject) g ON g.ObjectID = o.ObjectID
+        LEFT JOIN dbo.tblObjectKontrolle c ON c.ObjectKontrollID = (SELECT MAX(c1.ObjectKontrollID) FROM dbo.tblObjectKontrolle c1
+            WHERE c1.ObjectID = o.ObjectID AND c1.Generation = g.Generation)
+        LEFT JOIN dbo.tblFieldValue art ON art.FieldIdentity = o.ObjectArtID AND art.ClientID = ' + @Client + N'
+            AND art.[Group] = N''' + REPLACE(@strKatasterName, N'''', N'''''') + N'|ObjectArt''
+        LEFT JOIN dbo.tblFieldValue ka ON ka.FieldValueID = c.ObjectKontrollArtID
+        LEFT JOIN dbo.[tbl NK Abschnitte] nk ON nk.NKAbschnittID = o.NKAbschnittID
+        LEFT JOIN dbo.[tbl Personaldaten] p ON p.[Pers Nr] = c.PersNr AND p.ClientID = ' + @Client + N'
+            AND p.[Year] = YEAR(c.KontrollDatum)
+        LEFT JOIN dbo.tblUser u ON u.UserID = c.createUserID
+    WHERE o.ObjectKatasterID = ' + CAST(@KatasterID AS nvarchar(20)));
+END
+GO
+
+-- The filters of the page's own next-visit rule (MainPage_Kataster.GetNextVisitDate, which no code calls; the
+-- register's rule is 003's Kataster.GetNextVisitDate on tblFlexiFilter): a filter's SQL text
+-- (MobileSQLFilter, naming the grid table's columns) and its field conditions (FieldNameID: negative for the
+-- head fields, else tblObjectServerKontrollField.ObjectKontrollFieldID), joined by ObjectFilterID from
+-- tblObjectNextVisitOffsetDays.
+IF OBJECT_ID(N'dbo.tblObjectFilter') IS NULL
+CREATE TABLE dbo.tblObjectFilter (
+    ObjectFilterID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    checkObjectSQL nvarchar(max) NULL,
+    MobileSQLFilter nvarchar(max) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblObjectFilterDetail') IS NULL
+CREATE TABLE dbo.tblObjectFilterDetail (
+    ObjectFilterDetailID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ObjectFilterID int NOT NULL,
+    FieldNameID int NOT NULL,
+    FieldValue nvarchar(max) NULL,
+    useAnd bit NOT NULL DEFAULT (1)
+)
 GO

@@ -762,6 +762,17 @@ INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCap
  (47005, 47, 'Einheit', 'Einheit', 'Text', 5, 60, 0),
  (47006, 47, 'Menge', 'Menge', 'Zahl', 6, 70, 0),
  (47007, 47, 'RechnKosten', 'Kosten', 'Zahl', 7, 80, 0);
+-- Dokumentenmanager (100): the client's media files (vw_DragAndDrop), keyed by PrimaryKey.
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
+ (31, 'Dokumentenmanager', 'SELECT * FROM vw_DragAndDrop WHERE ClientID=@ClientID ORDER BY createDate DESC');
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
+ (31001, 31, 'PrimaryKey', 'Nr.', 'Zahl', 1, 60, 1),
+ (31002, 31, 'Note', 'Dateiname', 'Text', 2, 200, 0),
+ (31003, 31, 'relativPath', 'Kategorie', 'Text', 3, 120, 0),
+ (31004, 31, 'Bezeichnung', 'Bezeichnung', 'Text', 4, 100, 0),
+ (31005, 31, 'FileType', 'Typ', 'Text', 5, 70, 0),
+ (31006, 31, 'createDate', 'Erstellt', 'Datum', 6, 90, 0),
+ (31007, 31, 'Username', 'Benutzer', 'Text', 7, 100, 0);
 -- MainPage_Einsatzmanager takes its grid (6 or 21) and module from the DBObjectID it is opened with (64/73);
 -- MainPage_Kataster finds its register by the menu name ("Kataster-" + KatasterName of tblObjectServerKontrollField)
 -- and its grid source by the register (ObjectKatasterStandardID + ClientID, set up with the register).

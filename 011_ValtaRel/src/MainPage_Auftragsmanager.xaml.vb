@@ -43,6 +43,8 @@ Public Class MainPage_Auftragsmanager
         .ObjPage = Me
     }
     Public lngActKundennummer As Long
+    ' The discounts' category of the order page: Page_Rabatte reads it from the active page, SetRabatte lists 'Auftrag'.
+    Public strRabRessourceArt As String = "Auftrag"
     Dim TimerSetData As New System.Windows.Threading.DispatcherTimer With {.Tag = "Start"}
     ''' <summary>
     ''' Outcome of the last save check. It is empty when validation passed, holds the validation

@@ -43,7 +43,7 @@ Public Class SubPage_Ressourcenmanager_Tourenzuweisung
 
 
 
-		strSQL = "SELECT * FROM tblNKAbschnitte WHERE tblNKAbschnitte.NKAbschnittID =" & lngNKAbschnittID
+		strSQL = "SELECT * FROM [tbl NK Abschnitte] WHERE [tbl NK Abschnitte].NKAbschnittID =" & lngNKAbschnittID
 		Using SQLComm As New SqlCommand(strSQL, SQLConn)
 			Using SR = SQLComm.ExecuteReader
 				While SR.Read

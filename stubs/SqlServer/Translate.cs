@@ -254,7 +254,7 @@ public sealed class Translator
 
     // ---------- A JOIN B JOIN C ON c1 ON c2  ->  A JOIN (B JOIN C ON c1) ON c2 ----------
     static readonly HashSet<string> ClauseEnd = new(StringComparer.OrdinalIgnoreCase) { "WHERE", "GROUP", "ORDER", "HAVING", "UNION", "EXCEPT", "INTERSECT", "OPTION", "SET", "OUTPUT", "FOR" };
-    static bool IsJoinStart(Node n) => n.Out == null && (n.Word("INNER") || n.Word("LEFT") || n.Word("RIGHT") || n.Word("FULL") || n.Word("CROSS") || n.Word("JOIN"));
+    static bool IsJoinStart(Node n) => n.Out == null && (n.Word("INNER") || n.Word("LEFT") || n.Word("RIGHT") || n.Word("FULL") || n.Word("OUTER") || n.Word("CROSS") || n.Word("JOIN"));
 
     static void NestedJoins(List<Node> ns)
     {
@@ -302,7 +302,7 @@ public sealed class Translator
             bool cross = op.Any(o => o.Word("CROSS"));
             var right = Source(src, ref p, true);
             var joined = new List<Node>(left); joined.AddRange(op);
-            joined.Add(right.Count == 1 ? right[0] : new Node { Kids = right });
+            joined.AddRange(right); // a nested join comes back as one bracketed node, a plain table (with its alias) as it is
             if (!cross && p < src.Count && src[p].Word("ON"))
             {
                 joined.Add(src[p++]);
