@@ -157,6 +157,19 @@ CREATE TABLE dbo.[tbl Nachk Personal] (
 )
 GO
 
+-- Day reports as 011's operations pages write and read them (005's views read them too): the order, the read-in run
+-- and the cost sums.
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachkalkulation' AND COLUMN_NAME = N'AuftrErinnID')
+ALTER TABLE dbo.[tbl Nachkalkulation] ADD AuftrErinnID int NULL, NKAbschnittID int NULL, LBID int NULL, KalkID int NULL,
+    EinleseVorgang nvarchar(255) NULL, [User] nvarchar(255) NULL, PersonalEuro decimal(18,2) NULL, MaterialEuro decimal(18,2) NULL,
+    FremdEuro decimal(18,2) NULL, MTWEuro decimal(18,2) NULL, UniEuro decimal(18,2) NULL, LKWEuro decimal(18,2) NULL,
+    VerwHauhsID int NULL, [erstellt von] nvarchar(20) NULL
+GO
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachk Personal' AND COLUMN_NAME = N'bis')
+ALTER TABLE dbo.[tbl Nachk Personal] ADD bis datetime NULL, Pause float NULL, GesamtPersonal decimal(18,2) NULL, Euro decimal(18,2) NULL,
+    Zuschläge decimal(18,2) NULL, Zuschlagsstunden float NULL, KM float NULL
+GO
+
 IF OBJECT_ID(N'dbo.tblBesonderheiten') IS NULL
 CREATE TABLE dbo.tblBesonderheiten (
     BesonderheitenID int NOT NULL,

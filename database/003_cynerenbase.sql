@@ -632,6 +632,51 @@ FROM (SELECT g.TeleGPSID, g.TeleEinsatzID, g.Zeitstempel, g.Station, g.Hoehe, g.
     LEFT JOIN dbo.[tbl NK Abschnitte] nk ON nk.SchnittID = CAST(d.StrassenID AS nvarchar(50)) AND nk.ClientID = e.ClientID')
 GO
 
+-- Vehicles and devices per client and year (GetValues, telematics, costs); Extern/Preis: hourly rates.
+IF OBJECT_ID(N'dbo.tblFahrzeugeundGeräte') IS NULL
+CREATE TABLE dbo.[tblFahrzeugeundGeräte] (
+    FuGID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NOT NULL,
+    Kennzeichen nvarchar(50) NULL,
+    Fahrzeugbeschreibung nvarchar(255) NULL,
+    Hersteller nvarchar(100) NULL,
+    Zulassung datetime NULL,
+    Fahrgestellnummer nvarchar(100) NULL,
+    KENummer nvarchar(100) NULL,
+    JAP nvarchar(50) NULL,
+    Sonstiges nvarchar(max) NULL,
+    Kommentar nvarchar(max) NULL,
+    GeräteGrID int NULL,
+    Kostenstelle nvarchar(50) NULL,
+    VerwKostenstID int NULL,
+    SchnittID int NULL,
+    TankID int NULL,
+    TBID int NULL,
+    RessourceGruppe nvarchar(50) NULL,
+    RessourceNr int NULL,
+    Breite float NULL,
+    heimTanker bit NOT NULL DEFAULT (0),
+    FuerReporter bit NOT NULL DEFAULT (0),
+    Anschaffungsdatum datetime NULL,
+    Anschaffungspreis float NULL,
+    NutzungsdauerJahre float NULL,
+    BetriebsstdJahr float NULL,
+    BetriebsstoffeStd float NULL,
+    ReparaturJahr float NULL,
+    Preis decimal(18,2) NULL, -- internal price per hour
+    Extern decimal(18,2) NULL, -- external price per hour
+    txtProzente decimal(9,2) NULL, -- surcharge in percent for the external price
+    Preishinweis nvarchar(255) NULL,
+    Löschen bit NOT NULL DEFAULT (0),
+    BetriebsID int NULL,
+    aktKMStand int NULL,
+    aktBetrStand int NULL,
+    [User] nvarchar(100) NULL,
+    [Timestamp] datetime NULL
+)
+GO
+
 -- Table types of the sensor read (LoadSensorik_NEW): the missions asked for and the rows handed back.
 IF TYPE_ID(N'dbo.tblt_teleEinsatzIds') IS NULL
 CREATE TYPE dbo.tblt_teleEinsatzIds AS TABLE (
@@ -840,49 +885,11 @@ BEGIN
 END
 GO
 
--- Vehicles and devices per client and year (GetValues, telematics, costs); Extern/Preis: hourly rates.
-IF OBJECT_ID(N'dbo.tblFahrzeugeundGeräte') IS NULL
-CREATE TABLE dbo.[tblFahrzeugeundGeräte] (
-    FuGID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
-    ClientID int NOT NULL,
-    [Year] int NOT NULL,
-    Kennzeichen nvarchar(50) NULL,
-    Fahrzeugbeschreibung nvarchar(255) NULL,
-    Hersteller nvarchar(100) NULL,
-    Zulassung datetime NULL,
-    Fahrgestellnummer nvarchar(100) NULL,
-    KENummer nvarchar(100) NULL,
-    JAP nvarchar(50) NULL,
-    Sonstiges nvarchar(max) NULL,
-    Kommentar nvarchar(max) NULL,
-    GeräteGrID int NULL,
-    Kostenstelle nvarchar(50) NULL,
-    VerwKostenstID int NULL,
-    SchnittID int NULL,
-    TankID int NULL,
-    TBID int NULL,
-    RessourceGruppe nvarchar(50) NULL,
-    RessourceNr int NULL,
-    Breite float NULL,
-    heimTanker bit NOT NULL DEFAULT (0),
-    FuerReporter bit NOT NULL DEFAULT (0),
-    Anschaffungsdatum datetime NULL,
-    Anschaffungspreis float NULL,
-    NutzungsdauerJahre float NULL,
-    BetriebsstdJahr float NULL,
-    BetriebsstoffeStd float NULL,
-    ReparaturJahr float NULL,
-    Preis decimal(18,2) NULL, -- internal price per hour
-    Extern decimal(18,2) NULL, -- external price per hour
-    txtProzente decimal(9,2) NULL, -- surcharge in percent for the external price
-    Preishinweis nvarchar(255) NULL,
-    Löschen bit NOT NULL DEFAULT (0),
-    BetriebsID int NULL,
-    aktKMStand int NULL,
-    aktBetrStand int NULL,
-    [User] nvarchar(100) NULL,
-    [Timestamp] datetime NULL
-)
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Leistungsbereiche' AND COLUMN_NAME = N'Tätigkeit')
+ALTER TABLE dbo.[tbl Leistungsbereiche] ADD Tätigkeit nvarchar(255) NULL
+GO
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblPersonaldetails' AND COLUMN_NAME = N'PersID')
+ALTER TABLE dbo.tblPersonaldetails ADD PersID int NULL, Transponder nvarchar(50) NULL, Euro decimal(18,2) NULL
 GO
 
 -- Travel allowance a person is entitled to (GetValues.getWegegeldID).
@@ -1056,38 +1063,9 @@ CREATE TABLE dbo.[tblPrioritäten] (
 )
 GO
 
--- Orders apart from the inspection dates (category 'Prüftermine'), with their status, category and priority texts,
--- and the texts of 005's order and accident sheets (customer, cost centre, done or not). Kategorie holds the
--- category's KatKontrID (003 CreateTaskFromKataster, 011's Auftragsmanager).
-IF OBJECT_ID(N'dbo.vw_Aufträge_ohne_Prüftermine') IS NULL
-EXEC(N'CREATE VIEW dbo.[vw_Aufträge_ohne_Prüftermine] AS
-SELECT a.AuftragsErinnID, a.ClientID, a.[Year], a.Auftrag, s.FieldValue AS Auftragsstatus, a.Status AS AuftragsstatusID,
-    k.Bauwerk AS AuftrKategorie, a.Kategorie, a.KatKontrID, a.Erledigt, a.ErledigtAm, a.ErledigungsTermin, a.MerkDatum,
-    ISNULL(a.AuftragsDatum, a.[Timestamp]) AS AuftragsDatum, p.Priorität AS PrioText, p.PrioZahl, a.FreiAuftNr,
-    a.StraßenID AS Abschnitt, a.Ortsbeschr, a.Name, a.ProbNr, a.Kundennummer, a.VerwHauhsID, a.VerwKostenstID, a.SachkontoID,
-    a.AuftrUnterscheid, a.AuftragFür, a.AuftragFür AS AuftragFuer, a.MWSt, a.Vorkkosten, a.KatObjGen, a.TeleEinsatzID,
-    a.[User] AS ErstelltVon, a.[User] AS ErstelltName, a.X, a.Y,
-    CAST(a.AuftragsErinnID AS nvarchar(20)) + N'' | '' + ISNULL(a.Auftrag, N'''') AS Kombo,
-    a.InterneAuftrArt, a.Auftragsart, a.Tätigkeit, a.Sonstiges, a.AusfuehrDurch AS Ausführer,
-    a.Kostenträger, a.UnfallKM, a.AnsprechPartner, CAST(NULL AS nvarchar(20)) AS AnsprechAnrede,
-    CAST(NULL AS nvarchar(20)) AS SachbAnrede, a.Name AS SachbName, ku.Name AS KundeKomplettName,
-    a.Kostenträger AS KTR_Code, a.Kostenträger AS KTR_Beschreib,
-    ks.VerwKostenstCode AS VerwKST, ks.VerwKostenstBeschreib AS VerwKSTBeschreib,
-    vk.VerwCode AS Sachk, vk.VerwBeschreib AS SachkBeschreib,
-    CAST(NULL AS nvarchar(max)) AS BuchPers, CAST(NULL AS nvarchar(max)) AS BuchGerät, CAST(NULL AS nvarchar(max)) AS BuchMat,
-    CASE WHEN a.Erledigt = 1 THEN N''erledigt'' ELSE N''offen'' END AS strErledigt
-FROM dbo.tblAuftragserinnerung a
-    LEFT JOIN dbo.tblFieldValue s ON s.[Group] = N''Auftragsstatus'' AND s.ClientID = a.ClientID AND s.FieldIdentity = a.Status
-    LEFT JOIN dbo.tblAuftragserinnerungKategorien k ON CAST(k.KatKontrID AS nvarchar(20)) = a.Kategorie
-    LEFT JOIN dbo.[tblPrioritäten] p ON p.ZustandsID = a.Priorität
-    LEFT JOIN dbo.tblKunden ku ON ku.Kundennummer = a.Kundennummer
-    LEFT JOIN dbo.tblVerwKostenstelle ks ON ks.VerwKostenstID = a.VerwKostenstID
-    LEFT JOIN dbo.tblVerwKategorie vk ON vk.VerwHauhsID = a.SachkontoID
-WHERE ISNULL(k.Bauwerk, N'''') <> N''Prüftermine''')
-GO
-
 -- needed by 011 Betrieb (Ressourcenmanager, Aufmaß) and 011 Stammdaten: stores, suppliers, fuels, rough groups,
--- third-party equipment, cost units and centres, and the stock of a material per store and year.
+-- third-party equipment, cost units and centres (the stock of a material per store and year, vw_LagerMaterialJahressummen,
+-- is in 011_ValtaRel_2_Betrieb.sql after the tables it reads).
 IF OBJECT_ID(N'dbo.tblLagerart') IS NULL
 CREATE TABLE dbo.tblLagerart (
     LagerArtID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
@@ -1192,27 +1170,6 @@ CREATE TABLE dbo.tblVerwKostenstelle (
 )
 GO
 
--- The stock of a material's store place per year: its receipts and issues (tblLager, "Zu/Abgänge") less the
--- free issues from that store (tblfreieLagerausgabe).
-IF OBJECT_ID(N'dbo.vw_LagerMaterialJahressummen') IS NULL
-EXEC(N'CREATE VIEW dbo.vw_LagerMaterialJahressummen AS
-SELECT lm.LagerMatID, lm.LagerID, lm.ClientID, lm.Material, y.[Year], m.Einheit, ISNULL(m.KraftstoffID, 0) AS KraftstoffID,
-    ISNULL(m.[Delete], 0) AS isDeleted, lm.Material + N'' ('' + ISNULL(l.Lagerart, N'''') + N'')'' AS Kombo,
-    ISNULL((SELECT SUM(z.Menge) FROM dbo.tblLager z
-        WHERE z.ClientID = lm.ClientID AND z.Material = lm.Material AND z.LagerArtID = lm.LagerID AND z.[Year] = y.[Year]), 0)
-    - ISNULL((SELECT SUM(f.Menge) FROM dbo.tblfreieLagerausgabe f
-        WHERE f.ClientID = lm.ClientID AND f.Material = lm.Material AND f.LagerArtID = lm.LagerID AND f.[Year] = y.[Year]), 0) AS Restmeng
-FROM dbo.tblLagerMaterial lm
-    CROSS JOIN dbo.tblYear y
-    LEFT JOIN dbo.tblMaterial m ON m.ClientID = lm.ClientID AND m.Material = lm.Material
-    LEFT JOIN dbo.tblLagerart l ON l.LagerArtID = lm.LagerID')
-GO
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Leistungsbereiche' AND COLUMN_NAME = N'Tätigkeit')
-ALTER TABLE dbo.[tbl Leistungsbereiche] ADD Tätigkeit nvarchar(255) NULL
-GO
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblPersonaldetails' AND COLUMN_NAME = N'PersID')
-ALTER TABLE dbo.tblPersonaldetails ADD PersID int NULL, Transponder nvarchar(50) NULL, Euro decimal(18,2) NULL
-GO
 IF OBJECT_ID(N'dbo.tblTeleEinsatzStatusTypStatic') IS NULL
 CREATE TABLE dbo.tblTeleEinsatzStatusTypStatic (
     TeleEinsatzStatusTypID int NOT NULL PRIMARY KEY,
@@ -1317,4 +1274,34 @@ CREATE TABLE dbo.tblKunden (
     Username nvarchar(100) NULL,
     [Timestamp] datetime NULL
 )
+GO
+
+-- Orders apart from the inspection dates (category 'Prüftermine'), with their status, category and priority texts,
+-- and the texts of 005's order and accident sheets (customer, cost centre, done or not). Kategorie holds the
+-- category's KatKontrID (003 CreateTaskFromKataster, 011's Auftragsmanager).
+IF OBJECT_ID(N'dbo.vw_Aufträge_ohne_Prüftermine') IS NULL
+EXEC(N'CREATE VIEW dbo.[vw_Aufträge_ohne_Prüftermine] AS
+SELECT a.AuftragsErinnID, a.ClientID, a.[Year], a.Auftrag, s.FieldValue AS Auftragsstatus, a.Status AS AuftragsstatusID,
+    k.Bauwerk AS AuftrKategorie, a.Kategorie, a.KatKontrID, a.Erledigt, a.ErledigtAm, a.ErledigungsTermin, a.MerkDatum,
+    ISNULL(a.AuftragsDatum, a.[Timestamp]) AS AuftragsDatum, p.Priorität AS PrioText, p.PrioZahl, a.FreiAuftNr,
+    a.StraßenID AS Abschnitt, a.Ortsbeschr, a.Name, a.ProbNr, a.Kundennummer, a.VerwHauhsID, a.VerwKostenstID, a.SachkontoID,
+    a.AuftrUnterscheid, a.AuftragFür, a.AuftragFür AS AuftragFuer, a.MWSt, a.Vorkkosten, a.KatObjGen, a.TeleEinsatzID,
+    a.[User] AS ErstelltVon, a.[User] AS ErstelltName, a.X, a.Y,
+    CAST(a.AuftragsErinnID AS nvarchar(20)) + N'' | '' + ISNULL(a.Auftrag, N'''') AS Kombo,
+    a.InterneAuftrArt, a.Auftragsart, a.Tätigkeit, a.Sonstiges, a.AusfuehrDurch AS Ausführer,
+    a.Kostenträger, a.UnfallKM, a.AnsprechPartner, CAST(NULL AS nvarchar(20)) AS AnsprechAnrede,
+    CAST(NULL AS nvarchar(20)) AS SachbAnrede, a.Name AS SachbName, ku.Name AS KundeKomplettName,
+    a.Kostenträger AS KTR_Code, a.Kostenträger AS KTR_Beschreib,
+    ks.VerwKostenstCode AS VerwKST, ks.VerwKostenstBeschreib AS VerwKSTBeschreib,
+    vk.VerwCode AS Sachk, vk.VerwBeschreib AS SachkBeschreib,
+    CAST(NULL AS nvarchar(max)) AS BuchPers, CAST(NULL AS nvarchar(max)) AS BuchGerät, CAST(NULL AS nvarchar(max)) AS BuchMat,
+    CASE WHEN a.Erledigt = 1 THEN N''erledigt'' ELSE N''offen'' END AS strErledigt
+FROM dbo.tblAuftragserinnerung a
+    LEFT JOIN dbo.tblFieldValue s ON s.[Group] = N''Auftragsstatus'' AND s.ClientID = a.ClientID AND s.FieldIdentity = a.Status
+    LEFT JOIN dbo.tblAuftragserinnerungKategorien k ON CAST(k.KatKontrID AS nvarchar(20)) = a.Kategorie
+    LEFT JOIN dbo.[tblPrioritäten] p ON p.ZustandsID = a.Priorität
+    LEFT JOIN dbo.tblKunden ku ON ku.Kundennummer = a.Kundennummer
+    LEFT JOIN dbo.tblVerwKostenstelle ks ON ks.VerwKostenstID = a.VerwKostenstID
+    LEFT JOIN dbo.tblVerwKategorie vk ON vk.VerwHauhsID = a.SachkontoID
+WHERE ISNULL(k.Bauwerk, N'''') <> N''Prüftermine''')
 GO

@@ -163,6 +163,85 @@ IF TYPE_ID(N'dbo.tblt_columnNames') IS NULL
 CREATE TYPE dbo.tblt_columnNames AS TABLE (columnName nvarchar(255) NULL)
 GO
 
+-- The deployment report's data (rptEinsatzbericht, TelematikData.LoadTeleData) for the deployments in @teleEinsatzIds:
+-- one: the key figures, a row each: the values of one sensor from the devices of one device group, named
+--   <GeräteGrID>_<TeleSensorID>_<ClientID> (its column in three), with the group's kind of work (GerätegruppeEinsatzart),
+--   the sensor as its place in the group (Sort), caption, unit, decimal places and format;
+-- two: the deployments' header (vehicle, start, end, staff);
+-- three: a row per deployment (start, end, duration, distance, the Baulast number of the road of its first point, the
+--   streets) with the sum of each key figure's values (SensorWert / Umrechnung).
+-- Given back as three result sets, or written into the three tables the report names. The report hands no
+-- @groupByColumns: a row per deployment.
+IF OBJECT_ID(N'dbo.teleGetReportData') IS NOT NULL DROP PROCEDURE dbo.teleGetReportData
+GO
+CREATE PROCEDURE dbo.teleGetReportData
+    @teleEinsatzIds dbo.tblt_teleEinsatzIds READONLY,
+    @groupByColumns dbo.tblt_columnNames READONLY,
+    @tmpTableResultSetOne nvarchar(255) = NULL,
+    @tmpTableResultSetTwo nvarchar(255) = NULL,
+    @tmpTableResultSetThree nvarchar(255) = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    SELECT g.TeleEinsatzID, f.GeräteGrID, s.TeleSensorID,
+        CAST(f.GeräteGrID AS nvarchar(20)) + N'_' + CAST(s.TeleSensorID AS nvarchar(20)) + N'_' + CAST(e.ClientID AS nvarchar(20)) AS Kennzahl,
+        w.SensorWert / ISNULL(NULLIF(s.Umrechnung, 0), 1) AS Wert
+    INTO #Werte
+    FROM dbo.tblTeleGPS g
+        INNER JOIN dbo.tblTeleEinsatz e ON e.TeleEinsatzID = g.TeleEinsatzID
+        INNER JOIN dbo.tblTeleGPSGeraet d ON d.TeleGPSID = g.TeleGPSID
+        INNER JOIN dbo.[tblFahrzeugeundGeräte] f ON f.FuGID = d.FuGID
+        INNER JOIN dbo.tblTeleSensorWert w ON w.TeleGPSGeraetID = d.TeleGPSGeraetID
+        INNER JOIN dbo.tblTeleSensorStatic s ON s.TeleSensorID = w.TeleSensorID
+    WHERE g.TeleEinsatzID IN (SELECT TeleEinsatzID FROM @teleEinsatzIds) AND f.GeräteGrID IS NOT NULL;
+
+    SELECT k.Kennzahl AS GeraetGrpID_TeleKennzahlStandardID_TeleKennzahlClientID, k.Kennzahl AS ColumnName,
+        gg.GerätegruppeEinsatzart, k.TeleSensorID AS Sort, s.Beschreibung, s.Einheit, 2 AS DezimalStellen, N'N2' AS FormatString
+    INTO #Spalten
+    FROM (SELECT DISTINCT Kennzahl, GeräteGrID, TeleSensorID FROM #Werte) k
+        INNER JOIN dbo.tblTeleSensorStatic s ON s.TeleSensorID = k.TeleSensorID
+        LEFT JOIN dbo.[tblGerätegruppe] gg ON gg.GeräteGrID = k.GeräteGrID;
+
+    SELECT e.TeleEinsatzID, f.Kennzeichen, e.Von, e.Bis, e.Personal
+    INTO #Kopf
+    FROM dbo.tblTeleEinsatz e
+        LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.FuGID = e.FUGID
+    WHERE e.TeleEinsatzID IN (SELECT TeleEinsatzID FROM @teleEinsatzIds);
+
+    SELECT e.TeleEinsatzID, e.Von AS VonZeit, e.Bis AS BisZeit, e.Dauer, e.Distanz AS Strecke,
+        (SELECT TOP 1 pd.POIDetail FROM dbo.tblTeleGPS g
+            INNER JOIN dbo.tblTelePOIDetail pd ON pd.TelePOIID = g.StrassenID
+            INNER JOIN dbo.tblTelePOIDetailTyp t ON t.TelePOIDetailTypID = pd.TelePOIDetailTypID AND t.TelePOIDetailTyp = N'BaulastNummer'
+         WHERE g.TeleEinsatzID = e.TeleEinsatzID ORDER BY g.TeleGPSID) AS Baulast,
+        e.StreetString AS Straße
+    INTO #Einsatz
+    FROM dbo.tblTeleEinsatz e
+    WHERE e.TeleEinsatzID IN (SELECT TeleEinsatzID FROM @teleEinsatzIds);
+
+    DECLARE @Spalten nvarchar(max) = N'', @Kennzahl nvarchar(100) = N'';
+    WHILE 1 = 1
+    BEGIN
+        SET @Kennzahl = (SELECT MIN(ColumnName) FROM #Spalten WHERE ColumnName > @Kennzahl);
+        IF @Kennzahl IS NULL BREAK;
+        SET @Spalten = @Spalten + N', (SELECT SUM(w.Wert) FROM #Werte w WHERE w.TeleEinsatzID = d.TeleEinsatzID AND w.Kennzahl = N'''
+            + @Kennzahl + N''') AS [' + @Kennzahl + N']';
+    END
+
+    IF @tmpTableResultSetOne IS NULL
+    BEGIN
+        SELECT * FROM #Spalten ORDER BY GerätegruppeEinsatzart, Sort;
+        SELECT * FROM #Kopf ORDER BY TeleEinsatzID;
+        EXEC (N'SELECT d.*' + @Spalten + N' FROM #Einsatz d ORDER BY d.TeleEinsatzID');
+        RETURN;
+    END
+    EXEC (N'DROP TABLE IF EXISTS ' + @tmpTableResultSetOne + N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetTwo
+        + N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetThree + N';');
+    EXEC (N'SELECT * INTO ' + @tmpTableResultSetOne + N' FROM #Spalten');
+    EXEC (N'SELECT * INTO ' + @tmpTableResultSetTwo + N' FROM #Kopf');
+    EXEC (N'SELECT d.*' + @Spalten + N' INTO ' + @tmpTableResultSetThree + N' FROM #Einsatz d');
+END
+GO
+
 IF OBJECT_ID(N'dbo.tele_Report_fill') IS NOT NULL DROP PROCEDURE dbo.tele_Report_fill
 GO
 CREATE PROCEDURE dbo.tele_Report_fill @userId int, @Gruppe nvarchar(255), @tmpTableResultSetOne nvarchar(255),

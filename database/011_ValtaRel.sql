@@ -492,3 +492,13 @@ CREATE TABLE dbo.tblSchnittJournal (
     [User] nvarchar(100) NULL
 )
 GO
+
+-- The lines of a saved grid filter (tblFlexiFilter): Page_FlexiFilter writes one row per condition of the filter
+-- generator ('Field|Auswahl|Bedingung|Wert1|Wert2|Sort|Check|AndOr') and reads them back when the filter is chosen.
+IF OBJECT_ID(N'dbo.tblFlexiFilterDetails') IS NULL
+CREATE TABLE dbo.tblFlexiFilterDetails (
+    FlexiFilterDetailID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    FlexiFilterID int NOT NULL,
+    FilterDetail nvarchar(max) NULL
+)
+GO

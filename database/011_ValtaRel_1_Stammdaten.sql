@@ -1017,6 +1017,19 @@ CREATE TABLE dbo.[tblGerätegruppe] (
 )
 GO
 
+-- Sensor values per GPS point of an Einsatz (POI info of a Telematik point): vehicle, device group, sensor,
+-- raw value and the divisor Umrechnung. Needed by 006 GalriTix; it stands here, after tblGerätegruppe, which it reads.
+IF OBJECT_ID(N'dbo.vw_TeleEinsatzPunktSensorDaten') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_TeleEinsatzPunktSensorDaten AS
+SELECT g.TeleEinsatzID, g.TeleGPSID, f.Kennzeichen, gg.Gerätegruppe, s.Beschreibung, w.SensorWert, s.Einheit, ISNULL(s.Umrechnung, 1) AS Umrechnung
+FROM dbo.tblTeleGPS g
+    INNER JOIN dbo.tblTeleGPSGeraet d ON d.TeleGPSID = g.TeleGPSID
+    INNER JOIN dbo.tblTeleSensorWert w ON w.TeleGPSGeraetID = d.TeleGPSGeraetID
+    INNER JOIN dbo.tblTeleSensorStatic s ON s.TeleSensorID = w.TeleSensorID
+    LEFT JOIN dbo.tblFahrzeugeundGeräte f ON f.FuGID = d.FuGID
+    LEFT JOIN dbo.tblGerätegruppe gg ON gg.GeräteGrID = f.GeräteGrID')
+GO
+
 -- The code of a department (011 Aufmaßübersicht: the personnel rate group of the workbook).
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblVerwFachbereiche' AND COLUMN_NAME = N'VerwFachberCode')
 ALTER TABLE dbo.tblVerwFachbereiche ADD VerwFachberCode nvarchar(50) NULL

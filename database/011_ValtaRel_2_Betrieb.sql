@@ -7,19 +7,9 @@
 -- 'warning' asks the user, 'error' stops the save.
 
 -- ===================================================================================================
--- Day reports ([tbl Nachkalkulation], made by 001's file): the order, the read-in run and the cost sums the
--- operations pages write and read.
+-- Day reports ([tbl Nachkalkulation], made by 001's file with the order, the read-in run and the cost sums the
+-- operations pages write and read).
 -- ===================================================================================================
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachkalkulation' AND COLUMN_NAME = N'AuftrErinnID')
-ALTER TABLE dbo.[tbl Nachkalkulation] ADD AuftrErinnID int NULL, NKAbschnittID int NULL, LBID int NULL, KalkID int NULL,
-    EinleseVorgang nvarchar(255) NULL, [User] nvarchar(255) NULL, PersonalEuro decimal(18,2) NULL, MaterialEuro decimal(18,2) NULL,
-    FremdEuro decimal(18,2) NULL, MTWEuro decimal(18,2) NULL, UniEuro decimal(18,2) NULL, LKWEuro decimal(18,2) NULL,
-    VerwHauhsID int NULL, [erstellt von] nvarchar(20) NULL
-GO
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachk Personal' AND COLUMN_NAME = N'bis')
-ALTER TABLE dbo.[tbl Nachk Personal] ADD bis datetime NULL, Pause float NULL, GesamtPersonal decimal(18,2) NULL, Euro decimal(18,2) NULL,
-    Zuschläge decimal(18,2) NULL, Zuschlagsstunden float NULL, KM float NULL
-GO
 -- a surcharge row's own ID and the staff booking in the making it came from (TB_Insert_Zuschl, TB_Save)
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblNachkLohnzuschläge' AND COLUMN_NAME = N'IDZuschlag')
 ALTER TABLE dbo.[tblNachkLohnzuschläge] ADD IDZuschlag int NULL, KalkPersID int NULL
@@ -250,6 +240,23 @@ CREATE TABLE dbo.tblfreieLagerausgabe (
 )
 GO
 
+-- The stock of a material's store place per year: its receipts and issues (tblLager, "Zu/Abgänge") less the
+-- free issues from that store (tblfreieLagerausgabe). 003's SetValues names it too; it stands here, after the tables
+-- it reads.
+IF OBJECT_ID(N'dbo.vw_LagerMaterialJahressummen') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_LagerMaterialJahressummen AS
+SELECT lm.LagerMatID, lm.LagerID, lm.ClientID, lm.Material, y.[Year], m.Einheit, ISNULL(m.KraftstoffID, 0) AS KraftstoffID,
+    ISNULL(m.[Delete], 0) AS isDeleted, lm.Material + N'' ('' + ISNULL(l.Lagerart, N'''') + N'')'' AS Kombo,
+    ISNULL((SELECT SUM(z.Menge) FROM dbo.tblLager z
+        WHERE z.ClientID = lm.ClientID AND z.Material = lm.Material AND z.LagerArtID = lm.LagerID AND z.[Year] = y.[Year]), 0)
+    - ISNULL((SELECT SUM(f.Menge) FROM dbo.tblfreieLagerausgabe f
+        WHERE f.ClientID = lm.ClientID AND f.Material = lm.Material AND f.LagerArtID = lm.LagerID AND f.[Year] = y.[Year]), 0) AS Restmeng
+FROM dbo.tblLagerMaterial lm
+    CROSS JOIN dbo.tblYear y
+    LEFT JOIN dbo.tblMaterial m ON m.ClientID = lm.ClientID AND m.Material = lm.Material
+    LEFT JOIN dbo.tblLagerart l ON l.LagerArtID = lm.LagerID')
+GO
+
 -- Stock issues billed in a cost statement (Kostenaufstellung); such an issue is locked ("gebl").
 IF OBJECT_ID(N'dbo.tblAbrechnBerichte') IS NULL
 CREATE TABLE dbo.tblAbrechnBerichte (
@@ -453,6 +460,23 @@ BEGIN
 END
 GO
 
+-- The vehicles of a day report (TB_Save, Leistungserfassung).
+IF OBJECT_ID(N'dbo.tbl Nachk Geräte') IS NULL
+CREATE TABLE dbo.[tbl Nachk Geräte] (
+    ID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [Blatt Nr] int NOT NULL,
+    Kennzeichen nvarchar(50) NULL,
+    Stunden float NULL,
+    KM float NULL,
+    Euro decimal(18,4) NULL,
+    Gesamt decimal(18,2) NULL,
+    Repariert bit NOT NULL DEFAULT (0),
+    Ersatzteile nvarchar(255) NULL,
+    Ersatzteilkosten decimal(18,2) NULL,
+    Reparaturbeschreibung nvarchar(max) NULL
+)
+GO
+
 -- Writes the day report of one tblKalkulation row (header, staff rows with their surcharges, vehicles) and marks
 -- the row as written (KalkArtID 1); gives back the sheet number.
 IF OBJECT_ID(N'dbo.TB_Save') IS NOT NULL DROP PROCEDURE dbo.TB_Save
@@ -540,22 +564,6 @@ GO
 -- Leistungserfassung (10): the vehicles, third-party devices and material of a day report, and per person and
 -- day the booked hours against the target hours (tblArbeitszeitTypPersNr).
 -- ===================================================================================================
-IF OBJECT_ID(N'dbo.tbl Nachk Geräte') IS NULL
-CREATE TABLE dbo.[tbl Nachk Geräte] (
-    ID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
-    [Blatt Nr] int NOT NULL,
-    Kennzeichen nvarchar(50) NULL,
-    Stunden float NULL,
-    KM float NULL,
-    Euro decimal(18,4) NULL,
-    Gesamt decimal(18,2) NULL,
-    Repariert bit NOT NULL DEFAULT (0),
-    Ersatzteile nvarchar(255) NULL,
-    Ersatzteilkosten decimal(18,2) NULL,
-    Reparaturbeschreibung nvarchar(max) NULL
-)
-GO
-
 IF OBJECT_ID(N'dbo.tblNachkFremdgeräte') IS NULL
 CREATE TABLE dbo.[tblNachkFremdgeräte] (
     ID int IDENTITY(1,1) NOT NULL PRIMARY KEY,

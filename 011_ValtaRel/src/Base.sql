@@ -286,6 +286,13 @@ INSERT INTO tblDBAdminCommands (DBAdminCommandID, Kategorie, OrderPosition, Titl
  (19, 'Dateien', 4, 'Tisoware-Downloadpfad aktualisieren', 'Tisoware-Downloadpfad aktualisieren', 'UpdateTisowareDownloadPath'),
  (20, 'Telematik', 1, 'Beschädigte POI-Polygone reparieren', 'POI-Polygone der Telematik reparieren', 'RepairDamagedTelePOIPolygons'),
  (21, 'System', 1, 'Arbeitsspeicher freigeben', 'Arbeitsspeicher freigeben', 'ResetRAM');
+-- The release notes the settings page lists (MainSettings.13 LoadReleaseNotes), newest version first.
+CREATE TABLE tblDBReleaseNotes (
+    ID INTEGER PRIMARY KEY,
+    Version TEXT NOT NULL,
+    Notes TEXT,
+    ReleaseDate DATETIME
+);
 -- Pages of the area: the ObjectCodeDescription runs through MakeFunction (ClsDynamicFunctions).
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID) VALUES
  (81, 'Modul', 'OpenPage(Einstellungen, /ValtaRel;component/Module/Settings/MainPage_Settings.xaml)', 'Einstellungen', 'Einstellungen', 'Einstellungen Admin', 0, 0, 81),

@@ -1,26 +1,25 @@
 ' Stands in for the rest of 006's ModFunctions module that ModThreads.vb, ModFunctions.11.vb, ModFunctions.14.vb and
 ' Mod_LockScreen.vb reach (see ModFunctions.vb), and for the WPF names they use: brushes, the MahApps dialogs, the
-' message box (which here throws its text), the lock screen's border, frame and blur. LoadSensorik (ModFunctions.8) stands in for 003's sensor load, which needs user table
-' types the SQL Server stand-in does not have; it records the Einsätze it was asked for.
+' message box (which here throws its text), the lock screen's border, frame and blur; ModFunctions.8's sensor load and the
+' panels its POI info fills (SP_TeleInfo, the window's SP_PoiInfo).
 Partial Friend Module ModFunctions
     Public DataAdapter_GISKarteninfos, DataAdapter_Legende, DataAdapter_Telematik, DataAdapter_Tracking, DataAdapter_Kataster, DataAdapter_Aufträge, DataAdapter_TelePOI As SqlClient.SqlDataAdapter
     Public DataTable_GISKarteninfos, DataTable_Legende, DataTable_Telematik, DataTable_Tracking, DataTable_Kataster, DataTable_Aufträge, DataTable_TelePOI As DataTable
-    Public DicTeleEinsatzTypColors As New Dictionary(Of String, SolidColorBrush)
+    Public DicTeleEinsatzTypColors As New Dictionary(Of String, Object) ' Object: the POI info (ModFunctions.8) hands a colour on to WPF's Brush
     Public DicTrackingInfo As New Dictionary(Of Long, String)
     Public AryMultiTeleGPSID As New ArrayList
     Public lstCheckboxes As New List(Of Object)
     Public boolAdminMode As Boolean
     Public strActClient As String
-    Public strSensorikEinsaetze As String
+    Public DT_EinsatzSensorik As DataTable
+    Public SP_TeleInfo As Object
+    Private boolUseNewProc As Boolean = True
     Public boolRemoveAllPOIs, boolUseProxy, boolProxyRestart As Boolean
     Public strActProxyServer As String
     Public lstActiveThreads As New List(Of Threading.Thread)
     Public ActBorderLock, ActBorderSmallCenter As New Rahmen
     Public ActFrameSmallCenter As New Rahmen
 
-    Public Sub LoadSensorik(TeleEinsatzIDs As String)
-        strSensorikEinsaetze = TeleEinsatzIDs
-    End Sub
     Public Sub RemoveTelePOIArea()
     End Sub
     Public Sub CheckKarteninfos(sender As Object, e As Object)
@@ -58,6 +57,7 @@ End Class
 Partial Public MustInherit Class MainWindow
     Public TeBloLoadTracking As New Element, brdLoadTracking As New Rahmen
     Public brdMain, MenuMain, SP_InfoMain As New Rahmen
+    Public SP_PoiInfo As Object
     Public ResizeMode As ResizeMode = ResizeMode.CanResize
     Public ShowCloseButton As Boolean = True
 End Class

@@ -15,7 +15,7 @@ Public Class StartTests
     Public Sub Start_laedt_Mandant_Farben_und_alle_Module()
         D.Anlegen()
         ByteVersion = 2
-        DicTeleInfo.Clear() : AryMultiTeleGPSID.Clear() : DicTrackingInfo.Clear() : DicTeleEinsatzTypColors.Clear()
+        DicTeleInfo.Clear() : AryMultiTeleGPSID.Clear() : DicTrackingInfo.Clear() : DicTeleEinsatzTypColors.Clear() : DT_EinsatzSensorik = Nothing
 
         Assert.Equal("Musterstadt", D.Sql("SELECT tblClient.ClientDescription
         From tblClient
@@ -48,7 +48,7 @@ Public Class StartTests
         Assert.StartsWith(Date.Today.AddHours(8).ToString & "|Streuen|", DicTeleInfo.Values(0))
         Assert.EndsWith("|" & D.Einsatz1 & "|False", DicTeleInfo.Values(0))
         Assert.Contains("|K|A|1||", DicTeleInfo.Values(2))
-        Assert.Null(strSensorikEinsaetze)
+        Assert.Null(DT_EinsatzSensorik)
         Assert.Equal(3, DataTable_Telematik.Rows.Count)
         Assert.Equal("B-GT 1", DataTable_Telematik.Rows(0)("Kennzeichen"))
         Dim Legende = DataTable_Legende.Select("TeleEinsatzID = " & D.Einsatz1).Single()
