@@ -232,7 +232,7 @@ public sealed class Server
 
     void LoadSchema(string db)
     {
-        if (_schema.Count == 0) return;
+        if (_schema.Count == 0 || SystemDatabases.Contains(db, StringComparer.OrdinalIgnoreCase)) return; // master, tempdb … hold no program tables
         var s = new Session(this, db, "sa", "schema");
         try
         {
