@@ -880,6 +880,14 @@ CREATE TABLE dbo.[tblFahrzeugeundGeräte] (
     BetriebsID int NULL,
     aktKMStand int NULL,
     aktBetrStand int NULL,
+    VerwHausID int NULL, -- tblVerwKategorie (Sachkonto)
+    EigeneJD bit NOT NULL DEFAULT (0),
+    für nvarchar(255) NULL,
+    KartenFugID int NULL,
+    BaujahrDatum datetime NULL,
+    Subunternehmer nvarchar(255) NULL,
+    DAU nvarchar(50) NULL,
+    Buchungsregister nvarchar(255) NULL,
     [User] nvarchar(100) NULL,
     [Timestamp] datetime NULL
 )
@@ -1317,4 +1325,12 @@ CREATE TABLE dbo.tblKunden (
     Username nvarchar(100) NULL,
     [Timestamp] datetime NULL
 )
+GO
+
+-- needed by 005 EvtaTix (the vehicle sheet's photos: media of area 2 by plate)
+IF OBJECT_ID(N'dbo.vw_DragAndDrop') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_DragAndDrop AS
+SELECT d.PrimaryKey, d.AreaID, d.ID, d.StrID, d.ClientID, d.FullPath AS FilePath, d.relativPath, d.FileType, d.Extension, d.[Note],
+    d.IsReference, d.DocCatID, d.Username, d.createDate
+FROM dbo.tblDragAndDrop d')
 GO

@@ -18,7 +18,8 @@ CREATE TABLE dbo.tmptblMonatLohnPersNr_A (
     ClientID int NULL,
     [Year] int NULL,
     VonDatum datetime NULL,
-    BisDatum datetime NULL
+    BisDatum datetime NULL,
+    Mitteilung nvarchar(max) NULL -- note printed under the person's sums (subrptZusatztext)
 )
 GO
 
@@ -131,32 +132,40 @@ GROUP BY AuftragsErinnID, [Year]')
 GO
 
 -- ===================================================================================================
--- Object register: the current values of an object's inspection with their captions (subrptObjectCurrent,
--- subrptObjectDetails), and the photos of the inspections (subrptPictures, object sheet 89).
+-- Object register: the current values of an object's inspection with the captions, categories and order of
+-- their fields (subrptObjectCurrent, subrptObjectDetails), and the photos of the inspections (tblObjectPhoto, where
+-- 003's DragAndDrop keeps them, with the file's path as GetMedia puts it together: subrptPictures, object sheet 89).
 -- ===================================================================================================
 IF OBJECT_ID(N'dbo.vw_ObjectValuesUebersetzt') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_ObjectValuesUebersetzt AS
 SELECT k.ObjectID, k.ObjectKontrollID, k.Generation, r.ObjectkontrollDetailID AS ObjectKontrollDetailID, r.isActual, d.[Value],
-    d.ObjectKontrollFieldID, CAST(d.ObjectKontrollFieldID AS nvarchar(20)) AS LabelCaption, d.ObjectKontrollFieldID AS TabIndex,
-    CAST(NULL AS int) AS ObjectKontrollCategoryID, CAST(NULL AS nvarchar(255)) AS KatasterKategorie,
-    CAST(NULL AS nvarchar(255)) AS ObjectGroup, 0 AS SortCategory
+    d.ObjectKontrollFieldID, f.LabelCaption, f.TabIndex, f.ObjectKontrollCategoryID, f.KatasterKategorie, f.ObjectGroup, f.SortCategory
 FROM dbo.tblObjectKontrolle k
     INNER JOIN dbo.tblObjectKontrollRelation r ON r.ObjectKontrollID = k.ObjectKontrollID
-    INNER JOIN dbo.tblObjectKontrollDetail d ON d.ObjectKontrollDetailID = r.ObjectkontrollDetailID')
+    INNER JOIN dbo.tblObjectKontrollDetail d ON d.ObjectKontrollDetailID = r.ObjectkontrollDetailID
+    LEFT JOIN dbo.tblObjectServerKontrollField f ON f.ObjectKontrollFieldID = d.ObjectKontrollFieldID')
 GO
 
 IF OBJECT_ID(N'dbo.vw_Kataster_Dokumente') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_Kataster_Dokumente AS
-SELECT d.ID AS ObjectKontrollID, d.FullPath AS ZusammengesetzteSpalte, d.FileType, d.[Note], CAST(0 AS bit) AS isDeleted
-FROM dbo.tblDragAndDrop d
-WHERE d.AreaID = 0')
+SELECT p.ObjectKontrollID, p.ObjectPhotoID, (SELECT TOP 1 Backendpfad FROM dbo.tblDinobClientActual) + N''KE\'' + REPLACE(c.ClientDescription, N'' '', N'''')
+        + N''\'' + CASE p.FileType WHEN N''Photo'' THEN N''Bilder'' WHEN N''Document'' THEN N''Dokumente'' WHEN N''Video'' THEN N''Videos'' ELSE N''Unknown'' END
+        + N''\'' + p.relativPath + N''\'' + RIGHT(N''000000'' + CAST(p.ObjectPhotoID AS nvarchar(20)), 6)
+        + CASE WHEN p.FileType = N''Photo'' THEN N''O'' ELSE N'''' END + N''.'' + p.Extension AS ZusammengesetzteSpalte,
+    p.FileType, p.[Note], p.isDeleted
+FROM dbo.tblObjectPhoto p
+    INNER JOIN dbo.tblObjectKontrolle k ON k.ObjectKontrollID = p.ObjectKontrollID
+    INNER JOIN dbo.tblObject o ON o.ObjectID = k.ObjectID
+    INNER JOIN dbo.tblObjectKataster ka ON ka.ObjectKatasterID = o.ObjectKatasterID
+    LEFT JOIN dbo.tblClient c ON c.ClientID = ka.ClientID')
 GO
 
 -- ===================================================================================================
 -- Telematics reports. Each tele_Report_getData_* procedure writes the deployments the user picked
 -- (tmptblFlexiFilterIDUser rows naming tblTeleEinsatz IDs) into the four tables whose names the report passes:
 -- one: the header per deployment, two: two rows of column texts (catalogue, unit; 40 columns) for the report's header,
--- three: the rows of the report grouped as the procedure's name says, four: their sum.
+-- three: the rows of the report grouped as the procedure's name says, four: their sum. The summation reports
+-- (179-182) pass no fourth table: their sum is the "Gesamt" row of table three.
 -- ===================================================================================================
 -- Column names handed to teleGetReportData by rptEinsatzbericht.
 IF TYPE_ID(N'dbo.tblt_columnNames') IS NULL
@@ -166,7 +175,8 @@ GO
 IF OBJECT_ID(N'dbo.tele_Report_fill') IS NOT NULL DROP PROCEDURE dbo.tele_Report_fill
 GO
 CREATE PROCEDURE dbo.tele_Report_fill @userId int, @Gruppe nvarchar(255), @tmpTableResultSetOne nvarchar(255),
-    @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255)
+    @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255),
+    @Gruppierung nvarchar(255) = N'ISNULL(e.StreetString, g.Kennzeichen)'
 AS
 BEGIN
     SET NOCOUNT ON;
@@ -174,7 +184,7 @@ BEGIN
     SET @Quelle = N'FROM dbo.tblTeleEinsatz e INNER JOIN dbo.tmptblFlexiFilterIDUser f ON f.FlexiFilterPK = e.TeleEinsatzID AND f.UserID = '
         + CAST(@userId AS nvarchar(20)) + N' LEFT JOIN dbo.[tblFahrzeugeundGeräte] g ON g.FuGID = e.FUGID';
     SET @sql = N'DROP TABLE IF EXISTS ' + @tmpTableResultSetOne + N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetTwo
-        + N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetThree + N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetFour + N';';
+        + N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetThree + ISNULL(N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetFour, N'') + N';';
     EXEC (@sql);
     SET @sql = N'SELECT e.TeleEinsatzID, g.Kennzeichen AS Fahrzeugname, e.Von AS startDatum, e.Von AS startZeit, e.Bis AS endZeit, '
         + N'CAST(e.TeleEinsatzStatusTypID AS nvarchar(20)) AS Einsatzstatus, CAST(NULL AS nvarchar(20)) AS Streckenguete, '
@@ -192,11 +202,15 @@ BEGIN
     END
     SET @sql = @Titel + N' INTO ' + @tmpTableResultSetTwo + N'; INSERT INTO ' + @tmpTableResultSetTwo + N' ' + @Einheit;
     EXEC (@sql);
-    SET @sql = N'SELECT ISNULL(e.StreetString, g.Kennzeichen) AS Gruppe, ROUND(SUM(ISNULL(e.Distanz, 0)), 2) AS Strecke, SUM(ISNULL(e.Dauer, 0)) AS Einsatz, '
-        + N'SUM(ISNULL(e.Standzeit, 0)) AS Standzeit INTO ' + @tmpTableResultSetThree + N' ' + @Quelle + N' GROUP BY ISNULL(e.StreetString, g.Kennzeichen)';
+    SET @sql = N'SELECT ' + @Gruppierung + N' AS Gruppe, ROUND(SUM(ISNULL(e.Distanz, 0)), 2) AS Strecke, SUM(ISNULL(e.Dauer, 0)) AS Einsatz, '
+        + N'SUM(ISNULL(e.Standzeit, 0)) AS Standzeit INTO ' + @tmpTableResultSetThree + N' ' + @Quelle + N' GROUP BY ' + @Gruppierung;
     EXEC (@sql);
-    SET @sql = N'SELECT N''Gesamt'' AS Gruppe, ROUND(SUM(Strecke), 2) AS Strecke, SUM(Einsatz) AS Einsatz, SUM(Standzeit) AS Standzeit INTO '
-        + @tmpTableResultSetFour + N' FROM ' + @tmpTableResultSetThree;
+    IF @tmpTableResultSetFour IS NULL
+        SET @sql = N'INSERT INTO ' + @tmpTableResultSetThree + N' (Gruppe, Strecke, Einsatz, Standzeit) SELECT N''Gesamt'', ROUND(SUM(Strecke), 2), SUM(Einsatz), SUM(Standzeit) FROM '
+            + @tmpTableResultSetThree;
+    ELSE
+        SET @sql = N'SELECT N''Gesamt'' AS Gruppe, ROUND(SUM(Strecke), 2) AS Strecke, SUM(Einsatz) AS Einsatz, SUM(Standzeit) AS Standzeit INTO '
+            + @tmpTableResultSetFour + N' FROM ' + @tmpTableResultSetThree;
     EXEC (@sql);
 END
 GO
@@ -255,7 +269,7 @@ GO
 CREATE PROCEDURE dbo.tele_Report_getData_summationReportByVehicle @userId int, @tmpTableResultSetOne nvarchar(255),
     @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255) = NULL
 AS
-EXEC dbo.tele_Report_fill @userId, N'Fahrzeug', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+EXEC dbo.tele_Report_fill @userId, N'Fahrzeug', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour, N'g.Kennzeichen'
 GO
 IF OBJECT_ID(N'dbo.tele_Report_getData_summationReportByStreet') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_summationReportByStreet
 GO

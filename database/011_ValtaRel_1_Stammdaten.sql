@@ -1672,14 +1672,32 @@ CREATE TABLE dbo.tblWDFzZuordnung (
 )
 GO
 
--- The vehicles with their group and the plausibility notes on their prices (none when a price is set).
+-- The vehicles with their group and the plausibility notes on their prices (none when a price is set); for 005's
+-- vehicle sheet also their department, cost centre and Sachkonto, the write-off of the row's year and the value left
+-- after it (as FahrzeugUndGeraete_getYearlyWriteOff), and whether an inspection date is open.
 IF OBJECT_ID(N'dbo.vw_FahrzeugundGeräte') IS NULL
 EXEC(N'CREATE VIEW dbo.[vw_FahrzeugundGeräte] AS
 SELECT f.*, g.Gerätegruppe,
     CASE WHEN ISNULL(f.Preis, 0) = 0 THEN N''Kein interner Preis'' END AS PlausiInternPreis,
-    CASE WHEN ISNULL(f.Extern, 0) = 0 THEN N''Kein externer Preis'' END AS PlausiExternPreis
+    CASE WHEN ISNULL(f.Extern, 0) = 0 THEN N''Kein externer Preis'' END AS PlausiExternPreis,
+    f.Kennzeichen + N'' '' + ISNULL(f.Fahrzeugbeschreibung, N'''') AS Kombo,
+    ISNULL(f.Kennzeichen, N'''') + N'' '' + ISNULL(f.Fahrzeugbeschreibung, N'''') + N'' '' + ISNULL(f.Hersteller, N'''') AS Search,
+    f.KENummer AS [KE-Nummer], f.Löschen AS isDeleted, g.GerätegruppeEinsatzart, g.GeraeteGruppenEuro, g.TeleEinsatzTypID,
+    g.TeleRefGeräteGruppen, b.NameVorname AS Betriebszweig, ks.VerwKostenstCode, ks.VerwKostenstBeschreib,
+    ks.VerwKostenstCode + N'' '' + ks.VerwKostenstBeschreib AS VerwKStCodeBeschreib, vk.VerwCode, vk.VerwBeschreib,
+    CASE WHEN ISNULL(f.NutzungsdauerJahre, 0) > 0 AND f.[Year] >= YEAR(f.Anschaffungsdatum) AND f.[Year] < YEAR(f.Anschaffungsdatum) + f.NutzungsdauerJahre
+         THEN ROUND(f.Anschaffungspreis / f.NutzungsdauerJahre, 2) ELSE 0 END AS AbschreibJahr,
+    CASE WHEN ISNULL(f.NutzungsdauerJahre, 0) > 0 AND f.[Year] >= YEAR(f.Anschaffungsdatum)
+         THEN f.Anschaffungspreis - ROUND(f.Anschaffungspreis / f.NutzungsdauerJahre, 2)
+            * CASE WHEN f.[Year] - YEAR(f.Anschaffungsdatum) + 1 > f.NutzungsdauerJahre THEN f.NutzungsdauerJahre ELSE f.[Year] - YEAR(f.Anschaffungsdatum) + 1 END
+         ELSE f.Anschaffungspreis END AS Restwert,
+    CASE WHEN EXISTS (SELECT 1 FROM dbo.[tblFahrzeugPrüfTermine] t WHERE t.Kennzeichen = f.Kennzeichen AND t.ClientID = f.ClientID AND t.PrüfStatusID = 1)
+         THEN 1 ELSE 0 END AS isExistPrüftermin
 FROM dbo.[tblFahrzeugeundGeräte] f
-    LEFT JOIN dbo.[tblGerätegruppe] g ON g.GeräteGrID = f.GeräteGrID AND g.ClientID = f.ClientID')
+    LEFT JOIN dbo.[tblGerätegruppe] g ON g.GeräteGrID = f.GeräteGrID AND g.ClientID = f.ClientID
+    LEFT JOIN dbo.tblBetriebszweige b ON b.BetriebsID = f.BetriebsID
+    LEFT JOIN dbo.tblVerwKostenstelle ks ON ks.VerwKostenstID = f.VerwKostenstID
+    LEFT JOIN dbo.tblVerwKategorie vk ON vk.VerwHauhsID = f.VerwHausID')
 GO
 
 IF TYPE_ID(N'dbo.tblt_FahrzeugUndGeraete_Values') IS NULL

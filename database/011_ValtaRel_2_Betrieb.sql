@@ -579,17 +579,25 @@ CREATE TABLE dbo.[tbl Nachk Material] (
 )
 GO
 
+-- Per person and day of the day reports: worked (Ist) and target (Soll) hours; for 005's time recording (144) also the
+-- day's year, month, weekday and holiday, the first start and last end (K/G, hh:mm), and the on-call hours (RB:
+-- Rufbereitschaft, booked on a Leistungsbereich with Besonderheiten 7, as 001's planner sums them).
 IF OBJECT_ID(N'dbo.vw_PersTagSollIst') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_PersTagSollIst AS
 SELECT i.Nam, i.PersNr, i.ClientID, i.[Date], i.SummevonStd, i.SummevonStd AS GesamtIstStd, ISNULL(s.NettoStd, 0) AS NettoStd,
-    i.SummevonStd - ISNULL(s.NettoStd, 0) AS Diff, CASE WHEN i.SummevonStd > ISNULL(s.NettoStd, 0) THEN i.SummevonStd - ISNULL(s.NettoStd, 0) ELSE 0 END AS ÜStunden
-FROM (SELECT np.Name AS PersNr, n.ClientID, n.Datum AS [Date], MAX(ISNULL(p.Name, N'''') + N'' '' + ISNULL(p.Vorname, N'''')) AS Nam, SUM(np.Std) AS SummevonStd
+    i.SummevonStd - ISNULL(s.NettoStd, 0) AS Diff, CASE WHEN i.SummevonStd > ISNULL(s.NettoStd, 0) THEN i.SummevonStd - ISNULL(s.NettoStd, 0) ELSE 0 END AS ÜStunden,
+    YEAR(i.[Date]) AS [Year], MONTH(i.[Date]) AS [Month], k.DayName, k.Feiertag, CONVERT(nvarchar(5), i.Kommt, 108) AS K,
+    CONVERT(nvarchar(5), i.Geht, 108) AS G, i.RB
+FROM (SELECT np.Name AS PersNr, n.ClientID, n.Datum AS [Date], MAX(ISNULL(p.Name, N'''') + N'' '' + ISNULL(p.Vorname, N'''')) AS Nam, SUM(np.Std) AS SummevonStd,
+          MIN(np.von) AS Kommt, MAX(np.bis) AS Geht, SUM(CASE WHEN l.Besonderheiten = 7 THEN ISNULL(np.Std, 0) ELSE 0 END) AS RB
       FROM dbo.[tbl Nachk Personal] np
           INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = np.[Blatt Nr]
           LEFT JOIN dbo.[tbl Personaldaten] p ON p.[Pers Nr] = np.Name AND p.ClientID = n.ClientID AND p.[Year] = n.[Year]
+          LEFT JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]
       GROUP BY np.Name, n.ClientID, n.Datum) i
     LEFT JOIN (SELECT PersNr, Datum, SUM(NettoStd) AS NettoStd FROM dbo.tblArbeitszeitTypPersNr GROUP BY PersNr, Datum) s
-        ON s.PersNr = i.PersNr AND s.Datum = i.[Date]')
+        ON s.PersNr = i.PersNr AND s.Datum = i.[Date]
+    LEFT JOIN dbo.tblKalenderdetails k ON k.[Date] = i.[Date]')
 GO
 
 -- ===================================================================================================

@@ -2,8 +2,9 @@
 // Plain stand-in: CreateDocument raises the report's events as DevExpress does (DataSourceDemanded, BeforePrint of the report,
 // its bands and controls, PrintOnPage, AfterPrint), runs the report's SqlDataSource queries, and walks the bands once per data
 // row (group headers when their fields change, detail, detail reports, subreports, group and report footers). Each visible
-// text control (XRLabel, XRTableCell) adds one line, "its text", with its expression bindings ([Column], ?parameter and the
-// usual functions: Iif, Concat, FormatString, IsNullOrEmpty, sumSum …) evaluated on the current row. Nothing is laid out:
+// text control (XRLabel, XRTableCell) adds one line, "its text", with its expression bindings ([Column], ?parameter,
+// [ReportItems.control].[Property] and the usual functions: Iif, Concat, FormatString, IsNullOrEmpty, sumSum …) evaluated on
+// the current row; a detail report without a data source prints on its parent's. Nothing is laid out:
 // a page holds lines, and a new page starts at a page break. ExportToPdf writes those lines, one per line, as a plain PDF
 // through PDFsharp 6.2.4 (a served package; fonts: Arial on Windows, else DejaVu Sans or the first TrueType font found).
 using System;
@@ -54,11 +55,11 @@ namespace DevExpress.XtraReports.UI
         /// rows that match it. No data source: one empty row, as DevExpress prints the detail once.</summary>
         internal static List<DataRow> Rows(XtraReportBase report, XtraReportBase parent)
         {
-            var ds = report.DataSource as SqlDataSource;
+            var ds = DataSourceOf(report) as SqlDataSource;
             if (ds == null) return new List<DataRow> { null };
             string member = report.DataMember ?? "";
             List<DataRow> rows;
-            if (parent != null && ReferenceEquals(ds, parent.DataSource) && (member == "" || member == (parent.DataMember ?? "")))
+            if (parent != null && ReferenceEquals(ds, DataSourceOf(parent)) && (member == "" || member == (parent.DataMember ?? "")))
                 rows = parent.CurrentRow == null ? new List<DataRow>() : new List<DataRow> { parent.CurrentRow };
             else
             {
@@ -82,6 +83,10 @@ namespace DevExpress.XtraReports.UI
             }
             return rows;
         }
+
+        /// <summary>A detail report without a data source of its own uses its parent's, as DevExpress does.</summary>
+        static object DataSourceOf(XtraReportBase report) =>
+            report == null ? null : report.DataSource ?? (report is DetailReportBand ? DataSourceOf(report.Parent as XtraReportBase) : null);
 
         void RenderBands(XtraReportBase report, List<DataRow> rows)
         {
@@ -260,6 +265,11 @@ namespace DevExpress.XtraReports.UI
         internal object Column(string[] parts)
         {
             if (parts.Length == 2 && parts[0] == "Parameters") return Parameter(parts[1]);
+            if (parts.Length == 3 && parts[0] == "ReportItems")         // [ReportItems.lblHeader].[Text]: a control's property
+            {
+                var control = (Report?.RootReport ?? Report as XtraReport)?.FindControl(parts[1], false);
+                return control?.GetType().GetProperty(parts[2])?.GetValue(control);
+            }
             if (Row == null) return null;
             var full = string.Join(".", parts);
             var name = Row.Table.Columns.Contains(full) ? full : parts[parts.Length - 1];

@@ -1,7 +1,8 @@
 // Stand-in for the DevExpress WPF assemblies 005_EvtaTix's MainWindow uses: DevExpress.Xpf.Printing (DocumentPreviewControl,
 // DefaultPreviewBarItemNames), DevExpress.Xpf.Bars (BarButtonItem, BarCheckItem, InsertAction, ItemClickEventArgs),
 // DevExpress.Xpf.Ribbon (RibbonPageGroup) and DevExpress.Xpf.Core (DXMessageBox). Plain stand-in on real WPF base classes:
-// the preview holds its document source and the ribbon items hold their state; nothing is rendered.
+// the preview holds its document source and the ribbon items hold their state; nothing is rendered. ItemClickEventArgs is
+// plain EventArgs, so 005's handlers that take it can be loaded where WPF cannot (its tests under Mono).
 using System;
 using System.Collections.ObjectModel;
 using System.Windows;
@@ -15,7 +16,7 @@ using System.Windows.Markup;
 
 namespace DevExpress.Xpf.Bars
 {
-    public class ItemClickEventArgs : RoutedEventArgs
+    public class ItemClickEventArgs : EventArgs
     {
         public ItemClickEventArgs(BarItem item) { Item = item; }
         public BarItem Item { get; }

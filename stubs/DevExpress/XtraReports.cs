@@ -136,7 +136,9 @@ namespace DevExpress.XtraReports.UI
         public virtual string Text { get; set; }
         public bool Multiline { get; set; }
         public TextAlignment TextAlignment { get; set; }
-        public DXFont Font { get; set; }
+        DXFont font;
+        /// <summary>As DevExpress's ambient Font: a control without a font of its own takes its parent's.</summary>
+        public DXFont Font { get => font ?? Parent?.Font ?? new DXFont("Arial", 9.75f); set => font = value; }
         public PaddingInfo Padding { get; set; }
         public PointFloat LocationFloat { get; set; }
         public PointF LocationF { get => new PointF(LocationFloat.X, LocationFloat.Y); set => LocationFloat = new PointFloat(value.X, value.Y); }

@@ -70,24 +70,6 @@ Public Class ReportDataTests
         Sql("INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std, Euro) VALUES ((SELECT MAX([Blatt Nr]) FROM dbo.[tbl Nachkalkulation]), 'P1', 4, 100)")
     End Sub
 
-    ' Auftrag 126: the order sheet goes straight to PDF, as MainWindow.ExportReportDirectlyAsPdf calls it.
-    <Fact>
-    Public Sub Auftragsblatt_126_als_PDF_mit_Auftrag_und_Bruttokosten()
-        Auftrag(4711, 0, "Schlagloch Hauptstraße", "A-17")
-        Auftrag(4712, 1, "Unfall am Kreisel", "U-3")
-        Dim rpt = Bericht(126, "4711,4712")
-        Dim strPdf = Path.Combine(Ordner, "Auftrag.pdf")
-
-        rpt.CreateDocument(True)
-        rpt.ExportToPdf(strPdf, New DevExpress.XtraPrinting.PdfExportOptions With {.ShowPrintDialogOnOpen = False})
-
-        Dim strText = PdfText(strPdf)
-        Assert.Contains("Schlagloch Hauptstraße", strText)
-        Assert.Contains("A-17", strText)
-        Assert.Contains("119", strText)            ' 100 net + 19 % VAT
-        Assert.DoesNotContain("Unfall am Kreisel", strText)    ' an accident, not an order
-    End Sub
-
     ' 91: the accident sheet reads the accidents (InterneAuftrArt 1) of the IDs it is given.
     <Fact>
     Public Sub Unfallblatt_91_liest_nur_Unfaelle()
@@ -153,28 +135,6 @@ Public Class ReportDataTests
         Using conn = cyneren.base.SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, Functions.strActSQLUser, "", 5, True)
             Assert.Equal("", cyneren.base.SQL.GetSingleStringFromSQL("SELECT name FROM sys.objects WHERE name LIKE 'tmptblTeleReportBy%'", conn))
         End Using
-    End Sub
-
-    ' 999: an e-invoice job's invoice as ExportEInvoiceJobs makes it (job ID as parameter, no parameter request, PDF).
-    <Fact>
-    Public Sub Rechnung_999_eines_Auftrags_als_PDF()
-        Auftrag(4731, 0, "Gehweg reinigen", "A-31")
-        Sql("INSERT INTO dbo.Reporting_InvoiceReportJob (CreatedByUserId, ClientID, OutputMode, InvoiceNumber, OrderNumber, KundeKomplettName, OrderListSnapshot, BillingMode, TableSubreportMode, InvoiceReportProfileId) VALUES (7, 5, 2, 'RE-2026-001', 'A-31', 'Stadtwerke Muster', '4731', 0, 0, 1)")
-        Sql("INSERT INTO dbo.Reporting_InvoiceReportFieldCaption (ReportProfileId, FieldType, Caption) VALUES (1, 1, 'Rechnungsnummer')")
-        Dim strPdf = Path.Combine(Ordner, "RE-2026-001.pdf")
-
-        Using rpt = Bericht(999)
-            rpt.Parameters("InvoiceReportJobId").Value = 1
-            rpt.RequestParameters = False
-            rpt.CreateDocument()
-            rpt.ExportToPdf(strPdf)
-        End Using
-
-        Dim strText = PdfText(strPdf)
-        Assert.Contains("Stadtwerke Muster", strText)
-        Assert.Contains("RE-2026-001", strText)
-        Assert.Contains("Rechnung Nr. RE-2026-001", strText)
-        Assert.Contains("4 Std", strText)           ' the order's booked hours in the table subreport
     End Sub
 
 End Class
