@@ -685,6 +685,14 @@ CREATE TABLE dbo.[tblFahrzeugeundGeräte] (
     BetriebsID int NULL,
     aktKMStand int NULL,
     aktBetrStand int NULL,
+    VerwHausID int NULL, -- tblVerwKategorie (Sachkonto)
+    EigeneJD bit NOT NULL DEFAULT (0),
+    für nvarchar(255) NULL,
+    KartenFugID int NULL,
+    BaujahrDatum datetime NULL,
+    Subunternehmer nvarchar(255) NULL,
+    DAU nvarchar(50) NULL,
+    Buchungsregister nvarchar(255) NULL,
     [User] nvarchar(100) NULL,
     [Timestamp] datetime NULL
 )
