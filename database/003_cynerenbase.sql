@@ -1352,3 +1352,37 @@ CREATE TABLE dbo.tblKunden (
     [Timestamp] datetime NULL
 )
 GO
+
+-- The payroll lookups of SetValues' combo boxes (011 Personaldaten 9, Lohnzuschläge 23): person groups (the code
+-- gives new persons and surcharges 'Personal' and leaves 'Außer Dienst' out of its lists), kinds of surcharge,
+-- the client's special surcharges and how payroll processes a surcharge.
+IF OBJECT_ID(N'dbo.tblPersonengruppe') IS NULL
+CREATE TABLE dbo.tblPersonengruppe (
+    Personengruppe nvarchar(50) NOT NULL PRIMARY KEY
+)
+GO
+IF NOT EXISTS (SELECT 1 FROM dbo.tblPersonengruppe)
+INSERT INTO dbo.tblPersonengruppe (Personengruppe) VALUES (N'Personal'), (N'Außer Dienst')
+GO
+
+IF OBJECT_ID(N'dbo.tblZuschlagsarten') IS NULL
+CREATE TABLE dbo.tblZuschlagsarten (
+    ZuschlagsArtID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Zuschlagsart nvarchar(100) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblLohzuschlägeBesonderheiten') IS NULL
+CREATE TABLE dbo.[tblLohzuschlägeBesonderheiten] (
+    BesonderZuschl int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    BesonderBeschreibung nvarchar(255) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblLohnVerarbeitungen') IS NULL
+CREATE TABLE dbo.tblLohnVerarbeitungen (
+    VerarbeitID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    VerarbeitBeschreibung nvarchar(255) NULL
+)
+GO

@@ -584,3 +584,78 @@ CREATE TABLE dbo.tblSchnittJournal (
     [User] nvarchar(100) NULL
 )
 GO
+
+-- Mandanteninfos (166, SubPage_Settings_Mandanteninfos): the client's own e-invoice terms (tbl_CynerenKunde_businessTerms,
+-- 003_cynerenbase.sql), kept as the Kunden page keeps a customer's: a term's value is inserted under the next btId of
+-- the client and term (/1/, /2/, ...), updated or deleted by its btId. The insert and update batches make
+-- #CynerenKunde_update_businessTermsResults from tblt_CynerenKunde_businessTerms_ValidateResult, which gets one row
+-- (msgNumber, msgType, msgText) per term handled; the page collects the texts of msgType 'error'.
+IF TYPE_ID(N'dbo.tblt_CynerenKunde_buinessTerm_Values') IS NULL
+CREATE TYPE dbo.tblt_CynerenKunde_buinessTerm_Values AS TABLE (ClientID int NOT NULL, btId hierarchyid NULL, businessTerm nvarchar(20) NOT NULL,
+    businessTermValue nvarchar(max) NULL, validFrom datetime NULL, validTo datetime NULL)
+GO
+IF TYPE_ID(N'dbo.tblt_CynerenKunde_businessTerms_ValidateResult') IS NULL
+CREATE TYPE dbo.tblt_CynerenKunde_businessTerms_ValidateResult AS TABLE (ClientID int NULL, businessTerm nvarchar(20) NULL,
+    msgNumber int NOT NULL, msgType nvarchar(20) NOT NULL, msgText nvarchar(max) NULL)
+GO
+
+IF OBJECT_ID(N'dbo.CynerenKunde_businessTerm_getNextBtId') IS NOT NULL DROP PROCEDURE dbo.CynerenKunde_businessTerm_getNextBtId
+GO
+CREATE PROCEDURE dbo.CynerenKunde_businessTerm_getNextBtId
+    @clientId int,
+    @businessTerm nvarchar(20),
+    @nextBtId hierarchyid = NULL OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @n int = (SELECT COUNT(*) FROM dbo.tbl_CynerenKunde_businessTerms WHERE ClientID = @clientId AND businessTerm = @businessTerm) + 1;
+    SET @nextBtId = CAST(N'/' + CAST(@n AS nvarchar(20)) + N'/' AS hierarchyid);
+END
+GO
+
+IF OBJECT_ID(N'dbo.CynerenKunde_insert_businessTerms') IS NOT NULL DROP PROCEDURE dbo.CynerenKunde_insert_businessTerms
+GO
+CREATE PROCEDURE dbo.CynerenKunde_insert_businessTerms
+    @cynerenKundeBusinessTermsToInsert dbo.tblt_CynerenKunde_buinessTerm_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    INSERT INTO dbo.tbl_CynerenKunde_businessTerms (ClientID, btId, businessTerm, businessTermValue, validFrom, validTo)
+    SELECT ClientID, btId, businessTerm, businessTermValue, ISNULL(validFrom, '19000101'), ISNULL(validTo, '99991231') FROM @cynerenKundeBusinessTermsToInsert;
+    IF OBJECT_ID(N'tempdb..#CynerenKunde_update_businessTermsResults') IS NOT NULL
+        INSERT INTO #CynerenKunde_update_businessTermsResults (ClientID, businessTerm, msgNumber, msgType, msgText)
+        SELECT ClientID, businessTerm, 0, N'ok', NULL FROM @cynerenKundeBusinessTermsToInsert;
+END
+GO
+
+IF OBJECT_ID(N'dbo.CynerenKunde_update_businessTerms') IS NOT NULL DROP PROCEDURE dbo.CynerenKunde_update_businessTerms
+GO
+CREATE PROCEDURE dbo.CynerenKunde_update_businessTerms
+    @cynerenKundeBusinessTermsToUpdate dbo.tblt_CynerenKunde_buinessTerm_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE t SET businessTermValue = v.businessTermValue, validFrom = ISNULL(v.validFrom, t.validFrom), validTo = ISNULL(v.validTo, t.validTo)
+    FROM dbo.tbl_CynerenKunde_businessTerms t
+        INNER JOIN @cynerenKundeBusinessTermsToUpdate v ON v.ClientID = t.ClientID AND v.businessTerm = t.businessTerm AND v.btId = t.btId;
+    IF OBJECT_ID(N'tempdb..#CynerenKunde_update_businessTermsResults') IS NOT NULL
+        INSERT INTO #CynerenKunde_update_businessTermsResults (ClientID, businessTerm, msgNumber, msgType, msgText)
+        SELECT ClientID, businessTerm, 0, N'ok', NULL FROM @cynerenKundeBusinessTermsToUpdate;
+END
+GO
+
+IF OBJECT_ID(N'dbo.CynerenKunde_delete_businessTerms') IS NOT NULL DROP PROCEDURE dbo.CynerenKunde_delete_businessTerms
+GO
+CREATE PROCEDURE dbo.CynerenKunde_delete_businessTerms
+    @cynerenKundeBusinessTermsToDelete dbo.tblt_CynerenKunde_buinessTerm_Values READONLY
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DELETE t
+    FROM dbo.tbl_CynerenKunde_businessTerms t
+        INNER JOIN @cynerenKundeBusinessTermsToDelete v ON v.ClientID = t.ClientID AND v.businessTerm = t.businessTerm AND v.btId = t.btId;
+    IF OBJECT_ID(N'tempdb..#CynerenKunde_delete_businessTermsResults') IS NOT NULL
+        INSERT INTO #CynerenKunde_delete_businessTermsResults (ClientID, businessTerm, msgNumber, msgType, msgText)
+        SELECT ClientID, businessTerm, 0, N'ok', NULL FROM @cynerenKundeBusinessTermsToDelete;
+END
+GO

@@ -2094,3 +2094,20 @@ BEGIN
                     WHERE n.Datum >= CAST(u.fromDate AS datetime) AND n.Datum <= CAST(u.toDate AS datetime)) x ON x.[Blatt Nr] = np.[Blatt Nr] AND x.[Pers Nr] = np.Name;
 END
 GO
+
+-- Spezialitäten (102), tab Termine: the staff's specialities (tblFahrzeugeErsatzteile rows of groups with Ressource
+-- 'Personal', Kennzeichen the person's Pers Nr) with their next date, the date given plus the detail's Intervall in
+-- years (text, decimal comma or point; none or 0: no next date); Themenart the group, Thema the speciality, Name the
+-- person's (latest) 'Name, Vorname'.
+IF OBJECT_ID(N'dbo.vw_Personal_Spezialitäten') IS NULL
+EXEC(N'CREATE VIEW dbo.[vw_Personal_Spezialitäten] AS
+SELECT e.FzErsatzDetID, g.ClientID, e.Kennzeichen AS PersNr, g.Ersatzteilgruppe AS Themenart, d.Langtext AS Thema, e.Datum, d.Intervall,
+    CASE WHEN ISNULL(d.Intervall, N'''') NOT IN (N'''', N''0'')
+         THEN DATEADD(month, CAST(ROUND(CAST(REPLACE(d.Intervall, N'','', N''.'') AS float) * 12, 0) AS int), e.Datum) END AS NächstTermin,
+    ISNULL((SELECT TOP (1) p.Name + N'', '' + p.Vorname FROM dbo.[tbl Personaldaten] p
+            WHERE p.[Pers Nr] = e.Kennzeichen AND p.ClientID = g.ClientID ORDER BY p.[Year] DESC), e.Kennzeichen) AS Name
+FROM dbo.tblFahrzeugeErsatzteile e
+    INNER JOIN dbo.tblErsatzteilDetails d ON d.ErsatzDetID = e.FzErsatzDetail
+    INNER JOIN dbo.tblErsatzteilGruppe g ON g.ErsatzGrID = d.ErsatzGrID
+WHERE g.Ressource = N''Personal''')
+GO

@@ -1200,3 +1200,88 @@ CREATE TABLE dbo.tblObjectFilterDetail (
     useAnd bit NOT NULL DEFAULT (1)
 )
 GO
+
+-- ===================================================================================================
+-- Grünflächenmanager (82), Bestandszuweisung (97), Orte (22): the objects kept on a road section (tblBestand:
+-- Abschnitt and Bauwerk by their names, as the pages' combo boxes give them; its size in the Bauwerk's Einheit),
+-- the care passes of a performance area (tblLeistungPflegegang) and how much of an object each pass covers and how
+-- often (tblBestandsPflege, "Pflegegänge verwalten"; GesamtMenge = quantity × passes).
+-- vw_GruenflaechenManagement_Soll_Ist: one row (RNr) per object and care pass, with its section and the section's
+-- geography; SollMenge the pass's GesamtMenge, Menge (done) its quantity for each day report of the pass's
+-- performance area on the section in the year; Sort 1 done, 2 begun, 3 open (its first digit colours the badge).
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tblBestand') IS NULL
+CREATE TABLE dbo.tblBestand (
+    Bestandsnr int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    Abschnitt nvarchar(255) NULL,
+    Bauwerk nvarchar(255) NULL,
+    [Größe/Menge] float NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblLeistungPflegegang') IS NULL
+CREATE TABLE dbo.tblLeistungPflegegang (
+    LeistungPflegegangID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientID int NOT NULL,
+    [Year] int NOT NULL,
+    ProbNr int NOT NULL,
+    Sorting int NULL,
+    Description nvarchar(255) NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblBestandsPflege') IS NULL
+CREATE TABLE dbo.tblBestandsPflege (
+    BestandsPflegeID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    BestandsNr int NOT NULL,
+    LeistungPflegegangID int NOT NULL,
+    BestPflMenge float NULL,
+    AnzDurchgang int NULL,
+    GesamtMenge AS (BestPflMenge * AnzDurchgang),
+    [Year] int NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.vw_GruenflaechenManagement_Soll_Ist') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_GruenflaechenManagement_Soll_Ist AS
+SELECT x.RNr, x.ClientID, x.[Year], x.NKAbschnittID, x.Abschnitt, x.NKGeography, x.Bestandsnr, x.Bauwerk, x.Einheit, x.ProbNr, x.Tätigkeit,
+    x.SollMenge, x.Menge,
+    CASE WHEN x.Menge >= x.SollMenge THEN N''1 erledigt'' WHEN x.Menge > 0 THEN N''2 begonnen'' ELSE N''3 offen'' END AS Sort
+FROM (SELECT bp.BestandsPflegeID AS RNr, b.ClientID, lp.[Year], nk.NKAbschnittID, nk.Abschnitt, nk.NKGeography, b.Bestandsnr, b.Bauwerk, bw.Einheit,
+          lp.ProbNr, l.Tätigkeit, ISNULL(bp.GesamtMenge, 0) AS SollMenge,
+          ISNULL(bp.BestPflMenge, 0) * (SELECT COUNT(*) FROM dbo.[tbl Nachkalkulation] n
+              WHERE n.ClientID = b.ClientID AND n.[Year] = lp.[Year] AND n.ProbNr = lp.ProbNr AND n.NKAbschnittID = nk.NKAbschnittID) AS Menge
+      FROM dbo.tblBestandsPflege bp
+          INNER JOIN dbo.tblBestand b ON b.Bestandsnr = bp.BestandsNr
+          INNER JOIN dbo.[tbl NK Abschnitte] nk ON nk.ClientID = b.ClientID AND nk.Abschnitt = b.Abschnitt
+          INNER JOIN dbo.tblLeistungPflegegang lp ON lp.LeistungPflegegangID = bp.LeistungPflegegangID
+          LEFT JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = lp.ProbNr AND l.ClientID = lp.ClientID AND l.[Year] = lp.[Year]
+          LEFT JOIN dbo.tblBauwerke bw ON bw.ClientID = b.ClientID AND bw.Bauwerk = b.Bauwerk) x')
+GO
+
+-- ===================================================================================================
+-- Einsatzmanager (64/73): the stretches of a deployment, each from one GPS point to another (VonTeleGPSID ..
+-- BisTeleGPSID of tblTeleGPS) with the distance driven and the standing time in seconds, from which the page's
+-- start puts Dauer, Distanz, Standzeit and Bis back on tblTeleEinsatz (RepairTeleEinsatzzeiten) and admin mode
+-- finds deployments whose stretches take in points of another (GetAllBrokenEinsatzIDs); and the status a deployment
+-- is given (fctChangeTeleEinsatzstatus: EinsatzNr the TeleEinsatzID, Einsatzstatus the status type's text).
+-- ===================================================================================================
+IF OBJECT_ID(N'dbo.tblTeleEinsatzZeit') IS NULL
+CREATE TABLE dbo.tblTeleEinsatzZeit (
+    TeleEinsatzZeitID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    TeleEinsatzID int NOT NULL,
+    VonTeleGPSID int NOT NULL,
+    BisTeleGPSID int NOT NULL,
+    Distanz float NULL,
+    Standzeit int NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblMedes_CynerenEinsatzmanager') IS NULL
+CREATE TABLE dbo.tblMedes_CynerenEinsatzmanager (
+    EinsatzmanagerID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    EinsatzNr int NOT NULL,
+    Einsatzstatus nvarchar(100) NULL
+)
+GO

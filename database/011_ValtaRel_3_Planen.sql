@@ -572,3 +572,16 @@ FROM dbo.[tblNachkLohnzuschläge] z
     INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = np.[Blatt Nr]
     LEFT JOIN dbo.[tblLohnzuschläge] l ON l.LohnzuschlagID = z.Lohnzuschlag AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]')
 GO
+
+-- needed by 011 Personaldaten (9), the leave and overtime boxes: a person's year from vw_Salden_Monatsstand:
+-- leave carried over (Vorjahr), entitlement, taken and rest (days); overtime carried over (Ü), added (Gearbt), taken
+-- off (Abgef) and rest (hours).
+IF OBJECT_ID(N'dbo.vw_Salden_Jahresstand') IS NULL
+EXEC(N'CREATE VIEW dbo.vw_Salden_Jahresstand AS
+SELECT s.PersID, s.PersNr, s.ClientID, s.[Year], s.Vorjahr, s.Anspruch, s.Genommen, s.Vorjahr + s.Anspruch - s.Genommen AS RestUrlaub,
+    s.Ü, s.Gearbt, s.Abgef, s.Ü + s.Gearbt - s.Abgef AS Rest
+FROM (SELECT PersID, PersNr, ClientID, [Year], SUM(IIF([Month] = 1, UrlaubVormonat, 0)) AS Vorjahr, SUM(UrlaubAnspruch) AS Anspruch,
+          SUM(UrlaubGenommen) AS Genommen, SUM(IIF([Month] = 1, ÜStdVormonat, 0)) AS Ü, SUM(ÜStdZugang) AS Gearbt, SUM(ÜStdAbgang) AS Abgef
+      FROM dbo.vw_Salden_Monatsstand
+      GROUP BY PersID, PersNr, ClientID, [Year]) s')
+GO

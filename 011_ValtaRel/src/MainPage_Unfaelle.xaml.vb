@@ -14,7 +14,7 @@ Public Class MainPage_Unfaelle : Inherits Page
     'Wichtige Deklarationen - Variablen und Controls
     Public MainPagePropertys As New clsMainPagePropertys(94) With {.lngSourceID = 26, .lngAreaID = 3, .strTableIDField = "AuftragsErinnID", .ObjPage = Me}
 
-    Private strSaveTablename As String = "tblAuftragsErinnID"
+    Private strSaveTablename As String = "tblAuftragserinnerung"
     Public boolShowDelete As Boolean = False
     Private TimerSetData As New DispatcherTimer() With {.Tag = "Start"}
     Dim strCheckBeforeSave As String = ""

@@ -1122,7 +1122,7 @@ Exit_Function:
                 UC.strQuery = strSQL
                 UC.strlst = New List(Of String) From {
                     "Tätigkeit und Pflegegang|LeistungPflegegangID|500|0|Tät|" & strSQLTemp,
-                    "Menge|BestPfMenge|100|0",
+                    "Menge|BestPflMenge|100|0",
                     "Durchgänge|AnzDurchgang|80|0",
                     "Gesamtmenge|GesamtMenge|125|1"
                 }

@@ -160,6 +160,10 @@ Public Class SubPage_Settings_Mandanteninfos
             SQL = "
             DECLARE @btId HIERARCHYID;
             DECLARE @cynerenKundeBusinessTermsToInsert [dbo].[tblt_CynerenKunde_buinessTerm_Values];
+            DECLARE @tmpBtInsertRes tblt_CynerenKunde_businessTerms_ValidateResult;
+            IF OBJECT_ID('tempdb..#CynerenKunde_update_businessTermsResults') IS NOT NULL
+                DROP TABLE #CynerenKunde_update_businessTermsResults;
+            SELECT * INTO #CynerenKunde_update_businessTermsResults FROM @tmpBtInsertRes;
 
             EXEC [dbo].CynerenKunde_businessTerm_getNextBtId 
             @clientId = @ClientID,

@@ -1,0 +1,40 @@
+' Einsatzmanager (64/73) with the statements its page sends (read from its files): on the page's start the stretches
+' of a deployment give it its duration, distance, standing time and end (RepairTeleEinsatzzeiten); in admin mode a
+' deployment whose stretch takes in another one's GPS points is listed as broken (GetAllBrokenEinsatzIDs); a status
+' given to a deployment goes to the deployment manager's status table too (fctChangeTeleEinsatzstatus).
+<Collection("Betrieb")>
+Public Class EinsatzmanagerTests
+    Inherits BetriebTest
+
+    Public Sub New(Fixture As SqlServerFixture)
+        MyBase.New(Fixture)
+    End Sub
+
+    <Fact>
+    Public Sub Einsatzzeiten_aus_den_Strecken_und_defekte_Einsaetze()
+        Dim c = NeuerMandant()
+        Dim e = Zeile("dbo.tblTeleEinsatz", "ClientID", c, "Year", lngActYear, "Von", #2/3/2026 6:00:00 AM#, "Dauer", 0, "Distanz", 0, "Standzeit", 0)
+        Dim g = {#2/3/2026 6:00:00 AM#, #2/3/2026 6:30:00 AM#, #2/3/2026 7:15:00 AM#}.Select(Function(z) Zeile("dbo.tblTeleGPS", "TeleEinsatzID", e, "Zeitstempel", z)).ToArray()
+        Zeile("dbo.tblTeleEinsatzZeit", "TeleEinsatzID", e, "VonTeleGPSID", g(0), "BisTeleGPSID", g(1), "Distanz", 5.5, "Standzeit", 60)
+        Zeile("dbo.tblTeleEinsatzZeit", "TeleEinsatzID", e, "VonTeleGPSID", g(1), "BisTeleGPSID", g(2), "Distanz", 4.5, "Standzeit", 30)
+        Abfrage(Anweisung("MainPage_Einsatzmanager.xaml.vb", "DECLARE @transactionName"))
+        Dim r = Abfrage("SELECT Bis, Dauer, Distanz, Standzeit FROM dbo.tblTeleEinsatz WHERE TeleEinsatzID = @e", "@e", e).Rows(0)
+        Assert.Equal(#2/3/2026 7:15:00 AM#, CDate(r("Bis")))
+        Assert.Equal({4500.0, 10.0, 90.0}, {CDbl(r("Dauer")), CDbl(r("Distanz")), CDbl(r("Standzeit"))})
+
+        ' a second deployment whose stretch starts at the first one's point
+        Dim e2 = Zeile("dbo.tblTeleEinsatz", "ClientID", c, "Year", lngActYear, "Von", #2/3/2026 8:00:00 AM#)
+        Dim p = Zeile("dbo.tblTeleGPS", "TeleEinsatzID", e2, "Zeitstempel", #2/3/2026 8:30:00 AM#)
+        Zeile("dbo.tblTeleEinsatzZeit", "TeleEinsatzID", e2, "VonTeleGPSID", g(0), "BisTeleGPSID", p, "Distanz", 1.0, "Standzeit", 0)
+        Dim Defekt = Abfrage(Anweisung("MainPage_Einsatzmanager.4.xaml.vb", "SET NOCOUNT ON;", lngActYear))
+        Assert.Equal({e2}, Defekt.Rows.Cast(Of DataRow).Select(Function(x) CLng(x("TeleEinsatzID"))).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Einsatzstatus_in_die_Statustabelle()
+        Dim e = Zeile("dbo.tblTeleEinsatz", "ClientID", NeuerMandant(), "Year", lngActYear)
+        Zeile("dbo.tblMedes_CynerenEinsatzmanager", "EinsatzNr", e, "Einsatzstatus", "offen")
+        Abfrage(Anweisung("MainPage_Einsatzmanager.8.xaml.vb", "UPDATE tblMedes_CynerenEinsatzmanager"), "@Einsatzstatus", "geprüft", "@EinsatzNr", e)
+        Assert.Equal("geprüft", Wert("SELECT Einsatzstatus FROM dbo.tblMedes_CynerenEinsatzmanager WHERE EinsatzNr = @e", "@e", e))
+    End Sub
+End Class

@@ -1,0 +1,32 @@
+' Personaldaten (9): the person groups the page offers (003 SetComboSource_Personengruppe; a new person gets
+' 'Personal'), and the year's leave and overtime boxes (SetUrlaub, SetUeberstunden), their statements read from the
+' files: the carry-over and the entitlement, less a leave day the planner booked.
+Public Class PersonaldatenJahresstandTests
+    Implements IClassFixture(Of SqlServerFixture)
+
+    Private ReadOnly Db As SqlServerFixture
+
+    Public Sub New(Fixture As SqlServerFixture)
+        Db = Fixture
+    End Sub
+
+    <Fact>
+    Public Sub Personengruppen_Urlaub_und_Ueberstunden_des_Jahres()
+        Using conn = Verbinden(Db)
+            Assert.Contains("Personal", Ergebnisse(Anweisung("SetValues.vb", "FROM tblPersonengruppe"), conn)(0).Rows.Cast(Of DataRow).Select(Function(x) CStr(x(0))))
+
+            Wert("INSERT INTO [tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname) VALUES (N'U1', @C, @J, N'Muster', N'Max');
+                INSERT INTO tblPersonaldetails ([Pers Nr], ClientID, [Year], Urlaubsanspruch) VALUES (N'U1', @C, @J, 30);
+                INSERT INTO [tblÜberstundenVorjahr] (Name, ClientID, [Year], UTage, ÜStd) VALUES (N'U1', @C, @J, 2, 5.5);
+                INSERT INTO tblKalenderdetails ([Date]) VALUES ('20260105'), ('20260210');
+                INSERT INTO tblFehlzeiten (FehlzeitenID, ClientID, Fehlzeiten) VALUES (2, @C, N'Urlaub');
+                INSERT INTO [tbl Leistungsbereiche] (ProbNr, ClientID, [Year], Leistungsbereich, Besonderheiten) VALUES (902, @C, @J, N'Urlaub', 2);
+                INSERT INTO [tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (@C, @J, 902, '20260210');
+                INSERT INTO [tbl Nachk Personal] ([Blatt Nr], Name, Std) SELECT MAX([Blatt Nr]), N'U1', 8 FROM [tbl Nachkalkulation];", conn, "@C", Mandant, "@J", Jahr)
+            Dim Urlaub = Ergebnisse(Anweisung("MainPage_Personaldaten.7.xaml.vb", "SELECT Vorjahr,Anspruch"), conn, "@ClientID", Mandant, "@Year", Jahr, "@PersNr", "U1")(0).Rows(0)
+            Assert.Equal({2.0, 30.0, 1.0, 31.0}, Urlaub.ItemArray.Select(Function(v) CDbl(v)))
+            Dim Ueberstunden = Ergebnisse(Anweisung("MainPage_Personaldaten.8.xaml.vb", "SELECT Ü,Gearbt"), conn, "@ClientID", Mandant, "@Year", Jahr, "@PersNr", "U1")(0).Rows(0)
+            Assert.Equal({5.5, 0.0, 0.0, 5.5}, Ueberstunden.ItemArray.Select(Function(v) CDbl(v)))
+        End Using
+    End Sub
+End Class
