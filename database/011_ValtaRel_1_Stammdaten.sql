@@ -1061,7 +1061,7 @@ GO
 IF OBJECT_ID(N'dbo.tblFahrzeugeErsatzteile') IS NULL
 CREATE TABLE dbo.tblFahrzeugeErsatzteile (
     FzErsatzDetID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
-    ClientID int NOT NULL,
+    ClientID int NULL, -- the page saves rows without it (the client comes with the group)
     Kennzeichen nvarchar(50) NULL, -- a vehicle's Kennzeichen, or a person's Pers Nr (groups of Ressource 'Personal')
     FzErsatzDetail int NULL, -- tblErsatzteilDetails.ErsatzDetID
     Datum datetime NULL,
