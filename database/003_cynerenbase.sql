@@ -1214,7 +1214,7 @@ GO
 IF OBJECT_ID(N'dbo.tblTeleEinsatzStatusTypStatic') IS NULL
 CREATE TABLE dbo.tblTeleEinsatzStatusTypStatic (
     TeleEinsatzStatusTypID int NOT NULL PRIMARY KEY,
-    TeleEinsatzStatusTyp nvarchar(100) NULL
+    EinsatzStatusTyp nvarchar(100) NULL -- the status text (Einsatzmanager's status choice and grid)
 )
 GO
 IF OBJECT_ID(N'dbo.tblTeleEinsatzBemerkungen') IS NULL

@@ -835,18 +835,21 @@ SELECT e.TeleEinsatzID, e.Datum, e.Von, e.Bis, CAST(NULL AS float) AS Standz, e.
     CAST(NULL AS nvarchar(255)) AS SonstGeometrien, e.Strassen, CAST(NULL AS nvarchar(255)) AS Subunternehmer, e.Personal, e.Kennzeichen,
     f.Fahrzeugbeschreibung, CAST(NULL AS nvarchar(50)) AS FzMedesNr, e.InternStatus, e.Dateiname, CAST(NULL AS nvarchar(255)) AS DauArchiveFile,
     CAST(NULL AS datetime) AS DauCreated, CAST(NULL AS datetime) AS DauExported, CAST(NULL AS nvarchar(255)) AS DauReasonNotExported,
-    e.TeleEinsatzTypID, t.EinsatzTyp AS TeleEinsatzTyp, CAST(NULL AS nvarchar(255)) AS ClientDescription, CAST(NULL AS nvarchar(50)) AS StellenNr, e.ClientID,
+    e.TeleEinsatzTypID, t.EinsatzTyp AS TeleEinsatzTyp, st.EinsatzStatusTyp, CAST(NULL AS nvarchar(255)) AS ClientDescription, CAST(NULL AS nvarchar(50)) AS StellenNr, e.ClientID,
     e.[Year], CAST(NULL AS nvarchar(50)) AS Baulast, CAST(NULL AS int) AS TeleVersionID, CAST(NULL AS nvarchar(50)) AS SNMobilteil, e.ExportStatus,
     e.Dist AS CalcDist, e.FUGID,
     (SELECT COUNT(*) FROM dbo.vw_TeleSchaeden s WHERE s.TeleEinsatzID = e.TeleEinsatzID) AS Anz_Schadpunkte
 FROM dbo.tblTeleEinsatz e
     LEFT JOIN dbo.tblTeleEinsatzTypStatic t ON t.TeleEinsatzTyp = e.TeleEinsatzTypID
+    LEFT JOIN dbo.tblTeleEinsatzStatusTypStatic st ON st.TeleEinsatzStatusTypID = e.TeleEinsatzStatusTypID
     LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.FuGID = e.FUGID')
 GO
 
 IF OBJECT_ID(N'dbo.vw_TeleEinsatzPersonal') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_TeleEinsatzPersonal AS
-SELECT TeleEinsatzID, Personal AS FahrerName, ClientID FROM dbo.tblTeleEinsatz')
+SELECT e.TeleEinsatzID, e.Personal AS FahrerName, e.ClientID, p.PersNr AS FahrerPersNr
+FROM dbo.tblTeleEinsatz e
+    LEFT JOIN dbo.vw_Personaldaten p ON p.NameVorname = e.Personal AND p.ClientID = e.ClientID AND p.[Year] = e.[Year]')
 GO
 
 -- One row per GPS point of an Einsatz with its type and road section (also 006's Telematik points).

@@ -792,3 +792,80 @@ INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, M
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
 VALUES (1542, 'Modul', 'OpenPage(Kataster-Baum, /ValtaRel;component/MainPage_Kataster.xaml|1542)', 'Kataster-Baum', 'Kataster-Baum', 'Betrieb Kataster Baum', 0, 0, 1542);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1542, 1500, 1542, 'Kataster-Baum', 1, 0);
+-- The grid sources of the remaining pages the menu reaches (each page's lngSourceID; Kataster-<register> sources are
+-- the register's own, ObjectKatasterStandardID + ClientID, and come with it): Grünflächenmanager (24, RNr first:
+-- the page reads the selected rows' first column as RNr), Notizen (25), Unfälle and Unfalldokumentation (26, 37: the
+-- client's orders, which carry the accident fields), Bestandszuweisung (28), Eigene POIs (38: the customer's own POIs,
+-- TelePOIID from 2 up), Benutzerprotokoll (50), Urlaub und Überstunden (53: the persons' year balances; the page
+-- reads PersID, PersNr, "Nach u Vorname", RestUrlaub and Rest of the selected row), the Einsatzmanager's terminal
+-- (42: the driver's unconfirmed deployments, TeleEinsatzID=@EinsatzID widened by the page's BreakDownSource) and
+-- Bavarian (52) grids, whose status button reads EinsatzstatusTyp, and the Straßenfilter (51: the sections whose
+-- Schnitt the page stores).
+INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
+ (24, 'Grünflächenmanager', 'SELECT RNr, Abschnitt, Bauwerk, Tätigkeit, ProbNr, SollMenge, Menge, Einheit, Sort FROM vw_GruenflaechenManagement_Soll_Ist WHERE ClientID=@ClientID AND [Year]=@Year ORDER BY Sort, Abschnitt'),
+ (25, 'Notizen', 'SELECT * FROM tblObjectNotes WHERE ClientID=@ClientID ORDER BY ObjectNotesID DESC'),
+ (26, 'Unfälle', 'SELECT * FROM [vw_Aufträge_ohne_Prüftermine] WHERE ClientID=@ClientID ORDER BY AuftragsErinnID DESC'),
+ (28, 'Bestandszuweisung', 'SELECT * FROM tblBestand WHERE ClientID=@ClientID ORDER BY Abschnitt, Bauwerk'),
+ (37, 'Unfalldokumentation', 'SELECT * FROM [vw_Aufträge_ohne_Prüftermine] WHERE ClientID=@ClientID ORDER BY AuftragsErinnID DESC'),
+ (38, 'Eigene POIs', 'SELECT TelePOIID, POIName, POITypID, StrassenKlasse, Abschnitt, MaxKM, PufferMeter, GueltigAb FROM tblTelePOI WHERE TelePOIID > 0 ORDER BY POIName'),
+ (42, 'Telematik', 'SELECT TeleEinsatzID, Datum, Von, Bis, Kennzeichen, Fahrzeugbeschreibung, Personal, TeleEinsatzTyp, EinsatzStatusTyp, Dist, Strassen, Anz_Schadpunkte, ClientID, [Year] FROM vw_TeleEinsatzDaten WHERE ClientID=@ClientID AND TeleEinsatzID=@EinsatzID ORDER BY Datum DESC'),
+ (50, 'Benutzerprotokoll', 'SELECT L.LogID, L.[Timestamp], L.UserID, U.NTUser, L.ObjectID, S.ObjectMenuDescription FROM tblCynerenUserObjectLog L LEFT JOIN tblUser U ON U.UserID = L.UserID LEFT JOIN tblSQLObject S ON S.CynerenObjectID = L.ObjectID WHERE L.ClientID=@ClientID ORDER BY L.[Timestamp] DESC'),
+ (51, 'Straßenfilter', 'SELECT SchnittID AS Schnitt, Abschnitt, Klasse, Straße, Zwischen FROM vw_NKAbschnitte WHERE ClientID=@ClientID AND IsDeleted=0 AND SchnittID IS NOT NULL ORDER BY Abschnitt'),
+ (52, 'Telematik', 'SELECT TeleEinsatzID, Datum, Von, Bis, Kennzeichen, Fahrzeugbeschreibung, Personal, TeleEinsatzTyp, EinsatzStatusTyp, Dist, Strassen, Anz_Schadpunkte, ClientID, [Year] FROM vw_TeleEinsatzDaten WHERE ClientID=@ClientID AND [Year]=@Year ORDER BY Datum DESC'),
+ (53, 'Urlaub und Überstunden', 'SELECT s.PersID, s.PersNr, p.Name + '', '' + p.Vorname AS [Nach u Vorname], s.RestUrlaub, s.Rest FROM vw_Salden_Jahresstand s INNER JOIN [tbl Personaldaten] p ON p.PersID = s.PersID WHERE s.ClientID=@ClientID AND s.[Year]=@Year ORDER BY p.Name, p.Vorname');
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
+ (24001, 24, 'RNr', 'Nr.', 'Zahl', 1, 60, 1),
+ (24002, 24, 'Abschnitt', 'Abschnitt', 'Text', 2, 120, 0),
+ (24003, 24, 'Bauwerk', 'Bestand', 'Text', 3, 120, 0),
+ (24004, 24, 'Tätigkeit', 'Tätigkeit', 'Text', 4, 150, 0),
+ (24005, 24, 'SollMenge', 'Soll', 'Zahl', 5, 70, 0),
+ (24006, 24, 'Menge', 'Ist', 'Zahl', 6, 70, 0),
+ (24007, 24, 'Einheit', 'Einheit', 'Text', 7, 60, 0),
+ (24008, 24, 'Sort', 'Stand', 'Text', 8, 90, 0),
+ (25001, 25, 'ObjectNotesID', 'Nr.', 'Zahl', 1, 60, 1),
+ (25002, 25, 'KategorieID', 'Kategorie', 'Zahl', 2, 80, 0),
+ (25003, 25, 'DBObjectID', 'Modul', 'Zahl', 3, 70, 0),
+ (26001, 26, 'AuftragsErinnID', 'Nr.', 'Zahl', 1, 60, 1),
+ (26002, 26, 'Auftrag', 'Unfall', 'Text', 2, 250, 0),
+ (26003, 26, 'Auftragsstatus', 'Status', 'Text', 3, 100, 0),
+ (26004, 26, 'AuftragsDatum', 'Datum', 'Datum', 4, 90, 0),
+ (26005, 26, 'Ortsbeschr', 'Ort', 'Text', 5, 150, 0),
+ (26006, 26, 'UnfallKM', 'km', 'Zahl', 6, 60, 0),
+ (28001, 28, 'Bestandsnr', 'Nr.', 'Zahl', 1, 60, 1),
+ (28002, 28, 'Abschnitt', 'Abschnitt', 'Text', 2, 150, 0),
+ (28003, 28, 'Bauwerk', 'Bestand', 'Text', 3, 150, 0),
+ (28004, 28, 'Größe/Menge', 'Größe/Menge', 'Zahl', 4, 90, 0),
+ (37001, 37, 'AuftragsErinnID', 'Nr.', 'Zahl', 1, 60, 1),
+ (37002, 37, 'Auftrag', 'Unfall', 'Text', 2, 250, 0),
+ (37003, 37, 'AuftragsDatum', 'Datum', 'Datum', 3, 90, 0),
+ (37004, 37, 'Ortsbeschr', 'Ort', 'Text', 4, 150, 0),
+ (38001, 38, 'TelePOIID', 'Nr.', 'Zahl', 1, 60, 1),
+ (38002, 38, 'POIName', 'Name', 'Text', 2, 200, 0),
+ (38003, 38, 'StrassenKlasse', 'Klasse', 'Text', 3, 70, 0),
+ (38004, 38, 'Abschnitt', 'Abschnitt', 'Text', 4, 120, 0),
+ (38005, 38, 'PufferMeter', 'Puffer (m)', 'Zahl', 5, 70, 0),
+ (38006, 38, 'GueltigAb', 'Gültig ab', 'Datum', 6, 90, 0),
+ (42001, 42, 'TeleEinsatzID', 'Einsatz', 'Zahl', 1, 60, 1),
+ (42002, 42, 'Datum', 'Datum', 'Datum', 2, 90, 0),
+ (42003, 42, 'Kennzeichen', 'Kennzeichen', 'Text', 3, 100, 0),
+ (42004, 42, 'TeleEinsatzTyp', 'Einsatzart', 'Text', 4, 100, 0),
+ (42005, 42, 'EinsatzStatusTyp', 'Status', 'Text', 5, 100, 0),
+ (50001, 50, 'LogID', 'Nr.', 'Zahl', 1, 60, 1),
+ (50002, 50, 'Timestamp', 'Zeit', 'Text', 2, 120, 0),
+ (50003, 50, 'NTUser', 'Benutzer', 'Text', 3, 100, 0),
+ (50004, 50, 'ObjectMenuDescription', 'Modul', 'Text', 4, 150, 0),
+ (51001, 51, 'Schnitt', 'Schnitt', 'Text', 1, 70, 1),
+ (51002, 51, 'Abschnitt', 'Abschnitt', 'Text', 2, 120, 0),
+ (51003, 51, 'Straße', 'Straße', 'Text', 3, 150, 0),
+ (51004, 51, 'Klasse', 'Klasse', 'Text', 4, 60, 0),
+ (52001, 52, 'TeleEinsatzID', 'Einsatz', 'Zahl', 1, 60, 1),
+ (52002, 52, 'Datum', 'Datum', 'Datum', 2, 90, 0),
+ (52003, 52, 'Kennzeichen', 'Kennzeichen', 'Text', 3, 100, 0),
+ (52004, 52, 'Personal', 'Personal', 'Text', 4, 150, 0),
+ (52005, 52, 'TeleEinsatzTyp', 'Einsatzart', 'Text', 5, 100, 0),
+ (52006, 52, 'EinsatzStatusTyp', 'Status', 'Text', 6, 100, 0),
+ (53001, 53, 'PersID', 'ID', 'Zahl', 1, 50, 1),
+ (53002, 53, 'PersNr', 'Pers.-Nr.', 'Text', 2, 70, 0),
+ (53003, 53, 'Nach u Vorname', 'Name', 'Text', 3, 200, 0),
+ (53004, 53, 'RestUrlaub', 'Resturlaub', 'Zahl', 4, 80, 0),
+ (53005, 53, 'Rest', 'Überstunden', 'Zahl', 5, 80, 0);

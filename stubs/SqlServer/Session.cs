@@ -954,6 +954,7 @@ public sealed class Session : IDisposable
         var rows = new List<object[]>();
         var decl = new string[n];
         var identity = new bool[n];
+        var baseCol = new string[n];
         bool first = true;
         while (!metadataOnly && r.Read())
         {
@@ -971,6 +972,7 @@ public sealed class Session : IDisposable
             {
                 var tbl = schema.Rows[i]["BaseTableName"] as string; var col = schema.Rows[i]["BaseColumnName"] as string;
                 if (string.IsNullOrEmpty(tbl) || string.IsNullOrEmpty(col)) continue;
+                baseCol[i] = col;
                 if (!cache.TryGetValue(tbl, out var types)) cache[tbl] = types = ColumnTypes(tbl);
                 if (types.TryGetValue(col, out var full) && !string.IsNullOrEmpty(full)) decl[i] = full;
                 identity[i] = string.Equals(IdentityColumn(tbl), col, StringComparison.OrdinalIgnoreCase);
@@ -981,7 +983,9 @@ public sealed class Session : IDisposable
         for (int i = 0; i < n; i++)
         {
             var name = r.GetName(i);
-            if (!IsPlainName(name)) name = "";
+            // a table's own column keeps its name whatever it holds ([Größe/Menge]); other names that are not plain are
+            // SQLite's text of an unnamed expression, which SQL Server sends without a name
+            if (!IsPlainName(name) && !string.Equals(name, baseCol[i], StringComparison.OrdinalIgnoreCase)) name = "";
             var t = TypeOf(decl[i], rows, i);
             t.Identity = identity[i];
             cols.Add((name, t));
