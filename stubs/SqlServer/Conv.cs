@@ -165,6 +165,7 @@ public static class Conv
                 case "time": return ParseDate(v, style).ToString("HH:mm:ss", Inv);
                 case "uniqueidentifier": return ToGuid(v).ToString().ToUpperInvariant();
                 case "varbinary": case "binary": case "image": return v is byte[] ? v : ToBytes(v);
+                case "hierarchyid": return v is byte[] ? v : Hier.FromText(ToText(v));
                 case "nvarchar": case "varchar": case "nchar": case "char": case "text": case "ntext": case "sysname": case "xml":
                     {
                         string s;

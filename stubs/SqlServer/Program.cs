@@ -3,7 +3,8 @@
 // one data file per database. A database is there when it was named with --database, made by CREATE DATABASE
 // or RESTORE, or its data file is in --data (and master, tempdb, model, msdb); a login to any other is refused
 // (4060). BACKUP writes a copy of the data file, RESTORE reads it back; sessions are listed by sp_who. geography is
-// kept in SQL Server's serialization; its geometry work is handed on to NetTopologySuite and GeographicLib (Geo.cs).
+// kept in SQL Server's serialization; its geometry work is handed on to NetTopologySuite and GeographicLib (Geo.cs);
+// hierarchyid in SQL Server's binary form, made and read by Microsoft.SqlServer.Types (Hier.cs).
 // Start: SqlServer --port 14330 --data <dir> --schema <folder or .sql file> [--database <db>]
 using System.Net;
 using System.Net.Sockets;

@@ -20,6 +20,8 @@ public sealed class TdsType
     public static TdsType IntN(int len, string name) => new() { Code = 0x26, Len = len, SqlName = name };
     /// <summary>geography: a CLR type (UDT) whose values are SQL Server's serialization, sent as a PLP stream.</summary>
     public static TdsType Geography() => new() { Code = 0xF0, Len = 0xFFFF, SqlName = "geography" };
+    /// <summary>hierarchyid: a CLR type (UDT) whose values are SQL Server's binary form, sent as a PLP stream.</summary>
+    public static TdsType Hierarchy() => new() { Code = 0xF0, Len = 0xFFFF, SqlName = "hierarchyid" };
 
     /// <summary>Result column type from a T-SQL type name as declared (nvarchar(50), decimal(18,2), ...).</summary>
     public static TdsType FromSqlName(string decl)
@@ -56,6 +58,7 @@ public sealed class TdsType
             case "varbinary": case "binary": case "image": case "blob": case "timestamp": case "rowversion": case "geometry":
                 return VarBinary(p1 == -1 || baseName == "image" || baseName == "blob");
             case "geography": return Geography();
+            case "hierarchyid": return Hierarchy();
             default: return NVarChar(p1 == -1 || p1 > 4000 || baseName is "ntext" or "text" or "xml" or "");
         }
     }
@@ -436,6 +439,8 @@ public sealed class TdsReader
             case 0x29: case 0x2A: case 0x2B: t.Scale = B(); break;
             case 0xE7: case 0xA7: case 0xEF: case 0xAF: t.Len = U16(); Pos += 5; break;
             case 0xA5: case 0xAD: t.Len = U16(); break;
+            case 0xF0: // UDT (hierarchyid, geography): database, schema and type name; the value comes as a PLP stream
+                Str(B()); Str(B()); t.SqlName = Str(B()).ToLowerInvariant(); t.Len = 0xFFFF; break;
             case 0xF1: // xml: taken as nvarchar(max) (UTF-16 in PLP chunks); a schema collection is not checked
                 if (B() != 0) { Str(B()); Str(B()); Str(U16()); }
                 t.Code = 0xE7; t.Len = 0xFFFF; t.SqlName = "xml"; break;
@@ -465,7 +470,7 @@ public sealed class TdsReader
         }
         switch (t.Code)
         {
-            case 0xE7: case 0xA7: case 0xEF: case 0xAF: case 0xA5: case 0xAD:
+            case 0xE7: case 0xA7: case 0xEF: case 0xAF: case 0xA5: case 0xAD: case 0xF0:
                 {
                     byte[] raw;
                     if (t.Len == 0xFFFF)
@@ -626,7 +631,7 @@ public sealed class TokenWriter
             case 0x29: case 0x2A: case 0x2B: B(t.Scale); break;
             case 0xE7: case 0xEF: case 0xA7: case 0xAF: U16((ushort)t.Len); Bytes(new byte[] { 0x09, 0x04, 0xD0, 0x00, 0x34 }); break;
             case 0xA5: case 0xAD: U16((ushort)t.Len); break;
-            case 0xF0: U16(0xFFFF); BVarChar(""); BVarChar("sys"); BVarChar(t.SqlName); USVarChar(Geo.AssemblyQualifiedName); break;
+            case 0xF0: U16(0xFFFF); BVarChar(""); BVarChar("sys"); BVarChar(t.SqlName); USVarChar(t.SqlName == "hierarchyid" ? Hier.AssemblyQualifiedName : Geo.AssemblyQualifiedName); break;
         }
     }
 
@@ -644,6 +649,7 @@ public sealed class TokenWriter
             case 0xE7: case 0xEF: case 0xA7: case 0xAF: case 0xA5: case 0xAD: case 0xF0:
                 {
                     byte[] raw = null;
+                    if (!isNull && t.Code == 0xF0 && t.SqlName == "hierarchyid" && v is string path) v = Hier.FromText(path);
                     if (!isNull) raw = t.Code is 0xA5 or 0xAD or 0xF0 ? Conv.ToBytes(v) : t.Code == 0xA7 || t.Code == 0xAF ? Encoding.Latin1.GetBytes(Conv.ToText(v)) : Encoding.Unicode.GetBytes(Conv.ToText(v));
                     if (t.Len == 0xFFFF)
                     {
