@@ -1,8 +1,7 @@
 ' Test-only stand-ins for the WPF names (WPF does not load under Mono) and the members of 011's Friend modules that
 ' the 011 files compiled into this project touch (Mod_Save.vb, clsMainPagePropertys.vb, the Kunden page's database
-' part MainPage_Kunden.11.xaml.vb with VorlageZReO_MainPage_Kunden.xaml.vb). A field is a StackPanel holding its
-' UC_TextblockTitle (the tblSQLBuColumn ID) and its input UserControl, whose Content panel holds the inner control;
-' Children.Add and Content set Parent as WPF does. ShowMessageBox answers from Antworten and keeps the texts shown.
+' part MainPage_Kunden.11.xaml.vb with VorlageZReO_MainPage_Kunden.xaml.vb), beside the field stand-ins of
+' ../ValtaRel.Tests/SaveStandIns.vb. ShowMessageBox answers from Antworten and keeps the texts shown.
 Imports System.Collections.ObjectModel
 
 Namespace Global.System.Windows
@@ -22,115 +21,10 @@ Namespace Global.System.Windows.Threading
     End Class
 End Namespace
 
-Public Class FrameworkElement
-    Public Property Parent As Object
-    Public Property Tag As Object
-End Class
-
-Public Class UIElementCollection
-    Inherits Collection(Of Object)
-    Private ReadOnly Owner As FrameworkElement
-    Public Sub New(Owner As FrameworkElement)
-        Me.Owner = Owner
-    End Sub
-    Protected Overrides Sub InsertItem(index As Integer, item As Object)
-        item.Parent = Owner
-        MyBase.InsertItem(index, item)
-    End Sub
-End Class
-
-Public Class StackPanel
-    Inherits FrameworkElement
-    Public ReadOnly Property Children As New UIElementCollection(Me)
-End Class
-
-Public Class Grid
-    Inherits FrameworkElement
-    Public ReadOnly Property Children As New UIElementCollection(Me)
-End Class
-
-Public Class UserControl
-    Inherits FrameworkElement
-    Private _Content As Object
-    Public Property Content As Object
-        Get
-            Return _Content
-        End Get
-        Set(value As Object)
-            _Content = value
-            value.Parent = Me
-        End Set
-    End Property
-End Class
-
-Public Class UC_TextblockTitle
-    Inherits UserControl
-    Public Property UC_ColumnID As Long
-    Public Property UC_Text As String
-End Class
-
-Public Class UC_Combobox
-    Inherits UserControl
-    Public Property UC_OnlyListValues As Boolean
-End Class
-
-Public Class UC_DatePicker : Inherits UserControl : End Class
-Public Class UC_TextboxNumbers : Inherits UserControl : End Class
-Public Class UC_TextboxCurrency : Inherits UserControl : End Class
-Public Class UC_TextboxText : Inherits UserControl : End Class
-Public Class UC_TextboxLabel : Inherits UserControl : End Class
-Public Class UC_TextboxMail : Inherits UserControl : End Class
-Public Class UC_TextboxTextAutosize : Inherits UserControl : End Class
-Public Class UC_ToggleSwitch : Inherits UserControl : End Class
-
-Public Class TextBox
-    Inherits FrameworkElement
-    Public Property Text As String
-End Class
-
-Public Class DatePicker
-    Inherits FrameworkElement
-    Public Property SelectedDate As Date?
-End Class
-
-Public Class ComboBox
-    Inherits FrameworkElement
-    Public ReadOnly Property Items As New List(Of Object)
-    Public Property SelectedIndex As Integer = -1
-    Public Property SelectedValue As Object
-    Public Property Text As String
-End Class
-
 Public Class DataGrid
     Public Property SelectedIndex As Integer = -1
     Public ReadOnly Property Items As New List(Of Object)
     Public ReadOnly Property SelectedItems As New List(Of Object)
-End Class
-
-Namespace MahApps.Metro.Controls
-    Public Class ToggleSwitch
-        Inherits FrameworkElement
-        Public Property IsOn As Boolean
-    End Class
-End Namespace
-
-Partial Public Class UC_Flexi
-    Public ReadOnly Property BuildGridCalls As New List(Of String)
-    Public Function GetDT() As DataTable
-        Return New DataTable
-    End Function
-    Public Function GetActFlexiSource() As String
-        Return ""
-    End Function
-    Public Sub RefreshDataTable(IDField As String, ID As Long, SourceSQL As String, dt As DataTable, boolNew As Boolean, Conn As Object, Filter As Object)
-    End Sub
-    Public Sub BuildGrid(Modul As String, SourceID As Long, DBObjectID As Long, a As Boolean, b As Long, c As Long, d As Long, e As Boolean)
-        BuildGridCalls.Add(Modul & "|" & SourceID)
-    End Sub
-    Public Sub ResizeDatagridColumns()
-    End Sub
-    Public Sub SetFocusonID(ID As Long, ColumnIndex As Integer, s As String, b As Boolean)
-    End Sub
 End Class
 
 ''' <summary>The members of the Kunden page's other partial files (XAML, startup) that its database part calls.</summary>
@@ -141,11 +35,6 @@ Partial Public Class MainPage_Kunden
     Private Sub FillBTsFirstTime()
     End Sub
 End Class
-
-Public Module Mod_Ressourcenmanager_Funktionen
-    Public strSQL As String = ""
-    Public strType As String
-End Module
 
 Public Module Mod_PageSettings
     Public Function FindModulname(ByVal lngDBObjectID As Object) As String
