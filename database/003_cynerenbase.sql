@@ -998,6 +998,61 @@ GO
 -- The register's grid table [vw_Flexi<KatasterName>_<ClientID>] (Kataster.RefreshKatasterFlexiTable after an
 -- object changed): one row per object of the object's register with its header data, the latest control and
 -- one column ID<field> per field holding the current value (booleans as Ja/Nein). It is built anew each time.
+-- Builds a register's grid table @Table: one row per object of register @KatasterID with its header data, the
+-- latest control and one column ID<field> per field of the register (booleans as Ja/Nein). @perGeneration 1: one
+-- row per object and generation (its controls and the current one), the fields' values of that generation.
+IF OBJECT_ID(N'dbo.KatasterFlexi_Build') IS NOT NULL DROP PROCEDURE dbo.KatasterFlexi_Build
+GO
+CREATE PROCEDURE dbo.KatasterFlexi_Build
+    @KatasterID int,
+    @StandardID int,
+    @ClientID int,
+    @Kataster nvarchar(100),
+    @Table nvarchar(300),
+    @perGeneration bit
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @Client nvarchar(20) = CAST(@ClientID AS nvarchar(20));
+    DECLARE @GenFilter nvarchar(100) = CASE WHEN @perGeneration = 1 THEN N' AND c2.Generation = g.Generation' ELSE N'' END;
+    DECLARE @Cols nvarchar(max) = N'', @FieldID int = 0, @Field nvarchar(20);
+    WHILE 1 = 1
+    BEGIN
+        SET @FieldID = (SELECT MIN(ObjectKontrollFieldID) FROM dbo.tblObjectServerKontrollField
+                        WHERE ObjectKatasterStandardID = @StandardID AND ClientID = @ClientID AND ObjectKontrollFieldID > @FieldID);
+        IF @FieldID IS NULL BREAK;
+        SET @Field = CAST(@FieldID AS nvarchar(20));
+        SET @Cols = @Cols + N', (SELECT TOP 1 CASE WHEN d.[Value] IN (N''Wahr'', N''True'') THEN N''Ja''
+                WHEN d.[Value] IN (N''Falsch'', N''False'') THEN N''Nein'' ELSE d.[Value] END
+            FROM dbo.tblObjectKontrolle c2
+                INNER JOIN dbo.tblObjectKontrollRelation r ON r.ObjectKontrollID = c2.ObjectKontrollID AND r.isActual = 1
+                INNER JOIN dbo.tblObjectKontrollDetail d ON d.ObjectKontrollDetailID = r.ObjectkontrollDetailID
+            WHERE c2.ObjectID = o.ObjectID' + @GenFilter + N' AND d.ObjectKontrollFieldID = ' + @Field + N'
+            ORDER BY c2.Generation DESC, c2.ObjectKontrollID DESC) AS [ID' + @Field + N']';
+    END
+
+    IF OBJECT_ID(N'dbo.' + @Table) IS NOT NULL EXEC(N'DROP TABLE dbo.' + @Table);
+    EXEC(N'SELECT o.ObjectID, o.externObjectID, art.FieldValue AS Objectart, nk.Abschnitt, o.Kilometer,
+        o.Laenge, o.Breite, o.Rechts, o.Hoch, ' + CASE WHEN @perGeneration = 1 THEN N'g.Generation' ELSE N'o.ActualGeneration' END + N' AS Akt_Generation,
+        c.KontrollDatum AS Letzte_Kontrolle, o.NextVisitDate AS Nächste_Kontrolle, p.Name + N'', '' + p.Vorname AS Kontrolleur,
+        ka.FieldValue AS KontrollArt, c.createDate, u.NTUser AS CreateUser, o.deleteDate' + @Cols + N'
+    INTO dbo.' + @Table + N'
+    FROM dbo.tblObject o' + CASE WHEN @perGeneration = 1 THEN N'
+        INNER JOIN (SELECT ObjectID, Generation FROM dbo.tblObjectKontrolle
+                    UNION SELECT ObjectID, ActualGeneration FROM dbo.tblObject) g ON g.ObjectID = o.ObjectID' ELSE N'' END + N'
+        LEFT JOIN dbo.tblObjectKontrolle c ON c.ObjectKontrollID = (SELECT MAX(c2.ObjectKontrollID) FROM dbo.tblObjectKontrolle c2
+            WHERE c2.ObjectID = o.ObjectID' + @GenFilter + N')
+        LEFT JOIN dbo.tblFieldValue art ON art.FieldIdentity = o.ObjectArtID AND art.ClientID = ' + @Client + N'
+            AND art.[Group] = N''' + REPLACE(@Kataster, N'''', N'''''') + N'|ObjectArt''
+        LEFT JOIN dbo.tblFieldValue ka ON ka.FieldValueID = c.ObjectKontrollArtID
+        LEFT JOIN dbo.[tbl NK Abschnitte] nk ON nk.NKAbschnittID = o.NKAbschnittID
+        LEFT JOIN dbo.[tbl Personaldaten] p ON p.[Pers Nr] = c.PersNr AND p.ClientID = ' + @Client + N'
+            AND p.[Year] = YEAR(c.KontrollDatum)
+        LEFT JOIN dbo.tblUser u ON u.UserID = c.createUserID
+    WHERE o.ObjectKatasterID = ' + CAST(@KatasterID AS nvarchar(20)));
+END
+GO
+
 IF OBJECT_ID(N'dbo.KatasterFlexi_Update') IS NOT NULL DROP PROCEDURE dbo.KatasterFlexi_Update
 GO
 CREATE PROCEDURE dbo.KatasterFlexi_Update
@@ -1012,40 +1067,8 @@ BEGIN
     SELECT TOP 1 @Kataster = KatasterName FROM dbo.tblObjectServerKontrollField
     WHERE ObjectKatasterStandardID = @StandardID AND ClientID = @ClientID;
     IF @Kataster IS NULL RETURN;
-
     DECLARE @Table nvarchar(300) = QUOTENAME(N'vw_Flexi' + @Kataster + N'_' + CAST(@ClientID AS nvarchar(20)));
-    DECLARE @Cols nvarchar(max) = N'', @FieldID int = 0, @Field nvarchar(20);
-    WHILE 1 = 1
-    BEGIN
-        SET @FieldID = (SELECT MIN(ObjectKontrollFieldID) FROM dbo.tblObjectServerKontrollField
-                        WHERE ObjectKatasterStandardID = @StandardID AND ClientID = @ClientID AND ObjectKontrollFieldID > @FieldID);
-        IF @FieldID IS NULL BREAK;
-        SET @Field = CAST(@FieldID AS nvarchar(20));
-        SET @Cols = @Cols + N', (SELECT TOP 1 CASE WHEN d.[Value] IN (N''Wahr'', N''True'') THEN N''Ja''
-                WHEN d.[Value] IN (N''Falsch'', N''False'') THEN N''Nein'' ELSE d.[Value] END
-            FROM dbo.tblObjectKontrolle c2
-                INNER JOIN dbo.tblObjectKontrollRelation r ON r.ObjectKontrollID = c2.ObjectKontrollID AND r.isActual = 1
-                INNER JOIN dbo.tblObjectKontrollDetail d ON d.ObjectKontrollDetailID = r.ObjectkontrollDetailID
-            WHERE c2.ObjectID = o.ObjectID AND d.ObjectKontrollFieldID = ' + @Field + N'
-            ORDER BY c2.Generation DESC, c2.ObjectKontrollID DESC) AS [ID' + @Field + N']';
-    END
-
-    IF OBJECT_ID(N'dbo.' + @Table) IS NOT NULL EXEC(N'DROP TABLE dbo.' + @Table);
-    EXEC(N'SELECT o.ObjectID, o.externObjectID, art.FieldValue AS Objectart, nk.Abschnitt, o.Kilometer,
-        o.Laenge, o.Breite, o.Rechts, o.Hoch, o.ActualGeneration AS Akt_Generation, c.KontrollDatum AS Letzte_Kontrolle,
-        o.NextVisitDate AS Nächste_Kontrolle, p.Name + N'', '' + p.Vorname AS Kontrolleur, ka.FieldValue AS KontrollArt,
-        c.createDate, u.NTUser AS CreateUser, o.deleteDate' + @Cols + N'
-    INTO dbo.' + @Table + N'
-    FROM dbo.tblObject o
-        LEFT JOIN dbo.tblObjectKontrolle c ON c.ObjectKontrollID = (SELECT MAX(c1.ObjectKontrollID) FROM dbo.tblObjectKontrolle c1 WHERE c1.ObjectID = o.ObjectID)
-        LEFT JOIN dbo.tblFieldValue art ON art.FieldIdentity = o.ObjectArtID AND art.ClientID = ' + CAST(@ClientID AS nvarchar(20)) + N'
-            AND art.[Group] = N''' + REPLACE(@Kataster, N'''', N'''''') + N'|ObjectArt''
-        LEFT JOIN dbo.tblFieldValue ka ON ka.FieldValueID = c.ObjectKontrollArtID
-        LEFT JOIN dbo.[tbl NK Abschnitte] nk ON nk.NKAbschnittID = o.NKAbschnittID
-        LEFT JOIN dbo.[tbl Personaldaten] p ON p.[Pers Nr] = c.PersNr AND p.ClientID = ' + CAST(@ClientID AS nvarchar(20)) + N'
-            AND p.[Year] = YEAR(c.KontrollDatum)
-        LEFT JOIN dbo.tblUser u ON u.UserID = c.createUserID
-    WHERE o.ObjectKatasterID = ' + CAST(@KatasterID AS nvarchar(20)));
+    EXEC dbo.KatasterFlexi_Build @KatasterID, @StandardID, @ClientID, @Kataster, @Table, 0;
 END
 GO
 

@@ -1156,44 +1156,8 @@ BEGIN
         INNER JOIN dbo.tblObjectKataster k ON k.ClientID = f.ClientID AND k.ObjectKatasterStandardID = f.ObjectKatasterStandardID
     WHERE f.KatasterName = @strKatasterName AND f.ClientID = @intClientID;
     IF @KatasterID IS NULL RETURN;
-
-    DECLARE @Client nvarchar(20) = CAST(@intClientID AS nvarchar(20));
-    DECLARE @Table nvarchar(300) = QUOTENAME(N'tmptblFlexi' + @strKatasterName + N'_' + @Client);
-    DECLARE @Cols nvarchar(max) = N'', @FieldID int = 0, @Field nvarchar(20);
-    WHILE 1 = 1
-    BEGIN
-        SET @FieldID = (SELECT MIN(ObjectKontrollFieldID) FROM dbo.tblObjectServerKontrollField
-                        WHERE ObjectKatasterStandardID = @StandardID AND ClientID = @intClientID AND ObjectKontrollFieldID > @FieldID);
-        IF @FieldID IS NULL BREAK;
-        SET @Field = CAST(@FieldID AS nvarchar(20));
-        SET @Cols = @Cols + N', (SELECT TOP 1 CASE WHEN d.[Value] IN (N''Wahr'', N''True'') THEN N''Ja''
-                WHEN d.[Value] IN (N''Falsch'', N''False'') THEN N''Nein'' ELSE d.[Value] END
-            FROM dbo.tblObjectKontrolle c2
-                INNER JOIN dbo.tblObjectKontrollRelation r ON r.ObjectKontrollID = c2.ObjectKontrollID AND r.isActual = 1
-                INNER JOIN dbo.tblObjectKontrollDetail d ON d.ObjectKontrollDetailID = r.ObjectkontrollDetailID
-            WHERE c2.ObjectID = o.ObjectID AND c2.Generation = g.Generation AND d.ObjectKontrollFieldID = ' + @Field + N'
-            ORDER BY c2.ObjectKontrollID DESC) AS [ID' + @Field + N']';
-    END
-
-    IF OBJECT_ID(N'dbo.' + @Table) IS NOT NULL EXEC(N'DROP TABLE dbo.' + @Table);
-    EXEC(N'SELECT o.ObjectID, o.externObjectID, art.FieldValue AS Objectart, nk.Abschnitt, o.Kilometer,
-        o.Laenge, o.Breite, o.Rechts, o.Hoch, g.Generation AS Akt_Generation, c.KontrollDatum AS Letzte_Kontrolle,
-        o.NextVisitDate AS Nächste_Kontrolle, p.Name + N'', '' + p.Vorname AS Kontrolleur, ka.FieldValue AS KontrollArt,
-        c.createDate, u.NTUser AS CreateUser, o.deleteDate' + @Cols + N'
-    INTO dbo.' + @Table + N'
-    FROM dbo.tblObject o
-        INNER JOIN (SELECT ObjectID, Generation FROM dbo.tblObjectKontrolle
-                    UNION SELECT ObjectID, ActualGeneration FROM dbo.tblObject) g ON g.ObjectID = o.ObjectID
-        LEFT JOIN dbo.tblObjectKontrolle c ON c.ObjectKontrollID = (SELECT MAX(c1.ObjectKontrollID) FROM dbo.tblObjectKontrolle c1
-            WHERE c1.ObjectID = o.ObjectID AND c1.Generation = g.Generation)
-        LEFT JOIN dbo.tblFieldValue art ON art.FieldIdentity = o.ObjectArtID AND art.ClientID = ' + @Client + N'
-            AND art.[Group] = N''' + REPLACE(@strKatasterName, N'''', N'''''') + N'|ObjectArt''
-        LEFT JOIN dbo.tblFieldValue ka ON ka.FieldValueID = c.ObjectKontrollArtID
-        LEFT JOIN dbo.[tbl NK Abschnitte] nk ON nk.NKAbschnittID = o.NKAbschnittID
-        LEFT JOIN dbo.[tbl Personaldaten] p ON p.[Pers Nr] = c.PersNr AND p.ClientID = ' + @Client + N'
-            AND p.[Year] = YEAR(c.KontrollDatum)
-        LEFT JOIN dbo.tblUser u ON u.UserID = c.createUserID
-    WHERE o.ObjectKatasterID = ' + CAST(@KatasterID AS nvarchar(20)));
+    DECLARE @Table nvarchar(300) = QUOTENAME(N'tmptblFlexi' + @strKatasterName + N'_' + CAST(@intClientID AS nvarchar(20)));
+    EXEC dbo.KatasterFlexi_Build @KatasterID, @StandardID, @intClientID, @strKatasterName, @Table, 1;
 END
 GO
 
