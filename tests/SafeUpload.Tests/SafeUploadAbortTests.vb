@@ -34,7 +34,7 @@ Partial Public Class SafeUploadTests
         services.AddSingleton(Of IMembershipProvider, UploadUser)()
         Dim provider = services.BuildServiceProvider()
         Dim host = provider.GetRequiredService(Of IFtpServerHost)()
-        host.StartAsync(CancellationToken.None).Wait()
+        StartFtpServer(provider)
         Try
             Using frm As New Global.SafeUpload.SafeUpload
                 frm.Show()

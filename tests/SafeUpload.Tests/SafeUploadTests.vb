@@ -79,22 +79,18 @@ Public Class SafeUploadTests
         File.WriteAllText(Path.Combine(strLocal, "Protokoll.txt"), "Name: Tester")
         File.WriteAllBytes(Path.Combine(strLocal, "a.7z.cyneren"), New Byte(99999) {})
 
-        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        listener.Start()
-        Dim intPort = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
-        listener.Stop()
         Dim services As New ServiceCollection()
         services.AddLogging()
         services.Configure(Of DotNetFileSystemOptions)(Sub(o) o.RootPath = strRoot)
         services.Configure(Of FtpServerOptions)(Sub(o)
                                                     o.ServerAddress = "127.0.0.1"
-                                                    o.Port = intPort
+                                                    o.Port = 0 ' the server takes a free port and tells it once its listener runs
                                                 End Sub)
         services.AddFtpServer(Function(b) b.UseDotNetFileSystem().EnableAnonymousAuthentication())
         Dim provider = services.BuildServiceProvider()
         Try
             Dim host = provider.GetRequiredService(Of IFtpServerHost)()
-            host.StartAsync(CancellationToken.None).Wait()
+            Dim intPort = StartFtpServer(provider)
             Try
                 Dim dblProgress As Double
                 Using session As New WinSCP.Session
@@ -122,4 +118,18 @@ Public Class SafeUploadTests
             End Try
         End Try
     End Sub
+
+    ''' <summary>Starts the provider's FTP server and returns its port once its listener runs (StartAsync returns before that).</summary>
+    Private Shared Function StartFtpServer(provider As IServiceProvider) As Integer
+        Dim intPort As Integer
+        Using started As New ManualResetEventSlim()
+            AddHandler provider.GetRequiredService(Of IFtpServer)().ListenerStarted, Sub(s, e)
+                                                                                         intPort = e.Port
+                                                                                         started.Set()
+                                                                                     End Sub
+            provider.GetRequiredService(Of IFtpServerHost)().StartAsync(CancellationToken.None).Wait()
+            started.Wait(10000)
+        End Using
+        Return intPort
+    End Function
 End Class
