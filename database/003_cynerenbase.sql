@@ -49,6 +49,47 @@ CREATE TABLE dbo.tblYear (
 )
 GO
 
+-- Tables and columns of the data fields (GetBUValues.vb; 011's page fields carry a BuColumnID in their title,
+-- UC_TextblockTitle.UC_ColumnID, and 011 loads every row not deleted at start, Mod_Fields.initializeBUColumns;
+-- 012's import interfaces name them in tblDBSchnittstellenDetail.ColumnID).
+-- ColumnType: 1 boolean, 3/5/6 text, 4/7 decimal/single, 8 date, 10 number (empty = 0), else text.
+IF OBJECT_ID(N'dbo.tblSQLBuTable') IS NULL
+CREATE TABLE dbo.tblSQLBuTable (
+    BuTableID int NOT NULL PRIMARY KEY,
+    Tablename nvarchar(255) NOT NULL
+)
+GO
+
+IF OBJECT_ID(N'dbo.tblSQLBuColumn') IS NULL
+CREATE TABLE dbo.tblSQLBuColumn (
+    BuColumnID bigint NOT NULL PRIMARY KEY,
+    BuTableID int NOT NULL,
+    ColumnName nvarchar(255) NOT NULL,
+    ColumnType tinyint NOT NULL DEFAULT (0),
+    LabelCaption nvarchar(255) NULL,
+    Editierbar bit NOT NULL DEFAULT (1),
+    Pflichtfeld bit NOT NULL DEFAULT (0),
+    ToolTip nvarchar(max) NULL,
+    ColumnSizeSQL float NULL,
+    ParentID bigint NULL,
+    DefaultValue nvarchar(255) NULL,
+    allowbulkupdate bit NOT NULL DEFAULT (0),
+    isDeleted bit NOT NULL DEFAULT (0)
+)
+GO
+
+-- Field rules (Mod_Fields): while the field BuColumnIDPlausi holds PlausiValue, the field BuColumnIDEffekt is
+-- disabled.
+IF OBJECT_ID(N'dbo.tblSQLBuColumnProp') IS NULL
+CREATE TABLE dbo.tblSQLBuColumnProp (
+    BuColumnPropID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    BuColumnIDPlausi bigint NOT NULL,
+    PlausiValue nvarchar(255) NULL,
+    BuColumnIDEffekt bigint NOT NULL,
+    EffektID int NULL
+)
+GO
+
 -- Object register (Kataster.vb): objects, their controls (generations) and the control values. A detail row
 -- (field + value) is shared by every control that points at it through a relation; isActual marks the
 -- relation that holds an object's current value of a field.
