@@ -327,9 +327,11 @@ public sealed class Server
     public void Backup(string db, string path, SqliteConnection current)
     {
         if (!DatabaseExists(db)) throw new TsqlException(911, $"Database '{db}' does not exist. Make sure that the name is entered correctly.");
+        var given = path;
         path = LocalPath(path);
         var dir = Path.GetDirectoryName(path);
-        if (!string.IsNullOrEmpty(dir)) Directory.CreateDirectory(dir);
+        if (!string.IsNullOrEmpty(dir) && !Directory.Exists(dir))
+            throw new TsqlException(3201, $"Cannot open backup device '{given}'. Operating system error 3(The system cannot find the path specified.).");
         if (File.Exists(path)) File.Delete(path);
         var c = current ?? Connect(db, null);
         try

@@ -666,7 +666,13 @@ public sealed class Session : IDisposable
                 {
                     var path = Conv.ToText(Eval(bk.Path, f));
                     var db = bk.Db.StartsWith('@') ? Conv.ToText(Eval(new List<Tok> { new Tok { Kind = K.Var, Text = bk.Db } }, f)) : bk.Db;
-                    _srv.Backup(db, path, string.Equals(Database, db, StringComparison.OrdinalIgnoreCase) ? _c : null);
+                    try { _srv.Backup(db, path, string.Equals(Database, db, StringComparison.OrdinalIgnoreCase) ? _c : null); }
+                    catch (TsqlException ex) when (ex.Number == 3201)
+                    {
+                        // as SQL Server: the device's error, then the statement's (the one a CATCH block sees)
+                        if (_tryDepth == 0) w.Error(ex.Number, ex.Class, ex.Message, _srv.Name);
+                        throw new TsqlException(3013, "BACKUP DATABASE is terminating abnormally.");
+                    }
                     w.Info(3014, 0, $"BACKUP DATABASE successfully processed.", _srv.Name);
                     w.Done(0xFD, 0, 0, 0);
                     break;
