@@ -364,6 +364,8 @@ public static class Conv
             if (v is string s2 && TryDate(s2, out var dt) && s2.Contains('-')) return dt.ToString(fmt, ci);
             return ToText(v);
         });
+        c.CreateFunction("tsql_parsename", (object n, object p) => Session.ParseName(n, p), isDeterministic: true);
+        c.CreateFunction("tsql_xmlvalue", (object x, object p) => Session.XmlValue(x, p), isDeterministic: true);
         Geo.Register(c, s);
     }
 

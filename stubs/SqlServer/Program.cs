@@ -264,11 +264,14 @@ public sealed class Server
             {
                 if (!_locks.TryGetValue(res, out var l) || l.owner == s)
                 {
+                    s.BlockedBy = null;
                     _locks[res] = (s, tran, (l.owner == s ? l.count : 0) + 1);
                     return l.owner == s ? 1 : 0;
                 }
                 var left = until - DateTime.UtcNow;
-                if (left <= TimeSpan.Zero) return -1;
+                if (left <= TimeSpan.Zero) { s.BlockedBy = null; return -1; }
+                if (s.BlockedBy == null) s.BlockedSince = DateTime.Now;
+                s.BlockedBy = l.owner; // sys.dm_exec_requests' blocking_session_id
                 Monitor.Wait(_locks, left > TimeSpan.FromSeconds(1) ? TimeSpan.FromSeconds(1) : left);
             }
         }

@@ -25,7 +25,7 @@ sealed class ProcDef
     public string ReturnType;
 }
 
-public sealed class Session : IDisposable
+public sealed partial class Session : IDisposable
 {
     static int _nextSpid = 51;
     readonly Server _srv;
@@ -161,6 +161,7 @@ public sealed class Session : IDisposable
     // ---------- entry points ----------
     public void ExecuteBatch(string sql, TokenWriter w, Frame frame, bool inProc)
     {
+        using var request = frame == null ? Begin(sql) : null; // a client's batch (ServerState.cs)
         frame ??= new Frame { InProc = inProc };
         if (_srv.Verbose) Console.Error.WriteLine($"[{Spid}] batch: {(sql.Length > 2000 ? sql[..2000] + "..." : sql)}");
         List<Stmt> stmts;
@@ -186,6 +187,7 @@ public sealed class Session : IDisposable
     public void ExecuteRpc(string proc, List<RpcParam> pars, TokenWriter w)
     {
         if (_srv.Verbose) Console.Error.WriteLine($"[{Spid}] rpc {proc}: " + string.Join(", ", pars.Select(p => $"{p.Name}={(Conv.ToText(p.Value) is string t && t.Length > 200 ? t[..200] + "..." : Conv.ToText(p.Value))}")));
+        using var request = proc.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase) && pars.Count > 0 ? Begin(Conv.ToText(pars[0].Value)) : Begin(proc, "EXECUTE");
         var frame = new Frame { InProc = true };
         int status = 0;
         var outputs = new List<(int ordinal, RpcParam p, Func<object> get)>();
@@ -835,6 +837,7 @@ public sealed class Session : IDisposable
     SqliteCommand Command(string sql, Translator tr, Frame f)
     {
         if (sql.Contains("\"sys.databases\"") || sql.Contains("\"sys.master_files\"") || sql.Contains("\"sys.dm_os_volume_stats\"")) _srv.FillDatabases(_c);
+        if (sql.Contains("\"sys.dm_") || sql.Contains("\"sys.configurations\"")) FillServerState(sql);
         var cmd = _c.CreateCommand();
         cmd.CommandText = sql;
         foreach (var v in tr.UsedVars)
@@ -884,6 +887,9 @@ public sealed class Session : IDisposable
                 return;
             case "INSERT" when toks.Count > 2 && toks[1].Is("BULK"):
                 InsertBulk(toks, w);
+                return;
+            case "DBCC":
+                Dbcc(toks, f, w);
                 return;
         }
         // SET FMTONLY ON: the statements' result columns, no rows and no changes

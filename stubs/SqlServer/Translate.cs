@@ -161,16 +161,17 @@ public sealed class Translator
                 continue;
             }
             if (t.Kind == K.GVar) { n.Out = GlobalVar(t.Text); continue; }
-            if (t.Kind == K.QIdent && t.Text == "sys.dm_os_volume_stats" && i >= 2 && ns[i - 1].Word("APPLY") && ns[i - 2].Word("CROSS") && i + 1 < ns.Count && ns[i + 1].IsGroup)
+            if (t.Kind == K.QIdent && ApplyKeys.TryGetValue(t.Text, out var keys) && i >= 2 && ns[i - 1].Word("APPLY") && ns[i - 2].Word("CROSS") && i + 1 < ns.Count && ns[i + 1].IsGroup)
             {
-                // CROSS APPLY sys.dm_os_volume_stats(database_id, file_id) AS v: the stand-in's table joined on the two arguments
+                // CROSS APPLY sys.dm_os_volume_stats(database_id, file_id) AS v, sys.dm_exec_sql_text(sql_handle) AS t: the
+                // stand-in's table joined on the arguments
                 Transform(ns[i + 1].Kids);
                 var va = Args(ns[i + 1].Kids);
                 ns.RemoveAt(i + 1);
                 int k = i + 1;
                 if (k < ns.Count && ns[k].Word("AS")) k++;
                 var alias = k < ns.Count && IsName(ns[k]) && !ClauseEnd.Contains(ns[k].T.Text) ? ns[k].T.Text : null;
-                ns.Insert(alias != null ? k + 1 : i + 1, Node.Raw($"ON {QI(alias ?? t.Text)}.database_id = ({Emit(va[0])}) AND {QI(alias ?? t.Text)}.file_id = ({Emit(va[1])})"));
+                ns.Insert(alias != null ? k + 1 : i + 1, Node.Raw("ON " + string.Join(" AND ", keys.Select((key, a) => $"{QI(alias ?? t.Text)}.{key} = ({Emit(va[a])})"))));
                 ns[i - 2] = Node.Raw("JOIN");
                 ns.RemoveAt(i - 1);
                 i--;
@@ -197,6 +198,19 @@ public sealed class Translator
             if (t.Kind == K.QIdent && i + 1 < ns.Count && ns[i + 1].IsGroup && !ns[i + 1].IsCase && (i == 0 || ns[i - 1].T == null || ns[i - 1].T.Kind != K.Dot))
             {
                 _s.EnsureUdf(t.Text);
+                continue;
+            }
+            if (t.Is("value") && i >= 2 && ns[i - 1].T?.Kind == K.Dot && ns[i - 1].Out == null && i + 1 < ns.Count && ns[i + 1].IsGroup && !ns[i + 1].IsCase)
+            {
+                // xml: x.value('XQuery', 'type') -> the path's text (ServerState.cs) converted to the type
+                Transform(ns[i + 1].Kids);
+                var xa = Args(ns[i + 1].Kids);
+                int j = i - 2;
+                while (j >= 2 && ns[j - 1].T?.Kind == K.Dot && ns[j - 1].Out == null && IsName(ns[j - 2])) j -= 2;
+                var raw = Node.Raw($"tsql_convert({(xa.Count > 1 ? Emit(xa[1]) : "NULL")}, tsql_xmlvalue({Emit(ns.GetRange(j, i - 1 - j))}, {Emit(xa[0])}), NULL)");
+                ns.RemoveRange(j, i + 2 - j);
+                ns.Insert(j, raw);
+                i = j;
                 continue;
             }
             if (t.Kind == K.Word)
@@ -423,6 +437,7 @@ public sealed class Translator
             case "ASCII": case "UNICODE": return $"unicode({A(0)})";
             case "NCHAR": return $"char({A(0)})";
             case "STRING_AGG": return $"group_concat({A(0)}, {A(1)})";
+            case "PARSENAME": return $"tsql_parsename({A(0)}, {A(1)})";
             case "SCOPE_IDENTITY": return "last_insert_rowid()";
             case "IDENT_CURRENT": return $"(SELECT seq FROM sqlite_sequence WHERE name = tsql_objname({A(0)}) COLLATE NOCASE)";
             // the catalog's own names are kept apart from the query's columns: OBJECT_ID(name) means the query's column
@@ -453,6 +468,8 @@ public sealed class Translator
 
     const string ObjectIds = "SELECT name AS __oname, rowid AS __oid FROM sqlite_master WHERE type IN ('table','view') UNION ALL SELECT name, 1000000 + rowid FROM sqlite_temp_master WHERE type = 'table' " +
         "UNION ALL SELECT name, -rowid FROM __procs UNION ALL SELECT name, 500000000 + min(id) FROM __fks GROUP BY name";
+    /// <summary>The server-state functions CROSS APPLY joins as tables, with the columns their arguments match.</summary>
+    static readonly Dictionary<string, string[]> ApplyKeys = new() { ["sys.dm_os_volume_stats"] = new[] { "database_id", "file_id" }, ["sys.dm_exec_sql_text"] = new[] { "__handle" } };
     const string DatabaseIds = "SELECT name AS __dbname, database_id AS __dbid FROM \"sys.databases\"";
 
     // TOP n / TOP (n) -> LIMIT n at the end of the list

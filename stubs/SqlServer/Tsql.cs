@@ -142,7 +142,7 @@ public sealed class Parser
     {
         "SELECT","INSERT","UPDATE","DELETE","DECLARE","SET","IF","ELSE","WHILE","BEGIN","END","RETURN","EXEC","EXECUTE",
         "CREATE","DROP","ALTER","PRINT","RAISERROR","THROW","TRUNCATE","USE","COMMIT","ROLLBACK","SAVE","BACKUP","WITH",
-        "MERGE","BREAK","CONTINUE","GRANT","DENY","REVOKE","OPEN","CLOSE","FETCH","DEALLOCATE","WAITFOR","RESTORE","KILL","CHECKPOINT"
+        "MERGE","BREAK","CONTINUE","GRANT","DENY","REVOKE","OPEN","CLOSE","FETCH","DEALLOCATE","WAITFOR","RESTORE","KILL","CHECKPOINT","DBCC"
     };
     readonly List<Tok> _t;
     readonly string _src;
@@ -295,6 +295,13 @@ public sealed class Parser
                     int st = _p; _p++;
                     while (Cur != null && Cur.Kind != K.Semi && !(Cur.Kind == K.Word && StartKw.Contains(Cur.Text) && !Cur.Is("WITH"))) _p++;
                     return new RestoreStmt { Toks = _t.GetRange(st, _p - st) };
+                }
+            case "DBCC":
+                {
+                    // DBCC command [(arguments)] [WITH option, ...]
+                    int st = _p; _p++;
+                    while (Cur != null && Cur.Kind != K.Semi && !(Cur.Kind == K.Word && StartKw.Contains(Cur.Text) && !Cur.Is("WITH"))) _p++;
+                    return new SqlStmt { Toks = _t.GetRange(st, _p - st), First = "DBCC" };
                 }
             case "DROP" when Peek()?.U == "TYPE":
                 {
