@@ -915,7 +915,8 @@ CREATE TABLE dbo.tblCynerenErrorLog (
 )
 GO
 
--- Program objects (menu entries, pages) and their object number for the rights (tblUserObjectAccess.ObjectID).
+-- Program objects (menu entries, pages) and their object number for the rights (tblUserObjectAccess.ObjectID), and the
+-- objects of a customer; 011's start makes both anew from its Base.db (tblDBObject, tblDBObjectCustomer; Mod_DBTransfer).
 IF OBJECT_ID(N'dbo.tblSQLObject') IS NULL
 CREATE TABLE dbo.tblSQLObject (
     DBObjectID int NOT NULL PRIMARY KEY,

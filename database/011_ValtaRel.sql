@@ -73,6 +73,12 @@ GO
 ALTER TABLE dbo.tblUser ADD [Timeout] int NULL
 GO
 
+-- A user's right to a program object (ObjectID: tblSQLObject.DinobObjectID) counts in the menu (CheckIsModulShow,
+-- CheckIsModulAccess) only through the customer's row of that object, tblSQLObjectCustomer, which the start copies
+-- from Base.db's tblDBObjectCustomer (Mod_DBTransfer).
+ALTER TABLE dbo.tblUserObjectAccess ADD DBObjectCustomerID int NULL
+GO
+
 -- PW_set also fills HashPW, the column the program tests for "no password yet".
 IF OBJECT_ID(N'dbo.PW_set') IS NOT NULL DROP PROCEDURE dbo.PW_set
 GO

@@ -10,8 +10,9 @@ CREATE TABLE tblDBObject (
     Flag TEXT,
     Login BOOLEAN NOT NULL DEFAULT 0,
     IsModulAccess BOOLEAN NOT NULL DEFAULT 0,
-    DinobObjectID INTEGER,
-    HelpURL TEXT
+    DinobObjectID TEXT,
+    HelpURL TEXT,
+    CynerenObjectID INTEGER
 );
 CREATE TABLE tblDBObjectMenu (
     DBObjectMenuID INTEGER PRIMARY KEY,
@@ -21,15 +22,28 @@ CREATE TABLE tblDBObjectMenu (
     Visible BOOLEAN NOT NULL DEFAULT 1,
     OnlyAdminMode BOOLEAN NOT NULL DEFAULT 0
 );
+-- The customers (the start looks up the database's tblDinobClientActual.DinobKunde here and ends without it) and the
+-- objects each has per client; the start copies the running customer's rows to the server (tblSQLObjectCustomer), where a
+-- user's rights (tblUserObjectAccess.DBObjectCustomerID) point at them. One customer ships, holding every object for
+-- the client 1001001; another is added as a row of tblDBCustomer and rows of tblDBObjectCustomer (README). CustomerID
+-- has no key to tblDBCustomer, which is not copied to the server. The trigger also sets tblDBObject.CynerenObjectID, the
+-- object's number (DinobObjectID, text like tblUserObjectAccess.ObjectID) under its new name (003 GetCynerenObjectID).
 CREATE TABLE tblDBCustomer (
     CustomerID INTEGER PRIMARY KEY,
     Customer TEXT NOT NULL
 );
+INSERT INTO tblDBCustomer (CustomerID, Customer) VALUES (1, 'Testkunde');
 CREATE TABLE tblDBObjectCustomer (
     DBObjectCustomerID INTEGER PRIMARY KEY,
     DBObjectID INTEGER REFERENCES tblDBObject (DBObjectID),
-    CustomerID INTEGER REFERENCES tblDBCustomer (CustomerID)
+    CustomerID INTEGER,
+    ClientID INTEGER
 );
+CREATE TRIGGER tblDBObject_Testkunde AFTER INSERT ON tblDBObject
+BEGIN
+    UPDATE tblDBObject SET CynerenObjectID = NEW.DinobObjectID WHERE DBObjectID = NEW.DBObjectID AND CynerenObjectID IS NULL;
+    INSERT INTO tblDBObjectCustomer (DBObjectID, CustomerID, ClientID) VALUES (NEW.DBObjectID, 1, 1001001);
+END;
 CREATE TABLE tblDBObjectProperty (
     DBObjectPropertyID INTEGER PRIMARY KEY,
     DBObjectID INTEGER REFERENCES tblDBObject (DBObjectID),

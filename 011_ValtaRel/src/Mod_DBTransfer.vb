@@ -8,8 +8,12 @@ Module Mod_DBTransfer
 
     Public Sub BaseDBtoMSSQL(FunctionExecute As Boolean)
         If FunctionExecute Then
+            ' tblDBObject (the rights' objects, read with the customer's rows by CheckIsModulShow/CheckIsModulAccess)
+            ' comes after the tables that refer to it, so its keys are dropped once and re-added at the end.
             Dim tables As New List(Of String) From {
                 "tblDBObjectMenu",
+                "tblDBObjectCustomer",
+                "tblDBObject",
                 "tblDBLicenceModul",
                 "tblDBSchnittstellen",
                 "tblDBSchnittstellenDetail",

@@ -333,7 +333,7 @@ Partial Module Mod_Funktionen
         INNER JOIN tblUserObjectAccess ON tblSQLObject.DinobObjectID = tblUserObjectAccess.ObjectID
         INNER JOIN dbo.tblSQLObjectCustomer ON tblSQLObjectCustomer.DBObjectCustomerID = tblUserObjectAccess.DBObjectCustomerID
         WHERE (((tblSQLObject.DBObjectID)=@ObjectID))"
-            Using SQLconn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLconn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using SQLCmd As New SqlCommand(strSQLShow, SQLconn)
                     SQLCmd.Parameters.AddWithValue("@ObjectID", DBObjectID)
                     Using SQLReader = SQLCmd.ExecuteReader

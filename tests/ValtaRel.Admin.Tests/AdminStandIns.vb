@@ -1,7 +1,7 @@
 ' Test-only stand-ins for the names that 011's MainWindow.5.xaml.vb, Mod_Funktionen.9.vb, ClsDynamicFunctions.vb,
-' clsModuleUpdater.vb and Mod_DBTransfer.vb (compiled into this project) touch: WPF's elements and MahApps' window
-' (WPF does not load under Mono), 011's pages, and the members of 011's Mod_Funktionen and other modules (their
-' fields are of WPF types). Message boxes are written down and answered with Antwort.
+' clsModuleUpdater.vb, Mod_DBTransfer.vb and Mod_CreateMenu.vb (compiled into this project) touch: WPF's elements and
+' MahApps' window (WPF does not load under Mono), 011's pages, and the members of 011's Mod_Funktionen and other modules
+' (their fields are of WPF types). Message boxes are written down and answered with Antwort.
 Public Enum Visibility
     Visible
     Hidden
@@ -35,6 +35,29 @@ End Class
 
 Public Class MetroTabItem
     Inherits Element
+End Class
+
+Public Class RoutedEventArgs
+    Inherits EventArgs
+End Class
+
+Public Class MenuItem
+    Inherits Element
+    Public Property Header As Object
+    Public Property Tag As Object
+    Public ReadOnly Property Items As New List(Of MenuItem)
+    Public Event Click(sender As Object, e As RoutedEventArgs)
+End Class
+
+Public Class Menu
+    Inherits Element
+    Public ReadOnly Property Items As New List(Of MenuItem)
+End Class
+
+Public Class Button
+    Inherits Element
+    Public Property Tag As Object
+    Public Property ToolTip As Object
 End Class
 
 Public Class FrameworkPropertyMetadata
@@ -82,6 +105,10 @@ Partial Public Class MainWindow
 
     Public Sub MenuClick(strModul As String, lngDBObjectID As Long)
     End Sub
+
+    Public ReadOnly Property MenuMain As New Menu
+    Public Sub MenuItem_Click(sender As Object, e As RoutedEventArgs)
+    End Sub
 End Class
 
 Public Class UC_Flexi
@@ -92,6 +119,8 @@ End Class
 
 Public Class Page_Portal
     Public Sub SetWidgets()
+    End Sub
+    Public Sub LoadElements_Favoriten()
     End Sub
 End Class
 
@@ -119,6 +148,8 @@ Partial Public Module Mod_Funktionen
     Public CurrentWindow As Object
     Public Page_Portal_Global As Page_Portal
     Public ActBorderLock, ActBorderSmallCenter, ActFrameSmallCenter As Object
+    Public lstAllMenus As New List(Of MenuItem)
+    Public boolAdminMode As Boolean
 
     ''' <summary>What the program showed: the titles and texts of its message boxes, then the MsgBox texts.</summary>
     Public Meldungen As New List(Of String)
@@ -170,12 +201,23 @@ Partial Public Module Mod_Funktionen
         Return ""
     End Function
 
+    Public Sub DeleteFavMenu(MenuID As Long)
+    End Sub
+
+    ''' <summary>As 011's (Mod_Funktionen.vb): admin mode and the objects 83, 81, 87, 119 always, else the function's
+    ''' own statement, read from its file, finds an access row joined to the customer's row of the object.</summary>
     Public Function CheckIsModulShow(DBObjectID As Long) As Boolean
-        Return True
+        Return boolAdminMode OrElse {83L, 81L, 87L, 119L}.Contains(DBObjectID) OrElse Zugriff("SELECT tblSQLObject.DBObjectID", DBObjectID)
     End Function
 
     Public Function CheckIsModulAccess(DBObjectID As Long) As Boolean
-        Return True
+        Return boolAdminMode OrElse {83L, 81L, 87L, 119L}.Contains(DBObjectID) OrElse Zugriff("AND ((tblUserObjectAccess.UserID)=@UserID))", DBObjectID)
+    End Function
+
+    Private Function Zugriff(Anfang As String, DBObjectID As Long) As Boolean
+        Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
+            Return Zeilen(conn, Anweisung("Mod_Funktionen.vb", Anfang).Replace("@ObjectID", "@p0").Replace("@UserID", "@p1"), DBObjectID, lngActUserID) > 0
+        End Using
     End Function
 End Module
 

@@ -65,8 +65,8 @@ Public Class BaseDbTests
         Dim Erstelle = GetType(BaseDbTests).Assembly.GetType("ValtaRel.Admin.Tests.Mod_DBTransfer").GetMethod("CreateSQLBaseTable", BindingFlags.NonPublic Or BindingFlags.Static)
         Using lite = cyneren.base.SQLite.MakeNewSQLiteConnection(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Base.db"), "", True),
               conn = SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, "sa", "", 5, True)
-            ' The list of Mod_DBTransfer.BaseDBtoMSSQL, in its order.
-            For Each strTabelle In {"tblDBObjectMenu", "tblDBLicenceModul", "tblDBSchnittstellen", "tblDBSchnittstellenDetail",
+            ' The list of Mod_DBTransfer.BaseDBtoMSSQL (tblDBObject first: nothing here drops the keys that point at it).
+            For Each strTabelle In {"tblDBObject", "tblDBObjectMenu", "tblDBObjectCustomer", "tblDBLicenceModul", "tblDBSchnittstellen", "tblDBSchnittstellenDetail",
                                     "tblDBCynerenKundenObject", "tbl_Invoice_businessTermsRecrusiv", "tbl_Invoice_Iso_6523_ICD_list"}
                 Erstelle.Invoke(Nothing, {strTabelle, lite, conn})
                 Dim Spalten As New List(Of String)

@@ -1,7 +1,9 @@
 ' 011's start (MainWindow.5, compiled here with AdminStandIns.vb) against the SQL Server stand-in: the ini beside
 ' the exe gives server, database and backend, Base.db is found, one argument (as 009 EvtaLor passes it) is taken;
 ' then the server check and the licence check of MainWindow.6 with 003's calls: without the machine's key in
-' tblsFehler the licence is refused, at every start.
+' tblsFehler the licence is refused, at every start. Behind it: Page_Login's checks, MainInitialized's customer
+' (tblDinobClientActual.DinobKunde looked up in Base.db's tblDBCustomer by Mod_Startup.GetCustomerID's statement), the
+' Base.db transfer and the main menu of a normal user (Mod_CreateMenu, CheckIsModulShow/CheckIsModulAccess).
 Imports System.IO
 Imports System.Threading
 
@@ -54,7 +56,7 @@ Public Class StartTests
     End Function
 
     <Fact>
-    Public Async Function Start_bis_zur_Lizenz_ohne_Schluessel_abgelehnt() As Task
+    Public Async Function Start_Lizenz_ohne_Schluessel_abgelehnt_dahinter_Anmeldung_Kunde_und_Menue() As Task
         Assert.Null(Starten(Db, "0"))
         Assert.True(Meldungen.Count = 0, String.Join("|", Meldungen))
         Assert.False(Beendet)
@@ -79,6 +81,36 @@ Public Class StartTests
         Assert.Null(Starten(Db))
         Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Assert.False(clsLicense.CheckLicense(Nothing, Nothing, "00007", False, conn))
+
+            ' Behind the licence: the installation's customer, a client and two users with a password.
+            Lies(conn, "INSERT INTO tblDinobClientActual (DinobKunde) VALUES ('Testkunde'); INSERT INTO tblClient (Client, ClientDescription, [Level]) VALUES ('Muster', 'Muster GmbH', 1)")
+            Dim lngClient = CLng(Lies(conn, "SELECT ClientID FROM tblClient").Rows(0)(0))
+            Lies(conn, "INSERT INTO tblUser (NTUser, LastClientID) VALUES ('mmuster', @p0), ('ebeispiel', @p0); INSERT INTO tblUserClientAccess (UserID, ClientID) SELECT UserID, LastClientID FROM tblUser", lngClient)
+            SetValues.SetLoginPassword("mmuster", "Geheim-1", conn)
+            lngActUserID = clsCheck.CheckLogin("mmuster", "Geheim-1", conn)
+            lngActClientID = GetValues.GetClientIDByUserID(lngActUserID, conn)
+            Assert.Equal(lngClient, lngActClientID)
+            Assert.True(clsCheck.CheckUsername("mmuster", lngActClientID, conn))
+
+            Using lite = cyneren.base.SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True),
+                  cmd As New SQLiteCommand(Anweisung("Mod_Startup.vb", "SELECT tblDBCustomer.CustomerID"), lite)
+                cmd.Parameters.AddWithValue("@Customer", GetValues.GetKunde(conn))
+                lngActCustomerID = CLng(cmd.ExecuteScalar())
+            End Using
+            Assert.Equal(1L, lngActCustomerID)
+            BaseDBtoMSSQL(True)
+            Assert.Empty(Meldungen)
+
+            ' The user's rights to Lieferanten and Kunden (through the customer's row of each), to Leistungserfassung
+            ' without it; the other user's right to Personaldaten.
+            Lies(conn, "INSERT INTO tblUserObjectAccess (UserID, ObjectID, DBObjectCustomerID)
+                SELECT u.UserID, o.DinobObjectID, CASE WHEN o.DBObjectID = 10 THEN NULL ELSE c.DBObjectCustomerID END
+                FROM tblUser u, tblSQLObject o INNER JOIN tblSQLObjectCustomer c ON c.DBObjectID = o.DBObjectID
+                WHERE (u.NTUser = 'mmuster' AND o.DBObjectID IN (69, 70, 10)) OR (u.NTUser = 'ebeispiel' AND o.DBObjectID = 9)")
         End Using
+        boolAdminMode = False
+        CreateMainMenu()
+        ' Start menu and settings are always there.
+        Assert.Equal({83L, 69L, 70L, 81L}, lstAllMenus.Select(Function(m) CLng(Split(m.Tag, "|")(3))).Where(Function(i) i > 0))
     End Function
 End Class
