@@ -35,7 +35,7 @@ GO
 
 IF OBJECT_ID(N'dbo.tblUser') IS NULL
 CREATE TABLE dbo.tblUser (
-    UserID int NOT NULL PRIMARY KEY,
+    UserID int IDENTITY(1,1) NOT NULL PRIMARY KEY, -- 011's user pages insert without it
     NTUser nvarchar(100) NULL,
     LastClientID int NULL
 )

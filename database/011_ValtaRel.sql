@@ -72,6 +72,10 @@ ALTER TABLE dbo.tblUser ADD HashPW nvarchar(128) NULL
 GO
 ALTER TABLE dbo.tblUser ADD [Timeout] int NULL
 GO
+ALTER TABLE dbo.tblUser ADD Telefon nvarchar(100) NULL
+GO
+ALTER TABLE dbo.tblUser ADD Mail nvarchar(255) NULL
+GO
 
 -- A user's right to a program object (ObjectID: tblSQLObject.DinobObjectID) counts in the menu (CheckIsModulShow,
 -- CheckIsModulAccess) only through the customer's row of that object, tblSQLObjectCustomer, which the start copies

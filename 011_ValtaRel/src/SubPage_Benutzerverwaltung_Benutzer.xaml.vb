@@ -372,6 +372,13 @@ Public Class SubPage_Benutzerverwaltung_Benutzer
                     }
                     Call SQL.InsertInto("tblUser", dicUserFields, cn)
 
+                    ' The list (LoadElements) and the login (clsCheck.CheckUsername) find a user through its client.
+                    Using cmd As New SqlCommand("INSERT INTO tblUserClientAccess (UserID, ClientID) SELECT UserID, LastClientID FROM tblUser WHERE NTUser=@NTUser AND LastClientID=@ClientID", cn)
+                        cmd.Parameters.AddWithValue("@NTUser", UC_NTUser.Content.children(0).Text)
+                        cmd.Parameters.AddWithValue("@ClientID", lngActClientID)
+                        cmd.ExecuteNonQuery()
+                    End Using
+
                     strSQL = "EXEC PW_set @strNTUser = N'" & Replace(UC_NTUser.Content.children(0).text, "'", "''") & "',"
 
                     strSQL = strSQL & "@strPassword = N'" & Replace(UC_NTUser.Content.children(0).text, "'", "''") & "'"

@@ -20,7 +20,9 @@ INSERT INTO tblPersonaldetails ([Pers Nr], ClientID, [Year], NTUser, KolID, Tät
  (N'123', 1001001, 2026, N'mmuster', 1, N'Vorarbeiter', N'Arbeiter', '19800312', '20160301', 30, 2, 16),
  (N'124', 1001001, 2026, N'ebeispiel', 1, N'Gärtnerin', N'Arbeiter', '19920704', '20200115', 28, 0, 0),
  (N'125', 1001001, 2026, NULL, 1, N'Fahrer', N'Arbeiter', '19751130', '20100901', 30, 0, 4)
+SET IDENTITY_INSERT dbo.tblUser ON
 INSERT INTO tblUser (UserID, NTUser, LastClientID, [Password]) VALUES (1, N'mmuster', 1001001, N'geheim')
+SET IDENTITY_INSERT dbo.tblUser OFF
 INSERT INTO tblUserObjectAccess (UserID, ObjectID) VALUES (1, N'PlanerSchreiben')
 INSERT INTO tblHolidayCalendar (Bundesland, FerienVon, FerienBis) VALUES (N'Bayern', '20260330', '20260410'), (N'Bayern', '20260803', '20260914')
 DECLARE @d datetime = '20260101', @w int

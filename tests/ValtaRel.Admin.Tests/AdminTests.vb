@@ -113,6 +113,29 @@ Public Class AdminTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Benutzerverwaltung's new user (SubPage_Benutzerverwaltung_Benutzer.SaveData): its fields as the page adds them
+    ''' (003's SQL.InsertInto, no UserID), its client and password (the name) by the page's statements; it logs in as
+    ''' Page_Login checks it and is in the page's list.
+    ''' </summary>
+    <Fact>
+    Public Sub Neuer_Benutzer_mit_Telefon_und_Mail_meldet_sich_an()
+        Const Seite = "SubPage_Benutzerverwaltung_Benutzer.xaml.vb"
+        Using conn = SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, "sa", "", 5, True)
+            SQL.InsertInto("tblUser", New Dictionary(Of String, String) From {{"datCreate", "'" & FormatDateToSQLDateTime(Now) & "'"},
+                {"LastYear", 2026}, {"IsDeleted", 0}, {"Telefon", "'0815 4711'"}, {"HideStartup", 0}, {"NTUser", "'emuster'"},
+                {"Mail", "'e.muster@example.org'"}, {"LastName", "'Muster'"}, {"ChristianName", "'Erika'"}, {"Timeout", "0"}, {"LastClientID", 12}}, conn)
+            Lies(conn, Anweisung(Seite, "INSERT INTO tblUserClientAccess").Replace("@NTUser", "@p0").Replace("@ClientID", "@p1"), "emuster", 12)
+            SQL.ExecuteSQLString("EXEC PW_set @strNTUser = N'emuster',@strPassword = N'emuster'", conn)
+
+            Dim lngUser = clsCheck.CheckLogin("emuster", "emuster", conn)
+            Assert.Equal({"0815 4711", "e.muster@example.org"}, Lies(conn, "SELECT Telefon, Mail FROM tblUser WHERE UserID = @p0", lngUser).Rows(0).ItemArray)
+            Assert.Equal(12L, GetValues.GetClientIDByUserID(lngUser, conn))
+            Assert.True(clsCheck.CheckUsername("emuster", 12, conn))
+            Assert.Equal(lngUser, CLng(Lies(conn, Anweisung(Seite, "SELECT tblUser.UserID, tblUser.NTUser, tblUser.datCreate").Replace("@ClientID", "@p0").Replace("@IsDeleted", "@p1"), 12, 0).Rows(0)("UserID")))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub Adminbefehle_laufen()
         Using conn = SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, "sa", "", 5, True)
