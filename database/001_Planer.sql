@@ -237,7 +237,7 @@ GO
 IF OBJECT_ID(N'dbo.vw_Personaldaten') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_Personaldaten AS
 SELECT p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], p.Name, p.Vorname, p.EMail_geschaeftlich, p.Löschen, d.NTUser, u.UserID,
-    p.PersID, p.Name + N'', '' + p.Vorname AS NameVorname, ISNULL(p.Löschen, 0) AS IsDeleted, d.Personengruppe
+    p.PersID, p.Name + N'', '' + p.Vorname AS NameVorname, ISNULL(p.Löschen, 0) AS IsDeleted, d.Personengruppe, d.KolID
 FROM dbo.[tbl Personaldaten] p
     LEFT JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = p.[Pers Nr] AND d.ClientID = p.ClientID AND d.[Year] = p.[Year]
     LEFT JOIN dbo.tblUser u ON u.NTUser = d.NTUser')

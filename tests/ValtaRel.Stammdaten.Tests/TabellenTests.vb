@@ -1,7 +1,8 @@
 ' Stammdaten > Tabellen: each lookup editor's list (its SELECT), a new entry (003's SQL.InsertInto with the page's
 ' values, no key), a change (SQL.UpdateTable by the key) and the page's delete (or deactivation). Keys the page sets
 ' after the insert (Kraftstoffe, Gerätegruppen) follow. The other pages' grids that the Stammdaten menu reaches with
-' a Base.db source: Lohnzuschläge (11, saved by Mod_Save.SaveData) and Spezialitäten (32).
+' a Base.db source: Lohnzuschläge (11, saved by Mod_Save.SaveData) and Spezialitäten (32). The delete of Kolonnen and of
+' Fehlzeiten bearbeiten (its statements are Kolonnen's), refused while a person of the client has the Kolonne.
 Public Class TabellenTests
     Implements IClassFixture(Of SqlServerFixture)
 
@@ -89,6 +90,22 @@ Public Class TabellenTests
             ID = SaveData("tblLohnzuschläge", "LohnzuschlagID", 0, True, False, 34, New List(Of Object) From {Textfeld(9001, "Lohnzuschlag", "Nachtzuschlag")},
                           "Lohnzuschläge", 11, 23, False, False, conn, True)
             Assert.Equal("nachtzuschlag", CStr(Laden(11, "LohnzuschlagID", ID, conn)("lohnzuschlag")).ToLower)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Kolonne_loeschen_nur_ohne_Personal()
+        Using conn = Verbinden(Db)
+            Dim Kolonnen = Enumerable.Range(1, 3).Select(Function(i) CLng(Wert("INSERT INTO tblPersonalkolonne (ClientID, Kolonne) VALUES (@C, N'K'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant))).ToArray()
+            Wert("INSERT INTO [tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname) VALUES (N'K1', @C, @J, N'Kolonne', N'Karl');
+                INSERT INTO tblPersonaldetails ([Pers Nr], ClientID, [Year], KolID) VALUES (N'K1', @C, @J, @K)", conn, "@C", Mandant, "@J", Jahr, "@K", Kolonnen(0))
+            Dim Pruefung = Anweisung("Page_EditKolonne.xaml.vb", "SELECT * FROM vw_Personaldaten WHERE KolID")
+            Assert.Equal(Pruefung, Anweisung("SubPage_Personaldaten_EditFehlzeiten.xaml.vb", "SELECT * FROM vw_Personaldaten WHERE KolID"))
+            Assert.Equal({1, 0}, Kolonnen.Take(2).Select(Function(k) Ergebnisse(Pruefung, conn, "@KolID", k, "@ClientID", Mandant)(0).Rows.Count))
+
+            SQL.ExecuteSQLString(Anweisung("Page_EditKolonne.xaml.vb", "DELETE FROM tblPersonalkolonne WHERE KolID=") & Kolonnen(1), conn)
+            Ergebnisse(Anweisung("SubPage_Personaldaten_EditFehlzeiten.xaml.vb", "DELETE FROM tblPersonalkolonne"), conn, "@KolID", Kolonnen(2))
+            Assert.Equal({Kolonnen(0)}, Ergebnisse("SELECT KolID FROM tblPersonalkolonne WHERE KolID IN (" & String.Join(",", Kolonnen) & ")", conn)(0).Rows.Cast(Of DataRow).Select(Function(r) CLng(r(0))))
         End Using
     End Sub
 End Class
