@@ -203,9 +203,10 @@ BEGIN
 END
 GO
 
--- Validation (first result set): a customer's name may not be emptied. Dependencies (second result set):
--- the name and address a customer's contacts and e-invoice buyer terms do not copy, so the set stays empty
--- unless another table holds the old value under the same column (none in this schema).
+-- Validation (first result set): a customer's name may not be emptied. Dependencies (second result set): the
+-- road classes of the customer's client whose Kunde holds its old name (typed in Klassen, SubPage_EditKlasse) take a
+-- new name. The other copies hold no changeable value: a road section's Kunde holds the Kundennummer (Orte,
+-- Straßenzuweisung, 006), contacts and orders the customer's ID; the e-invoice terms are saved by the page itself.
 IF OBJECT_ID(N'dbo.Kunden_checkForDependenciesWithValidation') IS NOT NULL DROP PROCEDURE dbo.Kunden_checkForDependenciesWithValidation
 GO
 CREATE PROCEDURE dbo.Kunden_checkForDependenciesWithValidation
@@ -217,10 +218,12 @@ BEGIN
     FROM @KundenValuesToValidateAndCheckForDepend
     WHERE KundeColumnName = N'Name' AND NULLIF(LTRIM(RTRIM(KundeValue)), N'') IS NULL;
 
-    SELECT v.Kundennummer, N'tblKunden' AS tableName, v.KundeColumnName AS ColumnName, N'tblKunden' AS dependentTableName,
-        v.KundeColumnName AS dependentColumnName, CAST(NULL AS nvarchar(max)) AS currentValue, v.KundeValue AS newValue
+    SELECT v.Kundennummer, N'tblKunden' AS tableName, v.KundeColumnName AS ColumnName, N'Klasse' AS dependentTableName,
+        N'Kunde' AS dependentColumnName, k.Name AS currentValue, v.KundeValue AS newValue
     FROM @KundenValuesToValidateAndCheckForDepend v
-    WHERE 1 = 0;
+        INNER JOIN dbo.tblKunden k ON k.Kundennummer = v.Kundennummer
+    WHERE v.KundeColumnName = N'Name' AND NULLIF(LTRIM(RTRIM(v.KundeValue)), N'') IS NOT NULL AND v.KundeValue <> k.Name
+        AND EXISTS (SELECT 1 FROM dbo.Klasse c WHERE c.ClientID = k.ClientID AND c.Kunde = k.Name);
 END
 GO
 
@@ -411,7 +414,8 @@ BEGIN
 END
 GO
 
--- The name may not be emptied (error); deactivating a supplier with invoices of the year asks first (warning).
+-- The name may not be emptied (error); deactivating a supplier with invoices of the year asks first (warning). No
+-- table holds a copy of a supplier's values (invoices and contacts hold its LieferantJD), so no dependency set follows.
 IF OBJECT_ID(N'dbo.Lieferanten_checkForDependenciesWithValidation') IS NOT NULL DROP PROCEDURE dbo.Lieferanten_checkForDependenciesWithValidation
 GO
 CREATE PROCEDURE dbo.Lieferanten_checkForDependenciesWithValidation
@@ -428,11 +432,6 @@ BEGIN
         INNER JOIN dbo.tblRechnungen r ON r.LieferantJD = v.LieferantJD
     WHERE v.lieferColumnName = N'isdeleted' AND v.lieferValue = N'1'
     HAVING COUNT(*) > 0;
-
-    SELECT v.LieferantJD, N'tblLieferanten' AS tableName, v.lieferColumnName AS ColumnName, N'tblLieferanten' AS dependentTableName,
-        v.lieferColumnName AS dependentColumnName, CAST(NULL AS nvarchar(max)) AS currentValue, v.lieferValue AS newValue
-    FROM @lieferValuesToValidateAndCheckForDepend v
-    WHERE 1 = 0;
 END
 GO
 

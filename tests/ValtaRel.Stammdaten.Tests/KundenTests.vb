@@ -1,7 +1,8 @@
 ' Kunden (DBObjectID 70, Flexi source 14) through the page's own database code (MainPage_Kunden.11.xaml.vb with the
 ' page's properties from VorlageZReO_MainPage_Kunden.xaml.vb): a new customer saved by Kunden_Insert, a change by
 ' Kunden_Update after Kunden_checkForDependenciesWithValidation, an emptied name refused, a deactivated customer
-' moved to the grid's deleted rows; and the contacts of the subpage (statements of SubPage_Kunden_Ansprechpartner).
+' moved to the grid's deleted rows; a renamed customer whose name a road class holds (Klasse.Kunde) hands the new name
+' on through Kunden_updateDependencies; and the contacts of the subpage (statements of SubPage_Kunden_Ansprechpartner).
 Imports System.Reflection
 
 Public Class KundenTests
@@ -50,6 +51,20 @@ Public Class KundenTests
             Assert.Equal(ID, Aufruf(Of Long)(Seite, "SQL_SaveOrUpdate", ID))
             Assert.Null(Zeile(Tabelle(14, "Kundennummer", conn), "Kundennummer", ID))
             Assert.NotNull(Zeile(Tabelle(14, "Kundennummer", conn, True), "Kundennummer", ID))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Umbenannter_Kunde_wird_in_der_Klasse_angepasst()
+        Using conn = Verbinden(Db)
+            Dim ID As Long = Wert("INSERT INTO tblKunden (ClientID, Name) VALUES (@C, N'Landkreis Nord'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
+            Dim Klasse As Long = Wert("INSERT INTO Klasse (ClientID, [Year], Klasse, Kunde) VALUES (@C, @J, N'K', N'Landkreis Nord'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
+            Dim Seite As New MainPage_Kunden
+            Seite.MainPagePropertys.lstCheckChanges.Add(Textfeld(1001, "Name", "Landkreis Nord-Ost"))
+            Meldungen.Clear()
+            Assert.True(Aufruf(Of Boolean)(Seite, "SQL_CheckAbhaengigkeiten", ID))
+            Assert.StartsWith("Soll der Kunde wirklich geändert werden?", Meldungen.Single())
+            Assert.Equal("Landkreis Nord-Ost", Wert("SELECT Kunde FROM Klasse WHERE KlasseID = @K", conn, "@K", Klasse))
         End Using
     End Sub
 
