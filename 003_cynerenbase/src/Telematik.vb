@@ -254,7 +254,7 @@ Public Class Telematik
             ' Puffermeter is only written when positive; otherwise the column is left out of the
             ' insert.
             If dblPuffermeter > 0 Then
-                dicTablePOI.Add("Puffermeter", dblPuffermeter)
+                dicTablePOI.Add("Puffermeter", dblPuffermeter.ToString(Globalization.CultureInfo.InvariantCulture))
             End If
 
             sqlString = GetInsertIntoString("tblTelePOI", dicTablePOI)
@@ -473,7 +473,7 @@ Public Class Telematik
         dicTablePOI.Add("BisStation", 0)
 
         If dblPuffermeter > 0 Then
-            dicTablePOI.Add("Puffermeter", dblPuffermeter)
+            dicTablePOI.Add("Puffermeter", dblPuffermeter.ToString(Globalization.CultureInfo.InvariantCulture))
         End If
 
         dicTablePOI.Add("MaxKM", intMaxKM)

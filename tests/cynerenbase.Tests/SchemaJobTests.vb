@@ -175,6 +175,21 @@ Public Class SchemaJobTests
     End Sub
 
     <Fact>
+    Public Sub Telematik_POI_mit_Puffer_unter_deutschem_Zahlenformat()
+        Dim kultur = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Using c = Conn()
+                Dim lngNK = Telematik.WritePOI("Puffergasse", 1, "3xxx|10.1|50.2|10.3|50.4|", 1010, 1030, 5020, 5040, "K", 815, New Date(2026, 1, 1), 2.2, 13, c)
+                Assert.NotEqual(0, lngNK)
+                Assert.Equal(2.2, CDbl(Wert(c, "SELECT PufferMeter FROM tblTelePOI WHERE POIName = N'Puffergasse'")))
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = kultur
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Telematik_Schaeden_und_ihre_Auftraege()
         Using c = Conn()
             Dim lngEinsatz = CInt(Wert(c, "INSERT INTO tblTeleEinsatz (ClientID, [Year]) OUTPUT Inserted.TeleEinsatzID VALUES (12, 2026)"))
