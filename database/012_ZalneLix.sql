@@ -65,8 +65,8 @@ GO
 
 -- Tisoware import (20): the text import writes the time-clock and absence rows of the Tisoware files into
 -- tblSchnittstelle_Tisoware; Schnittstelle_Tisoware_PZE turns the new coming/leaving times into time-clock bookings
--- (tblPZE_Zeiten, by the person's transponder), Schnittstelle_Tisoware_Fehlz_Warn logs a warning for each new
--- absence row of an unknown person; both mark the rows they have done.
+-- (tblPZE_Zeiten, by the person's transponder); it and Schnittstelle_Tisoware_Fehlz_Warn log a warning for each new
+-- coming/leaving row (no booking) and absence row of an unknown person; both mark the rows they have done.
 IF OBJECT_ID(N'dbo.tblSchnittstelle_Tisoware') IS NULL
 CREATE TABLE dbo.tblSchnittstelle_Tisoware (
     ID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
@@ -95,6 +95,12 @@ BEGIN
     SELECT d.Transponder, t.Gehen, N'G', N'Tisoware' FROM dbo.tblSchnittstelle_Tisoware t
         INNER JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = t.PersNr AND d.ClientID = t.ClientID AND d.[Year] = YEAR(t.Gehen)
     WHERE t.PZEVerarbeitet = 0 AND t.Gehen IS NOT NULL;
+    INSERT INTO dbo.tblCynerenErrorLog (DateTimeOfError, ErrorNumber, ErrorState, ErrorInfo, SourceProcedure, SourceModule)
+    SELECT GETDATE(), 1, N'Tisoware', N'Warnung: Kommen/Gehen am ' + CONVERT(nvarchar(10), ISNULL(t.Kommen, t.Gehen), 104)
+        + N' für unbekannte Personalnummer ' + ISNULL(t.PersNr, N'-'), N'Schnittstelle_Tisoware_PZE', N'ZalneLix'
+    FROM dbo.tblSchnittstelle_Tisoware t
+    WHERE t.PZEVerarbeitet = 0 AND (t.Kommen IS NOT NULL OR t.Gehen IS NOT NULL)
+        AND NOT EXISTS (SELECT 1 FROM dbo.tblPersonaldetails d WHERE d.[Pers Nr] = t.PersNr AND d.ClientID = t.ClientID AND d.[Year] = YEAR(ISNULL(t.Kommen, t.Gehen)));
     UPDATE dbo.tblSchnittstelle_Tisoware SET PZEVerarbeitet = 1 WHERE PZEVerarbeitet = 0 AND (Kommen IS NOT NULL OR Gehen IS NOT NULL);
 END
 GO

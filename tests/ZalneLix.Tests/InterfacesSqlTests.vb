@@ -58,7 +58,7 @@ Public Class InterfacesSqlTests
     End Sub
 
     ' ModTisoware.Tisoware_Import: after the files are imported, the two procedures turn the coming/leaving times into
-    ' time-clock bookings and log absences of unknown persons.
+    ' time-clock bookings and log the rows (coming/leaving, absence) of unknown persons.
     <Fact>
     Public Sub Tisoware_Prozeduren_buchen_Zeiten_und_warnen()
         Using conn = Verbindung()
@@ -67,6 +67,7 @@ Public Class InterfacesSqlTests
             Sql(conn, "INSERT INTO tblSchnittstelle_Tisoware (ClientID, PersNr, Datum, Kommen, Gehen) VALUES (5, 'T1', @p0, @p1, @p2)",
                 New Date(2026, 4, 1), New Date(2026, 4, 1, 7, 0, 0), New Date(2026, 4, 1, 15, 30, 0))
             Sql(conn, "INSERT INTO tblSchnittstelle_Tisoware (ClientID, PersNr, Datum, Fehlzeit) VALUES (5, 'X9', @p0, 'Urlaub')", New Date(2026, 4, 2))
+            Sql(conn, "INSERT INTO tblSchnittstelle_Tisoware (ClientID, PersNr, Datum, Kommen) VALUES (5, 'X8', @p0, @p0)", New Date(2026, 4, 3, 6, 0, 0))
 
             For Each strProzedur In {"EXECUTE [dbo].[Schnittstelle_Tisoware_PZE]", "EXECUTE [dbo].[Schnittstelle_Tisoware_Fehlz_Warn]"}
                 Using MySQLCmd As New SqlClient.SqlCommand(strProzedur, conn)
@@ -76,6 +77,7 @@ Public Class InterfacesSqlTests
 
             Assert.Equal("K G", GetSingleStringFromSQL("SELECT STRING_AGG(Kennung, ' ') FROM tblPZE_Zeiten WHERE Transponder = 'TR-77'", conn))
             Assert.Contains("X9", GetSingleStringFromSQL("SELECT ErrorInfo FROM tblCynerenErrorLog WHERE SourceProcedure = 'Schnittstelle_Tisoware_Fehlz_Warn'", conn))
+            Assert.Equal("Warnung: Kommen/Gehen am 03.04.2026 für unbekannte Personalnummer X8", GetSingleStringFromSQL("SELECT ErrorInfo FROM tblCynerenErrorLog WHERE SourceProcedure = 'Schnittstelle_Tisoware_PZE'", conn))
             Assert.Equal(0, GetSingleIntFromSQL("SELECT COUNT(*) FROM tblSchnittstelle_Tisoware WHERE PZEVerarbeitet = 0 AND Kommen IS NOT NULL", conn))
         End Using
     End Sub
