@@ -336,9 +336,10 @@ GO
 -- ===================================================================================================
 -- Day reports in the making (tblKalkulation, KalkArtID 99 while being written) with their staff, surcharge,
 -- vehicle/device and material bookings; TB_Save turns one into a day report ([tbl Nachkalkulation] with its
--- [tbl Nachk Personal], surcharge and [tbl Nachk Geräte] rows), TB_Delete removes it again. Callers: 011 Mod_PWC
--- (PWC time-clock import) and 012's mobile day-report import (ModImportTB). The TB_Insert_* procedures answer one
--- row (new ID, message); ID 0 with the reason when nothing was booked.
+-- [tbl Nachk Personal], surcharge, [tbl Nachk Geräte] and [tbl Nachk Material] rows), TB_Delete removes the one in
+-- the making (the day report stays). Callers: 011 Mod_PWC (PWC time-clock import) and 012's mobile day-report import
+-- (ModImportTB). The TB_Insert_* procedures answer one row (new ID, message); ID 0 with the reason when nothing was
+-- booked.
 -- ===================================================================================================
 IF OBJECT_ID(N'dbo.tblKalkulation') IS NULL
 CREATE TABLE dbo.tblKalkulation (
@@ -504,8 +505,8 @@ CREATE TABLE dbo.[tbl Nachk Geräte] (
 )
 GO
 
--- Writes the day report of one tblKalkulation row (header, staff rows with their surcharges, vehicles) and marks
--- the row as written (KalkArtID 1); gives back the sheet number.
+-- Writes the day report of one tblKalkulation row (header, staff rows with their surcharges, vehicles, material) and
+-- marks the row as written (KalkArtID 1); gives back the sheet number.
 IF OBJECT_ID(N'dbo.TB_Save') IS NOT NULL DROP PROCEDURE dbo.TB_Save
 GO
 CREATE PROCEDURE dbo.TB_Save @KalkID int
@@ -536,22 +537,24 @@ BEGIN
     SELECT @BlattNr, g.Kennzeichen, f.Std
     FROM dbo.tblKalkFuG f INNER JOIN dbo.[tblFahrzeugeundGeräte] g ON g.FuGID = f.FuGID
     WHERE f.KalkID = @KalkID;
+    INSERT INTO dbo.[tbl Nachk Material] ([Blatt Nr], Material, LagerArtID, Menge)
+    SELECT @BlattNr, lm.Material, lm.LagerID, m.Menge
+    FROM dbo.tblKalkMaterial m INNER JOIN dbo.tblLagerMaterial lm ON lm.LagerMatID = m.LagerMatID
+    WHERE m.KalkID = @KalkID;
     UPDATE dbo.tblKalkulation SET KalkArtID = 1 WHERE KalkID = @KalkID;
     SELECT @BlattNr AS [Blatt Nr];
 END
 GO
 
--- Removes a day report in the making with its bookings, and a day report written from it.
+-- Removes a day report in the making with its bookings (the imports clear their earlier runs' rows with it); a day
+-- report TB_Save wrote from it stays, with the surcharges it took over.
 IF OBJECT_ID(N'dbo.TB_Delete') IS NOT NULL DROP PROCEDURE dbo.TB_Delete
 GO
 CREATE PROCEDURE dbo.TB_Delete @KalkID int
 AS
 BEGIN
     SET NOCOUNT ON;
-    DELETE FROM dbo.[tblNachkLohnzuschläge] WHERE KalkPersID IN (SELECT KalkPersID FROM dbo.tblKalkPersonal WHERE KalkID = @KalkID);
-    DELETE FROM dbo.[tbl Nachk Geräte] WHERE [Blatt Nr] IN (SELECT [Blatt Nr] FROM dbo.[tbl Nachkalkulation] WHERE KalkID = @KalkID);
-    DELETE FROM dbo.[tbl Nachk Personal] WHERE [Blatt Nr] IN (SELECT [Blatt Nr] FROM dbo.[tbl Nachkalkulation] WHERE KalkID = @KalkID);
-    DELETE FROM dbo.[tbl Nachkalkulation] WHERE KalkID = @KalkID;
+    DELETE FROM dbo.[tblNachkLohnzuschläge] WHERE ISNULL(ID, 0) = 0 AND KalkPersID IN (SELECT KalkPersID FROM dbo.tblKalkPersonal WHERE KalkID = @KalkID);
     DELETE FROM dbo.tblKalkMaterial WHERE KalkID = @KalkID;
     DELETE FROM dbo.tblKalkFuG WHERE KalkID = @KalkID;
     DELETE FROM dbo.tblKalkPersonal WHERE KalkID = @KalkID;

@@ -734,28 +734,7 @@ public sealed class Translator
         var tail = ret >= 0 ? ns.GetRange(ret, ns.Count - ret) : new List<Node>();
         if (fromNodes.Count == 1 && string.Equals(fromNodes[0].T?.Text, target, StringComparison.OrdinalIgnoreCase))
         { ns.RemoveRange(from, fromEnd - from); return; }
-        // the target inner-joined further on (UPDATE t SET ... FROM a INNER JOIN t ON c): the join goes, c goes to WHERE
-        int tj = fromNodes.FindIndex(1, n => IsName(n) && string.Equals(n.T.Text, real, StringComparison.OrdinalIgnoreCase));
-        if (alias != null && tj > 0 && !(tj + 1 < fromNodes.Count && string.Equals((fromNodes[tj + 1].Word("AS") && tj + 2 < fromNodes.Count ? fromNodes[tj + 2] : fromNodes[tj + 1]).T?.Text, alias, StringComparison.OrdinalIgnoreCase))) tj = -1;
-        if (tj > 1 && fromNodes[tj - 1].Word("JOIN") && !(tj > 2 && (fromNodes[tj - 2].Word("LEFT") || fromNodes[tj - 2].Word("RIGHT") || fromNodes[tj - 2].Word("FULL") || fromNodes[tj - 2].Word("OUTER") || fromNodes[tj - 2].Word("CROSS"))))
-        {
-            int js = fromNodes[tj - 2].Word("INNER") ? tj - 2 : tj - 1;
-            int on = fromNodes.FindIndex(tj, n => n.Word("ON"));
-            int next = on < 0 ? -1 : fromNodes.FindIndex(on + 1, n => n.Word("INNER") || n.Word("LEFT") || n.Word("RIGHT") || n.Word("JOIN") || n.Word("CROSS") || n.Word("FULL"));
-            if (on > 0)
-            {
-                if (next < 0) next = fromNodes.Count;
-                var jcond = fromNodes.GetRange(on + 1, next - on - 1);
-                var others = fromNodes.Take(js).Concat(fromNodes.Skip(next)).ToList();
-                ns.RemoveRange(from, ns.Count - from);
-                if (alias != null) ns[1] = Node.Raw(QI(real) + " AS " + QI(alias));
-                ns.Add(Node.Raw("FROM")); ns.AddRange(others);
-                ns.Add(Node.Raw("WHERE")); ns.Add(new Node { Kids = jcond });
-                if (whereNodes.Count > 0) { ns.Add(Node.Raw("AND")); ns.Add(new Node { Kids = whereNodes }); }
-                ns.AddRange(tail);
-                return;
-            }
-        }
+        if (UpdateFromJoins(ns, from, fromNodes, whereNodes, tail, real, alias)) return;
         // first FROM item is the target itself: take it out, its join condition goes to WHERE (SQLite UPDATE ... FROM)
         if (!(IsName(fromNodes[0]) && (string.Equals(fromNodes[0].T.Text, real, StringComparison.OrdinalIgnoreCase)))) return;
         int i = 1;
@@ -789,6 +768,57 @@ public sealed class Translator
             if (whereNodes.Count > 0) ns.Add(new Node { Kids = whereNodes });
         }
         ns.AddRange(tail);
+    }
+
+    static bool IsJoinWord(Node n) => n.Word("INNER") || n.Word("LEFT") || n.Word("RIGHT") || n.Word("FULL") || n.Word("OUTER") || n.Word("CROSS") || n.Word("JOIN");
+
+    /// <summary>
+    /// UPDATE t SET ... FROM ... with t among the FROM items, as SQL Server runs it: SQLite's UPDATE ... FROM holds the target
+    /// apart and lets no ON clause name it, so t's item goes and each inner (or cross) join becomes a comma join whose ON
+    /// condition goes to the WHERE (the same rows); outer joins stay. False where that cannot be done (t outer-joined, APPLY).
+    /// </summary>
+    bool UpdateFromJoins(List<Node> ns, int from, List<Node> fromNodes, List<Node> whereNodes, List<Node> tail, string real, string alias)
+    {
+        var items = new List<(List<Node> join, List<Node> table, List<Node> on)>();
+        for (int i = 0; i < fromNodes.Count;)
+        {
+            var join = new List<Node>();
+            while (i < fromNodes.Count && (fromNodes[i].T?.Kind == K.Comma || IsJoinWord(fromNodes[i]))) join.Add(fromNodes[i++]);
+            int s = i;
+            while (i < fromNodes.Count && !fromNodes[i].Word("ON") && fromNodes[i].T?.Kind != K.Comma && !IsJoinWord(fromNodes[i])) i++;
+            var table = fromNodes.GetRange(s, i - s);
+            var on = new List<Node>();
+            if (i < fromNodes.Count && fromNodes[i].Word("ON"))
+                for (i++; i < fromNodes.Count && fromNodes[i].T?.Kind != K.Comma && !IsJoinWord(fromNodes[i]); i++) on.Add(fromNodes[i]);
+            if (table.Count == 0 || table.Any(n => n.Word("APPLY"))) return false;
+            items.Add((join, table, on));
+        }
+        int t = items.FindIndex(it => IsName(it.table[0]) && string.Equals(it.table[0].T.Text, real, StringComparison.OrdinalIgnoreCase)
+            && (alias == null || string.Equals(it.table[^1].T?.Text, alias, StringComparison.OrdinalIgnoreCase)));
+        if (t < 0) return false;
+        var conds = new List<List<Node>>();
+        var rest = new List<Node>();
+        for (int k = 0; k < items.Count; k++)
+        {
+            var (join, table, on) = items[k];
+            bool inner = join.All(n => n.Word("INNER") || n.Word("CROSS") || n.Word("JOIN") || n.T?.Kind == K.Comma);
+            if (k == t && !inner) return false;
+            if (inner && on.Count > 0) conds.Add(on);
+            if (k == t) continue;
+            if (inner) { if (rest.Count > 0) rest.Add(Node.Raw(",")); rest.AddRange(table); continue; }
+            if (rest.Count == 0) return false;
+            rest.AddRange(join); rest.AddRange(table);
+            if (on.Count > 0) { rest.Add(Node.Raw("ON")); rest.AddRange(on); }
+        }
+        var tt = items[t].table;
+        var a = alias ?? (tt.Count > 1 && IsName(tt[^1]) ? tt[^1].T.Text : null);
+        ns.RemoveRange(from, ns.Count - from);
+        ns[1] = Node.Raw(QI(real) + (a != null ? " AS " + QI(a) : ""));
+        if (rest.Count > 0) { ns.Add(Node.Raw("FROM")); ns.AddRange(rest); }
+        if (whereNodes.Count > 0) conds.Add(whereNodes);
+        for (int k = 0; k < conds.Count; k++) { ns.Add(Node.Raw(k == 0 ? "WHERE" : "AND")); ns.Add(new Node { Kids = conds[k] }); }
+        ns.AddRange(tail);
+        return true;
     }
 
     void Delete(List<Node> ns)

@@ -83,8 +83,8 @@ Public Class InterfacesSqlTests
     End Sub
 
     ' ModImportTB.ReadMobileTB (its Access side does not run here): one sheet's SQL Server statements in the order and
-    ' form the import sends them, the day report written by TB_Save, the log, the clean-ups and the warning list (UpdateNachks' UPDATE … FROM with the
-' target in its FROM is beyond the stand-in).
+    ' form the import sends them, the day report written by TB_Save, the log, the clean-ups (UpdateNachks: a -100
+    ' surcharge's hours go to KM) and the next import's step 3, which keeps the saved day report.
     <Fact>
     Public Sub Tagesbericht_Import_bucht_Personal_Zuschlag_Fahrzeug_Material_und_speichert()
         Dim m = GetType(ModImportTB)
@@ -94,7 +94,7 @@ Public Class InterfacesSqlTests
             Sql(ConnSQL, "SET IDENTITY_INSERT [tbl Personaldaten] ON; INSERT INTO [tbl Personaldaten] (PersID, [Pers Nr], ClientID, [Year], Name, Vorname) VALUES (41, 'M1', 5, 2026, 'Mobil', 'Mia'); SET IDENTITY_INSERT [tbl Personaldaten] OFF")
             Sql(ConnSQL, "INSERT INTO tblPersonaldetails ([Pers Nr], ClientID, [Year], PersID) VALUES ('M1', 5, 2026, 41)")
             Sql(ConnSQL, "INSERT INTO tblWegegeldPersonal ([Pers Nr], ClientID, WegegeldID) VALUES ('M1', 5, 3)")
-            Sql(ConnSQL, "INSERT INTO tblLohnzuschläge (LohnzuschlagID, ClientID, [Year], Lohnzuschlag) VALUES (8, 5, 2026, 'Nacht')")
+            Sql(ConnSQL, "INSERT INTO tblLohnzuschläge (LohnzuschlagID, ClientID, [Year], Lohnzuschlag, Verarbeitung) VALUES (8, 5, 2026, 'Nacht', 0), (9, 5, 2026, 'Umlage', -100)")
             Sql(ConnSQL, "SET IDENTITY_INSERT [tblFahrzeugeundGeräte] ON; INSERT INTO [tblFahrzeugeundGeräte] (FuGID, ClientID, [Year], Kennzeichen) VALUES (52, 5, 2026, 'WE-TB 5'); SET IDENTITY_INSERT [tblFahrzeugeundGeräte] OFF")
             Sql(ConnSQL, "INSERT INTO tblMaterial (ClientID, Material) VALUES (5, 'Splitt')")
             Sql(ConnSQL, "INSERT INTO tblLagerMaterial (ClientID, LagerID, Material, Bestand) VALUES (5, 1, 'Splitt', 10)")
@@ -124,6 +124,7 @@ Public Class InterfacesSqlTests
             Assert.Equal(0, CInt(result0(0).ItemArray(0)))          ' unknown person: logged by the import, not booked
             Dim result3 As IEnumerable = GetValuesFromSQL("EXECUTE [dbo].[TB_Insert_Zuschl] @LZ = 8, @Std = 2, @KalkPersID = " & intKalkPersID, ConnSQL)
             Assert.NotEqual(0, CInt(result3(0).ItemArray(0)))
+            GetValuesFromSQL("EXECUTE [dbo].[TB_Insert_Zuschl] @LZ = 9, @Std = 4, @KalkPersID = " & intKalkPersID, ConnSQL)
             ExecuteSQLString("DELETE From [dbo].[tblNachkLohnzuschläge] Where [IDZuschlag] IN(SELECT [tblNachkLohnzuschläge].[IDZuschlag]  From [dbo].[tblKalkPersonal]  INNER JOIN [dbo].[tblKalkulation] ON [tblKalkulation].[KalkID]=[tblKalkPersonal].[KalkID] INNER JOIN [dbo].[tblNachkLohnzuschläge] ON [tblNachkLohnzuschläge].[KalkPersID]=[tblKalkPersonal].[KalkPersID] INNER JOIN [dbo].[tbl Leistungsbereiche] ON [dbo].[tbl Leistungsbereiche].[LohnzuschlID]=[dbo].[tblNachkLohnzuschläge].[Lohnzuschlag] AND [tbl Leistungsbereiche].[LBID]=[tblKalkulation].[LBID] WHERE [tbl Leistungsbereiche].[Year]= 2026 And [tbl Leistungsbereiche].[ClientID] = 5); ", ConnSQL)
 
             ' 5.6 vehicle and material
@@ -140,18 +141,26 @@ Public Class InterfacesSqlTests
             m.GetMethod("ReadMobileTB_specials", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {strBatch})
             m.GetMethod("WriteDinobErrorLog", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing,
                 {2, "7", strBatch, "Fehler [TB_Insert_Pers] - Person 999 nicht gefunden|BlattNr:1|Datei: tb1.mdb|strSQL: -", "ReadMobileTB", "-", "tb"})
+            m.GetMethod("UpdateNachks", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {ConnSQL})
 
-            Dim dt = GetValuesFromSQLDT("SELECT n.ProbNr, np.Name, np.Std, np.WegegeldID, FORMAT(np.von, 'HH:mm') AS von, z.Lohnzuschlag FROM [tbl Nachkalkulation] n INNER JOIN [tbl Nachk Personal] np ON np.[Blatt Nr] = n.[Blatt Nr] LEFT JOIN tblNachkLohnzuschläge z ON z.ID = np.ID WHERE n.KalkID = " & intKalkID, ConnSQL)
+            Dim strBericht = "SELECT n.ProbNr, np.Name, np.Std, np.WegegeldID, FORMAT(np.von, 'HH:mm') AS von, z.Lohnzuschlag, np.KM, mt.Material, mt.Menge FROM [tbl Nachkalkulation] n INNER JOIN [tbl Nachk Personal] np ON np.[Blatt Nr] = n.[Blatt Nr] LEFT JOIN tblNachkLohnzuschläge z ON z.ID = np.ID LEFT JOIN [tbl Nachk Material] mt ON mt.[Blatt Nr] = n.[Blatt Nr] WHERE n.KalkID = " & intKalkID
+            Dim dt = GetValuesFromSQLDT(strBericht, ConnSQL)
             Assert.Equal(1, dt.Rows.Count)
-            Assert.Equal({"11", "M1", CStr(8.5), "3", "07:00", "8"}, dt.Rows(0).ItemArray.Select(Function(o) CStr(o)))
+            Assert.Equal({"11", "M1", CStr(8.5), "3", "07:00", "8", "4", "Splitt", CStr(1.5)}, dt.Rows(0).ItemArray.Select(Function(o) CStr(o)))
             Assert.Equal("WE-TB 5", GetSingleStringFromSQL("SELECT g.Kennzeichen FROM [tbl Nachk Geräte] g INNER JOIN [tbl Nachkalkulation] n ON n.[Blatt Nr] = g.[Blatt Nr] WHERE n.KalkID = " & intKalkID, ConnSQL))
             Assert.Equal(1, GetSingleIntFromSQL("SELECT KalkArtID FROM tblKalkulation WHERE KalkID = " & intKalkID, ConnSQL))
             Dim result12 As IEnumerable = GetValuesFromSQL("SELECT [ErrorInfo],[DateTimeOfError],[ErrorState],[ErrorOberflaeche] FROM [dbo].[tblCynerenErrorLog] WHERE [ErrorState] = '" & strBatch & "'AND [ErrorInfo] LIKE '%|Datei: tb1.mdb|%' ORDER BY [ErrorLogID]", ConnSQL)
             Assert.Equal("tb", result12(0).ItemArray(3).ToString)
 
-            ' the next import deletes this run's sheets again
-            ExecuteSQLString("EXECUTE [dbo].[TB_Delete] @KalkID = " & intKalkID & ";", ConnSQL)
-            Assert.Equal(0, GetSingleIntFromSQL("SELECT COUNT(*) FROM [tbl Nachkalkulation] WHERE KalkID = " & intKalkID, ConnSQL))
+            ' the next import's step 3 clears the earlier runs' rows in the making; the saved day report stays
+            Dim strTemp = ""
+            For Each dtr As DataRow In GetValuesFromSQLDT("SELECT [KalkID] FROM [dbo].[tblKalkulation] WHERE [EinleseVorgang] IS NOT NULL AND [InternBemerk] LIKE '%.mdb%' AND [ClientID] = 5;", ConnSQL).Rows
+                strTemp &= "EXECUTE [dbo].[TB_Delete] @KalkID = " & dtr("KalkID") & ";"
+            Next
+            ExecuteSQLString(strTemp, ConnSQL)
+            Assert.Equal(0, GetSingleIntFromSQL("SELECT COUNT(*) FROM tblKalkulation WHERE KalkID = " & intKalkID, ConnSQL))
+            Assert.Equal(dt.Rows(0).ItemArray, GetValuesFromSQLDT(strBericht, ConnSQL).Rows(0).ItemArray)
+            Assert.Equal("WE-TB 5", GetSingleStringFromSQL("SELECT g.Kennzeichen FROM [tbl Nachk Geräte] g INNER JOIN [tbl Nachkalkulation] n ON n.[Blatt Nr] = g.[Blatt Nr] WHERE n.KalkID = " & intKalkID, ConnSQL))
         End Using
     End Sub
 
