@@ -251,23 +251,35 @@ BEGIN
 END
 GO
 
+-- Each deployment's own values (s): its header's staff (Personal) and products (salt, brine: Salz/Sole > 0), the share of
+-- its GPS points matched to a road (Streckenguete), and from its first point (as teleGetReportData takes the Baulast)
+-- the road's section: Baulast its road class (Klasse, else the road's StrassenKlasse), Zwischen and NK-Abschnitt, and
+-- OD the place the point lies in (Ortsbezeichnung). @Gruppierung is the grouping expression of table three over e
+-- (deployment), g (vehicle) and s.
 IF OBJECT_ID(N'dbo.tele_Report_fill') IS NOT NULL DROP PROCEDURE dbo.tele_Report_fill
 GO
 CREATE PROCEDURE dbo.tele_Report_fill @userId int, @Gruppe nvarchar(255), @tmpTableResultSetOne nvarchar(255),
     @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255),
-    @Gruppierung nvarchar(255) = N'ISNULL(e.StreetString, g.Kennzeichen)'
+    @Gruppierung nvarchar(255) = N'ISNULL(e.StreetString, N'''')'
 AS
 BEGIN
     SET NOCOUNT ON;
     DECLARE @sql nvarchar(max), @Quelle nvarchar(max);
     SET @Quelle = N'FROM dbo.tblTeleEinsatz e INNER JOIN dbo.tmptblFlexiFilterIDUser f ON f.FlexiFilterPK = e.TeleEinsatzID AND f.UserID = '
-        + CAST(@userId AS nvarchar(20)) + N' LEFT JOIN dbo.[tblFahrzeugeundGeräte] g ON g.FuGID = e.FUGID';
+        + CAST(@userId AS nvarchar(20)) + N' LEFT JOIN dbo.[tblFahrzeugeundGeräte] g ON g.FuGID = e.FUGID '
+        + N'INNER JOIN (SELECT d.TeleEinsatzID, d.Personal, ISNULL(nk.Klasse, poi.StrassenKlasse) AS Baulast, nk.Zwischen, '
+        + N'nk.[NK-Abschnitt] AS NKAbschnitt, p.Ortsbezeichnung AS OD, CASE WHEN d.Salz > 0 AND d.Sole > 0 THEN N''Salz, Sole'' '
+        + N'WHEN d.Salz > 0 THEN N''Salz'' WHEN d.Sole > 0 THEN N''Sole'' END AS Produkte, (SELECT CAST(CAST(ROUND(100.0 * COUNT(x.StrassenID) '
+        + N'/ NULLIF(COUNT(*), 0), 0) AS int) AS nvarchar(10)) + N'' %'' FROM dbo.tblTeleGPS x WHERE x.TeleEinsatzID = d.TeleEinsatzID) AS Streckenguete '
+        + N'FROM dbo.tblTeleEinsatz d LEFT JOIN dbo.tblTeleGPS p ON p.TeleGPSID = (SELECT MIN(y.TeleGPSID) FROM dbo.tblTeleGPS y WHERE y.TeleEinsatzID = d.TeleEinsatzID) '
+        + N'LEFT JOIN dbo.[tbl NK Abschnitte] nk ON nk.NKAbschnittID = p.NKAbschnittID LEFT JOIN dbo.tblTelePOI poi ON poi.TelePOIID = p.StrassenID) s '
+        + N'ON s.TeleEinsatzID = e.TeleEinsatzID';
     SET @sql = N'DROP TABLE IF EXISTS ' + @tmpTableResultSetOne + N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetTwo
         + N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetThree + ISNULL(N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetFour, N'') + N';';
     EXEC (@sql);
     SET @sql = N'SELECT e.TeleEinsatzID, g.Kennzeichen AS Fahrzeugname, e.Von AS startDatum, e.Von AS startZeit, e.Bis AS endZeit, '
-        + N'CAST(e.TeleEinsatzStatusTypID AS nvarchar(20)) AS Einsatzstatus, CAST(NULL AS nvarchar(20)) AS Streckenguete, '
-        + N'CAST(NULL AS nvarchar(255)) AS Personal, g.Fahrzeugbeschreibung AS Geraete, CAST(NULL AS nvarchar(255)) AS Produkte, '
+        + N'CAST(e.TeleEinsatzStatusTypID AS nvarchar(20)) AS Einsatzstatus, s.Streckenguete, '
+        + N's.Personal, g.Fahrzeugbeschreibung AS Geraete, s.Produkte, '
         + N'e.StreetString AS Stelle INTO ' + @tmpTableResultSetOne + N' ' + @Quelle;
     EXEC (@sql);
     -- the header texts of the report's columns (it has up to 40): group, distance, duration, standing time, then empty
@@ -299,35 +311,40 @@ GO
 CREATE PROCEDURE dbo.tele_Report_getData_detailReportByBaulastZwischenAndNkAbschnitt @userId int, @tmpTableResultSetOne nvarchar(255),
     @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255)
 AS
-EXEC dbo.tele_Report_fill @userId, N'Baulast / Zwischenwert / Abschnitt', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+EXEC dbo.tele_Report_fill @userId, N'Baulast / Zwischenwert / Abschnitt', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour,
+    N'CONCAT(s.Baulast, N'' / '', s.Zwischen, N'' / '', s.NKAbschnitt)'
 GO
 IF OBJECT_ID(N'dbo.tele_Report_getData_detailReportByBaulast') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_detailReportByBaulast
 GO
 CREATE PROCEDURE dbo.tele_Report_getData_detailReportByBaulast @userId int, @tmpTableResultSetOne nvarchar(255),
     @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255)
 AS
-EXEC dbo.tele_Report_fill @userId, N'Baulastträger', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+EXEC dbo.tele_Report_fill @userId, N'Baulastträger', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour,
+    N'ISNULL(s.Baulast, N'''')'
 GO
 IF OBJECT_ID(N'dbo.tele_Report_getData_detailReportByBaulastAndZwischen') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_detailReportByBaulastAndZwischen
 GO
 CREATE PROCEDURE dbo.tele_Report_getData_detailReportByBaulastAndZwischen @userId int, @tmpTableResultSetOne nvarchar(255),
     @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255)
 AS
-EXEC dbo.tele_Report_fill @userId, N'Baulast / Zwischenwert', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+EXEC dbo.tele_Report_fill @userId, N'Baulast / Zwischenwert', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour,
+    N'CONCAT(s.Baulast, N'' / '', s.Zwischen)'
 GO
 IF OBJECT_ID(N'dbo.tele_Report_getData_detailReportByBaulastZwischenAndOD') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_detailReportByBaulastZwischenAndOD
 GO
 CREATE PROCEDURE dbo.tele_Report_getData_detailReportByBaulastZwischenAndOD @userId int, @tmpTableResultSetOne nvarchar(255),
     @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255)
 AS
-EXEC dbo.tele_Report_fill @userId, N'Baulast / Zwischenwert / OD', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+EXEC dbo.tele_Report_fill @userId, N'Baulast / Zwischenwert / OD', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour,
+    N'CONCAT(s.Baulast, N'' / '', s.Zwischen, N'' / '', s.OD)'
 GO
 IF OBJECT_ID(N'dbo.tele_Report_getData_detailReportGroupByBaulastAndStreet') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_detailReportGroupByBaulastAndStreet
 GO
 CREATE PROCEDURE dbo.tele_Report_getData_detailReportGroupByBaulastAndStreet @userId int, @tmpTableResultSetOne nvarchar(255),
     @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255)
 AS
-EXEC dbo.tele_Report_fill @userId, N'Baulast / Straße', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+EXEC dbo.tele_Report_fill @userId, N'Baulast / Straße', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour,
+    N'CONCAT(s.Baulast, N'' / '', e.StreetString)'
 GO
 IF OBJECT_ID(N'dbo.tele_Report_getData_filterReportBystreet') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_filterReportBystreet
 GO
@@ -341,7 +358,8 @@ GO
 CREATE PROCEDURE dbo.tele_Report_getData_summationReportByBaulast @userId int, @tmpTableResultSetOne nvarchar(255),
     @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255) = NULL
 AS
-EXEC dbo.tele_Report_fill @userId, N'Baulastträger', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+EXEC dbo.tele_Report_fill @userId, N'Baulastträger', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour,
+    N'ISNULL(s.Baulast, N'''')'
 GO
 IF OBJECT_ID(N'dbo.tele_Report_getData_summationReportByVehicle') IS NOT NULL DROP PROCEDURE dbo.tele_Report_getData_summationReportByVehicle
 GO
@@ -362,7 +380,8 @@ GO
 CREATE PROCEDURE dbo.tele_Report_getData_summationReportByProduct @userId int, @tmpTableResultSetOne nvarchar(255),
     @tmpTableResultSetTwo nvarchar(255), @tmpTableResultSetThree nvarchar(255), @tmpTableResultSetFour nvarchar(255) = NULL
 AS
-EXEC dbo.tele_Report_fill @userId, N'Produkt', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour
+EXEC dbo.tele_Report_fill @userId, N'Produkt', @tmpTableResultSetOne, @tmpTableResultSetTwo, @tmpTableResultSetThree, @tmpTableResultSetFour,
+    N'ISNULL(s.Produkte, N'''')'
 GO
 
 -- ===================================================================================================
