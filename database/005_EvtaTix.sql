@@ -434,7 +434,9 @@ CREATE TABLE dbo.Reporting_InvoiceReportJob (
     TextAboveTable nvarchar(max) NULL,
     TextBelowTable nvarchar(max) NULL,
     FreeText1 nvarchar(max) NULL,
-    FreeText2 nvarchar(max) NULL
+    FreeText2 nvarchar(max) NULL,
+    PeriodFrom datetime NULL, -- the invoice's period (rptInvoice's header: from - to)
+    PeriodTo datetime NULL
 )
 GO
 

@@ -39,7 +39,8 @@ Public Class MainWindowJobTests
         Auftrag(4731, 0, "Gehweg reinigen", "A-31")
         Dim strXml = Path.Combine(Ordner, "re.xml")
         File.WriteAllText(strXml, "<Invoice><ID>RE-2026-001</ID></Invoice>")
-        Dim lngJob = CLng(Sql("INSERT INTO dbo.Reporting_InvoiceReportJob (CreatedByUserId, ClientID, OutputMode, InvoiceNumber, OrderNumber, KundeKomplettName, CustomerNameSnapshot, OrderListSnapshot, BillingMode, TableSubreportMode, InvoiceReportProfileId, EInvoiceXmlPath) VALUES (7, 5, 2, 'RE-2026-001', 'A-31', 'Stadtwerke Muster', 'Stadtwerke Muster', '4731', 0, 0, 1, @p0); SELECT SCOPE_IDENTITY()", strXml))
+        Dim lngJob = CLng(Sql("INSERT INTO dbo.Reporting_InvoiceReportJob (CreatedByUserId, ClientID, OutputMode, InvoiceNumber, OrderNumber, KundeKomplettName, CustomerNameSnapshot, OrderListSnapshot, BillingMode, TableSubreportMode, InvoiceReportProfileId, EInvoiceXmlPath, PeriodFrom, PeriodTo) VALUES (7, 5, 2, 'RE-2026-001', 'A-31', 'Stadtwerke Muster', 'Stadtwerke Muster', '4731', 0, 0, 1, @p0, @p1, @p2); SELECT SCOPE_IDENTITY()",
+            strXml, New Date(2026, 3, 1), New Date(2026, 3, 31)))
         Sql("INSERT INTO dbo.Reporting_InvoiceReportFieldCaption (ReportProfileId, FieldType, Caption) VALUES (1, 1, 'Rechnungsnummer')")
         Functions.lngDBObjectID = 999
 
@@ -55,6 +56,7 @@ Public Class MainWindowJobTests
         Dim strText = PdfText(strPdf)
         Assert.Contains("Stadtwerke Muster", strText)
         Assert.Contains("Rechnung Nr. RE-2026-001", strText)
+        Assert.Contains("01.03.2026 - 31.03.2026", strText)      ' the job's period
         Assert.Contains("4 Std", strText)           ' the order's booked hours in the table subreport
     End Sub
 
