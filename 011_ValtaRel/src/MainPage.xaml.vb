@@ -76,7 +76,7 @@ Partial Public Class MainPage_MainSettings
                 ' gives ALTER DATABASE [a]]b] ... FILEGROWTH = 256MB.
                 Dim sqlcmd As String = "ALTER DATABASE [" & Replace(strActDatabase, "]", "]]") & "] MODIFY FILE (NAME = '" & Replace(strActLogicalName_Database, "'", "''") & "', FILEGROWTH = " & intInput & "MB);"
 
-                Using con = SQL.MakeNewSQLConnection(strActServer, "master", strActSQLUser, strActSQLPassword)
+                Using con = SQL.MakeNewSQLConnection(strActServer, "master", strActSQLUser, strActSQLPassword, 5, True)
                     Using Command As New SqlCommand(sqlcmd, con)
                         Command.ExecuteNonQuery()
                     End Using
@@ -136,7 +136,7 @@ Partial Public Class MainPage_MainSettings
                 ' logical name.
                 Dim sqlcmd As String = "ALTER DATABASE [" & Replace(strActDatabase, "]", "]]") & "] MODIFY FILE (NAME = '" & Replace(strActLogicalName_Logfile, "'", "''") & "', FILEGROWTH = " & intInput & "MB);"
 
-                Using con = SQL.MakeNewSQLConnection(strActServer, "master", strActSQLUser, strActSQLPassword)
+                Using con = SQL.MakeNewSQLConnection(strActServer, "master", strActSQLUser, strActSQLPassword, 5, True)
                     Using Command As New SqlCommand(sqlcmd, con)
                         Command.ExecuteNonQuery()
                     End Using
@@ -175,7 +175,7 @@ Partial Public Class MainPage_MainSettings
             Try
                 ' Unlike the growth handlers, this connects to the current database instead of
                 ' master.
-                Using con As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                Using con As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                     Using cmd As New SqlCommand(sqlCmd, con)
                         cmd.ExecuteNonQuery()
                     End Using

@@ -48,7 +48,7 @@ Partial Public Class MainPage_Einsatzmanager
             End If
             strFilter &= MainPagePropertys.DGFlexi.SelectedItems(i).row("TeleEinsatzID")
         Next
-        Using dcConnect = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using dcConnect = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             ' Any leftover marker is removed first, so only one InProgress entry exists for this
             ' client and user.
             DeleteFieldValue(0, "InProgress", "", lngActClientID, lngActUserID, "", "ValtaRel_TelematikRechnung", "", "", dcConnect)
@@ -178,7 +178,7 @@ Partial Public Class MainPage_Einsatzmanager
 
     Private Async Sub ExecStartUpProcedures()
         Try
-            Using dcConnect = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using dcConnect = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 ' A default "Station" entry is seeded if none exists, so the (0) index on the next
                 ' read finds a value.
                 If GetFieldValue("", "", lngActClientID, 0, "", "Stationierungsbezeichnung", "", "", dcConnect).Count = 0 Then

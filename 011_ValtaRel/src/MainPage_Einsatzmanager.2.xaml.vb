@@ -35,7 +35,7 @@ Partial Public Class MainPage_Einsatzmanager
             FROM (tblPersonaldetails INNER JOIN tblUser ON tblPersonaldetails.NTUser = tblUser.NTUser) INNER JOIN (vw_TeleEinsatzDaten INNER JOIN vw_TeleEinsatzPersonal ON vw_TeleEinsatzDaten.TeleEinsatzID = vw_TeleEinsatzPersonal.TeleEinsatzID) ON tblPersonaldetails.[Pers Nr] = vw_TeleEinsatzPersonal.FahrerPersNr
             WHERE (((tblUser.UserID)=@UserID) AND ((vw_TeleEinsatzDaten.EinsatzStatusTyp)=@Typ))"
 
-            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using SQLCmd = New SqlCommand(strSQL, SQLConn)
                     SQLCmd.Parameters.AddWithValue("@UserID", lngActUserID)
                     SQLCmd.Parameters.AddWithValue("@Typ", "Unbestätigt")
@@ -76,7 +76,7 @@ Partial Public Class MainPage_Einsatzmanager
         If IsNothing(MainPagePropertys.DGFlexi.SelectedItem) = True Then GoTo ende
 
         If boolStramot = False Then
-            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 ' The filter is written before the five-item check, so it is stored even for
                 ' selections that are not loaded.
                 WriteInFlexiFilterIDUser(MainPagePropertys.strTableIDField, MainPagePropertys.DGFlexi, SQLConn, True)
@@ -134,7 +134,7 @@ ende:
 
         SP_Schaeden.Children.Clear()
 
-        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             For i = 0 To MainPagePropertys.DGFlexi.SelectedItems.Count - 1
                 ' Column 0 of the selected row is taken as the operation ID that keys
                 ' DicSchadenInfos.
@@ -315,7 +315,7 @@ ende:
     Private Sub FillAuftragsstatus()
         Dim strAuftragsstatus As String
         strSQL = "select FieldValue as Auftragsstatus from tblFieldValue where [Group]=@Group and ClientID=@ClientID order by FieldValue"
-        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQLCmd As New SqlCommand(strSQL, SQLConn)
                 SQLCmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 SQLCmd.Parameters.AddWithValue("@Group", "Auftragsstatus")
@@ -353,7 +353,7 @@ ende:
         Try
 
             Dim strSQL As String = "SELECT Personal, Kennzeichen from vw_TeleEinsatzDaten where TeleEinsatzID=@TeleEinsatzID"
-            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using SQLCmd As New SqlCommand(strSQL, SQLConn)
                     SQLCmd.Parameters.AddWithValue("@TeleEinsatzID", TeleEinsatzID)
 

@@ -31,7 +31,7 @@ Partial Public Class MainPage_Einsatzmanager
 
         Dim boolRefresh As Boolean = False
 
-        Using SQL As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQL As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             For lngRow As Integer = 0 To MainPagePropertys.DGFlexi.SelectedItems.Count - 1
 

@@ -66,7 +66,7 @@ Partial Public Class MainPage_Einsatzmanager
         If Await ShowMessageBox(CurrentWindow, "Auftrag erstellen", "Möchten Sie zu dem markierten Schadpunkt wirklich einen Auftrag erstellen?", "Ja", "Nein") = False Then
             Exit Sub
         End If
-        Using SQLConn As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Dim strPersNr As String = ""
             ' The staff number is found through the current operation
             ' (MainPagePropertys.lngActID), not through TeleGPSID. The resource number is the text
@@ -267,7 +267,7 @@ Partial Public Class MainPage_Einsatzmanager
                 strSQLIDs = strSQLIDs & MainPagePropertys.DGFlexi.SelectedItems(i).row("TeleEinsatzID")
             Next
 
-            Using sqlConn2 As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using sqlConn2 As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
                 ' The old marker is deleted before a new one is set, so at most one InProgress
                 ' entry exists per client and user.

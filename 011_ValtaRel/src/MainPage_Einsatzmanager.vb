@@ -56,7 +56,7 @@ Partial Public Class MainPage_Einsatzmanager
                     "vw_TeleEinsatzDaten.ExportStatus, vw_TeleEinsatzDaten.CalcDist, vw_TeleEinsatzDaten.FUGID " &
                 "ORDER BY TeleEinsatzID"
 
-        Using connection As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using connection As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using command As SqlClient.SqlCommand = New SqlClient.SqlCommand(strSQL, connection)
                 Using reader As SqlClient.SqlDataReader = command.ExecuteReader()
                     DT_Einsatzdaten = New DataTable With {.TableName = "DT_Einsatzdaten"}
@@ -156,7 +156,7 @@ Partial Public Class MainPage_Einsatzmanager
             ' point's own job is looked up from its TeleGPSID, so the shown number belongs to the
             ' point.
             If (MainPagePropertys.DGFlexi.SelectedItems.Count > 1) Then 'bei mehreren Einsätzen muss der Punkt-/Sensorikeinsatz aus dem diesem Punkt holen
-                Using SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                Using SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                     lngActEinsatzID = cyneren.base.Telematik.GetTeleEinsatzIDFromTeleGPSID(TeleGPSID, SQLConn)
                 End Using
             End If
@@ -385,7 +385,7 @@ Partial Public Class MainPage_Einsatzmanager
         DicSchadort.Clear()
         Dim strSQL As String = "Select TeleGPSID, StationsBereich, Ortsbezeichnung FROM dbo.vw_TeleSchaeden WHERE TeleEinsatzID=@TeleEinsatzID"
 
-        Using connection As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using connection As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using command As SqlClient.SqlCommand = New SqlClient.SqlCommand(strSQL, connection)
                 command.Parameters.AddWithValue("@TeleEinsatzID", TeleEinsatzID)
                 command.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
@@ -425,7 +425,7 @@ Partial Public Class MainPage_Einsatzmanager
     Private Sub GetSensorik(ByVal strEinsatztyp As String, ByVal TeleGPSID As Long, ByVal SP As StackPanel, ByVal UC_Sensorik As UC_TeleSensordaten, ByVal UC_Beschreibung As UC_TeleSensordaten)
         Dim alt_Beschreibung As String = ""
 
-        Using sqlVerbindung As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using sqlVerbindung As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Dim SQL As String
             If (boolStramot) Then
 

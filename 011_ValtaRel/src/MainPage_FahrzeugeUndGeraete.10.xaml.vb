@@ -55,7 +55,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
 
     Async Sub OpenRecalcPreise()
 
-        Using SQLConn1 As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword,)
+        Using SQLConn1 As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword,, True)
 
             ' The recalculation and change pages are both gated by the same object ID. The page
             ' switch only happens when this check passes.
@@ -72,7 +72,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
 
     Async Sub OpenChangePreise()
 
-        Using SQLConn1 As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword,)
+        Using SQLConn1 As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword,, True)
 
             If cyneren.base.Functions.CheckBenutzerberechtigung(lngActUserID, cyneren.base.Functions.GetDinobObjectID(140, SQLConn1), SQLConn1) = False Then
                 Await ShowMessageBox(CurrentWindow, "Zugriff nicht möglich", "Dieses Modul ist für Sie entweder nicht freigegeben oder Sie verfügen nicht über ausreichende Benutzerberechtigungen.")

@@ -58,7 +58,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
             " FROM vw_Fahrzeuge_Spezialitäten" & vbCrLf &
             "            WHERE Year=@Year AND ClientID=@ClientID AND Kennzeichen=@Kennzeichen order by Ersatzeilart, Ersatzteil"
 
-            Using cn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using cn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using Cmd As New SqlCommand(strSQL, cn)
                     With Cmd
                         .Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
@@ -175,7 +175,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
         Dim strSQL As String = "SELECT Prüfart, AktPrüftermin, PrüfterminID, NächstPrüfdatum, KMBisTermin, BetrStdBisTermin, KMService, BetrStdService" & vbCrLf &
         "        FROM vw_Prüftermine" & vbCrLf &
         "        WHERE Kennzeichen=@Kennzeichen AND ClientID=@ClientID AND PrüfStatusID=@PrüfstatusID order by NächstPrüfdatum"
-        Using cn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using cn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using Cmd As New SqlCommand(strSQL, cn)
                 With Cmd
                     .Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
@@ -406,7 +406,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
             "            HAVING (tblWDFzZuordnung.ClientID = @ClientID) AND (tblFahrzeugeundGeräte.Year = @Year)" & vbCrLf &
             "            ORDER BY [tbl Leistungsbereiche].ProbNr"
 
-                Using cn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                Using cn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                     Using Cmd As New SqlCommand(strSQL, cn)
                         With Cmd
                             .Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID

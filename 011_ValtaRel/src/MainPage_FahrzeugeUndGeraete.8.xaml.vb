@@ -118,7 +118,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                 Next
             End With
 
-            Using SQLConnectionYear As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConnectionYear As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
                 Using cmd As New SqlCommand(proc_updateAbhängigkeiten.ProcName, SQLConnectionYear)
                     cmd.CommandType = CommandType.StoredProcedure

@@ -64,7 +64,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
 	        @fugValuesToUpdate = @valToUpdate, @userID  = " & lngActUserID
         End If
 
-        Dim sqlConnection As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Dim sqlConnection As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
         Using sqlConnection
 
@@ -172,7 +172,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
         If _autoHochzählen Then
             Dim nextID As Long = Nothing
 
-            Using sqlConnection As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword)
+            Using sqlConnection As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 5, True)
                 Dim strSQL As String = "SELECT 
             ISNULL(MAX(RessourceNr), 0) + 1 AS NächsteVerfügbareRessourceNr 
             FROM tblFahrzeugeundGeräte fug

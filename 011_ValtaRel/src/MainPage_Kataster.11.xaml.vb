@@ -50,7 +50,7 @@ Partial Public Class MainPage_Kataster
             btnClosePage.Visibility = Visibility.Collapsed
         End If
 
-        Using myconnection As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using myconnection As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             ActObjectKatasterID = Kataster.GetObjectKatasterID(strActKatasterShortName, lngActClientID, myconnection)
 
             ' Without a KatasterID the page cannot work: single mode closes the application, tab
@@ -119,7 +119,7 @@ Partial Public Class MainPage_Kataster
         AddHandler TxtSearch_Kategorien.TextChanged, AddressOf TxtSearch_Kategorien_TextChanged
 
         ''' Kopfdaten
-        Using connection As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using connection As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             txtObjectID = CType(UC_ObjectID.Content.children(0), TextBox)
             txtExternObjectID = CType(UC_ExternObjectID.Content.children(0), TextBox)
 

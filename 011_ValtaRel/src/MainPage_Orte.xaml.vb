@@ -74,7 +74,7 @@ Public Class MainPage_Orte
         'xxxxxxxx Aufgrund der Falscherientierung der Geopunktdaten aus der ArcGIs Datenbank
         'xxxxxxxx muss diese Prozedur, so lange angewendet werden, bis alle Datensätze mit
         'xxxxxxxx den korrigierten Punktdaten überspielt wurden.
-        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Call clsGEO.CheckAndReorientGeotypes("tbl NK Abschnitte", "NKGeography", SQLConn)
             Call clsGEO.CheckAndReorientGeotypes("tbl NK Abschnitte", "NKGeographyArea", SQLConn)
         End Using
@@ -99,7 +99,7 @@ Public Class MainPage_Orte
             Call PageVisibleChange_ToVisible(MainPagePropertys)
 
         Else
-            Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Call cyneren.base.Telematik.UpdateTeleEinsatz_AliasStreets(SQLConn)
             End Using
 
@@ -111,7 +111,7 @@ Public Class MainPage_Orte
     Public Sub UpdateTeleEinsatz_AliasStreets()
         Dim sql As String = "EXEC tele_update_tblTeleEinsatz_setStreetStringWithAliasForUnprocessedIds"
 
-        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQLComm As SqlCommand = New SqlCommand(sql, SQLConn)
                 SQLComm.ExecuteNonQuery()
             End Using
@@ -224,7 +224,7 @@ Public Class MainPage_Orte
         sql = "SELECT tblBestand.Bauwerk, tblBestand.[Größe/Menge], tblBauwerke.Einheit, tblBestand.Bestandsnr
         FROM [tbl NK Abschnitte] INNER JOIN tblBestand ON [tbl NK Abschnitte].ClientID = tblBestand.ClientID AND [tbl NK Abschnitte].Abschnitt = tblBestand.Abschnitt INNER JOIN tblBauwerke ON tblBestand.ClientID = tblBauwerke.ClientID AND tblBestand.Bauwerk = tblBauwerke.Bauwerk
         WHERE ([tbl NK Abschnitte].ClientID = " & lngActClientID & ") AND ([tbl NK Abschnitte].NKAbschnittID = " & MainPagePropertys.lngActID & ")"
-        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Using SQLCom As New SqlCommand(sql, SQLConn)
                 Using SQLReader As SqlDataReader = SQLCom.ExecuteReader
@@ -271,7 +271,7 @@ Public Class MainPage_Orte
         GROUP BY [tbl NK Abschnitte].NKAbschnittID, tblWDTouren.TourNr, tblWDTouren.TourName, tblWDTouren.TourBemerk, tblWDTouren.TourKM, tblWDTouren.Farbe, tblWDTourenStrecken.Einheit, tblWDTourenStrecken.Menge
         HAVING ((([tbl NK Abschnitte].NKAbschnittID)=" & MainPagePropertys.lngActID & "))"
 
-        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Using SQLCom As New SqlCommand(sql, SQLConn)
                 Using SQLReader As SqlDataReader = SQLCom.ExecuteReader
@@ -469,7 +469,7 @@ Public Class MainPage_Orte
             Exit Function
         End If
 
-        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Dim boolCheckDouble As Boolean = True
 

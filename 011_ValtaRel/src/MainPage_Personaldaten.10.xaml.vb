@@ -39,7 +39,7 @@ Partial Public Class MainPage_Personaldaten
     End Sub
 
     Public Async Sub OpenRecalcPreise()
-        Using DBConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+        Using DBConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             ' Leaving with Exit Sub inside Using still disposes the connection, and the sub-page
             ' opens only after the check passes.
             If Not CheckBenutzerberechtigung(lngActUserID, GetDinobObjectID(MainPagePropertys.lngDBObjectID), DBConnection) Then
@@ -51,7 +51,7 @@ Partial Public Class MainPage_Personaldaten
     End Sub
 
     Public Async Sub OpenChangePreise()
-        Using DBConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+        Using DBConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             If Not CheckBenutzerberechtigung(lngActUserID, GetDinobObjectID(MainPagePropertys.lngDBObjectID), DBConnection) Then
                 Await ShowMessageBox(CurrentWindow, "Zugriff nicht möglich", "Dieses Modul ist für Sie entweder nicht freigegeben oder Sie verfügen nicht über ausreichende Benutzerberechtigungen.", "Ok", "", "", "", 0)
                 Exit Sub

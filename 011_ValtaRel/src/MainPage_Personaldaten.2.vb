@@ -33,7 +33,7 @@ Partial Public Class MainPage_Personaldaten
                 oSQLProc.SetRowValue("persValue", Split(lstSaveValues(i), "|")(2))
                 oSQLProc.AddRow(oSQLProc.DataRow)
             Next
-            Using conn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using conn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using command As SqlCommand = New SqlCommand(oSQLProc.ProcName, conn)
                     command.CommandType = CommandType.StoredProcedure
                     Dim parameter As SqlParameter = command.Parameters.AddWithValue(oSQLProc.ProcParameterName, oSQLProc.DT)
@@ -150,7 +150,7 @@ Partial Public Class MainPage_Personaldaten
 	        @persValuesToUpdate = @persValuesToUpdate, @userID  = " & lngActUserID & ""
         End If
         Dim lngNewID As Long
-        Using connection As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using connection As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Dim transaction As SqlTransaction = connection.BeginTransaction(IsolationLevel.ReadCommitted)
             Using command As SqlCommand = New SqlCommand(strSQL, connection, transaction)
                 Try
@@ -199,7 +199,7 @@ Partial Public Class MainPage_Personaldaten
         If res = False Then
             Exit Sub
         End If
-        Using oSQLConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using oSQLConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Dim lngCounter As Long = 0
             Dim strSQl = "SELECT 
             ISNULL(MAX(RessourceNr), 0) + 1 AS NächsteVerfügbareRessourceNr 

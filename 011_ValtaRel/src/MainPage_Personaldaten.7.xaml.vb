@@ -24,7 +24,7 @@ Partial Public Class MainPage_Personaldaten
         If boolUseRahmenarbeitszeit Then
             Dim strSQL As String = "SELECT [ID] FROM tblRahmenzeitTypPersNr WHERE PersNr=@PersNr AND ClientID=@ClientID"
 
-            Using SQLConAwesome As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConAwesome As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using AwesomeCommand As New SqlCommand(strSQL, SQLConAwesome)
                     AwesomeCommand.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                     AwesomeCommand.Parameters.AddWithValue("@PersNr", MainPagePropertys.strActID)
@@ -166,7 +166,7 @@ Partial Public Class MainPage_Personaldaten
         FROM vw_Salden_Jahresstand
         WHERE PersNr=@PersNr AND [Year]=@Year AND ClientID=@ClientID"
 
-        Using SQLConCSEewwee As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConCSEewwee As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using Cmd As New SqlClient.SqlCommand(SQL, SQLConCSEewwee)
                 Cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 Cmd.Parameters.Add("@Year", SqlDbType.Int).Value = lngActYear

@@ -28,7 +28,7 @@ Partial Public Class MainPage_Personaldaten
         WHERE PersNr=@PersNr AND [Year]=@Year AND ClientID=@ClientID"
 
         'Datenbankverbindung herstellen
-        Using objSQLConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using objSQLConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Using objSQLCommand As New SqlCommand(strSQL, objSQLConnection)
 
@@ -106,7 +106,7 @@ Partial Public Class MainPage_Personaldaten
         WHERE (((tblWegegeldPersonal.[Pers Nr])=@PersNr) AND ((tblWegegeldPersonal.ClientID)=@ClientID))"
 
         'Datenbankverbindung herstellen
-        Using objSQLConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using objSQLConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Using objSQLCommand As New SqlCommand(strSQL, objSQLConnection)
 
@@ -171,7 +171,7 @@ Partial Public Class MainPage_Personaldaten
         Dim Res = Await ShowMessageBox(CurrentWindow, "Wegegeld löschen", "Möchten Sie wirklich dieses Wegegeld löschen?", "Ja", "Nein", , , MessageDialogStyle.Affirmative)
         ' Nothing is deleted unless the user confirms the dialog.
         If Res Then
-            Using objSQLConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using objSQLConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 ' This removes only the single assignment row for this person, not the route in
                 ' tblWegegeld.
                 Using objSQLCommand As New SqlCommand("DELETE FROM tblWegegeldPersonal WHERE WegePersID=@WegePersID", objSQLConnection)

@@ -100,7 +100,7 @@ Partial Public Class MainPage_Personaldaten
         Info_ArbeitszeitVorhanden.Visibility = Visibility.Collapsed
 
         Dim strSQL As String = "SELECT [ID] FROM tblArbeitszeitTypPersNr WHERE PersNr=@PersNr AND ClientID=@ClientID"
-        Using SqlConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SqlConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SqlComm As New SqlCommand(strSQL, SqlConnection)
                 SqlComm.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 SqlComm.Parameters.AddWithValue("@PersNr", MainPagePropertys.strActID)

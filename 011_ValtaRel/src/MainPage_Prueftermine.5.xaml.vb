@@ -26,7 +26,7 @@ Partial Public Class MainPage_Prueftermine
         HAVING (NOT (PrüfJahr IS NULL))
         ORDER BY PrüfJahr"
 
-        Using SQL_Con As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQL_Con As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQL_Cmd As New SqlCommand(strSQL, SQL_Con)
 
                 SQL_Cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
@@ -76,7 +76,7 @@ Partial Public Class MainPage_Prueftermine
         strSQL = "SELECT NameVorname,BetriebsID  FROM tblBetriebszweige
         WHERE ClientID=@ClientID AND NOT NameVorname IS NULL"
 
-        Using SQL_Con As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQL_Con As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQL_Cmd As New SqlCommand(strSQL, SQL_Con)
 
                 SQL_Cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID

@@ -65,7 +65,7 @@ Partial Public Class MainPage_Prueftermine
 
         Dim lngTerminCount As Long = 0
 
-        Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using cmd As New SqlCommand(strSQL, conn)
                 cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 cmd.Parameters.AddWithValue("@Prüfjahr", Me.lngActPrüfjahr)
@@ -315,7 +315,7 @@ Partial Public Class MainPage_Prueftermine
         FROM vw_Prüftermine
         WHERE (((vw_Prüftermine.ClientID)=@ClientID) AND ((vw_Prüftermine.Warnung) Like @Warnung) AND ((vw_Prüftermine.Prüfstatus)=@Status))"
 
-        Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Using cmd As New SqlCommand(strSQL, conn)
                 cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID

@@ -355,7 +355,7 @@ Partial Public Class MainWindow
         'Auflösen der Flexitabellen
         If lstActFlexiTables.Count > 0 Then
 
-            Using _Connection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using _Connection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
                 For i = 0 To lstActFlexiTables.Count - 1
 

@@ -236,7 +236,7 @@ Partial Public Class MainWindow
         Dim strSQL As String = "UPDATE dbo.tblDBUserWidgets
         SET PageName = REPLACE(PageName, 'FavPage_', 'Widget_')
         WHERE PageName LIKE 'FavPage_%';"
-        Using backgroundConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using backgroundConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
         Using cmd As New SqlCommand(strSQL, backgroundConn)
             cmd.Parameters.AddWithValue("@Year", lngActYear)
             cmd.Parameters.AddWithValue("@ClientID", lngActClientID)

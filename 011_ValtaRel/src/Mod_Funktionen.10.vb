@@ -90,7 +90,7 @@ Partial Module Mod_Funktionen
             Using cnnAuftrag As SqlClient.SqlConnection = MakeNewSQLConnection(strActServer,
                                                                          strActDatabase,
                                                                          strActSQLUser,
-                                                                         strActSQLPassword)
+                                                                         strActSQLPassword, 5, True)
 
                 Using cmd As New SqlClient.SqlCommand(sql, cnnAuftrag)
 
@@ -116,7 +116,7 @@ Partial Module Mod_Funktionen
                             Using cnnGPS As SqlClient.SqlConnection = MakeNewSQLConnection(strActServer,
                                                                           strActDatabase,
                                                                           strActSQLUser,
-                                                                          strActSQLPassword)
+                                                                          strActSQLPassword, 5, True)
                                 Using cmdGPS As New SqlClient.SqlCommand(sqlGPS, cnnGPS)
                                     cmdGPS.Parameters.AddWithValue("@ObjectID", ObjektID)
                                     Using readerGPS As SqlClient.SqlDataReader = cmdGPS.ExecuteReader

@@ -153,7 +153,7 @@ Partial Module Mod_Funktionen
     ''' before it is inserted, so repeated calls add nothing new.
     ''' </summary>
     Public Sub InsertDefaultMailKategorien()
-        Using SQL_Con = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQL_Con = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Dim strSql = ""
 
             '1. Privat

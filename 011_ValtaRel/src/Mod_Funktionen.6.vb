@@ -120,7 +120,7 @@ Partial Module Mod_Funktionen
     End Sub
 
     Public Function GetIsUserOnline(Username As String) As Boolean
-        Using myCon As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using myCon As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Dim strSQL As String = "SELECT eingelogged, ausgelogged FROM tblLogUser
             WHERE [User]=@User"
 
@@ -209,7 +209,7 @@ Partial Module Mod_Funktionen
     Public Function GetUserTimeout() As Double
         Dim tmp_Timeout As Double = 0
 
-        Using myCon As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using myCon As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Dim strSQL As String = "SELECT tblUser.Timeout
             FROM tblUser
             WHERE (((tblUser.UserID)=@UserID))"
@@ -434,7 +434,7 @@ Partial Module Mod_Funktionen
         dicFieldValues.Add("Erledigt", 0)
 
         Dim lngAuftragsID As Long
-        Using myCon As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using myCon As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             cyneren.base.SQL.InsertInto("tblAuftragsErinnerung", dicFieldValues, myCon)
 
             ' The new ID is taken as the highest AuftragsErinnID in the table.

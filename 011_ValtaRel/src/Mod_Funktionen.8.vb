@@ -38,7 +38,7 @@ Partial Module Mod_Funktionen
             End If
         End Try
 
-        Using SQLCon = Cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLCon = Cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             'Felder checken und initialisieren
             strActClientname = GetClientName(lngActClientID, SQLCon)
             strActClientBundesland = GetClientBundesland(SQLCon)

@@ -333,7 +333,7 @@ Partial Module Mod_Funktionen
         INNER JOIN tblUserObjectAccess ON tblSQLObject.DinobObjectID = tblUserObjectAccess.ObjectID
         INNER JOIN dbo.tblSQLObjectCustomer ON tblSQLObjectCustomer.DBObjectCustomerID = tblUserObjectAccess.DBObjectCustomerID
         WHERE (((tblSQLObject.DBObjectID)=@ObjectID))"
-            Using SQLconn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLconn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using SQLCmd As New SqlCommand(strSQLShow, SQLconn)
                     SQLCmd.Parameters.AddWithValue("@ObjectID", DBObjectID)
                     Using SQLReader = SQLCmd.ExecuteReader
@@ -363,7 +363,7 @@ Partial Module Mod_Funktionen
         INNER JOIN tblUserObjectAccess ON tblSQLObject.DinobObjectID = tblUserObjectAccess.ObjectID
         INNER JOIN dbo.tblSQLObjectCustomer ON tblSQLObjectCustomer.DBObjectCustomerID = tblUserObjectAccess.DBObjectCustomerID
         WHERE (((tblSQLObject.DBObjectID)=@ObjectID) AND ((tblUserObjectAccess.UserID)=@UserID))"
-            Using SQLconn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLconn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using SQLCmd As New SqlCommand(strSQL, SQLconn)
                     SQLCmd.Parameters.AddWithValue("@UserID", lngActUserID)
                     SQLCmd.Parameters.AddWithValue("@ObjectID", DBObjectID)
@@ -390,7 +390,7 @@ Partial Module Mod_Funktionen
             Dim strSQLLesend As String = "SELECT tblUserObjectAccess.Modus
         FROM tblSQLObject INNER JOIN tblUserObjectAccess ON tblSQLObject.DinobObjectID = tblUserObjectAccess.ObjectID
         WHERE (tblSQLObject.DBObjectID = @ObjectID) AND (tblUserObjectAccess.UserID = @UserID);"
-            Using SQLconn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLconn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using SQLCmd As New SqlCommand(strSQLLesend, SQLconn)
                     SQLCmd.Parameters.AddWithValue("@UserID", lngActUserID)
                     SQLCmd.Parameters.AddWithValue("@ObjectID", lngActDBObjectID)
@@ -558,7 +558,7 @@ Partial Module Mod_Funktionen
         ElseIf boolOfflineMode = True Then
             Return True
         Else
-            Using SQLconn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLconn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 boolLicenseOK = clsLicense.CheckLicense(strPublicProductKey, strPublicLicenseKey, "00007", False, SQLconn)
             End Using
             Return boolLicenseOK

@@ -155,7 +155,7 @@ Module Mod_PageSettings
                 ' objPage is late-bound. Checking for the method first skips pages without
                 ' SetComboboxen instead of relying on the exception.
                 If Not MainPagePropertys.objPage.GetType().GetMethod("SetComboboxen") Is Nothing Then
-                    Using Conn_SQL As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword)
+                    Using Conn_SQL As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 5, True)
                         MainPagePropertys.objPage.SetComboboxen(Conn_SQL)
                     End Using
                 End If
@@ -366,7 +366,7 @@ Module Mod_PageSettings
     ''' </summary>
     Public Sub SaveModulVerlauf()
         Try
-            Using Conn_SQL As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword)
+            Using Conn_SQL As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 5, True)
                 If Not Mod_Funktionen.lngActDBObjectID = 87 And Not Mod_Funktionen.lngActDBObjectID = 81 Then
                     If Not Mod_Funktionen.boolAdminMode Then
 
@@ -942,7 +942,7 @@ Exit_Function:
                         WHERE UserClientAccessID=" & Mod_Funktionen.lngActUserClientAccessID & " AND DBObjectPropertyID=" & lngDBObjectPropertyID & ""
 
                         ' Opens a new SQL Server connection for each property row.
-                        Using Conn_SQL As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword)
+                        Using Conn_SQL As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 5, True)
                             Using Cmd4 As New SqlCommand(strSQL, Conn_SQL)
                                 Using rst4 As SqlDataReader = Cmd4.ExecuteReader
                                     While rst4.Read
@@ -1007,7 +1007,7 @@ Exit_Function:
         ' ##### Finden, ob es einen User-Eintrag gibt
 
 
-        Using Conn_SQL As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword)
+        Using Conn_SQL As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 5, True)
             strSQL = "SELECT DBObjectPropertyID
             FROM tblDBObjectUserProperty
             WHERE (DBObjectPropertyID = " & lngDBObjectPropertyID & ") AND UserClientAccessID=" & Mod_Funktionen.lngActUserClientAccessID

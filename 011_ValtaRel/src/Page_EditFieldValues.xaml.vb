@@ -200,7 +200,7 @@ Public Class Page_EditFieldValues
         brdList.Child = Nothing
 
         Dim Reader As SqlClient.SqlDataReader = Nothing
-        Dim conn As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+        Dim conn As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
         DG = New DataGrid With {
             .Background = Default_WhiteSmoke,
             .VerticalScrollBarVisibility = ScrollBarVisibility.Auto,

@@ -30,7 +30,7 @@ Public Class Page_EditMediaCategories
         FROM tblDragAndDropDocCategory
         WHERE DBObjectMenuID=@MenuID AND ClientID=@ClientID
         ORDER BY DocCatName"
-        Using mycn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using mycn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using mycmd As New SqlCommand(strSQL, mycn)
                 mycmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 mycmd.Parameters.AddWithValue("@MenuID", GetActMenuID(strActModul))
@@ -89,7 +89,7 @@ Public Class Page_EditMediaCategories
         WHERE (((tblDragAndDropDocCategory.DBObjectMenuID)=@MenuID) AND ((tblDragAndDropDocCategory.ClientID)=@ClientID))
         GROUP BY tblDragAndDropDocCategory.DocCatName
         HAVING (((tblDragAndDropDocCategory.DocCatName)=@Kategorie))"
-        Using mycn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using mycn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using mycmd As New SqlCommand(strSQL, mycn)
                 mycmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 mycmd.Parameters.AddWithValue("@MenuID", GetActMenuID(strActModul))

@@ -39,7 +39,7 @@ Public Class Page_LoggedUser
         GROUP BY tblUser.UserID, tblUserClientAccess.ClientID
         HAVING (((tblUserClientAccess.ClientID)=@ClientID))"
 
-		Using conn As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+		Using conn As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 			Using comm As New SqlClient.SqlCommand(strSQL, conn)
 				comm.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
 				Using reader As SqlClient.SqlDataReader = comm.ExecuteReader
@@ -129,7 +129,7 @@ Public Class Page_LoggedUser
 		Dim boolResult As Boolean = Await ShowMessageBox(CurrentWindow, "Benutzer aus Log-Tabelle entfernen", "Möchten Sie den Benutzer '" & sender.tag(1) & "' wirklich aus der Log-Tabelle entfernen?", "Ja", "Nein")
 
 		If boolResult = True Then
-            Using connClone As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using connClone As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 ' Removes every log row with this login name, not just one entry.
                 Using cmdToExecute As New SqlClient.SqlCommand("DELETE FROM tblLogUser WHERE [User]=@User", connClone)
                     cmdToExecute.Parameters.Add("@User", SqlDbType.NVarChar).Value = CStr(sender.tag(1))
@@ -163,7 +163,7 @@ Public Class Page_LoggedUser
         FROM tblLogUser INNER JOIN tblUser ON tblLogUser.[User] = tblUser.NTUser
         WHERE (((tblUser.isDeleted)=0) AND ((tblUser.LastClientID)=@ClientID)) ORDER BY NTUser"
 
-		Using conn As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+		Using conn As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 			Using comm As New SqlClient.SqlCommand(strSQL, conn)
                 comm.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 Using reader As SqlClient.SqlDataReader = comm.ExecuteReader

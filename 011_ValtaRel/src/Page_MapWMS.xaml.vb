@@ -65,7 +65,7 @@ Partial Public Class Page_MapWMS
         Dim lngWSMSorting As Long
         If TS_Activate.IsOn = True Then lngWSMSorting = 0 Else lngWSMSorting = -1
 
-        Using conSystem As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using conSystem As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             If IsNothing(WMSSender) Then
 

@@ -150,7 +150,7 @@ Public Class SubPage_Benutzerverwaltung_Gruppen
         ' The default 0 skips the membership query, so a new group starts with every user
         ' unchecked.
         If UserGroupID > 0 Then
-            Using CN As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using CN As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 ' Returns only undeleted users who have access to the current client and belong to
                 ' this group; only UserID is read.
                 Dim strSQL As String = "SELECT tblUser.UserID, tblUser.NTUser, tblUser.datCreate, tblUser.ChristianName, tblUser.LastName
@@ -171,7 +171,7 @@ Public Class SubPage_Benutzerverwaltung_Gruppen
         FROM tblUser INNER JOIN tblUserClientAccess ON tblUser.UserID = tblUserClientAccess.UserID
         GROUP BY tblUser.UserID, tblUser.NTUser, tblUser.datCreate, tblUser.ChristianName, tblUser.LastName, tblUser.isDeleted, tblUserClientAccess.ClientID
         HAVING (((tblUser.isDeleted)=@IsDeleted) AND ((tblUserClientAccess.ClientID)=@ClientID))"
-        Using CN As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using CN As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using CMD As New SqlCommand(strSQL2, CN)
                 CMD.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 CMD.Parameters.AddWithValue("@IsDeleted", 0)
@@ -229,7 +229,7 @@ Public Class SubPage_Benutzerverwaltung_Gruppen
 
                 Select Case ByteStatus
                     Case 1 'New
-                        Using CN As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                        Using CN As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                             'controlling if BD name already exist
                             strSQL = "SELECT GroupDescription FROM tblUserGroup
                     WHERE GroupDescription=@GroupDescription"
@@ -293,7 +293,7 @@ Public Class SubPage_Benutzerverwaltung_Gruppen
         LoadBerechtigungen()
         LoadMitglieder(sender.tag(0))
         '###################################
-        Using CN As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using CN As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Dim strSQL As String = "select * from tblUserGroup where UserGroupID=" & sender.tag(0) & ""
             Using CMD As New SqlCommand(strSQL, CN)
                 Using RS As SqlDataReader = CMD.ExecuteReader
@@ -316,7 +316,7 @@ Public Class SubPage_Benutzerverwaltung_Gruppen
         Me.SP_Elements.Children.Clear()
         ' Newest groups first.
         Dim strSQL As String = "SELECT * FROM tblUserGroup ORDER BY datCreate Desc"
-        Using CN As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using CN As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using CMD As New SqlCommand(strSQL, CN)
                 Using RS As SqlDataReader = Await CMD.ExecuteReaderAsync
                     While Await RS.ReadAsync

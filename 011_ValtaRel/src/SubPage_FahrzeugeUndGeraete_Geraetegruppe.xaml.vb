@@ -44,7 +44,7 @@ Partial Public Class SubPage_FahrzeugeUndGeraete_Geraetegruppe
         Mod_Ressourcenmanager_Funktionen.strSQL = "SELECT * FROM tblGerätegruppe WHERE ClientID=@ClientID ORDER BY
         CASE WHEN Gerätegruppe = 'Ohne' THEN 0 ELSE 1 END,
         Gerätegruppe"
-        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQLComm As New SqlCommand(strSQL, SQLConn)
                 SQLComm.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
 
@@ -141,7 +141,7 @@ Partial Public Class SubPage_FahrzeugeUndGeraete_Geraetegruppe
         Dim strSQLLookup As String
 
         strSQLLookup = "SELECT * FROM tblGerätegruppe WHERE Gerätegruppe=@Gerätegruppe AND ClientID=@ClientID"
-        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQLComm As New SqlCommand(strSQLLookup, SQLConn)
                 SQLComm.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 SQLComm.Parameters.AddWithValue("@Gerätegruppe", UC_Gerätegruppe.Content.children(0).text)
@@ -230,7 +230,7 @@ Partial Public Class SubPage_FahrzeugeUndGeraete_Geraetegruppe
             Return
         End If
 
-        Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Dim strSQL As String = "SELECT * FROM vw_FahrzeugundGeräte WHERE GeräteGrID=@GeräteGrID AND ClientID=@ClientID"
             Using comm = New SqlCommand(strSQL, conn)
                 comm.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
@@ -289,7 +289,7 @@ Partial Public Class SubPage_FahrzeugeUndGeraete_Geraetegruppe
 
         Dim GeräteGruppenValue As String = UC_Gerätegruppe.Content.children(0).text
 
-        Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             ' The duplicate check runs before both insert and update.
             If CheckDublette() Then
                 Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", "Diese Fahrzeug-/Gerätegruppe existiert bereits.", "Ok")

@@ -138,7 +138,7 @@ Public Class SubPage_FahrzeugeUndGeraete_PreiseNachrechnen
             Next
 
             Try
-                Using SQLServerconnection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                Using SQLServerconnection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                     Using sqlUp As SqlCommand = New SqlCommand(strSQLProcInput, SQLServerconnection)
                         sqlUp.CommandType = CommandType.StoredProcedure
 

@@ -56,7 +56,7 @@ Public Class SubPage_ImportERechnung
             Exit Sub
         End If
 
-        Using con = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using con = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             If InvoiceXmlID = 0 Then
                 For Each el In SP_Elements.Children
                     Dim cls As ImportDetails = el.tag
@@ -99,7 +99,7 @@ Public Class SubPage_ImportERechnung
         Dim strAdress As String = ""
         Dim strSQL = "SELECT NameVorname, Straße, PLZ, Ort FROM tblLieferanten WHERE LieferantJD=@ID AND ClientID=@ClientID"
 
-        Using con = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using con = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using cmd As New SqlCommand(strSQL, con)
                 cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 cmd.Parameters.AddWithValue("@ID", LieferantID)
@@ -185,7 +185,7 @@ Public Class SubPage_ImportERechnung
             RegexOptions.IgnoreCase
         )
 
-        Using con = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using con = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Try
                 ' The temp table takes the columns of tblt_Invoice_readXmlResult with no rows. The
@@ -284,7 +284,7 @@ Public Class SubPage_ImportERechnung
     ''' </summary>
     Private Function GetRechnungsdatum(ByVal InvoiceXmlID As Long) As String
         Dim strLieferant As String
-        Using con = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using con = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             strSQL = "SELECT businessTermValue
             FROM dbo.tbl_Invoice_invoiceBusinessTerms
             WHERE invoiceXmlId = @invoiceXmlId AND businessTerm = 'BT-2';"
@@ -317,7 +317,7 @@ Public Class SubPage_ImportERechnung
         Dim strPLZ As String = ""
         Dim strCity As String = ""
         Dim strAdr As String = ""
-        Using con = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using con = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             strSQL = "EXECUTE [dbo].[Invoice_getSellerDetails] @invoiceXmlId, @clientId"
             Using cmd = New SqlClient.SqlCommand(strSQL, con)
                 Try
@@ -428,7 +428,7 @@ Public Class SubPage_ImportERechnung
 	        EXEC dbo.Lieferanten_INSERT 
 		    @lieferValuesToInsert  = @valToInsert, @userID  = @userID"
 
-        Using con As Data.SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using con As Data.SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Dim sqltrx As Data.SqlClient.SqlTransaction = con.BeginTransaction(Data.IsolationLevel.ReadCommitted)
             Using cmd As SqlClient.SqlCommand = New SqlCommand(strCmd, con, sqltrx)
@@ -518,7 +518,7 @@ Public Class SubPage_ImportERechnung
 
         Try
             Dim strSQL As String = "SELECT Art FROM tblRechnungen WHERE RechnID=@RechnID"
-            Using con = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using con = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
                 Using cmd As New SqlClient.SqlCommand(strSQL, con)
                     cmd.Parameters.AddWithValue("@RechnID", RechnID)
@@ -744,7 +744,7 @@ Möchten Sie den Vorgang fortsetzen?",
             btnImport.IsEnabled = False
 
             ' Import wird gestartet
-            Using con = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using con = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
                 For Each el In SP_Elements.Children
                     ' Reset per file because SQL_SaveOrUpdate writes its error text here before

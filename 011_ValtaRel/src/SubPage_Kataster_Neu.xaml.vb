@@ -317,7 +317,7 @@ Public Class SubPage_Kataster_Neu
             HAVING (tblObjectServerKontrollParameter.Typ IS NOT NULL)
             ORDER BY tblObjectServerKontrollField.SortCategory, tblObjectServerKontrollField.TabIndex"
 
-        Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using cmd = New SqlCommand(strSQLString, conn)
                 cmd.Parameters.AddWithValue("@KatasterName", DicMainPages(lngActDBObjectID).strActKatasterShortName & "")
                 Using reader As SqlDataReader = cmd.ExecuteReader
@@ -624,7 +624,7 @@ Public Class SubPage_Kataster_Neu
                     Dim lstColumns As New List(Of Object)
                     Dim lstColumnValues As New List(Of String)
 
-                    Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                    Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                         Using cmd = New SqlCommand(strSQLString, conn)
                             cmd.Parameters.AddWithValue("@KatasterName", Replace(strActModul, "Kataster-", "") & "")
                             Using reader As SqlDataReader = cmd.ExecuteReader
@@ -869,7 +869,7 @@ Public Class SubPage_Kataster_Neu
         brdLoading.Visibility = Visibility.Visible
         RefreshLoading(int_Progress)
 
-        Dim conn_update = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Dim conn_update = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
         lstChanges = New List(Of String)
         Dim dg As DataGrid = DicMainPages(lngActDBObjectID).GetDGFlexi
@@ -1031,7 +1031,7 @@ Public Class SubPage_Kataster_Neu
 
                 ' A disposed SqlConnection reports an empty ConnectionString. If the shared
                 ' connection was disposed during an earlier item, a new one is opened here.
-                If Len(conn_update.ConnectionString & "") = 0 Then conn_update = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                If Len(conn_update.ConnectionString & "") = 0 Then conn_update = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Kataster.SaveKatasterKontrolle(lngNewObjectID, lngKontrollArtID, dtKontrolle, dtNextKontrolle, strCurrentUserName, lstChanges, True, lngActClientID, lngActUserID, conn_update)
 
                 If TSBCreateAuftrag.IsOn Then

@@ -42,7 +42,7 @@ Public Class SubPage_Kataster_Objektarten
         FROM tblFieldValue
         WHERE [Group]=@GroupValue AND ClientID=@ClientID AND FieldValue > N''
         ORDER BY FieldValue"
-            Using conZMDB = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using conZMDB = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using cmdZMDB As New SqlCommand(strSQL, conZMDB)
                     With cmdZMDB.Parameters
                         .Add("@ClientID", SqlDbType.Int).Value = lngActClientID
@@ -237,7 +237,7 @@ Public Class SubPage_Kataster_Objektarten
         'Lese Name aus
         Dim strFieldValue As String = UC_Objektart.Content.children(0).text
 
-        Using conZMDB = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using conZMDB = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             ' The duplicate check runs only for a new entry and compares the exact name among
             ' entries that are not deleted in this group and client.
@@ -309,7 +309,7 @@ Public Class SubPage_Kataster_Objektarten
 
     Private Async Sub MI_Delete_Click(sender As Object, e As RoutedEventArgs)
         If Await ShowMessageBox(CurrentWindow, "Objektart löschen", "Möchten Sie diese Objektart wirklich löschen?", "Ja", "Nein") Then
-            Using conZMDB = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using conZMDB = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Dim lngObjectKatasterID As Long = DicMainPages(lngActDBObjectID).GetActObjectKatasterID
 
                 'Check if ObjectArt was used, than delete not possible

@@ -63,7 +63,7 @@ Public Class SubPage_Kostenarten_Kostenstellen
         WHERE ClientID=@ClientID AND [Year]=@Year AND IsDeleted=@IsDeleted
         ORDER BY Klasse"
 
-            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using SQLCom As New SqlCommand(strSQL, SQLConn)
                     SQLCom.Parameters.Add("@Year", SqlDbType.Int).Value = lngActYear
                     SQLCom.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
@@ -261,7 +261,7 @@ Public Class SubPage_Kostenarten_Kostenstellen
 
         SetMTIs(False)
 
-        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Dim strSQL As String = "SELECT * FROM Klasse WHERE KlasseID=@KlasseID AND ClientID=@ClientID AND [Year]=@Year"
             Using SQLComm As New SqlCommand(strSQL, SQLConn)

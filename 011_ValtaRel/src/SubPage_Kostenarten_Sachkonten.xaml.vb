@@ -87,7 +87,7 @@ Public Class SubPage_Kostenarten_Sachkonten
         WHERE ClientID=@ClientID AND [Year]=@Year
         ORDER BY VerwKostenstCode"
 
-            Using SQLConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using SQLCommand As New SqlCommand(strSQL, SQLConnection)
                     SQLCommand.Parameters.Add("@Year", SqlDbType.Int).Value = DirectCast(lngActYear, Object)
                     ' Parameters are bound by name, so their order need not match the SQL text.
@@ -351,7 +351,7 @@ Public Class SubPage_Kostenarten_Sachkonten
         MATC.SelectedIndex = 1    'New-Page
         SetMTIs(False)           'MTIs disable
 
-        Using SQLConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Dim strSQL As String = "SELECT *
             FROM tblVerwKostenstelle
             WHERE ClientID=@ClientID AND [Year]=@Year AND VerwKostenstID=@VerwKostenstID

@@ -154,7 +154,7 @@ Public Class SubPage_Kunden_Ansprechpartner
                 Proc.AddRow(Proc.DataRow)
             Next
 
-            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using SQLComm As New SqlCommand(Proc.ProcName, SQLConn)
                     SQLComm.CommandType = CommandType.StoredProcedure
                     With SQLComm.Parameters.AddWithValue(Proc.ProcParameterName, Proc.DT)
@@ -230,7 +230,7 @@ Public Class SubPage_Kunden_Ansprechpartner
         Next
         strSQL = Proc.ProcName
 
-        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             ' Commit is called after the reader has been disposed, because ADO.NET does not allow
             ' a commit while a reader is still open on the connection.
             Dim FromRessouceManager As SqlTransaction = SQLConn.BeginTransaction(IsolationLevel.ReadCommitted)

@@ -48,7 +48,7 @@ Public Class SubPage_Leistungsbereiche_Besonderheiten
         'Elemente laden
         strSQL = "SELECT * FROM tblFehlzeiten WHERE ClientID=@ClientID"
 
-        Using conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+        Using conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using comm As SqlCommand = New SqlCommand(strSQL, conn)
 
                 'Parameter setzen
@@ -140,7 +140,7 @@ Public Class SubPage_Leistungsbereiche_Besonderheiten
             ' listed twice. Under SQL comparison rules, rows whose Typ is NULL are left out too.
             strSQL = "SELECT * FROM tblBesonderheiten WHERE ClientID=@ClientID AND Typ<>'Fehlzeit'"
 
-            Using conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+            Using conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using comm As SqlCommand = New SqlCommand(strSQL, conn)
 
                     'Parameter setzen
@@ -215,7 +215,7 @@ Public Class SubPage_Leistungsbereiche_Besonderheiten
         End If
 
         'Wenn Plausibilisierung ohne Fehler, dann Daten aktualisieren/hinzufügen
-        Using conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+        Using conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             ' 1 is create (set by btnNew_Click), 2 is edit (set by MI_Edit_Click). Any other value
             ' writes nothing, but the list still reloads.
             Select Case ByteStatus
@@ -323,7 +323,7 @@ Public Class SubPage_Leistungsbereiche_Besonderheiten
             FROM tblFehlzeiten
             WHERE ClientID=@ClientID AND (Fehlzeiten=@Fehlzeiten OR Kurzbez=@Kurzbez)"
 
-            Using conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+            Using conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using comm As SqlCommand = New SqlCommand(strSQL, conn)
 
                     'Parameter setzen
@@ -347,7 +347,7 @@ Public Class SubPage_Leistungsbereiche_Besonderheiten
             FROM tblFehlzeiten
             WHERE ClientID=@ClientID AND Fehlzeiten=@Fehlzeiten AND Kurzbez=@Kurzbez AND HexFarbe=@Hex"
 
-        Using conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+        Using conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using comm As SqlCommand = New SqlCommand(strSQL, conn)
 
                 'Parameter setzen

@@ -35,7 +35,7 @@ Public Class SubPage_Leistungsbereiche_Produkte
         strSQL = "SELECT * FROM [tbl Leistungsgruppen]
         WHERE [tbl Leistungsgruppen].ClientID = @ClientID AND [tbl Leistungsgruppen].Year = @Year"
 
-        Using SQLcon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLcon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQLcmd As New SqlCommand(strSQL, SQLcon)
                 SQLcmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 SQLcmd.Parameters.Add("@Year", SqlDbType.Int).Value = lngActYear
@@ -109,7 +109,7 @@ Public Class SubPage_Leistungsbereiche_Produkte
         WHERE ClientID=@ClientID AND Produkt=@Produkt AND Budget=@Budget"
 
 
-        Using SQLcon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLcon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQLcmd As New SqlCommand(strSQL, SQLcon)
                 SQLcmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 SQLcmd.Parameters.AddWithValue("@Produkt", UC_Produktbeschreibung.Content.children(0).text)
@@ -156,7 +156,7 @@ Public Class SubPage_Leistungsbereiche_Produkte
         Dim rst As Boolean = Await ShowMessageBox(CurrentWindow, "Produkt löschen", "Möchten Sie " & sender.tag(1) & " wirklich löschen?", "Ja", "Nein")
 
         If rst = True Then
-            Using SQLcon = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLcon = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Dim SQL As String = "SELECT ProdID
             FROM [tbl Leistungsbereiche]
             WHERE (((ProdID)=@ProdID) AND ((ClientID)=@ClientID))"
@@ -257,7 +257,7 @@ Public Class SubPage_Leistungsbereiche_Produkte
             Exit Sub
         Else
 
-            Using SQLtrans = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLtrans = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 ' Only 1 (new) and 2 (edit) write. With 0 nothing is executed, but the list is
                 ' still reloaded and marked as changed.
                 Select Case ByteStatus

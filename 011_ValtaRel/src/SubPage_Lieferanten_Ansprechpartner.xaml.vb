@@ -153,7 +153,7 @@ Public Class SubPage_Lieferanten_Ansprechpartner
                 objSQLProc.AddRow(objSQLProc.DataRow)
             Next
 
-            Using conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword),
+            Using conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True),
             cmd As SqlCommand = New SqlCommand(objSQLProc.ProcName, conn)
                 cmd.CommandType = System.Data.CommandType.StoredProcedure
                 Dim param = cmd.Parameters.AddWithValue(objSQLProc.ProcParameterName, objSQLProc.DT)
@@ -227,7 +227,7 @@ Public Class SubPage_Lieferanten_Ansprechpartner
             objSQLProc.AddRow(objSQLProc.DataRow)
         Next
 
-        Using SQLConn = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             ' The command joins this transaction, and the commit happens only after every result
             ' row has been read.
             Dim SQLTrans = SQLConn.BeginTransaction(IsolationLevel.ReadCommitted)

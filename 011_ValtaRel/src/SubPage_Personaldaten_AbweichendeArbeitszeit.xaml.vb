@@ -33,7 +33,7 @@ Public Class SubPage_Personaldaten_AbweichendeArbeitszeit
         ' Clearing the search box shows the rebuilt list unfiltered.
         UC_Search.Content.children(0).text = ""
         strSQL = "SELECT * FROM tblArbeitszeit WHERE ClientID=@ClientID"
-        Using SQLConn = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+        Using SQLConn = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQLCMD = New SqlCommand(strSQL, SQLConn)
                 SQLCMD.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 SQLCMD.Parameters.AddWithValue("@PersNr", DicMainPages(lngActDBObjectID).MainPagePropertys.strActID)

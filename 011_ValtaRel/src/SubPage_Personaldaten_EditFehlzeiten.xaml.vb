@@ -75,7 +75,7 @@ Public Class SubPage_Personaldaten_EditFehlzeiten
 
         strSQL = "SELECT * FROM tblFehlzeiten WHERE ClientID=@ClientID"
 
-        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQLCmd As New SqlCommand(strSQL, SQLConn)
                 SQLCmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
 
@@ -144,7 +144,7 @@ Public Class SubPage_Personaldaten_EditFehlzeiten
         FROM tblFehlzeiten
         WHERE ClientID=@ClientID AND Fehlzeiten=@Fehlzeit"
 
-        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQLCmd As New SqlCommand(strSQL, SQLConn)
                 SQLCmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 SQLCmd.Parameters.AddWithValue("@Fehlzeit", UC_Fehlzeit.Content.children(0).text)
@@ -266,7 +266,7 @@ Public Class SubPage_Personaldaten_EditFehlzeiten
             Dim boolOhneLohn As Byte = Convert.ToByte(UC_OhneLFZ.Content.children(0).ison)
             Dim lngFehlzeitID As Integer = cboReferenz.SelectedValue
 
-            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using SQLCmd As New SqlCommand("Planer_Create_Fehlzeit", SQLConn)
                     SQLCmd.CommandType = CommandType.StoredProcedure
 
@@ -294,7 +294,7 @@ Public Class SubPage_Personaldaten_EditFehlzeiten
     Private Async Sub MI_Delete_Click(sender As Object, e As RoutedEventArgs)
         If Await ShowMessageBox(CurrentWindow, "Kolonne löschen", "Möchten Sie " & sender.tag(1) & " wirklich löschen?", "Ja", "Nein") Then
             Dim strSQL As String
-            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 ' Deletion only goes ahead when vw_Personaldaten has no row for this ID.
                 strSQL = "SELECT * FROM vw_Personaldaten WHERE KolID=@KolID AND ClientID=@ClientID"
 

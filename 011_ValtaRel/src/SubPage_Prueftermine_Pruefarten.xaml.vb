@@ -43,7 +43,7 @@ Public Class SubPage_Prueftermine_Pruefarten
         ' Clearing the box makes the rebuilt list start unfiltered.
         UC_Search.Content.children(0).text = ""
         strSQL = "SELECT * FROM tblPrüfarten WHERE ClientID=@ClientID ORDER BY Prüfart"
-        Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+        Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using Cmd As New SqlCommand(strSQL, conn)
                 Cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 Using Rea As SqlDataReader = Cmd.ExecuteReader()
@@ -120,7 +120,7 @@ Public Class SubPage_Prueftermine_Pruefarten
             Case 1 ' Neu
                 Dim strSQL As String = "SELECT PrüfID FROM tblPrüfarten
 		        WHERE Prüfart=@Prüfart AND ClientID=@ClientID"
-                Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+                Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                     Using Cmd As New SqlCommand(strSQL, conn)
                         Cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                         Cmd.Parameters.AddWithValue("@Prüfart", UC_Prüfart.Content.children(0).text)
@@ -133,7 +133,7 @@ Public Class SubPage_Prueftermine_Pruefarten
             Case 2 ' Editieren
                 Dim strSQL As String = "SELECT PrüfID, alle FROM tblPrüfarten
 		        WHERE Prüfart=@Prüfart AND ClientID=@ClientID AND alle=@Intervall"
-                Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+                Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                     Using Cmd As New SqlCommand(strSQL, conn)
                         Cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                         Cmd.Parameters.AddWithValue("@Prüfart", UC_Prüfart.Content.children(0).text)
@@ -228,7 +228,7 @@ Public Class SubPage_Prueftermine_Pruefarten
 
         If Await ShowMessageBox(CurrentWindow, "Prüfart löschen", "Möchten Sie wirklich diese Prüfart löschen?", "Ja", "Nein") Then
 
-            Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+            Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
                 ' A type with any row in tblFahrzeugPrüfTermine cannot be deleted. The check and
                 ' the DELETE use the same connection, and Exit Sub still disposes it through
@@ -267,7 +267,7 @@ Public Class SubPage_Prueftermine_Pruefarten
         UC_Intervall.IsEnabled = True
 
         brdHinweis.Visibility = Visibility.Collapsed
-        Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+        Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Dim strSelect As String = "SELECT tblFahrzeugPrüfTermine.PrüfID
             FROM tblFahrzeugPrüfTermine
             WHERE (((tblFahrzeugPrüfTermine.PrüfID)=" & CLng(sender.tag(0)) & "))"

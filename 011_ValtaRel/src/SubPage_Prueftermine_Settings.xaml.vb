@@ -24,7 +24,7 @@ Public Class SubPage_Prueftermine_Settings
         'Elemente clearen, damit es nicht zu Problemen kommt, bei mehrmaligen Aufruf
         SP_Elements.Children.Clear()
 
-        Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+        Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             'Lade Standardeigenschaften aus tblFieldValues
             Dim lstFieldValueSettings_Default As List(Of List(Of String)) = Functions.GetFieldValue_Settings("0", "", lngActClientID, lngActDBObjectID, "", "ValtaRel_Settings", "", "", conn)

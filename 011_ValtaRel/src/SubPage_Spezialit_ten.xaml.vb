@@ -101,7 +101,7 @@ Public Class SubPage_Spezialitäten
         FROM tblErsatzteilGruppe
         WHERE (((tblErsatzteilGruppe.ClientID)=@ClientID) AND ((tblErsatzteilGruppe.Ressource)=@Ressource)) ORDER BY Ersatzteilgruppe"
 
-        Using mySQLConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using mySQLConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using mySQLCMD As New SqlClient.SqlCommand(sqlGruppen, mySQLConn)
                 mySQLCMD.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 mySQLCMD.Parameters.AddWithValue("@Ressource", "Personal")
@@ -164,7 +164,7 @@ Public Class SubPage_Spezialitäten
         FROM tblErsatzteilDetails
         WHERE (((tblErsatzteilDetails.ErsatzGrID)=@ID)) ORDER BY Langtext"
 
-        Using mySQLConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using mySQLConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using mySQLCMD As New SqlClient.SqlCommand(sqlArtikel, mySQLConn)
                 mySQLCMD.Parameters.AddWithValue("@ID", ID)
                 Using DR As SqlClient.SqlDataReader = mySQLCMD.ExecuteReader()
@@ -253,7 +253,7 @@ Public Class SubPage_Spezialitäten
                     ' no row is found, the fields keep their previous values.
                     Dim strSQL = "SELECT * FROM tblErsatzteilDetails WHERE ErsatzDetID = @ID"
 
-                    Using mySQLConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                    Using mySQLConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                         Using mySQLCMD As New SqlClient.SqlCommand(strSQL, mySQLConn)
                             mySQLCMD.Parameters.AddWithValue("@ID", ID)
                             Using DR As SqlClient.SqlDataReader = mySQLCMD.ExecuteReader()
@@ -413,7 +413,7 @@ Public Class SubPage_Spezialitäten
             Exit Sub
         End If
 
-        Using sqlConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using sqlConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Select Case TC_Edit.SelectedIndex
 
@@ -713,7 +713,7 @@ Public Class SubPage_Spezialitäten
                 FROM tblErsatzteilDetails INNER JOIN tblErsatzteilGruppe ON tblErsatzteilDetails.ErsatzGrID = tblErsatzteilGruppe.ErsatzGrID
                 WHERE (((tblErsatzteilDetails.ErsatzGrID)=" & GruppenID & ") AND ((tblErsatzteilGruppe.Ressource)='Personal') AND ((tblErsatzteilGruppe.ClientID)=" & lngActClientID & "))"
 
-                Using mySQLConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                Using mySQLConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                     Using mySQLCMD As New SqlClient.SqlCommand(strSQL, mySQLConn)
                         Using DR As SqlClient.SqlDataReader = mySQLCMD.ExecuteReader()
                             If DR.HasRows = True Then
@@ -737,7 +737,7 @@ Public Class SubPage_Spezialitäten
                 FROM tblFahrzeugeErsatzteile INNER JOIN tblErsatzteilDetails ON tblFahrzeugeErsatzteile.FzErsatzDetail = tblErsatzteilDetails.ErsatzDetID
                 WHERE (((tblErsatzteilDetails.ErsatzDetID)=" & GruppenID & "))"
 
-                Using mySQLConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                Using mySQLConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                     Using mySQLCMD As New SqlClient.SqlCommand(strSQL, mySQLConn)
                         Using DR As SqlClient.SqlDataReader = mySQLCMD.ExecuteReader()
                             If DR.HasRows = True Then

@@ -147,7 +147,7 @@ Public Class SubPage_Ressourcenmanager_Tourenzuweisung
         If Not IsNothing(dgCombo.SelectedValue) OrElse Not dgCombo.SelectedValue = 0 Then
 
             'Eingabemaske für die Sortierungsnummer
-            Using SQLConnMain As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConnMain As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
                 strSQL = "SELECT tblWDTourenStrecken.TStreckID
                     FROM tblWDTourenStrecken

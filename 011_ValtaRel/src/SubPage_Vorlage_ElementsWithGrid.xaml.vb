@@ -32,7 +32,7 @@ Public Class SubPage_Vorlage_ElementsWithGrid
         UC_Search.Content.children(0).text = ""
 
         strSQL = "SELECT * FROM tblArbeitszeitUmstellung WHERE ClientID=@ClientID"
-        Using SQLConnection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConnection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using cmd As New SqlCommand(strSQL, SQLConnection)
                 cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 Using SQLReader As SqlDataReader = cmd.ExecuteReader
@@ -80,7 +80,7 @@ Public Class SubPage_Vorlage_ElementsWithGrid
         Dim strSQL As String = "SELECT tblBetriebszweige.NameVorname
         FROM tblBetriebszweige
         WHERE (((tblBetriebszweige.ClientID)=@ClientID) AND ((tblBetriebszweige.NameVorname)=@Betriebszweig))"
-        Using SQLConnection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConnection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQLCommand As New SqlCommand(strSQL, SQLConnection)
                 SQLCommand.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 Using SQLReader As SqlDataReader = SQLCommand.ExecuteReader
@@ -129,7 +129,7 @@ Public Class SubPage_Vorlage_ElementsWithGrid
         Dim boolResult = Await Mod_Funktionen.ShowMessageBox(Mod_Funktionen.CurrentWindow, "Kolonne löschen", "Möchten Sie " & sender.tag(1) & " wirklich löschen?", "Ja", "Nein")
         If boolResult = False Then Return
 
-        Using SQLConnection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConnection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQLCommand As New SqlCommand("SELECT * FROM vw_Personaldaten WHERE KolID=@KolID AND ClientID=@ClientID", SQLConnection)
                 SQLCommand.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 SQLCommand.Parameters.AddWithValue("@KolID", sender.tag(0))

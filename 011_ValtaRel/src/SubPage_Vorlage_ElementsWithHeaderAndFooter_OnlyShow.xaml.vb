@@ -24,7 +24,7 @@ Public Class SubPage_Vorlage_ElementsWithHeaderAndFooter_OnlyShow
         ' list.
         UC_Search.Content.children(0).text = ""
         strSQL = "SELECT * FROM tblArbeitszeitUmstellung WHERE ClientID=@ClientID"
-        Using SQLConnection2 As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConnection2 As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQLCommand2 As New SqlCommand(strSQL, SQLConnection2)
                 SQLCommand2.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 Using SQLDataReader = SQLCommand2.ExecuteReader
@@ -118,7 +118,7 @@ Public Class SubPage_Vorlage_ElementsWithHeaderAndFooter_OnlyShow
                                               "Möchten Sie " & sender.tag(1) & " wirklich löschen?",
                                               "Ja", "Nein", "", "")
         If bol_FieldsOkay = True Then
-            Using SQLConnection2 As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConnection2 As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Dim strSQL As String = "SELECT * FROM vw_Personaldaten WHERE KolID=@KolID AND ClientID=@ClientID"
                 Using SQLCommand2 As New SqlCommand(strSQL, SQLConnection2)
                     SQLCommand2.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID

@@ -29,7 +29,7 @@ Public Class SubPage_Vorlage_ElementsWithoutHeaderAndFooter
         ' search runs.
         UC_Search.Content.children(0).text = ""
         strSQL = "SELECT * FROM tblArbeitszeitUmstellung WHERE ClientID=@ClientID"
-        Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+        Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using cmd As New SqlClient.SqlCommand(strSQL, conn)
                 cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 Using itm = cmd.ExecuteReader
@@ -81,7 +81,7 @@ Public Class SubPage_Vorlage_ElementsWithoutHeaderAndFooter
         Dim strSqlTester As String = "SELECT tblBetriebszweige.NameVorname
         FROM tblBetriebszweige
         WHERE (((tblBetriebszweige.ClientID)=@ClientID) AND ((tblBetriebszweige.NameVorname)=@Betriebszweig))"
-        Using myConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+        Using myConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using myCMD = New SqlClient.SqlCommand(strSqlTester, myConn)
                 myCMD.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 Using myReader = myCMD.ExecuteReader()
@@ -115,7 +115,7 @@ Public Class SubPage_Vorlage_ElementsWithoutHeaderAndFooter
         ' The sender's Tag is indexed as a pair: item 0 is the key and item 1 is the display name.
         Dim okform = Await ShowMessageBox(CurrentWindow, "Kolonne löschen", "Möchten Sie " & sender.tag(1) & " wirklich löschen?", "Ja", "Nein", "", "", False)
         If okform = True Then
-            Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5)
+            Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Dim strSqlPersonalkolonne As String = "SELECT * FROM vw_Personaldaten WHERE KolID=@KolID AND ClientID=@ClientID"
                 Using cmd = New SqlClient.SqlCommand(strSqlPersonalkolonne, conn)
                     cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID

@@ -40,7 +40,7 @@ Public Class UC_Aufträge
 
         ' ExecuteReader is called without Open, so MakeNewSQLConnection must return an open
         ' connection.
-        Using SQLConn = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using cmd As New SqlCommand(strSQL, SQLConn)
                 cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 cmd.Parameters.AddWithValue("@Group", "Auftragsstatus")
@@ -163,7 +163,7 @@ Public Class UC_Aufträge
     ''' </summary>
     Public Sub RefreshAuftragsBorder(AuftragsErinnID As Long)
         'Auftragsdatum updaten
-        Using SQLConn = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             For i = 0 To SP_Auftraege.Children.Count - 1
                 Dim AE As UC_ElementAufträge = SP_Auftraege.Children(i)
                 ' Field 0 of the Tag is the order ID, so a "|" inside the order text or details
@@ -286,7 +286,7 @@ Public Class UC_Aufträge
         If ClearSP = True Then SP_Auftraege.Children.Clear()
 
         'Status
-        Using SQLConn = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             ''Status
             If strActSearchStatus <> "Alle" Then
                 If Len(strActSearchStatus) > 0 Then

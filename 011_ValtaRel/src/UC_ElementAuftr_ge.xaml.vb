@@ -204,7 +204,7 @@ Public Class UC_ElementAufträge
         FROM tblFieldValue
         WHERE (((tblFieldValue.[Group])='Auftragsstatus') AND ((tblFieldValue.ClientID)=@ClientID))"
 
-        Using MyConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using MyConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Using mycommand As New SqlClient.SqlCommand(strSQL, MyConnection)
                 mycommand.Parameters.AddWithValue("@ClientID", lngActClientID)
@@ -316,7 +316,7 @@ Public Class UC_ElementAufträge
                 FROM vw_Aufträge_ohne_Prüftermine
                 WHERE (KatObjGen IS NOT NULL) AND AuftragsErinnID=@AuftragsErinnID
                 ORDER BY AuftragsErinnID DESC"
-                Using MyConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                Using MyConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
                     Using mycommand As New SqlClient.SqlCommand(strSQL, MyConnection)
                         mycommand.Parameters.AddWithValue("@AuftragsErinnID", lngActAuftragsErinnID)

@@ -251,7 +251,7 @@ Public Class UC_UrlaubUeberstunden
     Public Async Sub Load_UrlaubsUeberstundenDetails()
         SP_Main_Urlaub.Children.Clear()
 
-        Using Conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using Conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using _SQLComm As SqlCommand = New SqlCommand(strSQL, Conn)
 
                 Using SQLRead As SqlDataReader = Await Task.Run(Function() GetSQLString(Conn))

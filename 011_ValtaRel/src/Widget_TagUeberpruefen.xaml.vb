@@ -95,7 +95,7 @@ Public Class Widget_TagUeberpruefen
     strActServer,
     strActDatabase,
     strActSQLUser,
-    strActSQLPassword)
+    strActSQLPassword, 5, True)
 
             Dim FrIFormatProvider As CultureInfo = New System.Globalization.CultureInfo("de-DE")
 

@@ -132,7 +132,7 @@ Public Class Widget_Wetter
         Dim strRegionCopy As String = Me.strRegion
 
         Return Await Task.Run(Function()
-                                  Using conValtaRel As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+                                  Using conValtaRel As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                                       Dim values As List(Of String) = Functions.GetFieldValue("", "", lngActClientIDCopy, lngActUserIDCopy, "", "ValtaRel_WeatherRegion", "", "", conValtaRel)
                                       If values.Count > 0 Then Return Convert.ToString(values(0))
 

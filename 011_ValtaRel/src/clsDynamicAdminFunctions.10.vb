@@ -108,7 +108,7 @@ Partial Public Class clsDynamicAdminFunctions
         Dim fbd_filesValue As New System.Windows.Forms.FolderBrowserDialog
 
 
-        If fbd_filesValue.ShowDialog() = True Then
+        If fbd_filesValue.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
 
             If Len(fbd_filesValue.SelectedPath) = 0 Then
                 Exit Sub

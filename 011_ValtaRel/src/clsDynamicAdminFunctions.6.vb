@@ -25,7 +25,7 @@ Partial Public Class clsDynamicAdminFunctions
             Dim strSQL As String = "SELECT NTUser FROM tblUser WHERE HashPW IS NULL"
             ' All names are read and the reader is closed before any procedure call, so no update
             ' runs while the reader still holds the connection.
-            Using sqlConnectionInformation As SqlConnection = SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 5)
+            Using sqlConnectionInformation As SqlConnection = SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 5, True)
                 Using cmd As SqlCommand = New SqlCommand(strSQL, sqlConnectionInformation)
                     Using reader As SqlDataReader = cmd.ExecuteReader()
                         While reader.Read()
@@ -43,7 +43,7 @@ Partial Public Class clsDynamicAdminFunctions
                 @strNTUser = @Username,
                 @strPassword = @PW"
 
-                Using conn As SqlConnection = SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 5)
+                Using conn As SqlConnection = SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 5, True)
                     Using cmd As SqlCommand = New SqlCommand(strSQL, conn)
                         cmd.Parameters.AddWithValue("@Username", lstUsers(i))
                         cmd.Parameters.AddWithValue("@PW", lstUsers(i))
@@ -73,7 +73,7 @@ Partial Public Class clsDynamicAdminFunctions
 
         SetLoadingMainWindowMini(True, "Indizes werden reorganisiert...")
         Try
-            Using sqlConnectionIndexReorganization As SqlConnection = SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 100)
+            Using sqlConnectionIndexReorganization As SqlConnection = SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 100, True)
                 Using SqlCommandIndexReorganization As SqlCommand = New SqlCommand("Cyneren_MaintainIndexes", sqlConnectionIndexReorganization)
                     SqlCommandIndexReorganization.CommandType = CommandType.StoredProcedure
                     ' The command timeout is separate from the connection setting and would
@@ -108,7 +108,7 @@ Partial Public Class clsDynamicAdminFunctions
         Dim strSql As String
         ' One connection serves every step. Each statement has its own Try so that a failing step
         ' does not stop the ones after it.
-        Using sqlConnectionDataTypeDelete As SqlConnection = SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 100)
+        Using sqlConnectionDataTypeDelete As SqlConnection = SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 100, True)
             Try
                 ' DROP COLUMN throws when the column does not exist, and the empty Catch lets the
                 ' method run again on a table that is already missing the column.

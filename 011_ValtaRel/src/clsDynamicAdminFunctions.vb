@@ -204,7 +204,7 @@ Partial Public Class clsDynamicAdminFunctions
 
             ' All steps share one connection and run in this fixed order: fill geography, reorient
             ' the four geography columns, then repair polygons.
-            Using sqlConn = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using sqlConn = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
                 cyneren.base.clsGEO.FillGeography(sqlConn)
                 cyneren.base.clsGEO.CheckAndReorientGeotypes("tbl NK Abschnitte", "NKGeography", sqlConn)

@@ -60,7 +60,7 @@ Public Class UC_EditTableValues
         Dim Reader As SqlDataReader = Nothing
 
         Dim cmd As SqlCommand
-        Dim Conn_SQL As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Dim Conn_SQL As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
         DG = New DataGrid With {.Background = Default_WhiteSmoke, .VerticalScrollBarVisibility = ScrollBarVisibility.Auto, .Foreground = Default_Black, .CanUserAddRows = False, .CanUserResizeRows = False, .AutoGenerateColumns = False, .BorderThickness = New Thickness(0), .IsReadOnly = False}
         AddHandler DG.SelectionChanged, AddressOf DataGrid_SelectionChanged
         AddHandler DG.KeyUp, AddressOf DataGrid_CellChange
@@ -294,7 +294,7 @@ Public Class UC_EditTableValues
 
     Private Sub SaveAndUpdate(a)
         adapter.Update(a)
-        Dim Conn_SQL As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Dim Conn_SQL As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
         Try
             DicMainPages(lngActDBObjectID).MainPagePropertys.MainPagePropertys.boolAllowChanges = True
             DicMainPages(lngActDBObjectID).SetComboboxen(Conn_SQL)
@@ -402,7 +402,7 @@ Public Class UC_EditTableValues
             End If
         Next
 
-        Dim conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Dim conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
         InsertInto(Me.strEditTable, DicValues, conn)
         Try
             DicMainPages(lngActDBObjectID).MainPagePropertys.MainPagePropertys.boolAllowChanges = True
