@@ -137,7 +137,7 @@ public sealed class Session : IDisposable
         return d;
     }
 
-    List<string> Strings(string sql, string arg)
+    public List<string> Strings(string sql, string arg)
     {
         var r = new List<string>();
         using var cmd = _c.CreateCommand();

@@ -911,7 +911,10 @@ public sealed class Translator
                     return $"DELETE FROM __fks WHERE tbl = {Q(table)} AND name IN ({string.Join(", ", names)})";
                 }
                 int c = ns[k + 1].Word("COLUMN") ? k + 2 : k + 1;
-                return $"ALTER TABLE {QI(table)} DROP COLUMN {QI(ns[c].T.Text)}";
+                // SQL Server binds a view's columns when the view runs, so a column that views name can be dropped (and
+                // added again); SQLite checks every view on DROP COLUMN, so the views step aside and come back unchanged
+                return string.Join("; ", _s.Strings("SELECT name FROM sqlite_master WHERE type = $t", "view").Select(v => "DROP VIEW " + QI(v))
+                    .Append($"ALTER TABLE {QI(table)} DROP COLUMN {QI(ns[c].T.Text)}").Concat(_s.Strings("SELECT sql FROM sqlite_master WHERE type = $t", "view")));
             }
             return "";
         }
