@@ -211,3 +211,36 @@ Public Module Mod_GIS
     Public Sub SaveAsOwnPOI(lstReturnedValues As List(Of String))
     End Sub
 End Module
+
+Partial Public Module Mod_Funktionen
+    Public Sub Thread_FlushMemory()
+    End Sub
+End Module
+
+Namespace Global.MahApps.Metro.Controls.Dialogs
+    Public Class LoginDialogSettings
+        Public AffirmativeButtonText, NegativeButtonText, DefaultText As String
+        Public AnimateHide, AnimateShow As Boolean
+        Public NegativeButtonVisibility As Object
+    End Class
+
+    ''' <summary>MahApps' input dialog, answered with Eingabe.</summary>
+    Public Module DialogManager
+        Public Eingabe As String
+        Public Function ShowInputAsync(Window As Object, Title As String, Message As String, Optional Settings As LoginDialogSettings = Nothing) As Task(Of String)
+            Return Task.FromResult(Eingabe)
+        End Function
+    End Module
+End Namespace
+
+Namespace Global.System.Windows.Forms
+    ''' <summary>WinForms' folder dialog (no dialog shows under Xvfb): answered with the folder Ordner, or cancelled without one.</summary>
+    Public Class FolderBrowserDialog
+        Public Shared Ordner As String
+        Public Property SelectedPath As String
+        Public Function ShowDialog() As DialogResult
+            SelectedPath = Ordner
+            Return If(Ordner Is Nothing, DialogResult.Cancel, DialogResult.OK)
+        End Function
+    End Class
+End Namespace

@@ -1,12 +1,11 @@
-' E-Rechnung importieren (501) and exportieren (502) with the statements the subpages send. Import: a supplier's
-' invoice that 010's validator accepts is staged (Invoice_readXml, the XML handed over as SubPage_ImportERechnung
-' prepares it), its unknown seller becomes a supplier (Lieferanten_INSERT) and Invoice_processInvoice books it into
-' tblRechnungen; the same invoice again is refused. Export: Invoice_getInvoiceForExport writes one of the client's
+' E-Rechnung importieren (501) and exportieren (502). Import, through SubPage_ImportERechnung's own code (compiled here
+' with its XAML): a supplier's invoice that 010's validator accepts is staged (Invoice_readXml), its unknown seller
+' becomes a supplier (Lieferanten_INSERT) and Invoice_processInvoice books it into tblRechnungen; the same invoice
+' again is refused. Export: Invoice_getInvoiceForExport writes one of the client's
 ' invoices as XRechnung, which the validator accepts; a missing business term comes back as a message instead.
 Imports System.Data.SqlClient
 Imports System.IO
 Imports System.Text
-Imports System.Text.RegularExpressions
 Imports System.Xml
 Imports EInvoiceValidator_4_8
 
@@ -21,103 +20,49 @@ Public Class ERechnungTests
         Db = Fixture
     End Sub
 
-    ''' <summary>The invoice as GetXMLInformations hands it to SQL Server: written to a string, its encoding dropped.</summary>
-    Private Shared Function RechnungAlsText(Datei As String) As String
-        Dim xel As New XmlDocument
-        Using xtr As XmlReader = XmlReader.Create(Datei, New XmlReaderSettings With {.XmlResolver = Nothing, .DtdProcessing = DtdProcessing.Parse})
-            xel.Load(xtr)
-        End Using
-        Dim sb As New StringBuilder()
-        Using xw As XmlWriter = XmlWriter.Create(sb, New XmlWriterSettings With {.OmitXmlDeclaration = False, .Encoding = Encoding.Unicode, .Indent = False})
-            xel.WriteTo(xw)
-        End Using
-        Return Regex.Replace(sb.ToString(), " encoding=""UTF-(8|16)""", "", RegexOptions.IgnoreCase)
+    ''' <summary>SubPage_ImportERechnung as 011 opens it (its XAML), the file chosen in "Hinzufügen", then "Einlesen" answered
+    ''' with yes: the page's row of the file.</summary>
+    Private Shared Function Importieren(Datei As String, Geprueft As Action(Of ImportDetails)) As UC_ElementAssigned
+        Dim Seite As New SubPage_ImportERechnung
+        Microsoft.Win32.OpenFileDialog.Dateien = {Datei}
+        Dim Klick = Sub(Name As String) GetType(SubPage_ImportERechnung).GetMethod(Name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Seite, {Nothing, Nothing})
+        Klick("btnAdd_Click")
+        Dim Eintrag As UC_ElementAssigned = Seite.SP_Elements.Children.Single()
+        Geprueft(Eintrag.Tag)
+        Klick("btnImport_Click")
+        Return Eintrag
     End Function
 
     <Fact>
     Public Sub Import_legt_Lieferant_und_Rechnung_an()
         Dim Datei As String = Path.Combine(Ordner, "ERechnung-Lieferant.xml")
-        Pruefer.Validate(Datei)
+        Dim Adresse As String = "Grünpflege Schmidt GmbH" & vbNewLine & "Gartenweg 7" & vbNewLine & "98765 Blumenau"
         Using conn = Verbinden(Db)
-            ' GetXMLInformations
-            Dim InvoiceXmlID As Long, LieferantID As Long
-            Using cmd As New SqlCommand("DECLARE @readXmlTblt tblt_Invoice_readXmlResult;
-
-                DROP TABLE IF EXISTS #Invoice_readXmlResults;
-
-                SELECT *
-                INTO #Invoice_readXmlResults
-                FROM @readXmlTblt;
-
-                EXECUTE [dbo].[Invoice_readXml] @invoice;
-
-                DECLARE @invoiceXmlId INT =
-                (
-                    SELECT TOP 1 invoiceXmlId
-                    FROM #Invoice_readXmlResults
-                );
-
-                SELECT @invoiceXmlId AS invoiceXmlId;
-
-                IF ISNULL(@invoiceXmlId, 0) > 0
-                BEGIN
-                    EXECUTE [dbo].[Invoice_getSellerDetails]
-                        @invoiceXmlId,
-                        @clientId;
-                END;", conn)
-                cmd.Parameters.Add("@invoice", SqlDbType.Xml).Value = RechnungAlsText(Datei)
-                cmd.Parameters.Add("@clientId", SqlDbType.Int).Value = lngActClientID
-                Dim Saetze = Ergebnisse(cmd)
-                InvoiceXmlID = CLng(Saetze(0).Rows(0)("invoiceXmlId"))
-                LieferantID = CLng(Saetze(1).Rows(0)("LieferantJD"))
-            End Using
-            Assert.True(InvoiceXmlID > 0)
-            Assert.Equal(0, LieferantID)
-            Assert.Equal("2026-02-16", Wert("SELECT businessTermValue FROM dbo.tbl_Invoice_invoiceBusinessTerms WHERE invoiceXmlId = @invoiceXmlId AND businessTerm = 'BT-2';",
-                                             conn, "@invoiceXmlId", InvoiceXmlID))
-
-            ' GetSellerDetails, then SQL_SaveOrUpdate makes the unknown seller a supplier
-            Dim Verkaeufer = Ergebnisse("EXECUTE [dbo].[Invoice_getSellerDetails] @invoiceXmlId, @clientId", conn, "@invoiceXmlId", InvoiceXmlID, "@ClientID", CInt(lngActClientID))(0).Rows(0)
-            Assert.Equal({"Grünpflege Schmidt GmbH", "Gartenweg 7", "98765", "Blumenau", "DE75512108001245126199"},
-                         {CStr(Verkaeufer("sellerName")), CStr(Verkaeufer("sellerStreet1")), CStr(Verkaeufer("SellerZipCode")), CStr(Verkaeufer("sellerCity")), CStr(Verkaeufer("sellerPaymentAccountIdentifier"))})
-            Using cmd As New SqlCommand("DECLARE @valToInsert dbo.tblt_Lieferanten_ValuesToInsert
-                INSERT INTO  @valToInsert(lieferColumnName, lieferValue)
-                VALUES ('NameVorname',@NameVorname),('Straße',@Strasse),('PLZ',@PLZ),('Ort',@Ort),('ClientID',@ClientID),('User',@User),('Timestamp',@Timestamp),('Tel',@Tel),('LieferantUnterscheidID','1'),('Mail',@Mail)
-                EXEC dbo.Lieferanten_INSERT 
-                @lieferValuesToInsert  = @valToInsert, @userID  = @userID", conn)
-                For Each p In {"@NameVorname|sellerName", "@Strasse|sellerStreet1", "@PLZ|SellerZipCode", "@Ort|sellerCity", "@Tel|sellerContactPhoneNumber", "@Mail|sellerContactEmailAdress"}
-                    cmd.Parameters.AddWithValue(Split(p, "|")(0), CStr(Verkaeufer(Split(p, "|")(1))))
-                Next
-                cmd.Parameters.AddWithValue("@ClientID", CStr(lngActClientID))
-                cmd.Parameters.AddWithValue("@User", strActUsername)
-                cmd.Parameters.AddWithValue("@Timestamp", CStr(Now()))
-                cmd.Parameters.AddWithValue("@userID", lngActUserID)
-                LieferantID = NeueID(Ergebnisse(cmd)(0))
-            End Using
-            Assert.True(LieferantID > 0)
-            ' the supplier list of "Lieferant ändern" (SubPage_ImportERechnung_ChooseLieferant, Flexi source 44)
-            Assert.Equal("Grünpflege Schmidt GmbH", Zeile(Tabelle(44, "ID", conn), "ID", LieferantID)("NameVorname"))
-
-            ' btnImport_Click
-            Dim Buchen = Function() As DataTable
-                             Using cmd As New SqlCommand("[dbo].[Invoice_processInvoice]", conn) With {.CommandType = CommandType.StoredProcedure}
-                                 cmd.Parameters.AddWithValue("@invoiceXmlId", InvoiceXmlID)
-                                 cmd.Parameters.AddWithValue("@lieferantJD", LieferantID)
-                                 cmd.Parameters.AddWithValue("@userId", lngActUserID)
-                                 Return Ergebnisse(cmd)(0)
-                             End Using
-                         End Function
-            Dim RechnID As Long = CLng(Buchen().Rows(0)("rechnId"))
+            strActBackendPath = Path.Combine(Path.GetTempPath(), "Backend_" & Guid.NewGuid.ToString("N")) & "/"
+            ' staged (Invoice_readXml), its seller not yet a supplier; booked (Invoice_processInvoice) with the seller made one
+            Dim Eintrag = Importieren(Datei, Sub(Impde)
+                                               Assert.True(Impde.InvoiceXmlID > 0)
+                                               Assert.Equal(0, Impde.LieferantID)
+                                               Assert.Equal(Adresse, Impde.Message)
+                                           End Sub)
+            Assert.Equal("Eingelesen", Eintrag.UC_SubBorderRightText)
+            Dim RechnID As Long = CLng(Mid(Eintrag.ToolTip, Len("RechnID: ") + 1))
+            Dim LieferantID As Long = CType(Eintrag.Tag, ImportDetails).LieferantID
             Dim Rechnung = Ergebnisse("SELECT Art, ClientID, [Year], LieferantJD, FremdID, Preis, MWST, Artikel FROM tblRechnungen WHERE RechnID=" & RechnID, conn)(0).Rows(0)
             Assert.Equal({"Auszahlung", CStr(Mandant), "2026", CStr(LieferantID), "GS-2026-0042", "250", "19", "Heckenschnitt"},
                          Rechnung.ItemArray.Select(Function(x) CStr(x)).ToArray())
             Assert.NotNull(Zeile(Tabelle(34, "RechnID", conn), "RechnID", RechnID))
-            ' the same invoice again (staged anew): "Invoice with same ..."
-            Dim ex = Assert.Throws(Of SqlException)(Sub() Buchen())
-            Assert.StartsWith("Invoice with same ", ex.Message)
-            ' the supplier is known now (Invoice_getSellerDetails by its IBAN once it has one)
+            ' the supplier list of "Lieferant ändern" (SubPage_ImportERechnung_ChooseLieferant, Flexi source 44)
+            Assert.Equal("Grünpflege Schmidt GmbH", Zeile(Tabelle(44, "ID", conn), "ID", LieferantID)("NameVorname"))
+
+            ' the same invoice again, its supplier known now by the IBAN: recognised, and refused
             Wert("UPDATE tblLieferanten SET IBAN = N'DE75 5121 0800 1245 1261 99' WHERE LieferantJD = @L", conn, "@L", LieferantID)
-            Assert.Equal(LieferantID, CLng(Ergebnisse("EXECUTE [dbo].[Invoice_getSellerDetails] @invoiceXmlId, @clientId", conn, "@invoiceXmlId", InvoiceXmlID, "@ClientID", CInt(Mandant))(0).Rows(0)("LieferantJD")))
+            Eintrag = Importieren(Datei, Sub(Impde)
+                                           Assert.Equal(LieferantID, Impde.LieferantID)
+                                           Assert.Equal(Adresse, Impde.Message)
+                                       End Sub)
+            Assert.Equal({"Nicht eingelesen", "Dokument konnte nicht verarbeitet werden, weil dieses bereits eingelesen wurde"}, {Eintrag.UC_SubBorderRightText, CStr(Eintrag.ToolTip)})
+            Assert.Equal(1, CInt(Wert("SELECT COUNT(*) FROM tblRechnungen", conn)))
         End Using
     End Sub
 

@@ -7,6 +7,7 @@ Imports System.Collections.ObjectModel
 Namespace Global.System.Windows
     Public Class RoutedEventArgs
         Inherits EventArgs
+        Public Property OriginalSource As Object
     End Class
 End Namespace
 
