@@ -784,10 +784,10 @@ INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCap
 -- MainPage_Kataster finds its register by the menu name ("Kataster-" + KatasterName of tblObjectServerKontrollField)
 -- and its grid source by the register (ObjectKatasterStandardID + ClientID, set up with the register).
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
-VALUES (64, 'Modul', 'OpenPage(Telematik, /ValtaRel;component/MainPage_Einsatzmanager.xaml|64)', 'Telematik', 'Telematik', 'Betrieb Telematik', 0, 0, 64);
+VALUES (64, 'Modul', 'OpenPage(Telematik, /ValtaRel;component/Module/Telematik/Einsatzmanager/MainPage_Einsatzmanager.xaml|64)', 'Telematik', 'Telematik', 'Betrieb Telematik', 0, 0, 64);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1540, 1500, 64, 'Telematik', 1, 0);
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
-VALUES (73, 'Modul', 'OpenPage(Streckenkontrolle, /ValtaRel;component/MainPage_Einsatzmanager.xaml|73)', 'Streckenkontrolle', 'Streckenkontrolle', 'Betrieb Streckenkontrolle', 0, 0, 73);
+VALUES (73, 'Modul', 'OpenPage(Streckenkontrolle, /ValtaRel;component/Module/Telematik/Einsatzmanager/MainPage_Einsatzmanager.xaml|73)', 'Streckenkontrolle', 'Streckenkontrolle', 'Betrieb Streckenkontrolle', 0, 0, 73);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1541, 1500, 73, 'Streckenkontrolle', 1, 0);
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
 VALUES (1542, 'Modul', 'OpenPage(Kataster-Baum, /ValtaRel;component/MainPage_Kataster.xaml|1542)', 'Kataster-Baum', 'Kataster-Baum', 'Betrieb Kataster Baum', 0, 0, 1542);
