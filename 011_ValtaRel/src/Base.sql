@@ -869,3 +869,41 @@ INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCap
  (53003, 53, 'Nach u Vorname', 'Name', 'Text', 3, 200, 0),
  (53004, 53, 'RestUrlaub', 'Resturlaub', 'Zahl', 4, 80, 0),
  (53005, 53, 'Rest', 'Überstunden', 'Zahl', 5, 80, 0);
+-- The grids' context menus (UC_Flexi.CreateContextMenu; a click calls the ClsDynamicContextMenu method named by
+-- [Function], "Name(Argument)" with its argument). Each entry sits on the grids whose page has what the method calls
+-- (Sources: ',FlexiSourceID,' list); its ID is FlexiSourceID * 100 + MenuPosition, a child's MenuParentID that of
+-- its parent on the same grid. Shown: copy and delete in the grid's own view, restore only among the deactivated
+-- records (the pages whose source has a DeletedSource and which have Restore), the Merkliste entries in the view
+-- each works in, the telematics folder to admins. The register grids (Kataster-<register>) have per-client source
+-- IDs and get no rows here.
+WITH m (Pos, Parent, MenuName, Fn, Sep, Admin, Del, Flexi, Merk, Sources) AS (VALUES
+ (10, 0, 'Datensatz kopieren', 'CopyDGRow', 0, 0, 0, 1, 1, ',2,4,5,7,8,9,10,11,14,15,16,17,25,26,28,29,32,34,35,37,38,40,47,49,'),
+ (20, 0, 'Datensatz löschen', 'DeleteDGRow', 1, 0, 0, 1, 1, ',1,2,4,5,7,8,9,10,11,14,15,16,17,25,26,28,29,32,34,35,37,38,40,47,49,'),
+ (25, 0, 'Datensatz aktivieren', 'RestoreDataset', 1, 0, 1, 0, 0, ',4,5,8,14,15,16,17,'),
+ (30, 0, 'Kostenaufstellung', 'FuncKostenaufstellung', 0, 0, 0, 1, 1, ',1,35,'),
+ (30, 0, 'Aufmaß als Excel-Arbeitsmappe', 'CreateWWExcelReport', 0, 0, 0, 1, 1, ',47,'),
+ (30, 0, 'Prüfstatus ändern', NULL, 0, 0, 0, 1, 1, ',40,'),
+ (31, 30, 'Offen', 'ChangeStatus_Prueftermine(1)', 0, 0, 0, 1, 1, ',40,'),
+ (32, 30, 'Erledigt', 'ChangeStatus_Prueftermine(2)', 0, 0, 0, 1, 1, ',40,'),
+ (30, 0, 'Tourreihenfolge', 'OpenTourReihenfolge', 0, 0, 0, 1, 1, ',29,'),
+ (30, 0, 'Preise', NULL, 0, 0, 0, 1, 1, ',4,5,'),
+ (31, 30, 'Preise nachrechnen', 'FZ_RecalcPreise', 0, 0, 0, 1, 1, ',5,'),
+ (32, 30, 'Preise ändern', 'FZ_ChangePreise', 0, 0, 0, 1, 1, ',5,'),
+ (31, 30, 'Preise nachrechnen', 'Pers_RecalcPreise', 0, 0, 0, 1, 1, ',4,'),
+ (32, 30, 'Preise ändern', 'Pers_ChangePreise', 0, 0, 0, 1, 1, ',4,'),
+ (30, 0, 'Geodaten aus der Adresse ermitteln', 'SetGeoDataFromAdressData', 0, 0, 0, 1, 1, ',14,15,'),
+ (30, 0, 'Einsatzstatus ändern', 'ChangeEinsatzStatus', 0, 0, 0, 1, 1, ',42,52,'),
+ (35, 0, 'Bemerkung ändern', 'ChangeTeleBemerkung', 0, 0, 0, 1, 1, ',6,21,42,52,'),
+ (36, 0, 'Straßen in der Karte wählen', 'GetTelePOIStrassen', 0, 0, 0, 1, 1, ',6,21,52,'),
+ (37, 0, 'Telematik-Ordner öffnen', 'OpenTelematikPath', 0, 1, 0, 1, 1, ',6,21,52,'),
+ (40, 0, 'In GalriTix anzeigen', 'fctShowInGalriTix(Telematik,0)', 1, 0, 0, 1, 1, ',6,21,42,52,'),
+ (40, 0, 'In GalriTix anzeigen', 'fctShowInGalriTix(Aufträge,0)', 1, 0, 0, 1, 1, ',2,26,37,'),
+ (60, 0, 'Alle Datensätze markieren', 'fctSelectAllFlexiRows', 0, 0, 1, 1, 1, ',1,2,4,5,6,7,8,9,10,11,12,14,15,16,17,21,23,24,25,26,28,29,31,32,34,35,37,38,40,42,46,47,49,50,52,53,'),
+ (70, 0, 'Zur Merkliste hinzufügen', 'AddToMerkliste', 1, 0, 0, 1, 0, ',2,4,5,6,7,8,9,10,11,14,15,16,17,21,23,24,25,26,28,29,31,32,34,35,37,38,40,42,46,47,49,50,52,53,'),
+ (71, 0, 'Von der Merkliste entfernen', 'RemoveFromMerkliste', 1, 0, 0, 0, 1, ',2,4,5,6,7,8,9,10,11,14,15,16,17,21,23,24,25,26,28,29,31,32,34,35,37,38,40,42,46,47,49,50,52,53,'),
+ (80, 0, 'Nach Excel exportieren', 'FuncExcel', 0, 0, 1, 1, 1, ',1,'),
+ (80, 0, 'Nach Excel exportieren', 'SourceToExcel', 0, 0, 1, 1, 1, ',2,4,5,6,7,8,9,10,11,12,14,15,16,17,21,23,24,25,26,28,29,31,32,34,35,37,38,40,42,46,47,49,50,52,53,'),
+ (90, 0, 'Spalteneinstellungen', 'OpenDGSettings', 0, 0, 1, 1, 1, ',1,2,4,5,6,7,8,9,10,11,12,14,15,16,17,21,23,24,25,26,28,29,31,32,34,35,37,38,40,42,46,47,49,50,52,53,'))
+INSERT INTO tblFlexiContextMenu (FlexiContextMenuID, FlexiSourceID, MenuName, [Function], Separator, MenuPosition, MenuParentID, OnlyAdminMode, ShowWhenDeletedSource, ShowWhenFlexiSource, ShowWhenMerkliste)
+SELECT s.FlexiSourceID * 100 + m.Pos, s.FlexiSourceID, m.MenuName, m.Fn, m.Sep, m.Pos, CASE WHEN m.Parent > 0 THEN s.FlexiSourceID * 100 + m.Parent ELSE 0 END, m.Admin, m.Del, m.Flexi, m.Merk
+FROM m INNER JOIN tblFlexiSource s ON instr(m.Sources, ',' || s.FlexiSourceID || ',') > 0;
