@@ -14,7 +14,7 @@ Partial Public Class MainPage_Ressourcenmanager
     Inherits Page
 
     Public MainPagePropertys As New clsMainPagePropertys(1) With {.lngSourceID = 1, .lngAreaID = 19, .strTableIDField = "FUGID", .ObjPage = Me}
-    Private strModulNavigationForNew As String = "/ValtaRel;component/Module/Stammdaten/FahrzeugeUndGeraete/SubPage_FahrzeugeUndGeraete_Neu.xaml"
+    Private strModulNavigationForNew As String = "/ValtaRel;component/Module/Ressourcenmanager/SubPage_Ressourcenmanager_Neu.xaml"
     Public boolShowLockScreen As Boolean = False
     Private strSaveTablename As String = "tbl?"
     Private timerSearchNow As DispatcherTimer

@@ -18,7 +18,7 @@ Public Class MainPage_Ressourcenmanager2
     ''' DGrid_Flexi_SelectionChanged.
     ''' </summary>
     Public MainPagePropertys As New clsMainPagePropertys(106) With {.lngSourceID = 35, .lngAreaID = 0, .strTableIDField = "FreieLagerID", .ObjPage = Me}
-    Private strModulNavigationForNew As String = "/ValtaRel;component/Module/Stammdaten/FahrzeugeUndGeraete/SubPage_FahrzeugeUndGeraete_Neu.xaml"
+    Private strModulNavigationForNew As String = "/ValtaRel;component/Module/Ressourcenmanager/SubPage_Ressourcenmanager_Neu.xaml"
 
     ' Mod_Lockscreen
     Public boolShowLockScreen As Boolean = False
