@@ -669,7 +669,8 @@ CREATE TABLE dbo.[tblFahrzeugPrüfTermine] (
     ErledigtVon nvarchar(20) NULL,
     ErledigtAm datetime NULL,
     [User] nvarchar(255) NULL,
-    [Timestamp] datetime NULL
+    [Timestamp] datetime NULL,
+    AuftragsErinnID int NULL
 )
 GO
 
@@ -684,7 +685,7 @@ SELECT t.PrüfTerminID, t.ClientID, t.Kennzeichen, f.Fahrzeugbeschreibung, f.Bet
     CASE WHEN t.PrüfStatusID = 1 AND t.PrüfTermin < GETDATE() THEN N''überfällig''
          WHEN t.PrüfStatusID = 1 AND DATEDIFF(day, GETDATE(), t.PrüfTermin) <= a.Vorlauftage THEN N''fällig in '' + CAST(DATEDIFF(day, GETDATE(), t.PrüfTermin) AS nvarchar(10)) + N'' Tagen'' END AS Warnung,
     t.KM, t.BetrStd, f.aktKMStand, f.aktBetrStand, t.KM - f.aktKMStand AS KMBisTermin, t.BetrStd - f.aktBetrStand AS BetrStdBisTermin,
-    t.ErledigtVon, t.ErledigtAm, t.Notiz, t.nächsterPrüftermin, 18 AS DBObjectID
+    t.ErledigtVon, t.ErledigtAm, t.Notiz, t.nächsterPrüftermin, 18 AS DBObjectID, t.AuftragsErinnID
 FROM dbo.[tblFahrzeugPrüfTermine] t
     LEFT JOIN dbo.[tblPrüfarten] a ON a.PrüfID = t.PrüfID
     LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.Kennzeichen = t.Kennzeichen AND f.ClientID = t.ClientID AND f.[Year] = YEAR(GETDATE())')
@@ -1081,7 +1082,9 @@ CREATE TABLE dbo.tblWDTourenStrecken (
     Abschnitt nvarchar(50) NULL,
     Einheit nvarchar(50) NULL,
     Sorting int NULL,
-    ClientID int NULL
+    ClientID int NULL,
+    Menge float NULL,
+    Bemerkungen nvarchar(max) NULL
 )
 GO
 
@@ -1267,4 +1270,35 @@ CREATE TABLE dbo.tblMedes_CynerenEinsatzmanager (
     EinsatzNr int NOT NULL,
     Einsatzstatus nvarchar(100) NULL
 )
+GO
+
+-- ===================================================================================================
+-- Data fields of the Betrieb pages Tourenzuweisung (98), Prüftermine (132) and the Infocenter's new-entry dialog
+-- (SubPage_Infocenter_Neu; the Infocenter, Aufmaßübersicht, PWC and Page_Preise have no data field in their XAML):
+-- each field's title in the page's XAML names its tblSQLBuColumn row (Mod_Fields, Mod_Save). ColumnName is the column
+-- as the page's grid source and its save name it (the Prüftermin's date is the grid's AktPrüfDatum through
+-- tblFlexiColumns.BUColumnID); ColumnType as Mod_Save reads it: 1 yes/no, 4 number, 8 date, 0 text. The numbers
+-- Tourenzuweisung's code names (TourID, Abschnitt, Sorting) keep their value.
+-- ===================================================================================================
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1300)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1300, N'tblWDTourenStrecken'), (1301, N'tblFahrzeugPrüfTermine'), (1302, N'tblFieldValue');
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID BETWEEN 1300 AND 1302)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Pflichtfeld) VALUES
+ (-711971661, 1300, N'TourID', 4, N'Tour', 1),
+ (345315901, 1300, N'Abschnitt', 0, N'Abschnitt', 0),
+ (1300001, 1300, N'Menge', 4, N'Menge', 0),
+ (1300002, 1300, N'Einheit', 0, N'Einheit', 0),
+ (-1308071238, 1300, N'Sorting', 4, N'Reihenfolge', 0),
+ (1300003, 1300, N'Bemerkungen', 0, N'Bemerkungen', 0),
+ (1301001, 1301, N'PrüfTerminID', 4, N'Prüftermin', 0),
+ (1301002, 1301, N'AuftragsErinnID', 4, N'Auftrag', 0),
+ (1301003, 1301, N'Kennzeichen', 0, N'Kennzeichen', 1),
+ (1301004, 1301, N'PrüfID', 4, N'Prüfart', 1),
+ (1301005, 1301, N'Prüfstatus', 0, N'Status', 0),
+ (1301006, 1301, N'PrüfTermin', 8, N'Termin', 0),
+ (1301007, 1301, N'KM', 4, N'Kilometer', 0),
+ (1301008, 1301, N'BetrStd', 4, N'Betriebsstunden', 0),
+ (1301009, 1301, N'Notiz', 0, N'Kurznotiz', 0),
+ (1302001, 1302, N'secondFieldValue', 8, N'Datum', 1),
+ (1302002, 1302, N'FieldValue', 0, N'Beschreibung', 1);
 GO

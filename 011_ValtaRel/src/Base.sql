@@ -732,7 +732,7 @@ INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
  (12, 'Fahrzeugortung', 'SELECT Kennzeichen, FuGID, Datum, MIN(Zeit) AS ErsteZeit, MAX(Zeit) AS LetzteZeit FROM vw_TeleTracking WHERE ClientID=@ClientID AND [Year]=@Year GROUP BY Kennzeichen, FuGID, Datum ORDER BY Datum DESC, Kennzeichen'),
  (46, 'Schadenmanager', 'SELECT TeleGPSID, TeleEinsatzID, VonSchadenZeit, Gruppe0, Gruppe1, Gruppe2, Gruppe3, Gruppe4, Gruppe5, TeleBemerkung, Ortsbezeichnung, AuftragsErinnID, AuftrStatus, SchadpunktFehlerhaft FROM vw_TeleSchaeden WHERE ClientID=@ClientID AND [Year]>=@Year - 1 ORDER BY VonSchadenZeit DESC'),
  (23, 'Straßenzuweisung', 'SELECT * FROM vw_NKAbschnitte WHERE ClientID=@ClientID AND IsDeleted=0 ORDER BY Abschnitt'),
- (29, 'Tourenzuweisung', 'SELECT s.TStreckID, t.TourNr, t.TourName, s.Abschnitt, s.Einheit, s.Sorting FROM tblWDTourenStrecken s INNER JOIN tblWDTouren t ON t.TourID = s.TourID WHERE t.ClientID=@ClientID ORDER BY t.TourNr, s.Sorting');
+ (29, 'Tourenzuweisung', 'SELECT s.TStreckID, t.TourNr, t.TourName, s.TourID, s.Abschnitt, s.Menge, s.Einheit, s.Sorting, s.Bemerkungen FROM tblWDTourenStrecken s INNER JOIN tblWDTouren t ON t.TourID = s.TourID WHERE t.ClientID=@ClientID ORDER BY t.TourNr, s.Sorting');
 INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
  (6001, 6, 'TeleEinsatzID', 'Einsatz', 'Zahl', 1, 60, 1),
  (6002, 6, 'Datum', 'Datum', 'Datum', 2, 90, 0),
@@ -907,3 +907,5 @@ WITH m (Pos, Parent, MenuName, Fn, Sep, Admin, Del, Flexi, Merk, Sources) AS (VA
 INSERT INTO tblFlexiContextMenu (FlexiContextMenuID, FlexiSourceID, MenuName, [Function], Separator, MenuPosition, MenuParentID, OnlyAdminMode, ShowWhenDeletedSource, ShowWhenFlexiSource, ShowWhenMerkliste)
 SELECT s.FlexiSourceID * 100 + m.Pos, s.FlexiSourceID, m.MenuName, m.Fn, m.Sep, m.Pos, CASE WHEN m.Parent > 0 THEN s.FlexiSourceID * 100 + m.Parent ELSE 0 END, m.Admin, m.Del, m.Flexi, m.Merk
 FROM m INNER JOIN tblFlexiSource s ON instr(m.Sources, ',' || s.FlexiSourceID || ',') > 0;
+-- Prüftermine: the grid names the date field's column (tblSQLBuColumn PrüfTermin, 1301006) AktPrüfDatum.
+UPDATE tblFlexiColumns SET BUColumnID = 1301006 WHERE FlexiColumnID = 40004;
