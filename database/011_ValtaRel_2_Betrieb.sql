@@ -54,11 +54,17 @@ FROM dbo.tblAuftrBerechtigung b
     INNER JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = b.PersNr')
 GO
 
+-- The What3Words address of an order (the page's field UC_What3Words).
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblAuftragserinnerung' AND COLUMN_NAME = N'What3Words')
+ALTER TABLE dbo.tblAuftragserinnerung ADD What3Words nvarchar(100) NULL
+GO
+
 -- Orders with their routing between approval departments: Status 1 = passed on (to a higher department),
--- 2 = handed back.
+-- 2 = handed back; and the order's columns the page's fields show beyond those of the orders' view.
 IF OBJECT_ID(N'dbo.vw_Aufträge_ohne_Prüftermine_Berechtigt') IS NULL
 EXEC(N'CREATE VIEW dbo.[vw_Aufträge_ohne_Prüftermine_Berechtigt] AS
-SELECT v.*, a.VonAbteilID, a.ZuAbteilID, a.GenehmBemerk, ISNULL(a.GenehmStatus, 0) AS Status
+SELECT v.*, a.VonAbteilID, a.ZuAbteilID, a.GenehmBemerk, ISNULL(a.GenehmStatus, 0) AS Status,
+    a.Priorität, a.BearbeiterID, a.[Timestamp], a.What3Words
 FROM dbo.[vw_Aufträge_ohne_Prüftermine] v
     INNER JOIN dbo.tblAuftragserinnerung a ON a.AuftragsErinnID = v.AuftragsErinnID')
 GO
@@ -74,13 +80,15 @@ IF TYPE_ID(N'dbo.tblt_Auftrag_AuftragsErinnID') IS NULL
 CREATE TYPE dbo.tblt_Auftrag_AuftragsErinnID AS TABLE (AuftragsErinnID int NOT NULL)
 GO
 
--- Writes one column of one order from its text value (NULL for an empty value).
+-- Writes one column of one order from its text value (NULL for an empty value). The order's status comes by its
+-- grid name AuftragsstatusID (the grid's Status is the routing status).
 IF OBJECT_ID(N'dbo.Auftrag_SetColumn') IS NOT NULL DROP PROCEDURE dbo.Auftrag_SetColumn
 GO
 CREATE PROCEDURE dbo.Auftrag_SetColumn @AuftragsErinnID int, @ColumnName nvarchar(128), @Value nvarchar(max)
 AS
 BEGIN
     SET NOCOUNT ON;
+    IF @ColumnName = N'AuftragsstatusID' SET @ColumnName = N'Status';
     DECLARE @sql nvarchar(max) = N'UPDATE dbo.tblAuftragserinnerung SET [' + REPLACE(@ColumnName, N']', N']]') + N'] = NULLIF(@v, N'''') WHERE AuftragsErinnID = @id';
     EXEC sp_executesql @sql, N'@v nvarchar(max), @id int', @v = @Value, @id = @AuftragsErinnID;
 END
@@ -1267,4 +1275,49 @@ CREATE TABLE dbo.tblMedes_CynerenEinsatzmanager (
     EinsatzNr int NOT NULL,
     Einsatzstatus nvarchar(100) NULL
 )
+GO
+
+-- ===================================================================================================
+-- Data fields of the Betrieb pages (Auftragsmanager, Unfälle, Unfalldokumentation, Ressourcenmanager 2,
+-- Bestandszuweisung, Leistungserfassung, Straßenzuweisung and their dialogs): each field's title in the page's XAML
+-- names its tblSQLBuColumn row (Mod_Fields, Mod_Save). ColumnName is the column as the page's grid source and its save
+-- name it; ColumnType as Mod_Save reads it: 1 yes/no, 4 number, 8 date, 0 text.
+-- ===================================================================================================
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1200)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1200, N'tblAuftragserinnerung');
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID = 1200)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar) VALUES
+ (1200001, 1200, N'AuftragsstatusID', 4, N'Auftragsstatus', 1),
+ (1200002, 1200, N'X', 4, N'X', 1),
+ (1200003, 1200, N'Y', 4, N'Y', 1),
+ (1200004, 1200, N'User', 0, N'Erstellt von', 0),
+ (1200005, 1200, N'Erledigt', 1, N'Erledigt', 1),
+ (1200006, 1200, N'TeleEinsatzID', 4, N'Schadpunkt', 1),
+ (1200007, 1200, N'Timestamp', 8, N'Erstellt am', 0),
+ (1200008, 1200, N'AuftragsErinnID', 4, N'Auftragsnummer', 0),
+ (1200009, 1200, N'MerkDatum', 8, N'Merkdatum', 1),
+ (1200010, 1200, N'Name', 0, N'Name', 1),
+ (1200011, 1200, N'Auftrag', 0, N'Auftrag', 1),
+ (1200012, 1200, N'AuftragsDatum', 8, N'Auftragsdatum', 1),
+ (1200013, 1200, N'FreiAuftNr', 0, N'Freie Auftragsnummer', 1),
+ (1200014, 1200, N'Kategorie', 4, N'Kategorie', 1),
+ (1200015, 1200, N'AuftrUnterscheid', 4, N'Auftragsart', 1),
+ (1200016, 1200, N'Ortsbeschr', 0, N'Ortsbeschreibung', 1),
+ (1200017, 1200, N'ProbNr', 0, N'Leistungsbereich', 1),
+ (1200018, 1200, N'AusfuehrDurch', 0, N'Ausführung durch', 1),
+ (1200019, 1200, N'BuchPers', 0, N'Gebuchtes Personal', 0),
+ (1200020, 1200, N'ErledigungsTermin', 8, N'Termin', 1),
+ (1200021, 1200, N'ErledigtAm', 8, N'Erledigt am', 1),
+ (1200022, 1200, N'Priorität', 4, N'Priorität', 1),
+ (1200023, 1200, N'BearbeiterID', 4, N'Sachbearbeiter', 1),
+ (1200024, 1200, N'AnsprechPartner', 0, N'Ansprechpartner', 1),
+ (1200025, 1200, N'What3Words', 0, N'What3Words', 1),
+ (1200026, 1200, N'Sonstiges', 0, N'Sonstiges', 1),
+ (1200027, 1200, N'MWSt', 4, N'MwSt.', 1),
+ (1200028, 1200, N'Vorkkosten', 4, N'Vorkosten', 1),
+ (1200029, 1200, N'AuftragFür', 4, N'Auftrag für', 1),
+ (1200030, 1200, N'Kundennummer', 4, N'Kunde', 1),
+ (1200031, 1200, N'VerwHauhsID', 4, N'Kostenträger', 1),
+ (1200032, 1200, N'SachkontoID', 4, N'Sachkonto', 1),
+ (1200033, 1200, N'VerwKostenstID', 4, N'Kostenstelle', 1);
 GO

@@ -30,7 +30,9 @@ Public Module XamlStandIn
                 Dim p = kv.Value.GetType().GetProperty(a.Name.LocalName)
                 If p Is Nothing OrElse Not p.CanWrite Then Continue For
                 If a.Value.StartsWith("{Binding ") Then
-                    p.SetValue(kv.Value, owner.DataContext.GetType().GetProperty(a.Value.Substring(9).TrimEnd("}"c).Trim()).GetValue(owner.DataContext))
+                    ' a binding to a property the root's DataContext lacks (or with Mode=, ElementName= ...) is left out
+                    Dim src = owner.DataContext?.GetType().GetProperty(a.Value.Substring(9).TrimEnd("}"c).Trim())
+                    If src IsNot Nothing Then p.SetValue(kv.Value, src.GetValue(owner.DataContext))
                 ElseIf p.PropertyType.IsEnum Then
                     p.SetValue(kv.Value, [Enum].Parse(p.PropertyType, a.Value))
                 ElseIf p.PropertyType Is GetType(String) OrElse (p.PropertyType Is GetType(Object) AndAlso p.Name <> "Content") Then
@@ -52,12 +54,17 @@ Public Module XamlStandIn
     Private Sub Build(owner As Object, e As XElement, parent As Object, made As Dictionary(Of XElement, Object))
         For Each c In e.Elements()
             If c.Name.LocalName.Contains(".") Then Build(owner, c, Nothing, made) : Continue For
-            Dim f = owner.GetType().GetField(If(If(c.Attribute(X + "Name"), c.Attribute("Name"))?.Value, "-"), Flags)
-            Dim t = If(f?.FieldType, owner.GetType().Assembly.GetTypes().FirstOrDefault(Function(s) s.Name = c.Name.LocalName AndAlso
+            Dim n = If(c.Attribute(X + "Name"), c.Attribute("Name"))?.Value
+            Dim f = owner.GetType().GetField(If(n, "-"), Flags)
+            ' a field declared As Object takes the type of its element's name
+            Dim t = If(If(f?.FieldType Is GetType(Object), Nothing, f?.FieldType), owner.GetType().Assembly.GetTypes().FirstOrDefault(Function(s) s.Name = c.Name.LocalName AndAlso
                 Not s.IsAbstract AndAlso s.GetConstructor(Type.EmptyTypes) IsNot Nothing))
             If t Is Nothing Then Build(owner, c, parent, made) : Continue For
             Dim o = Activator.CreateInstance(t)
             made(c) = o
+            ' x:Name is the element's Name, as WPF sets it
+            Dim np = If(n Is Nothing, Nothing, t.GetProperty("Name"))
+            If np IsNot Nothing AndAlso np.CanWrite Then np.SetValue(o, n)
             f?.SetValue(owner, o)
             If parent IsNot Nothing Then Nest(parent, o)
             Build(owner, c, o, made)

@@ -869,3 +869,8 @@ INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCap
  (53003, 53, 'Nach u Vorname', 'Name', 'Text', 3, 200, 0),
  (53004, 53, 'RestUrlaub', 'Resturlaub', 'Zahl', 4, 80, 0),
  (53005, 53, 'Rest', 'Überstunden', 'Zahl', 5, 80, 0);
+-- Betrieb pages (Auftragsmanager ...): grid columns named otherwise than their fields' tblSQLBuColumn columns
+-- (011_ValtaRel_2_Betrieb.sql), linked by BUColumnID for Mod_Fields' GetViewColumnName.
+INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey, BUColumnID) VALUES
+ (2007, 2, 'ErstelltVon', 'Erstellt von', 'Text', 7, 100, 0, 1200004),
+ (2008, 2, 'Ausführer', 'Ausführung durch', 'Text', 8, 100, 0, 1200018);

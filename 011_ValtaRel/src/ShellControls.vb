@@ -80,10 +80,11 @@ Public Class CynerenGauge
 End Class
 
 ''' <summary>
-''' The switch inside UC_ToggleSwitch: a toggle button bound to UC_IsOn.
+''' The switch inside UC_ToggleSwitch, bound to UC_IsOn: the ToggleSwitch whose IsOn and Toggled the field framework
+''' (Mod_Fields, Mod_Save) reads.
 ''' </summary>
 Public Class Toggle
-    Inherits ToggleButton
+    Inherits MahApps.Metro.Controls.ToggleSwitch
 End Class
 
 ''' <summary>

@@ -776,6 +776,20 @@ public sealed class Translator
                 if (next < 0) next = rest.Count;
                 cond = rest.GetRange(on + 1, next - on - 1);
                 rest.RemoveRange(on, next - on);
+                // further inner joins may name the target in their ON, which SQLite's FROM cannot see: they become
+                // ", x" with their condition in WHERE
+                for (int jn; (jn = rest.FindIndex(n => n.Word("JOIN"))) > 0 && !(rest[jn - 1].Word("LEFT") || rest[jn - 1].Word("RIGHT") || rest[jn - 1].Word("OUTER") || rest[jn - 1].Word("FULL") || rest[jn - 1].Word("CROSS"));)
+                {
+                    int js = rest[jn - 1].Word("INNER") ? jn - 1 : jn;
+                    int on2 = rest.FindIndex(jn, n => n.Word("ON"));
+                    if (on2 < 0) break;
+                    int next2 = rest.FindIndex(on2 + 1, n => n.Word("INNER") || n.Word("LEFT") || n.Word("RIGHT") || n.Word("JOIN") || n.Word("CROSS") || n.Word("FULL"));
+                    if (next2 < 0) next2 = rest.Count;
+                    cond = new List<Node> { new Node { Kids = cond }, Node.Raw("AND"), new Node { Kids = rest.GetRange(on2 + 1, next2 - on2 - 1) } };
+                    rest.RemoveRange(on2, next2 - on2);
+                    rest.RemoveRange(js, jn - js + 1);
+                    rest.Insert(js, Node.Raw(","));
+                }
             }
         }
         ns.RemoveRange(from, ns.Count - from);

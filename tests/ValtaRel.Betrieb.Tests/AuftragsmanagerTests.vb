@@ -1,6 +1,8 @@
-' Auftragsmanager (67): the grid of Base.db's source 2 and the page's own save, copy, delete and lock checks
-' (MainPage_Auftragsmanager.xaml.vb compiled here) against the stand-in: Auftrag_INSERT/Update with their value
-' tables, Auftrag_checkForDependencies, Auftrag_Delete, Auftrag_Buchung (copy) and Check_Auftrag_Stammdaten.
+' Auftragsmanager (67): the page laid out from its own MainPage_Auftragsmanager.xaml (XamlStandIn) with its own code
+' (MainPage_Auftragsmanager.xaml.vb, the field framework Mod_Fields/Mod_Save) against the stand-in: the grid of Base.db's
+' source 2 fills the titled fields (tblSQLBuColumn), typed changes and a new order go through Auftrag_Update/INSERT;
+' the dependency check, delete, copy and lock checks of Auftrag_checkForDependencies, _Delete, _Buchung and
+' Check_Auftrag_Stammdaten.
 Imports System.Windows.Controls
 
 <Collection("Betrieb")>
@@ -11,29 +13,6 @@ Public Class AuftragsmanagerTests
         MyBase.New(Fixture)
     End Sub
 
-    ''' <summary>A field as the page holds it: title (with its tblSQLBuColumn ID) and input control in a StackPanel.</summary>
-    Private Shared Function Feld(ColumnID As Long, Spalte As String, Text As String) As Object
-        DicClsMainBUColumnDetails(ColumnID) = New BUColumnDetails With {.ColumnName = Spalte, .ColumnType = 8}
-        Dim sp As New StackPanel
-        sp.Children.Add(New UC_TextblockTitle With {.UC_ColumnID = ColumnID})
-        Dim uc As New UC_TextboxText
-        Dim g As New Grid
-        Dim tb As New TextBox With {.Text = Text}
-        g.Children.Add(tb)
-        uc.Content = g
-        sp.Children.Add(uc)
-        Return tb
-    End Function
-
-    Private Function Seite(ParamArray Felder() As Object) As MainPage_Auftragsmanager
-        Dim p As New MainPage_Auftragsmanager
-        p.MainPagePropertys.lstCheckChanges.AddRange(Felder)
-        p.UC_Flexi = New UC_Flexi
-        p.MainPagePropertys.DGFlexi = p.UC_Flexi.GetDGMain
-        p.UCChart_Kuchen = New UC_Statistik
-        Return p
-    End Function
-
     Private Function Auftrag(Client As Long, Text As String, Optional Kategorie As Long = 0) As Long
         Return Zeile("dbo.tblAuftragserinnerung", "ClientID", Client, "Auftrag", Text, "Status", 1, "Kategorie", If(Kategorie = 0, CObj(DBNull.Value), CStr(Kategorie)))
     End Function
@@ -41,6 +20,11 @@ Public Class AuftragsmanagerTests
     Private Sub Bebuchen(AuftragsErinnID As Long)
         Zeile("dbo.[tbl Nachkalkulation]", "ClientID", lngActClientID, "Year", lngActYear, "AuftrErinnID", AuftragsErinnID)
     End Sub
+
+    ''' <summary>The inner control of a field (its text box, combo box, date picker).</summary>
+    Private Shared Function Innen(Feld As UserControl) As Object
+        Return CType(Feld.Content, Panel).Children(0)
+    End Function
 
     <Fact>
     Public Sub Grid_zeigt_Auftraege_des_Mandanten_ohne_Prueftermine()
@@ -58,27 +42,48 @@ Public Class AuftragsmanagerTests
     End Sub
 
     <Fact>
-    Public Sub Neuer_Auftrag_und_Aenderung_ueber_die_Wertetabellen()
+    Public Sub Felder_aus_dem_Auftrag_Aenderung_und_neuer_Auftrag()
         Dim c = NeuerMandant()
-        Dim p = Seite(Feld(101, "Auftrag", "Schacht heben"), Feld(102, "MWSt", "19"))
-        Dim id = CLng(Rufe(p, "SQL_SaveOrUpdate", 0L, lngActYear))
-        Assert.True(id > 0)
-        Dim r = Abfrage("SELECT Auftrag, MWSt, ClientID, [User] FROM dbo.tblAuftragserinnerung WHERE AuftragsErinnID = @id", "@id", id).Rows(0)
-        Assert.Equal({"Schacht heben", "19", CStr(c), "mmuster"}, {CStr(r(0)), CStr(CInt(r(1))), CStr(r(2)), CStr(r(3))})
+        Zeile("dbo.tblFieldValue", "Group", "Auftragsstatus", "ClientID", c, "FieldIdentity", 1, "FieldValue", "angefragt")
+        Zeile("dbo.tblFieldValue", "Group", "Auftragsstatus", "ClientID", c, "FieldIdentity", 2, "FieldValue", "in Arbeit")
+        Dim id = Zeile("dbo.tblAuftragserinnerung", "ClientID", c, "Auftrag", "Rohrbruch", "Status", 2, "MWSt", 19D, "Ortsbeschr", "Am Markt",
+                       "MerkDatum", #3/2/2026#, "User", "avogel")
+        ' the page opens with the client's order selected: its fields filled by their columns (User by the grid's ErstelltVon)
+        Dim p As New MainPage_Auftragsmanager
+        Assert.Equal({"Rohrbruch", "in Arbeit", "Am Markt", "avogel"}, {Innen(p.UC_Auftragsbeschreibung).Text, Innen(p.UC_Auftragsstatus).Text, Innen(p.UC_Ortsbeschr).Text, Innen(p.UC_User).Text})
+        Assert.Equal(#3/2/2026#, Innen(p.UC_Datum).SelectedDate)
 
-        p = Seite(Feld(101, "Auftrag", "Schacht neu setzen"))
-        Assert.Equal(id, CLng(Rufe(p, "SQL_SaveOrUpdate", id, lngActYear)))
-        Assert.Equal("Schacht neu setzen", Wert("SELECT Auftrag FROM dbo.tblAuftragserinnerung WHERE AuftragsErinnID = @id", "@id", id))
+        ' two fields typed in and saved by the page's save: only they change
+        Innen(p.UC_Auftragsbeschreibung).Text = "Rohrbruch Hauptstraße"
+        Innen(p.UC_MWSt).Text = "7"
+        Rufe(p, "SaveWithoutLockScreen")
+        Dim r = Abfrage("SELECT Auftrag, MWSt, Ortsbeschr, Status FROM dbo.tblAuftragserinnerung WHERE AuftragsErinnID = @id", "@id", id).Rows(0)
+        Assert.Equal({"Rohrbruch Hauptstraße", "7", "Am Markt", "2"}, {CStr(r(0)), CStr(CInt(r(1))), CStr(r(2)), CStr(r(3))})
+
+        ' a new order: its typed text and the status "angefragt" reach Auftrag_INSERT with the client and the user
+        p.btnNew_Click(Nothing, Nothing)
+        Assert.Equal("", Innen(p.UC_Auftragsbeschreibung).Text)
+        Innen(p.UC_Auftragsbeschreibung).Text = "Schacht heben"
+        Rufe(p, "SaveWithoutLockScreen")
+        Dim neu = Abfrage("SELECT Status, [User] FROM dbo.tblAuftragserinnerung WHERE ClientID = @c AND Auftrag = 'Schacht heben'", "@c", c)
+        Assert.Equal(1, neu.Rows.Count)
+        Assert.Equal({"1", "mmuster"}, {CStr(neu.Rows(0)(0)), CStr(neu.Rows(0)(1))})
+        Assert.Empty(lstMessages)
+        Assert.Contains("Datensatz gespeichert", lstStatusInfos)
     End Sub
 
     <Fact>
     Public Sub Bebuchter_Auftrag_behaelt_Abrechnungsdaten()
         NeuerMandant()
         Dim id = Auftrag(lngActClientID, "Kehren")
-        Assert.True(CBool(Rufe(Seite(Feld(103, "Kundennummer", "4711")), "SQL_CheckAbhaengigkeiten", id, lngActYear)))
+        Dim p As New MainPage_Auftragsmanager
+        Innen(p.UC_MWSt).Text = "7"
+        Assert.True(CBool(Rufe(p, "SQL_CheckAbhaengigkeiten", id, lngActYear)))
         Bebuchen(id)
-        Assert.False(CBool(Rufe(Seite(Feld(103, "Kundennummer", "4711")), "SQL_CheckAbhaengigkeiten", id, lngActYear)))
-        Assert.True(CBool(Rufe(Seite(Feld(101, "Auftrag", "Kehren Nord")), "SQL_CheckAbhaengigkeiten", id, lngActYear)))
+        Assert.False(CBool(Rufe(p, "SQL_CheckAbhaengigkeiten", id, lngActYear)))
+        p.MainPagePropertys.lstCheckChanges.Clear()
+        Innen(p.UC_Auftragsbeschreibung).Text = "Kehren Nord"
+        Assert.True(CBool(Rufe(p, "SQL_CheckAbhaengigkeiten", id, lngActYear)))
     End Sub
 
     <Fact>
@@ -87,7 +92,7 @@ Public Class AuftragsmanagerTests
         Dim frei = Auftrag(lngActClientID, "frei")
         Dim gebucht = Auftrag(lngActClientID, "gebucht")
         Bebuchen(gebucht)
-        Dim p = Seite()
+        Dim p As New MainPage_Auftragsmanager
         Assert.Equal(1L, CLng(Rufe(p, "SQL_Delete", frei)))
         Assert.Equal(0L, CLng(Rufe(p, "SQL_Delete", gebucht)))
         Assert.Contains(lstMessages, Function(m) m.Contains("Tagesberichten"))
@@ -98,11 +103,11 @@ Public Class AuftragsmanagerTests
     Public Sub Kopieren_legt_neuen_Auftrag_an()
         NeuerMandant()
         Dim id = Auftrag(lngActClientID, "Original")
-        Dim p = Seite()
-        p.MainPagePropertys.lngActID = id
+        Dim p As New MainPage_Auftragsmanager
         p.CopyFlexiRow()
         Assert.Equal(2, CInt(Wert("SELECT COUNT(*) FROM dbo.tblAuftragserinnerung WHERE ClientID = @c AND Auftrag = 'Original'", "@c", lngActClientID)))
         Assert.Contains(lstStatusInfos, Function(m) m.EndsWith("angelegt"))
+        Assert.NotEqual(id, p.MainPagePropertys.lngActID)
     End Sub
 
     <Fact>
@@ -112,13 +117,14 @@ Public Class AuftragsmanagerTests
         Dim gebucht = Auftrag(lngActClientID, "gebucht")
         Bebuchen(gebucht)
         Dim frei = Auftrag(lngActClientID, "frei")
+        ' 1: the description stays, 2: the accounting data stay (their fields disabled), free: nothing locked
         For Each fall In {(aus, "1"), (gebucht, "2"), (frei, "")}
-            Dim info As New UC_ElementAssigned With {.Visibility = System.Windows.Visibility.Collapsed}
-            Dim p = Seite()
-            p.TeBloInfo_Neu = info
+            Dim p As New MainPage_Auftragsmanager
             p.MainPagePropertys.lngActID = fall.Item1
             Rufe(p, "CheckBebucht")
-            Assert.Equal(fall.Item2 <> "", info.Visibility = System.Windows.Visibility.Visible)
+            Assert.Equal(fall.Item2 <> "", p.TeBloInfo_Neu.Visibility = System.Windows.Visibility.Visible)
+            Assert.Equal(fall.Item2 <> "1", CBool(p.UC_Auftragsbeschreibung.IsEnabled))
+            Assert.Equal(fall.Item2 <> "2", CBool(p.UC_MWSt.IsEnabled))
         Next
     End Sub
 End Class

@@ -16,7 +16,12 @@ Public MustInherit Class BetriebTest
         Db = Fixture
         strActServer = Db.Server : strActDatabase = SqlServerFixture.Database : strActSQLUser = "sa" : strActSQLPassword = ""
         lngActUserID = 7 : strActUsername = "mmuster" : lngActYear = 2026
+        strActSQLiteDatabase = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Base.db")
         lstMessages.Clear() : lstStatusInfos.Clear()
+        ' the field definitions, as the program's start loads them (MainWindow)
+        Using conn = Verbindung()
+            initializeBUColumns(conn)
+        End Using
     End Sub
 
     ''' <summary>A new client number for each test, so the rows of one test never meet those of another.</summary>
@@ -62,19 +67,9 @@ Public MustInherit Class BetriebTest
         Return If(IsDBNull(r) OrElse r Is Nothing, 0L, CLng(r))
     End Function
 
-    ''' <summary>The grid statement of a page: the Source of its tblFlexiSource row in Base.db with @ClientID,
-    ''' @Year, @UserID and @DBObjectID put in as GetFlexiTableSource does.</summary>
+    ''' <summary>The grid statement of a page, as its grid runs it (UC_Flexi.Quelle).</summary>
     Protected Shared Function GridSource(SourceID As Long, DBObjectID As Long) As String
-        Dim strSource As String
-        Using conn As New SQLiteConnection("Data Source=" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Base.db") & ";Read Only=True")
-            conn.Open()
-            Using cmd As New SQLiteCommand("SELECT Source FROM tblFlexiSource WHERE FlexiSourceID = @id", conn)
-                cmd.Parameters.AddWithValue("@id", SourceID)
-                strSource = CStr(cmd.ExecuteScalar())
-            End Using
-        End Using
-        strSource = Replace(Replace(strSource, "@ClientID", lngActClientID), "@Year", lngActYear)
-        Return Replace(Replace(strSource, "@UserID", lngActUserID), "@DBObjectID", DBObjectID)
+        Return UC_Flexi.Quelle(SourceID, DBObjectID)
     End Function
 
     ''' <summary>An input field of a page: the user control whose Content panel holds the inner control.</summary>

@@ -75,6 +75,7 @@ Public Class RessourcenmanagerTests
 
         Dim p As New MainPage_Ressourcenmanager2 With {.UC_Flexi = New UC_Flexi, .UCChart = New UC_Statistik}
         p.MainPagePropertys.DGFlexi = p.UC_Flexi.GetDGMain
+        lngActSourceID = p.MainPagePropertys.lngSourceID
         p.MainPagePropertys.DGFlexi.SelectedItems.Add(dt.DefaultView.Cast(Of DataRowView).First(Function(r) CLng(r("FreieLagerID")) = weg))
         p.DeleteFlexiRow()
 

@@ -1,9 +1,13 @@
 ' The XAML-named fields of the compiled pages, generated from each page's .xaml (element names, and a Tag the XAML
-' sets); late-bound (Object) where the code allows, typed where it handles an event or casts.
+' sets); late-bound (Object) where the code allows, typed where it handles an event or casts. A page with a constructor
+' here is built from its own .xaml by XamlStandIn, as WPF's InitializeComponent builds it.
 Imports System.Windows.Controls
 
 Partial Public Class MainPage_Auftragsmanager
     Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "MainPage_Auftragsmanager.xaml")
+    End Sub
     Friend Grid_Page As Object
     Friend Row_Title As Object
     Friend Row_Page As Object

@@ -1,22 +1,52 @@
 ' Test-only stand-ins for the 011 names the compiled operations pages touch beyond their own files: the
-' user controls of the pages (plain holders), the XAML-named fields of each page, and the members of
-' Mod_Funktionen and the other page modules (state the tests set; dialogs answer "yes" at once).
+' user controls of the pages (the field controls built from their own XAML, the grid running its Base.db source, the
+' others plain holders), and the members of Mod_Funktionen and the other page modules that the compiled Mod_Fields.vb
+' and Mod_Funktionen.5.vb leave (state the tests set; dialogs answer "yes" at once).
 Imports System.Windows
 Imports System.Windows.Controls
 
+''' <summary>The grid of a page: BuildGrid runs the grid source of Base.db (as GetFlexiTableSource gives it) on the
+''' SQL Server stand-in and shows its rows; SetFocusonID selects the row of an ID (first column), else the first.</summary>
 Public Class UC_Flexi
     Inherits UserControl
     Public DGMain As New DataGrid
+    Public strSource As String
+    Private dt As New DataTable
     Public Function GetDGMain() As DataGrid
         Return DGMain
     End Function
     Public Function GetDT() As DataTable
-        Return New DataTable
+        Return dt
     End Function
-    Public Sub BuildGrid(Modul As String, SourceID As Long, DBObjectID As Long, Optional a As Boolean = True, Optional b As Long = -1, Optional c As Long = -1, Optional d As Long = 0, Optional e As Boolean = False)
+    Public Sub BuildGrid(Modul As String, SourceID As Long, DBObjectID As Long, Optional a As Boolean = True, Optional FocusID As Long = -1, Optional c As Long = -1, Optional d As Long = 0, Optional e As Boolean = False)
+        strSource = Quelle(SourceID, DBObjectID)
+        dt = New DataTable
+        Using conn = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True), da As New SqlClient.SqlDataAdapter(strSource, conn)
+            da.Fill(dt)
+        End Using
+        DGMain.SelectedItems.Clear()
+        DGMain.Items.Clear()
+        DGMain.Items.AddRange(dt.DefaultView.Cast(Of Object))
+        DGMain.ItemsSource = dt.DefaultView
+        If FocusID > 0 Then SetFocusonID(FocusID)
     End Sub
     Public Sub SetFocusonID(ID As Long, Optional i As Integer = 0, Optional s As String = "", Optional b As Boolean = False)
+        If DGMain.Items.Count = 0 Then Exit Sub
+        DGMain.SelectedIndex = Math.Max(0, DGMain.Items.FindIndex(Function(r) CStr(r(0)) = CStr(ID)))
     End Sub
+    ''' <summary>The Source of the tblFlexiSource row in Base.db with @ClientID, @Year, @UserID and @DBObjectID put in.</summary>
+    Public Shared Function Quelle(SourceID As Long, DBObjectID As Long) As String
+        Dim strSource As String
+        Using conn As New System.Data.SQLite.SQLiteConnection("Data Source=" & IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Base.db") & ";Read Only=True")
+            conn.Open()
+            Using cmd As New System.Data.SQLite.SQLiteCommand("SELECT Source FROM tblFlexiSource WHERE FlexiSourceID = @id", conn)
+                cmd.Parameters.AddWithValue("@id", SourceID)
+                strSource = CStr(cmd.ExecuteScalar())
+            End Using
+        End Using
+        strSource = Replace(Replace(strSource, "@ClientID", lngActClientID), "@Year", lngActYear)
+        Return Replace(Replace(strSource, "@UserID", lngActUserID), "@DBObjectID", DBObjectID)
+    End Function
     Public Sub ReloadMerkliste()
     End Sub
     Public Sub RefreshUCFlexi()
@@ -41,7 +71,7 @@ Public Class UC_Map
     End Sub
 End Class
 
-Public Module Mod_Funktionen
+Partial Public Module Mod_Funktionen
     Public strActFrontendPath As String = ""
     Public strActOpenArgs As String = ""
     Public lngActAuftragsErinnID As Long
@@ -91,33 +121,71 @@ Public Module Mod_Funktionen
         lstMessages.Add(CStr(Prompt))
         Return MsgBoxResult.Ok
     End Function
-    Public Sub ShowStatusInfo(Text As String, Optional Farbe As String = "", Optional Sekunden As Double = 1, Optional b As Boolean = False)
-        lstStatusInfos.Add(Text)
-    End Sub
     Public Sub SetLoadingMainWindow(b As Boolean, Optional s As String = "", Optional i As Integer = 0, Optional b2 As Boolean = False, Optional d As Double = 0, Optional b3 As Boolean = True)
     End Sub
     Public Sub SetLoadingMainWindowMini(b As Boolean, Optional s As String = "", Optional i As Integer = 0, Optional b2 As Boolean = False)
     End Sub
-    Public Function GetBUColumnID(UC As UserControl) As Long
-        Return CType(UC.Parent, StackPanel).Children(0).UC_ColumnID
-    End Function
     Public Function FindModulname(ByVal lngDBObjectID As Object) As String
         Return ""
     End Function
-    ' page framework (Mod_PageSettings, Mod_Fields, Mod_LockScreen ...): nothing to show here
-    Public lstUC As New List(Of String) From {"UC_TextboxText", "UC_TextboxNumbers", "UC_Combobox", "UC_DatePicker"}
-    Public Sub ShowPageSaveButton(Show As Boolean, depObject As Object, Optional a As Object = Nothing, Optional b As Object = Nothing, Optional c As Object = Nothing, Optional d As Object = Nothing, Optional e As Object = Nothing, Optional f As Object = Nothing, Optional OldID As Long = 0)
-    End Sub
-    Public Iterator Function FindLogicalChildren(Of T)(depObj As Object) As IEnumerable(Of T)
+    ''' <summary>The page framework's walk (Mod_Funktionen.11.vb) over the logical tree of the stand-ins.</summary>
+    Public Iterator Function FindLogicalChildren(Of T As DependencyObject)(depObj As DependencyObject) As IEnumerable(Of T)
+        If depObj IsNot Nothing Then
+            For Each child As Object In LogicalTreeHelper.GetChildren(depObj)
+                Dim dependencyObject = TryCast(child, DependencyObject)
+                If dependencyObject IsNot Nothing Then
+                    Dim result = TryCast(dependencyObject, T)
+                    If result IsNot Nothing Then Yield result
+                    For Each childOfChild In FindLogicalChildren(Of T)(dependencyObject)
+                        Yield childOfChild
+                    Next
+                End If
+            Next
+        End If
     End Function
-    Public Sub SetFields_ToNew(depObject As Object, Optional a As Object = Nothing, Optional b As Object = Nothing, Optional c As Object = Nothing, Optional d As Object = Nothing)
+    ' the field framework's state (Mod_Funktionen.vb) and the helpers it calls from files not compiled here
+    Public DicPageUCs As New Dictionary(Of Long, List(Of UserControl))
+    Public DicOld_Color, DicOld_SolidColorBrush As New Dictionary(Of String, String)
+    Public strActVersionsNumber, strActApplicationLogPath As String
+    Public boolTerminal, boolLogUser_Parameter As Boolean
+    Public Sl_Zoom As Object
+    Public dblActZoomValue As Double = 1
+    Public Sub RefreshSingleFlexiColumn()
     End Sub
-    Public Sub SetFields_LockVisibility(v As Visibility, depObject As Object)
-    End Sub
-    Public Function SetFields_NoticeLockFields(depObject As Object) As List(Of Object)
-        Return New List(Of Object)
+    Public Function GetDeziNumber(Value As String) As String
+        Return Value
     End Function
-    Public Sub PageLoadStartParameter(ParamArray a() As Object)
+    Public Sub ShowMessageChangePreise(Title As String, Message As String)
+        ShowMessageBox(CurrentWindow, Title, Message)
+    End Sub
+    ' page framework (Mod_PageSettings, Mod_LockScreen ...): nothing to show here
+    ''' <summary>Mod_PageSettings' page start as far as the field framework goes: the page registered as the open one
+    ''' (DBObjectID, grid source), its combo boxes filled, its grid built with the page's selection handler and the first
+    ''' row selected (none: the page's new record), its fields' change handlers and settings where the page asks.</summary>
+    Public Sub PageLoadStartParameter(P As clsMainPagePropertys, TeBloStartMenu As Object, Grid_Page As Object, Optional UC_Flexi As UC_Flexi = Nothing,
+            Optional TxtSearch As Object = Nothing, Optional MTC As Object = Nothing, Optional MTC_More As Object = Nothing, Optional a As Object = Nothing,
+            Optional b As Object = Nothing, Optional c As Object = Nothing, Optional d As Object = Nothing, Optional e As Object = Nothing, Optional f As Boolean = False,
+            Optional g As Boolean = True, Optional TimerSetData As Object = Nothing, Optional JumpToID As Long = 0, Optional DDBHelp As Object = Nothing,
+            Optional SetChangehandlerAndFieldsettings As Boolean = False)
+        lngActSourceID = P.lngSourceID : lngActDBObjectID = P.lngDBObjectID
+        DicMainPages(lngActDBObjectID) = P.ObjPage
+        DicPageUCs.Remove(lngActDBObjectID)
+        If P.ObjPage.GetType().GetMethod("SetComboboxen") IsNot Nothing Then
+            Using conn = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
+                P.ObjPage.SetComboboxen(conn)
+            End Using
+        End If
+        If UC_Flexi IsNot Nothing Then
+            UC_Flexi.BuildGrid(strActModul, lngActSourceID, lngActDBObjectID, True)
+            P.DGFlexi = UC_Flexi.GetDGMain
+            AddHandler P.DGFlexi.SelectionChanged, Sub(s, ev) P.ObjPage.DGrid_Flexi_SelectionChanged(s, ev)
+            If P.DGFlexi.Items.Count > 0 Then
+                If JumpToID <> 0 Then UC_Flexi.SetFocusonID(JumpToID) Else P.DGFlexi.SelectedIndex = 0
+            ElseIf P.ObjPage.GetType().GetMethod("btnNew_Click") IsNot Nothing Then
+                P.ObjPage.btnNew_Click(Nothing, Nothing)
+            End If
+        End If
+        If SetChangehandlerAndFieldsettings Then SetAllFieldSettings(P.ObjPage, P.ObjPage)
     End Sub
     Public Sub PageVisibleChange_ToVisible(p As clsMainPagePropertys)
     End Sub
@@ -147,11 +215,6 @@ Public Module Mod_Funktionen
     End Sub
 End Module
 
-Public Module Mod_Fields
-    Public Sub SetFields(IDField As String, depObject As Object, Optional a As String = "", Optional ID As Long = 0, Optional b As String = "", Optional c As Boolean = True)
-    End Sub
-End Module
-
 Public Module Mod_LockScreen
     Public Sub SwitchLockScreen(ModulName As String, strUri As String, Optional OpenPage As Boolean? = Nothing)
     End Sub
@@ -166,34 +229,134 @@ Public Class MainWindow
     Inherits Window
     Public Property Cursor As Object
     Public Property TabControl_Main As New ComboBox
+    Public BrdStatusInfo As New Border, ImgStatusInfo As New Image, btnCloseStatusInfo As New Button
+    Public TeBloStatusInfo As New StatusText
+    Shared Sub New()
+        ' the pack: addresses of the program's images, made known as WPF's start makes them known (PackUriHelper)
+        Dim pack = System.IO.Packaging.PackUriHelper.UriSchemePack
+    End Sub
+End Class
+''' <summary>The status line of the main window: each text it shows goes to lstStatusInfos.</summary>
+Public Class StatusText
+    Inherits TextBlock
+    Public Shadows Property Text As String
+        Get
+            Return MyBase.Text
+        End Get
+        Set(value As String)
+            MyBase.Text = value
+            lstStatusInfos.Add(value)
+        End Set
+    End Property
 End Class
 
 Public Module Mod_PageSettings
+    ''' <summary>Mod_PageSettings' check before a save, as far as the field framework goes: the mandatory fields.</summary>
     Public Function CheckBeforeSave(depObject As Object, Optional AllowSave As Boolean = False, Optional CheckSelectedItems As Boolean = True) As String
-        Return ""
+        Return If(SetAllFields_CheckPflichtfelder(depObject), Anweisung("Mod_PageSettings.vb", "Eingabefelder, die mit", vbNewLine), "")
     End Function
 End Module
 
 
+''' <summary>A field's title: its tblSQLBuColumn ID and the marks the field framework sets.</summary>
 Public Class UC_TextblockTitle
     Inherits UserControl
     Public Property UC_ColumnID As Long
-    Public Property UC_Text As String
+    Public Property UC_Text As String = ""
     Public Property UC_Title As String
-    Public Property UC_IsAllowNullVisibility As Visibility
+    Public Property UC_ToolTip As String = ""
+    Public Property UC_IsAllowNullVisibility As Visibility = Visibility.Collapsed
+    Public Property UC_IsEditableVisibility As Visibility = Visibility.Collapsed
+    Public Property UC_IsLockVisibility As Visibility = Visibility.Collapsed
+    Public Property UC_IsAllowLock As Boolean
+    Public boolLockActivated As Boolean
+    Public ReadOnly Property TeBloTitle As New TextBlock
+    Public ReadOnly Property TextBoxControl As TextBlock
+        Get
+            Return TeBloTitle
+        End Get
+    End Property
+End Class
+''' <summary>The field controls: each builds its inner control from its own XAML file, as its InitializeComponent does.</summary>
+Public MustInherit Class Feldsteuerung
+    Inherits UserControl
+    Public Property UC_CheckChanges As Boolean = True
+    Public ReadOnly lstBrdToolTips As New List(Of Border)
+    Protected Sub New(Datei As String)
+        XamlStandIn.Load(Me, Datei)
+    End Sub
 End Class
 Public Class UC_Combobox
-    Inherits UserControl
-    Public Property UC_OnlyListValues As Boolean
+    Inherits Feldsteuerung
+    Public Property UC_OnlyListValues As Boolean = True
+    Public Property UC_AllowAllValue As Boolean
+    Public Sub New()
+        MyBase.New("UC_Combobox.xaml")
+    End Sub
 End Class
-Public Class UC_DatePicker : Inherits UserControl : End Class
-Public Class UC_TextboxNumbers : Inherits UserControl : End Class
-Public Class UC_TextboxCurrency : Inherits UserControl : End Class
-Public Class UC_TextboxText : Inherits UserControl : End Class
-Public Class UC_TextboxLabel : Inherits UserControl : End Class
-Public Class UC_TextboxMail : Inherits UserControl : End Class
-Public Class UC_TextboxTextAutosize : Inherits UserControl : End Class
-Public Class UC_ToggleSwitch : Inherits UserControl : End Class
+Public Class UC_DatePicker
+    Inherits Feldsteuerung
+    Public Sub New()
+        MyBase.New("UC_DatePicker.xaml")
+    End Sub
+End Class
+Public Class UC_TextboxNumbers
+    Inherits Feldsteuerung
+    Public Sub New()
+        MyBase.New("UC_TextboxNumbers.xaml")
+    End Sub
+End Class
+Public Class UC_TextboxCurrency
+    Inherits Feldsteuerung
+    Public Sub New()
+        MyBase.New("UC_TextboxCurrency.xaml")
+    End Sub
+End Class
+Public Class UC_TextboxText
+    Inherits Feldsteuerung
+    Public Sub New()
+        MyBase.New("UC_TextboxText.xaml")
+    End Sub
+End Class
+Public Class UC_TextboxLabel
+    Inherits Feldsteuerung
+    Public Sub New()
+        MyBase.New("UC_TextboxLabel.xaml")
+    End Sub
+End Class
+Public Class UC_TextboxMail
+    Inherits Feldsteuerung
+    Public Sub New()
+        MyBase.New("UC_TextboxMail.xaml")
+    End Sub
+End Class
+Public Class UC_TextboxTextAutosize
+    Inherits Feldsteuerung
+    Public Sub New()
+        MyBase.New("UC_TextboxTextAutosize.xaml")
+    End Sub
+End Class
+Public Class UC_TextboxPassword
+    Inherits Feldsteuerung
+    Public Sub New()
+        MyBase.New("UC_TextboxPassword.xaml")
+    End Sub
+End Class
+Public Class UC_ToggleSwitch
+    Inherits Feldsteuerung
+    Public Sub New()
+        MyBase.New("UC_ToggleSwitch.xaml")
+    End Sub
+End Class
+''' <summary>The search box of a page (UC_TextboxSearch.xaml: its text box).</summary>
+Public Class UC_TextboxSearch
+    Inherits Feldsteuerung
+    Public Sub New()
+        MyBase.New("UC_TextboxSearch.xaml")
+    End Sub
+End Class
+''' <summary>UC_ToggleSwitch's switch (ShellControls.vb).</summary>
+Public Class Toggle : Inherits MahApps.Metro.Controls.ToggleSwitch : End Class
 ''' <summary>Chart controls: the last statement they were given.</summary>
 Public Class UC_Statistik
     Inherits UserControl
@@ -248,16 +411,24 @@ End Class
 
 ''' <summary>Colours of the theme (plain values here).</summary>
 Public Class clsThememanager
-    Public Shared Property Default_Green As Object = "Green"
-    Public Shared Property Default_Red As Object = "Red"
-    Public Shared Property Default_Yellow_Dark As Object = "YellowDark"
-    Public Shared Property Default_SlateGray As Object = "SlateGray"
-    Public Shared Property Default_Transparent As Object = "Transparent"
-    Public Shared Property Default_Blue As Object = "Blue"
-    Public Shared Property BorderLine_GrayLight As Object = "GrayLight"
-    Public Shared Property Default_Yellow As Object = "Yellow"
-    Public Shared Property White As Object = "White"
-    Public Shared Property Default_Black As Object = "Black"
+    Private Shared Function B(s As String) As Object
+        Return New System.Windows.Media.SolidColorBrush With {.Farbe = s}
+    End Function
+    Public Shared Property Default_Green As Object = B("Green")
+    Public Shared Property Default_Green_Light1 As Object = B("GreenLight1")
+    Public Shared Property Default_Red As Object = B("Red")
+    Public Shared Property Default_Red_Light1 As Object = B("RedLight1")
+    Public Shared Property Default_Yellow_Dark As Object = B("YellowDark")
+    Public Shared Property Default_Yellow_Dark2 As Object = B("YellowDark2")
+    Public Shared Property Default_Yellow_Light As Object = B("YellowLight")
+    Public Shared Property Default_SlateGray As Object = B("SlateGray")
+    Public Shared Property Default_Transparent As Object = B("Transparent")
+    Public Shared Property Default_Blue As Object = B("Blue")
+    Public Shared Property Default_Blue_Light3 As Object = B("BlueLight3")
+    Public Shared Property BorderLine_GrayLight As Object = B("GrayLight")
+    Public Shared Property Default_Yellow As Object = B("Yellow")
+    Public Shared Property White As Object = B("#FFFFFFFF")
+    Public Shared Property Default_Black As Object = B("Black")
     Public Shared Property Color_Default_Blue_Light3 As Object = "BlueLight3"
     Public Shared Property Color_Default_Yellow_Dark As Object = "YellowDark"
     Public Shared Property Color_Default_SlateGray As Object = "SlateGray"
@@ -268,7 +439,8 @@ End Class
 
 Namespace Global.cyneren.base
     ''' <summary>Stand-in for 003's SetValues where it fills WPF combo boxes: SetComboSource runs the statement and
-    ''' gives the rows to the (stand-in) combo box; the named fillers of the other pages fill nothing.</summary>
+    ''' gives the rows to the (stand-in) combo box, with the columns it shows and selects by; SetComboSource_Auftragsstatus
+    ''' does so with the statement of 003's SetValues.vb; the named fillers of the other pages fill nothing.</summary>
     Public Class SetValues
         Public Shared Sub SetComboSource(cbo As Object, strSQL As String, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, Conn_SQL As SqlClient.SqlConnection)
             Dim dt As New DataTable
@@ -280,9 +452,12 @@ Namespace Global.cyneren.base
                 cbo.Items.Add(r)
             Next
             cbo.ItemsSource = dt.DefaultView
+            If TypeOf cbo Is ComboBox Then cbo.DisplayMemberPath = strDisplayMemberPath : cbo.SelectedValuePath = strSelectedValuePath
+        End Sub
+        Public Shared Sub SetComboSource_Auftragsstatus(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection)
+            SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "[Group])='Auftragsstatus'", ClientID), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
         End Sub
         Public Shared Sub SetComboSource_Auftragsart(ParamArray a() As Object) : End Sub
-        Public Shared Sub SetComboSource_Auftragsstatus(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Aufträge(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Aufträge_Ressourcenmanager(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_FahrzeugeUndGeräte(ParamArray a() As Object) : End Sub

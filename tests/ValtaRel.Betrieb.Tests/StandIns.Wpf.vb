@@ -55,8 +55,35 @@ Namespace Global.System.Windows
         Public Sub New(v As Double, Optional t As GridUnitType = GridUnitType.Pixel)
         End Sub
     End Structure
+    Public Class DependencyObject
+        Public Sub SetValue(p As Object, v As Object)
+        End Sub
+        Public Sub ClearValue(p As Object)
+        End Sub
+    End Class
+    Public Class UIElement
+        Inherits DependencyObject
+        Public Shared OpacityProperty As Object
+        Public Sub BeginAnimation(p As Object, a As Object)
+        End Sub
+    End Class
+    ''' <summary>The logical tree as WPF walks it: a panel's Children, an items control's Items, a content control's
+    ''' Content, a border's Child.</summary>
+    Public Class LogicalTreeHelper
+        Public Shared Function GetChildren(o As Object) As IEnumerable
+            If TypeOf o Is Controls.Panel Then Return CType(o, Controls.Panel).Children
+            If TypeOf o Is Controls.ItemsControl Then Return CType(o, Controls.ItemsControl).Items
+            Dim c = If(TypeOf o Is Controls.ContentControl, CType(o, Controls.ContentControl).Content, If(TypeOf o Is Controls.Border, CType(o, Controls.Border).Child, Nothing))
+            Return If(c Is Nothing, New Object() {}, {c})
+        End Function
+        Public Shared Function GetParent(o As Object) As DependencyObject
+            Return TryCast(o, FrameworkElement)?.Parent
+        End Function
+    End Class
     Public Class FrameworkElement
+        Inherits UIElement
         Public Property Parent As Object
+        Public Property DataContext As Object
         Public Property Tag As Object
         Public Property Name As String
         Public Property Visibility As Visibility
@@ -80,12 +107,12 @@ Namespace Global.System.Windows
         End Sub
         Public Sub UpdateLayout()
         End Sub
-        Public Sub SetValue(p As Object, v As Object)
-        End Sub
         Public Event MouseDoubleClick(sender As Object, e As Input.MouseButtonEventArgs)
         Public Event Initialized(sender As Object, e As EventArgs)
         Public Event Loaded(sender As Object, e As RoutedEventArgs)
         Public Event PreviewMouseDown(sender As Object, e As RoutedEventArgs)
+        Public Event PreviewKeyDown(sender As Object, e As Input.KeyEventArgs)
+        Public Event LostFocus(sender As Object, e As RoutedEventArgs)
     End Class
     Public Class Window
         Inherits FrameworkElement
@@ -115,13 +142,24 @@ Namespace Global.System.Windows
             Return MessageBoxResult.OK
         End Function
     End Class
+    Public Class ResourceDictionary
+        Inherits Dictionary(Of Object, Object)
+        Public ReadOnly Property MergedDictionaries As New List(Of ResourceDictionary)
+    End Class
     Public Class Application
         Public Shared Property Current As New Application
-        Public ReadOnly Property Resources As New Dictionary(Of Object, Object)
+        Public ReadOnly Property Resources As New ResourceDictionary
         Public Function TryFindResource(key As Object) As Object
             Return Nothing
         End Function
+        Public Function FindResource(key As Object) As Object
+            Return Nothing
+        End Function
     End Class
+    Public Structure Duration
+        Public Sub New(t As TimeSpan)
+        End Sub
+    End Structure
     Public Module SystemParameters
     End Module
 End Namespace
@@ -151,17 +189,68 @@ Namespace Global.System.Windows.Threading
 End Namespace
 
 Namespace Global.System.Windows.Media
+    ''' <summary>A brush: its colour as WPF writes it ("#FFFFFFFF").</summary>
     Public Class SolidColorBrush
         Public Shared ColorProperty As Object
+        Public Property Farbe As String = "#FFFFFFFF"
         Public Sub BeginAnimation(p As Object, a As Object)
         End Sub
+        Public Overrides Function ToString() As String
+            Return Farbe
+        End Function
     End Class
     Public Structure Color
     End Structure
     Public Class BrushConverter
         Public Function ConvertFromString(s As String) As Object
-            Return New SolidColorBrush
+            Return New SolidColorBrush With {.Farbe = s}
         End Function
+        Public Function ConvertFrom(s As Object) As Object
+            Return ConvertFromString(CStr(s))
+        End Function
+    End Class
+    Public Class ColorConverter
+        Public Function ConvertFrom(s As Object) As Object
+            Return New Color
+        End Function
+    End Class
+    ''' <summary>WPF's parent lookup: the stand-ins keep one tree.</summary>
+    Public Class VisualTreeHelper
+        Public Shared Function GetParent(o As Object) As DependencyObject
+            Return LogicalTreeHelper.GetParent(o)
+        End Function
+    End Class
+End Namespace
+
+Namespace Global.System.Windows.Media.Animation
+    Public Enum EasingMode
+        EaseIn
+        EaseOut
+        EaseInOut
+    End Enum
+    Public Class BackEase
+        Public Property EasingMode As EasingMode
+    End Class
+    Public Class ColorAnimation
+        Public Property Duration As Duration
+        Public Property AutoReverse As Boolean
+        Public Property From As Color?
+        Public Property [To] As Color?
+        Public Property EasingFunction As Object
+    End Class
+    Public Class DoubleAnimation
+        Public Property Duration As Duration
+        Public Property AutoReverse As Boolean
+        Public Property From As Double?
+        Public Property [To] As Double?
+        Public Property EasingFunction As Object
+    End Class
+End Namespace
+
+Namespace Global.System.Windows.Media.Imaging
+    Public Class BitmapImage
+        Public Sub New(u As Uri)
+        End Sub
     End Class
 End Namespace
 
@@ -176,6 +265,10 @@ Namespace Global.System.Windows.Input
         Public Shared ReadOnly Property Wait As Object = "Wait"
         Public Shared ReadOnly Property Arrow As Object = "Arrow"
         Public Shared ReadOnly Property Hand As Object = "Hand"
+    End Class
+    Public Class KeyEventArgs
+        Inherits RoutedEventArgs
+        Public Property Key As Object
     End Class
     Public Class TextCompositionEventArgs
         Inherits RoutedEventArgs
@@ -209,6 +302,7 @@ Namespace Global.System.Windows.Controls
         Public Property Orientation As Orientation
     End Class
     Public Class WrapPanel : Inherits Panel : End Class
+    Public Class VirtualizingStackPanel : Inherits StackPanel : End Class
     Public Class Grid
         Inherits Panel
         Public ReadOnly Property ColumnDefinitions As New List(Of ColumnDefinition)
@@ -245,6 +339,24 @@ Namespace Global.System.Windows.Controls
     Public Class UserControl : Inherits ContentControl : End Class
     Public Class Page
         Inherits UserControl
+        Public Function FindName(n As String) As Object
+            Return [GetType]().GetField(n, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)?.GetValue(Me)
+        End Function
+    End Class
+    Public Class TabControl
+        Inherits ItemsControl
+        Public Property SelectedIndex As Integer
+        Public Property SelectedItem As Object
+        Public Event SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+    End Class
+    Public Class TabItem
+        Inherits ContentControl
+        Public Shared BackgroundProperty As Object
+        Public Property Header As Object
+    End Class
+    Public Class ToolTip
+        Inherits ContentControl
+        Public Property Style As Style
     End Class
     Public Class Frame : Inherits ContentControl : End Class
     Public Class Expander : Inherits ContentControl : End Class
@@ -277,33 +389,101 @@ Namespace Global.System.Windows.Controls
         Public Property FontSize As Double
         Public Property TextAlignment As TextAlignment
     End Class
+    ''' <summary>A text box: a new text raises TextChanged, as typing does.</summary>
     Public Class TextBox
         Inherits FrameworkElement
+        Private _Text As String = ""
         Public Property Text As String
+            Get
+                Return _Text
+            End Get
+            Set(value As String)
+                If value = _Text Then Exit Property
+                _Text = If(value, "")
+                RaiseEvent TextChanged(Me, New TextChangedEventArgs)
+            End Set
+        End Property
         Public Event TextChanged(sender As Object, e As TextChangedEventArgs)
         Public Event PreviewTextInput(sender As Object, e As Input.TextCompositionEventArgs)
     End Class
     Public Class TextChangedEventArgs : Inherits RoutedEventArgs : End Class
     Public Class SelectionChangedEventArgs : Inherits RoutedEventArgs : End Class
+    ''' <summary>A date picker: SelectedDate and its Text (a date that parses) follow each other; a new date raises
+    ''' SelectedDateChanged.</summary>
     Public Class DatePicker
         Inherits FrameworkElement
+        Private _SelectedDate As Date?
         Public Property SelectedDate As Date?
+            Get
+                Return _SelectedDate
+            End Get
+            Set(value As Date?)
+                If Nullable.Equals(value, _SelectedDate) Then Exit Property
+                _SelectedDate = value
+                RaiseEvent SelectedDateChanged(Me, New SelectionChangedEventArgs)
+            End Set
+        End Property
         Public Property Text As String
+            Get
+                Return If(_SelectedDate.HasValue, _SelectedDate.Value.ToShortDateString, "")
+            End Get
+            Set(value As String)
+                Dim d As Date
+                SelectedDate = If(Date.TryParse(value, d), d, CType(Nothing, Date?))
+            End Set
+        End Property
         Public Event SelectedDateChanged(sender As Object, e As SelectionChangedEventArgs)
     End Class
     Public Class ItemsControl
         Inherits FrameworkElement
         Public ReadOnly Property Items As New List(Of Object)
         Public Property ItemsSource As Object
+        Public Shared Function ContainerFromElement(c As ItemsControl, e As Object) As Object
+            Return Nothing
+        End Function
     End Class
+    ''' <summary>A combo box over its Items (DataRowViews): SelectedIndex, SelectedItem, SelectedValue (the
+    ''' SelectedValuePath column) and Text (the DisplayMemberPath column) follow each other as in WPF; a new selection
+    ''' raises SelectionChanged. A value set while there are no items is kept.</summary>
     Public Class ComboBox
         Inherits ItemsControl
-        Public Property SelectedIndex As Integer = -1
-        Public Property SelectedValue As Object
-        Public Property SelectedItem As Object
+        Private _SelectedIndex As Integer = -1
+        Private _SelectedValue As Object
+        Public Property DisplayMemberPath As String
+        Public Property SelectedValuePath As String
         Public Property Text As String
         Public Property IsDropDownOpen As Boolean
+        Public Property IsEditable As Boolean
         Public Event SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+        Private Function Spalte(i As Integer, Pfad As String) As Object
+            Return If(String.IsNullOrEmpty(Pfad), Items(i), Items(i)(Pfad))
+        End Function
+        Public Property SelectedIndex As Integer
+            Get
+                Return _SelectedIndex
+            End Get
+            Set(value As Integer)
+                If value = _SelectedIndex Then Exit Property
+                _SelectedIndex = value
+                _SelectedValue = If(value < 0, Nothing, Spalte(value, SelectedValuePath))
+                If value >= 0 Then Text = CStr(Spalte(value, DisplayMemberPath))
+                RaiseEvent SelectionChanged(Me, New SelectionChangedEventArgs)
+            End Set
+        End Property
+        Public ReadOnly Property SelectedItem As Object
+            Get
+                Return If(_SelectedIndex < 0, Nothing, Items(_SelectedIndex))
+            End Get
+        End Property
+        Public Property SelectedValue As Object
+            Get
+                Return _SelectedValue
+            End Get
+            Set(value As Object)
+                If Items.Count = 0 Then _SelectedValue = value : Exit Property
+                SelectedIndex = Enumerable.Range(0, Items.Count).Where(Function(i) CStr(Spalte(i, SelectedValuePath)) = CStr(value)).DefaultIfEmpty(-1).First
+            End Set
+        End Property
     End Class
     Public Class MenuItem
         Inherits ItemsControl
@@ -319,7 +499,20 @@ Namespace Global.System.Windows.Controls
     ''' <summary>The grid of a page: its rows as DataRowViews, the selected ones first in SelectedItems.</summary>
     Public Class DataGrid
         Inherits ItemsControl
-        Public Property SelectedIndex As Integer = -1
+        Private _SelectedIndex As Integer = -1
+        ''' <summary>Selecting a row (a click) makes it the selection and raises SelectionChanged.</summary>
+        Public Property SelectedIndex As Integer
+            Get
+                Return _SelectedIndex
+            End Get
+            Set(value As Integer)
+                _SelectedIndex = value
+                SelectedItem = If(value < 0, Nothing, Items(value))
+                SelectedItems.Clear()
+                If value >= 0 Then SelectedItems.Add(SelectedItem)
+                RaiseEvent SelectionChanged(Me, New SelectionChangedEventArgs)
+            End Set
+        End Property
         Public Property SelectedItem As Object
         Public ReadOnly Property SelectedItems As New List(Of Object)
         Public ReadOnly Property Columns As New List(Of DataGridColumn)
@@ -339,15 +532,26 @@ Namespace Global.MahApps.Metro.Controls
         Public Property IsExpanded As Boolean
     End Class
     Public Class MetroTabItem
-        Inherits System.Windows.Controls.ContentControl
-        Public Property Header As Object
+        Inherits System.Windows.Controls.TabItem
     End Class
     Public Class MetroAnimatedTabControl
-        Inherits System.Windows.Controls.ItemsControl
+        Inherits System.Windows.Controls.TabControl
     End Class
+    ''' <summary>An on/off switch; a change of IsOn raises Toggled.</summary>
     Public Class ToggleSwitch
         Inherits System.Windows.FrameworkElement
+        Private _IsOn As Boolean
         Public Property IsOn As Boolean
+            Get
+                Return _IsOn
+            End Get
+            Set(value As Boolean)
+                If value = _IsOn Then Exit Property
+                _IsOn = value
+                RaiseEvent Toggled(Me, New System.Windows.RoutedEventArgs)
+            End Set
+        End Property
+        Public Event Toggled(sender As Object, e As System.Windows.RoutedEventArgs)
     End Class
 End Namespace
 
