@@ -1281,28 +1281,6 @@ CREATE TABLE dbo.tblMedes_CynerenEinsatzmanager (
 GO
 
 -- ===================================================================================================
-IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1300)
-INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1300, N'tblWDTourenStrecken'), (1301, N'tblFahrzeugPrüfTermine'), (1302, N'tblFieldValue');
-IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID BETWEEN 1300 AND 1302)
-INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Pflichtfeld) VALUES
- (-711971661, 1300, N'TourID', 4, N'Tour', 1),
- (345315901, 1300, N'Abschnitt', 0, N'Abschnitt', 0),
- (1300001, 1300, N'Menge', 4, N'Menge', 0),
- (1300002, 1300, N'Einheit', 0, N'Einheit', 0),
- (-1308071238, 1300, N'Sorting', 4, N'Reihenfolge', 0),
- (1300003, 1300, N'Bemerkungen', 0, N'Bemerkungen', 0),
- (1301001, 1301, N'PrüfTerminID', 4, N'Prüftermin', 0),
- (1301002, 1301, N'AuftragsErinnID', 4, N'Auftrag', 0),
- (1301003, 1301, N'Kennzeichen', 0, N'Kennzeichen', 1),
- (1301004, 1301, N'PrüfID', 4, N'Prüfart', 1),
- (1301005, 1301, N'Prüfstatus', 0, N'Status', 0),
- (1301006, 1301, N'PrüfTermin', 8, N'Termin', 0),
- (1301007, 1301, N'KM', 4, N'Kilometer', 0),
- (1301008, 1301, N'BetrStd', 4, N'Betriebsstunden', 0),
- (1301009, 1301, N'Notiz', 0, N'Kurznotiz', 0),
- (1302001, 1302, N'secondFieldValue', 8, N'Datum', 1),
- (1302002, 1302, N'FieldValue', 0, N'Beschreibung', 1);
-=======
 -- Data fields of the Betrieb pages (Auftragsmanager, Unfälle, Unfalldokumentation, Ressourcenmanager 2,
 -- Bestandszuweisung, Leistungserfassung, Straßenzuweisung and their dialogs): each field's title in the page's XAML
 -- names its tblSQLBuColumn row (Mod_Fields, Mod_Save). ColumnName is the column as the page's grid source and its save
@@ -1354,4 +1332,26 @@ GO
 -- as the page's grid source and its save name it (the Prüftermin's date is the grid's AktPrüfDatum through
 -- tblFlexiColumns.BUColumnID); ColumnType as Mod_Save reads it: 1 yes/no, 4 number, 8 date, 0 text. The numbers
 -- Tourenzuweisung's code names (TourID, Abschnitt, Sorting) keep their value.
--- ============================================================================================GO
+-- ===================================================================================================
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1300)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1300, N'tblWDTourenStrecken'), (1301, N'tblFahrzeugPrüfTermine'), (1302, N'tblFieldValue');
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID BETWEEN 1300 AND 1302)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Pflichtfeld) VALUES
+ (-711971661, 1300, N'TourID', 4, N'Tour', 1),
+ (345315901, 1300, N'Abschnitt', 0, N'Abschnitt', 0),
+ (1300001, 1300, N'Menge', 4, N'Menge', 0),
+ (1300002, 1300, N'Einheit', 0, N'Einheit', 0),
+ (-1308071238, 1300, N'Sorting', 4, N'Reihenfolge', 0),
+ (1300003, 1300, N'Bemerkungen', 0, N'Bemerkungen', 0),
+ (1301001, 1301, N'PrüfTerminID', 4, N'Prüftermin', 0),
+ (1301002, 1301, N'AuftragsErinnID', 4, N'Auftrag', 0),
+ (1301003, 1301, N'Kennzeichen', 0, N'Kennzeichen', 1),
+ (1301004, 1301, N'PrüfID', 4, N'Prüfart', 1),
+ (1301005, 1301, N'Prüfstatus', 0, N'Status', 0),
+ (1301006, 1301, N'PrüfTermin', 8, N'Termin', 0),
+ (1301007, 1301, N'KM', 4, N'Kilometer', 0),
+ (1301008, 1301, N'BetrStd', 4, N'Betriebsstunden', 0),
+ (1301009, 1301, N'Notiz', 0, N'Kurznotiz', 0),
+ (1302001, 1302, N'secondFieldValue', 8, N'Datum', 1),
+ (1302002, 1302, N'FieldValue', 0, N'Beschreibung', 1);
+GO
