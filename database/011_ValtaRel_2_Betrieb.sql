@@ -1331,11 +1331,13 @@ GO
 -- each field's title in the page's XAML names its tblSQLBuColumn row (Mod_Fields, Mod_Save). ColumnName is the column
 -- as the page's grid source and its save name it (the Prüftermin's date is the grid's AktPrüfDatum through
 -- tblFlexiColumns.BUColumnID); ColumnType as Mod_Save reads it: 1 yes/no, 4 number, 8 date, 0 text. The numbers
--- Tourenzuweisung's code names (TourID, Abschnitt, Sorting) keep their value.
+-- Tourenzuweisung's code names (TourID, Abschnitt, Sorting) keep their value; its tour title's colour is the tour's
+-- Farbe (GetTourColor reads the column its UC_EditColorColumnID names).
 -- ===================================================================================================
 IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1300)
-INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1300, N'tblWDTourenStrecken'), (1301, N'tblFahrzeugPrüfTermine'), (1302, N'tblFieldValue');
-IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID BETWEEN 1300 AND 1302)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1300, N'tblWDTourenStrecken'), (1301, N'tblFahrzeugPrüfTermine'), (1302, N'tblFieldValue'),
+ (1303, N'tblWDTouren');
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID BETWEEN 1300 AND 1303)
 INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Pflichtfeld) VALUES
  (-711971661, 1300, N'TourID', 4, N'Tour', 1),
  (345315901, 1300, N'Abschnitt', 0, N'Abschnitt', 0),
@@ -1353,5 +1355,6 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
  (1301008, 1301, N'BetrStd', 4, N'Betriebsstunden', 0),
  (1301009, 1301, N'Notiz', 0, N'Kurznotiz', 0),
  (1302001, 1302, N'secondFieldValue', 8, N'Datum', 1),
- (1302002, 1302, N'FieldValue', 0, N'Beschreibung', 1);
+ (1302002, 1302, N'FieldValue', 0, N'Beschreibung', 1),
+ (1303001, 1303, N'Farbe', 0, N'Farbe', 0);
 GO

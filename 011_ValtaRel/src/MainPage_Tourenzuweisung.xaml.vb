@@ -166,7 +166,7 @@ Public Class MainPage_Tourenzuweisung
 		strSQL = "SELECT tblSQLBuTable.Tablename
         FROM tblSQLBuColumn INNER JOIN tblSQLBuTable ON tblSQLBUColumn.BuTableID = tblSQLBuTable.BuTableID
         WHERE (((tblSQLBuColumn.BuColumnID)=@BuColumnID))"
-		Using SQLConnProgram2 As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+		Using SQLConnProgram2 As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 			Using SQLCommProgram2 As New SqlCommand(strSQL, SQLConnProgram2)
 				SQLCommProgram2.Parameters.AddWithValue("@BuColumnID", UC_TourIDTitle.UC_EditColorColumnID)
 				Using SRProgram2 As SqlDataReader = SQLCommProgram2.ExecuteReader()
@@ -181,7 +181,7 @@ Public Class MainPage_Tourenzuweisung
 		strSQL = "SELECT tblSQLBuColumn.ColumnName
         FROM tblSQLBuColumn
         WHERE (((tblSQLBuColumn.BuColumnID)=@BuColumnID))"
-		Using SQLConnProgram As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+		Using SQLConnProgram As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 			Using SQLCommProgram As New SqlCommand(strSQL, SQLConnProgram)
 				SQLCommProgram.Parameters.AddWithValue("@BuColumnID", UC_TourIDTitle.UC_EditColorColumnID)
 				Using SRProgram As SqlDataReader = SQLCommProgram.ExecuteReader()
@@ -195,7 +195,7 @@ Public Class MainPage_Tourenzuweisung
 		strSQL = "SELECT [" & Replace(strColumnname, "]", "]]") & "] FROM [" & Replace(strTablename, "]", "]]") & "]
         WHERE ([TourID] = " & lngTourID & ")"
 
-		Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+		Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 			Using SQLComm As New SqlCommand(strSQL, SQLConn)
 				SQLComm.Parameters.AddWithValue("@BuColumnID", UC_TourIDTitle.UC_EditColorColumnID)
 				Using SR = SQLComm.ExecuteReader
@@ -306,7 +306,7 @@ Public Class MainPage_Tourenzuweisung
                 End Select
             Next
 
-            Using SQLConnProgram As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConnProgram As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
                 If Fieldfound = True Then
 

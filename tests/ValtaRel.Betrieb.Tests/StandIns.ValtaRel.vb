@@ -159,36 +159,6 @@ Partial Public Module Mod_Funktionen
         ShowMessageBox(CurrentWindow, Title, Message)
     End Sub
     ' page framework (Mod_PageSettings, Mod_LockScreen ...): nothing to show here
-    ''' <summary>Mod_PageSettings' page start as far as the field framework goes: the page registered as the open one
-    ''' (DBObjectID, grid source), its combo boxes filled, its grid built with the page's selection handler and the first
-    ''' row selected (none: the page's new record), its fields' change handlers and settings where the page asks.</summary>
-    Public Sub PageLoadStartParameter(P As clsMainPagePropertys, TeBloStartMenu As Object, Grid_Page As Object, Optional UC_Flexi As UC_Flexi = Nothing,
-            Optional TxtSearch As Object = Nothing, Optional MTC As Object = Nothing, Optional MTC_More As Object = Nothing, Optional a As Object = Nothing,
-            Optional b As Object = Nothing, Optional c As Object = Nothing, Optional d As Object = Nothing, Optional e As Object = Nothing, Optional f As Boolean = False,
-            Optional g As Boolean = True, Optional TimerSetData As Object = Nothing, Optional JumpToID As Long = 0, Optional DDBHelp As Object = Nothing,
-            Optional SetChangehandlerAndFieldsettings As Boolean = False)
-        lngActSourceID = P.lngSourceID : lngActDBObjectID = P.lngDBObjectID
-        DicMainPages(lngActDBObjectID) = P.ObjPage
-        DicPageUCs.Remove(lngActDBObjectID)
-        If P.ObjPage.GetType().GetMethod("SetComboboxen") IsNot Nothing Then
-            Using conn = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
-                P.ObjPage.SetComboboxen(conn)
-            End Using
-        End If
-        If UC_Flexi IsNot Nothing Then
-            UC_Flexi.BuildGrid(strActModul, lngActSourceID, lngActDBObjectID, True)
-            P.DGFlexi = UC_Flexi.GetDGMain
-            AddHandler P.DGFlexi.SelectionChanged, Sub(s, ev) P.ObjPage.DGrid_Flexi_SelectionChanged(s, ev)
-            If P.DGFlexi.Items.Count > 0 Then
-                If JumpToID <> 0 Then UC_Flexi.SetFocusonID(JumpToID) Else P.DGFlexi.SelectedIndex = 0
-            ElseIf P.ObjPage.GetType().GetMethod("btnNew_Click") IsNot Nothing Then
-                P.ObjPage.btnNew_Click(Nothing, Nothing)
-            End If
-        End If
-        If SetChangehandlerAndFieldsettings Then SetAllFieldSettings(P.ObjPage, P.ObjPage)
-    End Sub
-    Public Sub PageVisibleChange_ToVisible(p As clsMainPagePropertys)
-    End Sub
     Public Sub RefreshUCFlexi(sender As Object, e As RoutedEventArgs)
     End Sub
     Public Sub SetPagePrecedureTimer(t As Object)
@@ -251,6 +221,36 @@ Public Class StatusText
 End Class
 
 Public Module Mod_PageSettings
+    ''' <summary>Mod_PageSettings' page start as far as the field framework goes: the page registered as the open one
+    ''' (DBObjectID, grid source), its combo boxes filled, its grid built with the page's selection handler and the first
+    ''' row selected (none: the page's new record), its fields' change handlers and settings where the page asks.</summary>
+    Public Sub PageLoadStartParameter(P As clsMainPagePropertys, TeBloStartMenu As Object, Grid_Page As Object, Optional UC_Flexi As UC_Flexi = Nothing,
+            Optional TxtSearch As Object = Nothing, Optional MTC As Object = Nothing, Optional MTC_More As Object = Nothing, Optional a As Object = Nothing,
+            Optional b As Object = Nothing, Optional c As Object = Nothing, Optional d As Object = Nothing, Optional e As Object = Nothing, Optional f As Boolean = False,
+            Optional g As Boolean = True, Optional TimerSetData As Object = Nothing, Optional JumpToID As Long = 0, Optional DDBHelp As Object = Nothing,
+            Optional SetChangehandlerAndFieldsettings As Boolean = False)
+        lngActSourceID = P.lngSourceID : lngActDBObjectID = P.lngDBObjectID
+        DicMainPages(lngActDBObjectID) = P.ObjPage
+        DicPageUCs.Remove(lngActDBObjectID)
+        If P.ObjPage.GetType().GetMethod("SetComboboxen") IsNot Nothing Then
+            Using conn = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
+                P.ObjPage.SetComboboxen(conn)
+            End Using
+        End If
+        If UC_Flexi IsNot Nothing Then
+            UC_Flexi.BuildGrid(strActModul, lngActSourceID, lngActDBObjectID, True)
+            P.DGFlexi = UC_Flexi.GetDGMain
+            AddHandler P.DGFlexi.SelectionChanged, Sub(s, ev) P.ObjPage.DGrid_Flexi_SelectionChanged(s, ev)
+            If P.DGFlexi.Items.Count > 0 Then
+                If JumpToID <> 0 Then UC_Flexi.SetFocusonID(JumpToID) Else P.DGFlexi.SelectedIndex = 0
+            ElseIf P.ObjPage.GetType().GetMethod("btnNew_Click") IsNot Nothing Then
+                P.ObjPage.btnNew_Click(Nothing, Nothing)
+            End If
+        End If
+        If SetChangehandlerAndFieldsettings Then SetAllFieldSettings(P.ObjPage, P.ObjPage)
+    End Sub
+    Public Sub PageVisibleChange_ToVisible(p As clsMainPagePropertys)
+    End Sub
     ''' <summary>Mod_PageSettings' check before a save, as far as the field framework goes: the mandatory fields.</summary>
     Public Function CheckBeforeSave(depObject As Object, Optional AllowSave As Boolean = False, Optional CheckSelectedItems As Boolean = True) As String
         Return If(SetAllFields_CheckPflichtfelder(depObject), Anweisung("Mod_PageSettings.vb", "Eingabefelder, die mit", vbNewLine), "")
@@ -440,7 +440,7 @@ End Class
 Namespace Global.cyneren.base
     ''' <summary>Stand-in for 003's SetValues where it fills WPF combo boxes: SetComboSource runs the statement and
     ''' gives the rows to the (stand-in) combo box, with the columns it shows and selects by; SetComboSource_Auftragsstatus
-    ''' does so with the statement of 003's SetValues.vb; the named fillers of the other pages fill nothing.</summary>
+    ''' and _NKAbschnitte do so with the statement of 003's SetValues.vb; the named fillers of the other pages fill nothing.</summary>
     Public Class SetValues
         Public Shared Sub SetComboSource(cbo As Object, strSQL As String, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, Conn_SQL As SqlClient.SqlConnection)
             Dim dt As New DataTable
@@ -467,7 +467,9 @@ Namespace Global.cyneren.base
         Public Shared Sub SetComboSource_Kunden(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Leistungsbereiche(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Material(ParamArray a() As Object) : End Sub
-        Public Shared Sub SetComboSource_NKAbschnitte(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_NKAbschnitte(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection)
+            SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "IsDeleted=0 AND ([tbl NK Abschnitte].SchnittID IS NUll", ClientID), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
+        End Sub
         Public Shared Sub SetComboSource_Personaldaten(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Personalkolonne(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Prioritäten(ParamArray a() As Object) : End Sub

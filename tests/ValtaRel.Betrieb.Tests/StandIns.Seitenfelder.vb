@@ -1,0 +1,110 @@
+' The XAML-named fields of the pages compiled for issue 31 (Tourenzuweisung, Prüftermine, the Infocenter's new entry),
+' from each page's .xaml as in StandIns.Fields.vb; a page with a constructor here is built from its own .xaml.
+Imports System.Windows.Controls
+
+Partial Public Class MainPage_Tourenzuweisung
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "MainPage_Tourenzuweisung.xaml")
+    End Sub
+    Friend Grid_Page, Row_Title, Row_Page, Row_Flexi, Col_1, Col_2, brdUeberschrift, ImgPage, txtStartmenuUser, SPPageNotch, btnFavorite As Object
+    Friend DDB_Help, MI_Help_Notes, MI_Helpcenter, MI_CreateAsStandAlone, btnPageSettings, btnRefresh, btnNotchOut, btnNotchIn, btnClosePage As Object
+    Friend AdminInfos, MTC, MTI_1, WP_1, UC_TourIDTitle, UC_TourID, UC_Abschnitt, UC_Menge, UC_Einheit, UC_Sorting, btnTourOrder, UC_Bemerkungen As Object
+    Friend btnNew, btnAbort, btnSave, btnSaveAndNext, UC_Search, GrZusatz, TeBloInfo_1, TeBloInfo_2, TeBloInfo_3, TeBloInfo_4, TeBloInfo_5 As Object
+    Friend UC_Flexi As UC_Flexi, TabControl_More, mti_Karte As Object, UC_Map As UC_Map, mti_Media, UC_Media, GrSplit_Horizontal, GrSplit_Vertical, brdLoadData, TeBloLoadData As Object
+End Class
+
+' What these pages and the code they reach (Mod_Funktionen.4.vb, UC_Flexi.3/.4, ClsDynamicContextMenu.vb) use beyond
+' the other stand-ins: plain holders.
+Partial Public Class UC_TextblockTitle
+    Public Property UC_EditColorColumnID As String = ""
+    Public Property UC_EditColorBackground As Object
+End Class
+Partial Public Class UC_Flexi
+    Public Sub WorkWithOpenArgs(ParamArray a() As Object)
+    End Sub
+End Class
+Partial Public Class UC_TabItemHaeder
+    Public Property UC_ShowWarning As System.Windows.Visibility
+End Class
+Partial Public Class clsThememanager
+    Public Shared Property Default_WhiteSmoke As Object = New System.Windows.Media.SolidColorBrush With {.Farbe = "WhiteSmoke"}
+    Public Shared Property Color_BorderLine_Gray As Object = "Gray"
+End Class
+Partial Public Module Mod_Funktionen
+    Public lngActSourceZusatzID As Long
+    Public Page_Portal_Global As Object
+End Module
+
+Namespace Global.System.Windows.Controls
+    Partial Public Class TextBlock
+        Public Property VerticalAlignment As Object
+        Public Property TextWrapping As Object
+        Public Property MaxWidth As Double
+        Public Property FontFamily As Object
+    End Class
+    Partial Public Class StackPanel
+        Public Property MaxWidth As Double
+    End Class
+    Partial Public Class Border
+        Public Property Effect As Object
+    End Class
+    Partial Public Class Page
+        Public ReadOnly Property CommandBindings As New List(Of Object)
+    End Class
+End Namespace
+Namespace Global.System.Windows.Media
+    Partial Public Class SolidColorBrush
+        Public Sub New()
+        End Sub
+        Public Sub New(c As Color)
+        End Sub
+    End Class
+    Partial Public Structure Color
+        Public Shared Function FromRgb(r As Byte, g As Byte, b As Byte) As Color
+            Return New Color
+        End Function
+    End Structure
+End Namespace
+Namespace Global.System.Windows.Input
+    Public Enum Key
+        N
+        S
+        W
+    End Enum
+    Public Enum ModifierKeys
+        None
+        Control
+    End Enum
+    Public Class KeyGesture
+        Public Sub New(k As Key, m As ModifierKeys)
+        End Sub
+    End Class
+    Public Class RoutedCommand
+        Public ReadOnly Property InputGestures As New List(Of KeyGesture)
+    End Class
+    Public Delegate Sub ExecutedRoutedEventHandler(sender As Object, e As RoutedEventArgs)
+    Public Class CommandBinding
+        Public Sub New(c As RoutedCommand, h As ExecutedRoutedEventHandler)
+        End Sub
+    End Class
+End Namespace
+Namespace Global.MahApps.Metro.Controls
+    Public Class Badged
+        Inherits System.Windows.FrameworkElement
+        Public Property Badge As Object
+        Public Property BadgeBackground As Object
+        Public Property BadgeFontSize As Double
+        Public Property BadgeFontWeight As Object
+    End Class
+    ''' <summary>The first ancestor of a type (the stand-ins keep one tree).</summary>
+    Public Class TreeHelper
+        Public Shared Function TryFindParent(Of T As Class)(o As Object) As T
+            Dim p = System.Windows.LogicalTreeHelper.GetParent(o)
+            Do Until p Is Nothing OrElse TypeOf p Is T
+                p = System.Windows.LogicalTreeHelper.GetParent(p)
+            Loop
+            Return TryCast(p, T)
+        End Function
+    End Class
+End Namespace

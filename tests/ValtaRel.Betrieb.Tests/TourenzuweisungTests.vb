@@ -1,0 +1,50 @@
+' Tourenzuweisung (98): the page laid out from its own MainPage_Tourenzuweisung.xaml with its own code and the field
+' framework against the stand-in: the grid of source 29 fills the titled fields (the tour's colour on its title), typed
+' changes and a new stretch (its order number the next of its tour) are saved into tblWDTourenStrecken by SaveData.
+Imports System.Windows.Controls
+
+<Collection("Betrieb")>
+Public Class TourenzuweisungTests
+    Inherits BetriebTest
+
+    Public Sub New(Fixture As SqlServerFixture)
+        MyBase.New(Fixture)
+    End Sub
+
+    Private Shared Function Innen(Feld As UserControl) As Object
+        Return CType(Feld.Content, Panel).Children(0)
+    End Function
+
+    <Fact>
+    Public Sub Felder_aus_der_Strecke_Aenderung_und_neue_Strecke()
+        Dim c = NeuerMandant()
+        Dim nord = Zeile("dbo.tblWDTouren", "ClientID", c, "TourNr", 1, "TourName", "Nord", "Farbe", "#FF00FF00")
+        Dim sued = Zeile("dbo.tblWDTouren", "ClientID", c, "TourNr", 2, "TourName", "Süd")
+        Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "Abschnitt", "K12")
+        Dim k13 = Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "Abschnitt", "K13")
+        Dim id = Zeile("dbo.tblWDTourenStrecken", "ClientID", c, "TourID", nord, "Abschnitt", "K12", "Menge", 3.5, "Einheit", "km", "Sorting", 1, "Bemerkungen", "räumen")
+
+        Dim p As New MainPage_Tourenzuweisung
+        Assert.Equal({"Nord", "K12", "3.5", "km", "1", "räumen"}, {Innen(p.UC_TourID).Text, Innen(p.UC_Abschnitt).Text, Innen(p.UC_Menge).Text,
+                     Innen(p.UC_Einheit).Text, Innen(p.UC_Sorting).Text, Innen(p.UC_Bemerkungen).Text})
+        Assert.Equal("#FF00FF00", p.UC_TourIDTitle.UC_EditColorBackground.ToString())
+
+        Innen(p.UC_Einheit).Text = "m"
+        Innen(p.UC_Bemerkungen).Text = "streuen"
+        Rufe(p, "SaveWithoutLockScreen")
+        Dim r = Abfrage("SELECT Einheit, Bemerkungen, Menge, Abschnitt FROM dbo.tblWDTourenStrecken WHERE TStreckID = @id", "@id", id).Rows(0)
+        Assert.Equal({"m", "streuen", "3.5", "K12"}, {CStr(r(0)), CStr(r(1)), CStr(r(2)), CStr(r(3))})
+
+        p.btnNew_Click(Nothing, Nothing)
+        Innen(p.UC_TourID).SelectedValue = sued
+        Innen(p.UC_Abschnitt).SelectedValue = k13
+        Innen(p.UC_Menge).Text = "2"
+        Innen(p.UC_Einheit).Text = "km"
+        Rufe(p, "SaveWithoutLockScreen")
+        Dim neu = Abfrage("SELECT Abschnitt, Menge, Sorting, ClientID FROM dbo.tblWDTourenStrecken WHERE TourID = @t", "@t", sued)
+        Assert.Equal(1, neu.Rows.Count)
+        Assert.Equal({"K13", "2", "1", CStr(c)}, neu.Rows(0).ItemArray.Select(Function(v) CStr(v)))
+        Assert.Empty(lstMessages)
+        Assert.Equal(2, lstStatusInfos.Where(Function(m) m = "Datensatz gespeichert").Count)
+    End Sub
+End Class
