@@ -23,6 +23,8 @@ End Class
 Partial Public Class UC_Flexi
     Public Sub WorkWithOpenArgs(ParamArray a() As Object)
     End Sub
+    Public Sub SetFlexiLabelAnzahl(v As Object, t As Object)
+    End Sub
 End Class
 Partial Public Class UC_TabItemHaeder
     Public Property UC_ShowWarning As System.Windows.Visibility
@@ -34,6 +36,10 @@ End Class
 Partial Public Module Mod_Funktionen
     Public lngActSourceZusatzID As Long
     Public Page_Portal_Global As Object
+    ''' <summary>A page setting (Mod_Funktionen.6.vb): its default here.</summary>
+    Public Function SetSettings(Title As String, SubTitle As String, Typ As String, Value As String, DBObjectID As Long, SQLConn As Object) As String
+        Return Value
+    End Function
 End Module
 
 Namespace Global.System.Windows.Controls
@@ -51,6 +57,9 @@ Namespace Global.System.Windows.Controls
     End Class
     Partial Public Class Page
         Public ReadOnly Property CommandBindings As New List(Of Object)
+    End Class
+    Partial Public Class ComboBox
+        Public Event GotFocus(sender As Object, e As RoutedEventArgs)
     End Class
 End Namespace
 Namespace Global.System.Windows.Media
@@ -108,3 +117,9 @@ Namespace Global.MahApps.Metro.Controls
         End Function
     End Class
 End Namespace
+
+Partial Public Class MainPage_Prueftermine
+    Public Sub New()
+        XamlStandIn.Load(Me, "MainPage_Prueftermine.xaml")
+    End Sub
+End Class

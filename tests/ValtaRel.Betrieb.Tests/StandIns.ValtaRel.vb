@@ -439,8 +439,8 @@ End Class
 
 Namespace Global.cyneren.base
     ''' <summary>Stand-in for 003's SetValues where it fills WPF combo boxes: SetComboSource runs the statement and
-    ''' gives the rows to the (stand-in) combo box, with the columns it shows and selects by; SetComboSource_Auftragsstatus
-    ''' and _NKAbschnitte do so with the statement of 003's SetValues.vb; the named fillers of the other pages fill nothing.</summary>
+    ''' gives the rows to the (stand-in) combo box, with the columns it shows and selects by; SetComboSource_Auftragsstatus,
+    ''' _NKAbschnitte and _FahrzeugeUndGeräte do so with the statement of 003's SetValues.vb; the other named fillers fill nothing.</summary>
     Public Class SetValues
         Public Shared Sub SetComboSource(cbo As Object, strSQL As String, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, Conn_SQL As SqlClient.SqlConnection)
             Dim dt As New DataTable
@@ -460,7 +460,9 @@ Namespace Global.cyneren.base
         Public Shared Sub SetComboSource_Auftragsart(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Aufträge(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Aufträge_Ressourcenmanager(ParamArray a() As Object) : End Sub
-        Public Shared Sub SetComboSource_FahrzeugeUndGeräte(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_FahrzeugeUndGeräte(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection, Optional Year As Long = Nothing)
+            SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "THEN Kennzeichen + ' (' + Fahrzeugbeschreibung", ClientID, Year), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
+        End Sub
         Public Shared Sub SetComboSource_Kostenstellen(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Kostenstellen2(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Kostentraeger(ParamArray a() As Object) : End Sub
@@ -487,21 +489,12 @@ Namespace Global.cyneren.base
     End Class
 End Namespace
 
-''' <summary>The members of MainPage_Prueftermine from its files not compiled here (.2/.3 are).</summary>
+''' <summary>The members of MainPage_Prueftermine from its files not compiled here (.xaml/.2/.3 and .vb/.2.vb are).</summary>
 Partial Public Class MainPage_Prueftermine
-    Public Shadows MainPagePropertys As New clsMainPagePropertys(132) With {.lngSourceID = 40, .lngAreaID = 3, .strTableIDField = "PrüfTerminID", .ObjPage = Me}
-    Private TimerSetData As New System.Windows.Threading.DispatcherTimer With {.Tag = "Start"}
-    Dim TxtSearch_Jahresübersicht As TextBox
-    Private TimerSearch_Jahresübersicht As New System.Windows.Threading.DispatcherTimer
     Private Sub SetDDB_Year()
     End Sub
     Private Sub SetDDB_Betriebszweig()
     End Sub
-    Public Sub SetComboboxen(SQLConn As SqlClient.SqlConnection)
-    End Sub
-    Private Function SaveWithoutLockScreen() As Task
-        Return Task.CompletedTask
-    End Function
     Public Sub LoadElements_Monthly()
     End Sub
     Public Sub LoadElements_KM()
