@@ -37,6 +37,8 @@ Partial Public Module Mod_Funktionen
     Public lngActSourceZusatzID As Long
     Public Page_Portal_Global As Object
     ''' <summary>A page setting (Mod_Funktionen.6.vb): its default here.</summary>
+    Public Sub ShowLoading_Page(Show As Boolean, LoadingObject As Object)
+    End Sub
     Public Function SetSettings(Title As String, SubTitle As String, Typ As String, Value As String, DBObjectID As Long, SQLConn As Object) As String
         Return Value
     End Function
@@ -57,9 +59,36 @@ Namespace Global.System.Windows.Controls
     End Class
     Partial Public Class Page
         Public ReadOnly Property CommandBindings As New List(Of Object)
+        ''' <summary>The page's address in its frame (as the lock screen opened it).</summary>
+        Public ReadOnly Property NavigationService As New Navigation.NavigationService
     End Class
     Partial Public Class ComboBox
         Public Event GotFocus(sender As Object, e As RoutedEventArgs)
+    End Class
+End Namespace
+Namespace Global.System.Windows
+    Public Enum VerticalAlignment
+        Top
+        Center
+        Bottom
+        Stretch
+    End Enum
+End Namespace
+Namespace Global.System.Windows.Media.Effects
+    Public Enum RenderingBias
+        Performance
+        Quality
+    End Enum
+    Public Class DropShadowEffect
+        Public Property BlurRadius As Double
+        Public Property ShadowDepth As Double
+        Public Property Color As Object
+        Public Property RenderingBias As RenderingBias
+    End Class
+End Namespace
+Namespace Global.System.Windows.Navigation
+    Public Class NavigationService
+        Public Property Source As New Uri("/ValtaRel;component/Seite.xaml", UriKind.Relative)
     End Class
 End Namespace
 Namespace Global.System.Windows.Media
@@ -67,6 +96,10 @@ Namespace Global.System.Windows.Media
         Public Sub New()
         End Sub
         Public Sub New(c As Color)
+        End Sub
+    End Class
+    Public Class FontFamily
+        Public Sub New(Name As String)
         End Sub
     End Class
     Partial Public Structure Color
@@ -118,8 +151,34 @@ Namespace Global.MahApps.Metro.Controls
     End Class
 End Namespace
 
+Partial Public Module Mod_PageSettings
+    Public Sub SetTitle_NewOrSave(boolNew As Boolean, Teblo As Object)
+    End Sub
+End Module
+
 Partial Public Class MainPage_Prueftermine
     Public Sub New()
         XamlStandIn.Load(Me, "MainPage_Prueftermine.xaml")
+    End Sub
+End Class
+
+Partial Public Class SubPage_Infocenter_Neu
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "SubPage_Infocenter_Neu.xaml")
+    End Sub
+    Friend Grid_Page, TeBloTitle, TabControl_More, mti_Pflichtangaben, UC_Kopfdaten_Datum, UC_Kopfdaten_Beschreibung, btnDeleteObject, btnAddObject As Object
+    Friend mti_Speichern, SP_CheckChangesParent, WP_CheckChanges, SP_SaveAbort, btnBack_Speichern, btnSave, brdLoading, TeBloSpeichern As Object
+End Class
+''' <summary>The Infocenter page (76, not compiled here) as its new-entry dialog reads it: the marked day and entry,
+''' the page's state, and the month it shows again after a save.</summary>
+Public Class MainPage_Infocenter
+    Public MainPagePropertys As New clsMainPagePropertys(76) With {.ObjPage = Me}
+    Public ActMarkDate As Date
+    Public ActTermin As String
+    Public strActMonth As String = "März"
+    Public ReadOnly lstMonate As New List(Of String)
+    Public Sub SetMonthComplete(Monthname As String)
+        lstMonate.Add(Monthname)
     End Sub
 End Class
