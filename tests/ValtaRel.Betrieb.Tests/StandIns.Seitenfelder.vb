@@ -182,3 +182,14 @@ Public Class MainPage_Infocenter
         lstMonate.Add(Monthname)
     End Sub
 End Class
+
+Partial Public Class SubPage_Ressourcenmanager_Neu
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "SubPage_Ressourcenmanager_Neu.xaml")
+    End Sub
+    Friend Grid_Page, TeBloTitle, MTC, MTI_Grunddaten, UC_Date, cb_Herausgeber, cb_Empfänger, btnWeiter, btnWeiter_AuftragDirect, MTI_Vergabe As Object
+    Friend WithEvents RB_VK, RB_Leih, RB_M, RB_F, RB_A As RadioButton
+    Friend btnWeiter_Vergabe, MTI_Auftrag, Tab_Auftraege, NEU, cb_IntExt, cb_Kostenträger, cb_Kostenstelle, tb_MWST, tb_Text, vorhanden, cb_Auftrag As Object
+    Friend StepBackAufträge, btnWeiter_Auftraege, btnSave_AuftragDirect, MTI_Ressource, btnBack_Ressource, btnWeiter_Ressource As Object
+End Class

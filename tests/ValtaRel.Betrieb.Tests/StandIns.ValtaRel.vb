@@ -186,7 +186,10 @@ Partial Public Module Mod_Funktionen
 End Module
 
 Public Module Mod_LockScreen
+    ''' <summary>The addresses of the pages the lock screen opened.</summary>
+    Public lstLockScreens As New List(Of String)
     Public Sub SwitchLockScreen(ModulName As String, strUri As String, Optional OpenPage As Boolean? = Nothing)
+        If OpenPage.GetValueOrDefault Then lstLockScreens.Add(strUri)
     End Sub
 End Module
 
