@@ -21,6 +21,7 @@ Partial Public Class UC_TextblockTitle
     Public Property UC_EditColorBackground As Object
 End Class
 Partial Public Class UC_Flexi
+    Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
     Public Sub WorkWithOpenArgs(ParamArray a() As Object)
     End Sub
     Public Sub SetFlexiLabelAnzahl(v As Object, t As Object)

@@ -436,7 +436,7 @@ Namespace Global.System.Windows.Controls
     End Class
     Public Class ItemsControl
         Inherits FrameworkElement
-        Public ReadOnly Property Items As New List(Of Object)
+        Public ReadOnly Property Items As New ItemCollection
         Public Property ItemsSource As Object
         Public Shared Function ContainerFromElement(c As ItemsControl, e As Object) As Object
             Return Nothing
