@@ -1,5 +1,6 @@
-' The XAML-named fields of the pages compiled for issue 31 (Tourenzuweisung, Prüftermine, the Infocenter's new entry),
-' from each page's .xaml as in StandIns.Fields.vb; a page with a constructor here is built from its own .xaml.
+' The XAML-named fields of the pages compiled for issue 31 (Tourenzuweisung, Prüftermine, the Infocenter's and the
+' Ressourcenmanager's new-entry pages), from each page's .xaml as in StandIns.Fields.vb; a page with a constructor here
+' is built from its own .xaml.
 Imports System.Windows.Controls
 
 Partial Public Class MainPage_Tourenzuweisung
@@ -37,9 +38,9 @@ End Class
 Partial Public Module Mod_Funktionen
     Public lngActSourceZusatzID As Long
     Public Page_Portal_Global As Object
-    ''' <summary>A page setting (Mod_Funktionen.6.vb): its default here.</summary>
     Public Sub ShowLoading_Page(Show As Boolean, LoadingObject As Object)
     End Sub
+    ''' <summary>A page setting (Mod_Funktionen.6.vb): its default here.</summary>
     Public Function SetSettings(Title As String, SubTitle As String, Typ As String, Value As String, DBObjectID As Long, SQLConn As Object) As String
         Return Value
     End Function
