@@ -54,11 +54,17 @@ FROM dbo.tblAuftrBerechtigung b
     INNER JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = b.PersNr')
 GO
 
+-- The What3Words address of an order (the page's field UC_What3Words).
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblAuftragserinnerung' AND COLUMN_NAME = N'What3Words')
+ALTER TABLE dbo.tblAuftragserinnerung ADD What3Words nvarchar(100) NULL
+GO
+
 -- Orders with their routing between approval departments: Status 1 = passed on (to a higher department),
--- 2 = handed back.
+-- 2 = handed back; and the order's columns the page's fields show beyond those of the orders' view.
 IF OBJECT_ID(N'dbo.vw_Aufträge_ohne_Prüftermine_Berechtigt') IS NULL
 EXEC(N'CREATE VIEW dbo.[vw_Aufträge_ohne_Prüftermine_Berechtigt] AS
-SELECT v.*, a.VonAbteilID, a.ZuAbteilID, a.GenehmBemerk, ISNULL(a.GenehmStatus, 0) AS Status
+SELECT v.*, a.VonAbteilID, a.ZuAbteilID, a.GenehmBemerk, ISNULL(a.GenehmStatus, 0) AS Status,
+    a.Priorität, a.BearbeiterID, a.[Timestamp], a.What3Words
 FROM dbo.[vw_Aufträge_ohne_Prüftermine] v
     INNER JOIN dbo.tblAuftragserinnerung a ON a.AuftragsErinnID = v.AuftragsErinnID')
 GO
@@ -74,13 +80,15 @@ IF TYPE_ID(N'dbo.tblt_Auftrag_AuftragsErinnID') IS NULL
 CREATE TYPE dbo.tblt_Auftrag_AuftragsErinnID AS TABLE (AuftragsErinnID int NOT NULL)
 GO
 
--- Writes one column of one order from its text value (NULL for an empty value).
+-- Writes one column of one order from its text value (NULL for an empty value). The order's status comes by its
+-- grid name AuftragsstatusID (the grid's Status is the routing status).
 IF OBJECT_ID(N'dbo.Auftrag_SetColumn') IS NOT NULL DROP PROCEDURE dbo.Auftrag_SetColumn
 GO
 CREATE PROCEDURE dbo.Auftrag_SetColumn @AuftragsErinnID int, @ColumnName nvarchar(128), @Value nvarchar(max)
 AS
 BEGIN
     SET NOCOUNT ON;
+    IF @ColumnName = N'AuftragsstatusID' SET @ColumnName = N'Status';
     DECLARE @sql nvarchar(max) = N'UPDATE dbo.tblAuftragserinnerung SET [' + REPLACE(@ColumnName, N']', N']]') + N'] = NULLIF(@v, N'''') WHERE AuftragsErinnID = @id';
     EXEC sp_executesql @sql, N'@v nvarchar(max), @id int', @v = @Value, @id = @AuftragsErinnID;
 END
@@ -672,7 +680,8 @@ CREATE TABLE dbo.[tblFahrzeugPrüfTermine] (
     ErledigtVon nvarchar(20) NULL,
     ErledigtAm datetime NULL,
     [User] nvarchar(255) NULL,
-    [Timestamp] datetime NULL
+    [Timestamp] datetime NULL,
+    AuftragsErinnID int NULL
 )
 GO
 
@@ -687,7 +696,7 @@ SELECT t.PrüfTerminID, t.ClientID, t.Kennzeichen, f.Fahrzeugbeschreibung, f.Bet
     CASE WHEN t.PrüfStatusID = 1 AND t.PrüfTermin < GETDATE() THEN N''überfällig''
          WHEN t.PrüfStatusID = 1 AND DATEDIFF(day, GETDATE(), t.PrüfTermin) <= a.Vorlauftage THEN N''fällig in '' + CAST(DATEDIFF(day, GETDATE(), t.PrüfTermin) AS nvarchar(10)) + N'' Tagen'' END AS Warnung,
     t.KM, t.BetrStd, f.aktKMStand, f.aktBetrStand, t.KM - f.aktKMStand AS KMBisTermin, t.BetrStd - f.aktBetrStand AS BetrStdBisTermin,
-    t.ErledigtVon, t.ErledigtAm, t.Notiz, t.nächsterPrüftermin, 18 AS DBObjectID
+    t.ErledigtVon, t.ErledigtAm, t.Notiz, t.nächsterPrüftermin, 18 AS DBObjectID, t.AuftragsErinnID
 FROM dbo.[tblFahrzeugPrüfTermine] t
     LEFT JOIN dbo.[tblPrüfarten] a ON a.PrüfID = t.PrüfID
     LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.Kennzeichen = t.Kennzeichen AND f.ClientID = t.ClientID AND f.[Year] = YEAR(GETDATE())')
@@ -1084,7 +1093,9 @@ CREATE TABLE dbo.tblWDTourenStrecken (
     Abschnitt nvarchar(50) NULL,
     Einheit nvarchar(50) NULL,
     Sorting int NULL,
-    ClientID int NULL
+    ClientID int NULL,
+    Menge float NULL,
+    Bemerkungen nvarchar(max) NULL
 )
 GO
 
@@ -1270,4 +1281,83 @@ CREATE TABLE dbo.tblMedes_CynerenEinsatzmanager (
     EinsatzNr int NOT NULL,
     Einsatzstatus nvarchar(100) NULL
 )
+GO
+
+-- ===================================================================================================
+-- Data fields of the Betrieb pages (Auftragsmanager, Unfälle, Unfalldokumentation, Ressourcenmanager 2,
+-- Bestandszuweisung, Leistungserfassung, Straßenzuweisung and their dialogs): each field's title in the page's XAML
+-- names its tblSQLBuColumn row (Mod_Fields, Mod_Save). ColumnName is the column as the page's grid source and its save
+-- name it; ColumnType as Mod_Save reads it: 1 yes/no, 4 number, 8 date, 0 text.
+-- ===================================================================================================
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1200)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1200, N'tblAuftragserinnerung');
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID = 1200)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar) VALUES
+ (1200001, 1200, N'AuftragsstatusID', 4, N'Auftragsstatus', 1),
+ (1200002, 1200, N'X', 4, N'X', 1),
+ (1200003, 1200, N'Y', 4, N'Y', 1),
+ (1200004, 1200, N'User', 0, N'Erstellt von', 0),
+ (1200005, 1200, N'Erledigt', 1, N'Erledigt', 1),
+ (1200006, 1200, N'TeleEinsatzID', 4, N'Schadpunkt', 1),
+ (1200007, 1200, N'Timestamp', 8, N'Erstellt am', 0),
+ (1200008, 1200, N'AuftragsErinnID', 4, N'Auftragsnummer', 0),
+ (1200009, 1200, N'MerkDatum', 8, N'Merkdatum', 1),
+ (1200010, 1200, N'Name', 0, N'Name', 1),
+ (1200011, 1200, N'Auftrag', 0, N'Auftrag', 1),
+ (1200012, 1200, N'AuftragsDatum', 8, N'Auftragsdatum', 1),
+ (1200013, 1200, N'FreiAuftNr', 0, N'Freie Auftragsnummer', 1),
+ (1200014, 1200, N'Kategorie', 4, N'Kategorie', 1),
+ (1200015, 1200, N'AuftrUnterscheid', 4, N'Auftragsart', 1),
+ (1200016, 1200, N'Ortsbeschr', 0, N'Ortsbeschreibung', 1),
+ (1200017, 1200, N'ProbNr', 0, N'Leistungsbereich', 1),
+ (1200018, 1200, N'AusfuehrDurch', 0, N'Ausführung durch', 1),
+ (1200019, 1200, N'BuchPers', 0, N'Gebuchtes Personal', 0),
+ (1200020, 1200, N'ErledigungsTermin', 8, N'Termin', 1),
+ (1200021, 1200, N'ErledigtAm', 8, N'Erledigt am', 1),
+ (1200022, 1200, N'Priorität', 4, N'Priorität', 1),
+ (1200023, 1200, N'BearbeiterID', 4, N'Sachbearbeiter', 1),
+ (1200024, 1200, N'AnsprechPartner', 0, N'Ansprechpartner', 1),
+ (1200025, 1200, N'What3Words', 0, N'What3Words', 1),
+ (1200026, 1200, N'Sonstiges', 0, N'Sonstiges', 1),
+ (1200027, 1200, N'MWSt', 4, N'MwSt.', 1),
+ (1200028, 1200, N'Vorkkosten', 4, N'Vorkosten', 1),
+ (1200029, 1200, N'AuftragFür', 4, N'Auftrag für', 1),
+ (1200030, 1200, N'Kundennummer', 4, N'Kunde', 1),
+ (1200031, 1200, N'VerwHauhsID', 4, N'Kostenträger', 1),
+ (1200032, 1200, N'SachkontoID', 4, N'Sachkonto', 1),
+ (1200033, 1200, N'VerwKostenstID', 4, N'Kostenstelle', 1);
+GO
+
+-- ===================================================================================================
+-- Data fields of the Betrieb pages Tourenzuweisung (98), Prüftermine (132) and the Infocenter's new-entry dialog
+-- (SubPage_Infocenter_Neu; the Infocenter, Aufmaßübersicht, PWC and Page_Preise have no data field in their XAML):
+-- each field's title in the page's XAML names its tblSQLBuColumn row (Mod_Fields, Mod_Save). ColumnName is the column
+-- as the page's grid source and its save name it (the Prüftermin's date is the grid's AktPrüfDatum through
+-- tblFlexiColumns.BUColumnID); ColumnType as Mod_Save reads it: 1 yes/no, 4 number, 8 date, 0 text. The numbers
+-- Tourenzuweisung's code names (TourID, Abschnitt, Sorting) keep their value; its tour title's colour is the tour's
+-- Farbe (GetTourColor reads the column its UC_EditColorColumnID names).
+-- ===================================================================================================
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1300)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1300, N'tblWDTourenStrecken'), (1301, N'tblFahrzeugPrüfTermine'), (1302, N'tblFieldValue'),
+ (1303, N'tblWDTouren');
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID BETWEEN 1300 AND 1303)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Pflichtfeld) VALUES
+ (-711971661, 1300, N'TourID', 4, N'Tour', 1),
+ (345315901, 1300, N'Abschnitt', 0, N'Abschnitt', 0),
+ (1300001, 1300, N'Menge', 4, N'Menge', 0),
+ (1300002, 1300, N'Einheit', 0, N'Einheit', 0),
+ (-1308071238, 1300, N'Sorting', 4, N'Reihenfolge', 0),
+ (1300003, 1300, N'Bemerkungen', 0, N'Bemerkungen', 0),
+ (1301001, 1301, N'PrüfTerminID', 4, N'Prüftermin', 0),
+ (1301002, 1301, N'AuftragsErinnID', 4, N'Auftrag', 0),
+ (1301003, 1301, N'Kennzeichen', 0, N'Kennzeichen', 1),
+ (1301004, 1301, N'PrüfID', 4, N'Prüfart', 1),
+ (1301005, 1301, N'Prüfstatus', 0, N'Status', 0),
+ (1301006, 1301, N'PrüfTermin', 8, N'Termin', 0),
+ (1301007, 1301, N'KM', 4, N'Kilometer', 0),
+ (1301008, 1301, N'BetrStd', 4, N'Betriebsstunden', 0),
+ (1301009, 1301, N'Notiz', 0, N'Kurznotiz', 0),
+ (1302001, 1302, N'secondFieldValue', 8, N'Datum', 1),
+ (1302002, 1302, N'FieldValue', 0, N'Beschreibung', 1),
+ (1303001, 1303, N'Farbe', 0, N'Farbe', 0);
 GO
