@@ -361,7 +361,11 @@ CREATE TABLE dbo.tblAuftragserinnerung (
     Auftragsart nvarchar(255) NULL,
     Tätigkeit nvarchar(255) NULL,
     Sonstiges nvarchar(max) NULL,
-    AnsprechPartner nvarchar(255) NULL
+    AnsprechPartner nvarchar(255) NULL,
+    What3Words nvarchar(100) NULL, -- 011's order and accident pages: the What3Words address, the wished date,
+    Terminwunsch nvarchar(255) NULL, -- the vehicle and the place
+    Kennzeichen nvarchar(50) NULL,
+    Ortsbezeichnung nvarchar(255) NULL
 )
 GO
 
@@ -1382,9 +1386,10 @@ CREATE TABLE dbo.tblKunden (
 GO
 
 -- Orders apart from the inspection dates (category 'Prüftermine'), with their status, category and priority texts,
--- and the texts of 005's order and accident sheets (customer, cost centre, done or not). Kategorie holds the
--- category's KatKontrID (003 CreateTaskFromKataster, 011's Auftragsmanager). Farbe: the status colour (tblFieldValue
--- Auftragsstatus.secondFieldValue, as Colors.GetAuftragsColors reads it).
+-- and the texts of 005's order and accident sheets (customer, cost centre, done or not), then the columns of 011's
+-- order and accident pages' fields. Kategorie holds the category's KatKontrID (003 CreateTaskFromKataster, 011's
+-- Auftragsmanager). Farbe: the status colour (tblFieldValue Auftragsstatus.secondFieldValue, as
+-- Colors.GetAuftragsColors reads it).
 IF OBJECT_ID(N'dbo.vw_Aufträge_ohne_Prüftermine') IS NULL
 EXEC(N'CREATE VIEW dbo.[vw_Aufträge_ohne_Prüftermine] AS
 SELECT a.AuftragsErinnID, a.ClientID, a.[Year], a.Auftrag, s.FieldValue AS Auftragsstatus, a.Status AS AuftragsstatusID, s.secondFieldValue AS Farbe,
@@ -1401,7 +1406,8 @@ SELECT a.AuftragsErinnID, a.ClientID, a.[Year], a.Auftrag, s.FieldValue AS Auftr
     ks.VerwKostenstCode AS VerwKST, ks.VerwKostenstBeschreib AS VerwKSTBeschreib,
     vk.VerwCode AS Sachk, vk.VerwBeschreib AS SachkBeschreib,
     CAST(NULL AS nvarchar(max)) AS BuchPers, CAST(NULL AS nvarchar(max)) AS BuchGerät, CAST(NULL AS nvarchar(max)) AS BuchMat,
-    CASE WHEN a.Erledigt = 1 THEN N''erledigt'' ELSE N''offen'' END AS strErledigt
+    CASE WHEN a.Erledigt = 1 THEN N''erledigt'' ELSE N''offen'' END AS strErledigt,
+    a.Priorität, a.BearbeiterID, a.[Timestamp], a.What3Words, a.Terminwunsch, a.Kennzeichen, a.Ortsbezeichnung
 FROM dbo.tblAuftragserinnerung a
     LEFT JOIN dbo.tblFieldValue s ON s.[Group] = N''Auftragsstatus'' AND s.ClientID = a.ClientID AND s.FieldIdentity = a.Status
     LEFT JOIN dbo.tblAuftragserinnerungKategorien k ON CAST(k.KatKontrID AS nvarchar(20)) = a.Kategorie

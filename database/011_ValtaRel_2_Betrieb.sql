@@ -54,17 +54,11 @@ FROM dbo.tblAuftrBerechtigung b
     INNER JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = b.PersNr')
 GO
 
--- The What3Words address of an order (the page's field UC_What3Words).
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblAuftragserinnerung' AND COLUMN_NAME = N'What3Words')
-ALTER TABLE dbo.tblAuftragserinnerung ADD What3Words nvarchar(100) NULL
-GO
-
 -- Orders with their routing between approval departments: Status 1 = passed on (to a higher department),
--- 2 = handed back; and the order's columns the page's fields show beyond those of the orders' view.
+-- 2 = handed back.
 IF OBJECT_ID(N'dbo.vw_Aufträge_ohne_Prüftermine_Berechtigt') IS NULL
 EXEC(N'CREATE VIEW dbo.[vw_Aufträge_ohne_Prüftermine_Berechtigt] AS
-SELECT v.*, a.VonAbteilID, a.ZuAbteilID, a.GenehmBemerk, ISNULL(a.GenehmStatus, 0) AS Status,
-    a.Priorität, a.BearbeiterID, a.[Timestamp], a.What3Words
+SELECT v.*, a.VonAbteilID, a.ZuAbteilID, a.GenehmBemerk, ISNULL(a.GenehmStatus, 0) AS Status
 FROM dbo.[vw_Aufträge_ohne_Prüftermine] v
     INNER JOIN dbo.tblAuftragserinnerung a ON a.AuftragsErinnID = v.AuftragsErinnID')
 GO
@@ -1319,5 +1313,18 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
  (1200030, 1200, N'Kundennummer', 4, N'Kunde', 1),
  (1200031, 1200, N'VerwHauhsID', 4, N'Kostenträger', 1),
  (1200032, 1200, N'SachkontoID', 4, N'Sachkonto', 1),
- (1200033, 1200, N'VerwKostenstID', 4, N'Kostenstelle', 1);
+ (1200033, 1200, N'VerwKostenstID', 4, N'Kostenstelle', 1),
+ -- Unfälle (SaveData writes the table's own columns) and its new-record dialog (Pflichtangaben)
+ (1200034, 1200, N'Status', 4, N'Status', 1),
+ (1200035, 1200, N'Terminwunsch', 0, N'Terminwunsch', 1),
+ (1200036, 1200, N'StraßenID', 0, N'Ort', 1),
+ (1200037, 1200, N'Tätigkeit', 0, N'Arbeit', 1),
+ (1200038, 1200, N'Kennzeichen', 0, N'Fahrzeug', 1),
+ (1200039, 1200, N'Ortsbezeichnung', 0, N'Ortsbezeichnung', 1);
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1200040)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar, Pflichtfeld) VALUES
+ (1200040, 1200, N'Name', 0, N'Name', 1, 1),
+ (1200041, 1200, N'MerkDatum', 8, N'Datum', 1, 1),
+ (1200042, 1200, N'AuftragsDatum', 8, N'Auftragsdatum', 1, 1),
+ (1200043, 1200, N'Auftrag', 0, N'Unfall', 1, 1);
 GO

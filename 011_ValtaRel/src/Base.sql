@@ -873,4 +873,7 @@ INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCap
 -- (011_ValtaRel_2_Betrieb.sql), linked by BUColumnID for Mod_Fields' GetViewColumnName.
 INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey, BUColumnID) VALUES
  (2007, 2, 'ErstelltVon', 'Erstellt von', 'Text', 7, 100, 0, 1200004),
- (2008, 2, 'Ausführer', 'Ausführung durch', 'Text', 8, 100, 0, 1200018);
+ (2008, 2, 'Ausführer', 'Ausführung durch', 'Text', 8, 100, 0, 1200018),
+ (26007, 26, 'AuftragsstatusID', 'Status-Nr.', 'Zahl', 7, 60, 0, 1200034),
+ (26008, 26, 'Abschnitt', 'Abschnitt', 'Text', 8, 100, 0, 1200036),
+ (26009, 26, 'Ausführer', 'Ausführer', 'Text', 9, 100, 0, 1200018);

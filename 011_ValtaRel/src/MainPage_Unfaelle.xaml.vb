@@ -27,9 +27,14 @@ Public Class MainPage_Unfaelle : Inherits Page
 
     ''' <summary>
     ''' Muss als Public Variable definiert werden, damit der Messagebox der gleiche Grid wie die Page ist
+    ''' (the grid the page start hands to MainPagePropertys)
     ''' </summary>
     ''' <remarks></remarks>
-    Public DGFlexi As DataGrid
+    Public ReadOnly Property DGFlexi As DataGrid
+        Get
+            Return MainPagePropertys.DGFlexi
+        End Get
+    End Property
 #Region "MainPageFunctions"
     Private Sub Page_Initialized(sender As Object, e As EventArgs)
         PageLoadStartParameter(MainPagePropertys, txtStartmenuUser, Grid_Page, UC_Flexi, UC_Search.Content.children(0), MTC, TabControl_More, btnClosePage, btnRefresh, btnNotchIn, btnNotchOut, btnFavorite, False, True, Nothing, 0, DDB_Help, True)
@@ -247,8 +252,8 @@ Public Class MainPage_Unfaelle : Inherits Page
 #Region "Changed"
 
     Sub DGrid_Flexi_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
-        boolAllowChanges = True
-        If Not boolDontAllowSelectionChange Then 'Grid wird gerade neu geladen, daher keine SelectionChange nötig
+        MainPagePropertys.boolAllowChanges = True
+        If Not MainPagePropertys.boolDontAllowSelectionChange Then 'Grid wird gerade neu geladen, daher keine SelectionChange nötig
             If Not IsNothing(DGFlexi.SelectedItem) Then
                 ' lngOldID keeps the last selected ID so that cancelling can return to it.
                 MainPagePropertys.lngActID = DGFlexi.SelectedItem(MainPagePropertys.strTableIDField)
@@ -266,7 +271,7 @@ Public Class MainPage_Unfaelle : Inherits Page
         End If
         ' boolAllowChanges is True only while a selection is being loaded, and it is reset even
         ' when loading is skipped.
-        boolAllowChanges = False
+        MainPagePropertys.boolAllowChanges = False
 
     End Sub
     Private Sub RefreshAuftragsStatus(Content As String)

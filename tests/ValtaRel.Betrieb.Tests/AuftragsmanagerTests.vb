@@ -3,8 +3,6 @@
 ' source 2 fills the titled fields (tblSQLBuColumn), typed changes and a new order go through Auftrag_Update/INSERT;
 ' the dependency check, delete, copy and lock checks of Auftrag_checkForDependencies, _Delete, _Buchung and
 ' Check_Auftrag_Stammdaten.
-Imports System.Windows.Controls
-
 <Collection("Betrieb")>
 Public Class AuftragsmanagerTests
     Inherits BetriebTest
@@ -20,11 +18,6 @@ Public Class AuftragsmanagerTests
     Private Sub Bebuchen(AuftragsErinnID As Long)
         Zeile("dbo.[tbl Nachkalkulation]", "ClientID", lngActClientID, "Year", lngActYear, "AuftrErinnID", AuftragsErinnID)
     End Sub
-
-    ''' <summary>The inner control of a field (its text box, combo box, date picker).</summary>
-    Private Shared Function Innen(Feld As UserControl) As Object
-        Return CType(Feld.Content, Panel).Children(0)
-    End Function
 
     <Fact>
     Public Sub Grid_zeigt_Auftraege_des_Mandanten_ohne_Prueftermine()

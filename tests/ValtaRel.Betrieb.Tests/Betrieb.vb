@@ -18,6 +18,9 @@ Public MustInherit Class BetriebTest
         lngActUserID = 7 : strActUsername = "mmuster" : lngActYear = 2026
         strActSQLiteDatabase = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Base.db")
         lstMessages.Clear() : lstStatusInfos.Clear()
+        ' the program runs German, as its SQL Server does (dates written as text by Mod_Save)
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = Globalization.CultureInfo.GetCultureInfo("de-DE")
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.DefaultThreadCurrentCulture
         ' the field definitions, as the program's start loads them (MainWindow)
         Using conn = Verbindung()
             initializeBUColumns(conn)
@@ -70,6 +73,11 @@ Public MustInherit Class BetriebTest
     ''' <summary>The grid statement of a page, as its grid runs it (UC_Flexi.Quelle).</summary>
     Protected Shared Function GridSource(SourceID As Long, DBObjectID As Long) As String
         Return UC_Flexi.Quelle(SourceID, DBObjectID)
+    End Function
+
+    ''' <summary>The inner control of a page's field (its text box, combo box, date picker, switch).</summary>
+    Protected Shared Function Innen(Feld As Object) As Object
+        Return Feld.Content.Children(0)
     End Function
 
     ''' <summary>An input field of a page: the user control whose Content panel holds the inner control.</summary>

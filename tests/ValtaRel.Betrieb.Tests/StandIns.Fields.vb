@@ -519,3 +519,109 @@ Partial Public Class MainPage_Kataster
     Inherits Page
     Public strActKatasterShortName As String
 End Class
+
+Partial Public Class MainPage_Unfaelle
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "MainPage_Unfaelle.xaml")
+    End Sub
+    Friend Grid_Page As Object
+    Friend Row_Title As Object
+    Friend Row_Page As Object
+    Friend Row_Flexi As Object
+    Friend Col_1 As Object
+    Friend Col_2 As Object
+    Friend brdUeberschrift As Object
+    Friend ImgPage As Object
+    Friend SPPageNotch As Object
+    Friend btnFavorite As Object
+    Friend DDB_Help As Object
+    Friend MI_Help_Notes As Object
+    Friend btnPageSettings As Object
+    Friend btnRefresh As Object
+    Friend btnNotchOut As Object
+    Friend btnNotchIn As Object
+    Friend btnClosePage As Object
+    Friend txtStartmenuUser As Object
+    Friend MTC As Object
+    Friend MTI_Auftrag As Object
+    Friend WP_Auftrag As Object
+    Friend UC_Datum As Object
+    Friend UC_AuftragsDatum As Object
+    Friend UC_Name As Object
+    Friend UC_KDBestellNr As Object
+    Friend UC_Kategorie As Object
+    Friend UC_AuftrUnterscheid As Object
+    Friend UC_Auftragsstatus As Object
+    Friend UC_Auftragsbeschreibung As Object
+    Friend UC_Ortsbeschr As Object
+    Friend UC_AntwortSonstiges As Object
+    Friend MTI_Auftragsdetails As Object
+    Friend WP_Auftragsdetails As Object
+    Friend UC_Terminwunsch As Object
+    Friend UC_Termin As Object
+    Friend chkErledigt As Object
+    Friend UC_ErledigtAm As Object
+    Friend UC_Kunde As Object
+    Friend UC_SollKosten As Object
+    Friend UC_Ort As Object
+    Friend UC_Arbeit As Object
+    Friend UC_Verantwortlicher As Object
+    Friend UC_ProbNr As Object
+    Friend UC_Fahrzeug As Object
+    Friend UC_Ausführer As Object
+    Friend UC_Ortsbezeichnung As Object
+    Friend MTI_Fakturierung As Object
+    Friend WP_Fakturierung As Object
+    Friend btnNew As Object
+    Friend btnAbort As Object
+    Friend btnSave As Object
+    Friend btnSaveAndNext As Object
+    Friend brdAuftragsstatus As Object
+    Friend DDB As Object
+    Friend UC_Search As Object
+    Friend GrZusatz As Object
+    Friend TeBloInfo_1 As Object
+    Friend TeBloInfo_2 As Object
+    Friend TeBloInfo_3 As Object
+    Friend TeBloInfo_4 As Object
+    Friend TeBloInfo_5 As Object
+    Friend UC_Flexi As Object
+    Friend TabControl_More As Object
+    Friend mti_Karte As Object
+    Friend UC_Map As Object
+    Friend mti_Media As Object
+    Friend UC_Media As Object
+    Friend mti_Statistik As Object
+    Friend TeBloChartTitle As Object
+    Friend UCChart_Kuchen As Object
+    Friend UCChart_Line As Object
+    Friend GrSplit_Horizontal As Object
+    Friend GrSplit_Vertical As Object
+    Friend brdLoadData As Object
+    Friend TeBloLoadData As Object
+End Class
+
+Partial Public Class SubPage_Unfaelle_Neu
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "SubPage_Unfaelle_Neu.xaml")
+    End Sub
+    Friend Grid_Page As Object
+    Friend TeBloTitle As Object
+    Friend TabControl_More As Object
+    Friend mti_Pflichtangaben As Object
+    Friend UC_Pflichtangaben_Name As Object
+    Friend UC_Pflichtangaben_Datum As Object
+    Friend UC_Pflichtangaben_Auftragsdatum As Object
+    Friend UC_Pflichtangaben_Auftrag As Object
+    Friend btnAddObject As Object
+    Friend mti_Speichern As Object
+    Friend WP_CheckChangesParent As Object
+    Friend WP_CheckChanges As Object
+    Friend SP_SaveAbort As Object
+    Friend btnBack_Speichern As Object
+    Friend btnSave As Object
+    Friend brdLoading As Object
+    Friend TeBloSpeichern As Object
+End Class

@@ -158,6 +158,12 @@ Partial Public Module Mod_Funktionen
     Public Sub ShowMessageChangePreise(Title As String, Message As String)
         ShowMessageBox(CurrentWindow, Title, Message)
     End Sub
+    Public Sub ShowLoading_Page(Show As Boolean, LoadingObject As Object)
+    End Sub
+    ''' <summary>A change card of a dialog's review: its title and value (Mod_Funktionen.4.vb draws them).</summary>
+    Public Sub CreateChangesBorder(Kategorie As String, Title As String, Value As String, WP_CheckChanges As WrapPanel)
+        WP_CheckChanges.Children.Add(New TextBlock With {.Text = Title & ": " & Value})
+    End Sub
     ' page framework (Mod_PageSettings, Mod_LockScreen ...): nothing to show here
     ''' <summary>Mod_PageSettings' page start as far as the field framework goes: the page registered as the open one
     ''' (DBObjectID, grid source), its combo boxes filled, its grid built with the page's selection handler and the first
@@ -251,6 +257,9 @@ Public Class StatusText
 End Class
 
 Public Module Mod_PageSettings
+    Public Sub SetTitle_NewOrSave(boolNew As Boolean, Teblo As TextBlock)
+        Teblo.Text = If(boolNew, "Neuer Datensatz", "Änderungen speichern")
+    End Sub
     ''' <summary>Mod_PageSettings' check before a save, as far as the field framework goes: the mandatory fields.</summary>
     Public Function CheckBeforeSave(depObject As Object, Optional AllowSave As Boolean = False, Optional CheckSelectedItems As Boolean = True) As String
         Return If(SetAllFields_CheckPflichtfelder(depObject), Anweisung("Mod_PageSettings.vb", "Eingabefelder, die mit", vbNewLine), "")
@@ -289,6 +298,7 @@ End Class
 Public Class UC_Combobox
     Inherits Feldsteuerung
     Public Property UC_OnlyListValues As Boolean = True
+    Public Property UC_OnlyListValues_Value As Boolean = True
     Public Property UC_AllowAllValue As Boolean
     Public Sub New()
         MyBase.New("UC_Combobox.xaml")

@@ -37,6 +37,13 @@ Namespace Global.System.Windows
     Public Class RoutedEventArgs
         Inherits EventArgs
     End Class
+    Public Delegate Sub RoutedEventHandler(sender As Object, e As RoutedEventArgs)
+    Public Enum VerticalAlignment
+        Top
+        Center
+        Bottom
+        Stretch
+    End Enum
     Public Class DependencyPropertyChangedEventArgs
         Public Property NewValue As Object
     End Class
@@ -339,6 +346,8 @@ Namespace Global.System.Windows.Controls
     Public Class UserControl : Inherits ContentControl : End Class
     Public Class Page
         Inherits UserControl
+        ''' <summary>The frame the page was opened in: its address.</summary>
+        Public ReadOnly Property NavigationService As Object = New With {.Source = ""}
         Public Function FindName(n As String) As Object
             Return [GetType]().GetField(n, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)?.GetValue(Me)
         End Function
@@ -404,6 +413,8 @@ Namespace Global.System.Windows.Controls
             End Set
         End Property
         Public Event TextChanged(sender As Object, e As TextChangedEventArgs)
+        Public Property VerticalContentAlignment As VerticalAlignment
+        Public Property Padding As Thickness
         Public Event PreviewTextInput(sender As Object, e As Input.TextCompositionEventArgs)
     End Class
     Public Class TextChangedEventArgs : Inherits RoutedEventArgs : End Class
@@ -490,7 +501,7 @@ Namespace Global.System.Windows.Controls
         Public Property Header As Object
         Public Property Icon As Object
         Public Property Template As Object
-        Public Event Click(sender As Object, e As RoutedEventArgs)
+        Public Event Click As RoutedEventHandler
     End Class
     Public Class DataGridColumn
         Public Property Header As Object
