@@ -265,7 +265,12 @@ CREATE TABLE dbo.tblfreieLagerausgabe (
     VerwKostenstID int NULL,
     DeleteTimeStampArtikel datetime NULL,
     [User] nvarchar(255) NULL,
-    [Timestamp] datetime NULL
+    [Timestamp] datetime NULL,
+    isChecked bit NOT NULL DEFAULT (0), -- the page's further fields: checked, its invoice, purpose, section, who deleted
+    RechnID int NULL,
+    Zweck int NULL,
+    Abschnitt int NULL,
+    DeleteUserIDArtikel int NULL
 )
 GO
 
@@ -1327,4 +1332,39 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
  (1200041, 1200, N'MerkDatum', 8, N'Datum', 1, 1),
  (1200042, 1200, N'AuftragsDatum', 8, N'Auftragsdatum', 1, 1),
  (1200043, 1200, N'Auftrag', 0, N'Unfall', 1, 1);
+GO
+-- Ressourcenmanager 2 (the free stock issues); its resource fields keep the numbers the page's code names
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1201)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1201, N'tblfreieLagerausgabe');
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID = 1201)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar) VALUES
+ (1201001, 1201, N'Datum', 8, N'Datum', 1),
+ (1254346648, 1201, N'Kennzeichen', 0, N'Ressource (Fahrzeuge)', 1),
+ (1440239291, 1201, N'Material', 0, N'Ressource (Material)', 1),
+ (-1856673822, 1201, N'Artikel', 0, N'Ressource (Artikel)', 1),
+ (1201002, 1201, N'Einheit', 0, N'Einheit', 1),
+ (1201003, 1201, N'Menge', 4, N'Menge', 1),
+ (1201004, 1201, N'EPreis', 4, N'E-Preis', 1),
+ (1201005, 1201, N'Gesamt', 4, N'Gesamt', 0),
+ (1201006, 1201, N'RückstellMenge', 4, N'Rückstellmenge', 0),
+ (1201007, 1201, N'Herausgeber', 0, N'Herausgeber', 1),
+ (1201008, 1201, N'Empfänger', 4, N'Empfänger', 1),
+ (1201009, 1201, N'SollZurück', 1, N'Soll zurück', 1),
+ (1201010, 1201, N'geplRückgabeDatum', 8, N'Geplante Rückgabe', 1),
+ (1201011, 1201, N'Rückgabe', 8, N'Rückgabe', 1),
+ (1201012, 1201, N'Auftrag', 4, N'Auftrag', 1),
+ (1201013, 1201, N'geplRückgabeTermin', 0, N'Rückgabetermin', 1),
+ (1201014, 1201, N'LagerArtID', 4, N'Lager', 0),
+ (1201015, 1201, N'isChecked', 1, N'Geprüft', 1),
+ (1201016, 1201, N'Auftrag', 4, N'Auftragsnummer', 0),
+ (1201017, 1201, N'RechnID', 4, N'Rechnung', 0),
+ (1201018, 1201, N'FreieLagerID', 4, N'Nr.', 0),
+ (1201019, 1201, N'Timestamp', 8, N'Erstellt am', 0),
+ (1201020, 1201, N'Zweck', 4, N'Zweck', 1),
+ (1201021, 1201, N'Abschnitt', 4, N'Abschnitt', 1),
+ (1201022, 1201, N'DeleteTimeStampArtikel', 8, N'Gelöscht am', 0),
+ (1201023, 1201, N'ClientID', 4, N'Mandant', 0),
+ (1201024, 1201, N'Year', 4, N'Jahr', 0),
+ (1201025, 1201, N'DeleteUserIDArtikel', 4, N'Gelöscht von', 0),
+ (1201026, 1201, N'User', 0, N'Erstellt von', 0);
 GO

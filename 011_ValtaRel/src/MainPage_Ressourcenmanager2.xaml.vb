@@ -883,9 +883,10 @@ Public Class MainPage_Ressourcenmanager2
         ' A value above zero counts as saved.
         lngSaved = SaveData(strSaveTablename, MainPagePropertys.strTableIDField, MainPagePropertys.lngActID, MainPagePropertys.boolNew, MainPagePropertys.boolCopy, MainPagePropertys.lngAreaID, MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, SQLConn, True)
 
-        ' Whether stock is recalculated depends on ResKat of the row selected in the grid. The
-        ' recalculation starts at the record's date.
-        If MainPagePropertys.DGFlexi.SelectedItem("ResKat") = "Material" Then
+        ' Stock is recalculated for a material issue (the material field shown, as SetRessource
+        ' shows it for the grid row's ResKat and for a new one). The recalculation starts at the
+        ' record's date.
+        If SP_Material.Visibility = Visibility.Visible Then
             RecalcMaterial(UC_Material.Content.children(0).selectedValue, UC_Datum.Content.children(0).text, SQLConn)
         End If
 

@@ -64,6 +64,44 @@ Public Class RessourcenmanagerTests
         Assert.Equal(12.5, CDbl(Rufe(p, "GetMatEPreis", "Splitt", #2/15/2026#, 3.0)))
     End Sub
 
+    ''' <summary>A material on a store place of the client for the year (what the page's material list shows).</summary>
+    Private Function Lagermaterial(Material As String, Euro As Decimal) As Long
+        Zeile("dbo.tblMaterial", "ClientID", lngActClientID, "Material", Material, "Einheit", "t", "Euro", Euro)
+        Dim lager = Zeile("dbo.tblLagerart", "ClientID", lngActClientID, "Lagerart", "Hof")
+        Zeile("dbo.tblLagerMaterial", "ClientID", lngActClientID, "LagerID", lager, "Material", Material)
+        Wert("IF NOT EXISTS (SELECT 1 FROM dbo.tblYear WHERE [Year] = @y) INSERT INTO dbo.tblYear ([Year]) VALUES (@y)", "@y", lngActYear)
+        Return lager
+    End Function
+
+    <Fact>
+    Public Sub Ausgabe_aendern_und_neue_Materialausgabe()
+        NeuerMandant()
+        Dim lager = Lagermaterial("Splitt", 10D)
+        Dim alt = Ausgabe("Splitt", #2/10/2026#, 1)
+        ' the page opens on the issue: the material's fields shown and filled from grid 35
+        Dim p As New MainPage_Ressourcenmanager2
+        Assert.Equal(System.Windows.Visibility.Visible, p.SP_Material.Visibility)
+        Assert.Equal({"Splitt (Hof)", "10.02.2026", "1"}, {Innen(p.UC_Material).Text, Innen(p.UC_Datum).Text, Innen(p.UC_Menge).Text})
+
+        Innen(p.UC_geplRückgabeTermin).Text = "Montag"
+        Innen(p.UC_Rückgabe).SelectedDate = #2/20/2026#
+        Rufe(p, "SaveWithoutLockScreen")
+        Dim r = Abfrage("SELECT geplRückgabeTermin, Rückgabe, Menge FROM dbo.tblfreieLagerausgabe WHERE FreieLagerID = @id", "@id", alt).Rows(0)
+        Assert.Equal({"Montag", "20.02.2026", "1"}, {CStr(r(0)), CDate(r(1)).ToShortDateString, CStr(r(2))})
+
+        ' a new issue: type Material, the material chosen, its quantity priced by MaterialAbgang, the store place found
+        Rufe(p, "btnNew_Click", Nothing, Nothing)
+        Rufe(p, "DDB_Material_Click", Nothing, Nothing)
+        Innen(p.UC_Material).SelectedValue = "Splitt"
+        Innen(p.UC_Menge).Text = "3"
+        Assert.Equal({"t", "10", "30"}, {Innen(p.UC_Einheit).Text, Innen(p.UC_EPreis).Text, Innen(p.UC_Gesamt).Text})
+        Rufe(p, "SaveWithoutLockScreen")
+        Dim neu = Abfrage("SELECT Menge, EPreis, LagerArtID, Datum FROM dbo.tblfreieLagerausgabe WHERE ClientID = @c AND FreieLagerID <> @id", "@c", lngActClientID, "@id", alt).Rows(0)
+        Assert.Equal({3.0, 10.0, CDbl(lager)}, {CDbl(neu(0)), CDbl(neu(1)), CDbl(neu(2))})
+        Assert.Equal(Today, CDate(neu(3)))
+        Assert.Empty(lstMessages)
+    End Sub
+
     <Fact>
     Public Sub Loeschen_rechnet_die_spaeteren_Ausgaben_neu()
         Dim c = NeuerMandant()
@@ -73,10 +111,8 @@ Public Class RessourcenmanagerTests
         Dim dt = Abfrage(GridSource(35, 106))
         Assert.Equal({"Material", "Nein"}, {CStr(dt.Rows(0)("ResKat")), CStr(dt.Rows(0)("Abgerechnet"))})
 
-        Dim p As New MainPage_Ressourcenmanager2 With {.UC_Flexi = New UC_Flexi, .UCChart = New UC_Statistik}
-        p.MainPagePropertys.DGFlexi = p.UC_Flexi.GetDGMain
-        lngActSourceID = p.MainPagePropertys.lngSourceID
-        p.MainPagePropertys.DGFlexi.SelectedItems.Add(dt.DefaultView.Cast(Of DataRowView).First(Function(r) CLng(r("FreieLagerID")) = weg))
+        Dim p As New MainPage_Ressourcenmanager2
+        p.UC_Flexi.SetFocusonID(weg)
         p.DeleteFlexiRow()
 
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM dbo.tblfreieLagerausgabe WHERE FreieLagerID = @id", "@id", weg)))

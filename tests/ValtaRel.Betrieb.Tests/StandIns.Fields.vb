@@ -120,6 +120,9 @@ End Class
 
 Partial Public Class MainPage_Ressourcenmanager2
     Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "MainPage_Ressourcenmanager2.xaml")
+    End Sub
     Friend Grid_Page As Object
     Friend Row_Title As Object
     Friend Row_Page As Object
@@ -151,7 +154,7 @@ Partial Public Class MainPage_Ressourcenmanager2
     Friend SP_Artikel As Object
     Friend UC_Artikel As Object
     Friend SP_ChooseRessource As Object
-    Friend UC_ChooseRessource As New UC_Combobox
+    Friend UC_ChooseRessource As UC_Combobox
     Friend DDB_Help2 As Object
     Friend DDB_Fahrzeuge As Object
     Friend DDB_Material As Object
@@ -194,7 +197,7 @@ Partial Public Class MainPage_Ressourcenmanager2
     Friend TeBloInfo_3 As Object
     Friend TeBloInfo_4 As Object
     Friend TeBloInfo_5 As Object
-    Friend UC_Flexi As New UC_Flexi
+    Friend UC_Flexi As Object
     Friend TabControl_More As Object
     Friend mti_Media As Object
     Friend UC_Media As Object

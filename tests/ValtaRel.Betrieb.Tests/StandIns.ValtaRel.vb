@@ -381,6 +381,7 @@ Public Class UC_Media
     End Sub
 End Class
 Public Class UC_Aufträge : Inherits UserControl : End Class
+Public Class UC_ElementNotAssigned : Inherits UserControl : End Class
 Public Class UC_InfoLabel
     Inherits UserControl
     Public Property UC_Title As String
@@ -476,7 +477,9 @@ Namespace Global.cyneren.base
         Public Shared Sub SetComboSource_Kostentraeger(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Kunden(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Leistungsbereiche(ParamArray a() As Object) : End Sub
-        Public Shared Sub SetComboSource_Material(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Material(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection, Optional Year As Long = 0)
+            SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "FROM vw_LagerMaterialJahressummen", ClientID, Year), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
+        End Sub
         Public Shared Sub SetComboSource_NKAbschnitte(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Personaldaten(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Personalkolonne(ParamArray a() As Object) : End Sub

@@ -501,6 +501,8 @@ Namespace Global.System.Windows.Controls
         Public Property Header As Object
         Public Property Icon As Object
         Public Property Template As Object
+        Public Property IsCheckable As Boolean
+        Public Property IsChecked As Boolean
         Public Event Click As RoutedEventHandler
     End Class
     Public Class DataGridColumn
