@@ -14,6 +14,10 @@
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblNachkLohnzuschläge' AND COLUMN_NAME = N'IDZuschlag')
 ALTER TABLE dbo.[tblNachkLohnzuschläge] ADD IDZuschlag int NULL, KalkPersID int NULL
 GO
+-- the crew, care level and weather of a day report (the Leistungserfassung page's detail fields)
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachkalkulation' AND COLUMN_NAME = N'KolID')
+ALTER TABLE dbo.[tbl Nachkalkulation] ADD KolID int NULL, Pflegestufe nvarchar(50) NULL, Wetter nvarchar(100) NULL
+GO
 
 -- ===================================================================================================
 -- Auftragsmanager (67): approval departments and who belongs to them, order targets, the order views and the
@@ -1367,4 +1371,18 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
  (1201024, 1201, N'Year', 4, N'Jahr', 0),
  (1201025, 1201, N'DeleteUserIDArtikel', 4, N'Gelöscht von', 0),
  (1201026, 1201, N'User', 0, N'Erstellt von', 0);
+GO
+-- Leistungserfassung (the day reports)
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1202)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1202, N'tbl Nachkalkulation');
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID = 1202)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar) VALUES
+ (1202001, 1202, N'Datum', 8, N'Datum', 1),
+ (1202002, 1202, N'erstellt von', 0, N'Verantwortlicher', 1),
+ (1202003, 1202, N'ProbNr', 4, N'Tätigkeit', 1),
+ (1202004, 1202, N'AuftrErinnID', 4, N'Auftrag', 1),
+ (1202005, 1202, N'NKAbschnittID', 4, N'Ort', 1),
+ (1202006, 1202, N'KolID', 4, N'Kolonne', 1),
+ (1202007, 1202, N'Pflegestufe', 0, N'Pflegestufe', 1),
+ (1202008, 1202, N'Wetter', 0, N'Wetter', 1);
 GO

@@ -700,7 +700,7 @@ INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCap
  (35008, 35, 'Abgerechnet', 'Abgerechnet', 'Text', 8, 70, 0);
 INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
  (49, 'PWC', 'SELECT * FROM vw_PZEZeiten WHERE ClientID=@ClientID ORDER BY PZEDatum DESC'),
- (7, 'Leistungserfassung', 'SELECT n.[Blatt Nr], n.Datum, n.ProbNr, l.Leistungsbereich, n.AuftrErinnID, n.NKAbschnittID, n.Bemerkung, n.EinleseVorgang, n.PersonalEuro, n.MaterialEuro, n.FremdEuro FROM [tbl Nachkalkulation] n LEFT JOIN [tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year] WHERE n.ClientID=@ClientID AND n.[Year]=@Year ORDER BY n.Datum DESC');
+ (7, 'Leistungserfassung', 'SELECT [tbl Nachkalkulation].*, l.Leistungsbereich FROM [tbl Nachkalkulation] LEFT JOIN [tbl Leistungsbereiche] l ON l.ProbNr = [tbl Nachkalkulation].ProbNr AND l.ClientID = [tbl Nachkalkulation].ClientID AND l.[Year] = [tbl Nachkalkulation].[Year] WHERE [tbl Nachkalkulation].ClientID=@ClientID AND [tbl Nachkalkulation].[Year]=@Year ORDER BY [tbl Nachkalkulation].Datum DESC');
 INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
  (49001, 49, 'ID', 'ID', 'Zahl', 1, 60, 1),
  (49002, 49, 'Pers Nr', 'Pers.-Nr.', 'Text', 2, 70, 0),

@@ -18,7 +18,7 @@ Public Class MainPage_Leistungserfassung
         .ObjPage = Me
         }
 
-    Dim strSaveTablename As String = "tbl?"
+    Dim strSaveTablename As String = "tbl Nachkalkulation"
     ''' <summary>
     ''' Handed to the page helpers at load and on every selection change; GoSetData stops it before
     ''' reloading.
@@ -130,10 +130,11 @@ Public Class MainPage_Leistungserfassung
         MainPagePropertys.boolAllowChanges = True
         If MainPagePropertys.boolDontAllowSelectionChange = False Then
             If IsNothing(MainPagePropertys.DGFlexi.SelectedItem) = False Then
-                ' The ID is read from the row's "Blatt Nr" column, as named by strTableIDField.
+                ' The ID is read from the row's "Blatt Nr" column, as named by strTableIDField; the
+                ' fields' row is found by it under its table's name ([tbl Nachkalkulation].[Blatt Nr]).
                 MainPagePropertys.lngActID = MainPagePropertys.DGFlexi.SelectedItem(MainPagePropertys.strTableIDField)
                 MainPagePropertys.lngOldID = MainPagePropertys.lngActID
-                SetFields(MainPagePropertys.strTableIDField, Me, "", MainPagePropertys.lngActID, "", True)
+                SetFields(MainPagePropertys.strTableIDField, Me, "", MainPagePropertys.lngActID, strSaveTablename, True)
             End If
             SetPagePrecedureTimer(TimerSetData)
         End If

@@ -1,7 +1,7 @@
-' Leistungserfassung (10) through the page's own loaders (MainPage_Leistungserfassung.xaml.vb compiled here): a
-' day report of grid 7 with a person's times, target against booked hours (vw_PersTagSollIst), staff and costs.
-Imports System.Windows.Controls
-
+' Leistungserfassung (10): the page laid out from its own MainPage_Leistungserfassung.xaml with its own code
+' (MainPage_Leistungserfassung.xaml.vb): a day report of grid 7 fills the titled fields, its person's times give the
+' day overview (target against booked hours, vw_PersTagSollIst), staff and costs; typed changes and a new day report
+' are saved into [tbl Nachkalkulation].
 <Collection("Betrieb")>
 Public Class LeistungserfassungTests
     Inherits BetriebTest
@@ -11,23 +11,19 @@ Public Class LeistungserfassungTests
     End Sub
 
     <Fact>
-    Public Sub Tagesbericht_mit_Soll_Ist_Personal_und_Kosten()
+    Public Sub Tagesbericht_mit_Soll_Ist_Personal_und_Kosten_aendern_und_neu()
         Dim c = NeuerMandant()
         Dim nr = "P" & c
         Zeile("dbo.[tbl Personaldaten]", "Pers Nr", nr, "ClientID", c, "Year", lngActYear, "Name", "Muster", "Vorname", "Erika")
         Zeile("dbo.tblArbeitszeitTypPersNr", "PersNr", nr, "ClientID", c, "Datum", #3/2/2026#, "NettoStd", 8.0)
-        Dim blatt = Zeile("dbo.[tbl Nachkalkulation]", "ClientID", c, "Year", lngActYear, "ProbNr", 1200, "Datum", #3/2/2026#, "PersonalEuro", 100D, "MaterialEuro", 20.5D)
+        Zeile("dbo.tblFieldValue", "Group", "Wetter", "ClientID", c, "FieldIdentity", 1, "FieldValue", "Regen")
+        Dim blatt = Zeile("dbo.[tbl Nachkalkulation]", "ClientID", c, "Year", lngActYear, "ProbNr", 1200, "Datum", #3/2/2026#, "PersonalEuro", 100D,
+                          "MaterialEuro", 20.5D, "erstellt von", nr, "Wetter", "sonnig")
         Zeile("dbo.[tbl Nachk Personal]", "Blatt Nr", blatt, "Name", nr, "von", #3/2/2026 7:00:00 AM#, "bis", #3/2/2026 3:30:00 PM#, "Std", 8.5, "GesamtPersonal", 212.5D)
-        Assert.Equal(blatt, CLng(Abfrage(GridSource(7, 10)).Rows(0)("Blatt Nr")))
 
-        Dim p As New MainPage_Leistungserfassung With {
-            .UC_Datum = Eingabe(Of UC_DatePicker)(New DatePicker With {.Text = "2026-03-02"}),
-            .UC_Verantwortlicher = Eingabe(Of UC_Combobox)(New ComboBox With {.SelectedValue = nr}),
-            .SP_TÜ_01 = New StackPanel, .SP_TÜ_02 = New StackPanel, .SP_TÜ_03 = New StackPanel, .SP_TÜ_04 = New StackPanel,
-            .TebloTÜTitle = New TextBlock, .SP_DetPersonal = New StackPanel, .UC_NoData_Personal = New UC_Media,
-            .TeBlo_Personal = New TextBlock, .TeBlo_Personal_Summe = New TextBlock, .TebloGesamtSumme = New TextBlock}
-        p.MainPagePropertys.lngActID = blatt
-
+        ' the page opens on the day report: its date and responsible person drive the overview
+        Dim p As New MainPage_Leistungserfassung
+        Assert.Equal({"02.03.2026", nr, "sonnig"}, {Innen(p.UC_Datum).Text, Innen(p.UC_Verantwortlicher).SelectedValue, Innen(p.UC_Wetter).Text})
         Rufe(p, "SetTagesGauge")
         Warte(Function() p.TebloTÜTitle.Text = "Tagesübersicht | Muster Erika")
         Rufe(p, "SetTagesübersicht")
@@ -38,5 +34,20 @@ Public Class LeistungserfassungTests
         Rufe(p, "SetGesamtkosten")
         Warte(Function() p.TebloGesamtSumme.Text = (120.5).ToString("F2") & " €")
         Assert.Equal((0.5).ToString, CStr(Wert("SELECT Diff FROM dbo.vw_PersTagSollIst WHERE PersNr = @p AND ClientID = @c", "@p", nr, "@c", c)))
+
+        ' two fields changed and saved by the page
+        Innen(p.UC_Datum).SelectedDate = #3/3/2026#
+        Innen(p.UC_Wetter).SelectedIndex = 0
+        Rufe(p, "SaveWithoutLockScreen")
+        Dim r = Abfrage("SELECT Datum, Wetter, ProbNr FROM dbo.[tbl Nachkalkulation] WHERE [Blatt Nr] = @b", "@b", blatt).Rows(0)
+        Assert.Equal({"03.03.2026", "Regen", "1200"}, {CDate(r(0)).ToShortDateString, CStr(r(1)), CStr(r(2))})
+
+        ' a new day report
+        p.btnNew_Click(Nothing, Nothing)
+        Innen(p.UC_Datum).SelectedDate = #3/4/2026#
+        Innen(p.UC_Wetter).SelectedIndex = 0
+        Rufe(p, "SaveWithoutLockScreen")
+        Assert.Equal("Regen", Wert("SELECT Wetter FROM dbo.[tbl Nachkalkulation] WHERE ClientID = @c AND Datum = @d", "@c", c, "@d", #3/4/2026#))
+        Assert.Empty(lstMessages)
     End Sub
 End Class

@@ -266,6 +266,9 @@ End Class
 
 Partial Public Class MainPage_Leistungserfassung
     Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "MainPage_Leistungserfassung.xaml")
+    End Sub
     Friend Grid_Page As Object
     Friend Row_Title As Object
     Friend Row_Page As Object
@@ -313,7 +316,7 @@ Partial Public Class MainPage_Leistungserfassung
     Friend TeBloInfo_3 As Object
     Friend TeBloInfo_4 As Object
     Friend TeBloInfo_5 As Object
-    Friend UC_Flexi As New UC_Flexi
+    Friend UC_Flexi As Object
     Friend TabControl_More As Object
     Friend mti_DetAll As Object
     Friend TeBlo_Personal As Object
@@ -347,7 +350,7 @@ Partial Public Class MainPage_Leistungserfassung
     Friend mti_Media As Object
     Friend UC_Media As Object
     Friend mti_Map As Object
-    Friend UC_Map As New UC_Map
+    Friend UC_Map As Object
     Friend GrSplit_Horizontal As Object
     Friend GrSplit_Vertical As Object
     Friend brdLoadData As Object

@@ -450,8 +450,8 @@ End Class
 
 Namespace Global.cyneren.base
     ''' <summary>Stand-in for 003's SetValues where it fills WPF combo boxes: SetComboSource runs the statement and
-    ''' gives the rows to the (stand-in) combo box, with the columns it shows and selects by; SetComboSource_Auftragsstatus
-    ''' does so with the statement of 003's SetValues.vb; the named fillers of the other pages fill nothing.</summary>
+    ''' gives the rows to the (stand-in) combo box, with the columns it shows and selects by; the named fillers of the
+    ''' pages tested through their fields do so with the statement of 003's SetValues.vb, the others fill nothing.</summary>
     Public Class SetValues
         Public Shared Sub SetComboSource(cbo As Object, strSQL As String, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, Conn_SQL As SqlClient.SqlConnection)
             Dim dt As New DataTable
@@ -482,10 +482,14 @@ Namespace Global.cyneren.base
         End Sub
         Public Shared Sub SetComboSource_NKAbschnitte(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Personaldaten(ParamArray a() As Object) : End Sub
-        Public Shared Sub SetComboSource_Personalkolonne(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Personalkolonne(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection)
+            SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "FROM tblPersonalkolonne", ClientID), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
+        End Sub
         Public Shared Sub SetComboSource_Prioritäten(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Sachkonto(ParamArray a() As Object) : End Sub
-        Public Shared Sub SetComboSource_Wetter(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Wetter(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection)
+            SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "[Group])='Wetter'", ClientID), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
+        End Sub
     End Class
 
     ''' <summary>Stand-in for 003's Colors where it hands out WPF brushes (the order status colours).</summary>
