@@ -1386,3 +1386,13 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
  (1202007, 1202, N'Pflegestufe', 0, N'Pflegestufe', 1),
  (1202008, 1202, N'Wetter', 0, N'Wetter', 1);
 GO
+-- Bestandszuweisung (the stock of a section); the save's duplicate check names Bauwerk and Abschnitt by their numbers
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1203)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1203, N'tblBestand');
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID = 1203)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar) VALUES
+ (857924641, 1203, N'Bauwerk', 0, N'Bauwerk', 1),
+ (1203001, 1203, N'Größe/Menge', 4, N'Größe/Menge', 1),
+ (1203002, 1203, N'Einheit', 0, N'Einheit', 0),
+ (-1247849715, 1203, N'Abschnitt', 0, N'Abschnitt', 1);
+GO

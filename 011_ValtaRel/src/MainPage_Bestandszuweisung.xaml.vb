@@ -115,8 +115,9 @@ Partial Public Class MainPage_Bestandszuweisung
     Public Sub SetComboboxen(SQLConn As SqlConnection)
         Dim strSQL As String
         strSQL = "SELECT Bauwerk FROM tblBauwerke WHERE ClientID=" & lngActClientID & " GROUP BY Bauwerk ORDER BY Bauwerk"
-        SetValues.SetComboSource(UC_Bauwerk.Content.children(0), strSQL, "Bauwerk|Text", "Bauwerk", "BauwID", SQLConn)
-        SetValues.SetComboSource_NKAbschnitte(UC_Abschnitt.Content.children(0), "Abschnitt|Text", "Abschnitt", "NKAbschnittID", lngActClientID, SQLConn)
+        ' tblBestand keeps both by their names (the duplicate check compares the texts), so each list's value is its name
+        SetValues.SetComboSource(UC_Bauwerk.Content.children(0), strSQL, "Bauwerk|Text", "Bauwerk", "Bauwerk", SQLConn)
+        SetValues.SetComboSource_NKAbschnitte(UC_Abschnitt.Content.children(0), "Abschnitt|Text", "Abschnitt", "Abschnitt", lngActClientID, SQLConn)
     End Sub
 
 

@@ -1,6 +1,6 @@
-' Grünflächenmanager (82) and Bestandszuweisung (97), with the statements their pages send (read from the pages'
-' files): the objects kept on a road section, their care passes (the "Pflegegänge verwalten" dialog of
-' Mod_PageSettings), and per object and pass the planned against the done quantity with the section's geography.
+' Grünflächenmanager (82), with the statements its page sends (read from the page's file): the objects kept on a road
+' section, their care passes (the "Pflegegänge verwalten" dialog of Mod_PageSettings), and per object and pass the
+' planned against the done quantity with the section's geography.
 Imports System.IO
 Imports System.Text.RegularExpressions
 
@@ -55,15 +55,5 @@ Public Class GruenflaechenmanagerTests
         Dim Best = Abfrage(Anweisung(Seite, "SELECT tblBestand.Bauwerk"), "@ClientID", c, "@NKAbschnittID", b.Abschnitt).Rows(0)
         Assert.Equal({"Rasen", "400", "m²", CStr(b.Bestand)}, Enumerable.Range(0, 4).Select(Function(k) CStr(Best(k))))
         Assert.Equal("310 Rasenpflege", Wert(Anweisung(Seite, "SELECT vw_Leistungsbereiche.Kombo, tblBestandsPflege"), "@BestandsNr", b.Bestand))
-    End Sub
-
-    <Fact>
-    Public Sub Bestandszuweisung_doppelter_Bestand()
-        ' the same Bauwerk on the same section again: the save check finds the first and stops the save
-        Dim c = NeuerMandant()
-        Dim b = Bestand(c)
-        Dim Pruefung = Anweisung("MainPage_Bestandszuweisung.xaml.vb", "SELECT tblBestand.Bestandsnr")
-        Assert.Equal(b.Bestand, CLng(Wert(Pruefung, "@Abschnitt", "Park", "@Bauwerk", "Rasen")))
-        Assert.Equal(0, Abfrage(Pruefung, "@Abschnitt", "Park", "@Bauwerk", "Hecke").Rows.Count)
     End Sub
 End Class

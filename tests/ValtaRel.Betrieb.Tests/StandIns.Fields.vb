@@ -631,3 +631,60 @@ Partial Public Class SubPage_Unfaelle_Neu
     Friend brdLoading As Object
     Friend TeBloSpeichern As Object
 End Class
+
+Partial Public Class MainPage_Bestandszuweisung
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "MainPage_Bestandszuweisung.xaml")
+    End Sub
+    Friend Grid_Page As Object
+    Friend Row_Title As Object
+    Friend Row_Page As Object
+    Friend Row_Flexi As Object
+    Friend Col_1 As Object
+    Friend Col_2 As Object
+    Friend brdUeberschrift As Object
+    Friend ImgPage As Object
+    Friend txtStartmenuUser As Object
+    Friend SPPageNotch As Object
+    Friend btnFavorite As Object
+    Friend DDB_Help As Object
+    Friend MI_Help_Notes As Object
+    Friend MI_Helpcenter As Object
+    Friend MI_CreateAsStandAlone As Object
+    Friend btnPageSettings As Object
+    Friend btnRefresh As Object
+    Friend btnNotchOut As Object
+    Friend btnNotchIn As Object
+    Friend btnClosePage As Object
+    Friend AdminInfos As Object
+    Friend MTC As Object
+    Friend MTI_1 As Object
+    Friend svScrollDetails As Object
+    Friend WP_1 As Object
+    Friend UC_Bauwerk As Object
+    Friend UC_Größe As Object
+    Friend UC_Einheit As Object
+    Friend UC_Abschnitt As Object
+    Friend btnNew As Object
+    Friend btnAbort As Object
+    Friend btnSave As Object
+    Friend btnSaveAndNext As Object
+    Friend UC_Search As Object
+    Friend GrZusatz As Object
+    Friend TeBloInfo_1 As Object
+    Friend TeBloInfo_2 As Object
+    Friend TeBloInfo_3 As Object
+    Friend TeBloInfo_4 As Object
+    Friend TeBloInfo_5 As Object
+    Friend UC_Flexi As Object
+    Friend TabControl_More As Object
+    Friend mti_Karte As Object
+    Friend UC_Map As Object
+    Friend mti_Media As Object
+    Friend UC_Media As Object
+    Friend GrSplit_Horizontal As Object
+    Friend GrSplit_Vertical As Object
+    Friend brdLoadData As Object
+    Friend TeBloLoadData As Object
+End Class

@@ -480,7 +480,9 @@ Namespace Global.cyneren.base
         Public Shared Sub SetComboSource_Material(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection, Optional Year As Long = 0)
             SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "FROM vw_LagerMaterialJahressummen", ClientID, Year), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
         End Sub
-        Public Shared Sub SetComboSource_NKAbschnitte(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_NKAbschnitte(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection)
+            SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "FROM [tbl NK Abschnitte]", ClientID), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
+        End Sub
         Public Shared Sub SetComboSource_Personaldaten(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Personalkolonne(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection)
             SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "FROM tblPersonalkolonne", ClientID), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)

@@ -273,6 +273,27 @@ Namespace Global.System.Windows.Input
         Public Shared ReadOnly Property Arrow As Object = "Arrow"
         Public Shared ReadOnly Property Hand As Object = "Hand"
     End Class
+    Public Enum Key
+        S
+        W
+        Tab
+    End Enum
+    Public Enum ModifierKeys
+        Control
+    End Enum
+    Public Class KeyGesture
+        Public Sub New(k As Key, m As ModifierKeys)
+        End Sub
+    End Class
+    Public Class RoutedCommand
+        Public ReadOnly Property InputGestures As New List(Of Object)
+    End Class
+    Public Class ExecutedRoutedEventArgs : Inherits RoutedEventArgs : End Class
+    Public Delegate Sub ExecutedRoutedEventHandler(sender As Object, e As ExecutedRoutedEventArgs)
+    Public Class CommandBinding
+        Public Sub New(c As RoutedCommand, h As ExecutedRoutedEventHandler)
+        End Sub
+    End Class
     Public Class KeyEventArgs
         Inherits RoutedEventArgs
         Public Property Key As Object
@@ -348,6 +369,7 @@ Namespace Global.System.Windows.Controls
         Inherits UserControl
         ''' <summary>The frame the page was opened in: its address.</summary>
         Public ReadOnly Property NavigationService As Object = New With {.Source = ""}
+        Public ReadOnly Property CommandBindings As New List(Of Object)
         Public Function FindName(n As String) As Object
             Return [GetType]().GetField(n, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)?.GetValue(Me)
         End Function
@@ -418,7 +440,10 @@ Namespace Global.System.Windows.Controls
         Public Event PreviewTextInput(sender As Object, e As Input.TextCompositionEventArgs)
     End Class
     Public Class TextChangedEventArgs : Inherits RoutedEventArgs : End Class
-    Public Class SelectionChangedEventArgs : Inherits RoutedEventArgs : End Class
+    Public Class SelectionChangedEventArgs
+        Inherits RoutedEventArgs
+        Public Property AddedItems As IList = New List(Of Object)
+    End Class
     ''' <summary>A date picker: SelectedDate and its Text (a date that parses) follow each other; a new date raises
     ''' SelectedDateChanged.</summary>
     Public Class DatePicker
@@ -478,7 +503,7 @@ Namespace Global.System.Windows.Controls
                 _SelectedIndex = value
                 _SelectedValue = If(value < 0, Nothing, Spalte(value, SelectedValuePath))
                 If value >= 0 Then Text = CStr(Spalte(value, DisplayMemberPath))
-                RaiseEvent SelectionChanged(Me, New SelectionChangedEventArgs)
+                RaiseEvent SelectionChanged(Me, New SelectionChangedEventArgs With {.AddedItems = If(value < 0, New List(Of Object), New List(Of Object) From {Items(value)})})
             End Set
         End Property
         Public ReadOnly Property SelectedItem As Object
