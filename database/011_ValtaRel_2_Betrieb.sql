@@ -14,6 +14,10 @@
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblNachkLohnzuschläge' AND COLUMN_NAME = N'IDZuschlag')
 ALTER TABLE dbo.[tblNachkLohnzuschläge] ADD IDZuschlag int NULL, KalkPersID int NULL
 GO
+-- who checks a road POI (the Straßenzuweisung's new-place dialog)
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblTelePOI' AND COLUMN_NAME = N'Kontrolleur')
+ALTER TABLE dbo.tblTelePOI ADD Kontrolleur nvarchar(20) NULL
+GO
 -- the crew, care level and weather of a day report (the Leistungserfassung page's detail fields)
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachkalkulation' AND COLUMN_NAME = N'KolID')
 ALTER TABLE dbo.[tbl Nachkalkulation] ADD KolID int NULL, Pflegestufe nvarchar(50) NULL, Wetter nvarchar(100) NULL
@@ -1395,4 +1399,28 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
  (1203001, 1203, N'Größe/Menge', 4, N'Größe/Menge', 1),
  (1203002, 1203, N'Einheit', 0, N'Einheit', 0),
  (-1247849715, 1203, N'Abschnitt', 0, N'Abschnitt', 1);
+GO
+-- Straßenzuweisung (the sections, their road POI's buffer); the page's save tells the fields by their titles
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1204)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1204, N'tbl NK Abschnitte'), (1205, N'tblTelePOI');
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID = 1204)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar) VALUES
+ (1204001, 1204, N'User', 0, N'Erstellt von', 0),
+ (1204002, 1204, N'Timestamp', 8, N'Erstellt am', 0),
+ (1204003, 1204, N'NKAbschnittID', 4, N'Nr.', 0),
+ (1204004, 1204, N'SchnittID', 0, N'Schnitt', 0),
+ (1204005, 1204, N'Klasse', 0, N'Klasse', 1),
+ (1204006, 1204, N'Zwischen', 0, N'Ort', 1),
+ (1204007, 1204, N'NK-Abschnitt', 0, N'Ortsdetail', 1),
+ (1204008, 1204, N'RefNKAbschnID', 4, N'Referenzort', 1),
+ (1204009, 1204, N'Kunde', 4, N'Kunde', 1),
+ (1205001, 1205, N'PufferMeter', 4, N'Puffermeter', 1),
+ (1205002, 1205, N'GueltigAb', 8, N'Gültig ab', 0);
+-- its new-place dialog (Pflichtangaben)
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1205003)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar, Pflichtfeld) VALUES
+ (1205003, 1205, N'TelePOIID', 4, N'POI-Nr.', 1, 1),
+ (1205004, 1205, N'POITypID', 4, N'Art', 1, 1),
+ (1205005, 1205, N'Kontrolleur', 0, N'Kontrolleur', 1, 1),
+ (1205006, 1205, N'Abschnitt', 0, N'Ortsdetail', 1, 1);
 GO

@@ -731,7 +731,7 @@ INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
  (21, 'Streckenkontrolle', 'SELECT TeleEinsatzID, Datum, Von, Bis, Kennzeichen, Personal, Anz_Schadpunkte, ClientID, [Year] FROM vw_TeleEinsatzDaten WHERE ClientID=@ClientID AND [Year]=@Year ORDER BY Datum DESC'),
  (12, 'Fahrzeugortung', 'SELECT Kennzeichen, FuGID, Datum, MIN(Zeit) AS ErsteZeit, MAX(Zeit) AS LetzteZeit FROM vw_TeleTracking WHERE ClientID=@ClientID AND [Year]=@Year GROUP BY Kennzeichen, FuGID, Datum ORDER BY Datum DESC, Kennzeichen'),
  (46, 'Schadenmanager', 'SELECT TeleGPSID, TeleEinsatzID, VonSchadenZeit, Gruppe0, Gruppe1, Gruppe2, Gruppe3, Gruppe4, Gruppe5, TeleBemerkung, Ortsbezeichnung, AuftragsErinnID, AuftrStatus, SchadpunktFehlerhaft FROM vw_TeleSchaeden WHERE ClientID=@ClientID AND [Year]>=@Year - 1 ORDER BY VonSchadenZeit DESC'),
- (23, 'Straßenzuweisung', 'SELECT * FROM vw_NKAbschnitte WHERE ClientID=@ClientID AND IsDeleted=0 ORDER BY Abschnitt'),
+ (23, 'Straßenzuweisung', 'SELECT [tbl NK Abschnitte].*, p.PufferMeter, p.GueltigAb FROM [tbl NK Abschnitte] LEFT JOIN tblTelePOI p ON CAST(p.TelePOIID AS nvarchar(50)) = [tbl NK Abschnitte].SchnittID WHERE [tbl NK Abschnitte].ClientID=@ClientID AND [tbl NK Abschnitte].IsDeleted=0 ORDER BY [tbl NK Abschnitte].Abschnitt'),
  (29, 'Tourenzuweisung', 'SELECT s.TStreckID, t.TourNr, t.TourName, s.Abschnitt, s.Einheit, s.Sorting FROM tblWDTourenStrecken s INNER JOIN tblWDTouren t ON t.TourID = s.TourID WHERE t.ClientID=@ClientID ORDER BY t.TourNr, s.Sorting');
 INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
  (6001, 6, 'TeleEinsatzID', 'Einsatz', 'Zahl', 1, 60, 1),

@@ -688,3 +688,127 @@ Partial Public Class MainPage_Bestandszuweisung
     Friend brdLoadData As Object
     Friend TeBloLoadData As Object
 End Class
+
+Partial Public Class MainPage_Strassenzuweisung
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "MainPage_Strassenzuweisung.xaml")
+    End Sub
+    Friend Grid_Page As Object
+    Friend Row_Title As Object
+    Friend Row_Page As Object
+    Friend Row_Flexi As Object
+    Friend Col_1 As Object
+    Friend Col_2 As Object
+    Friend brdUeberschrift As Object
+    Friend ImgPage As Object
+    Friend txtStartmenuUser As Object
+    Friend SPPageNotch As Object
+    Friend btnFavorite As Object
+    Friend DDB_Help As Object
+    Friend MI_Help_Notes As Object
+    Friend MI_Helpcenter As Object
+    Friend MI_CreateAsStandAlone As Object
+    Friend btnPageSettings As Object
+    Friend btnRefresh As Object
+    Friend btnNotchOut As Object
+    Friend btnNotchIn As Object
+    Friend btnClosePage As Object
+    Friend AdminInfos As Object
+    Friend MTC As Object
+    Friend MTI_1 As Object
+    Friend WP_Stammdaten As Object
+    Friend UC_User As Object
+    Friend UC_Timestamp As Object
+    Friend UC_NKAbschnittID As Object
+    Friend UC_SchnittID As Object
+    Friend SP_Klasse As Object
+    Friend UC_Klasse As Object
+    Friend SP_Zwischen As Object
+    Friend UC_Zwischen As Object
+    Friend UC_NKAbschnitt As Object
+    Friend SP_ZugewiesenerOrt As Object
+    Friend UC_ZugewiesenerOrt As Object
+    Friend SP_Kunde As Object
+    Friend UC_Kunde As Object
+    Friend UC_InfoKunde As Object
+    Friend SP_Puffermeter As Object
+    Friend UC_Puffermeter As Object
+    Friend UC_Gueltig As Object
+    Friend btnNew As Object
+    Friend btnAbort As Object
+    Friend btnSave As Object
+    Friend btnSaveAndNext As Object
+    Friend DDB As Object
+    Friend brdLoadingGeography As Object
+    Friend TeBloLoading As Object
+    Friend UC_Search As Object
+    Friend SP_CheckPuffermeter As Object
+    Friend chk_ShowPuffermeter As Object
+    Friend GrZusatz As Object
+    Friend SP_Info_1 As Object
+    Friend TeBloInfo_1 As Object
+    Friend UC_Flexi As Object
+    Friend TabControl_More As Object
+    Friend mti_Karte As Object
+    Friend UC_Map As Object
+    Friend mti_DownloaderSettings As Object
+    Friend UC_motorway As Object
+    Friend UC_motorway_link As Object
+    Friend UC_trunk As Object
+    Friend UC_trunk_link As Object
+    Friend UC_primary As Object
+    Friend UC_primary_link As Object
+    Friend UC_secondary As Object
+    Friend UC_secondary_link As Object
+    Friend UC_tertiary As Object
+    Friend UC_tertiary_link As Object
+    Friend UC_unclassified As Object
+    Friend UC_residential As Object
+    Friend UC_living_street As Object
+    Friend UC_service As Object
+    Friend UC_road As Object
+    Friend UC_track As Object
+    Friend UC_path As Object
+    Friend UC_footway As Object
+    Friend UC_cycleway As Object
+    Friend UC_bridleway As Object
+    Friend UC_pedestrian As Object
+    Friend UC_steps As Object
+    Friend UC_corridor As Object
+    Friend UC_busway As Object
+    Friend UC_construction As Object
+    Friend UC_proposed As Object
+    Friend UC_raceway As Object
+    Friend UC_escape As Object
+    Friend UC_rest_area As Object
+    Friend UC_services As Object
+    Friend UC_via_ferrata As Object
+    Friend GrSplit_Horizontal As Object
+    Friend GrSplit_Vertical As Object
+    Friend brdDeletePanel As Object
+End Class
+
+Partial Public Class SubPage_Strassenzuweisung_Neu
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "Subpage_Strassenzuweisung_Neu.xaml")
+    End Sub
+    Friend Grid_Page As Object
+    Friend TeBloTitle As Object
+    Friend TabControl_More As Object
+    Friend mti_Pflichtangaben As Object
+    Friend UC_Kopfdaten_ObjectID As Object
+    Friend UC_Kopfdaten_Objectart As Object
+    Friend UC_Kopfdaten_Kontrolleur As Object
+    Friend UC_Kopfdaten_Ortsdetails As Object
+    Friend btnAddObject As Object
+    Friend mti_Speichern As Object
+    Friend SP_CheckChangesParent As Object
+    Friend WP_CheckChanges As Object
+    Friend SP_SaveAbort As Object
+    Friend btnBack_Speichern As Object
+    Friend btnSave As Object
+    Friend brdLoading As Object
+    Friend TeBloSpeichern As Object
+End Class

@@ -67,6 +67,13 @@ End Class
 Public Class UC_Map
     Inherits UserControl
     Public boolDontMakeView As Boolean
+    Public Class SearchPOIInformations
+        Public HasXY, HasGeostring, HasGeotype, MustXYUmrechnen As Boolean
+        Public strMainTable, strMainIDField, strMainIDFieldSpecial, strTableField_X, strTableField_Y, strTableField_Geostring, strTableField_GeoType As String
+    End Class
+    Public Function GetRectEnvelopeWgs84(rect As Object) As Esri.ArcGISRuntime.Geometry.Envelope
+        Return Nothing
+    End Function
     Public Sub ShowGeodatenWithFlexi(a As String, b As Object, c As String)
     End Sub
 End Class
@@ -159,6 +166,9 @@ Partial Public Module Mod_Funktionen
         ShowMessageBox(CurrentWindow, Title, Message)
     End Sub
     Public Sub ShowLoading_Page(Show As Boolean, LoadingObject As Object)
+    End Sub
+    Public strActApplicationTempPath As String = IO.Path.GetTempPath()
+    Public Sub ExportShape(DG As DataGrid, Optional strExportModul As String = "")
     End Sub
     ''' <summary>A change card of a dialog's review: its title and value (Mod_Funktionen.4.vb draws them).</summary>
     Public Sub CreateChangesBorder(Kategorie As String, Title As String, Value As String, WP_CheckChanges As WrapPanel)

@@ -71,6 +71,7 @@ Namespace Global.System.Windows
     Public Class UIElement
         Inherits DependencyObject
         Public Shared OpacityProperty As Object
+        Public Property Opacity As Double = 1
         Public Sub BeginAnimation(p As Object, a As Object)
         End Sub
     End Class
@@ -611,5 +612,13 @@ Namespace Global.MahApps.Metro.Controls.Dialogs
     Public Class LoginDialogSettings
         Inherits MetroDialogSettings
         Public Property NegativeButtonVisibility As Boolean
+    End Class
+End Namespace
+
+' The map control the street page names (Esri's WPF MapView; its geometry and data types come from the Esri stand-in's
+' core, stubs/Esri.ArcGISRuntime/Core): only declared here, the map is not drawn.
+Namespace Global.Esri.ArcGISRuntime.UI.Controls
+    Public Class MapView
+        Public Property SketchEditor As Object
     End Class
 End Namespace
