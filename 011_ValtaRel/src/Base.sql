@@ -806,7 +806,7 @@ INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
  (25, 'Notizen', 'SELECT * FROM tblObjectNotes WHERE ClientID=@ClientID ORDER BY ObjectNotesID DESC'),
  (26, 'Unfälle', 'SELECT * FROM [vw_Aufträge_ohne_Prüftermine] WHERE ClientID=@ClientID ORDER BY AuftragsErinnID DESC'),
  (28, 'Bestandszuweisung', 'SELECT tblBestand.*, bw.Einheit FROM tblBestand LEFT JOIN (SELECT ClientID, Bauwerk, MAX(Einheit) AS Einheit FROM tblBauwerke GROUP BY ClientID, Bauwerk) bw ON bw.ClientID = tblBestand.ClientID AND bw.Bauwerk = tblBestand.Bauwerk WHERE tblBestand.ClientID=@ClientID ORDER BY tblBestand.Abschnitt, tblBestand.Bauwerk'),
- (37, 'Unfalldokumentation', 'SELECT * FROM [vw_Aufträge_ohne_Prüftermine] WHERE ClientID=@ClientID ORDER BY AuftragsErinnID DESC'),
+ (37, 'Unfalldokumentation', 'SELECT * FROM tblAuftragserinnerung WHERE ClientID=@ClientID ORDER BY AuftragsErinnID DESC'),
  (38, 'Eigene POIs', 'SELECT TelePOIID, POIName, POITypID, StrassenKlasse, Abschnitt, MaxKM, PufferMeter, GueltigAb FROM tblTelePOI WHERE TelePOIID > 0 ORDER BY POIName'),
  (42, 'Telematik', 'SELECT TeleEinsatzID, Datum, Von, Bis, Kennzeichen, Fahrzeugbeschreibung, Personal, TeleEinsatzTyp, EinsatzStatusTyp, Dist, Strassen, Anz_Schadpunkte, ClientID, [Year] FROM vw_TeleEinsatzDaten WHERE ClientID=@ClientID AND TeleEinsatzID=@EinsatzID ORDER BY Datum DESC'),
  (50, 'Benutzerprotokoll', 'SELECT L.LogID, L.[Timestamp], L.UserID, U.NTUser, L.ObjectID, S.ObjectMenuDescription FROM tblCynerenUserObjectLog L LEFT JOIN tblUser U ON U.UserID = L.UserID LEFT JOIN tblSQLObject S ON S.CynerenObjectID = L.ObjectID WHERE L.ClientID=@ClientID ORDER BY L.[Timestamp] DESC'),

@@ -13,8 +13,9 @@ Public Class MainPage_Unfalldokumentation
 
     Public MainPagePropertys As New clsMainPagePropertys(125) With {.lngSourceID = 37, .lngAreaID = 0, .strTableIDField = "AuftragsErinnID", .ObjPage = Me}
 
-    ' Welche Tabelle soll hier gespeichert werden?
-    Dim strSaveTablename As String = "tbl?"
+    ' Welche Tabelle soll hier gespeichert werden? Die des Auftrags: an accident's documentation is kept on its
+    ' order, as the accidents page keeps the accident
+    Dim strSaveTablename As String = "tblAuftragserinnerung"
 
     Dim TimerSetData As New System.Windows.Threading.DispatcherTimer With {.Tag = "Start"}
 
