@@ -14,6 +14,43 @@
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblNachkLohnzuschläge' AND COLUMN_NAME = N'IDZuschlag')
 ALTER TABLE dbo.[tblNachkLohnzuschläge] ADD IDZuschlag int NULL, KalkPersID int NULL
 GO
+-- an accident's documentation on its order (the Unfalldokumentation page's fields): place, times, damage, staff,
+-- vehicles, material, to-dos
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblAuftragserinnerung' AND COLUMN_NAME = N'UnfallschadenNr')
+ALTER TABLE dbo.tblAuftragserinnerung ADD
+    [Datum] datetime NULL, [UnfallschadenNr] float NULL, [Unfallschadenort] nvarchar(255) NULL,
+    [Betriebskilometer] float NULL, [Richtungsfahrbahn] nvarchar(255) NULL,
+    [Schadenaufnehmender] nvarchar(255) NULL, [Temperatur] nvarchar(255) NULL,
+    [Witterungsverhältnis] nvarchar(255) NULL, [Fahrbahnverhältnisse] nvarchar(255) NULL,
+    [Zeitdoku1] nvarchar(255) NULL, [ZeitdokuVon1] nvarchar(255) NULL, [ZeitdokuBis1] nvarchar(255) NULL,
+    [ZeitdokuStd1] nvarchar(255) NULL, [Zeitdoku2] nvarchar(255) NULL, [ZeitdokuVon2] nvarchar(255) NULL,
+    [ZeitdokuBis2] nvarchar(255) NULL, [ZeitdokuStd2] nvarchar(255) NULL, [Zeitdoku3] nvarchar(255) NULL,
+    [ZeitdokuVon3] nvarchar(255) NULL, [ZeitdokuBis3] nvarchar(255) NULL, [ZeitdokuStd3] nvarchar(255) NULL,
+    [Schäden] nvarchar(max) NULL, [Unfallhergang] nvarchar(max) NULL, [Tätigkeiten] nvarchar(max) NULL,
+    [Tätigkeiten2] nvarchar(max) NULL, [Pers1] nvarchar(255) NULL, [PersVon1] nvarchar(255) NULL,
+    [PersBis1] nvarchar(255) NULL, [PersStd1] nvarchar(255) NULL, [Pers2] nvarchar(255) NULL,
+    [PersVon2] nvarchar(255) NULL, [PersBis2] nvarchar(255) NULL, [PersStd2] nvarchar(255) NULL,
+    [Pers3] nvarchar(255) NULL, [PersVon3] nvarchar(255) NULL, [PersBis3] nvarchar(255) NULL,
+    [PersStd3] nvarchar(255) NULL, [KFZ1] nvarchar(255) NULL, [KFZVon1] nvarchar(255) NULL,
+    [KFZBis1] nvarchar(255) NULL, [KFZStd1] nvarchar(255) NULL, [KFZ2] nvarchar(255) NULL,
+    [KFZVon2] nvarchar(255) NULL, [KFZBis2] nvarchar(255) NULL, [KFZStd2] nvarchar(255) NULL,
+    [KFZ3] nvarchar(255) NULL, [KFZVon3] nvarchar(255) NULL, [KFZBis3] nvarchar(255) NULL,
+    [KFZStd3] nvarchar(255) NULL, [Mat1] nvarchar(255) NULL, [MatVon1] nvarchar(255) NULL,
+    [MatBis1] nvarchar(255) NULL, [MatStd1] nvarchar(255) NULL, [Mat2] nvarchar(255) NULL,
+    [MatVon2] nvarchar(255) NULL, [MatBis2] nvarchar(255) NULL, [MatStd2] nvarchar(255) NULL,
+    [Mat3] nvarchar(255) NULL, [MatVon3] nvarchar(255) NULL, [MatBis3] nvarchar(255) NULL,
+    [MatStd3] nvarchar(255) NULL, [ToDo1] nvarchar(255) NULL, [ToDoVon1] nvarchar(255) NULL,
+    [ToDo2] nvarchar(255) NULL, [ToDoVon2] nvarchar(255) NULL, [ToDo3] nvarchar(255) NULL,
+    [ToDoVon3] nvarchar(255) NULL
+GO
+-- who checks a road POI (the Straßenzuweisung's new-place dialog)
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblTelePOI' AND COLUMN_NAME = N'Kontrolleur')
+ALTER TABLE dbo.tblTelePOI ADD Kontrolleur nvarchar(20) NULL
+GO
+-- the crew, care level and weather of a day report (the Leistungserfassung page's detail fields)
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Nachkalkulation' AND COLUMN_NAME = N'KolID')
+ALTER TABLE dbo.[tbl Nachkalkulation] ADD KolID int NULL, Pflegestufe nvarchar(50) NULL, Wetter nvarchar(100) NULL
+GO
 
 -- ===================================================================================================
 -- Auftragsmanager (67): approval departments and who belongs to them, order targets, the order views and the
@@ -54,17 +91,11 @@ FROM dbo.tblAuftrBerechtigung b
     INNER JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = b.PersNr')
 GO
 
--- The What3Words address of an order (the page's field UC_What3Words).
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblAuftragserinnerung' AND COLUMN_NAME = N'What3Words')
-ALTER TABLE dbo.tblAuftragserinnerung ADD What3Words nvarchar(100) NULL
-GO
-
 -- Orders with their routing between approval departments: Status 1 = passed on (to a higher department),
--- 2 = handed back; and the order's columns the page's fields show beyond those of the orders' view.
+-- 2 = handed back.
 IF OBJECT_ID(N'dbo.vw_Aufträge_ohne_Prüftermine_Berechtigt') IS NULL
 EXEC(N'CREATE VIEW dbo.[vw_Aufträge_ohne_Prüftermine_Berechtigt] AS
-SELECT v.*, a.VonAbteilID, a.ZuAbteilID, a.GenehmBemerk, ISNULL(a.GenehmStatus, 0) AS Status,
-    a.Priorität, a.BearbeiterID, a.[Timestamp], a.What3Words
+SELECT v.*, a.VonAbteilID, a.ZuAbteilID, a.GenehmBemerk, ISNULL(a.GenehmStatus, 0) AS Status
 FROM dbo.[vw_Aufträge_ohne_Prüftermine] v
     INNER JOIN dbo.tblAuftragserinnerung a ON a.AuftragsErinnID = v.AuftragsErinnID')
 GO
@@ -271,7 +302,12 @@ CREATE TABLE dbo.tblfreieLagerausgabe (
     VerwKostenstID int NULL,
     DeleteTimeStampArtikel datetime NULL,
     [User] nvarchar(255) NULL,
-    [Timestamp] datetime NULL
+    [Timestamp] datetime NULL,
+    isChecked bit NOT NULL DEFAULT (0), -- the page's further fields: checked, its invoice, purpose, section, who deleted
+    RechnID int NULL,
+    Zweck int NULL,
+    Abschnitt int NULL,
+    DeleteUserIDArtikel int NULL
 )
 GO
 
@@ -1325,7 +1361,174 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
  (1200030, 1200, N'Kundennummer', 4, N'Kunde', 1),
  (1200031, 1200, N'VerwHauhsID', 4, N'Kostenträger', 1),
  (1200032, 1200, N'SachkontoID', 4, N'Sachkonto', 1),
- (1200033, 1200, N'VerwKostenstID', 4, N'Kostenstelle', 1);
+ (1200033, 1200, N'VerwKostenstID', 4, N'Kostenstelle', 1),
+ -- Unfälle (SaveData writes the table's own columns) and its new-record dialog (Pflichtangaben)
+ (1200034, 1200, N'Status', 4, N'Status', 1),
+ (1200035, 1200, N'Terminwunsch', 0, N'Terminwunsch', 1),
+ (1200036, 1200, N'StraßenID', 0, N'Ort', 1),
+ (1200037, 1200, N'Tätigkeit', 0, N'Arbeit', 1),
+ (1200038, 1200, N'Kennzeichen', 0, N'Fahrzeug', 1),
+ (1200039, 1200, N'Ortsbezeichnung', 0, N'Ortsbezeichnung', 1);
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1200040)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar, Pflichtfeld) VALUES
+ (1200040, 1200, N'Name', 0, N'Name', 1, 1),
+ (1200041, 1200, N'MerkDatum', 8, N'Datum', 1, 1),
+ (1200042, 1200, N'AuftragsDatum', 8, N'Auftragsdatum', 1, 1),
+ (1200043, 1200, N'Auftrag', 0, N'Unfall', 1, 1);
+GO
+-- Ressourcenmanager 2 (the free stock issues); its resource fields keep the numbers the page's code names
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1201)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1201, N'tblfreieLagerausgabe');
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID = 1201)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar) VALUES
+ (1201001, 1201, N'Datum', 8, N'Datum', 1),
+ (1254346648, 1201, N'Kennzeichen', 0, N'Ressource (Fahrzeuge)', 1),
+ (1440239291, 1201, N'Material', 0, N'Ressource (Material)', 1),
+ (-1856673822, 1201, N'Artikel', 0, N'Ressource (Artikel)', 1),
+ (1201002, 1201, N'Einheit', 0, N'Einheit', 1),
+ (1201003, 1201, N'Menge', 4, N'Menge', 1),
+ (1201004, 1201, N'EPreis', 4, N'E-Preis', 1),
+ (1201005, 1201, N'Gesamt', 4, N'Gesamt', 0),
+ (1201006, 1201, N'RückstellMenge', 4, N'Rückstellmenge', 0),
+ (1201007, 1201, N'Herausgeber', 0, N'Herausgeber', 1),
+ (1201008, 1201, N'Empfänger', 4, N'Empfänger', 1),
+ (1201009, 1201, N'SollZurück', 1, N'Soll zurück', 1),
+ (1201010, 1201, N'geplRückgabeDatum', 8, N'Geplante Rückgabe', 1),
+ (1201011, 1201, N'Rückgabe', 8, N'Rückgabe', 1),
+ (1201012, 1201, N'Auftrag', 4, N'Auftrag', 1),
+ (1201013, 1201, N'geplRückgabeTermin', 0, N'Rückgabetermin', 1),
+ (1201014, 1201, N'LagerArtID', 4, N'Lager', 0),
+ (1201015, 1201, N'isChecked', 1, N'Geprüft', 1),
+ (1201016, 1201, N'Auftrag', 4, N'Auftragsnummer', 0),
+ (1201017, 1201, N'RechnID', 4, N'Rechnung', 0),
+ (1201018, 1201, N'FreieLagerID', 4, N'Nr.', 0),
+ (1201019, 1201, N'Timestamp', 8, N'Erstellt am', 0),
+ (1201020, 1201, N'Zweck', 4, N'Zweck', 1),
+ (1201021, 1201, N'Abschnitt', 4, N'Abschnitt', 1),
+ (1201022, 1201, N'DeleteTimeStampArtikel', 8, N'Gelöscht am', 0),
+ (1201023, 1201, N'ClientID', 4, N'Mandant', 0),
+ (1201024, 1201, N'Year', 4, N'Jahr', 0),
+ (1201025, 1201, N'DeleteUserIDArtikel', 4, N'Gelöscht von', 0),
+ (1201026, 1201, N'User', 0, N'Erstellt von', 0);
+GO
+-- Leistungserfassung (the day reports)
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1202)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1202, N'tbl Nachkalkulation');
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID = 1202)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar) VALUES
+ (1202001, 1202, N'Datum', 8, N'Datum', 1),
+ (1202002, 1202, N'erstellt von', 0, N'Verantwortlicher', 1),
+ (1202003, 1202, N'ProbNr', 4, N'Tätigkeit', 1),
+ (1202004, 1202, N'AuftrErinnID', 4, N'Auftrag', 1),
+ (1202005, 1202, N'NKAbschnittID', 4, N'Ort', 1),
+ (1202006, 1202, N'KolID', 4, N'Kolonne', 1),
+ (1202007, 1202, N'Pflegestufe', 0, N'Pflegestufe', 1),
+ (1202008, 1202, N'Wetter', 0, N'Wetter', 1);
+GO
+-- Bestandszuweisung (the stock of a section); the save's duplicate check names Bauwerk and Abschnitt by their numbers
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1203)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1203, N'tblBestand');
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID = 1203)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar) VALUES
+ (857924641, 1203, N'Bauwerk', 0, N'Bauwerk', 1),
+ (1203001, 1203, N'Größe/Menge', 4, N'Größe/Menge', 1),
+ (1203002, 1203, N'Einheit', 0, N'Einheit', 0),
+ (-1247849715, 1203, N'Abschnitt', 0, N'Abschnitt', 1);
+GO
+-- Straßenzuweisung (the sections, their road POI's buffer); the page's save tells the fields by their titles
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1204)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1204, N'tbl NK Abschnitte'), (1205, N'tblTelePOI');
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID = 1204)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar) VALUES
+ (1204001, 1204, N'User', 0, N'Erstellt von', 0),
+ (1204002, 1204, N'Timestamp', 8, N'Erstellt am', 0),
+ (1204003, 1204, N'NKAbschnittID', 4, N'Nr.', 0),
+ (1204004, 1204, N'SchnittID', 0, N'Schnitt', 0),
+ (1204005, 1204, N'Klasse', 0, N'Klasse', 1),
+ (1204006, 1204, N'Zwischen', 0, N'Ort', 1),
+ (1204007, 1204, N'NK-Abschnitt', 0, N'Ortsdetail', 1),
+ (1204008, 1204, N'RefNKAbschnID', 4, N'Referenzort', 1),
+ (1204009, 1204, N'Kunde', 4, N'Kunde', 1),
+ (1205001, 1205, N'PufferMeter', 4, N'Puffermeter', 1),
+ (1205002, 1205, N'GueltigAb', 8, N'Gültig ab', 0);
+-- its new-place dialog (Pflichtangaben)
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1205003)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar, Pflichtfeld) VALUES
+ (1205003, 1205, N'TelePOIID', 4, N'POI-Nr.', 1, 1),
+ (1205004, 1205, N'POITypID', 4, N'Art', 1, 1),
+ (1205005, 1205, N'Kontrolleur', 0, N'Kontrolleur', 1, 1),
+ (1205006, 1205, N'Abschnitt', 0, N'Ortsdetail', 1, 1);
+GO
+-- Unfalldokumentation (an accident's documentation on its order)
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1200044)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar) VALUES
+ (1200044, 1200, N'Datum', 8, N'Datum', 1),
+ (1200045, 1200, N'UnfallschadenNr', 4, N'Unfallschaden-Nr.', 1),
+ (1200046, 1200, N'Unfallschadenort', 0, N'Schadenort', 1),
+ (1200047, 1200, N'Betriebskilometer', 4, N'Betriebskilometer', 1),
+ (1200048, 1200, N'Richtungsfahrbahn', 0, N'Richtungsfahrbahn', 1),
+ (1200049, 1200, N'Schadenaufnehmender', 0, N'Schadenaufnehmender', 1),
+ (1200050, 1200, N'Temperatur', 0, N'Temperatur', 1),
+ (1200051, 1200, N'Witterungsverhältnis', 0, N'Witterung', 1),
+ (1200052, 1200, N'Fahrbahnverhältnisse', 0, N'Fahrbahnverhältnisse', 1),
+ (1200053, 1200, N'Zeitdoku1', 0, N'Zeit 1', 1),
+ (1200054, 1200, N'ZeitdokuVon1', 0, N'von', 1),
+ (1200055, 1200, N'ZeitdokuBis1', 0, N'bis', 1),
+ (1200056, 1200, N'ZeitdokuStd1', 0, N'Std.', 0),
+ (1200057, 1200, N'Zeitdoku2', 0, N'Zeit 2', 1),
+ (1200058, 1200, N'ZeitdokuVon2', 0, N'von', 1),
+ (1200059, 1200, N'ZeitdokuBis2', 0, N'bis', 1),
+ (1200060, 1200, N'ZeitdokuStd2', 0, N'Std.', 0),
+ (1200061, 1200, N'Zeitdoku3', 0, N'Zeit 3', 1),
+ (1200062, 1200, N'ZeitdokuVon3', 0, N'von', 1),
+ (1200063, 1200, N'ZeitdokuBis3', 0, N'bis', 1),
+ (1200064, 1200, N'ZeitdokuStd3', 0, N'Std.', 0),
+ (1200065, 1200, N'Schäden', 0, N'Schäden', 1),
+ (1200066, 1200, N'Unfallhergang', 0, N'Unfallhergang', 1),
+ (1200067, 1200, N'Tätigkeiten', 0, N'Tätigkeiten', 1),
+ (1200068, 1200, N'Tätigkeiten2', 0, N'Tätigkeiten 2', 1),
+ (1200069, 1200, N'Pers1', 0, N'Personal 1', 1),
+ (1200070, 1200, N'PersVon1', 0, N'von', 1),
+ (1200071, 1200, N'PersBis1', 0, N'bis', 1),
+ (1200072, 1200, N'PersStd1', 0, N'Std.', 0),
+ (1200073, 1200, N'Pers2', 0, N'Personal 2', 1),
+ (1200074, 1200, N'PersVon2', 0, N'von', 1),
+ (1200075, 1200, N'PersBis2', 0, N'bis', 1),
+ (1200076, 1200, N'PersStd2', 0, N'Std.', 0),
+ (1200077, 1200, N'Pers3', 0, N'Personal 3', 1),
+ (1200078, 1200, N'PersVon3', 0, N'von', 1),
+ (1200079, 1200, N'PersBis3', 0, N'bis', 1),
+ (1200080, 1200, N'PersStd3', 0, N'Std.', 0),
+ (1200081, 1200, N'KFZ1', 0, N'Fahrzeug 1', 1),
+ (1200082, 1200, N'KFZVon1', 0, N'von', 1),
+ (1200083, 1200, N'KFZBis1', 0, N'bis', 1),
+ (1200084, 1200, N'KFZStd1', 0, N'Std.', 0),
+ (1200085, 1200, N'KFZ2', 0, N'Fahrzeug 2', 1),
+ (1200086, 1200, N'KFZVon2', 0, N'von', 1),
+ (1200087, 1200, N'KFZBis2', 0, N'bis', 1),
+ (1200088, 1200, N'KFZStd2', 0, N'Std.', 0),
+ (1200089, 1200, N'KFZ3', 0, N'Fahrzeug 3', 1),
+ (1200090, 1200, N'KFZVon3', 0, N'von', 1),
+ (1200091, 1200, N'KFZBis3', 0, N'bis', 1),
+ (1200092, 1200, N'KFZStd3', 0, N'Std.', 0),
+ (1200093, 1200, N'Mat1', 0, N'Material 1', 1),
+ (1200094, 1200, N'MatVon1', 0, N'von', 1),
+ (1200095, 1200, N'MatBis1', 0, N'bis', 1),
+ (1200096, 1200, N'MatStd1', 0, N'Std.', 0),
+ (1200097, 1200, N'Mat2', 0, N'Material 2', 1),
+ (1200098, 1200, N'MatVon2', 0, N'von', 1),
+ (1200099, 1200, N'MatBis2', 0, N'bis', 1),
+ (1200100, 1200, N'MatStd2', 0, N'Std.', 0),
+ (1200101, 1200, N'Mat3', 0, N'Material 3', 1),
+ (1200102, 1200, N'MatVon3', 0, N'von', 1),
+ (1200103, 1200, N'MatBis3', 0, N'bis', 1),
+ (1200104, 1200, N'MatStd3', 0, N'Std.', 0),
+ (1200105, 1200, N'ToDo1', 0, N'ToDo 1', 1),
+ (1200106, 1200, N'ToDoVon1', 0, N'von', 1),
+ (1200107, 1200, N'ToDo2', 0, N'ToDo 2', 1),
+ (1200108, 1200, N'ToDoVon2', 0, N'von', 1),
+ (1200109, 1200, N'ToDo3', 0, N'ToDo 3', 1),
+ (1200110, 1200, N'ToDoVon3', 0, N'von', 1);
 GO
 
 -- ===================================================================================================

@@ -693,7 +693,7 @@ INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCap
  (2006, 2, 'ErledigtAm', 'Erledigt am', 'Datum', 6, 90, 0);
 INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
  (1, 'Ressourcenmanager', 'SELECT * FROM tmptblFreieLagerausgabe ORDER BY RealDate DESC'),
- (35, 'Ressourcen buchen', 'SELECT f.FreieLagerID, f.Datum, CASE WHEN f.Material IS NOT NULL THEN ''Material'' WHEN f.Kennzeichen IS NOT NULL THEN ''Fahrzeuge'' ELSE ''Artikel'' END AS ResKat, COALESCE(f.Material, f.Kennzeichen, f.Artikel) AS Ressource, f.Material, f.Kennzeichen, f.Artikel, f.Menge, f.Einheit, f.EPreis, f.Menge * f.EPreis AS Gesamt, f.Herausgeber, f.Empfänger, f.Auftrag AS AuftragsErinnID, CASE WHEN EXISTS (SELECT 1 FROM tblAbrechnBerichte b WHERE b.FreieLagerID = f.FreieLagerID) THEN ''Ja'' ELSE ''Nein'' END AS Abgerechnet FROM tblfreieLagerausgabe f WHERE f.ClientID=@ClientID AND f.[Year]=@Year ORDER BY f.Datum DESC');
+ (35, 'Ressourcen buchen', 'SELECT tblfreieLagerausgabe.*, CASE WHEN tblfreieLagerausgabe.Material IS NOT NULL THEN ''Material'' WHEN tblfreieLagerausgabe.Kennzeichen IS NOT NULL THEN ''Fahrzeuge'' ELSE ''Artikel'' END AS ResKat, COALESCE(tblfreieLagerausgabe.Material, tblfreieLagerausgabe.Kennzeichen, tblfreieLagerausgabe.Artikel) AS Ressource, tblfreieLagerausgabe.Menge * tblfreieLagerausgabe.EPreis AS Gesamt, tblfreieLagerausgabe.Auftrag AS AuftragsErinnID, CASE WHEN b.FreieLagerID IS NULL THEN ''Nein'' ELSE ''Ja'' END AS Abgerechnet FROM tblfreieLagerausgabe LEFT JOIN (SELECT DISTINCT FreieLagerID FROM tblAbrechnBerichte) b ON b.FreieLagerID = tblfreieLagerausgabe.FreieLagerID WHERE tblfreieLagerausgabe.ClientID=@ClientID AND tblfreieLagerausgabe.[Year]=@Year ORDER BY tblfreieLagerausgabe.Datum DESC');
 INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
  (1001, 1, 'FreieLagerID', 'Nr.', 'Zahl', 1, 60, 1),
  (1002, 1, 'DatDate', 'Datum', 'Text', 2, 90, 0),
@@ -714,7 +714,7 @@ INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCap
  (35008, 35, 'Abgerechnet', 'Abgerechnet', 'Text', 8, 70, 0);
 INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
  (49, 'PWC', 'SELECT * FROM vw_PZEZeiten WHERE ClientID=@ClientID ORDER BY PZEDatum DESC'),
- (7, 'Leistungserfassung', 'SELECT n.[Blatt Nr], n.Datum, n.ProbNr, l.Leistungsbereich, n.AuftrErinnID, n.NKAbschnittID, n.Bemerkung, n.EinleseVorgang, n.PersonalEuro, n.MaterialEuro, n.FremdEuro FROM [tbl Nachkalkulation] n LEFT JOIN [tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year] WHERE n.ClientID=@ClientID AND n.[Year]=@Year ORDER BY n.Datum DESC');
+ (7, 'Leistungserfassung', 'SELECT [tbl Nachkalkulation].*, l.Leistungsbereich FROM [tbl Nachkalkulation] LEFT JOIN [tbl Leistungsbereiche] l ON l.ProbNr = [tbl Nachkalkulation].ProbNr AND l.ClientID = [tbl Nachkalkulation].ClientID AND l.[Year] = [tbl Nachkalkulation].[Year] WHERE [tbl Nachkalkulation].ClientID=@ClientID AND [tbl Nachkalkulation].[Year]=@Year ORDER BY [tbl Nachkalkulation].Datum DESC');
 INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
  (49001, 49, 'ID', 'ID', 'Zahl', 1, 60, 1),
  (49002, 49, 'Pers Nr', 'Pers.-Nr.', 'Text', 2, 70, 0),
@@ -745,7 +745,7 @@ INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
  (21, 'Streckenkontrolle', 'SELECT TeleEinsatzID, Datum, Von, Bis, Kennzeichen, Personal, Anz_Schadpunkte, ClientID, [Year] FROM vw_TeleEinsatzDaten WHERE ClientID=@ClientID AND [Year]=@Year ORDER BY Datum DESC'),
  (12, 'Fahrzeugortung', 'SELECT Kennzeichen, FuGID, Datum, MIN(Zeit) AS ErsteZeit, MAX(Zeit) AS LetzteZeit FROM vw_TeleTracking WHERE ClientID=@ClientID AND [Year]=@Year GROUP BY Kennzeichen, FuGID, Datum ORDER BY Datum DESC, Kennzeichen'),
  (46, 'Schadenmanager', 'SELECT TeleGPSID, TeleEinsatzID, VonSchadenZeit, Gruppe0, Gruppe1, Gruppe2, Gruppe3, Gruppe4, Gruppe5, TeleBemerkung, Ortsbezeichnung, AuftragsErinnID, AuftrStatus, SchadpunktFehlerhaft FROM vw_TeleSchaeden WHERE ClientID=@ClientID AND [Year]>=@Year - 1 ORDER BY VonSchadenZeit DESC'),
- (23, 'Straßenzuweisung', 'SELECT * FROM vw_NKAbschnitte WHERE ClientID=@ClientID AND IsDeleted=0 ORDER BY Abschnitt'),
+ (23, 'Straßenzuweisung', 'SELECT [tbl NK Abschnitte].*, p.PufferMeter, p.GueltigAb FROM [tbl NK Abschnitte] LEFT JOIN tblTelePOI p ON CAST(p.TelePOIID AS nvarchar(50)) = [tbl NK Abschnitte].SchnittID WHERE [tbl NK Abschnitte].ClientID=@ClientID AND [tbl NK Abschnitte].IsDeleted=0 ORDER BY [tbl NK Abschnitte].Abschnitt'),
  (29, 'Tourenzuweisung', 'SELECT s.TStreckID, t.TourNr, t.TourName, s.TourID, s.Abschnitt, s.Menge, s.Einheit, s.Sorting, s.Bemerkungen FROM tblWDTourenStrecken s INNER JOIN tblWDTouren t ON t.TourID = s.TourID WHERE t.ClientID=@ClientID ORDER BY t.TourNr, s.Sorting');
 INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey) VALUES
  (6001, 6, 'TeleEinsatzID', 'Einsatz', 'Zahl', 1, 60, 1),
@@ -819,8 +819,8 @@ INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES
  (24, 'Grünflächenmanager', 'SELECT RNr, Abschnitt, Bauwerk, Tätigkeit, ProbNr, SollMenge, Menge, Einheit, Sort FROM vw_GruenflaechenManagement_Soll_Ist WHERE ClientID=@ClientID AND [Year]=@Year ORDER BY Sort, Abschnitt'),
  (25, 'Notizen', 'SELECT * FROM tblObjectNotes WHERE ClientID=@ClientID ORDER BY ObjectNotesID DESC'),
  (26, 'Unfälle', 'SELECT * FROM [vw_Aufträge_ohne_Prüftermine] WHERE ClientID=@ClientID ORDER BY AuftragsErinnID DESC'),
- (28, 'Bestandszuweisung', 'SELECT * FROM tblBestand WHERE ClientID=@ClientID ORDER BY Abschnitt, Bauwerk'),
- (37, 'Unfalldokumentation', 'SELECT * FROM [vw_Aufträge_ohne_Prüftermine] WHERE ClientID=@ClientID ORDER BY AuftragsErinnID DESC'),
+ (28, 'Bestandszuweisung', 'SELECT tblBestand.*, bw.Einheit FROM tblBestand LEFT JOIN (SELECT ClientID, Bauwerk, MAX(Einheit) AS Einheit FROM tblBauwerke GROUP BY ClientID, Bauwerk) bw ON bw.ClientID = tblBestand.ClientID AND bw.Bauwerk = tblBestand.Bauwerk WHERE tblBestand.ClientID=@ClientID ORDER BY tblBestand.Abschnitt, tblBestand.Bauwerk'),
+ (37, 'Unfalldokumentation', 'SELECT * FROM tblAuftragserinnerung WHERE ClientID=@ClientID ORDER BY AuftragsErinnID DESC'),
  (38, 'Eigene POIs', 'SELECT TelePOIID, POIName, POITypID, StrassenKlasse, Abschnitt, MaxKM, PufferMeter, GueltigAb FROM tblTelePOI WHERE TelePOIID > 0 ORDER BY POIName'),
  (42, 'Telematik', 'SELECT TeleEinsatzID, Datum, Von, Bis, Kennzeichen, Fahrzeugbeschreibung, Personal, TeleEinsatzTyp, EinsatzStatusTyp, Dist, Strassen, Anz_Schadpunkte, ClientID, [Year] FROM vw_TeleEinsatzDaten WHERE ClientID=@ClientID AND TeleEinsatzID=@EinsatzID ORDER BY Datum DESC'),
  (50, 'Benutzerprotokoll', 'SELECT L.LogID, L.[Timestamp], L.UserID, U.NTUser, L.ObjectID, S.ObjectMenuDescription FROM tblCynerenUserObjectLog L LEFT JOIN tblUser U ON U.UserID = L.UserID LEFT JOIN tblSQLObject S ON S.CynerenObjectID = L.ObjectID WHERE L.ClientID=@ClientID ORDER BY L.[Timestamp] DESC'),
@@ -887,7 +887,10 @@ INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCap
 -- (011_ValtaRel_2_Betrieb.sql), linked by BUColumnID for Mod_Fields' GetViewColumnName.
 INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCaption, ColumnType, OrderPosition, DefaultWidth, PrimaryKey, BUColumnID) VALUES
  (2007, 2, 'ErstelltVon', 'Erstellt von', 'Text', 7, 100, 0, 1200004),
- (2008, 2, 'Ausführer', 'Ausführung durch', 'Text', 8, 100, 0, 1200018);
+ (2008, 2, 'Ausführer', 'Ausführung durch', 'Text', 8, 100, 0, 1200018),
+ (26007, 26, 'AuftragsstatusID', 'Status-Nr.', 'Zahl', 7, 60, 0, 1200034),
+ (26008, 26, 'Abschnitt', 'Abschnitt', 'Text', 8, 100, 0, 1200036),
+ (26009, 26, 'Ausführer', 'Ausführer', 'Text', 9, 100, 0, 1200018);
 -- The grids' context menus (UC_Flexi.CreateContextMenu; a click calls the ClsDynamicContextMenu method named by
 -- [Function], "Name(Argument)" with its argument). Each entry sits on the grids whose page has what the method calls
 -- (Sources: ',FlexiSourceID,' list); its ID is FlexiSourceID * 100 + MenuPosition, a child's MenuParentID that of

@@ -12,10 +12,6 @@ Public Class InfocenterNeuTests
         MyBase.New(Fixture)
     End Sub
 
-    Private Shared Function Innen(Feld As UserControl) As Object
-        Return CType(Feld.Content, Panel).Children(0)
-    End Function
-
     Private Shared Function Geoeffnet() As SubPage_Infocenter_Neu
         Dim d As New SubPage_Infocenter_Neu
         Rufe(d, "Page_IsVisibleChanged", d, New DependencyPropertyChangedEventArgs With {.NewValue = True})

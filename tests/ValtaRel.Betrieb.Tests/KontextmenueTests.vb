@@ -13,10 +13,6 @@ Public Class KontextmenueTests
         MyBase.New(Fixture)
     End Sub
 
-    Private Shared Function Innen(Feld As UserControl) As Object
-        Return CType(Feld.Content, Panel).Children(0)
-    End Function
-
     ''' <summary>The headers of the menu's entries, a submenu's after its parent's with a leading ">".</summary>
     Private Shared Function Eintraege(m As ItemsControl, Optional Ebene As String = "") As IEnumerable(Of String)
         Return m.Items.OfType(Of MenuItem).SelectMany(Function(i) {Ebene & CStr(i.Header)}.Concat(Eintraege(i, Ebene & ">")))
@@ -46,7 +42,7 @@ Public Class KontextmenueTests
 
         Assert.Equal({"Datensatz kopieren", "Datensatz löschen", "Tourreihenfolge"}.Concat(Allgemein), Menue(p.UC_Flexi, "Datensatz kopieren"))
         Assert.True(p.MainPagePropertys.boolNew AndAlso p.MainPagePropertys.boolCopy)
-        Assert.Equal({"Nord", "K12", "3.5", "km"}, {Innen(p.UC_TourID).Text, Innen(p.UC_Abschnitt).Text, Innen(p.UC_Menge).Text, Innen(p.UC_Einheit).Text})
+        Assert.Equal({"Nord", "K12", "3,5", "km"}, {Innen(p.UC_TourID).Text, Innen(p.UC_Abschnitt).Text, Innen(p.UC_Menge).Text, Innen(p.UC_Einheit).Text})
     End Sub
 
     <Fact>

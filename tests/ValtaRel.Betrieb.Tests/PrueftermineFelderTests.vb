@@ -11,10 +11,6 @@ Public Class PrueftermineFelderTests
         MyBase.New(Fixture)
     End Sub
 
-    Private Shared Function Innen(Feld As UserControl) As Object
-        Return CType(Feld.Content, Panel).Children(0)
-    End Function
-
     <Fact>
     Public Sub Felder_aus_dem_Termin_Aenderung_und_neuer_Termin()
         Dim c = NeuerMandant()

@@ -14,10 +14,6 @@ Public Class RessourcenmanagerNeuTests
         MyBase.New(Fixture)
     End Sub
 
-    Private Shared Function Innen(Feld As UserControl) As Object
-        Return CType(Feld.Content, Panel).Children(0)
-    End Function
-
     ''' <summary>Runs the handler that the page's own XAML names for the event of the element (as WPF hooks it).</summary>
     Private Shared Sub Ausloesen(Seite As Object, Datei As String, Element As String, Ereignis As String)
         Dim x As XNamespace = "http://schemas.microsoft.com/winfx/2006/xaml"

@@ -120,6 +120,9 @@ End Class
 
 Partial Public Class MainPage_Ressourcenmanager2
     Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "MainPage_Ressourcenmanager2.xaml")
+    End Sub
     Friend Grid_Page As Object
     Friend Row_Title As Object
     Friend Row_Page As Object
@@ -151,7 +154,7 @@ Partial Public Class MainPage_Ressourcenmanager2
     Friend SP_Artikel As Object
     Friend UC_Artikel As Object
     Friend SP_ChooseRessource As Object
-    Friend UC_ChooseRessource As New UC_Combobox
+    Friend UC_ChooseRessource As UC_Combobox
     Friend DDB_Help2 As Object
     Friend DDB_Fahrzeuge As Object
     Friend DDB_Material As Object
@@ -194,7 +197,7 @@ Partial Public Class MainPage_Ressourcenmanager2
     Friend TeBloInfo_3 As Object
     Friend TeBloInfo_4 As Object
     Friend TeBloInfo_5 As Object
-    Friend UC_Flexi As New UC_Flexi
+    Friend UC_Flexi As Object
     Friend TabControl_More As Object
     Friend mti_Media As Object
     Friend UC_Media As Object
@@ -263,6 +266,9 @@ End Class
 
 Partial Public Class MainPage_Leistungserfassung
     Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "MainPage_Leistungserfassung.xaml")
+    End Sub
     Friend Grid_Page As Object
     Friend Row_Title As Object
     Friend Row_Page As Object
@@ -310,7 +316,7 @@ Partial Public Class MainPage_Leistungserfassung
     Friend TeBloInfo_3 As Object
     Friend TeBloInfo_4 As Object
     Friend TeBloInfo_5 As Object
-    Friend UC_Flexi As New UC_Flexi
+    Friend UC_Flexi As Object
     Friend TabControl_More As Object
     Friend mti_DetAll As Object
     Friend TeBlo_Personal As Object
@@ -344,7 +350,7 @@ Partial Public Class MainPage_Leistungserfassung
     Friend mti_Media As Object
     Friend UC_Media As Object
     Friend mti_Map As Object
-    Friend UC_Map As New UC_Map
+    Friend UC_Map As Object
     Friend GrSplit_Horizontal As Object
     Friend GrSplit_Vertical As Object
     Friend brdLoadData As Object
@@ -518,4 +524,422 @@ End Class
 Partial Public Class MainPage_Kataster
     Inherits Page
     Public strActKatasterShortName As String
+End Class
+
+Partial Public Class MainPage_Unfaelle
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "MainPage_Unfaelle.xaml")
+    End Sub
+    Friend Grid_Page As Object
+    Friend Row_Title As Object
+    Friend Row_Page As Object
+    Friend Row_Flexi As Object
+    Friend Col_1 As Object
+    Friend Col_2 As Object
+    Friend brdUeberschrift As Object
+    Friend ImgPage As Object
+    Friend SPPageNotch As Object
+    Friend btnFavorite As Object
+    Friend DDB_Help As Object
+    Friend MI_Help_Notes As Object
+    Friend btnPageSettings As Object
+    Friend btnRefresh As Object
+    Friend btnNotchOut As Object
+    Friend btnNotchIn As Object
+    Friend btnClosePage As Object
+    Friend txtStartmenuUser As Object
+    Friend MTC As Object
+    Friend MTI_Auftrag As Object
+    Friend WP_Auftrag As Object
+    Friend UC_Datum As Object
+    Friend UC_AuftragsDatum As Object
+    Friend UC_Name As Object
+    Friend UC_KDBestellNr As Object
+    Friend UC_Kategorie As Object
+    Friend UC_AuftrUnterscheid As Object
+    Friend UC_Auftragsstatus As Object
+    Friend UC_Auftragsbeschreibung As Object
+    Friend UC_Ortsbeschr As Object
+    Friend UC_AntwortSonstiges As Object
+    Friend MTI_Auftragsdetails As Object
+    Friend WP_Auftragsdetails As Object
+    Friend UC_Terminwunsch As Object
+    Friend UC_Termin As Object
+    Friend chkErledigt As Object
+    Friend UC_ErledigtAm As Object
+    Friend UC_Kunde As Object
+    Friend UC_SollKosten As Object
+    Friend UC_Ort As Object
+    Friend UC_Arbeit As Object
+    Friend UC_Verantwortlicher As Object
+    Friend UC_ProbNr As Object
+    Friend UC_Fahrzeug As Object
+    Friend UC_Ausführer As Object
+    Friend UC_Ortsbezeichnung As Object
+    Friend MTI_Fakturierung As Object
+    Friend WP_Fakturierung As Object
+    Friend btnNew As Object
+    Friend btnAbort As Object
+    Friend btnSave As Object
+    Friend btnSaveAndNext As Object
+    Friend brdAuftragsstatus As Object
+    Friend DDB As Object
+    Friend UC_Search As Object
+    Friend GrZusatz As Object
+    Friend TeBloInfo_1 As Object
+    Friend TeBloInfo_2 As Object
+    Friend TeBloInfo_3 As Object
+    Friend TeBloInfo_4 As Object
+    Friend TeBloInfo_5 As Object
+    Friend UC_Flexi As Object
+    Friend TabControl_More As Object
+    Friend mti_Karte As Object
+    Friend UC_Map As Object
+    Friend mti_Media As Object
+    Friend UC_Media As Object
+    Friend mti_Statistik As Object
+    Friend TeBloChartTitle As Object
+    Friend UCChart_Kuchen As Object
+    Friend UCChart_Line As Object
+    Friend GrSplit_Horizontal As Object
+    Friend GrSplit_Vertical As Object
+    Friend brdLoadData As Object
+    Friend TeBloLoadData As Object
+End Class
+
+Partial Public Class SubPage_Unfaelle_Neu
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "SubPage_Unfaelle_Neu.xaml")
+    End Sub
+    Friend Grid_Page As Object
+    Friend TeBloTitle As Object
+    Friend TabControl_More As Object
+    Friend mti_Pflichtangaben As Object
+    Friend UC_Pflichtangaben_Name As Object
+    Friend UC_Pflichtangaben_Datum As Object
+    Friend UC_Pflichtangaben_Auftragsdatum As Object
+    Friend UC_Pflichtangaben_Auftrag As Object
+    Friend btnAddObject As Object
+    Friend mti_Speichern As Object
+    Friend WP_CheckChangesParent As Object
+    Friend WP_CheckChanges As Object
+    Friend SP_SaveAbort As Object
+    Friend btnBack_Speichern As Object
+    Friend btnSave As Object
+    Friend brdLoading As Object
+    Friend TeBloSpeichern As Object
+End Class
+
+Partial Public Class MainPage_Bestandszuweisung
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "MainPage_Bestandszuweisung.xaml")
+    End Sub
+    Friend Grid_Page As Object
+    Friend Row_Title As Object
+    Friend Row_Page As Object
+    Friend Row_Flexi As Object
+    Friend Col_1 As Object
+    Friend Col_2 As Object
+    Friend brdUeberschrift As Object
+    Friend ImgPage As Object
+    Friend txtStartmenuUser As Object
+    Friend SPPageNotch As Object
+    Friend btnFavorite As Object
+    Friend DDB_Help As Object
+    Friend MI_Help_Notes As Object
+    Friend MI_Helpcenter As Object
+    Friend MI_CreateAsStandAlone As Object
+    Friend btnPageSettings As Object
+    Friend btnRefresh As Object
+    Friend btnNotchOut As Object
+    Friend btnNotchIn As Object
+    Friend btnClosePage As Object
+    Friend AdminInfos As Object
+    Friend MTC As Object
+    Friend MTI_1 As Object
+    Friend svScrollDetails As Object
+    Friend WP_1 As Object
+    Friend UC_Bauwerk As Object
+    Friend UC_Größe As Object
+    Friend UC_Einheit As Object
+    Friend UC_Abschnitt As Object
+    Friend btnNew As Object
+    Friend btnAbort As Object
+    Friend btnSave As Object
+    Friend btnSaveAndNext As Object
+    Friend UC_Search As Object
+    Friend GrZusatz As Object
+    Friend TeBloInfo_1 As Object
+    Friend TeBloInfo_2 As Object
+    Friend TeBloInfo_3 As Object
+    Friend TeBloInfo_4 As Object
+    Friend TeBloInfo_5 As Object
+    Friend UC_Flexi As Object
+    Friend TabControl_More As Object
+    Friend mti_Karte As Object
+    Friend UC_Map As Object
+    Friend mti_Media As Object
+    Friend UC_Media As Object
+    Friend GrSplit_Horizontal As Object
+    Friend GrSplit_Vertical As Object
+    Friend brdLoadData As Object
+    Friend TeBloLoadData As Object
+End Class
+
+Partial Public Class MainPage_Strassenzuweisung
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "MainPage_Strassenzuweisung.xaml")
+    End Sub
+    Friend Grid_Page As Object
+    Friend Row_Title As Object
+    Friend Row_Page As Object
+    Friend Row_Flexi As Object
+    Friend Col_1 As Object
+    Friend Col_2 As Object
+    Friend brdUeberschrift As Object
+    Friend ImgPage As Object
+    Friend txtStartmenuUser As Object
+    Friend SPPageNotch As Object
+    Friend btnFavorite As Object
+    Friend DDB_Help As Object
+    Friend MI_Help_Notes As Object
+    Friend MI_Helpcenter As Object
+    Friend MI_CreateAsStandAlone As Object
+    Friend btnPageSettings As Object
+    Friend btnRefresh As Object
+    Friend btnNotchOut As Object
+    Friend btnNotchIn As Object
+    Friend btnClosePage As Object
+    Friend AdminInfos As Object
+    Friend MTC As Object
+    Friend MTI_1 As Object
+    Friend WP_Stammdaten As Object
+    Friend UC_User As Object
+    Friend UC_Timestamp As Object
+    Friend UC_NKAbschnittID As Object
+    Friend UC_SchnittID As Object
+    Friend SP_Klasse As Object
+    Friend UC_Klasse As Object
+    Friend SP_Zwischen As Object
+    Friend UC_Zwischen As Object
+    Friend UC_NKAbschnitt As Object
+    Friend SP_ZugewiesenerOrt As Object
+    Friend UC_ZugewiesenerOrt As Object
+    Friend SP_Kunde As Object
+    Friend UC_Kunde As Object
+    Friend UC_InfoKunde As Object
+    Friend SP_Puffermeter As Object
+    Friend UC_Puffermeter As Object
+    Friend UC_Gueltig As Object
+    Friend btnNew As Object
+    Friend btnAbort As Object
+    Friend btnSave As Object
+    Friend btnSaveAndNext As Object
+    Friend DDB As Object
+    Friend brdLoadingGeography As Object
+    Friend TeBloLoading As Object
+    Friend UC_Search As Object
+    Friend SP_CheckPuffermeter As Object
+    Friend chk_ShowPuffermeter As Object
+    Friend GrZusatz As Object
+    Friend SP_Info_1 As Object
+    Friend TeBloInfo_1 As Object
+    Friend UC_Flexi As Object
+    Friend TabControl_More As Object
+    Friend mti_Karte As Object
+    Friend UC_Map As Object
+    Friend mti_DownloaderSettings As Object
+    Friend UC_motorway As Object
+    Friend UC_motorway_link As Object
+    Friend UC_trunk As Object
+    Friend UC_trunk_link As Object
+    Friend UC_primary As Object
+    Friend UC_primary_link As Object
+    Friend UC_secondary As Object
+    Friend UC_secondary_link As Object
+    Friend UC_tertiary As Object
+    Friend UC_tertiary_link As Object
+    Friend UC_unclassified As Object
+    Friend UC_residential As Object
+    Friend UC_living_street As Object
+    Friend UC_service As Object
+    Friend UC_road As Object
+    Friend UC_track As Object
+    Friend UC_path As Object
+    Friend UC_footway As Object
+    Friend UC_cycleway As Object
+    Friend UC_bridleway As Object
+    Friend UC_pedestrian As Object
+    Friend UC_steps As Object
+    Friend UC_corridor As Object
+    Friend UC_busway As Object
+    Friend UC_construction As Object
+    Friend UC_proposed As Object
+    Friend UC_raceway As Object
+    Friend UC_escape As Object
+    Friend UC_rest_area As Object
+    Friend UC_services As Object
+    Friend UC_via_ferrata As Object
+    Friend GrSplit_Horizontal As Object
+    Friend GrSplit_Vertical As Object
+    Friend brdDeletePanel As Object
+End Class
+
+Partial Public Class SubPage_Strassenzuweisung_Neu
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "Subpage_Strassenzuweisung_Neu.xaml")
+    End Sub
+    Friend Grid_Page As Object
+    Friend TeBloTitle As Object
+    Friend TabControl_More As Object
+    Friend mti_Pflichtangaben As Object
+    Friend UC_Kopfdaten_ObjectID As Object
+    Friend UC_Kopfdaten_Objectart As Object
+    Friend UC_Kopfdaten_Kontrolleur As Object
+    Friend UC_Kopfdaten_Ortsdetails As Object
+    Friend btnAddObject As Object
+    Friend mti_Speichern As Object
+    Friend SP_CheckChangesParent As Object
+    Friend WP_CheckChanges As Object
+    Friend SP_SaveAbort As Object
+    Friend btnBack_Speichern As Object
+    Friend btnSave As Object
+    Friend brdLoading As Object
+    Friend TeBloSpeichern As Object
+End Class
+Partial Public Class MainPage_Unfalldokumentation
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "MainPage_Unfalldokumentation.xaml")
+    End Sub
+    Friend Grid_Page As Object
+    Friend Row_Title As Object
+    Friend Row_Page As Object
+    Friend Row_Flexi As Object
+    Friend Col_1 As Object
+    Friend Col_2 As Object
+    Friend brdUeberschrift As Object
+    Friend ImgPage As Object
+    Friend txtStartmenuUser As Object
+    Friend SPPageNotch As Object
+    Friend btnFavorite As Object
+    Friend DDB_Help As Object
+    Friend MI_Help_Notes As Object
+    Friend MI_Helpcenter As Object
+    Friend MI_CreateAsStandAlone As Object
+    Friend btnPageSettings As Object
+    Friend btnRefresh As Object
+    Friend btnNotchOut As Object
+    Friend btnNotchIn As Object
+    Friend btnClosePage As Object
+    Friend AdminInfos As Object
+    Friend MTC As Object
+    Friend MTI_Basis As Object
+    Friend WP_Basis As Object
+    Friend UC_Datum As Object
+    Friend UC_UnfallschadenNr As Object
+    Friend UC_Unfallschadenort As Object
+    Friend UC_Betriebskilometer As Object
+    Friend UC_Richtungsfahrbahn As Object
+    Friend UC_Schadenaufnehmender As Object
+    Friend UC_Temperatur As Object
+    Friend UC_Witterungsverhältnis As Object
+    Friend UC_Fahrbahnverhältnisse As Object
+    Friend UC_Sonstiges As Object
+    Friend MTI_Zeitdokumentation As Object
+    Friend WP_0 As Object
+    Friend UC_Zeitdoku1 As Object
+    Friend UC_ZeitdokuVon1 As Object
+    Friend UC_ZeitdokuBis1 As Object
+    Friend UC_ZeitdokuStd1 As Object
+    Friend UC_Zeitdoku2 As Object
+    Friend UC_ZeitdokuVon2 As Object
+    Friend UC_ZeitdokuBis2 As Object
+    Friend UC_ZeitdokuStd2 As Object
+    Friend UC_Zeitdoku3 As Object
+    Friend UC_ZeitdokuVon3 As Object
+    Friend UC_ZeitdokuBis3 As Object
+    Friend UC_ZeitdokuStd3 As Object
+    Friend MTI_2 As Object
+    Friend WP_4 As Object
+    Friend UC_Schäden As Object
+    Friend UC_Unfallhergang As Object
+    Friend UC_Tätigkeiten As Object
+    Friend UC_Tätigkeiten2 As Object
+    Friend MTI_3 As Object
+    Friend WP_2 As Object
+    Friend UC_Pers1 As Object
+    Friend UC_PersVon1 As Object
+    Friend UC_PersBis1 As Object
+    Friend UC_PersStd1 As Object
+    Friend UC_Pers2 As Object
+    Friend UC_PersVon2 As Object
+    Friend UC_PersBis2 As Object
+    Friend UC_PersStd2 As Object
+    Friend UC_Pers3 As Object
+    Friend UC_PersVon3 As Object
+    Friend UC_PersBis3 As Object
+    Friend UC_PersStd3 As Object
+    Friend MTI_4 As Object
+    Friend WP_3 As Object
+    Friend UC_KFZ1 As Object
+    Friend UC_KFZVon1 As Object
+    Friend UC_KFZBis1 As Object
+    Friend UC_KFZStd1 As Object
+    Friend UC_KFZ2 As Object
+    Friend UC_KFZVon2 As Object
+    Friend UC_KFZBis2 As Object
+    Friend UC_KFZStd2 As Object
+    Friend UC_KFZ3 As Object
+    Friend UC_KFZVon3 As Object
+    Friend UC_KFZBis3 As Object
+    Friend UC_KFZStd3 As Object
+    Friend MTI_5 As Object
+    Friend WP_5 As Object
+    Friend UC_Mat1 As Object
+    Friend UC_MatVon1 As Object
+    Friend UC_MatBis1 As Object
+    Friend UC_MatStd1 As Object
+    Friend UC_Mat2 As Object
+    Friend UC_MatVon2 As Object
+    Friend UC_MatBis2 As Object
+    Friend UC_MatStd2 As Object
+    Friend UC_Mat3 As Object
+    Friend UC_MatVon3 As Object
+    Friend UC_MatBis3 As Object
+    Friend UC_MatStd3 As Object
+    Friend MTI_6 As Object
+    Friend WP_ToDo As Object
+    Friend UC_ToDo1 As Object
+    Friend UC_ToDoVon1 As Object
+    Friend UC_ToDo2 As Object
+    Friend UC_ToDoVon2 As Object
+    Friend UC_ToDo3 As Object
+    Friend UC_ToDoVon3 As Object
+    Friend btnNew As Object
+    Friend btnAbort As Object
+    Friend btnSave As Object
+    Friend btnSaveAndNext As Object
+    Friend UC_Search As Object
+    Friend GrZusatz As Object
+    Friend TeBloInfo_1 As Object
+    Friend TeBloInfo_2 As Object
+    Friend TeBloInfo_3 As Object
+    Friend TeBloInfo_4 As Object
+    Friend TeBloInfo_5 As Object
+    Friend UC_Flexi As Object
+    Friend TabControl_More As Object
+    Friend mti_Media As Object
+    Friend UC_Media As Object
+    Friend mti_Karte As Object
+    Friend UC_Map As Object
+    Friend GrSplit_Horizontal As Object
+    Friend GrSplit_Vertical As Object
+    Friend brdLoadData As Object
+    Friend TeBloLoadData As Object
 End Class

@@ -33,14 +33,8 @@ Partial Public Class UC_Map
     Public myMapView As Object
     Public brdMapSettings, brdMap, brd_SketchSave, btnSketchSave_Save As Object
     Public boolUseSketchEditor As Boolean
-    Public Class SearchPOIInformations
-        Public HasXY, HasGeostring, HasGeotype As Boolean
-    End Class
     Public Sub SetUCMap_Loading(b As Boolean)
     End Sub
-    Public Function GetRectEnvelopeWgs84(g As Object) As Object
-        Return Nothing
-    End Function
     Public Sub FillList_XY(ParamArray a() As Object)
     End Sub
     Public Sub FillList_Geostring(ParamArray a() As Object)
@@ -106,15 +100,6 @@ Namespace Global.System.Windows.Input
     Partial Public Class MouseButtonEventArgs
         Public Property OriginalSource As Object
     End Class
-End Namespace
-Namespace Global.Esri.ArcGISRuntime.Geometry
-    Public Class Geometry : End Class
-    Public Class Envelope : Inherits Geometry : End Class
-End Namespace
-Namespace Global.Esri.ArcGISRuntime.UI
-    Public Enum SketchCreationMode
-        Arrow
-    End Enum
 End Namespace
 Namespace Global.System.Windows.Forms
     ''' <summary>The file dialog the Aufmaß workbook asks its folder with: answers with the folder a test sets (Nothing:

@@ -38,8 +38,6 @@ End Class
 Partial Public Module Mod_Funktionen
     Public lngActSourceZusatzID As Long
     Public Page_Portal_Global As Object
-    Public Sub ShowLoading_Page(Show As Boolean, LoadingObject As Object)
-    End Sub
     ''' <summary>A page setting (Mod_Funktionen.6.vb): its default here.</summary>
     Public Function SetSettings(Title As String, SubTitle As String, Typ As String, Value As String, DBObjectID As Long, SQLConn As Object) As String
         Return Value
@@ -59,22 +57,9 @@ Namespace Global.System.Windows.Controls
     Partial Public Class Border
         Public Property Effect As Object
     End Class
-    Partial Public Class Page
-        Public ReadOnly Property CommandBindings As New List(Of Object)
-        ''' <summary>The page's address in its frame (as the lock screen opened it).</summary>
-        Public ReadOnly Property NavigationService As New Navigation.NavigationService
-    End Class
     Partial Public Class ComboBox
         Public Event GotFocus(sender As Object, e As RoutedEventArgs)
     End Class
-End Namespace
-Namespace Global.System.Windows
-    Public Enum VerticalAlignment
-        Top
-        Center
-        Bottom
-        Stretch
-    End Enum
 End Namespace
 Namespace Global.System.Windows.Media.Effects
     Public Enum RenderingBias
@@ -110,29 +95,6 @@ Namespace Global.System.Windows.Media
         End Function
     End Structure
 End Namespace
-Namespace Global.System.Windows.Input
-    Public Enum Key
-        N
-        S
-        W
-    End Enum
-    Public Enum ModifierKeys
-        None
-        Control
-    End Enum
-    Public Class KeyGesture
-        Public Sub New(k As Key, m As ModifierKeys)
-        End Sub
-    End Class
-    Public Class RoutedCommand
-        Public ReadOnly Property InputGestures As New List(Of KeyGesture)
-    End Class
-    Public Delegate Sub ExecutedRoutedEventHandler(sender As Object, e As RoutedEventArgs)
-    Public Class CommandBinding
-        Public Sub New(c As RoutedCommand, h As ExecutedRoutedEventHandler)
-        End Sub
-    End Class
-End Namespace
 Namespace Global.MahApps.Metro.Controls
     Public Class Badged
         Inherits System.Windows.FrameworkElement
@@ -152,11 +114,6 @@ Namespace Global.MahApps.Metro.Controls
         End Function
     End Class
 End Namespace
-
-Partial Public Module Mod_PageSettings
-    Public Sub SetTitle_NewOrSave(boolNew As Boolean, Teblo As Object)
-    End Sub
-End Module
 
 Partial Public Class MainPage_Prueftermine
     Public Sub New()

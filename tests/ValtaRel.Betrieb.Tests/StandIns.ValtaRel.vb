@@ -67,6 +67,13 @@ End Class
 Public Class UC_Map
     Inherits UserControl
     Public boolDontMakeView As Boolean
+    Public Class SearchPOIInformations
+        Public HasXY, HasGeostring, HasGeotype, MustXYUmrechnen As Boolean
+        Public strMainTable, strMainIDField, strMainIDFieldSpecial, strTableField_X, strTableField_Y, strTableField_Geostring, strTableField_GeoType As String
+    End Class
+    Public Function GetRectEnvelopeWgs84(rect As Object) As Esri.ArcGISRuntime.Geometry.Envelope
+        Return Nothing
+    End Function
     Public Sub ShowGeodatenWithFlexi(a As String, b As Object, c As String)
     End Sub
 End Class
@@ -158,6 +165,9 @@ Partial Public Module Mod_Funktionen
     Public Sub ShowMessageChangePreise(Title As String, Message As String)
         ShowMessageBox(CurrentWindow, Title, Message)
     End Sub
+    Public Sub ShowLoading_Page(Show As Boolean, LoadingObject As Object)
+    End Sub
+    Public strActApplicationTempPath As String = IO.Path.GetTempPath()
     ' page framework (Mod_PageSettings, Mod_LockScreen ...): nothing to show here
     Public Sub RefreshUCFlexi(sender As Object, e As RoutedEventArgs)
     End Sub
@@ -254,6 +264,9 @@ Public Module Mod_PageSettings
     End Sub
     Public Sub PageVisibleChange_ToVisible(p As clsMainPagePropertys)
     End Sub
+    Public Sub SetTitle_NewOrSave(boolNew As Boolean, Teblo As TextBlock)
+        Teblo.Text = If(boolNew, "Neuer Datensatz", "Änderungen speichern")
+    End Sub
     ''' <summary>Mod_PageSettings' check before a save, as far as the field framework goes: the mandatory fields.</summary>
     Public Function CheckBeforeSave(depObject As Object, Optional AllowSave As Boolean = False, Optional CheckSelectedItems As Boolean = True) As String
         Return If(SetAllFields_CheckPflichtfelder(depObject), Anweisung("Mod_PageSettings.vb", "Eingabefelder, die mit", vbNewLine), "")
@@ -292,6 +305,7 @@ End Class
 Public Class UC_Combobox
     Inherits Feldsteuerung
     Public Property UC_OnlyListValues As Boolean = True
+    Public Property UC_OnlyListValues_Value As Boolean = True
     Public Property UC_AllowAllValue As Boolean
     Public Sub New()
         MyBase.New("UC_Combobox.xaml")
@@ -374,6 +388,7 @@ Public Class UC_Media
     End Sub
 End Class
 Public Class UC_Aufträge : Inherits UserControl : End Class
+Public Class UC_ElementNotAssigned : Inherits UserControl : End Class
 Public Class UC_InfoLabel
     Inherits UserControl
     Public Property UC_Title As String
@@ -407,7 +422,6 @@ Public Class UC_ElementAssigned
     Public Property UC_MouseOverColor As Object
     Public Property UC_IsLeftHinweisBorderVisibility As Visibility
     Public Property UC_LeftHinweisBorderBackground As Object
-    Public Property Opacity As Double
     Public Event MouseDown(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
     Public Property ObjDDB As New ItemsControl
 End Class
@@ -442,8 +456,8 @@ End Class
 
 Namespace Global.cyneren.base
     ''' <summary>Stand-in for 003's SetValues where it fills WPF combo boxes: SetComboSource runs the statement and
-    ''' gives the rows to the (stand-in) combo box, with the columns it shows and selects by; SetComboSource_Auftragsstatus,
-    ''' _NKAbschnitte and _FahrzeugeUndGeräte do so with the statement of 003's SetValues.vb; the other named fillers fill nothing.</summary>
+    ''' gives the rows to the (stand-in) combo box, with the columns it shows and selects by; the named fillers of the
+    ''' pages tested through their fields do so with the statement of 003's SetValues.vb, the others fill nothing.</summary>
     Public Class SetValues
         Public Shared Sub SetComboSource(cbo As Object, strSQL As String, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, Conn_SQL As SqlClient.SqlConnection)
             Dim dt As New DataTable
@@ -471,15 +485,21 @@ Namespace Global.cyneren.base
         Public Shared Sub SetComboSource_Kostentraeger(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Kunden(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Leistungsbereiche(ParamArray a() As Object) : End Sub
-        Public Shared Sub SetComboSource_Material(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Material(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection, Optional Year As Long = 0)
+            SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "FROM vw_LagerMaterialJahressummen", ClientID, Year), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
+        End Sub
         Public Shared Sub SetComboSource_NKAbschnitte(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection)
             SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "IsDeleted=0 AND ([tbl NK Abschnitte].SchnittID IS NUll", ClientID), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
         End Sub
         Public Shared Sub SetComboSource_Personaldaten(ParamArray a() As Object) : End Sub
-        Public Shared Sub SetComboSource_Personalkolonne(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Personalkolonne(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection)
+            SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "FROM tblPersonalkolonne", ClientID), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
+        End Sub
         Public Shared Sub SetComboSource_Prioritäten(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Sachkonto(ParamArray a() As Object) : End Sub
-        Public Shared Sub SetComboSource_Wetter(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Wetter(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection)
+            SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "[Group])='Wetter'", ClientID), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
+        End Sub
     End Class
 
     ''' <summary>Stand-in for 003's Colors where it hands out WPF brushes (the order status colours).</summary>

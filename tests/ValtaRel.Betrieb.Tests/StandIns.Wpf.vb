@@ -37,6 +37,13 @@ Namespace Global.System.Windows
     Public Class RoutedEventArgs
         Inherits EventArgs
     End Class
+    Public Delegate Sub RoutedEventHandler(sender As Object, e As RoutedEventArgs)
+    Public Enum VerticalAlignment
+        Top
+        Center
+        Bottom
+        Stretch
+    End Enum
     Public Class DependencyPropertyChangedEventArgs
         Public Property NewValue As Object
     End Class
@@ -64,6 +71,7 @@ Namespace Global.System.Windows
     Public Class UIElement
         Inherits DependencyObject
         Public Shared OpacityProperty As Object
+        Public Property Opacity As Double = 1
         Public Sub BeginAnimation(p As Object, a As Object)
         End Sub
     End Class
@@ -266,6 +274,29 @@ Namespace Global.System.Windows.Input
         Public Shared ReadOnly Property Arrow As Object = "Arrow"
         Public Shared ReadOnly Property Hand As Object = "Hand"
     End Class
+    Public Enum Key
+        N
+        S
+        W
+        Tab
+    End Enum
+    Public Enum ModifierKeys
+        None
+        Control
+    End Enum
+    Public Class KeyGesture
+        Public Sub New(k As Key, m As ModifierKeys)
+        End Sub
+    End Class
+    Public Class RoutedCommand
+        Public ReadOnly Property InputGestures As New List(Of KeyGesture)
+    End Class
+    Public Class ExecutedRoutedEventArgs : Inherits RoutedEventArgs : End Class
+    Public Delegate Sub ExecutedRoutedEventHandler(sender As Object, e As ExecutedRoutedEventArgs)
+    Public Class CommandBinding
+        Public Sub New(c As RoutedCommand, h As ExecutedRoutedEventHandler)
+        End Sub
+    End Class
     Public Class KeyEventArgs
         Inherits RoutedEventArgs
         Public Property Key As Object
@@ -339,6 +370,9 @@ Namespace Global.System.Windows.Controls
     Public Class UserControl : Inherits ContentControl : End Class
     Public Class Page
         Inherits UserControl
+        Public ReadOnly Property CommandBindings As New List(Of Object)
+        ''' <summary>The page's address in its frame (as the lock screen opened it).</summary>
+        Public ReadOnly Property NavigationService As New Navigation.NavigationService
         Public Function FindName(n As String) As Object
             Return [GetType]().GetField(n, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)?.GetValue(Me)
         End Function
@@ -404,10 +438,15 @@ Namespace Global.System.Windows.Controls
             End Set
         End Property
         Public Event TextChanged(sender As Object, e As TextChangedEventArgs)
+        Public Property VerticalContentAlignment As VerticalAlignment
+        Public Property Padding As Thickness
         Public Event PreviewTextInput(sender As Object, e As Input.TextCompositionEventArgs)
     End Class
     Public Class TextChangedEventArgs : Inherits RoutedEventArgs : End Class
-    Public Class SelectionChangedEventArgs : Inherits RoutedEventArgs : End Class
+    Public Class SelectionChangedEventArgs
+        Inherits RoutedEventArgs
+        Public Property AddedItems As IList = New List(Of Object)
+    End Class
     ''' <summary>A date picker: SelectedDate and its Text (a date that parses) follow each other; a new date raises
     ''' SelectedDateChanged.</summary>
     Public Class DatePicker
@@ -467,7 +506,7 @@ Namespace Global.System.Windows.Controls
                 _SelectedIndex = value
                 _SelectedValue = If(value < 0, Nothing, Spalte(value, SelectedValuePath))
                 If value >= 0 Then Text = CStr(Spalte(value, DisplayMemberPath))
-                RaiseEvent SelectionChanged(Me, New SelectionChangedEventArgs)
+                RaiseEvent SelectionChanged(Me, New SelectionChangedEventArgs With {.AddedItems = If(value < 0, New List(Of Object), New List(Of Object) From {Items(value)})})
             End Set
         End Property
         Public ReadOnly Property SelectedItem As Object
@@ -490,7 +529,9 @@ Namespace Global.System.Windows.Controls
         Public Property Header As Object
         Public Property Icon As Object
         Public Property Template As Object
-        Public Event Click(sender As Object, e As RoutedEventArgs)
+        Public Property IsCheckable As Boolean
+        Public Property IsChecked As Boolean
+        Public Event Click As RoutedEventHandler
     End Class
     Public Class DataGridColumn
         Public Property Header As Object
@@ -573,5 +614,13 @@ Namespace Global.MahApps.Metro.Controls.Dialogs
     Public Class LoginDialogSettings
         Inherits MetroDialogSettings
         Public Property NegativeButtonVisibility As Boolean
+    End Class
+End Namespace
+
+' The map control the street page names (Esri's WPF MapView; its geometry and data types come from the Esri stand-in's
+' core, stubs/Esri.ArcGISRuntime/Core): only declared here, the map is not drawn.
+Namespace Global.Esri.ArcGISRuntime.UI.Controls
+    Public Class MapView
+        Public Property SketchEditor As Object
     End Class
 End Namespace

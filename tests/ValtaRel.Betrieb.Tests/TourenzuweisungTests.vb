@@ -11,10 +11,6 @@ Public Class TourenzuweisungTests
         MyBase.New(Fixture)
     End Sub
 
-    Private Shared Function Innen(Feld As UserControl) As Object
-        Return CType(Feld.Content, Panel).Children(0)
-    End Function
-
     <Fact>
     Public Sub Felder_aus_der_Strecke_Aenderung_und_neue_Strecke()
         Dim c = NeuerMandant()
@@ -25,7 +21,7 @@ Public Class TourenzuweisungTests
         Dim id = Zeile("dbo.tblWDTourenStrecken", "ClientID", c, "TourID", nord, "Abschnitt", "K12", "Menge", 3.5, "Einheit", "km", "Sorting", 1, "Bemerkungen", "räumen")
 
         Dim p As New MainPage_Tourenzuweisung
-        Assert.Equal({"Nord", "K12", "3.5", "km", "1", "räumen"}, {Innen(p.UC_TourID).Text, Innen(p.UC_Abschnitt).Text, Innen(p.UC_Menge).Text,
+        Assert.Equal({"Nord", "K12", "3,5", "km", "1", "räumen"}, {Innen(p.UC_TourID).Text, Innen(p.UC_Abschnitt).Text, Innen(p.UC_Menge).Text,
                      Innen(p.UC_Einheit).Text, Innen(p.UC_Sorting).Text, Innen(p.UC_Bemerkungen).Text})
         Assert.Equal("#FF00FF00", p.UC_TourIDTitle.UC_EditColorBackground.ToString())
 
@@ -33,7 +29,7 @@ Public Class TourenzuweisungTests
         Innen(p.UC_Bemerkungen).Text = "streuen"
         Rufe(p, "SaveWithoutLockScreen")
         Dim r = Abfrage("SELECT Einheit, Bemerkungen, Menge, Abschnitt FROM dbo.tblWDTourenStrecken WHERE TStreckID = @id", "@id", id).Rows(0)
-        Assert.Equal({"m", "streuen", "3.5", "K12"}, {CStr(r(0)), CStr(r(1)), CStr(r(2)), CStr(r(3))})
+        Assert.Equal({"m", "streuen", "3,5", "K12"}, {CStr(r(0)), CStr(r(1)), CStr(r(2)), CStr(r(3))})
 
         p.btnNew_Click(Nothing, Nothing)
         Innen(p.UC_TourID).SelectedValue = sued
