@@ -303,8 +303,9 @@ CREATE TABLE dbo.tblfreieLagerausgabe (
     DeleteTimeStampArtikel datetime NULL,
     [User] nvarchar(255) NULL,
     [Timestamp] datetime NULL,
-    isChecked bit NOT NULL DEFAULT (0), -- the page's further fields: checked, its invoice, purpose, section, who deleted
+    isChecked bit NOT NULL DEFAULT (0), -- the page's further fields: checked, its invoice, order, purpose, section, who deleted
     RechnID int NULL,
+    AuftragserinnID int NULL,
     Zweck int NULL,
     Abschnitt int NULL,
     DeleteUserIDArtikel int NULL
@@ -1395,7 +1396,7 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
  (1201009, 1201, N'SollZurück', 1, N'Soll zurück', 1),
  (1201010, 1201, N'geplRückgabeDatum', 8, N'Geplante Rückgabe', 1),
  (1201011, 1201, N'Rückgabe', 8, N'Rückgabe', 1),
- (1201012, 1201, N'Auftrag', 4, N'Auftrag', 1),
+ (1201012, 1201, N'AuftragserinnID', 4, N'Auftrag', 1),
  (1201013, 1201, N'geplRückgabeTermin', 0, N'Rückgabetermin', 1),
  (1201014, 1201, N'LagerArtID', 4, N'Lager', 0),
  (1201015, 1201, N'isChecked', 1, N'Geprüft', 1),

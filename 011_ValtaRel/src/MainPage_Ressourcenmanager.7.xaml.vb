@@ -56,11 +56,11 @@ Partial Public Class MainPage_Ressourcenmanager
 		If strTyp = "A" AndAlso InStr(strRessource, " (") > 0 Then strRessource = Left(strRessource, InStr(strRessource, " (") - 1)
 		Dim Wert = Function(o As Object) If(o Is Nothing OrElse CStr(o) = "", DBNull.Value, o)
 		If boolFromNew Then
-			strSQL = "INSERT INTO dbo.tblfreieLagerausgabe (ClientID, [Year], Datum, Material, Kennzeichen, Artikel, Menge, Einheit, EPreis, Herausgeber, Empfänger, Auftrag, SollZurück, geplRückgabeTermin, geplRückgabeDatum, Rückgabe, [User], [Timestamp])" &
+			strSQL = "INSERT INTO dbo.tblfreieLagerausgabe (ClientID, [Year], Datum, Material, Kennzeichen, Artikel, Menge, Einheit, EPreis, Herausgeber, Empfänger, AuftragserinnID, SollZurück, geplRückgabeTermin, geplRückgabeDatum, Rückgabe, [User], [Timestamp])" &
 				" VALUES (@ClientID, @Year, @Datum, @Material, @Kennzeichen, @Artikel, @Menge, @Einheit, @EPreis, @Herausgeber, @Empfaenger, @Auftrag, @SollZurueck, @geplRueckgabe, @geplRueckgabeDatum, @Rueckgabe, @User, GETDATE()); SELECT SCOPE_IDENTITY()"
 		Else
 			strSQL = "UPDATE dbo.tblfreieLagerausgabe SET [Year] = @Year, Datum = @Datum, Material = @Material, Kennzeichen = @Kennzeichen, Artikel = @Artikel, Menge = @Menge, Einheit = @Einheit, EPreis = @EPreis," &
-				" Herausgeber = @Herausgeber, Empfänger = @Empfaenger, Auftrag = @Auftrag, SollZurück = @SollZurueck, geplRückgabeTermin = @geplRueckgabe, geplRückgabeDatum = @geplRueckgabeDatum, Rückgabe = @Rueckgabe," &
+				" Herausgeber = @Herausgeber, Empfänger = @Empfaenger, AuftragserinnID = @Auftrag, SollZurück = @SollZurueck, geplRückgabeTermin = @geplRueckgabe, geplRückgabeDatum = @geplRueckgabeDatum, Rückgabe = @Rueckgabe," &
 				" [User] = @User, [Timestamp] = GETDATE() WHERE FreieLagerID = @FreieLagerID; SELECT @FreieLagerID"
 		End If
 		Using sqlConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1),
