@@ -25,9 +25,10 @@ CREATE TABLE tblDBObjectMenu (
 -- The customers (the start looks up the database's tblDinobClientActual.DinobKunde here and ends without it) and the
 -- objects each has per client; the start copies the running customer's rows to the server (tblSQLObjectCustomer), where a
 -- user's rights (tblUserObjectAccess.DBObjectCustomerID) point at them. One customer ships, holding every object for
--- the client 1001001; another is added as a row of tblDBCustomer and rows of tblDBObjectCustomer (README). CustomerID
--- has no key to tblDBCustomer, which is not copied to the server. The trigger also sets tblDBObject.CynerenObjectID, the
--- object's number (DinobObjectID, text like tblUserObjectAccess.ObjectID) under its new name (003 GetCynerenObjectID).
+-- the client 1001001 (given at the end of this file); another is added as a row of tblDBCustomer and rows of
+-- tblDBObjectCustomer (README). CustomerID has no key to tblDBCustomer, which is not copied to the server.
+-- tblDBObject.CynerenObjectID is the object's number (DinobObjectID, text like tblUserObjectAccess.ObjectID) under its new
+-- name (003 GetCynerenObjectID), also set at the end.
 CREATE TABLE tblDBCustomer (
     CustomerID INTEGER PRIMARY KEY,
     Customer TEXT NOT NULL
@@ -39,11 +40,6 @@ CREATE TABLE tblDBObjectCustomer (
     CustomerID INTEGER,
     ClientID INTEGER
 );
-CREATE TRIGGER tblDBObject_Testkunde AFTER INSERT ON tblDBObject
-BEGIN
-    UPDATE tblDBObject SET CynerenObjectID = NEW.DinobObjectID WHERE DBObjectID = NEW.DBObjectID AND CynerenObjectID IS NULL;
-    INSERT INTO tblDBObjectCustomer (DBObjectID, CustomerID, ClientID) VALUES (NEW.DBObjectID, 1, 1001001);
-END;
 CREATE TABLE tblDBObjectProperty (
     DBObjectPropertyID INTEGER PRIMARY KEY,
     DBObjectID INTEGER REFERENCES tblDBObject (DBObjectID),
@@ -931,3 +927,6 @@ SELECT s.FlexiSourceID * 100 + m.Pos, s.FlexiSourceID, m.MenuName, m.Fn, m.Sep, 
 FROM m INNER JOIN tblFlexiSource s ON instr(m.Sources, ',' || s.FlexiSourceID || ',') > 0;
 -- Prüftermine: the grid names the date field's column (tblSQLBuColumn PrüfTermin, 1301006) AktPrüfDatum.
 UPDATE tblFlexiColumns SET BUColumnID = 1301006 WHERE FlexiColumnID = 40004;
+-- The shipped customer holds every object for the client 1001001; each object's CynerenObjectID is its number.
+UPDATE tblDBObject SET CynerenObjectID = DinobObjectID WHERE CynerenObjectID IS NULL;
+INSERT INTO tblDBObjectCustomer (DBObjectID, CustomerID, ClientID) SELECT DBObjectID, 1, 1001001 FROM tblDBObject ORDER BY DBObjectID;
