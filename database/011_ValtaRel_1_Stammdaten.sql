@@ -2142,3 +2142,29 @@ FROM dbo.tblFahrzeugeErsatzteile e
     INNER JOIN dbo.tblErsatzteilGruppe g ON g.ErsatzGrID = d.ErsatzGrID
 WHERE g.Ressource = N''Personal''')
 GO
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Field definitions of the pages Kunden, Lieferanten, Personaldaten, Fahrzeuge und Geräte, Fremdgeräte and the
+-- dialogs they open (Ansprechpartner of Kunden and Lieferanten, Fremdgeräte neu, Lohn-Specials, Preisermittlung):
+-- each field's title in the page's XAML names its row (UC_ColumnID = BuTableID * 1000 + n, tables 1000-1099).
+-- ColumnName as the page's grid source and save procedure name the column, ColumnType as Mod_Save reads it
+-- (1 yes/no, 4 number, 8 date, 0 text), LabelCaption the field's caption, Pflichtfeld where the page asks for one;
+-- allowbulkupdate for the columns that deactivating/activating several records writes.
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1001)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1001, N'tblLieferanten')
+GO
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1001001)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar, Pflichtfeld, allowbulkupdate) VALUES
+ (1001001, 1001, N'LieferantJD', 4, N'LieferantJD', 0, 0, 0), (1001002, 1001, N'ClientID', 4, N'ClientID', 0, 0, 1),
+ (1001003, 1001, N'isdeleted', 1, N'isdeleted', 0, 0, 1), (1001004, 1001, N'User', 0, N'User', 0, 0, 0),
+ (1001005, 1001, N'Timestamp', 8, N'Timestamp', 0, 0, 0), (1001006, 1001, N'Anrede', 0, N'Anrede', 0, 0, 0),
+ (1001007, 1001, N'NameVorname', 0, N'Name', 0, 1, 0), (1001008, 1001, N'Straße', 0, N'Straße', 0, 0, 0),
+ (1001009, 1001, N'PLZ', 0, N'PLZ', 0, 0, 0), (1001010, 1001, N'Ort', 0, N'Ort', 0, 0, 0),
+ (1001011, 1001, N'Mail', 0, N'Mail', 0, 0, 0), (1001012, 1001, N'Kreditor', 0, N'Kreditor', 0, 0, 0),
+ (1001013, 1001, N'KDNummer', 0, N'Kundennummer', 0, 0, 0), (1001014, 1001, N'Tel', 0, N'Telefon', 0, 0, 0),
+ (1001015, 1001, N'TelKurzwahl', 0, N'Kurzwahl', 0, 0, 0), (1001016, 1001, N'Tel2', 0, N'Mobil', 0, 0, 0),
+ (1001017, 1001, N'Fax', 0, N'Fax', 0, 0, 0), (1001018, 1001, N'LieferantUnterscheidID', 4, N'LieferantUnterscheidID', 0, 0, 0),
+ (1001019, 1001, N'BankName', 0, N'Bank', 0, 0, 0), (1001020, 1001, N'BankKonto', 0, N'Kontonummer', 0, 0, 0),
+ (1001021, 1001, N'IBAN', 0, N'IBAN', 0, 0, 0), (1001022, 1001, N'BIC', 0, N'BIC', 0, 0, 0),
+ (1001023, 1001, N'Sonstiges', 0, N'Sonstiges', 0, 0, 0)
+GO

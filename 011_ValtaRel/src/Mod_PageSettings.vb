@@ -56,7 +56,7 @@ Module Mod_PageSettings
     Public Function FindModulname(ByVal lngDBObjectID As Object) As String
         Dim strReturn As String = ""
         ' Opens a new SQLite connection on every call, with no caching.
-        Using Conn_SQLite As SQLiteConnection = cyneren.base.SQLite.MakeNewSQLiteConnection(Mod_Funktionen.strActSQLiteDatabase)
+        Using Conn_SQLite As SQLiteConnection = cyneren.base.SQLite.MakeNewSQLiteConnection(Mod_Funktionen.strActSQLiteDatabase, "", True)
             strReturn = cyneren.base.SQLite.GetModulName(lngDBObjectID, Conn_SQLite)
         End Using
 
@@ -738,7 +738,7 @@ Exit_Function:
         Dim titleParts_Temp As New List(Of String)
 
         ' #### Infos zum Modul aus ValtaRel holen
-        Using Conn_SQLite As SQLiteConnection = cyneren.base.SQLite.MakeNewSQLiteConnection(Mod_Funktionen.strActSQLiteDatabase)
+        Using Conn_SQLite As SQLiteConnection = cyneren.base.SQLite.MakeNewSQLiteConnection(Mod_Funktionen.strActSQLiteDatabase, "", True)
             ' Runs the same join five times, from the fourth ancestor level (i = 4) down to the
             ' object's own menu entry (i = 0). Each pass adds that level's MenuName when it is
             ' present, so the parts come out top-down. Only the first matching row is read on each
@@ -820,7 +820,7 @@ Exit_Function:
             Return strReturn
         End If
 
-        Using Conn_SQLite As SQLiteConnection = cyneren.base.SQLite.MakeNewSQLiteConnection(Mod_Funktionen.strActSQLiteDatabase)
+        Using Conn_SQLite As SQLiteConnection = cyneren.base.SQLite.MakeNewSQLiteConnection(Mod_Funktionen.strActSQLiteDatabase, "", True)
             Dim strSQL As String = "SELECT ObjectTitle FROM tblDBObject WHERE DBObjectID=@DBObjectID"
 
             Using CMD As New SQLiteCommand(strSQL, Conn_SQLite)
@@ -898,7 +898,7 @@ Exit_Function:
         Dim strSQL As String
 
 
-        Using Conn_SQLite As SQLiteConnection = cyneren.base.SQLite.MakeNewSQLiteConnection(Mod_Funktionen.strActSQLiteDatabase)
+        Using Conn_SQLite As SQLiteConnection = cyneren.base.SQLite.MakeNewSQLiteConnection(Mod_Funktionen.strActSQLiteDatabase, "", True)
             ' ##### zuerst die ObjectID besorgen
 
 

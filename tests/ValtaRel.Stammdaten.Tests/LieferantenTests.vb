@@ -1,6 +1,8 @@
-' Lieferanten (DBObjectID 69, Flexi source 15) as MainPage_Lieferanten calls its procedures: a new supplier from the
-' page's fields (GetSaveValues' pipe form split into the insert type), a change after the check, deactivating a
-' supplier with invoices asks first, a supplier with invoices is not deleted; its contacts as the subpage saves them.
+' Lieferanten (DBObjectID 69, Flexi source 15) through the page's own code: the page built from its XAML, a supplier
+' of the grid shown in its fields (SetFields), two fields changed and saved (SaveWithoutLockScreen: the check, then
+' Lieferanten_Update), a new supplier (Lieferanten_INSERT), the name left empty refused with the page's message;
+' deactivating a supplier with invoices asks first, a supplier with invoices is not deleted; its contacts as the
+' subpage saves them.
 Public Class LieferantenTests
     Implements IClassFixture(Of SqlServerFixture)
 
@@ -10,38 +12,60 @@ Public Class LieferantenTests
         Db = Fixture
     End Sub
 
-    Private Shared ReadOnly Werte As String() = {"LieferantJD", "lieferColumnName", "lieferValue"}
+    <Fact>
+    Public Sub Lieferant_zeigen_aendern_anlegen_Pflichtfeld()
+        Using conn = Verbinden(Db)
+            Dim ID As Long = Wert("INSERT INTO tblLieferanten (ClientID, NameVorname, Ort, Tel) VALUES (@C, N'Baustoff Meier', N'Musterstadt', N'0815'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
+            Dim Maske = Seite(Of MainPage_Lieferanten)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Assert.Equal({"Baustoff Meier", "Musterstadt", "0815"}, {Eingabe(Maske.UC_NameVorname).Text, Eingabe(Maske.UC_Ort).Text, Eingabe(Maske.UC_Tel).Text})
+
+            Eingabe(Maske.UC_Ort).Text = "Neustadt"
+            Eingabe(Maske.UC_Tel).Text = "4711"
+            Assert.Equal(ID, Aufruf(Maske, "SaveWithoutLockScreen"))
+            Assert.Equal({"Neustadt", "4711", "Baustoff Meier"}, Ergebnisse("SELECT Ort, Tel, NameVorname FROM tblLieferanten WHERE LieferantJD = " & ID, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_NameVorname).Text = "Holz GmbH"
+            Eingabe(Maske.UC_PLZ).Text = "12345"
+            Dim Neu As Long = Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.True(Neu > ID)
+            Assert.Equal({"Holz GmbH", "12345", CStr(Mandant), "1"}, Ergebnisse("SELECT NameVorname, PLZ, ClientID, LieferantUnterscheidID FROM tblLieferanten WHERE LieferantJD = " & Neu, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
+            Assert.Equal("Holz GmbH", Eingabe(Maske.UC_NameVorname).Text)
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Ort).Text = "Irgendwo"
+            Meldungen.Clear()
+            Assert.Equal(0L, Aufruf(Maske, "SaveWithoutLockScreen"))
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+        End Using
+    End Sub
 
     <Fact>
-    Public Sub Lieferant_anlegen_aendern_pruefen_loeschen()
+    Public Sub Lieferant_mit_Rechnung_deaktivieren_loeschen()
         Using conn = Verbinden(Db)
-            Dim Felder As New List(Of Object) From {Textfeld(2001, "NameVorname", "Baustoff Meier"), Textfeld(2002, "Ort", "Musterstadt")}
-            Dim ID As Long = NeueID(Prozedur(conn, "dbo.Lieferanten_INSERT", "dbo.tblt_Lieferanten_ValuesToInsert", "@lieferValuesToInsert", {"lieferColumnName", "lieferValue"},
-                                             GetSaveValues(Felder, 0, lngActClientID, 0, strActUsername, Now, True))(0))
-            Assert.True(ID > 0)
-            Dim r = Zeile(Tabelle(15, "LieferantJD", conn), "LieferantJD", ID)
-            Assert.Equal({"Baustoff Meier", "Musterstadt"}, {CStr(r("NameVorname")), CStr(r("Ort"))})
-            Assert.Equal("Baustoff Meier", Laden(15, "LieferantJD", ID, conn)("namevorname"))
-
-            Dim Aenderung = GetSaveValues(New List(Of Object) From {Textfeld(2003, "Tel", "0815")}, ID, 0, 0, "", Nothing, True)
-            Dim Pruefung = Prozedur(conn, "dbo.Lieferanten_checkForDependenciesWithValidation", "dbo.tblt_Lieferanten_Values", "@lieferValuesToValidateAndCheckForDepend", Werte, Aenderung, False)
-            Assert.Equal(0, Pruefung(0).Rows.Count)
-            Assert.Equal(ID, NeueID(Prozedur(conn, "dbo.Lieferanten_Update", "dbo.tblt_Lieferanten_Values", "@lieferValuesToUpdate", Werte, Aenderung)(0)))
-            Assert.Equal("0815", Wert("SELECT Tel FROM tblLieferanten WHERE LieferantJD = @ID", conn, "@ID", ID))
-
-            ' with an invoice: deactivating asks (warning), deleting is refused (error)
+            Dim ID As Long = Wert("INSERT INTO tblLieferanten (ClientID, NameVorname) VALUES (@C, N'Kies AG'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
             Wert("INSERT INTO tblRechnungen (ClientID, [Year], LieferantJD, Preis) VALUES (@C, @J, @ID, 10)", conn, "@C", Mandant, "@J", Jahr, "@ID", ID)
-            Pruefung = Prozedur(conn, "dbo.Lieferanten_checkForDependenciesWithValidation", "dbo.tblt_Lieferanten_Values", "@lieferValuesToValidateAndCheckForDepend", Werte, {ID & "|isdeleted|1"}, False)
-            Assert.Equal("warning", Pruefung(0).Rows(0)("msgType"))
-            Dim Loeschen = "DECLARE @valToInsert dbo.tblt_Lieferanten_lieferantenJds
-                INSERT INTO  @valToInsert(lieferantJD)
-                VALUES (" & ID & ")
-                EXEC dbo.Lieferanten_Delete
-                @lieferJDsToDelete  = @valToInsert, @userID  = " & lngActUserID
-            Assert.Equal("error", Ergebnisse(Loeschen, conn)(0).Rows(0)("msgType"))
-            Wert("DELETE FROM tblRechnungen", conn)
-            Assert.Equal("ok", Ergebnisse(Loeschen, conn)(0).Rows(0)("msgType"))
+            Dim Maske = Seite(Of MainPage_Lieferanten)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+
+            ' DeleteFlexiRow: the question, then the check names the invoices; No keeps the supplier, Yes deactivates it
+            Antworten.Enqueue(True) : Antworten.Enqueue(False)
+            Maske.DeleteFlexiRow()
+            Assert.Equal({"Sollen die selektierten Datensätze wirklich deaktiviert werden?", "Der Lieferant hat 1 Rechnung(en). Soll er trotzdem deaktiviert werden?"}, Meldungen.ToArray())
+            Assert.False(CBool(Wert("SELECT isdeleted FROM tblLieferanten WHERE LieferantJD = @ID", conn, "@ID", ID)))
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Maske.DeleteFlexiRow()
+            Assert.True(CBool(Wert("SELECT isdeleted FROM tblLieferanten WHERE LieferantJD = @ID", conn, "@ID", ID)))
             Assert.Null(Zeile(Tabelle(15, "LieferantJD", conn), "LieferantJD", ID))
+
+            ' SQL_Delete: refused while the supplier has invoices
+            Meldungen.Clear()
+            Assert.Equal(0L, Aufruf(Maske, "SQL_Delete", ID))
+            Assert.Single(Meldungen)
+            Wert("DELETE FROM tblRechnungen", conn)
+            Aufruf(Maske, "SQL_Delete", ID)
+            Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM tblLieferanten WHERE LieferantJD = @ID", conn, "@ID", ID)))
         End Using
     End Sub
 

@@ -19,12 +19,38 @@ Public Module Stammdaten
         strActServer = Db.Server : strActDatabase = SqlServerFixture.Database : strActSQLUser = "sa" : strActSQLPassword = ""
         lngActClientID = Mandant : lngActYear = Jahr : lngActUserID = 7 : strActUsername = "mmuster"
         strActSQLiteDatabase = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Base.db")
+        Application.Current.MainWindow = New MahApps.Metro.Controls.MetroWindow
+
         Dim conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
         SQL.ExecuteSQLString("SET LANGUAGE Deutsch", conn)
         Return conn
     End Function
 
+    ''' <summary>
+    ''' A page as the menu opens it: the field definitions loaded as at the program's start (initializeBUColumns), then
+    ''' the page built from its own XAML; its Initialized handler loads the grid and fills the fields from the first row.
+    ''' </summary>
+    Public Function Seite(Of T As New)(conn As SqlConnection) As T
+        Meldungen.Clear()
+        DicPageUCs.Clear()
+        initializeBUColumns(conn)
+        Return New T
+    End Function
+
+    ''' <summary>The inner control of a field (UC_TextboxText: its TextBox ...), as the pages reach it.</summary>
+    Public Function Eingabe(Feld As UserControl) As Object
+        Return CType(Feld.Content, Panel).Children(0)
+    End Function
+
+    ''' <summary>A private member of a page (its save function ...), awaited.</summary>
+    Public Function Aufruf(Seite As Object, Methode As String, ParamArray Parameter() As Object) As Object
+        Dim Ergebnis = Seite.GetType().GetMethod(Methode, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).Invoke(Seite, Parameter)
+        If TypeOf Ergebnis Is Task Then CType(Ergebnis, Task).Wait() : Return Ergebnis.GetType().GetProperty("Result")?.GetValue(Ergebnis)
+        Return Ergebnis
+    End Function
+
     Public Function Wert(strSQL As String, conn As SqlConnection, ParamArray Parameter() As Object) As Object
+
         Using cmd As New SqlCommand(strSQL, conn)
             For i = 0 To Parameter.Length - 1 Step 2
                 cmd.Parameters.AddWithValue(CStr(Parameter(i)), Parameter(i + 1))
