@@ -264,11 +264,14 @@ public sealed class Server
             {
                 if (!_locks.TryGetValue(res, out var l) || l.owner == s)
                 {
+                    s.BlockedBy = null;
                     _locks[res] = (s, tran, (l.owner == s ? l.count : 0) + 1);
                     return l.owner == s ? 1 : 0;
                 }
                 var left = until - DateTime.UtcNow;
-                if (left <= TimeSpan.Zero) return -1;
+                if (left <= TimeSpan.Zero) { s.BlockedBy = null; return -1; }
+                if (s.BlockedBy == null) s.BlockedSince = DateTime.Now;
+                s.BlockedBy = l.owner; // sys.dm_exec_requests' blocking_session_id
                 Monitor.Wait(_locks, left > TimeSpan.FromSeconds(1) ? TimeSpan.FromSeconds(1) : left);
             }
         }
@@ -327,9 +330,11 @@ public sealed class Server
     public void Backup(string db, string path, SqliteConnection current)
     {
         if (!DatabaseExists(db)) throw new TsqlException(911, $"Database '{db}' does not exist. Make sure that the name is entered correctly.");
+        var given = path;
         path = LocalPath(path);
         var dir = Path.GetDirectoryName(path);
-        if (!string.IsNullOrEmpty(dir)) Directory.CreateDirectory(dir);
+        if (!string.IsNullOrEmpty(dir) && !Directory.Exists(dir))
+            throw new TsqlException(3201, $"Cannot open backup device '{given}'. Operating system error 3(The system cannot find the path specified.).");
         if (File.Exists(path)) File.Delete(path);
         var c = current ?? Connect(db, null);
         try

@@ -25,7 +25,7 @@ sealed class ProcDef
     public string ReturnType;
 }
 
-public sealed class Session : IDisposable
+public sealed partial class Session : IDisposable
 {
     static int _nextSpid = 51;
     readonly Server _srv;
@@ -137,7 +137,7 @@ public sealed class Session : IDisposable
         return d;
     }
 
-    List<string> Strings(string sql, string arg)
+    public List<string> Strings(string sql, string arg)
     {
         var r = new List<string>();
         using var cmd = _c.CreateCommand();
@@ -161,6 +161,7 @@ public sealed class Session : IDisposable
     // ---------- entry points ----------
     public void ExecuteBatch(string sql, TokenWriter w, Frame frame, bool inProc)
     {
+        using var request = frame == null ? Begin(sql) : null; // a client's batch (ServerState.cs)
         frame ??= new Frame { InProc = inProc };
         if (_srv.Verbose) Console.Error.WriteLine($"[{Spid}] batch: {(sql.Length > 2000 ? sql[..2000] + "..." : sql)}");
         List<Stmt> stmts;
@@ -186,6 +187,7 @@ public sealed class Session : IDisposable
     public void ExecuteRpc(string proc, List<RpcParam> pars, TokenWriter w)
     {
         if (_srv.Verbose) Console.Error.WriteLine($"[{Spid}] rpc {proc}: " + string.Join(", ", pars.Select(p => $"{p.Name}={(Conv.ToText(p.Value) is string t && t.Length > 200 ? t[..200] + "..." : Conv.ToText(p.Value))}")));
+        using var request = proc.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase) && pars.Count > 0 ? Begin(Conv.ToText(pars[0].Value)) : Begin(proc, "EXECUTE");
         var frame = new Frame { InProc = true };
         int status = 0;
         var outputs = new List<(int ordinal, RpcParam p, Func<object> get)>();
@@ -666,7 +668,13 @@ public sealed class Session : IDisposable
                 {
                     var path = Conv.ToText(Eval(bk.Path, f));
                     var db = bk.Db.StartsWith('@') ? Conv.ToText(Eval(new List<Tok> { new Tok { Kind = K.Var, Text = bk.Db } }, f)) : bk.Db;
-                    _srv.Backup(db, path, string.Equals(Database, db, StringComparison.OrdinalIgnoreCase) ? _c : null);
+                    try { _srv.Backup(db, path, string.Equals(Database, db, StringComparison.OrdinalIgnoreCase) ? _c : null); }
+                    catch (TsqlException ex) when (ex.Number == 3201)
+                    {
+                        // as SQL Server: the device's error, then the statement's (the one a CATCH block sees)
+                        if (_tryDepth == 0) w.Error(ex.Number, ex.Class, ex.Message, _srv.Name);
+                        throw new TsqlException(3013, "BACKUP DATABASE is terminating abnormally.");
+                    }
                     w.Info(3014, 0, $"BACKUP DATABASE successfully processed.", _srv.Name);
                     w.Done(0xFD, 0, 0, 0);
                     break;
@@ -829,6 +837,7 @@ public sealed class Session : IDisposable
     SqliteCommand Command(string sql, Translator tr, Frame f)
     {
         if (sql.Contains("\"sys.databases\"") || sql.Contains("\"sys.master_files\"") || sql.Contains("\"sys.dm_os_volume_stats\"")) _srv.FillDatabases(_c);
+        if (sql.Contains("\"sys.dm_") || sql.Contains("\"sys.configurations\"")) FillServerState(sql);
         var cmd = _c.CreateCommand();
         cmd.CommandText = sql;
         foreach (var v in tr.UsedVars)
@@ -878,6 +887,9 @@ public sealed class Session : IDisposable
                 return;
             case "INSERT" when toks.Count > 2 && toks[1].Is("BULK"):
                 InsertBulk(toks, w);
+                return;
+            case "DBCC":
+                Dbcc(toks, f, w);
                 return;
         }
         // SET FMTONLY ON: the statements' result columns, no rows and no changes

@@ -161,16 +161,17 @@ public sealed class Translator
                 continue;
             }
             if (t.Kind == K.GVar) { n.Out = GlobalVar(t.Text); continue; }
-            if (t.Kind == K.QIdent && t.Text == "sys.dm_os_volume_stats" && i >= 2 && ns[i - 1].Word("APPLY") && ns[i - 2].Word("CROSS") && i + 1 < ns.Count && ns[i + 1].IsGroup)
+            if (t.Kind == K.QIdent && ApplyKeys.TryGetValue(t.Text, out var keys) && i >= 2 && ns[i - 1].Word("APPLY") && ns[i - 2].Word("CROSS") && i + 1 < ns.Count && ns[i + 1].IsGroup)
             {
-                // CROSS APPLY sys.dm_os_volume_stats(database_id, file_id) AS v: the stand-in's table joined on the two arguments
+                // CROSS APPLY sys.dm_os_volume_stats(database_id, file_id) AS v, sys.dm_exec_sql_text(sql_handle) AS t: the
+                // stand-in's table joined on the arguments
                 Transform(ns[i + 1].Kids);
                 var va = Args(ns[i + 1].Kids);
                 ns.RemoveAt(i + 1);
                 int k = i + 1;
                 if (k < ns.Count && ns[k].Word("AS")) k++;
                 var alias = k < ns.Count && IsName(ns[k]) && !ClauseEnd.Contains(ns[k].T.Text) ? ns[k].T.Text : null;
-                ns.Insert(alias != null ? k + 1 : i + 1, Node.Raw($"ON {QI(alias ?? t.Text)}.database_id = ({Emit(va[0])}) AND {QI(alias ?? t.Text)}.file_id = ({Emit(va[1])})"));
+                ns.Insert(alias != null ? k + 1 : i + 1, Node.Raw("ON " + string.Join(" AND ", keys.Select((key, a) => $"{QI(alias ?? t.Text)}.{key} = ({Emit(va[a])})"))));
                 ns[i - 2] = Node.Raw("JOIN");
                 ns.RemoveAt(i - 1);
                 i--;
@@ -197,6 +198,19 @@ public sealed class Translator
             if (t.Kind == K.QIdent && i + 1 < ns.Count && ns[i + 1].IsGroup && !ns[i + 1].IsCase && (i == 0 || ns[i - 1].T == null || ns[i - 1].T.Kind != K.Dot))
             {
                 _s.EnsureUdf(t.Text);
+                continue;
+            }
+            if (t.Is("value") && i >= 2 && ns[i - 1].T?.Kind == K.Dot && ns[i - 1].Out == null && i + 1 < ns.Count && ns[i + 1].IsGroup && !ns[i + 1].IsCase)
+            {
+                // xml: x.value('XQuery', 'type') -> the path's text (ServerState.cs) converted to the type
+                Transform(ns[i + 1].Kids);
+                var xa = Args(ns[i + 1].Kids);
+                int j = i - 2;
+                while (j >= 2 && ns[j - 1].T?.Kind == K.Dot && ns[j - 1].Out == null && IsName(ns[j - 2])) j -= 2;
+                var raw = Node.Raw($"tsql_convert({(xa.Count > 1 ? Emit(xa[1]) : "NULL")}, tsql_xmlvalue({Emit(ns.GetRange(j, i - 1 - j))}, {Emit(xa[0])}), NULL)");
+                ns.RemoveRange(j, i + 2 - j);
+                ns.Insert(j, raw);
+                i = j;
                 continue;
             }
             if (t.Kind == K.Word)
@@ -423,6 +437,7 @@ public sealed class Translator
             case "ASCII": case "UNICODE": return $"unicode({A(0)})";
             case "NCHAR": return $"char({A(0)})";
             case "STRING_AGG": return $"group_concat({A(0)}, {A(1)})";
+            case "PARSENAME": return $"tsql_parsename({A(0)}, {A(1)})";
             case "SCOPE_IDENTITY": return "last_insert_rowid()";
             case "IDENT_CURRENT": return $"(SELECT seq FROM sqlite_sequence WHERE name = tsql_objname({A(0)}) COLLATE NOCASE)";
             // the catalog's own names are kept apart from the query's columns: OBJECT_ID(name) means the query's column
@@ -453,6 +468,8 @@ public sealed class Translator
 
     const string ObjectIds = "SELECT name AS __oname, rowid AS __oid FROM sqlite_master WHERE type IN ('table','view') UNION ALL SELECT name, 1000000 + rowid FROM sqlite_temp_master WHERE type = 'table' " +
         "UNION ALL SELECT name, -rowid FROM __procs UNION ALL SELECT name, 500000000 + min(id) FROM __fks GROUP BY name";
+    /// <summary>The server-state functions CROSS APPLY joins as tables, with the columns their arguments match.</summary>
+    static readonly Dictionary<string, string[]> ApplyKeys = new() { ["sys.dm_os_volume_stats"] = new[] { "database_id", "file_id" }, ["sys.dm_exec_sql_text"] = new[] { "__handle" } };
     const string DatabaseIds = "SELECT name AS __dbname, database_id AS __dbid FROM \"sys.databases\"";
 
     // TOP n / TOP (n) -> LIMIT n at the end of the list
@@ -734,28 +751,7 @@ public sealed class Translator
         var tail = ret >= 0 ? ns.GetRange(ret, ns.Count - ret) : new List<Node>();
         if (fromNodes.Count == 1 && string.Equals(fromNodes[0].T?.Text, target, StringComparison.OrdinalIgnoreCase))
         { ns.RemoveRange(from, fromEnd - from); return; }
-        // the target inner-joined further on (UPDATE t SET ... FROM a INNER JOIN t ON c): the join goes, c goes to WHERE
-        int tj = fromNodes.FindIndex(1, n => IsName(n) && string.Equals(n.T.Text, real, StringComparison.OrdinalIgnoreCase));
-        if (alias != null && tj > 0 && !(tj + 1 < fromNodes.Count && string.Equals((fromNodes[tj + 1].Word("AS") && tj + 2 < fromNodes.Count ? fromNodes[tj + 2] : fromNodes[tj + 1]).T?.Text, alias, StringComparison.OrdinalIgnoreCase))) tj = -1;
-        if (tj > 1 && fromNodes[tj - 1].Word("JOIN") && !(tj > 2 && (fromNodes[tj - 2].Word("LEFT") || fromNodes[tj - 2].Word("RIGHT") || fromNodes[tj - 2].Word("FULL") || fromNodes[tj - 2].Word("OUTER") || fromNodes[tj - 2].Word("CROSS"))))
-        {
-            int js = fromNodes[tj - 2].Word("INNER") ? tj - 2 : tj - 1;
-            int on = fromNodes.FindIndex(tj, n => n.Word("ON"));
-            int next = on < 0 ? -1 : fromNodes.FindIndex(on + 1, n => n.Word("INNER") || n.Word("LEFT") || n.Word("RIGHT") || n.Word("JOIN") || n.Word("CROSS") || n.Word("FULL"));
-            if (on > 0)
-            {
-                if (next < 0) next = fromNodes.Count;
-                var jcond = fromNodes.GetRange(on + 1, next - on - 1);
-                var others = fromNodes.Take(js).Concat(fromNodes.Skip(next)).ToList();
-                ns.RemoveRange(from, ns.Count - from);
-                if (alias != null) ns[1] = Node.Raw(QI(real) + " AS " + QI(alias));
-                ns.Add(Node.Raw("FROM")); ns.AddRange(others);
-                ns.Add(Node.Raw("WHERE")); ns.Add(new Node { Kids = jcond });
-                if (whereNodes.Count > 0) { ns.Add(Node.Raw("AND")); ns.Add(new Node { Kids = whereNodes }); }
-                ns.AddRange(tail);
-                return;
-            }
-        }
+        if (UpdateFromJoins(ns, from, fromNodes, whereNodes, tail, real, alias)) return;
         // first FROM item is the target itself: take it out, its join condition goes to WHERE (SQLite UPDATE ... FROM)
         if (!(IsName(fromNodes[0]) && (string.Equals(fromNodes[0].T.Text, real, StringComparison.OrdinalIgnoreCase)))) return;
         int i = 1;
@@ -776,6 +772,20 @@ public sealed class Translator
                 if (next < 0) next = rest.Count;
                 cond = rest.GetRange(on + 1, next - on - 1);
                 rest.RemoveRange(on, next - on);
+                // further inner joins may name the target in their ON, which SQLite's FROM cannot see: they become
+                // ", x" with their condition in WHERE
+                for (int jn; (jn = rest.FindIndex(n => n.Word("JOIN"))) > 0 && !(rest[jn - 1].Word("LEFT") || rest[jn - 1].Word("RIGHT") || rest[jn - 1].Word("OUTER") || rest[jn - 1].Word("FULL") || rest[jn - 1].Word("CROSS"));)
+                {
+                    int js = rest[jn - 1].Word("INNER") ? jn - 1 : jn;
+                    int on2 = rest.FindIndex(jn, n => n.Word("ON"));
+                    if (on2 < 0) break;
+                    int next2 = rest.FindIndex(on2 + 1, n => n.Word("INNER") || n.Word("LEFT") || n.Word("RIGHT") || n.Word("JOIN") || n.Word("CROSS") || n.Word("FULL"));
+                    if (next2 < 0) next2 = rest.Count;
+                    cond = new List<Node> { new Node { Kids = cond }, Node.Raw("AND"), new Node { Kids = rest.GetRange(on2 + 1, next2 - on2 - 1) } };
+                    rest.RemoveRange(on2, next2 - on2);
+                    rest.RemoveRange(js, jn - js + 1);
+                    rest.Insert(js, Node.Raw(","));
+                }
             }
         }
         ns.RemoveRange(from, ns.Count - from);
@@ -789,6 +799,57 @@ public sealed class Translator
             if (whereNodes.Count > 0) ns.Add(new Node { Kids = whereNodes });
         }
         ns.AddRange(tail);
+    }
+
+    static bool IsJoinWord(Node n) => n.Word("INNER") || n.Word("LEFT") || n.Word("RIGHT") || n.Word("FULL") || n.Word("OUTER") || n.Word("CROSS") || n.Word("JOIN");
+
+    /// <summary>
+    /// UPDATE t SET ... FROM ... with t among the FROM items, as SQL Server runs it: SQLite's UPDATE ... FROM holds the target
+    /// apart and lets no ON clause name it, so t's item goes and each inner (or cross) join becomes a comma join whose ON
+    /// condition goes to the WHERE (the same rows); outer joins stay. False where that cannot be done (t outer-joined, APPLY).
+    /// </summary>
+    bool UpdateFromJoins(List<Node> ns, int from, List<Node> fromNodes, List<Node> whereNodes, List<Node> tail, string real, string alias)
+    {
+        var items = new List<(List<Node> join, List<Node> table, List<Node> on)>();
+        for (int i = 0; i < fromNodes.Count;)
+        {
+            var join = new List<Node>();
+            while (i < fromNodes.Count && (fromNodes[i].T?.Kind == K.Comma || IsJoinWord(fromNodes[i]))) join.Add(fromNodes[i++]);
+            int s = i;
+            while (i < fromNodes.Count && !fromNodes[i].Word("ON") && fromNodes[i].T?.Kind != K.Comma && !IsJoinWord(fromNodes[i])) i++;
+            var table = fromNodes.GetRange(s, i - s);
+            var on = new List<Node>();
+            if (i < fromNodes.Count && fromNodes[i].Word("ON"))
+                for (i++; i < fromNodes.Count && fromNodes[i].T?.Kind != K.Comma && !IsJoinWord(fromNodes[i]); i++) on.Add(fromNodes[i]);
+            if (table.Count == 0 || table.Any(n => n.Word("APPLY"))) return false;
+            items.Add((join, table, on));
+        }
+        int t = items.FindIndex(it => IsName(it.table[0]) && string.Equals(it.table[0].T.Text, real, StringComparison.OrdinalIgnoreCase)
+            && (alias == null || string.Equals(it.table[^1].T?.Text, alias, StringComparison.OrdinalIgnoreCase)));
+        if (t < 0) return false;
+        var conds = new List<List<Node>>();
+        var rest = new List<Node>();
+        for (int k = 0; k < items.Count; k++)
+        {
+            var (join, table, on) = items[k];
+            bool inner = join.All(n => n.Word("INNER") || n.Word("CROSS") || n.Word("JOIN") || n.T?.Kind == K.Comma);
+            if (k == t && !inner) return false;
+            if (inner && on.Count > 0) conds.Add(on);
+            if (k == t) continue;
+            if (inner) { if (rest.Count > 0) rest.Add(Node.Raw(",")); rest.AddRange(table); continue; }
+            if (rest.Count == 0) return false;
+            rest.AddRange(join); rest.AddRange(table);
+            if (on.Count > 0) { rest.Add(Node.Raw("ON")); rest.AddRange(on); }
+        }
+        var tt = items[t].table;
+        var a = alias ?? (tt.Count > 1 && IsName(tt[^1]) ? tt[^1].T.Text : null);
+        ns.RemoveRange(from, ns.Count - from);
+        ns[1] = Node.Raw(QI(real) + (a != null ? " AS " + QI(a) : ""));
+        if (rest.Count > 0) { ns.Add(Node.Raw("FROM")); ns.AddRange(rest); }
+        if (whereNodes.Count > 0) conds.Add(whereNodes);
+        for (int k = 0; k < conds.Count; k++) { ns.Add(Node.Raw(k == 0 ? "WHERE" : "AND")); ns.Add(new Node { Kids = conds[k] }); }
+        ns.AddRange(tail);
+        return true;
     }
 
     void Delete(List<Node> ns)
@@ -911,7 +972,10 @@ public sealed class Translator
                     return $"DELETE FROM __fks WHERE tbl = {Q(table)} AND name IN ({string.Join(", ", names)})";
                 }
                 int c = ns[k + 1].Word("COLUMN") ? k + 2 : k + 1;
-                return $"ALTER TABLE {QI(table)} DROP COLUMN {QI(ns[c].T.Text)}";
+                // SQL Server binds a view's columns when the view runs, so a column that views name can be dropped (and
+                // added again); SQLite checks every view on DROP COLUMN, so the views step aside and come back unchanged
+                return string.Join("; ", _s.Strings("SELECT name FROM sqlite_master WHERE type = $t", "view").Select(v => "DROP VIEW " + QI(v))
+                    .Append($"ALTER TABLE {QI(table)} DROP COLUMN {QI(ns[c].T.Text)}").Concat(_s.Strings("SELECT sql FROM sqlite_master WHERE type = $t", "view")));
             }
             return "";
         }

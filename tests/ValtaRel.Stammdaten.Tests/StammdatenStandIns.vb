@@ -14,6 +14,10 @@ Public Class clsThememanager
     Public Shared Property Default_Blue As New SolidColorBrush
     Public Shared Property Default_SlateGray As New SolidColorBrush
     Public Shared Property Default_WhiteSmoke As New SolidColorBrush
+    Public Shared Property Default_SlateGray_Light As New SolidColorBrush
+    Public Shared Property Default_Black As New SolidColorBrush
+    Public Shared Property Default_Green As New SolidColorBrush
+    Public Shared Property Default_Yellow_Dark2 As New SolidColorBrush
 End Class
 
 ''' <summary>The base of 011's user controls (clsGUIItem).</summary>
@@ -248,6 +252,14 @@ Public Class UC_ElementAssigned
     Public Property UC_ImageHeight As Double
     Public Property UC_IsBorderVisibility As Visibility
     Public ReadOnly Property ObjDDB As New ItemsControl
+    ' the e-invoice import's rows: status text on the right, GrObjects with the messages, DDB menu
+    Public UC_SubBorderRightText As String
+    Public UC_IsLeftHinweisBorderVisibility, UC_SubBorderRightVisible As Visibility
+    Public UC_SubBorderRightWidth As Double
+    Public UC_SubBorderRightBackcolor, UC_SubBorderRightForeground, UC_LeftHinweisBorderBackground As Object
+    Public ReadOnly Property GrObjects As New Grid
+    Public ReadOnly Property DDB As New ContextMenu
+    Public Event MouseLeftButtonUp As EventHandler
 End Class
 Public Class UC_EditTableValues
     Inherits UserControl
@@ -261,7 +273,10 @@ Public Class Page_CheckAndShowMassenänderung : Inherits Page : End Class
 
 Partial Public Module Mod_Funktionen
     Public strActSQLiteDatabase, strActServer, strActDatabase, strActSQLUser, strActSQLPassword, strActModul, strActUsername As String
-    Public strActOpenArgs As String = "", strActApplicationTitle As String = "", strActApplicationPath As String = "", strActEditControl As String = ""
+    Public strActOpenArgs As String = "", strActApplicationTitle As String = "", strActEditControl As String = ""
+    ' As 011's: the program's folder with its closing separator (the test host gives it without).
+    Public strActApplicationPath As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c) & "/"
+
     Public lngActUserID, lngActDBObjectID, lngActClientID, lngActSourceID, lngActUserClientAccessID As Long
     Public lngActYear As Long = Now.Year
     Public dblActZoomValue As Double = 1

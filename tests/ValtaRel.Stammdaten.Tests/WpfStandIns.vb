@@ -41,10 +41,17 @@ Namespace Global.System.Windows
         Justify
     End Enum
     Public Enum FontWeights
+        Thin
+        Light
         Normal
+        Medium
+        DemiBold
         SemiBold
         Bold
+        ExtraBold
+        Black
     End Enum
+
     Public Enum BaselineAlignment
         Top
         Center
@@ -304,7 +311,14 @@ Namespace Global.System.Windows.Documents
     End Class
 End Namespace
 
+Namespace Global.System.Windows.Navigation
+    Public Class NavigationService
+        Public Property Source As New Uri("/ValtaRel;component/Page.xaml", UriKind.Relative)
+    End Class
+End Namespace
+
 Namespace Global.System.Windows.Input
+
     Public Class MouseEventArgs : Inherits RoutedEventArgs : End Class
     Public Class MouseButtonEventArgs
         Inherits MouseEventArgs
@@ -356,7 +370,7 @@ Namespace Global.System.Windows.Controls
         Public Property Foreground As Object
         Public Property BorderBrush As Object
         Public Property FontSize As Double
-        Public Property Template As ControlTemplate
+        Public Property Template As Object
     End Class
 
     Public Class Panel
@@ -399,6 +413,8 @@ Namespace Global.System.Windows.Controls
     Public Class Page
         Inherits UserControl
         Public Property Title As String
+        ''' <summary>The address the page was opened with (the lock screen closes it by it).</summary>
+        Public Property NavigationService As New Navigation.NavigationService
     End Class
     Public Class ScrollViewer : Inherits ContentControl : End Class
     Public Class Label : Inherits ContentControl : End Class
@@ -589,7 +605,10 @@ Namespace Global.System.Windows.Controls
         Public Property Icon As Object
         Public Event Click(sender As Object, e As RoutedEventArgs)
     End Class
-    Public Class ContextMenu : Inherits ItemsControl : End Class
+    Public Class ContextMenu
+        Inherits ItemsControl
+        Public Property IsOpen As Boolean
+    End Class
     ''' <summary>The grid of a page (UC_Flexi's DGMain): its rows as DataRowViews of ItemsSource.</summary>
     Public Class DataGrid
         Inherits Selector
