@@ -2150,7 +2150,7 @@ GO
 -- (1 yes/no, 4 number, 8 date, 0 text), LabelCaption the field's caption, Pflichtfeld where the page asks for one;
 -- allowbulkupdate for the columns that deactivating/activating several records writes.
 IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1001)
-INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1001, N'tblLieferanten')
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1001, N'tblLieferanten'), (1004, N'tblFremdgeräte')
 GO
 IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1001001)
 INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar, Pflichtfeld, allowbulkupdate) VALUES
@@ -2165,5 +2165,11 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
  (1001017, 1001, N'Fax', 0, N'Fax', 0, 0, 0), (1001018, 1001, N'LieferantUnterscheidID', 4, N'LieferantUnterscheidID', 0, 0, 0),
  (1001019, 1001, N'BankName', 0, N'Bank', 0, 0, 0), (1001020, 1001, N'BankKonto', 0, N'Kontonummer', 0, 0, 0),
  (1001021, 1001, N'IBAN', 0, N'IBAN', 0, 0, 0), (1001022, 1001, N'BIC', 0, N'BIC', 0, 0, 0),
- (1001023, 1001, N'Sonstiges', 0, N'Sonstiges', 0, 0, 0)
+ (1001023, 1001, N'Sonstiges', 0, N'Sonstiges', 0, 0, 0),
+ (1004001, 1004, N'ClientID', 4, N'ClientID', 0, 0, 1), (1004002, 1004, N'User', 0, N'User', 0, 0, 0),
+ (1004003, 1004, N'Timestamp', 8, N'Timestamp', 0, 0, 0), (1004004, 1004, N'isdeleted', 1, N'isdeleted', 0, 0, 1),
+ (1004005, 1004, N'Kennzeichen', 0, N'Kennzeichen', 0, 1, 0), (1004006, 1004, N'Fahrzeugbeschreibung', 0, N'Beschreibung', 0, 0, 0),
+ (1004007, 1004, N'JAP', 0, N'Einheit', 0, 1, 0), (1004008, 1004, N'Preis', 4, N'Preis', 0, 1, 0),
+ (1004009, 1004, N'von', 0, N'Verleiher', 0, 0, 0)
+
 GO

@@ -1,8 +1,7 @@
 ' Fahrzeuge und Geräte (DBObjectID 18, Flexi source 5) with the statements MainPage_FahrzeugeUndGeraete.8/.9 build:
 ' a new vehicle (FahrzeugUndGeraete_INSERT), its write-off per year, a Kennzeichen taken twice refused with the
 ' column named, a changed Kennzeichen handed on to its recorded work; the page's start procedures (prices of the price
-' history, notes merged). Fremdgeräte (71, source 16): a new one, the check naming the hours that follow a new
-' Kennzeichen.
+' history, notes merged).
 Imports System.Data.SqlClient
 
 Public Class FahrzeugeTests
@@ -97,51 +96,6 @@ Public Class FahrzeugeTests
             Assert.Equal({40.5, 55.0}, {CDbl(r("Preis")), CDbl(r("Extern"))})
             Assert.Equal("alt" & vbCrLf & "neu", r("Kommentar"))
             Assert.True(IsDBNull(r("Sonstiges")))
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub Fremdgeraet_anlegen_und_Kennzeichen_aendern()
-        Using conn = Verbinden(Db)
-            Dim Spalten = {"IDFremd", "fremdgeraeteColumnName", "fremdgeraeteValue"}
-            ' SQL_SaveOrUpdate: the pipe form into the table-valued parameter @values, the insert type filled from it
-            Dim Neu = GetSaveValues(New List(Of Object) From {Textfeld(4101, "Kennzeichen", "Bagger 7"), Textfeld(4102, "JAP", "Std"),
-                                                               Feld(4103, "Preis", New UC_TextboxCurrency, New TextBox With {.Text = "65,5"}, "4")}, 0, lngActClientID, Jahr, strActUsername, Now, True)
-            Dim dtValues As New clsSQL_Proc With {.TableTypeName = "dbo.tblt_Fremdgeraete_Values", .ProcParameterName = "@values"}
-            dtValues.DT.Columns.Add(dtValues.CreateColumn("IDFremd", GetType(Integer)))
-            dtValues.DT.Columns.Add(dtValues.CreateColumn("fremdgeraeteColumnName", GetType(String)))
-            dtValues.DT.Columns.Add(dtValues.CreateColumn("fremdgeraeteValue", GetType(String)))
-            For Each z In Neu
-                dtValues.CreateRow()
-                dtValues.SetRowValue("IDFremd", Split(z, "|")(0))
-                dtValues.SetRowValue("fremdgeraeteColumnName", Split(z, "|")(1))
-                dtValues.SetRowValue("fremdgeraeteValue", Split(z, "|")(2))
-                dtValues.AddRow(dtValues.DataRow)
-            Next
-            Dim ID As Long
-            Using cmd As New SqlCommand("DECLARE @valToInsert dbo.tblt_Fremdgeraete_ValuesToInsert
-            INSERT INTO  @valToInsert(fremdgeraeteColumnName, fremdgeraeteValue)
-            SELECT fremdgeraeteColumnName, fremdgeraeteValue FROM @values
-            EXEC dbo.Fremdgeraete_Insert
-            @fremdgeraeteValuesToInsert  = @valToInsert, @userID  = " & lngActUserID, conn)
-                Dim tvpValues As SqlParameter = cmd.Parameters.AddWithValue(dtValues.ProcParameterName, dtValues.DT)
-                tvpValues.SqlDbType = SqlDbType.Structured
-                tvpValues.TypeName = dtValues.TableTypeName
-                ID = NeueID(Ergebnisse(cmd)(0))
-            End Using
-            Assert.True(ID > 0)
-            Assert.Equal(65.5, CDbl(Laden(16, "IDFremd", ID, conn)("preis")))
-
-            Wert("INSERT INTO tblNachkFremdgeräte ([Blatt Nr], Kennzeichen, [FremdGeräte Std]) VALUES (1, N'Bagger 7', 4)", conn)
-            Dim Aenderung = {ID & "|Kennzeichen|Bagger 8"}
-            Dim Pruefung = Prozedur(conn, "dbo.Fremdgeraete_checkForDependenciesWithValidation", "dbo.tblt_Fremdgeraete_Values", "@fremdgeraeteValuesToValidateAndCheckForDepend", Spalten, Aenderung, False)
-            Assert.Equal("Bagger 7|Bagger 8", Pruefung(1).Rows(0)("currentValue") & "|" & Pruefung(1).Rows(0)("newValue"))
-            Prozedur(conn, "dbo.Fremdgeraete_updateDependencies", "dbo.tblt_Fremdgeraete_checkForDependenciesResult", "@dependenciesToUpdate",
-                     {"IDFremd", "tableName", "ColumnName", "dependentTableName", "dependentColumnName", "currentValue", "newValue"},
-                     {String.Join("|", Pruefung(1).Rows(0).ItemArray.Select(Function(x) CStr(x)))}, False)
-            Assert.Equal(ID, NeueID(Prozedur(conn, "dbo.Fremdgeraete_Update", "dbo.tblt_Fremdgeraete_Values", "@fremdgeraeteValuesToUpdate", Spalten, Aenderung)(0)))
-            Assert.Equal("Bagger 8", Wert("SELECT Kennzeichen FROM tblNachkFremdgeräte", conn))
-            Assert.Equal("Bagger 8", Zeile(Tabelle(16, "IDFremd", conn), "IDFremd", ID)("Kennzeichen"))
         End Using
     End Sub
 End Class

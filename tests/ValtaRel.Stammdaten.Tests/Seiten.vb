@@ -37,7 +37,39 @@ Partial Public Class MainPage_Lieferanten
     Friend GrSplit_Horizontal, GrSplit_Vertical As GridSplitter
 End Class
 
+Partial Public Class MainPage_Fremdgeraete
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "MainPage_Fremdgeraete.xaml")
+    End Sub
+    Friend Grid_Page, GrZusatz As Grid
+    Friend Row_Title, Row_Page, Row_Flexi As RowDefinition
+    Friend Col_1, Col_2 As ColumnDefinition
+    Friend brdUeberschrift, brdLoadData, brdDeletePanel As Border
+    Friend ImgPage As Image
+    Friend txtStartmenuUser, TeBlo_Statistik_Stunden, TeBlo_Statistik_Kosten, TeBloLoadData As TextBlock
+    Friend SPPageNotch As StackPanel
+    Friend btnFavorite, btnPageSettings, btnRefresh, btnNotchOut, btnNotchIn, btnClosePage, btnNew, btnAbort, btnSave, _
+        btnSaveAndNext As Button
+    Friend DDB_Help As DropDownButton
+    Friend MI_Help_Notes, MI_Helpcenter, MI_CreateAsStandAlone As MenuItem
+    Friend AdminInfos As Label
+    Friend MTC, TabControl_More As MetroAnimatedTabControl
+    Friend MTI_Fremdgeräte, mti_Media, mti_Analyse As MetroTabItem
+    Friend WP_Fremdgeräte As WrapPanel
+    Friend UC_FavPic As UC_FavoritePicture
+    Friend UC_ClientID, UC_Preis As UC_TextboxNumbers
+    Friend UC_User, UC_Timestamp, UC_isdeleted, UC_Kennzeichen, UC_Fahrzeugbeschreibung, UC_von As UC_TextboxText
+    Friend UC_JAP As UC_Combobox
+    Friend UC_Search As UC_TextboxSearch
+    Friend UC_Flexi As UC_Flexi
+    Friend UC_Media As UC_Media
+    Friend Chart_Analyse_Stunden, Chart_Analyse_Euro As UC_Statistik_Series
+    Friend GrSplit_Horizontal, GrSplit_Vertical As GridSplitter
+End Class
+
 ''' <summary>The members of the Kunden page's other partial files (XAML, startup) that its database part calls.</summary>
+
 Partial Public Class MainPage_Kunden
     Public UC_Flexi As New UC_Flexi
     Private Sub FillAndUpdateAnrede()

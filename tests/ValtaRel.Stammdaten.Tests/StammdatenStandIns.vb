@@ -109,7 +109,7 @@ Public Class UC_Combobox
     Public Sub New()
         MyBase.New(New ComboBox)
     End Sub
-    Public Property UC_OnlyListValues As Boolean
+    Public Property UC_OnlyListValues As Boolean = True
     Public ReadOnly Property UC_OnlyListValues_Value As Boolean
         Get
             Return UC_OnlyListValues
@@ -223,7 +223,8 @@ Public Class UC_Map
 End Class
 Public Class UC_Media
     Inherits UserControl
-    Public Sub SearchMedia(ParamArray a() As Object)
+    Public Sub SearchMedia(lngAreaID As Long, Optional lngID As Long = 0, Optional strID As String = "", Optional TabControl As Object = Nothing, Optional Dokumentenmanagement As Boolean = False, Optional ShowFavMenu As Boolean = True, Optional ShowAdd As Boolean = True)
+
     End Sub
 End Class
 Public Class UC_FavoritePicture
@@ -261,7 +262,13 @@ Public Class UC_ElementAssigned
     Public ReadOnly Property DDB As New ContextMenu
     Public Event MouseLeftButtonUp As EventHandler
 End Class
+Public Class UC_Statistik_Series
+    Inherits UserControl
+    Public Sub SetStatistik(ParamArray a() As Object)
+    End Sub
+End Class
 Public Class UC_EditTableValues
+
     Inherits UserControl
     Public strEditTable, strTitle, strTitleForNew, strQuery, strError As String
     Public DicTableFields, strlst As Object

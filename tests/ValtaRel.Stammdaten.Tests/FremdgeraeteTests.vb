@@ -1,0 +1,47 @@
+' Fremdgeräte (DBObjectID 71, Flexi source 16) through the page's own code: the page built from its XAML, a device of
+' the grid shown in its fields (SetFields, the unit selected in its list), Kennzeichen and Preis changed and saved
+' (the check asks before the hours booked under the old Kennzeichen follow it), a new device, an empty Preis refused
+' with the page's message.
+Public Class FremdgeraeteTests
+    Implements IClassFixture(Of SqlServerFixture)
+
+    Private ReadOnly Db As SqlServerFixture
+
+    Public Sub New(Fixture As SqlServerFixture)
+        Db = Fixture
+    End Sub
+
+    <Fact>
+    Public Sub Fremdgeraet_zeigen_aendern_anlegen_Pflichtfeld()
+        Using conn = Verbinden(Db)
+            Dim ID As Long = Wert("INSERT INTO tblFremdgeräte (ClientID, [Year], Kennzeichen, JAP, Preis) VALUES (@C, @J, N'Bagger 7', N'Std', 65.5); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
+            Wert("INSERT INTO tblEinheiten (ClientID, Einheit) VALUES (@C, N'Tag')", conn, "@C", Mandant)
+            Wert("INSERT INTO tblNachkFremdgeräte ([Blatt Nr], Kennzeichen, [FremdGeräte Std]) VALUES (1, N'Bagger 7', 4)", conn)
+            Dim Maske = Seite(Of MainPage_Fremdgeraete)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Assert.Equal({"Bagger 7", "Std", "65,5"}, {Eingabe(Maske.UC_Kennzeichen).Text, Eingabe(Maske.UC_JAP).SelectedValue, Eingabe(Maske.UC_Preis).Text})
+
+            Eingabe(Maske.UC_Kennzeichen).Text = "Bagger 8"
+            Eingabe(Maske.UC_JAP).SelectedValue = "Tag"
+            Assert.Equal(ID, Aufruf(Maske, "SaveWithoutLockScreen"))
+            Assert.Equal({"Bagger 8", "Tag"}, Ergebnisse("SELECT Kennzeichen, JAP FROM tblFremdgeräte WHERE IDFremd = " & ID, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
+            Assert.Equal("Soll das Fremdgerät wirklich geändert werden?" & vbNewLine & "Alle erhobenen Daten werden dadurch angepasst!", Meldungen.Last)
+            Assert.Equal("Bagger 8", Wert("SELECT Kennzeichen FROM tblNachkFremdgeräte", conn))
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Kennzeichen).Text = "Walze 1"
+            Eingabe(Maske.UC_JAP).SelectedValue = "Std"
+            Eingabe(Maske.UC_Preis).Text = "12,25"
+            Dim Neu As Long = Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.True(Neu > ID)
+            Assert.Equal({"Walze 1", "Std", "12.25", CStr(Mandant), CStr(Jahr)}, Ergebnisse("SELECT Kennzeichen, JAP, CAST(Preis AS nvarchar(20)), ClientID, [Year] FROM tblFremdgeräte WHERE IDFremd = " & Neu, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Kennzeichen).Text = "Walze 2"
+            Eingabe(Maske.UC_JAP).SelectedValue = "Std"
+            Meldungen.Clear()
+            Assert.Equal(0L, Aufruf(Maske, "SaveWithoutLockScreen"))
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+        End Using
+    End Sub
+End Class
