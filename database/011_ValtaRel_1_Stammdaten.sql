@@ -2150,7 +2150,7 @@ GO
 -- (1 yes/no, 4 number, 8 date, 0 text), LabelCaption the field's caption, Pflichtfeld where the page asks for one;
 -- allowbulkupdate for the columns that deactivating/activating several records writes.
 IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1001)
-INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1001, N'tblLieferanten'), (1004, N'tblFremdgeräte')
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1001, N'tblLieferanten'), (1004, N'tblFremdgeräte'), (1005, N'tblLieferantenAnsprech')
 GO
 IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1001001)
 INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar, Pflichtfeld, allowbulkupdate) VALUES
@@ -2170,6 +2170,12 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
  (1004003, 1004, N'Timestamp', 8, N'Timestamp', 0, 0, 0), (1004004, 1004, N'isdeleted', 1, N'isdeleted', 0, 0, 1),
  (1004005, 1004, N'Kennzeichen', 0, N'Kennzeichen', 0, 1, 0), (1004006, 1004, N'Fahrzeugbeschreibung', 0, N'Beschreibung', 0, 0, 0),
  (1004007, 1004, N'JAP', 0, N'Einheit', 0, 1, 0), (1004008, 1004, N'Preis', 4, N'Preis', 0, 1, 0),
- (1004009, 1004, N'von', 0, N'Verleiher', 0, 0, 0)
+ (1004009, 1004, N'von', 0, N'Verleiher', 0, 0, 0),
+ (1005001, 1005, N'LieferantJD', 4, N'Lieferant', 0, 0, 0), (1005002, 1005, N'KundenID', 4, N'Kunde', 0, 0, 0),
+ (1005003, 1005, N'AnsprechAnrede', 0, N'Anrede', 0, 0, 0), (1005004, 1005, N'AnsprechPartner', 0, N'Ansprechpartner', 0, 1, 0),
+ (1005005, 1005, N'AnsprechAbteilung', 0, N'Abteilung', 0, 0, 0), (1005006, 1005, N'AnsprechTel', 0, N'Durchwahl', 0, 0, 0),
+ (1005007, 1005, N'AnsprechTel2', 0, N'Telefon', 0, 0, 0), (1005008, 1005, N'AnsprechFax', 0, N'Fax', 0, 0, 0),
+ (1005009, 1005, N'AnsprechMail', 0, N'Mail', 0, 0, 0)
+
 
 GO

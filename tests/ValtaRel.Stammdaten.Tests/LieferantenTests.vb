@@ -1,8 +1,8 @@
 ' Lieferanten (DBObjectID 69, Flexi source 15) through the page's own code: the page built from its XAML, a supplier
 ' of the grid shown in its fields (SetFields), two fields changed and saved (SaveWithoutLockScreen: the check, then
 ' Lieferanten_Update), a new supplier (Lieferanten_INSERT), the name left empty refused with the page's message;
-' deactivating a supplier with invoices asks first, a supplier with invoices is not deleted; its contacts as the
-' subpage saves them.
+' deactivating a supplier with invoices asks first, a supplier with invoices is not deleted; its contacts through the
+' dialog SubPage_Lieferanten_Ansprechpartner (its own XAML and code): new, edited, refused without a name, deleted.
 Public Class LieferantenTests
     Implements IClassFixture(Of SqlServerFixture)
 
@@ -70,24 +70,43 @@ Public Class LieferantenTests
     End Sub
 
     <Fact>
-    Public Sub Ansprechpartner_anlegen_aendern_loeschen()
+    Public Sub Ansprechpartner_anlegen_aendern_Pflichtfeld_loeschen()
         Using conn = Verbinden(Db)
             Dim Lieferant As Long = Wert("INSERT INTO tblLieferanten (ClientID, NameVorname) VALUES (@C, N'Holz GmbH'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
-            Dim Neu = GetSaveValues(New List(Of Object) From {Textfeld(2101, "LieferantJD", CStr(Lieferant)), Textfeld(2102, "AnsprechPartner", "Max Holz")}, 0, , , , , True)
-            Dim AnsprechJD As Long = NeueID(Prozedur(conn, "dbo.Lieferanten_InsertAnsprech", "dbo.tblt_Lieferanten_ValuesToInsertAnsprech", "@lieferAnsprechValuesToInsert",
-                                                     {"lieferAnsprechColumnName", "lieferAnsprechValue"}, Neu)(0))
-            Dim Spalten = {"AnsprechJD", "lieferAnsprechColumnName", "lieferAnsprechValue"}
-            Assert.Equal("error", Prozedur(conn, "dbo.Lieferanten_checkForDependenciesAnsprech", "dbo.tblt_Lieferanten_ValuesAnsprech", "@lieferAnsprechValuesToCheckForDepend",
-                                           Spalten, {AnsprechJD & "|AnsprechPartner|"}, False)(0).Rows(0)("msgType"))
-            Assert.Equal(AnsprechJD, NeueID(Prozedur(conn, "dbo.Lieferanten_UpdateAnsprech", "dbo.tblt_Lieferanten_ValuesAnsprech", "@lieferAnsprechValuesToUpdate",
-                                                     Spalten, {AnsprechJD & "|AnsprechMail|holz@example.org"})(0)))
-            Assert.Equal("holz@example.org", Wert("SELECT AnsprechMail FROM tblLieferantenAnsprech WHERE LieferantJD = @L", conn, "@L", Lieferant))
-            Assert.Equal("ok", Ergebnisse("DECLARE @valToInsert dbo.tblt_Lieferanten_ansprechJds
-                INSERT INTO  @valToInsert(ansprechJD)
-                VALUES (" & AnsprechJD & ")
-                EXEC dbo.Lieferanten_DeleteAnsprech
-                @ansprechJdsToDelete  = @valToInsert, @userID  = " & lngActUserID, conn)(0).Rows(0)("msgType"))
-            Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM tblLieferantenAnsprech WHERE LieferantJD = @L", conn, "@L", Lieferant)))
+            Dim Maske = Seite(Of MainPage_Lieferanten)(conn)
+            Maske.UC_Flexi.SetFocusonID(Lieferant)
+            Dim Anzahl = Function() CInt(Wert("SELECT COUNT(*) FROM tblLieferantenAnsprech WHERE LieferantJD = @L", conn, "@L", Lieferant))
+
+            ' "Hinzufügen": the dialog takes the selected supplier, saves the filled fields (Lieferanten_InsertAnsprech)
+            Dim Dialog As New SubPage_Lieferanten_Ansprechpartner
+            Assert.Equal(CStr(Lieferant), Eingabe(Dialog.UC_ID).Text)
+            Eingabe(Dialog.UC_Ansprechpartner).Text = "Max Holz"
+            Eingabe(Dialog.UC_Durchwahl).Text = "0815"
+            Aufruf(Dialog, "btnSave_Click", Nothing, Nothing)
+            Dim AnsprechJD As Long = Wert("SELECT AnsprechJD FROM tblLieferantenAnsprech WHERE LieferantJD = @L AND AnsprechTel = N'0815'", conn, "@L", Lieferant)
+            Aufruf(Maske, "SetAnsprechpartner")
+            Assert.Equal({"Max Holz", "Telefon: 0815"}, {CType(Maske.SP_Ansprechpartner.Children(0), UC_ElementAssigned).UC_Title, CType(Maske.SP_Ansprechpartner.Children(0), UC_ElementAssigned).UC_SubTitle})
+
+            ' "Editieren" (the contact's ID as open argument): its fields filled (SetFields_SubPage), two changed and saved
+            strActOpenArgs = CStr(AnsprechJD)
+            Dialog = New SubPage_Lieferanten_Ansprechpartner
+            Assert.Equal({"Max Holz", "0815"}, {Eingabe(Dialog.UC_Ansprechpartner).Text, Eingabe(Dialog.UC_Durchwahl).Text})
+            Eingabe(Dialog.UC_Abteilung).Text = "Einkauf"
+            Eingabe(Dialog.UC_Mail).Text = "holz@example.org"
+            Aufruf(Dialog, "btnSave_Click", Nothing, Nothing)
+            Assert.Equal({"Einkauf", "holz@example.org", "Max Holz"}, Ergebnisse("SELECT AnsprechAbteilung, AnsprechMail, AnsprechPartner FROM tblLieferantenAnsprech WHERE AnsprechJD = " & AnsprechJD, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
+
+            ' without a name: the dialog's message, nothing saved
+            Dialog = New SubPage_Lieferanten_Ansprechpartner
+            Eingabe(Dialog.UC_Fax).Text = "0816"
+            Meldungen.Clear()
+            Aufruf(Dialog, "btnSave_Click", Nothing, Nothing)
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+            Assert.Equal(1, Anzahl())
+
+            ' "Löschen" in the contact's menu
+            Aufruf(Maske, "MI_Delete_Click", New MenuItem With {.Tag = AnsprechJD}, Nothing)
+            Assert.Equal(0, Anzahl())
         End Using
     End Sub
 End Class

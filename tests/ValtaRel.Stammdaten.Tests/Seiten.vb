@@ -68,7 +68,23 @@ Partial Public Class MainPage_Fremdgeraete
     Friend GrSplit_Horizontal, GrSplit_Vertical As GridSplitter
 End Class
 
+Partial Public Class SubPage_Lieferanten_Ansprechpartner
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "SubPage_Lieferanten_Ansprechpartner.xaml")
+    End Sub
+    Friend Grid_Page As Grid
+    Friend TeBloTitle As TextBlock
+    Friend MATC As MetroAnimatedTabControl
+    Friend UC_ID As UC_TextboxNumbers
+    Friend UC_Anrede As UC_Combobox
+    Friend UC_Ansprechpartner, UC_Abteilung, UC_Durchwahl, UC_Telefon, UC_Fax As UC_TextboxText
+    Friend UC_Mail As UC_TextboxMail
+    Friend btnAbort, btnSave As Button
+End Class
+
 ''' <summary>The members of the Kunden page's other partial files (XAML, startup) that its database part calls.</summary>
+
 
 Partial Public Class MainPage_Kunden
     Public UC_Flexi As New UC_Flexi

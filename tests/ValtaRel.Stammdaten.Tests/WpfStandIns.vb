@@ -186,7 +186,8 @@ Namespace Global.System.Windows
         Public ReadOnly Property Resources As New ResourceDictionary
         ''' <summary>A resource of the program's dictionaries (brushes, styles, sizes): a plain stand-in value.</summary>
         Public Function FindResource(key As Object) As Object
-            If Not Resources.ContainsKey(key) Then Resources(key) = If(CStr(key).StartsWith("Sizes_"), CObj(12.0), New Media.SolidColorBrush)
+            If Not Resources.ContainsKey(key) Then Resources(key) = If(CStr(key).StartsWith("Sizes_"), CObj(12.0), If(CStr(key).StartsWith("Template_"), New Controls.ControlTemplate, New Media.SolidColorBrush))
+
             Return Resources(key)
         End Function
         Public Function TryFindResource(key As Object) As Object
