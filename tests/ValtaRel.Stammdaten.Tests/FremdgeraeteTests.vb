@@ -1,7 +1,8 @@
 ' Fremdgeräte (DBObjectID 71, Flexi source 16) through the page's own code: the page built from its XAML, a device of
 ' the grid shown in its fields (SetFields, the unit selected in its list), Kennzeichen and Preis changed and saved
 ' (the check asks before the hours booked under the old Kennzeichen follow it), a new device, an empty Preis refused
-' with the page's message.
+' with the page's message; the dialog SubPage_Fremdgeraete_Neu (its own XAML and code) saving a new device and the
+' page's changed fields (Mod_Save.SaveData, with the old values in tblUpdateHistory).
 Public Class FremdgeraeteTests
     Implements IClassFixture(Of SqlServerFixture)
 
@@ -15,7 +16,7 @@ Public Class FremdgeraeteTests
     Public Sub Fremdgeraet_zeigen_aendern_anlegen_Pflichtfeld()
         Using conn = Verbinden(Db)
             Dim ID As Long = Wert("INSERT INTO tblFremdgeräte (ClientID, [Year], Kennzeichen, JAP, Preis) VALUES (@C, @J, N'Bagger 7', N'Std', 65.5); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
-            Wert("INSERT INTO tblEinheiten (ClientID, Einheit) VALUES (@C, N'Tag')", conn, "@C", Mandant)
+            Wert("INSERT INTO tblEinheiten (ClientID, Einheit) VALUES (@C, N'Tag'), (@C, N'Std')", conn, "@C", Mandant)
             Wert("INSERT INTO tblNachkFremdgeräte ([Blatt Nr], Kennzeichen, [FremdGeräte Std]) VALUES (1, N'Bagger 7', 4)", conn)
             Dim Maske = Seite(Of MainPage_Fremdgeraete)(conn)
             Maske.UC_Flexi.SetFocusonID(ID)
@@ -44,4 +45,33 @@ Public Class FremdgeraeteTests
             Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Dialog_Neu_und_Aenderungen_speichern()
+        Using conn = Verbinden(Db)
+            Dim Maske = Seite(Of MainPage_Fremdgeraete)(conn)
+            Maske.btnNew_Click(Nothing, Nothing)
+            Dim Dialog As New SubPage_Fremdgeraete_Neu
+            ' "Weiter" only with the mandatory Kennzeichen, then the list of what is saved
+            Assert.False(Dialog.btnAddObject.IsEnabled)
+            Eingabe(Dialog.UC_Kopfdaten_Kennzeichen).Text = "Radlader 3"
+            Assert.True(Dialog.btnAddObject.IsEnabled)
+            Aufruf(Dialog, "btnAddObject_Click", Nothing, Nothing)
+            Assert.Equal("Kennzeichen: Radlader 3", CType(Dialog.WP_CheckChanges.Children.Single(), TextBlock).Text)
+            Aufruf(Dialog, "btnSave_Click", Nothing, Nothing)
+            Dim ID As Long = Wert("SELECT IDFremd FROM tblFremdgeräte WHERE Kennzeichen = N'Radlader 3' AND ClientID = @C AND [Year] = @J", conn, "@C", Mandant, "@J", Jahr)
+
+            ' a device of the grid: the page's two changed fields listed and saved by the dialog
+            Maske.UC_Flexi.BuildGrid(strActModul, 16, 71, False, ID)
+            Eingabe(Maske.UC_Fahrzeugbeschreibung).Text = "Knicklenker"
+            Eingabe(Maske.UC_von).Text = "Verleih Nord"
+            Dialog = New SubPage_Fremdgeraete_Neu
+            Aufruf(Dialog, "Page_IsVisibleChanged", Nothing, New DependencyPropertyChangedEventArgs With {.NewValue = True})
+            Assert.Equal({"Beschreibung: Knicklenker", "Verleiher: Verleih Nord"}, Dialog.WP_CheckChanges.Children.Cast(Of TextBlock).Select(Function(t) t.Text).ToArray())
+            Aufruf(Dialog, "btnSave_Click", Nothing, Nothing)
+            Assert.Equal({"Knicklenker", "Verleih Nord"}, Ergebnisse("SELECT Fahrzeugbeschreibung, von FROM tblFremdgeräte WHERE IDFremd = " & ID, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
+            Assert.Equal(2, CInt(Wert("SELECT COUNT(*) FROM tblUpdateHistory WHERE DS_PKID = @ID AND ColumnID IN (1004006, 1004009)", conn, "@ID", ID)))
+        End Using
+    End Sub
+
 End Class

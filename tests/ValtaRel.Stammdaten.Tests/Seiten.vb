@@ -83,7 +83,24 @@ Partial Public Class SubPage_Lieferanten_Ansprechpartner
     Friend btnAbort, btnSave As Button
 End Class
 
+Partial Public Class SubPage_Fremdgeraete_Neu
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "SubPage_Fremdgeraete_Neu.xaml")
+    End Sub
+    Friend Grid_Page As Grid
+    Friend TeBloTitle, TeBloSpeichern As TextBlock
+    Friend TabControl_More As MetroAnimatedTabControl
+    Friend mti_Pflichtangaben, mti_Speichern As MetroTabItem
+    Friend UC_Kopfdaten_Kennzeichen As UC_TextboxText
+    Friend btnAddObject, btnBack_Speichern, btnSave As Button
+    Friend SP_CheckChangesParent, SP_SaveAbort As StackPanel
+    Friend WP_CheckChanges As WrapPanel
+    Friend brdLoading As Border
+End Class
+
 ''' <summary>The members of the Kunden page's other partial files (XAML, startup) that its database part calls.</summary>
+
 
 
 Partial Public Class MainPage_Kunden

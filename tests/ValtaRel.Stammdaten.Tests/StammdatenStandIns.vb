@@ -352,7 +352,14 @@ Partial Public Module Mod_Funktionen
     End Function
     Public Sub MarkSearchFields(TeBloSearch As TextBox, depObject As DependencyObject)
     End Sub
+    ''' <summary>The change list of a save dialog: one line "caption: value" per changed field.</summary>
+    Public Sub CreateChangesBorder(Kategorie As String, Title As String, Value As String, WP_CheckChanges As WrapPanel)
+        WP_CheckChanges.Children.Add(New TextBlock With {.Text = Title & ": " & Value})
+    End Sub
+    Public Sub ShowLoading_Page(Show As Boolean, LoadingObject As Object)
+    End Sub
     Public Sub RefreshSingleFlexiColumn()
+
     End Sub
     Public Function GetDeziNumber(Value As String) As String
         Return Format(CDec(Value), "#,##0.00")
