@@ -1492,7 +1492,9 @@ GO
 -- tblPersonaldetails per client and year (001_Planer.sql), joined by PersID. The recorded work
 -- ([tbl Nachk Personal].Name) holds the Pers Nr: a changed Pers Nr is handed on to it.
 ALTER TABLE dbo.[tbl Personaldaten] ADD PLZ nvarchar(20) NULL, Wohnort nvarchar(100) NULL, Telefonprivat nvarchar(100) NULL,
-    Mobiltelefonprivat nvarchar(100) NULL, Mail nvarchar(255) NULL, Familienstand nvarchar(50) NULL, Kinder int NULL, [User] nvarchar(100) NULL, [Timestamp] datetime NULL
+    Mobiltelefonprivat nvarchar(100) NULL, Mail nvarchar(255) NULL, Familienstand nvarchar(50) NULL, Kinder int NULL, [User] nvarchar(100) NULL, [Timestamp] datetime NULL,
+    Straße nvarchar(255) NULL, Mobiltelefongeschäftlich nvarchar(100) NULL, IsReisekostenfähig bit NOT NULL DEFAULT (0)
+
 GO
 ALTER TABLE dbo.tblPersonaldetails ADD PersExtern float NULL, SchwerbehindertenUrlaub float NULL, VerwKostenstID int NULL,
     SaisonVon datetime NULL, SaisonBis datetime NULL, Dienstzeitseit datetime NULL, BeginnATZ datetime NULL, Freisetzung datetime NULL, ModellID int NULL,
@@ -2145,12 +2147,15 @@ GO
 -- ---------------------------------------------------------------------------------------------------------
 -- Field definitions of the pages Kunden, Lieferanten, Personaldaten, Fahrzeuge und Geräte, Fremdgeräte and the
 -- dialogs they open (Ansprechpartner of Kunden and Lieferanten, Fremdgeräte neu, Lohn-Specials, Preisermittlung):
--- each field's title in the page's XAML names its row (UC_ColumnID = BuTableID * 1000 + n, tables 1000-1099).
+-- each field's title in the page's XAML names its row (UC_ColumnID = BuTableID * 1000 + n, tables 1000-1099; the
+-- ids the pages' code names keep their number: Pers.-Nr., Transponder and the two prices of Personaldaten ...).
+
 -- ColumnName as the page's grid source and save procedure name the column, ColumnType as Mod_Save reads it
 -- (1 yes/no, 4 number, 8 date, 0 text), LabelCaption the field's caption, Pflichtfeld where the page asks for one;
 -- allowbulkupdate for the columns that deactivating/activating several records writes.
 IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1001)
-INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1001, N'tblLieferanten'), (1004, N'tblFremdgeräte'), (1005, N'tblLieferantenAnsprech')
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1001, N'tblLieferanten'), (1002, N'tbl Personaldaten'), (1003, N'tblPersonaldetails'), (1004, N'tblFremdgeräte'),
+    (1005, N'tblLieferantenAnsprech')
 GO
 IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1001001)
 INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar, Pflichtfeld, allowbulkupdate) VALUES
@@ -2175,7 +2180,53 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
  (1005003, 1005, N'AnsprechAnrede', 0, N'Anrede', 0, 0, 0), (1005004, 1005, N'AnsprechPartner', 0, N'Ansprechpartner', 0, 1, 0),
  (1005005, 1005, N'AnsprechAbteilung', 0, N'Abteilung', 0, 0, 0), (1005006, 1005, N'AnsprechTel', 0, N'Durchwahl', 0, 0, 0),
  (1005007, 1005, N'AnsprechTel2', 0, N'Telefon', 0, 0, 0), (1005008, 1005, N'AnsprechFax', 0, N'Fax', 0, 0, 0),
- (1005009, 1005, N'AnsprechMail', 0, N'Mail', 0, 0, 0)
+ (1005009, 1005, N'AnsprechMail', 0, N'Mail', 0, 0, 0),
+ (1002001, 1002, N'PersID', 4, N'PersID', 0, 0, 0), (1002002, 1002, N'ClientID', 4, N'ClientID', 0, 0, 1),
+ (1002003, 1002, N'Löschen', 1, N'Löschen', 0, 0, 1), (1002004, 1002, N'User', 0, N'User', 0, 0, 0),
+ (1002005, 1002, N'Timestamp', 8, N'Timestamp', 0, 0, 0), (1002006, 1002, N'Vorname', 0, N'Vorname', 0, 0, 0),
+ (1002007, 1002, N'Name', 0, N'Name', 0, 1, 0), (-87930420, 1002, N'PersNr', 0, N'Pers.-Nr.', 0, 1, 0),
+ (1002008, 1002, N'Mail', 0, N'Mail', 0, 0, 0),
+ (1002009, 1002, N'Mobiltelefongeschäftlich', 0, N'Mobiltelefon geschäftlich', 0, 0, 0),
+ (1002010, 1002, N'Straße', 0, N'Straße', 0, 0, 0), (1002011, 1002, N'PLZ', 0, N'PLZ', 0, 0, 0),
+ (1002012, 1002, N'Wohnort', 0, N'Wohnort', 0, 0, 0),
+ (1002013, 1002, N'Telefonprivat', 0, N'Telefon privat', 0, 0, 0),
+ (1002014, 1002, N'Mobiltelefonprivat', 0, N'Mobiltelefon privat', 0, 0, 0),
+ (1002015, 1002, N'EMail_geschaeftlich', 0, N'Mail geschäftlich', 0, 0, 0),
+ (1002016, 1002, N'Familienstand', 0, N'Familienstand', 0, 0, 0), (1002017, 1002, N'Kinder', 4, N'Kinder', 0, 0, 0),
+ (1002018, 1002, N'IsReisekostenfähig', 1, N'Reisekostenfähig', 0, 0, 0),
+ (1003001, 1003, N'Personengruppe', 0, N'Personengruppe', 0, 0, 0),
+ (1003002, 1003, N'BetriebsID', 4, N'Betriebszweig', 0, 0, 0),
+ (1003003, 1003, N'Tätigkeit', 0, N'Tätigkeit', 0, 0, 0), (1003004, 1003, N'NTUser', 0, N'Benutzer', 0, 0, 0),
+ (-1234354979, 1003, N'Euro', 4, N'Preis intern', 0, 1, 0),
+ (-601734950, 1003, N'PersExtern', 4, N'Preis extern', 0, 1, 0),
+ (1003005, 1003, N'Urlaubsanspruch', 4, N'Urlaubsanspruch', 0, 0, 0),
+ (1003006, 1003, N'SchwerbehindertenUrlaub', 4, N'Schwerbehindertenurlaub', 0, 0, 0),
+ (1003007, 1003, N'Kommentar', 0, N'Kommentar', 0, 0, 0),
+ (1003008, 1003, N'VerwKostenstID', 4, N'Kostenstelle (Verwaltung)', 0, 0, 0),
+ (1003009, 1003, N'Kostenstelle', 0, N'Kostenstelle', 0, 0, 0), (1003010, 1003, N'KolID', 4, N'Kolonne', 0, 0, 0),
+ (1003011, 1003, N'VerwFachberID', 4, N'Fachbereich', 0, 0, 0),
+ (1003012, 1003, N'Kennzeichen', 0, N'Fahrzeug', 0, 0, 0), (1003013, 1003, N'Geburtstag', 8, N'Geburtstag', 0, 0, 0),
+ (1003014, 1003, N'SaisonVon', 8, N'Saison von', 0, 0, 0), (1003015, 1003, N'SaisonBis', 8, N'Saison bis', 0, 0, 0),
+ (1003016, 1003, N'beschäftigt seit', 8, N'beschäftigt seit', 0, 0, 0),
+ (1003017, 1003, N'Dienstzeitseit', 8, N'Dienstzeit seit', 0, 0, 0),
+ (1003018, 1003, N'BeginnATZ', 8, N'Beginn ATZ', 0, 0, 0),
+ (1003019, 1003, N'Freisetzung', 8, N'Freisetzung', 0, 0, 0),
+ (1003020, 1003, N'ModellID', 4, N'Arbeitszeitmodell', 0, 0, 0), (1003021, 1003, N'RAZMin', 4, N'RAZ min', 0, 0, 0),
+ (1003022, 1003, N'RAZMax', 4, N'RAZ max', 0, 0, 0), (1003023, 1003, N'Lohngruppe', 0, N'Lohngruppe', 0, 0, 0),
+ (1003024, 1003, N'LohngruppeZuschlagsrelevant', 0, N'Lohngruppe zuschlagsrelevant', 0, 0, 0),
+ (1003025, 1003, N'WochenAZ', 4, N'Wochenarbeitszeit', 0, 0, 0),
+ (1003026, 1003, N'Lohnverarbeitung', 4, N'Lohnverarbeitung', 0, 0, 0),
+ (1003027, 1003, N'IsTagegeld', 1, N'Tagegeld', 0, 0, 0), (1003028, 1003, N'SchnittID', 4, N'SchnittID', 0, 0, 0),
+ (1003029, 1003, N'TBID', 4, N'TBID', 0, 0, 0), (1003030, 1003, N'RessourceGruppe', 0, N'Ressourcengruppe', 0, 0, 0),
+ (1003031, 1003, N'RessourceNr', 4, N'Telematik-Nr.', 0, 0, 0), (1003032, 1003, N'RepPin', 0, N'RepPin', 0, 0, 0),
+ (1932831262, 1003, N'Transponder', 0, N'Transponder', 0, 0, 0),
+ (1003033, 1003, N'PZELogik', 4, N'PZE-Logik', 0, 0, 0),
+ (1003034, 1003, N'KommtRundung', 4, N'Rundung Kommen', 0, 0, 0),
+ (1003035, 1003, N'GehtRundung', 4, N'Rundung Gehen', 0, 0, 0),
+ (1003036, 1003, N'KommtPuffer', 4, N'Puffer Kommen', 0, 0, 0),
+ (1003037, 1003, N'GehtPuffer', 4, N'Puffer Gehen', 0, 0, 0),
+ (1003038, 1003, N'PZEVerarbeitung', 4, N'PZE-Verarbeitung', 0, 0, 0),
+ (1003039, 1003, N'Pausenregel', 4, N'Pausenregel', 0, 0, 0)
 
 
 GO

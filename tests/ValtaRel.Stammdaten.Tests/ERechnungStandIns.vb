@@ -26,12 +26,7 @@ Namespace Global.System.Windows
     End Class
 End Namespace
 
-Namespace Global.System.Windows.Media.Animation
-    Public Class DoubleAnimation
-        Public Sub New(Value As Double, Duration As TimeSpan)
-        End Sub
-    End Class
-End Namespace
+
 
 Namespace Global.Microsoft.Win32
     ''' <summary>WPF's file dialog: answered with Dateien, cancelled when there are none.</summary>

@@ -1,7 +1,9 @@
-' Personaldaten (DBObjectID 9, Flexi source 4) with the statements MainPage_Personaldaten.2.vb builds: a new person
-' (Personaldaten_Insert, the page's fields as GetSaveValues' value list), a changed Pers Nr whose recorded work follows it
-' (Personaldaten_checkForDependenciesWithValidation, then Personaldaten_updateDependencies per dependency row), a
+' Personaldaten (DBObjectID 9, Flexi source 4) through the page's own code and XAML: a person of the grid shown in its
+' fields, a changed Pers Nr (the page asks; Personaldaten_checkForDependenciesWithValidation, the recorded work handed on
+' by Personaldaten_updateDependencies) saved by MainPage_Personaldaten.2.vb's SQL_SaveOrUpdate in its transaction, a new
+' person (Personaldaten_Insert), one without Pers Nr refused with the page's message, the prices recalculated, a
 ' deactivated person; and a new absence type of the Fehlzeiten subpage (Planer_Create_Fehlzeit).
+
 Imports System.Data.SqlClient
 
 Public Class PersonaldatenTests
@@ -13,52 +15,44 @@ Public Class PersonaldatenTests
         Db = Fixture
     End Sub
 
-    ''' <summary>SQL_SaveOrUpdate: the value list of GetSaveValues into the table type, then the procedure.</summary>
-    Private Shared Function Speichern(ID As Long, Felder As List(Of Object), conn As SqlConnection) As DataTable
-        Dim lst = If(ID = 0, GetSaveValues(Felder, ID, lngActClientID, Jahr, strActUsername, Now, False), GetSaveValues(Felder, ID, 0, 0, "", Date.MinValue, False))
-        Dim strSQLValues As String = String.Concat(lst)
-        strSQLValues = Left(strSQLValues, Len(strSQLValues) - 1)
-        If ID = 0 Then
-            Return Ergebnisse("DECLARE @persValuesToInsert dbo.tblt_Personaldaten_ValuesToInsert
-            INSERT INTO  @persValuesToInsert(persColumnName, persValue)
-            VALUES " & strSQLValues & "
-            EXEC dbo.Personaldaten_Insert 
-            @persValuesToInsert  = @persValuesToInsert, @userID  = " & lngActUserID, conn)(0)
-        End If
-        Return Ergebnisse("DECLARE @persValuesToUpdate dbo.tblt_Personaldaten_Values
-            INSERT INTO  @persValuesToUpdate(persId, persColumnName, persValue)
-            VALUES " & strSQLValues & "
-            EXEC dbo.Personaldaten_Update 
-            @persValuesToUpdate = @persValuesToUpdate, @userID  = " & lngActUserID, conn)(0)
-    End Function
-
     <Fact>
-    Public Sub Person_anlegen_PersNr_aendern_deaktivieren()
+    Public Sub Person_zeigen_PersNr_aendern_anlegen_Pflichtfeld_deaktivieren()
         Using conn = Verbinden(Db)
-            Dim ID As Long = NeueID(Speichern(0, New List(Of Object) From {Textfeld(3001, "PersNr", "123"), Textfeld(3002, "Name", "Muster"), Textfeld(3003, "Vorname", "Max"),
-                                                                        Feld(3004, "Euro", New UC_TextboxNumbers, New TextBox With {.Text = "42,5"}, "4")}, conn))
-            Assert.True(ID > 0)
-            Dim Geladen = Laden(4, "PersID", ID, conn)
-            Assert.Equal({"123", "Muster, Max", "42.5"}, {CStr(Geladen("persnr")), CStr(Geladen("namevorname")), CDbl(Geladen("euro")).ToString(Globalization.CultureInfo.InvariantCulture)})
-            ' the same Pers Nr once more in the year is refused
-            Assert.Equal("error", Speichern(0, New List(Of Object) From {Textfeld(3001, "PersNr", "123"), Textfeld(3002, "Name", "Doppelt")}, conn).Rows(0)("msgType"))
+            Dim ID As Long = Wert("INSERT INTO [tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname, Löschen) VALUES (N'123', @C, @J, N'Muster', N'Max', 0);
+                SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
+            Wert("INSERT INTO tblPersonaldetails ([Pers Nr], ClientID, [Year], PersID, Euro, PersExtern, Personengruppe) VALUES (N'123', @C, @J, @ID, 42.5, 50, N'Personal');
 
-            ' recorded work of the person follows a changed Pers Nr
-            Wert("INSERT INTO [tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (@C, @J, 100, '20260105');
-                  INSERT INTO [tbl Nachk Personal] ([Blatt Nr], Name, Std) VALUES (SCOPE_IDENTITY(), N'123', 8)", conn, "@C", Mandant, "@J", Jahr)
-            Dim Felder As New List(Of Object) From {Textfeld(3001, "PersNr", "777")}
-            Dim Pruefung = Prozedur(conn, "dbo.Personaldaten_checkForDependenciesWithValidation", "dbo.tblt_Personaldaten_Values", "@persValuesToValidateAndCheckForDepend",
-                                    {"PersID", "persColumnName", "persValue"}, GetSaveValues(Felder, ID, lngActClientID, Jahr, "", Date.MinValue, True), False)
-            Assert.Equal(0, Pruefung(0).Rows.Count)
-            Dim Abh = Pruefung(1).Rows(0)
-            Assert.Equal({CStr(ID), "tbl Nachk Personal", "Name", "123", "777"},
-                         {CStr(Abh("persId")), CStr(Abh("dependentTableName")), CStr(Abh("dependentColumnName")), CStr(Abh("currentValue")), CStr(Abh("newValue"))})
-            Prozedur(conn, "dbo.Personaldaten_updateDependencies", "dbo.tblt_Personaldaten_checkForDependenciesResult", "@dependenciesToUpdate",
-                     {"persId", "tableName", "ColumnName", "dependentTableName", "dependentColumnName", "currentValue", "newValue"},
-                     {String.Join("|", Abh.ItemArray.Select(Function(x) CStr(x)))}, False)
-            Assert.Equal(ID, NeueID(Speichern(ID, Felder, conn)))
-            Assert.Equal("777", Wert("SELECT Name FROM [tbl Nachk Personal]", conn))
+                INSERT INTO [tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (@C, @J, 100, '20260105');
+                INSERT INTO [tbl Nachk Personal] ([Blatt Nr], Name, Std) VALUES (SCOPE_IDENTITY(), N'123', 8)", conn, "@C", Mandant, "@J", Jahr, "@ID", ID)
+            Dim Maske = Seite(Of MainPage_Personaldaten)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Assert.Equal({"Muster", "Max", "123", "42,50"}, {Eingabe(Maske.UC_Name).Text, Eingabe(Maske.UC_Vorname).Text, Eingabe(Maske.UC_PersNr).Text, Eingabe(Maske.UC_Euro).Text})
+
+            ' a changed Pers Nr: the page asks, the recorded work follows (..._updateDependencies), then SQL_SaveOrUpdate
+            Eingabe(Maske.UC_PersNr).Text = "777"
+            Eingabe(Maske.UC_Vorname).Text = "Moritz"
+            Meldungen.Clear()
+            Assert.Equal(ID, Aufruf(Maske, "SaveWithoutLockScreen"))
+            Assert.StartsWith("Soll die Personalnummer wirklich geändert werden?", Meldungen(0))
+            Assert.Equal({"777", "Moritz"}, Ergebnisse("SELECT [Pers Nr], Vorname FROM [tbl Personaldaten] WHERE PersID = " & ID, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
             Assert.Equal("777", Wert("SELECT [Pers Nr] FROM tblPersonaldetails WHERE PersID = @ID", conn, "@ID", ID))
+            Assert.Equal("777", Wert("SELECT Name FROM [tbl Nachk Personal]", conn))
+
+            ' a new person (the prices left empty are saved as 0,0001)
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Name).Text = "Beispiel"
+            Eingabe(Maske.UC_PersNr).Text = "124"
+            Dim Neu As Long = Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.True(Neu > ID)
+            Assert.Equal({"Beispiel", "124", CStr(Mandant), CStr(Jahr)}, Ergebnisse("SELECT Name, [Pers Nr], ClientID, [Year] FROM [tbl Personaldaten] WHERE PersID = " & Neu, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
+            Assert.Equal({"Personal", "0.0001"}, Ergebnisse("SELECT Personengruppe, CAST(Euro AS nvarchar(20)) FROM tblPersonaldetails WHERE PersID = " & Neu, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
+
+            ' without a Pers Nr: the page's message
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Name).Text = "Ohne"
+            Meldungen.Clear()
+            Assert.Equal(0L, Aufruf(Maske, "SaveWithoutLockScreen"))
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
 
             ' Preise nachrechnen: the person's work of the period at its price
             Dim Personen As New DataTable("persIdsToUpdate")
@@ -72,11 +66,11 @@ Public Class PersonaldatenTests
             End Using
             Assert.Equal(340.0, CDbl(Wert("SELECT Euro FROM [tbl Nachk Personal]", conn)))
 
-            ' DeleteFlexiRow: Löschen 1 asks first, then the person is among the deleted rows
-            Felder = New List(Of Object) From {Feld(3005, "Löschen", New UC_TextboxText, New TextBox With {.Text = "1"}, "1")}
-            Assert.Equal("warning", Prozedur(conn, "dbo.Personaldaten_checkForDependenciesWithValidation", "dbo.tblt_Personaldaten_Values", "@persValuesToValidateAndCheckForDepend",
-                                             {"PersID", "persColumnName", "persValue"}, GetSaveValues(Felder, ID, lngActClientID, Jahr, "", Date.MinValue, True), False)(0).Rows(0)("msgType"))
-            Assert.Equal(ID, NeueID(Speichern(ID, Felder, conn)))
+            ' the new record given up (Abbrechen), then DeleteFlexiRow: Löschen 1 after the questions, the person among the deleted rows
+            Aufruf(Maske, "BtnAbort_Click", Nothing, Nothing)
+            Maske.UC_Flexi.SetFocusonID(ID)
+
+            Maske.DeleteFlexiRow()
             Assert.Null(Zeile(Tabelle(4, "PersID", conn), "PersID", ID))
             Assert.NotNull(Zeile(Tabelle(4, "PersID", conn, True), "PersID", ID))
         End Using

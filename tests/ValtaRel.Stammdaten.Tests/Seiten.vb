@@ -1,6 +1,7 @@
 ' The pages' named elements as WPF generates them from each page's .xaml (011's obj/*.g.vb), typed with the stand-ins;
 ' the constructor builds the page's element tree from its own .xaml (XamlStandIn), as InitializeComponent does.
 Imports MahApps.Metro.Controls
+Imports LiveCharts.Wpf
 
 Partial Public Class MainPage_Lieferanten
     Inherits Page
@@ -99,7 +100,64 @@ Partial Public Class SubPage_Fremdgeraete_Neu
     Friend brdLoading As Border
 End Class
 
+Partial Public Class MainPage_Personaldaten
+    Public Sub InitializeComponent() Implements System.Windows.Markup.IComponentConnector.InitializeComponent
+        XamlStandIn.Load(Me, "MainPage_Personaldaten.xaml")
+    End Sub
+    Friend Grid_Page, GrZusatz As Grid
+    Friend Row_Title, Row_Page, Row_Flexi As RowDefinition
+    Friend Col_1, Col_2 As ColumnDefinition
+    Friend brdUeberschrift, Hallo, brdZuAbgang, brdLoadData, brdDeletePanel As Border
+    Friend ImgPage As Image
+    Friend txtStartmenuUser, TeBlo_UrlaubVorjahr, TeBlo_Anspruch, TeBlo_Genommen, TeBlo_Rest, TeBlo_ÜberstundenVorjahr, _
+        TeBlo_ÜberstundenGeleistet, TeBlo_ÜberstundenAbgefeiert, TeBlo_ÜberstundenRestÜStd, TeBlo_Ältester, _
+        TeBlo_Jüngster, TeBlo_AlterDurchschnitt, TeBlo_Ältester1, TeBloLoadData As TextBlock
+    Friend SPPageNotch, SP_Wegegeld As StackPanel
+    Friend btnFavorite, btnPageSettings, btnRefresh, btnNotchOut, btnNotchIn, btnClosePage, btnUrlaubÜberstunden, _
+        btnPersonalplaner, btnVerwSpezialitäten, btnAddAnbaugeräte, btnEditWegegeld, btnNew, btnAbort, btnSave, _
+        btnSaveAndNext, btn_AdminEditModellID, btnAutoHochzählen As Button
+    Friend DDB_Help, DDB_ÜStd, DDB_More As DropDownButton
+    Friend MI_Help_Notes, MI_Helpcenter, MI_CreateAsStandAlone, MI_Zugang, MI_Abgang, MI_Rest, MI_Arbeitszeiten, _
+        MI_Rahmenarbeitszeiten As MenuItem
+    Friend AdminInfos As Label
+    Friend TabControl_More As MetroAnimatedSingleRowTabControl
+    Friend mti_Urlaub, mti_Spezialitäten, mti_Wegegeld, mti_Alter, mti_Preishistorie, mti_Media, MTI_Personaldaten, _
+        MTI_1, MTI_Lohn, MTI_2, MTI_3, MTI_4 As MetroTabItem
+    Friend UC_Statistik_Urlaub, UC_Statistik_Überstunden As UC_Statistik_LineChart
+    Friend UC_Search_Spezialitäten, UC_Search_Anbaugeräte, UC_Search As UC_TextboxSearch
+    Friend SP_Spezialitäten As VirtualizingStackPanel
+    Friend UC_NoData_Spezialitäten, UC_NoData_Wegegeld As UC_ElementNotAssigned
+    Friend IB_Jüngster1, IB_AlterDurchschnitt1, IB_Ältester1 As UC_InfoBorder
+    Friend Chart As CartesianChart
+    Friend AxisX, AxisY As Axis
+    Friend UC_Preishistorie As UC_Preishistorie
+    Friend UC_Media As UC_Media
+    Friend MTC As MetroAnimatedTabControl
+    Friend WP_Personaldaten As WrapPanel
+    Friend UC_User, UC_Timestamp, UC_PersID, UC_Löschen, UC_ClientID, UC_Vorname, UC_Name, UC_PersNr, UC_Tätigkeit, _
+        UC_SchwerbehindertenUrlaub, UC_Kostenstelle, UC_Mobiltelefongeschäftlich, UC_Straße, UC_Wohnort, _
+        UC_Telefonprivat, UC_Mobiltelefonprivat, UC_Familienstand, UC_Kinder, UC_BeginnATZ, UC_Freisetzung, UC_RAZMin, _
+        UC_RAZMax, UC_Lohngruppe, UC_WochenAZ, UC_SchnittID, UC_TBID, UC_RessourceGruppe, UC_RessourceNr, UC_RepPin, _
+        UC_Transponder As UC_TextboxText
+    Friend UC_FavPic As UC_FavoritePicture
+    Friend UC_Personengruppe, UC_BetriebsID, UC_NTUser, UC_VerwKostenstID, UC_KolID, UC_VerwFachberID, UC_Kennzeichen, _
+        UC_ModellID, UC_LohngruppeZuschlagsrelevant, UC_Lohnverarbeitung, UC_PZELogik, UC_KommtRundung, UC_GehtRundung, _
+        UC_KommtPuffer, UC_GehtPuffer, UC_PZEVerarbeitung, UC_Pausenregel As UC_Combobox
+    Friend UC_Euro, UC_PersExtern, UC_UrlaubsAnspruch, UC_PLZ, UC_07 As UC_TextboxNumbers
+    Friend UC_Kommentar As UC_TextboxTextAutosize
+    Friend UC_Mail, UC_Mailgeschaeftlich As UC_TextboxMail
+    Friend UC_TitleGeburtstag As UC_TextblockTitle
+    Friend UC_Geburtstag, UC_SaisonVon, UC_SaisonBis, UC_beschäftigtseit, UC_Dienstzeitseit, UC_13 As UC_DatePicker
+    Friend UC_IsReisekostenfähig, UC_IsTagegeld As UC_ToggleSwitch
+    Friend GrPZE As GroupBox
+    Friend Info_KeineArbeitszeit, Info_ArbeitszeitVorhanden, Info_KeineRahmenArbeitszeit, _
+        Info_RahmenArbeitszeitVorhanden As UC_InfoLabel
+    Friend UC_Flexi As UC_Flexi
+    Friend GrSplit_Horizontal, GrSplit_Vertical As GridSplitter
+End Class
+
 ''' <summary>The members of the Kunden page's other partial files (XAML, startup) that its database part calls.</summary>
+
 
 
 

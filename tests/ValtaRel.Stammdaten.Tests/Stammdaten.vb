@@ -20,6 +20,9 @@ Public Module Stammdaten
         lngActClientID = Mandant : lngActYear = Jahr : lngActUserID = 7 : strActUsername = "mmuster"
         strActSQLiteDatabase = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Base.db")
         Application.Current.MainWindow = New MahApps.Metro.Controls.MetroWindow
+        ' WPF registers its pack: addresses (images of the pages) as it loads
+        If Not UriParser.IsKnownScheme("pack") Then UriParser.Register(New GenericUriParser(GenericUriParserOptions.GenericAuthority), "pack", -1)
+
 
         Dim conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
         SQL.ExecuteSQLString("SET LANGUAGE Deutsch", conn)

@@ -18,6 +18,13 @@ Public Class clsThememanager
     Public Shared Property Default_Black As New SolidColorBrush
     Public Shared Property Default_Green As New SolidColorBrush
     Public Shared Property Default_Yellow_Dark2 As New SolidColorBrush
+    Public Shared Property Default_Yellow_Light As New SolidColorBrush
+    Public Shared Property Default_Green_Light1 As New SolidColorBrush
+    Public Shared Property Default_Blue_Light As New SolidColorBrush
+    Public Shared Property Default_Blue_Light3 As New SolidColorBrush
+    Public Shared Property BorderLine_GrayLight As New SolidColorBrush
+    Public Shared Property Color_Default_Blue_Light As Color
+    Public Shared Property Color_Default_Red As Color
 End Class
 
 ''' <summary>The base of 011's user controls (clsGUIItem).</summary>
@@ -137,6 +144,7 @@ Public Class UC_TextblockTitle
     End Property
     Public Property UC_ColumnID As Long
     Public Property UC_ToolTip As String
+    Public Property UC_InfoToolTip As String
     Public Property UC_IsAllowNullVisibility As Visibility = Visibility.Collapsed
     Public Property UC_IsEditableVisibility As Visibility = Visibility.Collapsed
     Public Property UC_IsLockVisibility As Visibility = Visibility.Collapsed
@@ -232,7 +240,11 @@ Public Class UC_FavoritePicture
     Public Sub SetImage(ParamArray a() As Object)
     End Sub
 End Class
-Public Class UC_ElementNotAssigned : Inherits UserControl : End Class
+Public Class UC_ElementNotAssigned
+    Inherits UserControl
+    Public Property UC_Title As String
+    Public Property UC_SubTitle As String
+End Class
 Public Class UC_TabItemHaeder
     Inherits UserControl
     Public Property UC_Title As String
@@ -253,6 +265,9 @@ Public Class UC_ElementAssigned
     Public Property UC_ImageHeight As Double
     Public Property UC_IsBorderVisibility As Visibility
     Public ReadOnly Property ObjDDB As New ItemsControl
+    Public Property UC_IDOpen As Long
+    Public Property UC_IDOpenDataID As Object
+    Public Property UC_DDBEditText As String
     ' the e-invoice import's rows: status text on the right, GrObjects with the messages, DDB menu
     Public UC_SubBorderRightText As String
     Public UC_IsLeftHinweisBorderVisibility, UC_SubBorderRightVisible As Visibility
@@ -267,7 +282,27 @@ Public Class UC_Statistik_Series
     Public Sub SetStatistik(ParamArray a() As Object)
     End Sub
 End Class
+Public Class UC_Statistik_LineChart
+    Inherits UserControl
+    Public Sub SetStatistik(ParamArray a() As Object)
+    End Sub
+End Class
+Public Class UC_InfoBorder
+    Inherits UserControl
+    Public Property UC_Title As String
+    Public Property UC_InfoToolTip As String
+End Class
+Public Class UC_Preishistorie
+    Inherits UserControl
+End Class
+''' <summary>The main window's parts that the pages reach (status line, notes menu).</summary>
+Public Class MainWindow
+    Inherits MahApps.Metro.Controls.MetroWindow
+    Public BrdStatusInfo As New Border, ImgStatusInfo As New Image, TeBloStatusInfo As New TextBlock, btnCloseStatusInfo As New Button, MI_OpenNotice As New MenuItem
+End Class
 Public Class UC_EditTableValues
+
+
 
     Inherits UserControl
     Public strEditTable, strTitle, strTitleForNew, strQuery, strError As String
@@ -277,6 +312,11 @@ Public Class UC_EditTableValues
     End Sub
 End Class
 Public Class Page_CheckAndShowMassenänderung : Inherits Page : End Class
+Public Class SubPage_Personaldaten_Wegegeld : Inherits Page : End Class
+Public Class ClsDynamicFunctions
+    Public Sub OpenPersonalplaner(ParamArray a() As Object)
+    End Sub
+End Class
 
 Partial Public Module Mod_Funktionen
     Public strActSQLiteDatabase, strActServer, strActDatabase, strActSQLUser, strActSQLPassword, strActModul, strActUsername As String
@@ -293,9 +333,14 @@ Partial Public Module Mod_Funktionen
     Public DicPageUCs As New Dictionary(Of Long, List(Of UserControl))
     Public boolAllowWriteHistory, boolLockRefreshDG, boolAdminMode, boolSingleMode, boolSaveGridSplitterPositions As Boolean
     Public CurrentWindow As Object
-    Public MainWindow_Global As Object
+    Public MainWindow_Global As New MainWindow
     Public Page_Portal_Global As Object
     Public lstAllMenus As New List(Of Object)
+    Public Sl_Zoom As Object
+    Public boolTerminal As Boolean, boolLogUser_Parameter As Boolean = True
+    Public strActApplicationLogPath As String = IO.Path.GetTempPath(), strActVersionsNumber As String = "", strActFrontendPath As String = ""
+    Public DicOld_Color, DicOld_SolidColorBrush As New Dictionary(Of String, String)
+
 
     ''' <summary>The answers the message dialogs give, in turn (True: the first button); empty: True.</summary>
     Public Antworten As New Queue(Of Boolean)
@@ -308,13 +353,6 @@ Partial Public Module Mod_Funktionen
         Return MsgBoxResult.Ok
     End Function
 
-    ''' <summary>As 011's (Mod_Funktionen.5.vb): the column ID of the title at Children(0) of the field's StackPanel, else 0.</summary>
-    Public Function GetBUColumnID(UC As UserControl) As Long
-        Dim sp As StackPanel = TryCast(UC.Parent, StackPanel)
-        Dim UCTitle As UC_TextblockTitle = If(sp Is Nothing OrElse sp.Children.Count = 0, Nothing, TryCast(sp.Children(0), UC_TextblockTitle))
-        Return If(UCTitle Is Nothing, 0, UCTitle.UC_ColumnID)
-    End Function
-
     ''' <summary>The input windows (Page_CheckAndShowMassenänderung ...): their answer, the first button.</summary>
     Public Function LoadInputWindow(Page As Object, Optional b As Boolean = False) As List(Of String)
         Return New List(Of String) From {"1"}
@@ -323,8 +361,6 @@ Partial Public Module Mod_Funktionen
     Public Function CopyMedia(AreaID As Long, lngOldID As Long, lngNewID As Long, Conn_SQL As SqlClient.SqlConnection) As Task
         Return Task.CompletedTask
     End Function
-    Public Sub ShowStatusInfo(Text As String, Optional Farbe As String = "Green", Optional Seconds As Double = 1, Optional ShowCloseButton As Boolean = False)
-    End Sub
     Public Sub SetLoadingMainWindow(Show As Boolean, Optional Loadingtext As String = "", Optional SleepTime As Integer = 0, Optional a As Boolean = False, Optional b As Double = 0, Optional c As Boolean = True)
     End Sub
     Public Sub SetLoadingMainWindowMini(Show As Boolean, Optional Loadingtext As String = "", Optional SleepTime As Integer = 0, Optional a As Boolean = False)
@@ -358,7 +394,11 @@ Partial Public Module Mod_Funktionen
     End Sub
     Public Sub ShowLoading_Page(Show As Boolean, LoadingObject As Object)
     End Sub
+    Public Function GetDinobObjectID(DBObjectID As Long) As Long
+        Return DBObjectID
+    End Function
     Public Sub RefreshSingleFlexiColumn()
+
 
     End Sub
     Public Function GetDeziNumber(Value As String) As String

@@ -92,7 +92,12 @@ Namespace Global.System.Windows
     End Class
     Public Class ResourceDictionary
         Inherits Dictionary(Of Object, Object)
+        Public ReadOnly Property MergedDictionaries As New List(Of ResourceDictionary)
     End Class
+    Public Structure Duration
+        Public Sub New(t As TimeSpan)
+        End Sub
+    End Structure
 
     Public Class DependencyObject
         Public Sub ClearValue(p As Object)
@@ -217,6 +222,9 @@ End Namespace
 
 Namespace Global.System.Windows.Threading
     Public Class Dispatcher
+        Public Function DisableProcessing() As IDisposable
+            Return New IO.MemoryStream
+        End Function
         Public Function InvokeAsync(a As Action, Optional p As DispatcherPriority = DispatcherPriority.Normal) As Object
             a()
             Return Nothing
@@ -267,6 +275,9 @@ Namespace Global.System.Windows.Media
         End Sub
         Public Sub New(c As Color)
         End Sub
+        Public Property Opacity As Double = 1
+        Public Property Color As Color
+
         Public Sub BeginAnimation(p As Object, a As Object)
         End Sub
         Public Overrides Function ToString() As String
@@ -276,7 +287,21 @@ Namespace Global.System.Windows.Media
     Public Class LinearGradientBrush
         Inherits Brush
     End Class
+    Public Class BrushConverter
+        Public Function ConvertFrom(o As Object) As Object
+            Return New SolidColorBrush
+        End Function
+        Public Function ConvertFromString(s As String) As Object
+            Return New SolidColorBrush
+        End Function
+    End Class
+    Public Class ColorConverter
+        Public Function ConvertFrom(o As Object) As Object
+            Return New Color
+        End Function
+    End Class
     Public Class ScaleTransform
+
         Public Sub New(x As Double, y As Double)
             ScaleX = x : ScaleY = y
         End Sub
@@ -299,7 +324,38 @@ Namespace Global.System.Windows.Media.Imaging
     End Class
 End Namespace
 
+Namespace Global.System.Windows.Media.Animation
+    Public Enum EasingMode
+        EaseIn
+        EaseOut
+        EaseInOut
+    End Enum
+    Public Class BackEase
+        Public Property EasingMode As EasingMode
+    End Class
+    Public Class AnimationBase
+        Public Property Duration As Duration
+        Public Property AutoReverse As Boolean
+        Public Property EasingFunction As Object
+    End Class
+    Public Class DoubleAnimation
+        Inherits AnimationBase
+        Public Sub New()
+        End Sub
+        Public Sub New(Value As Double, Duration As TimeSpan)
+        End Sub
+        Public Property From As Double?
+        Public Property [To] As Double?
+    End Class
+    Public Class ColorAnimation
+        Inherits AnimationBase
+        Public Property From As Color?
+        Public Property [To] As Color?
+    End Class
+End Namespace
+
 Namespace Global.System.Windows.Documents
+
     Public Class Run
         Public Sub New(Optional t As String = "")
             Text = t
@@ -312,7 +368,14 @@ Namespace Global.System.Windows.Documents
     End Class
 End Namespace
 
+Namespace Global.System.Windows.Markup
+    Public Interface IComponentConnector
+        Sub InitializeComponent()
+    End Interface
+End Namespace
+
 Namespace Global.System.Windows.Navigation
+
     Public Class NavigationService
         Public Property Source As New Uri("/ValtaRel;component/Page.xaml", UriKind.Relative)
     End Class
@@ -354,6 +417,9 @@ Namespace Global.System.Windows.Controls
     Public Class SelectionChangedEventArgs : Inherits RoutedEventArgs : End Class
     Public Class TextChangedEventArgs : Inherits RoutedEventArgs : End Class
     Public Class ControlTemplate : End Class
+    Public Class ToolTipService
+        Public Shared InitialShowDelayProperty As New DependencyProperty
+    End Class
     Public Class ColumnDefinition
         Public Property Width As GridLength
     End Class
@@ -371,6 +437,8 @@ Namespace Global.System.Windows.Controls
         Public Property Foreground As Object
         Public Property BorderBrush As Object
         Public Property FontSize As Double
+        Public Property FontWeight As FontWeights
+        Public Property Padding As Thickness
         Public Property Template As Object
     End Class
 
@@ -387,7 +455,13 @@ Namespace Global.System.Windows.Controls
         Inherits Panel
         Public Property Orientation As Orientation = Orientation.Vertical
     End Class
-    Public Class VirtualizingStackPanel : Inherits StackPanel : End Class
+    Public Class VirtualizingStackPanel
+        Inherits StackPanel
+        Public Sub BeginInit()
+        End Sub
+        Public Sub EndInit()
+        End Sub
+    End Class
     Public Class WrapPanel : Inherits Panel : End Class
     Public Class DockPanel : Inherits Panel : End Class
     Public Class Grid
@@ -429,7 +503,11 @@ Namespace Global.System.Windows.Controls
         Public Property Header As Object
     End Class
     Public Class TabItem : Inherits HeaderedContentControl : End Class
-    Public Class Expander : Inherits HeaderedContentControl : End Class
+    Public Class Expander
+        Inherits HeaderedContentControl
+        Public Property IsExpanded As Boolean
+    End Class
+    Public Class GroupBox : Inherits HeaderedContentControl : End Class
     Public Class GridSplitter
         Inherits Control
         Public Shadows Event PreviewMouseUp(sender As Object, e As Input.MouseButtonEventArgs)
@@ -440,6 +518,8 @@ Namespace Global.System.Windows.Controls
         Inherits FrameworkElement
         Public Property Background As Object
         Public Property BorderBrush As Object
+        Public Property CornerRadius As CornerRadius
+        Public Property Padding As Thickness
         Private _Child As Object
         Public Property Child As Object
             Get
@@ -464,6 +544,7 @@ Namespace Global.System.Windows.Controls
         Public Property FontWeight As FontWeights
         Public Property TextTrimming As TextTrimming
         Public Property TextWrapping As TextWrapping
+        Public Property TextAlignment As TextAlignment
         Public ReadOnly Property Inlines As New List(Of Documents.Run)
     End Class
 
@@ -630,6 +711,7 @@ Namespace Global.MahApps.Metro.Controls
     Public Class MetroWindow : Inherits Window : End Class
     Public Class MetroTabItem : Inherits TabItem : End Class
     Public Class MetroAnimatedTabControl : Inherits TabControl : End Class
+    Public Class MetroAnimatedSingleRowTabControl : Inherits TabControl : End Class
     Public Class DropDownButton
         Inherits ItemsControl
         Public Property Content As Object
@@ -650,6 +732,31 @@ Namespace Global.MahApps.Metro.Controls
             End Set
         End Property
         Public Event Toggled(sender As Object, e As RoutedEventArgs)
+    End Class
+End Namespace
+
+Namespace Global.LiveCharts
+    Public Class SeriesCollection : Inherits List(Of Object) : End Class
+    Public Class ChartValues(Of T) : Inherits List(Of T) : End Class
+End Namespace
+
+Namespace Global.LiveCharts.Wpf
+    Public Class LineSeries
+        Public Property Title As String
+        Public Property DataLabels As Boolean
+        Public Property Values As Object
+        Public Property Stroke As Object
+        Public Property Fill As Object
+    End Class
+    Public Class Axis
+        Public Property Labels As Object
+        Public Property LabelFormatter As Func(Of Double, String)
+    End Class
+    Public Class CartesianChart
+        Inherits FrameworkElement
+        Public Property Series As New SeriesCollection
+        Public ReadOnly Property AxisX As New List(Of Axis)
+        Public ReadOnly Property AxisY As New List(Of Axis)
     End Class
 End Namespace
 
@@ -682,6 +789,14 @@ Namespace Global.MahApps.Metro.Controls.Dialogs
             Global.ValtaRel.Meldungen.Add(Text)
             Dim Ja = If(Global.ValtaRel.Antworten.Count > 0, Global.ValtaRel.Antworten.Dequeue(), True)
             Return Task.FromResult(If(Ja, MessageDialogResult.Affirmative, MessageDialogResult.Negative))
+        End Function
+    End Class
+End Namespace
+
+Namespace Global.cyneren.base
+    Public Class Colors
+        Public Shared Function GetReverseColor(backBrush As Object, Optional dblBrightness As Double = 0.55) As Object
+            Return backBrush
         End Function
     End Class
 End Namespace
