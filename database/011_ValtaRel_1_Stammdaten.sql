@@ -1713,7 +1713,7 @@ GO
 -- Kennzeichen: a changed Kennzeichen is handed on to it.
 IF OBJECT_ID(N'dbo.tblWDFzZuordnung') IS NULL
 CREATE TABLE dbo.tblWDFzZuordnung (
-    WDFzZuordID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    WDZuordID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     ClientID int NOT NULL,
     Fahrzeug nvarchar(50) NULL, -- Kennzeichen of the vehicle
     ProbNr int NULL,
@@ -2011,13 +2011,18 @@ BEGIN
 END
 GO
 
--- Linear write-off of a purchase: price / years in each year of the useful life from the purchase year.
+-- Linear write-off of a purchase: price / years in each year of the useful life from the purchase year, and the value
+-- left at the end of the year (the page's GetRestwert reads it as the second column).
 IF OBJECT_ID(N'dbo.getFzAbschreibung') IS NOT NULL DROP FUNCTION dbo.getFzAbschreibung
 GO
 CREATE FUNCTION dbo.getFzAbschreibung (@Preis float, @Jahre float, @Datum datetime, @Year int)
 RETURNS TABLE
 AS
-RETURN (SELECT CASE WHEN @Jahre > 0 AND @Year >= YEAR(@Datum) AND @Year < YEAR(@Datum) + @Jahre THEN ROUND(@Preis / @Jahre, 2) ELSE 0 END AS Abschreibung)
+RETURN (SELECT CASE WHEN @Jahre > 0 AND @Year >= YEAR(@Datum) AND @Year < YEAR(@Datum) + @Jahre THEN ROUND(@Preis / @Jahre, 2) ELSE 0 END AS Abschreibung,
+    CASE WHEN @Jahre > 0 AND @Year >= YEAR(@Datum)
+         THEN @Preis - ROUND(@Preis / @Jahre, 2) * CASE WHEN @Year - YEAR(@Datum) + 1 > @Jahre THEN @Jahre ELSE @Year - YEAR(@Datum) + 1 END
+         ELSE @Preis END AS Restwert)
+
 GO
 
 -- The write-off of a vehicle (by Kennzeichen) in each year it is kept.
@@ -2155,7 +2160,7 @@ GO
 -- allowbulkupdate for the columns that deactivating/activating several records writes.
 IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1001)
 INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1001, N'tblLieferanten'), (1002, N'tbl Personaldaten'), (1003, N'tblPersonaldetails'), (1004, N'tblFremdgeräte'),
-    (1005, N'tblLieferantenAnsprech')
+    (1005, N'tblLieferantenAnsprech'), (1006, N'tblFahrzeugeundGeräte')
 GO
 IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1001001)
 INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar, Pflichtfeld, allowbulkupdate) VALUES
@@ -2226,7 +2231,32 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
  (1003036, 1003, N'KommtPuffer', 4, N'Puffer Kommen', 0, 0, 0),
  (1003037, 1003, N'GehtPuffer', 4, N'Puffer Gehen', 0, 0, 0),
  (1003038, 1003, N'PZEVerarbeitung', 4, N'PZE-Verarbeitung', 0, 0, 0),
- (1003039, 1003, N'Pausenregel', 4, N'Pausenregel', 0, 0, 0)
-
-
+ (1003039, 1003, N'Pausenregel', 4, N'Pausenregel', 0, 0, 0),
+ (1006001, 1006, N'User', 0, N'User', 0, 0, 0), (1006002, 1006, N'Timestamp', 8, N'Timestamp', 0, 0, 0),
+ (1312142677, 1006, N'Kennzeichen', 0, N'Kennzeichen', 0, 1, 0),
+ (1006003, 1006, N'Fahrzeugbeschreibung', 0, N'Beschreibung', 0, 0, 0),
+ (1006004, 1006, N'Hersteller', 0, N'Hersteller', 0, 0, 0),
+ (1006005, 1006, N'GeräteGrID', 4, N'Gerätegruppe', 0, 0, 0),
+ (1006006, 1006, N'Zulassung', 8, N'Zulassung', 0, 0, 0),
+ (1006007, 1006, N'Fahrgestellnummer', 0, N'Fahrgestellnummer', 0, 0, 0),
+ (1006008, 1006, N'KENummer', 0, N'KE-Nummer', 0, 0, 0), (1006009, 1006, N'JAP', 0, N'Einheit', 0, 0, 0),
+ (1006010, 1006, N'Sonstiges', 0, N'Sonstiges', 0, 0, 0), (1006011, 1006, N'Kommentar', 0, N'Kommentar', 0, 0, 0),
+ (1006012, 1006, N'FuGID', 4, N'FuGID', 0, 0, 0), (1006013, 1006, N'Löschen', 1, N'Löschen', 0, 0, 1),
+ (1006014, 1006, N'BetriebsID', 4, N'Betriebszweig', 0, 0, 0), (1006015, 1006, N'für', 0, N'für', 0, 0, 0),
+ (1006016, 1006, N'VerwKostenstID', 4, N'Kostenstelle (Verwaltung)', 0, 0, 0),
+ (1006017, 1006, N'SchnittID', 4, N'SchnittID', 0, 0, 0), (1006018, 1006, N'TankID', 4, N'TankID', 0, 0, 0),
+ (1006019, 1006, N'TBID', 4, N'Scan-Nr', 0, 0, 0),
+ (1006020, 1006, N'RessourceGruppe', 0, N'Ressourcengruppe', 0, 0, 0),
+ (1006021, 1006, N'RessourceNr', 4, N'Telematik-Nr.', 0, 0, 0), (1006022, 1006, N'Breite', 4, N'Breite', 0, 0, 0),
+ (1006023, 1006, N'heimTanker', 1, N'Heimtanker', 0, 0, 0),
+ (1006024, 1006, N'FuerReporter', 1, N'für Reporter', 0, 0, 0),
+ (1006025, 1006, N'Anschaffungsdatum', 8, N'Anschaffungsdatum', 0, 0, 0),
+ (1006026, 1006, N'Anschaffungspreis', 4, N'Anschaffungspreis', 0, 0, 0),
+ (1006027, 1006, N'NutzungsdauerJahre', 4, N'Nutzungsdauer (Jahre)', 0, 0, 0),
+ (1006028, 1006, N'BetriebsstdJahr', 4, N'Betriebsstunden je Jahr', 0, 0, 0),
+ (1006029, 1006, N'BetriebsstoffeStd', 4, N'Betriebsstoffe je Stunde', 0, 0, 0),
+ (1006030, 1006, N'ReparaturJahr', 4, N'Reparaturen je Jahr', 0, 0, 0),
+ (-598490967, 1006, N'Preis', 4, N'Preis intern', 0, 1, 0),
+ (1006031, 1006, N'txtProzente', 4, N'Aufschlag %', 0, 1, 0),
+ (-1760513098, 1006, N'Extern', 4, N'Preis extern', 0, 1, 0)
 GO

@@ -156,7 +156,65 @@ Partial Public Class MainPage_Personaldaten
     Friend GrSplit_Horizontal, GrSplit_Vertical As GridSplitter
 End Class
 
+Partial Public Class MainPage_FahrzeugeUndGeraete
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+    Public Sub InitializeComponent() Implements System.Windows.Markup.IComponentConnector.InitializeComponent
+        XamlStandIn.Load(Me, "MainPage_FahrzeugeUndGeraete.xaml")
+    End Sub
+    Friend Grid_Page, Gr_Details, Gr_Preisermittlung, GrAbschreibung, GrZusatz As Grid
+    Friend Row_Title, Row_Page, Row_Flexi As RowDefinition
+    Friend Col_1, Col_2 As ColumnDefinition
+    Friend brdUeberschrift, brdDeletePanel As Border
+    Friend ImgPage, ImgChangingArrow_Tankungen, Img_PlausiIntern, Img_PlausiExtern As Image
+    Friend txtStartmenuUser, TeBloGK, Gesamtkosten, TeBloChaningPercent_Tankungen, TeBloGK_Tankungen, _
+        Gesamtkosten_Tankungen, TeBlo_Statistik_Buchungsstunden, TeBlo_Statistik_Reparaturen, TeBlo_Statistik_Tankungen, _
+        TeBloAbschreibung, TeBloRestwert, TeBloHinweis, TeBloPercent As TextBlock
+    Friend SPPageNotch, SP_Prüftermine, SP_Reparaturen, SP_Ersatzteile, SP_Anbaugeräte, SP_Changings_Tanken, _
+        SP_Changing_Tankungen, SP_WeitereDetails, SP_Schnittstellen, SP_Spezial2, _
+        SP_PreisermittlungInfo_UC_Anschaffungsdatum, SP_PreisermittlungInfo_UC_Anschaffungspreis, _
+        SP_PreisermittlungInfo_UC_Nutzungsdauer, SP_Abschreibung, SP_Restwert, SP_Spezial3, _
+        SP_PreisermittlungInfo_UC_BetriebsstdJahr, SP_PreisermittlungInfo_UC_BetriebsstoffeStd, _
+        SP_PreisermittlungInfo_UC_ReparaturJahr, SP_Spezial1, SP_PreisIntern As StackPanel
+    Friend btnFavorite, btnPageSettings, btnRefresh, btnNotchOut, btnNotchIn, btnClosePage, btnVerwPrueftermine, _
+        btnVerwErsatzteile, btnAddAnbaugeräte, btnNew, btnAbort, btnSave, btnSaveAndNext, btnAutoHochzählen, _
+        btnPreisermittlung, btnCalcExtern As Button
+    Friend DDB_Help, DDB_Jahre_Reparaturen, DDB_Jahre_Tankungen As DropDownButton
+    Friend MI_Help_Notes, MI_Helpcenter, MI_CreateAsStandAlone, MI_ChangeLog As MenuItem
+    Friend AdminInfos As Label
+    Friend TabControl_More As MetroAnimatedSingleRowTabControl
+    Friend mti_Prüftermine, mti_Reparaturen, mti_Ersatzteile, mti_Anbaugeräte, mti_Tankungen, mti_Analyse, mti_Media, _
+        MTI_Fahrzeugdetails, MTI_Details, MTI_Preisermittlung As MetroTabItem
+    Friend UC_Search_Prüftermine, UC_Search_Reparaturen, UC_Search_Ersatzteile, UC_Search_Anbaugeräte, _
+        UC_Search_Tankungen, UC_Search As UC_TextboxSearch
+    Friend UC_NoData_Prüftermine, UC_NoData_Reparaturen, UC_NoData_Ersatzteile, UC_NoData_Anbaugeräte, _
+        UC_NoData_Tankungen As UC_ElementNotAssigned
+    Friend SP_Tankungen As VirtualizingStackPanel
+    Friend DGMini As UC_FlexiMini
+    Friend Chart_Analyse_Stunden, Chart_Analyse_Reparaturen, Chart_Analyse_Tankungen As UC_Statistik_Series
+    Friend UC_Media As UC_Media
+    Friend MTC As MetroAnimatedTabControl
+    Friend WP_Basisdaten As WrapPanel
+    Friend UC_User, UC_Timestamp, UC_Kennzeichen, UC_Fahrzeugbeschreibung, UC_Hersteller, UC_Fahrgestellnummer, _
+        UC_KENummer, UC_FuGID, UC_Löschen, UC_SchnittID, UC_TankID, UC_RessourceGruppe, UC_RessourceNr, UC_Breite As _
+        UC_TextboxText
+    Friend UC_FavPic As UC_FavoritePicture
+    Friend UC_GeräteGrID, UC_JAP, UC_BetriebsID, UC_VerwKostenstID As UC_Combobox
+    Friend UC_Zulassung, UC_Anschaffungsdatum As UC_DatePicker
+    Friend UC_Sonstiges, UC_Kommentar, UC_für As UC_TextboxTextAutosize
+    Friend UC_TBID, UC_Anschaffungspreis, UC_NutzungsdauerJahre, UC_BetriebsstdJahr, UC_BetriebsstoffeStd, _
+        UC_ReparaturJahr, UC_Preis, UC_txtProzente, UC_Extern As UC_TextboxNumbers
+    Friend UC_heimTanker, UC_FuerReporter As UC_ToggleSwitch
+    Friend PBABschreibung As MetroProgressBar
+    Friend Preisinfo, UC_Preishinweis As UC_InfoLabel
+    Friend TeBlo_PreisIntern As UC_TextblockTitle
+    Friend UC_Flexi As UC_Flexi
+    Friend GrSplit_Horizontal, GrSplit_Vertical As GridSplitter
+End Class
+
 ''' <summary>The members of the Kunden page's other partial files (XAML, startup) that its database part calls.</summary>
+
 
 
 

@@ -19,6 +19,8 @@ Public Class clsThememanager
     Public Shared Property Default_Green As New SolidColorBrush
     Public Shared Property Default_Yellow_Dark2 As New SolidColorBrush
     Public Shared Property Default_Yellow_Light As New SolidColorBrush
+    Public Shared Property Default_Yellow As New SolidColorBrush
+    Public Shared Property Default_SlateGray_Subtitle As New SolidColorBrush
     Public Shared Property Default_Green_Light1 As New SolidColorBrush
     Public Shared Property Default_Blue_Light As New SolidColorBrush
     Public Shared Property Default_Blue_Light3 As New SolidColorBrush
@@ -265,6 +267,9 @@ Public Class UC_ElementAssigned
     Public Property UC_ImageHeight As Double
     Public Property UC_IsBorderVisibility As Visibility
     Public ReadOnly Property ObjDDB As New ItemsControl
+    Public ReadOnly Property TeBloSubTitleRight As New TextBlock
+    Public ReadOnly Property GrObjects_Right As New Grid
+    Public Property UC_BorderThickness As Thickness
     Public Property UC_IDOpen As Long
     Public Property UC_IDOpenDataID As Object
     Public Property UC_DDBEditText As String
@@ -287,7 +292,22 @@ Public Class UC_Statistik_LineChart
     Public Sub SetStatistik(ParamArray a() As Object)
     End Sub
 End Class
+Public Class UC_FahrzeugeUndGeraete_Reparaturen
+    Inherits UserControl
+    Public UC_Datum, UC_Menge, UC_Beschreibung, UC_Reparaturbeschreibung, UC_Kosten, UC_Title, UC_SubTitle As String
+End Class
+Public Class UC_ElementTable
+    Inherits UserControl
+    Public UC_Title_Col1, UC_Title_Col2, UC_Title_Col3, UC_Title_Col4, UC_Title_Col5 As String
+    Public ReadOnly TeBlo_Col1 As New TextBlock, TeBlo_Col2 As New TextBlock, TeBlo_Col3 As New TextBlock, TeBlo_Col4 As New TextBlock, TeBlo_Col5 As New TextBlock
+
+End Class
+Public Class SubPage_FahrzeugeUndGeraete_Anbau : Inherits Page : End Class
+Public Class UC_FlexiMini
+    Inherits UserControl
+End Class
 Public Class UC_InfoBorder
+
     Inherits UserControl
     Public Property UC_Title As String
     Public Property UC_InfoToolTip As String
@@ -340,6 +360,16 @@ Partial Public Module Mod_Funktionen
     Public boolTerminal As Boolean, boolLogUser_Parameter As Boolean = True
     Public strActApplicationLogPath As String = IO.Path.GetTempPath(), strActVersionsNumber As String = "", strActFrontendPath As String = ""
     Public DicOld_Color, DicOld_SolidColorBrush As New Dictionary(Of String, String)
+    Public strActClientname As String = ""
+    ''' <summary>As 011's (Mod_Funktionen.6.vb): the open argument, else "0" ("" for a string ID).</summary>
+    Public Function GetJumpToID(Optional StringID As Boolean = False) As String
+        Return If(Len(strActOpenArgs) > 0, strActOpenArgs, If(StringID, "", "0"))
+    End Function
+    ''' <summary>011's (Mod_Funktionen.7.vb) puts the column's grid caption into the message; here the message as given.</summary>
+    Public Function CheckAndOptimizeMessageText(SourceID As Long, Column As String, Message As String) As String
+        Return Message
+    End Function
+
 
 
     ''' <summary>The answers the message dialogs give, in turn (True: the first button); empty: True.</summary>

@@ -222,8 +222,8 @@ End Namespace
 
 Namespace Global.System.Windows.Threading
     Public Class Dispatcher
-        Public Function DisableProcessing() As IDisposable
-            Return New IO.MemoryStream
+        Public Function DisableProcessing() As DispatcherProcessingDisabled
+            Return New DispatcherProcessingDisabled
         End Function
         Public Function InvokeAsync(a As Action, Optional p As DispatcherPriority = DispatcherPriority.Normal) As Object
             a()
@@ -236,6 +236,11 @@ Namespace Global.System.Windows.Threading
             a.DynamicInvoke(args)
             Return Nothing
         End Function
+    End Class
+    Public Class DispatcherProcessingDisabled
+        Implements IDisposable
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
     End Class
     Public Enum DispatcherPriority
         Background
@@ -299,6 +304,10 @@ Namespace Global.System.Windows.Media
         Public Function ConvertFrom(o As Object) As Object
             Return New Color
         End Function
+    End Class
+    Public Class Brushes
+        Public Shared ReadOnly Property LightGray As New SolidColorBrush
+        Public Shared ReadOnly Property Transparent As New SolidColorBrush
     End Class
     Public Class ScaleTransform
 
@@ -454,14 +463,12 @@ Namespace Global.System.Windows.Controls
     Public Class StackPanel
         Inherits Panel
         Public Property Orientation As Orientation = Orientation.Vertical
-    End Class
-    Public Class VirtualizingStackPanel
-        Inherits StackPanel
         Public Sub BeginInit()
         End Sub
         Public Sub EndInit()
         End Sub
     End Class
+    Public Class VirtualizingStackPanel : Inherits StackPanel : End Class
     Public Class WrapPanel : Inherits Panel : End Class
     Public Class DockPanel : Inherits Panel : End Class
     Public Class Grid
@@ -684,6 +691,8 @@ Namespace Global.System.Windows.Controls
     Public Class MenuItem
         Inherits ItemsControl
         Public Property Header As Object
+        Public Property IsChecked As Boolean
+
         Public Property Icon As Object
         Public Event Click(sender As Object, e As RoutedEventArgs)
     End Class
@@ -712,6 +721,12 @@ Namespace Global.MahApps.Metro.Controls
     Public Class MetroTabItem : Inherits TabItem : End Class
     Public Class MetroAnimatedTabControl : Inherits TabControl : End Class
     Public Class MetroAnimatedSingleRowTabControl : Inherits TabControl : End Class
+    Public Class MetroProgressBar
+        Inherits Control
+        Public Property Value As Double
+        Public Property Maximum As Double
+    End Class
+
     Public Class DropDownButton
         Inherits ItemsControl
         Public Property Content As Object
