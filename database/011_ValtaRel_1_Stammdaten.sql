@@ -2159,11 +2159,22 @@ GO
 -- (1 yes/no, 4 number, 8 date, 0 text), LabelCaption the field's caption, Pflichtfeld where the page asks for one;
 -- allowbulkupdate for the columns that deactivating/activating several records writes.
 IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1001)
-INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1001, N'tblLieferanten'), (1002, N'tbl Personaldaten'), (1003, N'tblPersonaldetails'), (1004, N'tblFremdgeräte'),
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1000, N'tblKunden'), (1001, N'tblLieferanten'), (1002, N'tbl Personaldaten'), (1003, N'tblPersonaldetails'), (1004, N'tblFremdgeräte'),
     (1005, N'tblLieferantenAnsprech'), (1006, N'tblFahrzeugeundGeräte')
 GO
 IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1001001)
 INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar, Pflichtfeld, allowbulkupdate) VALUES
+ (1000001, 1000, N'Kundennummer', 4, N'Kundennummer', 0, 0, 0),
+ (1000002, 1000, N'ClientID', 4, N'ClientID', 0, 0, 1), (1000003, 1000, N'IsDeleted', 1, N'IsDeleted', 0, 0, 1),
+ (1000004, 1000, N'Vorname', 0, N'Vorname', 0, 0, 0), (1000005, 1000, N'NachName', 0, N'Nachname', 0, 0, 0),
+ (1000006, 1000, N'Adresszusatz', 0, N'Adresszusatz', 0, 0, 0), (1000007, 1000, N'Name', 0, N'Name', 0, 0, 0),
+ (1000008, 1000, N'Straße', 0, N'Straße und Hausnummer', 0, 0, 0), (1000009, 1000, N'PLZ und Ort', 0, N'PLZ und Ort', 0, 0, 0),
+ (1000010, 1000, N'Telefon', 0, N'Telefon', 0, 0, 0), (1000011, 1000, N'Mail', 0, N'Mail', 0, 0, 0),
+ (1000012, 1000, N'Fax', 0, N'Fax', 0, 0, 0), (1000013, 1000, N'Username', 0, N'Username', 0, 0, 0),
+ (1000014, 1000, N'Timestamp', 8, N'Timestamp', 0, 0, 0), (1000015, 1000, N'Anrede', 0, N'Anrede', 0, 0, 0),
+ (1000016, 1000, N'Debitor', 0, N'Debitor', 0, 0, 0), (1000017, 1000, N'IBAN', 0, N'IBAN', 0, 0, 0),
+ (1000018, 1000, N'BIC', 0, N'BIC', 0, 0, 0), (1000019, 1000, N'Bemerkungen', 0, N'Bemerkungen', 0, 0, 0),
+ (1000020, 1000, N'LeitwegID', 0, N'Leitweg-ID', 0, 0, 0),
  (1001001, 1001, N'LieferantJD', 4, N'LieferantJD', 0, 0, 0), (1001002, 1001, N'ClientID', 4, N'ClientID', 0, 0, 1),
  (1001003, 1001, N'isdeleted', 1, N'isdeleted', 0, 0, 1), (1001004, 1001, N'User', 0, N'User', 0, 0, 0),
  (1001005, 1001, N'Timestamp', 8, N'Timestamp', 0, 0, 0), (1001006, 1001, N'Anrede', 0, N'Anrede', 0, 0, 0),

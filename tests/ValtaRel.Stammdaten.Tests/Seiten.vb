@@ -213,16 +213,63 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
     Friend GrSplit_Horizontal, GrSplit_Vertical As GridSplitter
 End Class
 
-''' <summary>The members of the Kunden page's other partial files (XAML, startup) that its database part calls.</summary>
+Partial Public Class SubPage_Kunden_Ansprechpartner
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "SubPage_Kunden_Ansprechpartner.xaml")
+    End Sub
+    Friend Grid_Page As Grid
+    Friend TeBloTitle As TextBlock
+    Friend MATC As MetroAnimatedTabControl
+    Friend UC_ID As UC_TextboxNumbers
+    Friend UC_Anrede As UC_Combobox
+    Friend UC_Ansprechpartner, UC_Abteilung, UC_Durchwahl, UC_Telefon, UC_Fax As UC_TextboxText
+    Friend UC_Mail As UC_TextboxMail
+    Friend btnAbort, btnSave As Button
+End Class
 
-
-
-
-
+''' <summary>Kunden (the page the menu opens: class MainPage_Kunden of VorlageZReO_MainPage_Kunden.xaml).</summary>
 Partial Public Class MainPage_Kunden
-    Public UC_Flexi As New UC_Flexi
-    Private Sub FillAndUpdateAnrede()
+    Public Sub New()
+        XamlStandIn.Load(Me, "VorlageZReO_MainPage_Kunden.xaml")
     End Sub
-    Private Sub FillBTsFirstTime()
-    End Sub
+    Friend Grid_Page, GrVornameNachname, Gr_Details, Gr_Businessterms, GrZusatz As Grid
+    Friend Row_Title, Row_Page, Row_Flexi As RowDefinition
+    Friend Col_1, Col_2 As ColumnDefinition
+    Friend brdUeberschrift, brdColorVorschau, brdLoadData, brdDeletePanel As Border
+    Friend ImgPage, Img_Anrede, Img_RG As Image
+    Friend txtStartmenuUser, TeBlo_Anrede, TeBlo_Statistik_Buchungsstunden, TeBloLoadData As TextBlock
+    Friend SPPageNotch, SP_Adresszusatz, SP_Name, SP_Private, SP_Organisation, WP_Details, SP_BTs_01, SP_BTs_02 As _
+        StackPanel
+    Friend btnFavorite, btnPageSettings, btnRefresh, btnNotchOut, btnNotchIn, btnClosePage, btnGetNameRG, btnGetPLZ, _
+        btnGetStadt, btnNew, btnAbort, btnSave, btnSaveAndNext, btnAddAnsprechpartner, btnAddLieferanschriften As Button
+    Friend DDB_Help, DDB_Anrede, DDB_Jahre As DropDownButton
+    Friend MI_Help_Notes, MI_Helpcenter, MI_CreateAsStandAlone, MI_NewMask, MI_ResetBTFieldValue As MenuItem
+    Friend AdminInfos As Label
+    Friend MTC, TabControl_More As MetroAnimatedTabControl
+    Friend MTI_Basis, MTI_Details, MTI_Businessterms, mti_Ansprechpartner, mti_Aufträge, mti_Rechnungen, _
+        mti_Lieferanschriften, mti_Karte, mti_Media, mti_Analyse As MetroTabItem
+    Friend UCTitle_Vorname, UCTitle_NachName, UCTitle_Adresszusatz, UCTitle_Name, UC_TeBlo_Mail, UC_BT_Teblo_Name, _
+        UC_BT_Teblo_Postleitzahl, UC_BT_Teblo_Stadt, UC_BT_Teblo_Land, UC_BT_Teblo_StraßeUndHausnummer, _
+        UC_BT_Teblo_Mail, UC_BT_Teblo_LeitwegID As UC_TextblockTitle
+    Friend UC_Vorname, UC_NachName, UC_Straße, UC_PLZundOrt, UC_Telefon, UC_Fax, UC_User, UC_Timestamp, UC_isDeleted, _
+        UC_ClientID, UC_Kundennummer, UC_Anrede, UC_Debitor, UC_IBAN, UC_BIC, UC_BT_Name, UC_BT_Postleitzahl, _
+        UC_BT_Stadt, UC_BT_StraßeUndHausnummer, UC_BT_Telefon, UC_BT_Mail, UC_BT_Bundesland As UC_TextboxText
+    Friend UC_Adresszusatz, UC_Name, UC_Bemerkungen As UC_TextboxTextAutosize
+    Friend ColorGradientStop As GradientStop
+    Friend SV_Privat, SV_Organisation As ScrollViewer
+    Friend UC_Mail As UC_TextboxMail
+    Friend WP_Basis As WrapPanel
+    Friend UC_FavPic2 As UC_FavoritePicture
+    Friend UC_BT_Ansprechpartner, UC_BT_Land As UC_Combobox
+    Friend UC_BT_LeitwegID As UC_TextboxNumbers
+    Friend UC_Search, UC_Search_Ansprechpartner, UC_Search_Rechnungen, UC_Search_Lieferanschriften As UC_TextboxSearch
+    Friend UC_Flexi As UC_Flexi
+    Friend SP_Ansprechpartner, SP_Rechnungen, SP_Lieferanschriften As VirtualizingStackPanel
+    Friend UC_NoData, UC_NoData_Rechnungen, UC_NoData_Lieferanschriften As UC_ElementNotAssigned
+    Friend UC_Aufträge As UC_Aufträge
+    Friend UC_Map As UC_Map
+    Friend UC_Media As UC_Media
+    Friend Chart_Analyse As UC_Statistik
+    Friend GrSplit_Horizontal, GrSplit_Vertical As GridSplitter
 End Class

@@ -27,6 +27,8 @@ Public Class clsThememanager
     Public Shared Property BorderLine_GrayLight As New SolidColorBrush
     Public Shared Property Color_Default_Blue_Light As Color
     Public Shared Property Color_Default_Red As Color
+    Public Shared Property Color_Default_Green_Light1 As Color
+    Public Shared Property Color_Default_Blue_Light3 As Color
 End Class
 
 ''' <summary>The base of 011's user controls (clsGUIItem).</summary>
@@ -208,6 +210,8 @@ Public Class UC_Flexi
             End Using
         End Using
     End Function
+    Public Sub RefreshUCFlexi()
+    End Sub
     Public Sub ReloadMerkliste()
     End Sub
     Public Sub SearchAndGetAutoFilter()
@@ -303,7 +307,18 @@ Public Class UC_ElementTable
 
 End Class
 Public Class SubPage_FahrzeugeUndGeraete_Anbau : Inherits Page : End Class
+Public Class UC_Aufträge
+    Inherits UserControl
+    Public Sub SearchAuftraege(ParamArray a() As Object)
+    End Sub
+End Class
+Public Class UC_Statistik
+    Inherits UserControl
+    Public Sub SetStatistik(ParamArray a() As Object)
+    End Sub
+End Class
 Public Class UC_FlexiMini
+
     Inherits UserControl
 End Class
 Public Class UC_InfoBorder
@@ -311,6 +326,8 @@ Public Class UC_InfoBorder
     Inherits UserControl
     Public Property UC_Title As String
     Public Property UC_InfoToolTip As String
+    Public Property UC_ColorShema As Object
+    Public Property UC_TitleMargin As Thickness
 End Class
 Public Class UC_Preishistorie
     Inherits UserControl
@@ -424,7 +441,16 @@ Partial Public Module Mod_Funktionen
     End Sub
     Public Sub ShowLoading_Page(Show As Boolean, LoadingObject As Object)
     End Sub
+    ''' <summary>The modules the user may open beyond the page (011: tblUserObjectAccess); the tests grant them here.</summary>
+    Public ModulZugriff As New HashSet(Of Long)
+    Public Function CheckIsModulAccess(DBObjectID As Long) As Boolean
+        Return ModulZugriff.Contains(DBObjectID)
+    End Function
+    ''' <summary>011's (Mod_Funktionen.7.vb) fills the country list of the e-invoice terms; not used here.</summary>
+    Public Sub SetLänderkennung(cbo As ComboBox, SQLConn As SqlClient.SqlConnection)
+    End Sub
     Public Function GetDinobObjectID(DBObjectID As Long) As Long
+
         Return DBObjectID
     End Function
     Public Sub RefreshSingleFlexiColumn()

@@ -292,6 +292,11 @@ Namespace Global.System.Windows.Media
     Public Class LinearGradientBrush
         Inherits Brush
     End Class
+    Public Class GradientStop
+        Public Property Color As Color
+        Public Property Offset As Double
+    End Class
+
     Public Class BrushConverter
         Public Function ConvertFrom(o As Object) As Object
             Return New SolidColorBrush
