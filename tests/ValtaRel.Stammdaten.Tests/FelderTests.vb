@@ -1,5 +1,6 @@
 ' The field definitions as the program loads them at its start (Mod_Fields.initializeBUColumns): every row of
-' tblSQLBuColumn with no message, and each field title of the master-data pages' XAML names one of them.
+' tblSQLBuColumn with no message; in the master-data pages' XAML each input field sits in a StackPanel behind its title
+' (the framework's walks, SetFields_ToNew's cast, need it) and each title's column ID names one of those rows.
 Imports System.Xml.Linq
 
 Public Class FelderTests
@@ -19,6 +20,10 @@ Public Class FelderTests
             Assert.Empty(Meldungen)
             Assert.Equal(CInt(Wert("SELECT COUNT(*) FROM tblSQLBuColumn WHERE isDeleted = 0", conn)), DicClsMainBUColumnDetails.Count)
             For Each Datei In IO.Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.xaml")
+                For Each Eintrag In XDocument.Load(Datei).Descendants().Where(Function(e) lstUC.Contains(e.Name.LocalName))
+                    Assert.True(Eintrag.Parent.Name.LocalName = "StackPanel" AndAlso Eintrag.ElementsBeforeSelf().Select(Function(e) e.Name.LocalName).SequenceEqual({"UC_TextblockTitle"}), IO.Path.GetFileName(Datei) & ": " & Eintrag.ToString)
+                Next
+
                 For Each Titel In XDocument.Load(Datei).Descendants().Where(Function(e) e.Name.LocalName = "UC_TextblockTitle" AndAlso e.Attribute("UC_ColumnID") IsNot Nothing)
                     Assert.True(DicClsMainBUColumnDetails.ContainsKey(CLng(Titel.Attribute("UC_ColumnID").Value)), IO.Path.GetFileName(Datei) & ": " & Titel.ToString)
                 Next

@@ -1,5 +1,6 @@
 ' Test-only stand-ins for the 011 names that the files compiled into this project (Mod_Fields, Mod_Save, Mod_PageSettings,
-' Mod_Funktionen.3/.11, the master-data pages) use beyond them: the input user controls as their own XAML builds them (a
+' Mod_Funktionen.3/.5/.11, the master-data pages) use beyond them: the input user controls as their own XAML builds them (a
+
 ' Grid holding the inner control), the field title, UC_Flexi (the page's grid: its Base.db source run on the SQL Server,
 ' rows as DataRowViews), the other page user controls as plain holders, and the members of Mod_Funktionen and other
 ' modules (state the tests set; windows, menus and animations do nothing). MsgBox texts go to Meldungen.

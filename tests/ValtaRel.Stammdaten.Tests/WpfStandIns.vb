@@ -814,7 +814,9 @@ Namespace Global.MahApps.Metro.Controls.Dialogs
 End Namespace
 
 Namespace Global.cyneren.base
+    ''' <summary>003's colour helper takes WPF brushes (PresentationCore there); the pages' calls get the brush back.</summary>
     Public Class Colors
+
         Public Shared Function GetReverseColor(backBrush As Object, Optional dblBrightness As Double = 0.55) As Object
             Return backBrush
         End Function
