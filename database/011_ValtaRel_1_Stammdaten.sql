@@ -2162,7 +2162,7 @@ IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1001)
 INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1000, N'tblKunden'), (1001, N'tblLieferanten'), (1002, N'tbl Personaldaten'), (1003, N'tblPersonaldetails'), (1004, N'tblFremdgeräte'),
     (1005, N'tblLieferantenAnsprech'), (1006, N'tblFahrzeugeundGeräte')
 GO
-IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1001001)
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1000001)
 INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar, Pflichtfeld, allowbulkupdate) VALUES
  (1000001, 1000, N'Kundennummer', 4, N'Kundennummer', 0, 0, 0),
  (1000002, 1000, N'ClientID', 4, N'ClientID', 0, 0, 1), (1000003, 1000, N'IsDeleted', 1, N'IsDeleted', 0, 0, 1),
@@ -2175,18 +2175,6 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
  (1000016, 1000, N'Debitor', 0, N'Debitor', 0, 0, 0), (1000017, 1000, N'IBAN', 0, N'IBAN', 0, 0, 0),
  (1000018, 1000, N'BIC', 0, N'BIC', 0, 0, 0), (1000019, 1000, N'Bemerkungen', 0, N'Bemerkungen', 0, 0, 0),
  (1000020, 1000, N'LeitwegID', 0, N'Leitweg-ID', 0, 0, 0),
- (1001001, 1001, N'LieferantJD', 4, N'LieferantJD', 0, 0, 0), (1001002, 1001, N'ClientID', 4, N'ClientID', 0, 0, 1),
- (1001003, 1001, N'isdeleted', 1, N'isdeleted', 0, 0, 1), (1001004, 1001, N'User', 0, N'User', 0, 0, 0),
- (1001005, 1001, N'Timestamp', 8, N'Timestamp', 0, 0, 0), (1001006, 1001, N'Anrede', 0, N'Anrede', 0, 0, 0),
- (1001007, 1001, N'NameVorname', 0, N'Name', 0, 1, 0), (1001008, 1001, N'Straße', 0, N'Straße', 0, 0, 0),
- (1001009, 1001, N'PLZ', 0, N'PLZ', 0, 0, 0), (1001010, 1001, N'Ort', 0, N'Ort', 0, 0, 0),
- (1001011, 1001, N'Mail', 0, N'Mail', 0, 0, 0), (1001012, 1001, N'Kreditor', 0, N'Kreditor', 0, 0, 0),
- (1001013, 1001, N'KDNummer', 0, N'Kundennummer', 0, 0, 0), (1001014, 1001, N'Tel', 0, N'Telefon', 0, 0, 0),
- (1001015, 1001, N'TelKurzwahl', 0, N'Kurzwahl', 0, 0, 0), (1001016, 1001, N'Tel2', 0, N'Mobil', 0, 0, 0),
- (1001017, 1001, N'Fax', 0, N'Fax', 0, 0, 0), (1001018, 1001, N'LieferantUnterscheidID', 4, N'LieferantUnterscheidID', 0, 0, 0),
- (1001019, 1001, N'BankName', 0, N'Bank', 0, 0, 0), (1001020, 1001, N'BankKonto', 0, N'Kontonummer', 0, 0, 0),
- (1001021, 1001, N'IBAN', 0, N'IBAN', 0, 0, 0), (1001022, 1001, N'BIC', 0, N'BIC', 0, 0, 0),
- (1001023, 1001, N'Sonstiges', 0, N'Sonstiges', 0, 0, 0),
  (1004001, 1004, N'ClientID', 4, N'ClientID', 0, 0, 1), (1004002, 1004, N'User', 0, N'User', 0, 0, 0),
  (1004003, 1004, N'Timestamp', 8, N'Timestamp', 0, 0, 0), (1004004, 1004, N'isdeleted', 1, N'isdeleted', 0, 0, 1),
  (1004005, 1004, N'Kennzeichen', 0, N'Kennzeichen', 0, 1, 0), (1004006, 1004, N'Fahrzeugbeschreibung', 0, N'Beschreibung', 0, 0, 0),
@@ -2270,4 +2258,19 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
  (-598490967, 1006, N'Preis', 4, N'Preis intern', 0, 1, 0),
  (1006031, 1006, N'txtProzente', 4, N'Aufschlag %', 0, 1, 0),
  (-1760513098, 1006, N'Extern', 4, N'Preis extern', 0, 1, 0)
+GO
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1001001)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar, Pflichtfeld, allowbulkupdate) VALUES
+ (1001001, 1001, N'LieferantJD', 4, N'LieferantJD', 0, 0, 0), (1001002, 1001, N'ClientID', 4, N'ClientID', 0, 0, 1),
+ (1001003, 1001, N'isdeleted', 1, N'isdeleted', 0, 0, 1), (1001004, 1001, N'User', 0, N'User', 0, 0, 0),
+ (1001005, 1001, N'Timestamp', 8, N'Timestamp', 0, 0, 0), (1001006, 1001, N'Anrede', 0, N'Anrede', 0, 0, 0),
+ (1001007, 1001, N'NameVorname', 0, N'Name', 0, 1, 0), (1001008, 1001, N'Straße', 0, N'Straße', 0, 0, 0),
+ (1001009, 1001, N'PLZ', 0, N'PLZ', 0, 0, 0), (1001010, 1001, N'Ort', 0, N'Ort', 0, 0, 0),
+ (1001011, 1001, N'Mail', 0, N'Mail', 0, 0, 0), (1001012, 1001, N'Kreditor', 0, N'Kreditor', 0, 0, 0),
+ (1001013, 1001, N'KDNummer', 0, N'Kundennummer', 0, 0, 0), (1001014, 1001, N'Tel', 0, N'Telefon', 0, 0, 0),
+ (1001015, 1001, N'TelKurzwahl', 0, N'Kurzwahl', 0, 0, 0), (1001016, 1001, N'Tel2', 0, N'Mobil', 0, 0, 0),
+ (1001017, 1001, N'Fax', 0, N'Fax', 0, 0, 0), (1001018, 1001, N'LieferantUnterscheidID', 4, N'LieferantUnterscheidID', 0, 0, 0),
+ (1001019, 1001, N'BankName', 0, N'Bank', 0, 0, 0), (1001020, 1001, N'BankKonto', 0, N'Kontonummer', 0, 0, 0),
+ (1001021, 1001, N'IBAN', 0, N'IBAN', 0, 0, 0), (1001022, 1001, N'BIC', 0, N'BIC', 0, 0, 0),
+ (1001023, 1001, N'Sonstiges', 0, N'Sonstiges', 0, 0, 0)
 GO

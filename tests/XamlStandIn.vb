@@ -34,7 +34,8 @@ Public Module XamlStandIn
                     Dim src = owner.DataContext?.GetType().GetProperty(a.Value.Substring(9).TrimEnd("}"c).Trim())
                     If src IsNot Nothing Then p.SetValue(kv.Value, src.GetValue(owner.DataContext))
                 ElseIf p.PropertyType.IsEnum Then
-                    p.SetValue(kv.Value, [Enum].Parse(p.PropertyType, a.Value, True)) ' as WPF reads enum values, in any case
+                    ' a value the stand-in enum lacks (FontWeight="Medium") is left unset
+                    If [Enum].GetNames(p.PropertyType).Contains(a.Value) Then p.SetValue(kv.Value, [Enum].Parse(p.PropertyType, a.Value))
                 ElseIf p.PropertyType Is GetType(String) OrElse (p.PropertyType Is GetType(Object) AndAlso p.Name <> "Content") Then
                     p.SetValue(kv.Value, a.Value)
                 ElseIf p.PropertyType.IsPrimitive AndAlso Not a.Value.StartsWith("{") Then
