@@ -1492,7 +1492,9 @@ GO
 -- tblPersonaldetails per client and year (001_Planer.sql), joined by PersID. The recorded work
 -- ([tbl Nachk Personal].Name) holds the Pers Nr: a changed Pers Nr is handed on to it.
 ALTER TABLE dbo.[tbl Personaldaten] ADD PLZ nvarchar(20) NULL, Wohnort nvarchar(100) NULL, Telefonprivat nvarchar(100) NULL,
-    Mobiltelefonprivat nvarchar(100) NULL, Mail nvarchar(255) NULL, Familienstand nvarchar(50) NULL, Kinder int NULL, [User] nvarchar(100) NULL, [Timestamp] datetime NULL
+    Mobiltelefonprivat nvarchar(100) NULL, Mail nvarchar(255) NULL, Familienstand nvarchar(50) NULL, Kinder int NULL, [User] nvarchar(100) NULL, [Timestamp] datetime NULL,
+    Straße nvarchar(255) NULL, Mobiltelefongeschäftlich nvarchar(100) NULL, IsReisekostenfähig bit NOT NULL DEFAULT (0)
+
 GO
 ALTER TABLE dbo.tblPersonaldetails ADD PersExtern float NULL, SchwerbehindertenUrlaub float NULL, VerwKostenstID int NULL,
     SaisonVon datetime NULL, SaisonBis datetime NULL, Dienstzeitseit datetime NULL, BeginnATZ datetime NULL, Freisetzung datetime NULL, ModellID int NULL,
@@ -1711,7 +1713,7 @@ GO
 -- Kennzeichen: a changed Kennzeichen is handed on to it.
 IF OBJECT_ID(N'dbo.tblWDFzZuordnung') IS NULL
 CREATE TABLE dbo.tblWDFzZuordnung (
-    WDFzZuordID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    WDZuordID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     ClientID int NOT NULL,
     Fahrzeug nvarchar(50) NULL, -- Kennzeichen of the vehicle
     ProbNr int NULL,
@@ -2009,13 +2011,18 @@ BEGIN
 END
 GO
 
--- Linear write-off of a purchase: price / years in each year of the useful life from the purchase year.
+-- Linear write-off of a purchase: price / years in each year of the useful life from the purchase year, and the value
+-- left at the end of the year (the page's GetRestwert reads it as the second column).
 IF OBJECT_ID(N'dbo.getFzAbschreibung') IS NOT NULL DROP FUNCTION dbo.getFzAbschreibung
 GO
 CREATE FUNCTION dbo.getFzAbschreibung (@Preis float, @Jahre float, @Datum datetime, @Year int)
 RETURNS TABLE
 AS
-RETURN (SELECT CASE WHEN @Jahre > 0 AND @Year >= YEAR(@Datum) AND @Year < YEAR(@Datum) + @Jahre THEN ROUND(@Preis / @Jahre, 2) ELSE 0 END AS Abschreibung)
+RETURN (SELECT CASE WHEN @Jahre > 0 AND @Year >= YEAR(@Datum) AND @Year < YEAR(@Datum) + @Jahre THEN ROUND(@Preis / @Jahre, 2) ELSE 0 END AS Abschreibung,
+    CASE WHEN @Jahre > 0 AND @Year >= YEAR(@Datum)
+         THEN @Preis - ROUND(@Preis / @Jahre, 2) * CASE WHEN @Year - YEAR(@Datum) + 1 > @Jahre THEN @Jahre ELSE @Year - YEAR(@Datum) + 1 END
+         ELSE @Preis END AS Restwert)
+
 GO
 
 -- The write-off of a vehicle (by Kennzeichen) in each year it is kept.
@@ -2140,4 +2147,130 @@ FROM dbo.tblFahrzeugeErsatzteile e
     INNER JOIN dbo.tblErsatzteilDetails d ON d.ErsatzDetID = e.FzErsatzDetail
     INNER JOIN dbo.tblErsatzteilGruppe g ON g.ErsatzGrID = d.ErsatzGrID
 WHERE g.Ressource = N''Personal''')
+GO
+
+-- ---------------------------------------------------------------------------------------------------------
+-- Field definitions of the pages Kunden, Lieferanten, Personaldaten, Fahrzeuge und Geräte, Fremdgeräte and the
+-- dialogs they open (Ansprechpartner of Kunden and Lieferanten, Fremdgeräte neu, Lohn-Specials, Preisermittlung):
+-- each field's title in the page's XAML names its row (UC_ColumnID = BuTableID * 1000 + n, tables 1000-1099; the
+-- ids the pages' code names keep their number: Pers.-Nr., Transponder and the two prices of Personaldaten ...).
+
+-- ColumnName as the page's grid source and save procedure name the column, ColumnType as Mod_Save reads it
+-- (1 yes/no, 4 number, 8 date, 0 text), LabelCaption the field's caption, Pflichtfeld where the page asks for one;
+-- allowbulkupdate for the columns that deactivating/activating several records writes.
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID = 1001)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES (1000, N'tblKunden'), (1001, N'tblLieferanten'), (1002, N'tbl Personaldaten'), (1003, N'tblPersonaldetails'), (1004, N'tblFremdgeräte'),
+    (1005, N'tblLieferantenAnsprech'), (1006, N'tblFahrzeugeundGeräte')
+GO
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1000001)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar, Pflichtfeld, allowbulkupdate) VALUES
+ (1000001, 1000, N'Kundennummer', 4, N'Kundennummer', 0, 0, 0),
+ (1000002, 1000, N'ClientID', 4, N'ClientID', 0, 0, 1), (1000003, 1000, N'IsDeleted', 1, N'IsDeleted', 0, 0, 1),
+ (1000004, 1000, N'Vorname', 0, N'Vorname', 0, 0, 0), (1000005, 1000, N'NachName', 0, N'Nachname', 0, 0, 0),
+ (1000006, 1000, N'Adresszusatz', 0, N'Adresszusatz', 0, 0, 0), (1000007, 1000, N'Name', 0, N'Name', 0, 0, 0),
+ (1000008, 1000, N'Straße', 0, N'Straße und Hausnummer', 0, 0, 0), (1000009, 1000, N'PLZ und Ort', 0, N'PLZ und Ort', 0, 0, 0),
+ (1000010, 1000, N'Telefon', 0, N'Telefon', 0, 0, 0), (1000011, 1000, N'Mail', 0, N'Mail', 0, 0, 0),
+ (1000012, 1000, N'Fax', 0, N'Fax', 0, 0, 0), (1000013, 1000, N'Username', 0, N'Username', 0, 0, 0),
+ (1000014, 1000, N'Timestamp', 8, N'Timestamp', 0, 0, 0), (1000015, 1000, N'Anrede', 0, N'Anrede', 0, 0, 0),
+ (1000016, 1000, N'Debitor', 0, N'Debitor', 0, 0, 0), (1000017, 1000, N'IBAN', 0, N'IBAN', 0, 0, 0),
+ (1000018, 1000, N'BIC', 0, N'BIC', 0, 0, 0), (1000019, 1000, N'Bemerkungen', 0, N'Bemerkungen', 0, 0, 0),
+ (1000020, 1000, N'LeitwegID', 0, N'Leitweg-ID', 0, 0, 0),
+ (1004001, 1004, N'ClientID', 4, N'ClientID', 0, 0, 1), (1004002, 1004, N'User', 0, N'User', 0, 0, 0),
+ (1004003, 1004, N'Timestamp', 8, N'Timestamp', 0, 0, 0), (1004004, 1004, N'isdeleted', 1, N'isdeleted', 0, 0, 1),
+ (1004005, 1004, N'Kennzeichen', 0, N'Kennzeichen', 0, 1, 0), (1004006, 1004, N'Fahrzeugbeschreibung', 0, N'Beschreibung', 0, 0, 0),
+ (1004007, 1004, N'JAP', 0, N'Einheit', 0, 1, 0), (1004008, 1004, N'Preis', 4, N'Preis', 0, 1, 0),
+ (1004009, 1004, N'von', 0, N'Verleiher', 0, 0, 0),
+ (1005001, 1005, N'LieferantJD', 4, N'Lieferant', 0, 0, 0), (1005002, 1005, N'KundenID', 4, N'Kunde', 0, 0, 0),
+ (1005003, 1005, N'AnsprechAnrede', 0, N'Anrede', 0, 0, 0), (1005004, 1005, N'AnsprechPartner', 0, N'Ansprechpartner', 0, 1, 0),
+ (1005005, 1005, N'AnsprechAbteilung', 0, N'Abteilung', 0, 0, 0), (1005006, 1005, N'AnsprechTel', 0, N'Durchwahl', 0, 0, 0),
+ (1005007, 1005, N'AnsprechTel2', 0, N'Telefon', 0, 0, 0), (1005008, 1005, N'AnsprechFax', 0, N'Fax', 0, 0, 0),
+ (1005009, 1005, N'AnsprechMail', 0, N'Mail', 0, 0, 0),
+ (1002001, 1002, N'PersID', 4, N'PersID', 0, 0, 0), (1002002, 1002, N'ClientID', 4, N'ClientID', 0, 0, 1),
+ (1002003, 1002, N'Löschen', 1, N'Löschen', 0, 0, 1), (1002004, 1002, N'User', 0, N'User', 0, 0, 0),
+ (1002005, 1002, N'Timestamp', 8, N'Timestamp', 0, 0, 0), (1002006, 1002, N'Vorname', 0, N'Vorname', 0, 0, 0),
+ (1002007, 1002, N'Name', 0, N'Name', 0, 1, 0), (-87930420, 1002, N'PersNr', 0, N'Pers.-Nr.', 0, 1, 0),
+ (1002008, 1002, N'Mail', 0, N'Mail', 0, 0, 0),
+ (1002009, 1002, N'Mobiltelefongeschäftlich', 0, N'Mobiltelefon geschäftlich', 0, 0, 0),
+ (1002010, 1002, N'Straße', 0, N'Straße', 0, 0, 0), (1002011, 1002, N'PLZ', 0, N'PLZ', 0, 0, 0),
+ (1002012, 1002, N'Wohnort', 0, N'Wohnort', 0, 0, 0),
+ (1002013, 1002, N'Telefonprivat', 0, N'Telefon privat', 0, 0, 0),
+ (1002014, 1002, N'Mobiltelefonprivat', 0, N'Mobiltelefon privat', 0, 0, 0),
+ (1002015, 1002, N'EMail_geschaeftlich', 0, N'Mail geschäftlich', 0, 0, 0),
+ (1002016, 1002, N'Familienstand', 0, N'Familienstand', 0, 0, 0), (1002017, 1002, N'Kinder', 4, N'Kinder', 0, 0, 0),
+ (1002018, 1002, N'IsReisekostenfähig', 1, N'Reisekostenfähig', 0, 0, 0),
+ (1003001, 1003, N'Personengruppe', 0, N'Personengruppe', 0, 0, 0),
+ (1003002, 1003, N'BetriebsID', 4, N'Betriebszweig', 0, 0, 0),
+ (1003003, 1003, N'Tätigkeit', 0, N'Tätigkeit', 0, 0, 0), (1003004, 1003, N'NTUser', 0, N'Benutzer', 0, 0, 0),
+ (-1234354979, 1003, N'Euro', 4, N'Preis intern', 0, 1, 0),
+ (-601734950, 1003, N'PersExtern', 4, N'Preis extern', 0, 1, 0),
+ (1003005, 1003, N'Urlaubsanspruch', 4, N'Urlaubsanspruch', 0, 0, 0),
+ (1003006, 1003, N'SchwerbehindertenUrlaub', 4, N'Schwerbehindertenurlaub', 0, 0, 0),
+ (1003007, 1003, N'Kommentar', 0, N'Kommentar', 0, 0, 0),
+ (1003008, 1003, N'VerwKostenstID', 4, N'Kostenstelle (Verwaltung)', 0, 0, 0),
+ (1003009, 1003, N'Kostenstelle', 0, N'Kostenstelle', 0, 0, 0), (1003010, 1003, N'KolID', 4, N'Kolonne', 0, 0, 0),
+ (1003011, 1003, N'VerwFachberID', 4, N'Fachbereich', 0, 0, 0),
+ (1003012, 1003, N'Kennzeichen', 0, N'Fahrzeug', 0, 0, 0), (1003013, 1003, N'Geburtstag', 8, N'Geburtstag', 0, 0, 0),
+ (1003014, 1003, N'SaisonVon', 8, N'Saison von', 0, 0, 0), (1003015, 1003, N'SaisonBis', 8, N'Saison bis', 0, 0, 0),
+ (1003016, 1003, N'beschäftigt seit', 8, N'beschäftigt seit', 0, 0, 0),
+ (1003017, 1003, N'Dienstzeitseit', 8, N'Dienstzeit seit', 0, 0, 0),
+ (1003018, 1003, N'BeginnATZ', 8, N'Beginn ATZ', 0, 0, 0),
+ (1003019, 1003, N'Freisetzung', 8, N'Freisetzung', 0, 0, 0),
+ (1003020, 1003, N'ModellID', 4, N'Arbeitszeitmodell', 0, 0, 0), (1003021, 1003, N'RAZMin', 4, N'RAZ min', 0, 0, 0),
+ (1003022, 1003, N'RAZMax', 4, N'RAZ max', 0, 0, 0), (1003023, 1003, N'Lohngruppe', 0, N'Lohngruppe', 0, 0, 0),
+ (1003024, 1003, N'LohngruppeZuschlagsrelevant', 0, N'Lohngruppe zuschlagsrelevant', 0, 0, 0),
+ (1003025, 1003, N'WochenAZ', 4, N'Wochenarbeitszeit', 0, 0, 0),
+ (1003026, 1003, N'Lohnverarbeitung', 4, N'Lohnverarbeitung', 0, 0, 0),
+ (1003027, 1003, N'IsTagegeld', 1, N'Tagegeld', 0, 0, 0), (1003028, 1003, N'SchnittID', 4, N'SchnittID', 0, 0, 0),
+ (1003029, 1003, N'TBID', 4, N'TBID', 0, 0, 0), (1003030, 1003, N'RessourceGruppe', 0, N'Ressourcengruppe', 0, 0, 0),
+ (1003031, 1003, N'RessourceNr', 4, N'Telematik-Nr.', 0, 0, 0), (1003032, 1003, N'RepPin', 0, N'RepPin', 0, 0, 0),
+ (1932831262, 1003, N'Transponder', 0, N'Transponder', 0, 0, 0),
+ (1003033, 1003, N'PZELogik', 4, N'PZE-Logik', 0, 0, 0),
+ (1003034, 1003, N'KommtRundung', 4, N'Rundung Kommen', 0, 0, 0),
+ (1003035, 1003, N'GehtRundung', 4, N'Rundung Gehen', 0, 0, 0),
+ (1003036, 1003, N'KommtPuffer', 4, N'Puffer Kommen', 0, 0, 0),
+ (1003037, 1003, N'GehtPuffer', 4, N'Puffer Gehen', 0, 0, 0),
+ (1003038, 1003, N'PZEVerarbeitung', 4, N'PZE-Verarbeitung', 0, 0, 0),
+ (1003039, 1003, N'Pausenregel', 4, N'Pausenregel', 0, 0, 0),
+ (1006001, 1006, N'User', 0, N'User', 0, 0, 0), (1006002, 1006, N'Timestamp', 8, N'Timestamp', 0, 0, 0),
+ (1312142677, 1006, N'Kennzeichen', 0, N'Kennzeichen', 0, 1, 0),
+ (1006003, 1006, N'Fahrzeugbeschreibung', 0, N'Beschreibung', 0, 0, 0),
+ (1006004, 1006, N'Hersteller', 0, N'Hersteller', 0, 0, 0),
+ (1006005, 1006, N'GeräteGrID', 4, N'Gerätegruppe', 0, 0, 0),
+ (1006006, 1006, N'Zulassung', 8, N'Zulassung', 0, 0, 0),
+ (1006007, 1006, N'Fahrgestellnummer', 0, N'Fahrgestellnummer', 0, 0, 0),
+ (1006008, 1006, N'KENummer', 0, N'KE-Nummer', 0, 0, 0), (1006009, 1006, N'JAP', 0, N'Einheit', 0, 0, 0),
+ (1006010, 1006, N'Sonstiges', 0, N'Sonstiges', 0, 0, 0), (1006011, 1006, N'Kommentar', 0, N'Kommentar', 0, 0, 0),
+ (1006012, 1006, N'FuGID', 4, N'FuGID', 0, 0, 0), (1006013, 1006, N'Löschen', 1, N'Löschen', 0, 0, 1),
+ (1006014, 1006, N'BetriebsID', 4, N'Betriebszweig', 0, 0, 0), (1006015, 1006, N'für', 0, N'für', 0, 0, 0),
+ (1006016, 1006, N'VerwKostenstID', 4, N'Kostenstelle (Verwaltung)', 0, 0, 0),
+ (1006017, 1006, N'SchnittID', 4, N'SchnittID', 0, 0, 0), (1006018, 1006, N'TankID', 4, N'TankID', 0, 0, 0),
+ (1006019, 1006, N'TBID', 4, N'Scan-Nr', 0, 0, 0),
+ (1006020, 1006, N'RessourceGruppe', 0, N'Ressourcengruppe', 0, 0, 0),
+ (1006021, 1006, N'RessourceNr', 4, N'Telematik-Nr.', 0, 0, 0), (1006022, 1006, N'Breite', 4, N'Breite', 0, 0, 0),
+ (1006023, 1006, N'heimTanker', 1, N'Heimtanker', 0, 0, 0),
+ (1006024, 1006, N'FuerReporter', 1, N'für Reporter', 0, 0, 0),
+ (1006025, 1006, N'Anschaffungsdatum', 8, N'Anschaffungsdatum', 0, 0, 0),
+ (1006026, 1006, N'Anschaffungspreis', 4, N'Anschaffungspreis', 0, 0, 0),
+ (1006027, 1006, N'NutzungsdauerJahre', 4, N'Nutzungsdauer (Jahre)', 0, 0, 0),
+ (1006028, 1006, N'BetriebsstdJahr', 4, N'Betriebsstunden je Jahr', 0, 0, 0),
+ (1006029, 1006, N'BetriebsstoffeStd', 4, N'Betriebsstoffe je Stunde', 0, 0, 0),
+ (1006030, 1006, N'ReparaturJahr', 4, N'Reparaturen je Jahr', 0, 0, 0),
+ (-598490967, 1006, N'Preis', 4, N'Preis intern', 0, 1, 0),
+ (1006031, 1006, N'txtProzente', 4, N'Aufschlag %', 0, 1, 0),
+ (-1760513098, 1006, N'Extern', 4, N'Preis extern', 0, 1, 0)
+GO
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuColumnID = 1001001)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar, Pflichtfeld, allowbulkupdate) VALUES
+ (1001001, 1001, N'LieferantJD', 4, N'LieferantJD', 0, 0, 0), (1001002, 1001, N'ClientID', 4, N'ClientID', 0, 0, 1),
+ (1001003, 1001, N'isdeleted', 1, N'isdeleted', 0, 0, 1), (1001004, 1001, N'User', 0, N'User', 0, 0, 0),
+ (1001005, 1001, N'Timestamp', 8, N'Timestamp', 0, 0, 0), (1001006, 1001, N'Anrede', 0, N'Anrede', 0, 0, 0),
+ (1001007, 1001, N'NameVorname', 0, N'Name', 0, 1, 0), (1001008, 1001, N'Straße', 0, N'Straße', 0, 0, 0),
+ (1001009, 1001, N'PLZ', 0, N'PLZ', 0, 0, 0), (1001010, 1001, N'Ort', 0, N'Ort', 0, 0, 0),
+ (1001011, 1001, N'Mail', 0, N'Mail', 0, 0, 0), (1001012, 1001, N'Kreditor', 0, N'Kreditor', 0, 0, 0),
+ (1001013, 1001, N'KDNummer', 0, N'Kundennummer', 0, 0, 0), (1001014, 1001, N'Tel', 0, N'Telefon', 0, 0, 0),
+ (1001015, 1001, N'TelKurzwahl', 0, N'Kurzwahl', 0, 0, 0), (1001016, 1001, N'Tel2', 0, N'Mobil', 0, 0, 0),
+ (1001017, 1001, N'Fax', 0, N'Fax', 0, 0, 0), (1001018, 1001, N'LieferantUnterscheidID', 4, N'LieferantUnterscheidID', 0, 0, 0),
+ (1001019, 1001, N'BankName', 0, N'Bank', 0, 0, 0), (1001020, 1001, N'BankKonto', 0, N'Kontonummer', 0, 0, 0),
+ (1001021, 1001, N'IBAN', 0, N'IBAN', 0, 0, 0), (1001022, 1001, N'BIC', 0, N'BIC', 0, 0, 0),
+ (1001023, 1001, N'Sonstiges', 0, N'Sonstiges', 0, 0, 0)
 GO

@@ -1,6 +1,8 @@
-' Lieferanten (DBObjectID 69, Flexi source 15) as MainPage_Lieferanten calls its procedures: a new supplier from the
-' page's fields (GetSaveValues' pipe form split into the insert type), a change after the check, deactivating a
-' supplier with invoices asks first, a supplier with invoices is not deleted; its contacts as the subpage saves them.
+' Lieferanten (DBObjectID 69, Flexi source 15) through the page's own code: the page built from its XAML, a supplier
+' of the grid shown in its fields (SetFields), two fields changed and saved (SaveWithoutLockScreen: the check, then
+' Lieferanten_Update), a new supplier (Lieferanten_INSERT), the name left empty refused with the page's message;
+' deactivating a supplier with invoices asks first, a supplier with invoices is not deleted; its contacts through the
+' dialog SubPage_Lieferanten_Ansprechpartner (its own XAML and code): new, edited, refused without a name, deleted.
 Public Class LieferantenTests
     Implements IClassFixture(Of SqlServerFixture)
 
@@ -10,60 +12,101 @@ Public Class LieferantenTests
         Db = Fixture
     End Sub
 
-    Private Shared ReadOnly Werte As String() = {"LieferantJD", "lieferColumnName", "lieferValue"}
-
     <Fact>
-    Public Sub Lieferant_anlegen_aendern_pruefen_loeschen()
+    Public Sub Lieferant_zeigen_aendern_anlegen_Pflichtfeld()
         Using conn = Verbinden(Db)
-            Dim Felder As New List(Of Object) From {Textfeld(2001, "NameVorname", "Baustoff Meier"), Textfeld(2002, "Ort", "Musterstadt")}
-            Dim ID As Long = NeueID(Prozedur(conn, "dbo.Lieferanten_INSERT", "dbo.tblt_Lieferanten_ValuesToInsert", "@lieferValuesToInsert", {"lieferColumnName", "lieferValue"},
-                                             GetSaveValues(Felder, 0, lngActClientID, 0, strActUsername, Now, True))(0))
-            Assert.True(ID > 0)
-            Dim r = Zeile(Tabelle(15, "LieferantJD", conn), "LieferantJD", ID)
-            Assert.Equal({"Baustoff Meier", "Musterstadt"}, {CStr(r("NameVorname")), CStr(r("Ort"))})
-            Assert.Equal("Baustoff Meier", Laden(15, "LieferantJD", ID, conn)("namevorname"))
+            Dim ID As Long = Wert("INSERT INTO tblLieferanten (ClientID, NameVorname, Ort, Tel) VALUES (@C, N'Baustoff Meier', N'Musterstadt', N'0815'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
+            Dim Maske = Seite(Of MainPage_Lieferanten)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Assert.Equal({"Baustoff Meier", "Musterstadt", "0815"}, {Eingabe(Maske.UC_NameVorname).Text, Eingabe(Maske.UC_Ort).Text, Eingabe(Maske.UC_Tel).Text})
 
-            Dim Aenderung = GetSaveValues(New List(Of Object) From {Textfeld(2003, "Tel", "0815")}, ID, 0, 0, "", Nothing, True)
-            Dim Pruefung = Prozedur(conn, "dbo.Lieferanten_checkForDependenciesWithValidation", "dbo.tblt_Lieferanten_Values", "@lieferValuesToValidateAndCheckForDepend", Werte, Aenderung, False)
-            Assert.Equal(0, Pruefung(0).Rows.Count)
-            Assert.Equal(ID, NeueID(Prozedur(conn, "dbo.Lieferanten_Update", "dbo.tblt_Lieferanten_Values", "@lieferValuesToUpdate", Werte, Aenderung)(0)))
-            Assert.Equal("0815", Wert("SELECT Tel FROM tblLieferanten WHERE LieferantJD = @ID", conn, "@ID", ID))
+            Eingabe(Maske.UC_Ort).Text = "Neustadt"
+            Eingabe(Maske.UC_Tel).Text = "4711"
+            Assert.Equal(ID, Aufruf(Maske, "SaveWithoutLockScreen"))
+            Assert.Equal({"Neustadt", "4711", "Baustoff Meier"}, Ergebnisse("SELECT Ort, Tel, NameVorname FROM tblLieferanten WHERE LieferantJD = " & ID, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
 
-            ' with an invoice: deactivating asks (warning), deleting is refused (error)
-            Wert("INSERT INTO tblRechnungen (ClientID, [Year], LieferantJD, Preis) VALUES (@C, @J, @ID, 10)", conn, "@C", Mandant, "@J", Jahr, "@ID", ID)
-            Pruefung = Prozedur(conn, "dbo.Lieferanten_checkForDependenciesWithValidation", "dbo.tblt_Lieferanten_Values", "@lieferValuesToValidateAndCheckForDepend", Werte, {ID & "|isdeleted|1"}, False)
-            Assert.Equal("warning", Pruefung(0).Rows(0)("msgType"))
-            Dim Loeschen = "DECLARE @valToInsert dbo.tblt_Lieferanten_lieferantenJds
-                INSERT INTO  @valToInsert(lieferantJD)
-                VALUES (" & ID & ")
-                EXEC dbo.Lieferanten_Delete
-                @lieferJDsToDelete  = @valToInsert, @userID  = " & lngActUserID
-            Assert.Equal("error", Ergebnisse(Loeschen, conn)(0).Rows(0)("msgType"))
-            Wert("DELETE FROM tblRechnungen", conn)
-            Assert.Equal("ok", Ergebnisse(Loeschen, conn)(0).Rows(0)("msgType"))
-            Assert.Null(Zeile(Tabelle(15, "LieferantJD", conn), "LieferantJD", ID))
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_NameVorname).Text = "Holz GmbH"
+            Eingabe(Maske.UC_PLZ).Text = "12345"
+            Dim Neu As Long = Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.True(Neu > ID)
+            Assert.Equal({"Holz GmbH", "12345", CStr(Mandant), "1"}, Ergebnisse("SELECT NameVorname, PLZ, ClientID, LieferantUnterscheidID FROM tblLieferanten WHERE LieferantJD = " & Neu, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
+            Assert.Equal("Holz GmbH", Eingabe(Maske.UC_NameVorname).Text)
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Ort).Text = "Irgendwo"
+            Meldungen.Clear()
+            Assert.Equal(0L, Aufruf(Maske, "SaveWithoutLockScreen"))
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
         End Using
     End Sub
 
     <Fact>
-    Public Sub Ansprechpartner_anlegen_aendern_loeschen()
+    Public Sub Lieferant_mit_Rechnung_deaktivieren_loeschen()
+        Using conn = Verbinden(Db)
+            Dim ID As Long = Wert("INSERT INTO tblLieferanten (ClientID, NameVorname) VALUES (@C, N'Kies AG'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
+            Wert("INSERT INTO tblRechnungen (ClientID, [Year], LieferantJD, Preis) VALUES (@C, @J, @ID, 10)", conn, "@C", Mandant, "@J", Jahr, "@ID", ID)
+            Dim Maske = Seite(Of MainPage_Lieferanten)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+
+            ' DeleteFlexiRow: the question, then the check names the invoices; No keeps the supplier, Yes deactivates it
+            Antworten.Enqueue(True) : Antworten.Enqueue(False)
+            Maske.DeleteFlexiRow()
+            Assert.Equal({"Sollen die selektierten Datensätze wirklich deaktiviert werden?", "Der Lieferant hat 1 Rechnung(en). Soll er trotzdem deaktiviert werden?"}, Meldungen.ToArray())
+            Assert.False(CBool(Wert("SELECT isdeleted FROM tblLieferanten WHERE LieferantJD = @ID", conn, "@ID", ID)))
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Maske.DeleteFlexiRow()
+            Assert.True(CBool(Wert("SELECT isdeleted FROM tblLieferanten WHERE LieferantJD = @ID", conn, "@ID", ID)))
+            Assert.Null(Zeile(Tabelle(15, "LieferantJD", conn), "LieferantJD", ID))
+
+            ' SQL_Delete: refused while the supplier has invoices
+            Meldungen.Clear()
+            Assert.Equal(0L, Aufruf(Maske, "SQL_Delete", ID))
+            Assert.Single(Meldungen)
+            Wert("DELETE FROM tblRechnungen", conn)
+            Aufruf(Maske, "SQL_Delete", ID)
+            Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM tblLieferanten WHERE LieferantJD = @ID", conn, "@ID", ID)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Ansprechpartner_anlegen_aendern_Pflichtfeld_loeschen()
         Using conn = Verbinden(Db)
             Dim Lieferant As Long = Wert("INSERT INTO tblLieferanten (ClientID, NameVorname) VALUES (@C, N'Holz GmbH'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
-            Dim Neu = GetSaveValues(New List(Of Object) From {Textfeld(2101, "LieferantJD", CStr(Lieferant)), Textfeld(2102, "AnsprechPartner", "Max Holz")}, 0, , , , , True)
-            Dim AnsprechJD As Long = NeueID(Prozedur(conn, "dbo.Lieferanten_InsertAnsprech", "dbo.tblt_Lieferanten_ValuesToInsertAnsprech", "@lieferAnsprechValuesToInsert",
-                                                     {"lieferAnsprechColumnName", "lieferAnsprechValue"}, Neu)(0))
-            Dim Spalten = {"AnsprechJD", "lieferAnsprechColumnName", "lieferAnsprechValue"}
-            Assert.Equal("error", Prozedur(conn, "dbo.Lieferanten_checkForDependenciesAnsprech", "dbo.tblt_Lieferanten_ValuesAnsprech", "@lieferAnsprechValuesToCheckForDepend",
-                                           Spalten, {AnsprechJD & "|AnsprechPartner|"}, False)(0).Rows(0)("msgType"))
-            Assert.Equal(AnsprechJD, NeueID(Prozedur(conn, "dbo.Lieferanten_UpdateAnsprech", "dbo.tblt_Lieferanten_ValuesAnsprech", "@lieferAnsprechValuesToUpdate",
-                                                     Spalten, {AnsprechJD & "|AnsprechMail|holz@example.org"})(0)))
-            Assert.Equal("holz@example.org", Wert("SELECT AnsprechMail FROM tblLieferantenAnsprech WHERE LieferantJD = @L", conn, "@L", Lieferant))
-            Assert.Equal("ok", Ergebnisse("DECLARE @valToInsert dbo.tblt_Lieferanten_ansprechJds
-                INSERT INTO  @valToInsert(ansprechJD)
-                VALUES (" & AnsprechJD & ")
-                EXEC dbo.Lieferanten_DeleteAnsprech
-                @ansprechJdsToDelete  = @valToInsert, @userID  = " & lngActUserID, conn)(0).Rows(0)("msgType"))
-            Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM tblLieferantenAnsprech WHERE LieferantJD = @L", conn, "@L", Lieferant)))
+            Dim Maske = Seite(Of MainPage_Lieferanten)(conn)
+            Maske.UC_Flexi.SetFocusonID(Lieferant)
+            Dim Anzahl = Function() CInt(Wert("SELECT COUNT(*) FROM tblLieferantenAnsprech WHERE LieferantJD = @L", conn, "@L", Lieferant))
+
+            ' "Hinzufügen": the dialog takes the selected supplier, saves the filled fields (Lieferanten_InsertAnsprech)
+            Dim Dialog As New SubPage_Lieferanten_Ansprechpartner
+            Assert.Equal(CStr(Lieferant), Eingabe(Dialog.UC_ID).Text)
+            Eingabe(Dialog.UC_Ansprechpartner).Text = "Max Holz"
+            Eingabe(Dialog.UC_Durchwahl).Text = "0815"
+            Aufruf(Dialog, "btnSave_Click", Nothing, Nothing)
+            Dim AnsprechJD As Long = Wert("SELECT AnsprechJD FROM tblLieferantenAnsprech WHERE LieferantJD = @L AND AnsprechTel = N'0815'", conn, "@L", Lieferant)
+            Aufruf(Maske, "SetAnsprechpartner")
+            Assert.Equal({"Max Holz", "Telefon: 0815"}, {CType(Maske.SP_Ansprechpartner.Children(0), UC_ElementAssigned).UC_Title, CType(Maske.SP_Ansprechpartner.Children(0), UC_ElementAssigned).UC_SubTitle})
+
+            ' "Editieren" (the contact's ID as open argument): its fields filled (SetFields_SubPage), two changed and saved
+            strActOpenArgs = CStr(AnsprechJD)
+            Dialog = New SubPage_Lieferanten_Ansprechpartner
+            Assert.Equal({"Max Holz", "0815"}, {Eingabe(Dialog.UC_Ansprechpartner).Text, Eingabe(Dialog.UC_Durchwahl).Text})
+            Eingabe(Dialog.UC_Abteilung).Text = "Einkauf"
+            Eingabe(Dialog.UC_Mail).Text = "holz@example.org"
+            Aufruf(Dialog, "btnSave_Click", Nothing, Nothing)
+            Assert.Equal({"Einkauf", "holz@example.org", "Max Holz"}, Ergebnisse("SELECT AnsprechAbteilung, AnsprechMail, AnsprechPartner FROM tblLieferantenAnsprech WHERE AnsprechJD = " & AnsprechJD, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
+
+            ' without a name: the dialog's message, nothing saved
+            Dialog = New SubPage_Lieferanten_Ansprechpartner
+            Eingabe(Dialog.UC_Fax).Text = "0816"
+            Meldungen.Clear()
+            Aufruf(Dialog, "btnSave_Click", Nothing, Nothing)
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+            Assert.Equal(1, Anzahl())
+
+            ' "Löschen" in the contact's menu
+            Aufruf(Maske, "MI_Delete_Click", New MenuItem With {.Tag = AnsprechJD}, Nothing)
+            Assert.Equal(0, Anzahl())
         End Using
     End Sub
 End Class
