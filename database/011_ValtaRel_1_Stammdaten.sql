@@ -2142,3 +2142,202 @@ FROM dbo.tblFahrzeugeErsatzteile e
     INNER JOIN dbo.tblErsatzteilGruppe g ON g.ErsatzGrID = d.ErsatzGrID
 WHERE g.Ressource = N''Personal''')
 GO
+
+-- =========================================================================================================
+-- Data fields (tblSQLBuTable 1100-1199) of Leistungsbereiche (20), Material (21), Lohnzuschläge (23), Sachbearbeiter (72),
+-- Orte (22), Kreditorenrechnungen (104), Spezialitäten (102), Notizen (87), Eigene POIs (MainPage_Admin_POI) and of
+-- SubPage_Leistungsbereiche_Neu, SubPage_Material_Neu, SubPage_MaterialZugänge (their fields take the ids of the page's
+-- same column): each field of the page's XAML names its row by UC_ColumnID; ColumnName is the column of the page's grid
+-- source and save; ColumnType as Mod_Save reads it (1 yes/no, 4 number, 8 date, 0 text). The Orte fields Klasse,
+-- Zwischen and NK-Abschnitt keep the ids the page's save code checks for its name test. First the columns the pages'
+-- fields name and their tables lacked.
+
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Leistungsbereiche' AND COLUMN_NAME = N'FehlzLohnschlüssel')
+ALTER TABLE dbo.[tbl Leistungsbereiche] ADD FehlzLohnschlüssel nvarchar(50) NULL
+GO
+
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblMaterial' AND COLUMN_NAME = N'Materialverfügbarkeit')
+ALTER TABLE dbo.[tblMaterial] ADD Materialverfügbarkeit nvarchar(100) NULL, FürReporter bit NOT NULL DEFAULT (0)
+GO
+
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblLohnzuschläge' AND COLUMN_NAME = N'ZuschlagsArtID')
+ALTER TABLE dbo.[tblLohnzuschläge] ADD ZuschlagsArtID int NULL, Schlüssel nvarchar(50) NULL, LohnBesonderheiten int NULL, Euro float NULL,
+    StandardÜabfeiern bit NOT NULL DEFAULT (0), BesRB float NULL, ProzenteZeitausgleich float NULL, AutoBuchAbUeStd nvarchar(50) NULL,
+    StandardEZ nvarchar(50) NULL, ZuschlagsNr nvarchar(50) NULL, Personengruppe nvarchar(50) NULL, [User] nvarchar(100) NULL, [Timestamp] datetime NULL
+GO
+
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblLohnzuschläge' AND COLUMN_NAME = N'Lohngruppe')
+ALTER TABLE dbo.[tblLohnzuschläge] ADD Lohngruppe nvarchar(50) NULL
+GO
+
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl NK Abschnitte' AND COLUMN_NAME = N'BetriebsID')
+ALTER TABLE dbo.[tbl NK Abschnitte] ADD BetriebsID int NULL, ScanID int NULL, Knoten nvarchar(255) NULL, MeterOD float NULL, FreieStrecke float NULL, Budget float NULL
+GO
+
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblRechnungen' AND COLUMN_NAME = N'HÜL')
+ALTER TABLE dbo.[tblRechnungen] ADD HÜL nvarchar(50) NULL, HÜLFremd nvarchar(50) NULL, Maßnahme nvarchar(255) NULL, Kostenträger nvarchar(100) NULL
+GO
+
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblObjectNotes' AND COLUMN_NAME = N'Notiz')
+ALTER TABLE dbo.[tblObjectNotes] ADD Notiz nvarchar(max) NULL
+GO
+
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuTable WHERE BuTableID BETWEEN 1100 AND 1199)
+INSERT INTO dbo.tblSQLBuTable (BuTableID, Tablename) VALUES
+    (1100, N'tbl Leistungsbereiche'),
+    (1101, N'tblMaterial'),
+    (1102, N'tblLohnzuschläge'),
+    (1103, N'tblSachbearbeiter'),
+    (1104, N'tbl NK Abschnitte'),
+    (1105, N'tblRechnungen'),
+    (1106, N'tblFahrzeugeErsatzteile'),
+    (1107, N'tblObjectNotes'),
+    (1108, N'tblTelePOI')
+GO
+
+IF NOT EXISTS (SELECT 1 FROM dbo.tblSQLBuColumn WHERE BuTableID BETWEEN 1100 AND 1199)
+INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, LabelCaption, Editierbar, Pflichtfeld) VALUES
+    (1100001, 1100, N'User', 0, N'Benutzer', 0, 0),
+    (1100002, 1100, N'Timestamp', 8, N'Zeitstempel', 0, 0),
+    (1100003, 1100, N'IsDeleted', 1, N'Deaktiviert', 0, 0),
+    (1100004, 1100, N'ClientID', 4, N'Mandant', 0, 0),
+    (1100005, 1100, N'ProbNr', 4, N'Nr.', 0, 0),
+    (1100006, 1100, N'GrobNr', 4, N'Leistungsgruppe', 0, 0),
+    (1100007, 1100, N'Tätigkeit', 0, N'Tätigkeit', 0, 0),
+    (1100008, 1100, N'ProdID', 4, N'Produkt', 0, 0),
+    (1100009, 1100, N'LE', 0, N'Einheit', 0, 0),
+    (1100010, 1100, N'InTBBuch', 1, N'Im Tagesbericht buchbar', 0, 0),
+    (1100011, 1100, N'Abschnitt', 0, N'Standard-Ort', 0, 0),
+    (1100012, 1100, N'Besonderheiten', 4, N'Besonderheit', 0, 0),
+    (1100013, 1100, N'AllgemeinPos', 1, N'Allgemeine Position', 0, 0),
+    (1100014, 1100, N'Leistungsbereich', 0, N'Leistungsbereich', 0, 1),
+    (1100015, 1100, N'Nr', 0, N'Nummer', 0, 0),
+    (1100016, 1100, N'Budget', 4, N'Budget', 0, 0),
+    (1100017, 1100, N'VordefKosten', 4, N'Vordefinierte Kosten', 0, 0),
+    (1100018, 1100, N'VerwHauhsID', 4, N'Kostenträger', 0, 0),
+    (1100019, 1100, N'FehlzLohnschlüssel', 0, N'Fehlzeiten-Lohnschlüssel', 0, 0),
+    (1100020, 1100, N'LohnzuschlID', 4, N'Lohnzuschlag', 0, 0),
+    (1100021, 1100, N'RaeumStreu', 4, N'Einsatzart', 0, 0),
+    (1101001, 1101, N'User', 0, N'Benutzer', 0, 0),
+    (1101002, 1101, N'Timestamp', 8, N'Zeitstempel', 0, 0),
+    (1101003, 1101, N'Material', 0, N'Material', 0, 1),
+    (1101004, 1101, N'Artikelnummer', 0, N'Artikelnummer', 0, 0),
+    (1101005, 1101, N'MatGruppID', 4, N'Materialgruppe', 0, 0),
+    (1101006, 1101, N'KraftstoffID', 4, N'Kraftstoff', 0, 0),
+    (1101007, 1101, N'Einheit', 0, N'Einheit', 0, 0),
+    (-1322834854, 1101, N'Euro', 4, N'Preis netto', 0, 0),
+    (1101009, 1101, N'MWStSatz', 4, N'MwSt.-Satz', 0, 0),
+    (1101010, 1101, N'BruttoEuro', 4, N'Preis brutto', 0, 0),
+    (1101011, 1101, N'Abschreib', 1, N'Abschreibung', 0, 0),
+    (1101012, 1101, N'PreisMethode', 0, N'Preismethode', 0, 0),
+    (1101013, 1101, N'Materialverfügbarkeit', 0, N'Materialverfügbarkeit', 0, 0),
+    (1101014, 1101, N'FürReporter', 1, N'Für Reporter', 0, 0),
+    (1101015, 1101, N'Delete', 1, N'Gelöscht', 0, 0),
+    (1101016, 1101, N'NotMWBerechnen', 1, N'Keine MwSt. berechnen', 0, 0),
+    (1101017, 1101, N'TBID', 4, N'ID', 0, 0),
+    (1101018, 1101, N'ClientID', 4, N'Mandant', 0, 0),
+    (1102001, 1102, N'User', 0, N'Benutzer', 0, 0),
+    (1102002, 1102, N'Timestamp', 8, N'Zeitstempel', 0, 0),
+    (1102003, 1102, N'Lohnzuschlag', 0, N'Lohnzuschlag', 0, 1),
+    (1102004, 1102, N'ZuschlagsArtID', 4, N'Zuschlagsart', 0, 0),
+    (1102005, 1102, N'Schlüssel', 0, N'Schlüssel', 0, 0),
+    (1102006, 1102, N'LohnBesonderheiten', 4, N'Besonderheit', 0, 0),
+    (1102007, 1102, N'Verarbeitung', 4, N'Verarbeitung', 0, 0),
+    (1102008, 1102, N'Euro', 4, N'Euro', 0, 0),
+    (1102009, 1102, N'StandardÜabfeiern', 1, N'Standard Überstunden abfeiern', 0, 0),
+    (1102010, 1102, N'BesRB', 4, N'Rufbereitschaft', 0, 0),
+    (1102011, 1102, N'ProzenteZeitausgleich', 4, N'Prozente Zeitausgleich', 0, 0),
+    (1102012, 1102, N'Lohngruppe', 0, N'Lohngruppe', 0, 0),
+    (1102013, 1102, N'AutoBuchAbUeStd', 0, N'Automatisch buchen ab Überstunden', 0, 0),
+    (1102014, 1102, N'StandardEZ', 0, N'Standard-Erschwerniszuschlag', 0, 0),
+    (1102015, 1102, N'ZuschlagsNr', 0, N'Zuschlagsnummer', 0, 0),
+    (1102016, 1102, N'Personengruppe', 0, N'Personengruppe', 0, 0),
+    (1102017, 1102, N'LohnzuschlagID', 4, N'ID', 0, 0),
+    (1103001, 1103, N'Username', 0, N'Benutzer', 0, 0),
+    (1103002, 1103, N'Timestamp', 8, N'Zeitstempel', 0, 0),
+    (1103003, 1103, N'ClientID', 4, N'Mandant', 0, 0),
+    (1103004, 1103, N'isdeleted', 1, N'Deaktiviert', 0, 0),
+    (1103005, 1103, N'Anrede', 0, N'Anrede', 0, 0),
+    (1103006, 1103, N'Name', 0, N'Name', 0, 1),
+    (1103007, 1103, N'Mail', 0, N'E-Mail', 0, 0),
+    (1103008, 1103, N'UserID', 4, N'Benutzerkonto', 0, 0),
+    (1103009, 1103, N'ZimmerNr', 0, N'Zimmer-Nr.', 0, 0),
+    (1103010, 1103, N'Aktenzeichen', 0, N'Aktenzeichen', 0, 0),
+    (1103011, 1103, N'Telefon', 0, N'Telefon', 0, 0),
+    (1103012, 1103, N'Durchwahl', 0, N'Durchwahl', 0, 0),
+    (1103013, 1103, N'Fax', 0, N'Fax', 0, 0),
+    (1103014, 1103, N'BearbeiterID', 4, N'ID', 0, 0),
+    (1104001, 1104, N'User', 0, N'Benutzer', 0, 0),
+    (1104002, 1104, N'Timestamp', 8, N'Zeitstempel', 0, 0),
+    (1104003, 1104, N'ClientID', 4, N'Mandant', 0, 0),
+    (1104004, 1104, N'IsDeleted', 1, N'Deaktiviert', 0, 0),
+    (1104005, 1104, N'NKAbschnittID', 4, N'ID', 0, 0),
+    (1574312433, 1104, N'Klasse', 0, N'Klasse', 0, 1),
+    (810759559, 1104, N'Zwischen', 0, N'Zwischen', 0, 0),
+    (1064809148, 1104, N'NK-Abschnitt', 0, N'NK-Abschnitt', 0, 0),
+    (1104009, 1104, N'Sonstiges', 0, N'Sonstiges', 0, 0),
+    (1104010, 1104, N'BetriebsID', 4, N'Betriebszweig', 0, 0),
+    (1104011, 1104, N'ScanID', 4, N'Scan-ID', 0, 0),
+    (1104012, 1104, N'Abschnitt', 0, N'Abschnitt', 0, 0),
+    (1104013, 1104, N'Straße', 0, N'Straße', 0, 0),
+    (1104014, 1104, N'Menge', 4, N'Menge', 0, 0),
+    (1104015, 1104, N'KntAbschnittvon', 0, N'Knoten von', 0, 0),
+    (1104016, 1104, N'kmvon', 4, N'km von', 0, 0),
+    (1104017, 1104, N'Einheit', 0, N'Einheit', 0, 0),
+    (1104018, 1104, N'Knoten', 0, N'Knoten', 0, 0),
+    (1104019, 1104, N'KntAbschnittbis', 0, N'Knoten bis', 0, 0),
+    (1104020, 1104, N'kmbis', 4, N'km bis', 0, 0),
+    (1104021, 1104, N'MeterOD', 4, N'Meter OD', 0, 0),
+    (1104022, 1104, N'FreieStrecke', 4, N'Freie Strecke', 0, 0),
+    (1104023, 1104, N'VerwKostStellID', 4, N'Kostenstelle', 0, 0),
+    (1104024, 1104, N'Kunde', 0, N'Kunde', 0, 0),
+    (1104025, 1104, N'Budget', 4, N'Budget', 0, 0),
+    (1105001, 1105, N'Datum', 8, N'Rechnungsdatum', 0, 1),
+    (1105002, 1105, N'ExImDatum', 8, N'Export-/Importdatum', 0, 0),
+    (1105003, 1105, N'HÜL', 0, N'HÜL', 0, 0),
+    (1105004, 1105, N'HÜLFremd', 0, N'HÜL fremd', 0, 0),
+    (1105005, 1105, N'Art', 0, N'Art', 0, 0),
+    (1105006, 1105, N'Bemerk', 0, N'Bemerkung', 0, 0),
+    (1105007, 1105, N'LieferantJD', 4, N'Lieferant', 0, 1),
+    (1105008, 1105, N'Artikel', 0, N'Artikel', 0, 0),
+    (1105009, 1105, N'Kennzeichen', 0, N'Kennzeichen', 0, 0),
+    (1105010, 1105, N'Preis', 4, N'Netto', 0, 0),
+    (1105011, 1105, N'MWST', 4, N'MwSt. %', 0, 0),
+    (1105012, 1105, N'Faelligkeit', 8, N'Fälligkeit', 0, 0),
+    (1105013, 1105, N'SkontoProz', 4, N'Skonto %', 0, 0),
+    (1105014, 1105, N'AuftragsErinnID', 4, N'Auftrag', 0, 0),
+    (1105015, 1105, N'SkontierfaehigerBertrag', 4, N'Skontierfähiger Betrag', 0, 0),
+    (1105016, 1105, N'FremdID', 0, N'Rechnungsnr.', 0, 0),
+    (1105017, 1105, N'ProbNr', 4, N'Leistungsbereich', 0, 0),
+    (1105018, 1105, N'LiefereingangsID', 4, N'Liefereingang', 0, 0),
+    (1105019, 1105, N'ExImport', 4, N'Export/Import', 0, 0),
+    (1105020, 1105, N'Maßnahme', 0, N'Maßnahme', 0, 0),
+    (1105021, 1105, N'BestellID', 4, N'Bestellung', 0, 0),
+    (1105022, 1105, N'SachkontoID', 4, N'Sachkonto', 0, 0),
+    (1105023, 1105, N'isChecked', 1, N'Geprüft', 0, 0),
+    (1105024, 1105, N'gebucht', 1, N'Gebucht', 0, 0),
+    (1105025, 1105, N'ClientID', 4, N'Mandant', 0, 0),
+    (1105026, 1105, N'Year', 4, N'Jahr', 0, 0),
+    (1105027, 1105, N'RechnID', 4, N'ID', 0, 0),
+    (1105028, 1105, N'Timestamp', 8, N'Zeitstempel', 0, 0),
+    (1105029, 1105, N'User', 0, N'Benutzer', 0, 0),
+    (1105030, 1105, N'KostenstDetID', 4, N'Kostenstelle Detail', 0, 0),
+    (1105031, 1105, N'VerwHauhsID', 4, N'Haushaltsstelle', 0, 0),
+    (1105032, 1105, N'VerwKostenstID', 4, N'Kostenstelle', 0, 0),
+    (1105033, 1105, N'Kostenträger', 0, N'Kostenträger', 0, 0),
+    (1106001, 1106, N'Datum', 8, N'Datum', 0, 0),
+    (1106002, 1106, N'FzErsatzDetID', 4, N'ID', 0, 0),
+    (1106003, 1106, N'FzErsatzDetail', 4, N'Spezialität-Nr.', 0, 0),
+    (1106004, 1106, N'FzErsatzDetail', 4, N'Spezialität', 0, 1),
+    (1106005, 1106, N'Kennzeichen', 0, N'Person', 0, 1),
+    (1106006, 1106, N'Besonderheiten', 0, N'Besonderheit', 0, 0),
+    (1107001, 1107, N'KategorieID', 4, N'Kategorie', 0, 0),
+    (1107002, 1107, N'Notiz', 0, N'Notiz', 0, 1),
+    (1108001, 1108, N'POIName', 0, N'Name', 0, 1),
+    (1108002, 1108, N'POITypID', 4, N'Typ', 0, 0),
+    (1108003, 1108, N'StrassenKlasse', 0, N'Straßenklasse', 0, 0),
+    (1108004, 1108, N'Abschnitt', 0, N'Abschnitt', 0, 0),
+    (1108005, 1108, N'MaxKM', 4, N'Höchstgeschwindigkeit', 0, 0),
+    (1108006, 1108, N'PufferMeter', 4, N'Puffer (m)', 0, 0),
+    (1108007, 1108, N'GueltigAb', 8, N'Gültig ab', 0, 0)
+GO
