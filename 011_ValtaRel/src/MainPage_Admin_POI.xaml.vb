@@ -10,7 +10,7 @@ Imports cyneren.base.SQL
 Public Class MainPage_Admin_POI
 
     Public MainPagePropertys As New clsMainPagePropertys(127) With {.lngSourceID = 38, .lngAreaID = 0, .strTableIDField = "TelePOIID", .ObjPage = Me}
-    Private strSaveTablename As String = "[tbl NK Abschnitte]"
+    Private strSaveTablename As String = "tblTelePOI"
 
     Private TimerSetData As New DispatcherTimer With {.Tag = "Start"}
     Private strCheckBeforeSave As String = ""

@@ -76,7 +76,7 @@ Public Class SubPage_Leistungsbereiche_Neu
         For i = 0 To DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.count - 1
             'Werte auslesen und in das WrapPanel eintragen
             Dim strParentUC As UC_TextblockTitle = CType(DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges(i).parent.parent.parent, StackPanel).Children(0)
-            Dim strType As String = DicMainPages(lngActDBObjectID).MainPagePropertys.MainPagePropertys.lstCheckChanges(i).GetType.Name
+            Dim strType As String = DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges(i).GetType.Name
             Select Case strType
                 Case "ToggleSwitch"
                     ' The switch state is turned into text and shown as "Ja" or "Nein" instead of
@@ -91,7 +91,7 @@ Public Class SubPage_Leistungsbereiche_Neu
     Private Sub btnSave_Click(sender As Object, e As RoutedEventArgs)
         Dim SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
         ShowLoading_Page(True, brdLoading)
-        Dim Checkreturn = SaveData(strTablename, strTableIDField, DicMainPages(lngActDBObjectID).MainPagePropertys.lngactid, DicMainPages(lngActDBObjectID).MainPagePropertys.MainPagePropertys.boolnew, DicMainPages(lngActDBObjectID).MainPagePropertys.MainPagePropertys.boolCopy, DicMainPages(lngActDBObjectID).MainPagePropertys.lngAreaID, DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, SQLConn, True)
+        Dim Checkreturn = SaveData(strTablename, strTableIDField, DicMainPages(lngActDBObjectID).MainPagePropertys.lngactid, DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew, DicMainPages(lngActDBObjectID).MainPagePropertys.boolCopy, DicMainPages(lngActDBObjectID).MainPagePropertys.lngAreaID, DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, SQLConn, True)
         SQLConn.Close()
         SQLConn.Dispose()
         DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
