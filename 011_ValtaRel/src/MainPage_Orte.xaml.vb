@@ -48,7 +48,7 @@ Public Class MainPage_Orte
         ExecStartUpProcedures()
 
 
-        Call PageLoadStartParameter(MainPagePropertys, txtStartmenuUser, Grid_Page, UC_Flexi, UC_Search.Content.children(0), MTC, TabControl_More, btnClosePage, btnRefresh, btnNotchIn, btnNotchOut, btnFavorite, False, True, TimerSetData, , DDB_Help)
+        Call PageLoadStartParameter(MainPagePropertys, txtStartmenuUser, Grid_Page, UC_Flexi, UC_Search.Content.children(0), MTC, TabControl_More, btnClosePage, btnRefresh, btnNotchIn, btnNotchOut, btnFavorite, False, True, TimerSetData, , DDB_Help, True)
 
         ' These references are taken after PageLoadStartParameter. The save code reads and writes
         ' them to compose the section name and street.
@@ -224,7 +224,7 @@ Public Class MainPage_Orte
         sql = "SELECT tblBestand.Bauwerk, tblBestand.[Größe/Menge], tblBauwerke.Einheit, tblBestand.Bestandsnr
         FROM [tbl NK Abschnitte] INNER JOIN tblBestand ON [tbl NK Abschnitte].ClientID = tblBestand.ClientID AND [tbl NK Abschnitte].Abschnitt = tblBestand.Abschnitt INNER JOIN tblBauwerke ON tblBestand.ClientID = tblBauwerke.ClientID AND tblBestand.Bauwerk = tblBauwerke.Bauwerk
         WHERE ([tbl NK Abschnitte].ClientID = " & lngActClientID & ") AND ([tbl NK Abschnitte].NKAbschnittID = " & MainPagePropertys.lngActID & ")"
-        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Using SQLCom As New SqlCommand(sql, SQLConn)
                 Using SQLReader As SqlDataReader = SQLCom.ExecuteReader
@@ -271,7 +271,7 @@ Public Class MainPage_Orte
         GROUP BY [tbl NK Abschnitte].NKAbschnittID, tblWDTouren.TourNr, tblWDTouren.TourName, tblWDTouren.TourBemerk, tblWDTouren.TourKM, tblWDTouren.Farbe, tblWDTourenStrecken.Einheit, tblWDTourenStrecken.Menge
         HAVING ((([tbl NK Abschnitte].NKAbschnittID)=" & MainPagePropertys.lngActID & "))"
 
-        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Using SQLCom As New SqlCommand(sql, SQLConn)
                 Using SQLReader As SqlDataReader = SQLCom.ExecuteReader
@@ -469,7 +469,7 @@ Public Class MainPage_Orte
             Exit Function
         End If
 
-        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Dim boolCheckDouble As Boolean = True
 

@@ -106,7 +106,7 @@ Public Class MainPage_Spezialitäten
             AND g.Ressource = @Ressource
             AND g.ClientID = @ClientID;"
 
-            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
                 Using SQLCmd As New SqlCommand(strSQL, SQLConn)
 
@@ -139,7 +139,7 @@ Public Class MainPage_Spezialitäten
             AND g.Ressource = @Ressource
             AND g.ClientID = @ClientID;"
 
-            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
                 Using SQLCmd As New SqlCommand(strSQL, SQLConn)
 
@@ -171,7 +171,7 @@ Public Class MainPage_Spezialitäten
         HAVING (NOT (PrüfJahr IS NULL))
         ORDER BY PrüfJahr"
 
-        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Using SQLCmd As New SqlCommand(strSQL, SQLConn)
 
@@ -279,7 +279,7 @@ Public Class MainPage_Spezialitäten
 
         Dim dctExpanders As New Dictionary(Of String, Tuple(Of StackPanel, Expander))
 
-        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Using SQLCmd As New SqlCommand(strSQL, SQLConn)
 
@@ -542,7 +542,7 @@ Public Class MainPage_Spezialitäten
 
             End If
 
-            Using cn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+            Using cn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
                 Dim strSQLResult As String
 
@@ -763,7 +763,7 @@ Public Class MainPage_Spezialitäten
 
         End If
 
-        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
+        Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
 
             Using SQLCmd As New SqlCommand(strSQL, SQLConn)
 

@@ -155,7 +155,7 @@ Module Mod_PageSettings
                 ' objPage is late-bound. Checking for the method first skips pages without
                 ' SetComboboxen instead of relying on the exception.
                 If Not MainPagePropertys.objPage.GetType().GetMethod("SetComboboxen") Is Nothing Then
-                    Using Conn_SQL As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword)
+                    Using Conn_SQL As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 5, True)
                         MainPagePropertys.objPage.SetComboboxen(Conn_SQL)
                     End Using
                 End If
