@@ -1080,6 +1080,7 @@ CREATE TABLE dbo.tblWDTourenStrecken (
     TourID int NOT NULL,
     Abschnitt nvarchar(50) NULL,
     Einheit nvarchar(50) NULL,
+    Menge float NULL, -- the quantity of the section on the tour (MainPage_Orte, tab Touren)
     Sorting int NULL,
     ClientID int NULL
 )
