@@ -30,9 +30,12 @@ Public Module XamlStandIn
                 Dim p = kv.Value.GetType().GetProperty(a.Name.LocalName)
                 If p Is Nothing OrElse Not p.CanWrite Then Continue For
                 If a.Value.StartsWith("{Binding ") Then
-                    p.SetValue(kv.Value, owner.DataContext.GetType().GetProperty(a.Value.Substring(9).TrimEnd("}"c).Trim()).GetValue(owner.DataContext))
+                    ' a binding to the root's DataContext; others (ElementName=..., no DataContext) are left unset
+                    Dim b = owner.DataContext?.GetType().GetProperty(a.Value.Substring(9).TrimEnd("}"c).Trim())
+                    If b IsNot Nothing Then p.SetValue(kv.Value, b.GetValue(owner.DataContext))
                 ElseIf p.PropertyType.IsEnum Then
-                    p.SetValue(kv.Value, [Enum].Parse(p.PropertyType, a.Value))
+                    ' a value the stand-in enum lacks (FontWeight="Medium") is left unset
+                    If [Enum].GetNames(p.PropertyType).Contains(a.Value) Then p.SetValue(kv.Value, [Enum].Parse(p.PropertyType, a.Value))
                 ElseIf p.PropertyType Is GetType(String) OrElse (p.PropertyType Is GetType(Object) AndAlso p.Name <> "Content") Then
                     p.SetValue(kv.Value, a.Value)
                 ElseIf p.PropertyType.IsPrimitive AndAlso Not a.Value.StartsWith("{") Then

@@ -105,7 +105,7 @@ Public Class UC_Combobox
     Public Sub New()
         MyBase.New(New ComboBox)
     End Sub
-    Public Property UC_OnlyListValues As Boolean
+    Public Property UC_OnlyListValues As Boolean = True
     Public ReadOnly Property UC_OnlyListValues_Value As Boolean
         Get
             Return UC_OnlyListValues

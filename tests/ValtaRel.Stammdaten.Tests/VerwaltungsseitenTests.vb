@@ -1,0 +1,275 @@
+' The pages Leistungsbereiche, Material, Lohnzuschläge, Sachbearbeiter, Orte, Kreditorenrechnungen, Spezialitäten,
+' Notizen and Eigene POIs through their own code, each built from its own XAML: a record of the grid shown in its
+' fields (SetFields through each field's title and tblSQLBuColumn row), two fields changed and saved through the page's
+' save, a new record, a mandatory field left empty refused with the page's message.
+Public Class VerwaltungsseitenTests
+    Implements IClassFixture(Of SqlServerFixture)
+
+    Private ReadOnly Db As SqlServerFixture
+
+    Public Sub New(Fixture As SqlServerFixture)
+        Db = Fixture
+    End Sub
+
+    ''' <summary>The given columns of a record, as text.</summary>
+    Private Shared Function Spalten(conn As SqlClient.SqlConnection, Tabelle As String, IDFeld As String, ID As Long, ParamArray Namen() As String) As String()
+        Return Ergebnisse("SELECT " & String.Join(", ", Namen.Select(Function(n) "[" & n & "]")) & " FROM [" & Tabelle & "] WHERE [" & IDFeld & "] = " & ID, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub Notizen()
+        Using conn = Verbinden(Db)
+            Dim K1 As Long = Wert("INSERT INTO tblFieldValue (FieldValue, ClientID, [Group]) VALUES (N'Wartung', @C, N'ObjectNotes'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
+            Dim K2 As Long = Wert("INSERT INTO tblFieldValue (FieldValue, ClientID, [Group]) VALUES (N'Abrechnung', @C, N'ObjectNotes'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
+            Dim ID As Long = Wert("INSERT INTO tblObjectNotes (ClientID, KategorieID, Notiz) VALUES (@C, @K, N'Öl prüfen'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@K", K1)
+            Dim Maske = Seite(Of MainPage_Notizen)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Assert.Equal({"Öl prüfen", "Wartung"}, {Eingabe(Maske.UC_Notiz).Text, Eingabe(Maske.UC_KategorieID).Text})
+
+            Eingabe(Maske.UC_Notiz).Text = "Öl gewechselt"
+            Eingabe(Maske.UC_KategorieID).SelectedValue = K2
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"Öl gewechselt", CStr(K2)}, Spalten(conn, "tblObjectNotes", "ObjectNotesID", ID, "Notiz", "KategorieID"))
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Notiz).Text = "Neue Notiz"
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"Neue Notiz", CStr(Mandant)}, Spalten(conn, "tblObjectNotes", "ObjectNotesID", CLng(Wert("SELECT MAX(ObjectNotesID) FROM tblObjectNotes", conn)), "Notiz", "ClientID"))
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_KategorieID).SelectedValue = K1
+            Meldungen.Clear()
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Sachbearbeiter()
+        Using conn = Verbinden(Db)
+            Dim ID As Long = Wert("INSERT INTO tblSachbearbeiter (ClientID, Anrede, Name, Telefon) VALUES (@C, N'Herr', N'Schmidt', N'0815'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
+            Dim Maske = Seite(Of MainPage_Sachbearbeiter)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Assert.Equal({"Herr", "Schmidt", "0815"}, {Eingabe(Maske.UC_Anrede).Text, Eingabe(Maske.UC_Name).Text, Eingabe(Maske.UC_Telefon).Text})
+
+            Eingabe(Maske.UC_Telefon).Text = "4711"
+            Eingabe(Maske.UC_ZimmerNr).Text = "B 12"
+            Assert.Equal(ID, Aufruf(Maske, "SaveWithoutLockScreen"))
+            Assert.Equal({"4711", "B 12", "Schmidt"}, Spalten(conn, "tblSachbearbeiter", "BearbeiterID", ID, "Telefon", "ZimmerNr", "Name"))
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Anrede).Text = "Frau"
+            Eingabe(Maske.UC_Name).Text = "Weber"
+            Dim Neu As Long = Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"Frau", "Weber", CStr(Mandant), "mmuster"}, Spalten(conn, "tblSachbearbeiter", "BearbeiterID", Neu, "Anrede", "Name", "ClientID", "Username"))
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Telefon).Text = "123"
+            Meldungen.Clear()
+            Assert.Equal(0L, Aufruf(Maske, "SaveWithoutLockScreen"))
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Material()
+        Using conn = Verbinden(Db)
+            Dim ID As Long = Wert("INSERT INTO tblMaterial (ClientID, Material, Artikelnummer, Einheit, Euro) VALUES (@C, N'Splitt 2/5', N'A-1', N't', 12.5); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
+            Dim Maske = Seite(Of MainPage_Material)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Assert.Equal({"Splitt 2/5", "A-1", "t", "12,5"}, {Eingabe(Maske.UC_Material).Text, Eingabe(Maske.UC_Artikelnummer).Text, Eingabe(Maske.UC_Einheit).Text, Eingabe(Maske.UC_Euro).Text})
+
+            Eingabe(Maske.UC_Artikelnummer).Text = "A-2"
+            Eingabe(Maske.UC_Einheit).Text = "kg"
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"A-2", "kg", "Splitt 2/5"}, Spalten(conn, "tblMaterial", "TBID", ID, "Artikelnummer", "Einheit", "Material"))
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Material).Text = "Streusalz"
+            Eingabe(Maske.UC_Euro).Text = "0,8"
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"Streusalz", "0,8", CStr(Mandant)}, Spalten(conn, "tblMaterial", "TBID", CLng(Wert("SELECT MAX(TBID) FROM tblMaterial", conn)), "Material", "Euro", "ClientID"))
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Einheit).Text = "Sack"
+            Meldungen.Clear()
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Lohnzuschlaege()
+        Using conn = Verbinden(Db)
+            Dim ID As Long = Wert("INSERT INTO [tblLohnzuschläge] (ClientID, [Year], Lohnzuschlag, Schlüssel, Lohngruppe) VALUES (@C, @J, N'Sonntag', N'S', N'E5'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
+            Dim Maske = Seite(Of MainPage_Lohnzuschläge)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Assert.Equal({"Sonntag", "S", "E5"}, {Eingabe(Maske.UC_Lohnzuschlag).Text, Eingabe(Maske.UC_Schlüssel).Text, Eingabe(Maske.UC_Lohngruppe).Text})
+
+            Eingabe(Maske.UC_Schlüssel).Text = "SO"
+            Eingabe(Maske.UC_Lohngruppe).Text = "E6"
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"SO", "E6", "Sonntag"}, Spalten(conn, "tblLohnzuschläge", "LohnzuschlagID", ID, "Schlüssel", "Lohngruppe", "Lohnzuschlag"))
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Lohnzuschlag).Text = "Nacht"
+            Eingabe(Maske.UC_ZuschlagsNr).Text = "N1"
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"Nacht", "N1", CStr(Mandant), CStr(Jahr)}, Spalten(conn, "tblLohnzuschläge", "LohnzuschlagID", CLng(Wert("SELECT MAX(LohnzuschlagID) FROM [tblLohnzuschläge]", conn)), "Lohnzuschlag", "ZuschlagsNr", "ClientID", "Year"))
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Schlüssel).Text = "X"
+            Meldungen.Clear()
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Orte()
+        Using conn = Verbinden(Db)
+            Dim ID As Long = Wert("INSERT INTO [tbl NK Abschnitte] (ClientID, Klasse, Zwischen, [NK-Abschnitt], Abschnitt) VALUES (@C, N'B', N'12', N'3', N'B 12  3'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
+            Dim Maske = Seite(Of MainPage_Orte)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Assert.Equal({"B", "12", "3", "B 12  3"}, {Eingabe(Maske.UC_Klasse).Text, Eingabe(Maske.UC_Zwischen).Text, Eingabe(Maske.UC_NKAbschnitt).Text, Eingabe(Maske.UC_Abschnitt).Text})
+
+            ' the page composes the section's name (Abschnitt) from class, Zwischen and number, and refuses a name in use
+            Eingabe(Maske.UC_Zwischen).Text = "14"
+            Eingabe(Maske.UC_NKAbschnitt).Text = "4"
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"14", "4", "B 14  4"}, Spalten(conn, "tbl NK Abschnitte", "NKAbschnittID", ID, "Zwischen", "NK-Abschnitt", "Abschnitt"))
+            Eingabe(Maske.UC_NKAbschnitt).Text = "5"
+            Wert("INSERT INTO [tbl NK Abschnitte] (ClientID, Abschnitt) VALUES (@C, N'B 14  5')", conn, "@C", Mandant)
+            Meldungen.Clear()
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"Der Speichervorgang kann nicht abgeschlossen werden."}, Meldungen)
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Zwischen).Text = "7"
+            Eingabe(Maske.UC_NKAbschnitt).Text = "1"
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"7", "1", " 7  1", CStr(Mandant)}, Spalten(conn, "tbl NK Abschnitte", "NKAbschnittID", CLng(Wert("SELECT MAX(NKAbschnittID) FROM [tbl NK Abschnitte]", conn)), "Zwischen", "NK-Abschnitt", "Abschnitt", "ClientID"))
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Zwischen).Text = "9"
+            Meldungen.Clear()
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Kreditorenrechnungen()
+        Using conn = Verbinden(Db)
+            Dim ID As Long = Wert("INSERT INTO tblRechnungen (ClientID, [Year], Datum, Artikel, Preis) VALUES (@C, @J, '20260115', N'Diesel', 100.5); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
+            Dim Maske = Seite(Of MainPage_Kreditorenrechnungen)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Assert.Equal({"15.01.2026", "Diesel", "100,5"}, {Eingabe(Maske.UC_Datum).Text, Eingabe(Maske.UC_Artikel).Text, Eingabe(Maske.UC_Preis).Text})
+
+            Eingabe(Maske.UC_Artikel).Text = "Heizöl"
+            Eingabe(Maske.UC_Preis).Text = "99,9"
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"Heizöl", "99,9", "15.01.2026"}, Spalten(conn, "tblRechnungen", "RechnID", ID, "Artikel", "Preis", "Datum"))
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Datum).SelectedDate = New Date(2026, 2, 3)
+            Eingabe(Maske.UC_Artikel).Text = "Reifen"
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"03.02.2026", "Reifen", CStr(Mandant), CStr(Jahr)}, Spalten(conn, "tblRechnungen", "RechnID", CLng(Wert("SELECT MAX(RechnID) FROM tblRechnungen", conn)), "Datum", "Artikel", "ClientID", "Year"))
+
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Artikel).Text = "Öl"
+            Meldungen.Clear()
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+        End Using
+    End Sub
+
+    ''' <summary>Eigene POIs: a POI shown, changed and saved into its table (a new one has no TelePOIID, see the report).</summary>
+    <Fact>
+    Public Sub Eigene_POIs()
+        Using conn = Verbinden(Db)
+            Wert("INSERT INTO tblTelePOI (TelePOIID, POIName, StrassenKlasse, Abschnitt, PufferMeter) VALUES (2, N'Schule', N'K', N'K 1', 50)", conn)
+            Dim Maske = Seite(Of MainPage_Admin_POI)(conn)
+            Maske.UC_Flexi.SetFocusonID(2)
+            Assert.Equal({"Schule", "K", "K 1", "50"}, {Eingabe(Maske.UC_POIName).Text, Eingabe(Maske.UC_StrassenKlasse).Text, Eingabe(Maske.UC_Abschnitt).Text, Eingabe(Maske.UC_PufferMeter).Text})
+
+            Eingabe(Maske.UC_POIName).Text = "Grundschule"
+            Eingabe(Maske.UC_PufferMeter).Text = "75,5"
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"Grundschule", "75,5", "K"}, Spalten(conn, "tblTelePOI", "TelePOIID", 2, "POIName", "PufferMeter", "StrassenKlasse"))
+
+            Aufruf(Maske, "btnNew_Click", Nothing, Nothing)
+            Eingabe(Maske.UC_Abschnitt).Text = "L 2"
+            Meldungen.Clear()
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Leistungsbereiche()
+        Using conn = Verbinden(Db)
+            Wert("INSERT INTO [tbl Leistungsbereiche] (LBID, ProbNr, ClientID, [Year], Leistungsbereich, Tätigkeit, Nr) VALUES (501, 10, @C, @J, N'Mähen', N'Grünpflege', N'A')", conn, "@C", Mandant, "@J", Jahr)
+            Dim Maske = Seite(Of MainPage_Leistungsbereiche)(conn)
+            Maske.UC_Flexi.SetFocusonID(501)
+            Assert.Equal({"10", "Mähen", "Grünpflege", "A"}, {Eingabe(Maske.UC_ProbNr).Text, Eingabe(Maske.UC_Leistungsbereich).Text, Eingabe(Maske.UC_Tätigkeit).Text, Eingabe(Maske.UC_Nr).Text})
+
+            Eingabe(Maske.UC_Leistungsbereich).Text = "Mähen Böschung"
+            Eingabe(Maske.UC_Nr).Text = "B"
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"Mähen Böschung", "B", "10"}, Spalten(conn, "tbl Leistungsbereiche", "LBID", 501, "Leistungsbereich", "Nr", "ProbNr"))
+
+            ' a new area: the procedure gives it the client's next number; the page's unit for new areas is "Std."
+            Aufruf(Maske, "btnNew_Click", Nothing, Nothing)
+            Eingabe(Maske.UC_Leistungsbereich).Text = "Winterdienst"
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"11", "Std.", CStr(Jahr)}, Ergebnisse("SELECT ProbNr, LE, [Year] FROM [tbl Leistungsbereiche] WHERE Leistungsbereich = N'Winterdienst'", conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
+
+            Aufruf(Maske, "btnNew_Click", Nothing, Nothing)
+            Eingabe(Maske.UC_Nr).Text = "X"
+            Meldungen.Clear()
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Spezialitaeten()
+        Using conn = Verbinden(Db)
+            Dim Gruppe As Long = Wert("INSERT INTO tblErsatzteilGruppe (ClientID, Ressource, Ersatzteilgruppe) VALUES (@C, N'Personal', N'Schulung'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
+            Dim D1 As Long = Wert("INSERT INTO tblErsatzteilDetails (ErsatzGrID, Langtext) VALUES (@G, N'Ersthelfer'); SELECT SCOPE_IDENTITY()", conn, "@G", Gruppe)
+            Dim D2 As Long = Wert("INSERT INTO tblErsatzteilDetails (ErsatzGrID, Langtext) VALUES (@G, N'Atemschutz'); SELECT SCOPE_IDENTITY()", conn, "@G", Gruppe)
+            Wert("INSERT INTO tblFahrzeugeErsatzteile (ClientID, Kennzeichen, FzErsatzDetail, Datum) VALUES (@C, N'A1', @D, '20250101')", conn, "@C", Mandant, "@D", D2)
+            Dim ID As Long = Wert("INSERT INTO tblFahrzeugeErsatzteile (ClientID, Kennzeichen, FzErsatzDetail, Datum, Besonderheiten) VALUES (@C, N'S7', @D, '20250301', N'Kurs'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@D", D1)
+            Dim Maske = Seite(Of MainPage_Spezialitäten)(conn)
+            ' the persons 003's SetComboSource_Personaldaten lists (by PersNr)
+            Dim Pers = Eingabe(Maske.UC_Pers)
+            Pers.ItemsSource = Ergebnisse("SELECT N'A1' AS PersNr, N'Alt, Anna' AS NameVorname UNION ALL SELECT N'S7', N'Muster, Max'", conn)(0)
+            Pers.SelectedValuePath = "PersNr" : Pers.DisplayMemberPath = "NameVorname"
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Assert.Equal({"01.03.2025", "Kurs", "Muster, Max", CStr(D1)}, {Eingabe(Maske.UC_Datum).Text, Eingabe(Maske.UC_Besonderheit).Text, Pers.Text, CStr(Eingabe(Maske.UC_Ersatzteil).SelectedValue)})
+
+            Eingabe(Maske.UC_Besonderheit).Text = "Kurs mit Prüfung"
+            Eingabe(Maske.UC_Ersatzteil).SelectedValue = D2
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"Kurs mit Prüfung", CStr(D2), "S7"}, Spalten(conn, "tblFahrzeugeErsatzteile", "FzErsatzDetID", ID, "Besonderheiten", "FzErsatzDetail", "Kennzeichen"))
+
+            ' a new one: the page's date of today; the same person and speciality once more is refused
+            Maske.btnNew_Click(Nothing, Nothing)
+            Pers.SelectedValue = "A1"
+            Eingabe(Maske.UC_Ersatzteil).SelectedValue = D1
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"A1", CStr(D1), CStr(Today)}, Spalten(conn, "tblFahrzeugeErsatzteile", "FzErsatzDetID", CLng(Wert("SELECT MAX(FzErsatzDetID) FROM tblFahrzeugeErsatzteile", conn)), "Kennzeichen", "FzErsatzDetail", "Datum"))
+            Maske.btnNew_Click(Nothing, Nothing)
+            Pers.SelectedValue = "A1"
+            Meldungen.Clear()
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+            Eingabe(Maske.UC_Ersatzteil).SelectedValue = D1
+            Meldungen.Clear()
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"Doppelter Datensatz erkannt!"}, Meldungen)
+        End Using
+    End Sub
+End Class
