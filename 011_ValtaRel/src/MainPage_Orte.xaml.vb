@@ -48,7 +48,7 @@ Public Class MainPage_Orte
         ExecStartUpProcedures()
 
 
-        Call PageLoadStartParameter(MainPagePropertys, txtStartmenuUser, Grid_Page, UC_Flexi, UC_Search.Content.children(0), MTC, TabControl_More, btnClosePage, btnRefresh, btnNotchIn, btnNotchOut, btnFavorite, False, True, TimerSetData, , DDB_Help)
+        Call PageLoadStartParameter(MainPagePropertys, txtStartmenuUser, Grid_Page, UC_Flexi, UC_Search.Content.children(0), MTC, TabControl_More, btnClosePage, btnRefresh, btnNotchIn, btnNotchOut, btnFavorite, False, True, TimerSetData, , DDB_Help, True)
 
         ' These references are taken after PageLoadStartParameter. The save code reads and writes
         ' them to compose the section name and street.
