@@ -1129,10 +1129,9 @@ CREATE TABLE dbo.tblWDTourenStrecken (
     TourID int NOT NULL,
     Abschnitt nvarchar(50) NULL,
     Einheit nvarchar(50) NULL,
-    Menge float NULL, -- the quantity of the section on the tour (MainPage_Orte, tab Touren)
+    Menge float NULL, -- the quantity of the section on the tour (MainPage_Orte, tab Touren; Tourenzuweisung)
     Sorting int NULL,
     ClientID int NULL,
-    Menge float NULL,
     Bemerkungen nvarchar(max) NULL
 )
 GO

@@ -332,6 +332,8 @@ Public Class UC_InfoBorder
 End Class
 Public Class UC_Preishistorie
     Inherits UserControl
+    Public Sub SetPreishistorie(ParamArray a() As Object)
+    End Sub
 End Class
 ''' <summary>The main window's parts that the pages reach (status line, notes menu).</summary>
 Public Class MainWindow

@@ -184,18 +184,6 @@ Partial Public Class MainPage_Admin_POI
     Friend UC_Map As UC_Map
 End Class
 
-' the statistics and price history of the pages: what the compiled code calls on them
-Public Class UC_Statistik
-    Inherits UserControl
-    Public Sub SetStatistik(ParamArray a() As Object)
-    End Sub
-End Class
-Public Class UC_Statistik_Series : Inherits UC_Statistik : End Class
-Public Class UC_Preishistorie
-    Inherits UserControl
-    Public Sub SetPreishistorie(ParamArray a() As Object)
-    End Sub
-End Class
 Partial Public Class UC_Flexi
     Public Sub SetOpenArgsFilter(Filter As String)
     End Sub
@@ -204,40 +192,22 @@ Partial Public Class UC_ElementAssigned
     Public Property UC_SubTitleRight As String
     Public Property UC_SubTitleRightForeground As Object
     Public Property UC_EditTag_Value As String
-    Public Property UC_BorderThickness As Thickness
 End Class
 Partial Public Class clsThememanager
-    Public Shared Property Default_Green As New SolidColorBrush
-    Public Shared Property Default_SlateGray_Subtitle As New SolidColorBrush
-    Public Shared Property BorderLine_GrayLight As New SolidColorBrush
-    Public Shared Property Default_Black As New SolidColorBrush
     Public Shared Property Color_Default_Green As Object
 End Class
 
 Namespace Global.System.Windows.Controls
     Partial Public Class MenuItem
-        Public Property IsChecked As Boolean
         Public Property FontWeight As FontWeights
     End Class
     Partial Public Class Expander
         Public Property Padding As Thickness
         Public Property BorderThickness As Thickness
-        Public Property IsExpanded As Boolean
-    End Class
-End Namespace
-Namespace Global.System.Windows.Media
-    Public Class BrushConverter
-        Public Function ConvertFromString(s As String) As Object
-            Return New SolidColorBrush
-        End Function
     End Class
 End Namespace
 
 Partial Public Module Mod_Funktionen
-    ''' <summary>As 011's (Mod_Funktionen.6.vb): the record to jump to from the open arguments, else "0".</summary>
-    Public Function GetJumpToID(Optional StringID As Boolean = False) As String
-        Return If(Len(strActOpenArgs) > 0, strActOpenArgs, If(StringID, "", "0"))
-    End Function
     ''' <summary>The price-history prompt of Mod_Funktionen.12.vb (a date input dialog) when a price field changed.</summary>
     Public Function CheckEPreisHistory(strIDValue As String, strInternValue As String, strExternValue As String, Kategorie As String, boolnew As Boolean, lstCheckChanges As List(Of Object), ColIDIntern As Long, ColIDExtern As Long, SQLConn As SqlClient.SqlConnection) As Task
         Return Task.CompletedTask

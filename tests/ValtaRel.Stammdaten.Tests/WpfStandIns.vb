@@ -820,5 +820,10 @@ Namespace Global.cyneren.base
         Public Shared Function GetReverseColor(backBrush As Object, Optional dblBrightness As Double = 0.55) As Object
             Return backBrush
         End Function
+        ''' <summary>As 003's: an Access colour number (0x00BBGGRR) as "#RRGGBB" (003's class can't load here: its brushes).</summary>
+        Public Shared Function GetHexFromAccess(accessColor As Integer) As String
+            Dim c = System.Drawing.ColorTranslator.FromOle(accessColor)
+            Return "#" & c.R.ToString("X2") & c.G.ToString("X2") & c.B.ToString("X2")
+        End Function
     End Class
 End Namespace
