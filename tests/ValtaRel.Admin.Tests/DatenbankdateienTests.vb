@@ -16,7 +16,7 @@ Public Class DatenbankdateienTests
     End Sub
 
     ''' <summary>The statement with the database's name in its one parameter, as the pages pass it.</summary>
-    Private Shared Function Abfrage(conn As SqlConnection, strSQL As String, strParameter As String) As DataTable
+    Friend Shared Function Abfrage(conn As SqlConnection, strSQL As String, strParameter As String) As DataTable
         Using cmd As New SqlCommand(strSQL, conn)
             cmd.Parameters.AddWithValue(strParameter, SqlServerFixture.Database)
             Dim dt As New DataTable

@@ -14,18 +14,6 @@ Public Class ServerstatistikTests
         Db = Fixture
     End Sub
 
-    ''' <summary>The statement with the database's name as @DbName, as the pages pass it.</summary>
-    Private Shared Function Abfrage(conn As SqlConnection, strSQL As String) As DataTable
-        Using cmd As New SqlCommand(strSQL, conn)
-            cmd.Parameters.AddWithValue("@DbName", SqlServerFixture.Database)
-            Dim dt As New DataTable
-            Using rd = cmd.ExecuteReader()
-                dt.Load(rd)
-            End Using
-            Return dt
-        End Using
-    End Function
-
     Private Function Verbindung(Optional strDatenbank As String = SqlServerFixture.Database) As SqlConnection
         Return SQL.MakeNewSQLConnection(Db.Server, strDatenbank, "sa", "", 5, True)
     End Function
@@ -34,7 +22,7 @@ Public Class ServerstatistikTests
     Public Async Function Statistiken_kommen_aus_dem_Server_selbst() As Task
         Using conn = Verbindung(), Halter = Verbindung(), Wartender = Verbindung()
             ' Active sessions: the asking request itself, with its own text.
-            Dim Eigene = Abfrage(conn, Anweisung(Seite, "ORDER BY r.total_elapsed_time DESC")).Rows.Cast(Of DataRow).Single()
+            Dim Eigene = DatenbankdateienTests.Abfrage(conn, Anweisung(Seite, "ORDER BY r.total_elapsed_time DESC"), "@DbName").Rows.Cast(Of DataRow).Single()
             Assert.Equal(CInt(Lies(conn, "SELECT @@SPID").Rows(0)(0)), CInt(Eigene("session_id")))
             Assert.Contains("sys.dm_exec_sessions", CStr(Eigene("SqlText")))
 
@@ -46,7 +34,7 @@ Public Class ServerstatistikTests
             Dim i = 0
             Do
                 Threading.Thread.Sleep(50)
-                Blockiert = Abfrage(conn, Anweisung(Seite, "AND r.blocking_session_id <> 0"))
+                Blockiert = DatenbankdateienTests.Abfrage(conn, Anweisung(Seite, "AND r.blocking_session_id <> 0"), "@DbName")
                 i += 1
             Loop Until Blockiert.Rows.Count > 0 OrElse i > 100
             Assert.Equal(HalterSpid, CInt(Blockiert.Rows.Cast(Of DataRow).Single()("blocking_session_id")))
@@ -54,8 +42,8 @@ Public Class ServerstatistikTests
             Await Warten
 
             ' CPU and memory of the server's process, the wait statistics it does not keep.
-            Assert.InRange(CInt(Abfrage(conn, Anweisung(Seite, "RING_BUFFER_SCHEDULER_MONITOR")).Rows(0)("SqlCPUPercent")), 0, 100)
-            Dim RAM = Abfrage(conn, Anweisung(Seite, "AS SqlUsedMemoryMB")).Rows(0)
+            Assert.InRange(CInt(DatenbankdateienTests.Abfrage(conn, Anweisung(Seite, "RING_BUFFER_SCHEDULER_MONITOR"), "@DbName").Rows(0)("SqlCPUPercent")), 0, 100)
+            Dim RAM = DatenbankdateienTests.Abfrage(conn, Anweisung(Seite, "AS SqlUsedMemoryMB"), "@DbName").Rows(0)
             Assert.True(CDbl(RAM("SqlUsedMemoryMB")) > 0 AndAlso CInt(RAM("SqlMaxMemoryMB")) > 0)
             Assert.InRange(CInt(RAM("SqlUsedPercentOfMax")), 0, 100)
             Dim Waits = Await New clsSqlPerfTester().ReadWaitStats(conn)
@@ -72,7 +60,7 @@ Public Class ServerstatistikTests
 
             ' DBCC CHECKDB finds nothing in a sound database; SHRINKFILE of the data file and of the log (emptied).
             Const Pruefung As String = "MainPage_MainSettings.10.xaml.vb"
-            Assert.Equal(0, Abfrage(conn, Anweisung(Pruefung, "DBCC CHECKDB") & SqlServerFixture.Database & Anweisung(Pruefung, "') WITH NO_INFOMSGS")).Rows.Count)
+            Assert.Equal(0, DatenbankdateienTests.Abfrage(conn, Anweisung(Pruefung, "DBCC CHECKDB") & SqlServerFixture.Database & Anweisung(Pruefung, "') WITH NO_INFOMSGS"), "@DbName").Rows.Count)
             Using Master = Verbindung("master")
                 For Each strDatei In {SqlServerFixture.Database, SqlServerFixture.Database & "_log"}
                     Call New SqlCommand(Anweisung("MainPage_MainSettings.vb", "DECLARE @sql NVARCHAR(MAX)", SqlServerFixture.Database, strDatei, 1), Master).ExecuteNonQuery()
