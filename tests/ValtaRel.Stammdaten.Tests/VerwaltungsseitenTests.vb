@@ -144,6 +144,8 @@ Public Class VerwaltungsseitenTests
             Aufruf(Maske, "SaveWithoutLockScreen")
             Assert.Equal({"Der Speichervorgang kann nicht abgeschlossen werden."}, Meldungen)
 
+            ' the refused change keeps Neu hidden until it is aborted
+            Aufruf(Maske, "BtnAbort_Click", Nothing, Nothing)
             Maske.btnNew_Click(Nothing, Nothing)
             Eingabe(Maske.UC_Zwischen).Text = "7"
             Eingabe(Maske.UC_NKAbschnitt).Text = "1"
