@@ -1,6 +1,7 @@
 // Stand-in for Microsoft SQL Server: value conversions and the T-SQL built-in functions (registered in SQLite).
 using System.Globalization;
 using System.Text;
+using System.Text.RegularExpressions;
 using Microsoft.Data.Sqlite;
 
 namespace SqlServerStandIn;
@@ -366,7 +367,33 @@ public static class Conv
         });
         c.CreateFunction("tsql_parsename", (object n, object p) => Session.ParseName(n, p), isDeterministic: true);
         c.CreateFunction("tsql_xmlvalue", (object x, object p) => Session.XmlValue(x, p), isDeterministic: true);
+        // the collations COLLATE names (Translate.cs Collate): SQL Server's case and accent sensitivity
+        foreach (var (name, o) in new[] { ("ci_ai", CompareOptions.IgnoreCase | CompareOptions.IgnoreNonSpace), ("ci_as", CompareOptions.IgnoreCase),
+                                          ("cs_ai", CompareOptions.IgnoreNonSpace), ("cs_as", CompareOptions.None) })
+        {
+            c.CreateCollation("tsql_" + name, (a, b) => Inv.CompareInfo.Compare(a, b, o));
+        }
+        c.CreateFunction("tsql_like", (object v, object p, object esc, string coll) => IsNull(v) || IsNull(p) ? null : (object)(Like(ToText(v), ToText(p), IsNull(esc) ? "" : ToText(esc), coll) ? 1L : 0L), isDeterministic: true);
         Geo.Register(c, s);
+    }
+
+    /// <summary>T-SQL LIKE (%, _, [set], [^set], ESCAPE) under a collation's case (ci/cs) and accent (ai/as) sensitivity.</summary>
+    public static bool Like(string v, string p, string esc, string coll)
+    {
+        static string NoAccents(string t) => string.Concat(t.Normalize(NormalizationForm.FormD).Where(ch => CharUnicodeInfo.GetUnicodeCategory(ch) != UnicodeCategory.NonSpacingMark));
+        if (coll.EndsWith("ai")) { v = NoAccents(v); p = NoAccents(p); }
+        var re = new StringBuilder("^");
+        for (int i = 0; i < p.Length; i++)
+        {
+            int close = p[i] == '[' ? p.IndexOf(']', Math.Min(i + 2, p.Length)) : -1;
+            if (esc.Length > 0 && p[i] == esc[0] && i + 1 < p.Length) re.Append(Regex.Escape(p[++i].ToString()));
+            else if (p[i] == '%') re.Append(".*");
+            else if (p[i] == '_') re.Append('.');
+            else if (close > 0) { re.Append('[').Append(p[(i + 1)..close].Replace("\\", "\\\\").Replace("[", "\\[")).Append(']'); i = close; }
+            else re.Append(Regex.Escape(p[i].ToString()));
+        }
+        var opt = RegexOptions.Singleline | (coll.StartsWith("ci") ? RegexOptions.IgnoreCase | RegexOptions.CultureInvariant : 0);
+        return Regex.IsMatch(v, re.Append('$').ToString(), opt);
     }
 
     static object Sql(object v) => v is DBNull ? null : v;

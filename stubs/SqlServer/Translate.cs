@@ -231,6 +231,33 @@ public sealed class Translator
         OffsetFetch(ns);
         NestedJoins(ns);
         Plus(ns);
+        Collate(ns);
+    }
+
+    // COLLATE <SQL Server collation>: its case and accent sensitivity (_CI/_CS, _AI/_AS; _BIN binary) as a collation
+    // registered in Conv.Register; SQLite's LIKE ignores collations, so a LIKE on a collated operand is tsql_like under it
+    void Collate(List<Node> ns)
+    {
+        for (int i = 1; i + 1 < ns.Count; i++)
+        {
+            if (!ns[i].Word("COLLATE") || ns[i].Out != null || !IsName(ns[i + 1])) continue;
+            var name = ns[i + 1].T.Text.ToUpperInvariant();
+            var coll = name.Contains("_BIN") ? null : (name.Contains("_CS") ? "cs" : "ci") + (name.Contains("_AI") ? "_ai" : "_as");
+            ns[i + 1].Out = coll == null ? "BINARY" : "tsql_" + coll;
+            int k = i + 2, e = i + 3, j = i - 1;
+            bool not = k < ns.Count && ns[k].Word("NOT");
+            if (not) { k++; e++; }
+            var pat = coll != null && k < ns.Count && ns[k].Word("LIKE") ? ReadTerm(ns, ref e) : null;
+            if (pat == null) continue;
+            var esc = "NULL";
+            if (e + 1 < ns.Count && ns[e].Word("ESCAPE")) { esc = Emit(ns[e + 1]); e += 2; }
+            if (ns[j].IsGroup && !ns[j].IsCase && j > 0 && IsName(ns[j - 1])) j--;
+            while (j >= 2 && ns[j - 1].T?.Kind == K.Dot && IsName(ns[j - 2])) j -= 2;
+            var raw = Node.Raw($"{(not ? "NOT " : "")}tsql_like({Emit(ns.GetRange(j, i - j))}, {Emit(pat)}, {esc}, '{coll}')");
+            ns.RemoveRange(j, e - j);
+            ns.Insert(j, raw);
+            i = j;
+        }
     }
 
     // ---------- geography: geography::Point(...), x.STIntersects(...), x.Lat -> geo_static / geo_call (Geo.cs) ----------
