@@ -445,11 +445,16 @@ FROM dbo.tblDragAndDrop d
 GO
 
 -- Telematics (Telematik.vb). POIs: roads/areas imported from OSM or drawn by the customer (TelePOIID: customer
--- POIs count up from 2, imported ones down from -2 through the sequence TelePOIID_down). geomString is the
+-- POIs count up from 2 through the sequence TelePOIID_up, the column's default for a row that names no TelePOIID,
+-- as 011's Eigene POIs save it; imported ones down from -2 through the sequence TelePOIID_down). geomString is the
 -- '|'-separated coordinate text the geography is built from.
+IF OBJECT_ID(N'dbo.TelePOIID_up') IS NULL
+CREATE SEQUENCE dbo.TelePOIID_up AS int START WITH 2 INCREMENT BY 1
+GO
+
 IF OBJECT_ID(N'dbo.tblTelePOI') IS NULL
 CREATE TABLE dbo.tblTelePOI (
-    TelePOIID int NOT NULL PRIMARY KEY,
+    TelePOIID int NOT NULL PRIMARY KEY DEFAULT (NEXT VALUE FOR dbo.TelePOIID_up),
     POIName nvarchar(255) NULL,
     POITypID int NULL, -- 1: road with NK section and buffer area, 2: residential street (MaxKM -999)
     geomString nvarchar(max) NULL,

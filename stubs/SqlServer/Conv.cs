@@ -374,6 +374,14 @@ public static class Conv
             c.CreateCollation("tsql_" + name, (a, b) => Inv.CompareInfo.Compare(a, b, o));
         }
         c.CreateFunction("tsql_like", (object v, object p, object esc, string coll) => IsNull(v) || IsNull(p) ? null : (object)(Like(ToText(v), ToText(p), IsNull(esc) ? "" : ToText(esc), coll) ? 1L : 0L), isDeterministic: true);
+        // a column's DEFAULT (NEXT VALUE FOR seq) (Translate.cs ColumnDef), as Session.Command takes NEXT VALUE FOR
+        c.CreateFunction("tsql_nextval", (string seq) =>
+        {
+            using var sc = c.CreateCommand();
+            sc.CommandText = "UPDATE __seq SET nextval = nextval + inc WHERE name = $n COLLATE NOCASE RETURNING nextval - inc";
+            sc.Parameters.AddWithValue("$n", seq);
+            return sc.ExecuteScalar() ?? throw new TsqlException(208, $"Invalid object name '{seq}'.");
+        });
         Geo.Register(c, s);
     }
 

@@ -1126,6 +1126,8 @@ public sealed class Translator
                 Transform(e);
                 def = Emit(e);
                 if (!def.StartsWith('(')) def = "(" + def + ")";
+                // DEFAULT (NEXT VALUE FOR seq): the sequence's next value for each row that gives the column none
+                foreach (var (p, seq) in Sequences.Where(q => def.Contains(q.param)).ToList()) { def = def.Replace(p, $"tsql_nextval({Q(seq)})"); Sequences.Remove((p, seq)); }
             }
             else if (n.Word("CHECK")) i++;
         }

@@ -187,11 +187,11 @@ Public Class VerwaltungsseitenTests
         End Using
     End Sub
 
-    ''' <summary>Eigene POIs: a POI shown, changed and saved into its table (a new one has no TelePOIID, see the report).</summary>
+    ''' <summary>Eigene POIs: a POI shown, changed and saved into its table; a new one numbered by TelePOIID_up.</summary>
     <Fact>
     Public Sub Eigene_POIs()
         Using conn = Verbinden(Db)
-            Wert("INSERT INTO tblTelePOI (TelePOIID, POIName, StrassenKlasse, Abschnitt, PufferMeter) VALUES (2, N'Schule', N'K', N'K 1', 50)", conn)
+            Wert("INSERT INTO tblTelePOI (POIName, StrassenKlasse, Abschnitt, PufferMeter) VALUES (N'Schule', N'K', N'K 1', 50)", conn)
             Dim Maske = Seite(Of MainPage_Admin_POI)(conn)
             Maske.UC_Flexi.SetFocusonID(2)
             Assert.Equal({"Schule", "K", "K 1", "50"}, {Eingabe(Maske.UC_POIName).Text, Eingabe(Maske.UC_StrassenKlasse).Text, Eingabe(Maske.UC_Abschnitt).Text, Eingabe(Maske.UC_PufferMeter).Text})
@@ -200,6 +200,12 @@ Public Class VerwaltungsseitenTests
             Eingabe(Maske.UC_PufferMeter).Text = "75,5"
             Aufruf(Maske, "SaveWithoutLockScreen")
             Assert.Equal({"Grundschule", "75,5", "K"}, Spalten(conn, "tblTelePOI", "TelePOIID", 2, "POIName", "PufferMeter", "StrassenKlasse"))
+
+            Aufruf(Maske, "btnNew_Click", Nothing, Nothing)
+            Eingabe(Maske.UC_POIName).Text = "Kindergarten"
+            Eingabe(Maske.UC_Abschnitt).Text = "L 2"
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"Kindergarten", "L 2"}, Spalten(conn, "tblTelePOI", "TelePOIID", 3, "POIName", "Abschnitt"))
 
             Aufruf(Maske, "btnNew_Click", Nothing, Nothing)
             Eingabe(Maske.UC_Abschnitt).Text = "L 2"
