@@ -114,11 +114,6 @@ Public Class SubPage_Personaldaten_EditFehlzeiten
                                         .UC_ElementBackground = colFarbe
                                     }
 
-                        ' Clicking the entry opens it for editing, as in Page_EditKolonne: MI_Edit_Click reads the Tag
-                        ' (0 = ID, 1 = name, 2 = short name).
-                        UC_Element.Tag = New List(Of String) From {SQLRead.Item("FehlzeitenID"), strTitle, strKurzBez}
-                        AddHandler UC_Element.MouseUp, AddressOf MI_Edit_Click
-
                         SP_Elements.Children.Add(UC_Element)
 
                     End While
@@ -253,7 +248,7 @@ Public Class SubPage_Personaldaten_EditFehlzeiten
 
 
     Private Async Sub SaveData()
-        ' Order matters: field validation, then the duplicate check, then the insert (an edit: the update). Each failure
+        ' Order matters: field validation, then the duplicate check, then the insert. Each failure
         ' exits before anything is written.
         Dim strValidateValues As String = CheckBeforeSave(Me)
         If Len(strValidateValues) > 0 Then
@@ -272,32 +267,20 @@ Public Class SubPage_Personaldaten_EditFehlzeiten
             Dim lngFehlzeitID As Integer = cboReferenz.SelectedValue
 
             Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
-                If ByteStatus = 2 Then
-                    ' An entry opened for editing (MI_Edit_Click) keeps its ID: its name and short name change, as
-                    ' Page_EditKolonne saves an edit (the procedure below would add a second type).
-                    Using SQLCmd As New SqlCommand("UPDATE tblFehlzeiten SET Fehlzeiten=@strFehlzeit, Kurzbez=@strKurzBez WHERE FehlzeitenID=@ID AND ClientID=@ClientID", SQLConn)
-                        SQLCmd.Parameters.AddWithValue("@strFehlzeit", strFehlzeit)
-                        SQLCmd.Parameters.AddWithValue("@strKurzBez", strKurzbez)
-                        SQLCmd.Parameters.Add("@ID", SqlDbType.Int).Value = UC_ID.Content.children(0).text
-                        SQLCmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
-                        SQLCmd.ExecuteNonQuery()
-                    End Using
-                Else
-                    Using SQLCmd As New SqlCommand("Planer_Create_Fehlzeit", SQLConn)
-                        SQLCmd.CommandType = CommandType.StoredProcedure
+                Using SQLCmd As New SqlCommand("Planer_Create_Fehlzeit", SQLConn)
+                    SQLCmd.CommandType = CommandType.StoredProcedure
 
-                        SQLCmd.Parameters.AddWithValue("@strFehlzeit", strFehlzeit)
-                        SQLCmd.Parameters.AddWithValue("@strProbNr", strProbNr)
-                        SQLCmd.Parameters.AddWithValue("@intCLientID", lngActClientID)
-                        SQLCmd.Parameters.AddWithValue("@intYear", lngActYear)
-                        SQLCmd.Parameters.AddWithValue("@strKurzBez", strKurzbez)
-                        SQLCmd.Parameters.AddWithValue("@bitOhneLohnfortzahlung", boolOhneLohn)
-                        SQLCmd.Parameters.AddWithValue("@intAntragFehlzeitID", lngFehlzeitID)
-                        SQLCmd.Parameters.AddWithValue("@strUserName", strActUsername)
+                    SQLCmd.Parameters.AddWithValue("@strFehlzeit", strFehlzeit)
+                    SQLCmd.Parameters.AddWithValue("@strProbNr", strProbNr)
+                    SQLCmd.Parameters.AddWithValue("@intCLientID", lngActClientID)
+                    SQLCmd.Parameters.AddWithValue("@intYear", lngActYear)
+                    SQLCmd.Parameters.AddWithValue("@strKurzBez", strKurzbez)
+                    SQLCmd.Parameters.AddWithValue("@bitOhneLohnfortzahlung", boolOhneLohn)
+                    SQLCmd.Parameters.AddWithValue("@intAntragFehlzeitID", lngFehlzeitID)
+                    SQLCmd.Parameters.AddWithValue("@strUserName", strActUsername)
 
-                        SQLCmd.ExecuteNonQuery()
-                    End Using
-                End If
+                    SQLCmd.ExecuteNonQuery()
+                End Using
             End Using
 
             ' Reload before switching back to the list so the new type is shown and counted.

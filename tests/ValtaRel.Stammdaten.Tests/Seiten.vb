@@ -84,25 +84,6 @@ Partial Public Class SubPage_Lieferanten_Ansprechpartner
     Friend btnAbort, btnSave As Button
 End Class
 
-Partial Public Class SubPage_Personaldaten_EditFehlzeiten
-    Inherits Page
-    Public Sub New()
-        XamlStandIn.Load(Me, "SubPage_Personaldaten_EditFehlzeiten.xaml")
-    End Sub
-    Friend Grid_Page As Grid
-    Friend TeBloTitle, TeBloAnzahl As TextBlock
-    Friend MATC As MetroAnimatedTabControl
-    Friend Ansicht_Verwaltung, Ansicht_AnlegenEditieren As MetroTabItem
-    Friend btnNew, btnAbort, btnSave As Button
-    Friend UC_Search As UC_TextboxSearch
-    Friend UC_NoData As UC_ElementNotAssigned
-    Friend SP_Elements As StackPanel
-    Friend UC_ID As UC_TextboxNumbers
-    Friend UC_Fehlzeit, UC_Kurzbezeichnung As UC_TextboxText
-    Friend UC_ProbNr, UC_Referenz As UC_Combobox
-    Friend UC_OhneLFZ As UC_ToggleSwitch
-End Class
-
 Partial Public Class SubPage_Fremdgeraete_Neu
     Inherits Page
     Public Sub New()

@@ -444,9 +444,6 @@ Partial Public Module Mod_Funktionen
     End Sub
     Public Sub ShowLoading_Page(Show As Boolean, LoadingObject As Object)
     End Sub
-    ''' <summary>011's (Mod_Funktionen.7.vb) reloads the open page after a dialog saved; no page behind the dialogs here.</summary>
-    Public Sub RefreshPageData(Optional RefreshComboboxen As Boolean = True, Optional RefreshFlexi As Boolean = True, Optional RefreshSpecial As Boolean = False)
-    End Sub
     ''' <summary>The modules the user may open beyond the page (011: tblUserObjectAccess); the tests grant them here.</summary>
     Public ModulZugriff As New HashSet(Of Long)
     Public Function CheckIsModulAccess(DBObjectID As Long) As Boolean

@@ -108,21 +108,4 @@ Public Class TabellenTests
             Assert.Equal({Kolonnen(0)}, Ergebnisse("SELECT KolID FROM tblPersonalkolonne WHERE KolID IN (" & String.Join(",", Kolonnen) & ")", conn)(0).Rows.Cast(Of DataRow).Select(Function(r) CLng(r(0))))
         End Using
     End Sub
-
-    ''' <summary>Fehlzeiten bearbeiten (its own code and XAML): an entry clicked opens in the edit tab with its values; a change saved.</summary>
-    <Fact>
-    Public Sub Fehlzeit_anklicken_aendern()
-        Using conn = Verbinden(Db)
-            Wert("INSERT INTO tblFehlzeiten (FehlzeitenID, ClientID, Fehlzeiten, Kurzbez) VALUES (7, @C, N'Urlaub', N'U')", conn, "@C", Mandant)
-            Dim Maske = Seite(Of SubPage_Personaldaten_EditFehlzeiten)(conn)
-            Dim Eintrag = Maske.SP_Elements.Children.Cast(Of UC_ElementAssigned).Single(Function(u) u.UC_Title = "Urlaub")
-            CType(GetType(UIElement).GetField("MouseUpEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Eintrag), [Delegate]).DynamicInvoke(Eintrag, Nothing)
-            Assert.Equal({"1", "7", "Urlaub", "U"}, {CStr(Maske.MATC.SelectedIndex), Eingabe(Maske.UC_ID).Text, Eingabe(Maske.UC_Fehlzeit).Text, Eingabe(Maske.UC_Kurzbezeichnung).Text})
-
-            Eingabe(Maske.UC_Fehlzeit).Text = "Jahresurlaub"
-            Eingabe(Maske.UC_Kurzbezeichnung).Text = "JU"
-            Aufruf(Maske, "btnSave_Click", Nothing, Nothing)
-            Assert.Equal({"7|Jahresurlaub|JU"}, Ergebnisse("SELECT CONCAT(FehlzeitenID, '|', Fehlzeiten, '|', Kurzbez) FROM tblFehlzeiten WHERE ClientID = @C", conn, "@C", Mandant)(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
-        End Using
-    End Sub
 End Class
