@@ -375,14 +375,17 @@ public static class Conv
         }
         c.CreateFunction("tsql_like", (object v, object p, object esc, string coll) => IsNull(v) || IsNull(p) ? null : (object)(Like(ToText(v), ToText(p), IsNull(esc) ? "" : ToText(esc), coll) ? 1L : 0L), isDeterministic: true);
         // a column's DEFAULT (NEXT VALUE FOR seq) (Translate.cs ColumnDef), as Session.Command takes NEXT VALUE FOR
-        c.CreateFunction("tsql_nextval", (string seq) =>
-        {
-            using var sc = c.CreateCommand();
-            sc.CommandText = "UPDATE __seq SET nextval = nextval + inc WHERE name = $n COLLATE NOCASE RETURNING nextval - inc";
-            sc.Parameters.AddWithValue("$n", seq);
-            return sc.ExecuteScalar() ?? throw new TsqlException(208, $"Invalid object name '{seq}'.");
-        });
+        c.CreateFunction("tsql_nextval", (string seq) => NextValue(c, seq));
         Geo.Register(c, s);
+    }
+
+    /// <summary>NEXT VALUE FOR seq: the sequence's current value, which then moves on by its increment.</summary>
+    public static object NextValue(SqliteConnection c, string seq)
+    {
+        using var sc = c.CreateCommand();
+        sc.CommandText = "UPDATE __seq SET nextval = nextval + inc WHERE name = $n COLLATE NOCASE RETURNING nextval - inc";
+        sc.Parameters.AddWithValue("$n", seq);
+        return sc.ExecuteScalar() ?? throw new TsqlException(208, $"Invalid object name '{seq}'.");
     }
 
     /// <summary>T-SQL LIKE (%, _, [set], [^set], ESCAPE) under a collation's case (ci/cs) and accent (ai/as) sensitivity.</summary>

@@ -850,14 +850,7 @@ public sealed partial class Session : IDisposable
             if (val is string s && !(var.Type ?? "").Replace(" ", "").EndsWith("(max)", StringComparison.OrdinalIgnoreCase) && Translator.NormalizeDateLiteral(s) is string d) val = d;
             cmd.Parameters.AddWithValue(v, val);
         }
-        foreach (var (p, seq) in tr.Sequences)
-        {
-            using var sc = _c.CreateCommand();
-            sc.CommandText = "UPDATE __seq SET nextval = nextval + inc WHERE name = $n COLLATE NOCASE RETURNING nextval - inc";
-            sc.Parameters.AddWithValue("$n", seq);
-            var val = sc.ExecuteScalar() ?? throw new TsqlException(208, $"Invalid object name '{seq}'.");
-            cmd.Parameters.AddWithValue(p, val);
-        }
+        foreach (var (p, seq) in tr.Sequences) cmd.Parameters.AddWithValue(p, Conv.NextValue(_c, seq));
         return cmd;
     }
 
