@@ -337,6 +337,7 @@ CREATE TABLE dbo.tblRechnungen (
     KostenstDetID int NULL,
     VerwHauhsID int NULL,
     VerwKostenstID int NULL,
+    HÜL nvarchar(50) NULL, HÜLFremd nvarchar(50) NULL, Maßnahme nvarchar(255) NULL, Kostenträger nvarchar(100) NULL, -- Kreditorenrechnungen' fields
     [User] nvarchar(100) NULL,
     [Timestamp] datetime NULL
 )
@@ -1101,6 +1102,8 @@ CREATE TABLE dbo.tblMaterial (
     PreisMethode nvarchar(50) NULL,
     [Delete] bit NOT NULL DEFAULT (0),
     NotMWBerechnen bit NOT NULL DEFAULT (0),
+    Materialverfügbarkeit nvarchar(100) NULL,
+    FürReporter bit NOT NULL DEFAULT (0),
     [User] nvarchar(100) NULL,
     [Timestamp] datetime NULL
 )
@@ -1369,11 +1372,15 @@ GO
 -- the area's ProbNr: a changed ProbNr is handed on to it.
 ALTER TABLE dbo.[tbl Leistungsbereiche] ADD IsDeleted bit NOT NULL DEFAULT (0), GrobNr int NULL, ProdID int NULL, LE nvarchar(50) NULL,
     InTBBuch bit NOT NULL DEFAULT (0), Abschnitt nvarchar(255) NULL, AllgemeinPos bit NOT NULL DEFAULT (0), Nr nvarchar(50) NULL, Budget float NULL,
-    VordefKosten float NULL, VerwHauhsID int NULL, LohnzuschlID int NULL, RaeumStreu int NULL, [User] nvarchar(100) NULL, [Timestamp] datetime NULL
+    VordefKosten float NULL, VerwHauhsID int NULL, LohnzuschlID int NULL, RaeumStreu int NULL, FehlzLohnschlüssel nvarchar(50) NULL,
+    [User] nvarchar(100) NULL, [Timestamp] datetime NULL
 GO
 
 -- Wage supplements: Verarbeitung (how payroll takes it) limits the ones a performance area may carry.
-ALTER TABLE dbo.[tblLohnzuschläge] ADD Verarbeitung int NULL
+ALTER TABLE dbo.[tblLohnzuschläge] ADD Verarbeitung int NULL, ZuschlagsArtID int NULL, Schlüssel nvarchar(50) NULL, LohnBesonderheiten int NULL,
+    Euro float NULL, StandardÜabfeiern bit NOT NULL DEFAULT (0), BesRB float NULL, ProzenteZeitausgleich float NULL, AutoBuchAbUeStd nvarchar(50) NULL,
+    StandardEZ nvarchar(50) NULL, ZuschlagsNr nvarchar(50) NULL, Personengruppe nvarchar(50) NULL, Lohngruppe nvarchar(50) NULL,
+    [User] nvarchar(100) NULL, [Timestamp] datetime NULL
 GO
 
 -- The areas offered in combo boxes (Fehlzeiten): "ProbNr Leistungsbereich".
@@ -2282,35 +2289,11 @@ GO
 -- same column): each field of the page's XAML names its row by UC_ColumnID; ColumnName is the column of the page's grid
 -- source and save; ColumnType as Mod_Save reads it (1 yes/no, 4 number, 8 date, 0 text). The Orte fields Klasse,
 -- Zwischen and NK-Abschnitt keep the ids the page's save code checks for its name test. First the columns the pages'
--- fields name and their tables lacked.
+-- fields name in tables of 003 (the columns of this file's tables stand in their definitions above).
 
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl Leistungsbereiche' AND COLUMN_NAME = N'FehlzLohnschlüssel')
-ALTER TABLE dbo.[tbl Leistungsbereiche] ADD FehlzLohnschlüssel nvarchar(50) NULL
-GO
-
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblMaterial' AND COLUMN_NAME = N'Materialverfügbarkeit')
-ALTER TABLE dbo.[tblMaterial] ADD Materialverfügbarkeit nvarchar(100) NULL, FürReporter bit NOT NULL DEFAULT (0)
-GO
-
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblLohnzuschläge' AND COLUMN_NAME = N'ZuschlagsArtID')
-ALTER TABLE dbo.[tblLohnzuschläge] ADD ZuschlagsArtID int NULL, Schlüssel nvarchar(50) NULL, LohnBesonderheiten int NULL, Euro float NULL,
-    StandardÜabfeiern bit NOT NULL DEFAULT (0), BesRB float NULL, ProzenteZeitausgleich float NULL, AutoBuchAbUeStd nvarchar(50) NULL,
-    StandardEZ nvarchar(50) NULL, ZuschlagsNr nvarchar(50) NULL, Personengruppe nvarchar(50) NULL, [User] nvarchar(100) NULL, [Timestamp] datetime NULL
-GO
-
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblLohnzuschläge' AND COLUMN_NAME = N'Lohngruppe')
-ALTER TABLE dbo.[tblLohnzuschläge] ADD Lohngruppe nvarchar(50) NULL
-GO
-
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl NK Abschnitte' AND COLUMN_NAME = N'BetriebsID')
 ALTER TABLE dbo.[tbl NK Abschnitte] ADD BetriebsID int NULL, ScanID int NULL, Knoten nvarchar(255) NULL, MeterOD float NULL, FreieStrecke float NULL, Budget float NULL
 GO
 
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblRechnungen' AND COLUMN_NAME = N'HÜL')
-ALTER TABLE dbo.[tblRechnungen] ADD HÜL nvarchar(50) NULL, HÜLFremd nvarchar(50) NULL, Maßnahme nvarchar(255) NULL, Kostenträger nvarchar(100) NULL
-GO
-
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblObjectNotes' AND COLUMN_NAME = N'Notiz')
 ALTER TABLE dbo.[tblObjectNotes] ADD Notiz nvarchar(max) NULL
 GO
 
