@@ -245,15 +245,3 @@ Namespace Global.cyneren.base
         Public Shared Sub SetComboSource_Personaldaten(ParamArray a() As Object) : End Sub
     End Class
 End Namespace
-''' <summary>A titled group box: its UC_Content (the Lohnzuschläge fields) is its logical content.</summary>
-Public Class UC_GroupboxTitle
-    Inherits ContentControl
-    Public Property UC_Content As Object
-        Get
-            Return Content
-        End Get
-        Set(value As Object)
-            Content = value
-        End Set
-    End Property
-End Class
