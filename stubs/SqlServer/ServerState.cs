@@ -62,7 +62,6 @@ public sealed partial class Session
         Raw(StateDefs + string.Concat(used.Select(t => $"DELETE FROM temp.\"{t}\";")));
         _srv.FillDatabases(_c);
         using var cmd = _c.CreateCommand();
-        var p = new Dictionary<string, SqliteParameter>();
         void Insert(string table, params (string name, object value)[] values)
         {
             cmd.CommandText = $"INSERT INTO temp.\"{table}\" ({string.Join(", ", values.Select(v => v.name))}) VALUES ({string.Join(", ", values.Select(v => v.name == "database_id" || v.name == "dbid" ? $"(SELECT database_id FROM \"sys.databases\" WHERE name = ${v.name} COLLATE NOCASE)" : "$" + v.name))})";
