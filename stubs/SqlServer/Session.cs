@@ -541,7 +541,7 @@ public sealed partial class Session : IDisposable
         int q1 = m.IndexOf('\''), q2 = m.LastIndexOf('\'');
         if (m.StartsWith("SQLite Error") && q1 >= 0 && q2 > q1) msg = m[(q1 + 1)..q2];
         if (msg.StartsWith("no such table: ")) return new TsqlException(208, $"Invalid object name '{msg[15..].Replace("main.", "")}'.");
-        if (msg.StartsWith("no such column: ")) return new TsqlException(207, $"Invalid column name '{msg[16..]}'.");
+        if (msg.StartsWith("no such column: ")) return new TsqlException(207, $"Invalid column name '{msg[16..].Split(" - should")[0].Replace("\"", "")}'.");
         if (msg.StartsWith("UNIQUE constraint failed")) return new TsqlException(2627, "Violation of PRIMARY KEY or UNIQUE KEY constraint. Cannot insert duplicate key (" + msg[25..] + ").", 14);
         if (msg.StartsWith("NOT NULL constraint failed: ")) return new TsqlException(515, $"Cannot insert the value NULL into column '{msg[28..]}'; column does not allow nulls. INSERT fails.");
         if (msg.Contains("already exists")) return new TsqlException(2714, "There is already an object named " + msg.Replace("table ", "").Replace(" already exists", "") + " in the database.");

@@ -93,5 +93,12 @@ END", c)
             Assert.Contains("tblGibtEsNicht", ex.Message)
             Assert.Equal(ConnectionState.Closed, c.State)
         End Using
+        ' an unknown column is refused as SQL Server refuses it (207), not read as a text
+        Using c = Conn(True)
+            Dim cmd As New SqlCommand("SELECT TOP 1 [gibtsnicht] AS x, TBID FROM tblMaterial WHERE [gibtsnicht] = 'gibtsnicht'", c)
+            Dim sqlEx = Assert.Throws(Of SqlException)(Sub() cmd.ExecuteScalar())
+            Assert.Equal(207, sqlEx.Number)
+            Assert.Equal("Invalid column name 'gibtsnicht'.", sqlEx.Errors(0).Message)
+        End Using
     End Sub
 End Class
