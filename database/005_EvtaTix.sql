@@ -253,7 +253,7 @@ GO
 
 -- Each deployment's own values (s): its header's staff (Personal) and products (salt, brine: Salz/Sole > 0), the share of
 -- its GPS points matched to a road (Streckenguete), and from its first point (as teleGetReportData takes the Baulast)
--- the road's section: Baulast its road class (Klasse, else the road's StrassenKlasse), Zwischen and NK-Abschnitt, and
+-- the Baulast number of its road (its BaulastNummer detail) and the road's section: Zwischen and NK-Abschnitt, and
 -- OD the place the point lies in (Ortsbezeichnung). @Gruppierung is the grouping expression of table three over e
 -- (deployment), g (vehicle) and s.
 IF OBJECT_ID(N'dbo.tele_Report_fill') IS NOT NULL DROP PROCEDURE dbo.tele_Report_fill
@@ -267,12 +267,13 @@ BEGIN
     DECLARE @sql nvarchar(max), @Quelle nvarchar(max);
     SET @Quelle = N'FROM dbo.tblTeleEinsatz e INNER JOIN dbo.tmptblFlexiFilterIDUser f ON f.FlexiFilterPK = e.TeleEinsatzID AND f.UserID = '
         + CAST(@userId AS nvarchar(20)) + N' LEFT JOIN dbo.[tblFahrzeugeundGeräte] g ON g.FuGID = e.FUGID '
-        + N'INNER JOIN (SELECT d.TeleEinsatzID, d.Personal, ISNULL(nk.Klasse, poi.StrassenKlasse) AS Baulast, nk.Zwischen, '
+        + N'INNER JOIN (SELECT d.TeleEinsatzID, d.Personal, (SELECT TOP 1 pd.POIDetail FROM dbo.tblTelePOIDetail pd INNER JOIN dbo.tblTelePOIDetailTyp t '
+        + N'ON t.TelePOIDetailTypID = pd.TelePOIDetailTypID AND t.TelePOIDetailTyp = N''BaulastNummer'' WHERE pd.TelePOIID = p.StrassenID) AS Baulast, nk.Zwischen, '
         + N'nk.[NK-Abschnitt] AS NKAbschnitt, p.Ortsbezeichnung AS OD, CASE WHEN d.Salz > 0 AND d.Sole > 0 THEN N''Salz, Sole'' '
-        + N'WHEN d.Salz > 0 THEN N''Salz'' WHEN d.Sole > 0 THEN N''Sole'' END AS Produkte, (SELECT CAST(CAST(ROUND(100.0 * COUNT(x.StrassenID) '
-        + N'/ NULLIF(COUNT(*), 0), 0) AS int) AS nvarchar(10)) + N'' %'' FROM dbo.tblTeleGPS x WHERE x.TeleEinsatzID = d.TeleEinsatzID) AS Streckenguete '
+        + N'WHEN d.Salz > 0 THEN N''Salz'' WHEN d.Sole > 0 THEN N''Sole'' END AS Produkte, (SELECT CAST(ROUND(100.0 * COUNT(x.StrassenID) '
+        + N'/ NULLIF(COUNT(*), 0), 0) AS int) FROM dbo.tblTeleGPS x WHERE x.TeleEinsatzID = d.TeleEinsatzID) AS Streckenguete '
         + N'FROM dbo.tblTeleEinsatz d LEFT JOIN dbo.tblTeleGPS p ON p.TeleGPSID = (SELECT MIN(y.TeleGPSID) FROM dbo.tblTeleGPS y WHERE y.TeleEinsatzID = d.TeleEinsatzID) '
-        + N'LEFT JOIN dbo.[tbl NK Abschnitte] nk ON nk.NKAbschnittID = p.NKAbschnittID LEFT JOIN dbo.tblTelePOI poi ON poi.TelePOIID = p.StrassenID) s '
+        + N'LEFT JOIN dbo.[tbl NK Abschnitte] nk ON nk.NKAbschnittID = p.NKAbschnittID) s '
         + N'ON s.TeleEinsatzID = e.TeleEinsatzID';
     SET @sql = N'DROP TABLE IF EXISTS ' + @tmpTableResultSetOne + N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetTwo
         + N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetThree + ISNULL(N'; DROP TABLE IF EXISTS ' + @tmpTableResultSetFour, N'') + N';';

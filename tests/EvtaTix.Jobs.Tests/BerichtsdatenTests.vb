@@ -96,23 +96,25 @@ Public Class BerichtsdatenTests
         Assert.Contains(CStr(7.5), strText)
     End Sub
 
-    ' Two picked deployments of one vehicle on K 101 (salt spread), their first GPS points on sections of road class
-    ' (Baulast) K and L; the other's deployment is not picked.
+    ' Two picked deployments of one vehicle on K 101 (salt spread), their first GPS points on two class-K roads with
+    ' Baulast numbers 4711 and 4712 and their sections (written by 003's Telematik.WritePOI); the other's deployment
+    ' is not picked.
     Private Sub Zwei_Einsaetze()
         Sql("SET IDENTITY_INSERT dbo.[tblFahrzeugeundGeräte] ON; INSERT INTO dbo.[tblFahrzeugeundGeräte] (FuGID, ClientID, [Year], Kennzeichen) VALUES (31, 5, 2026, 'WE-XY 12'); SET IDENTITY_INSERT dbo.[tblFahrzeugeundGeräte] OFF")
         Sql("SET IDENTITY_INSERT dbo.tblTeleEinsatz ON; INSERT INTO dbo.tblTeleEinsatz (TeleEinsatzID, ClientID, FUGID, Von, Bis, Dauer, Distanz, StreetString, Salz, Personal) VALUES (901, 5, 31, @p0, @p1, 90, 12.5, 'K 101', 1.2, 'Max Muster'), (902, 5, 31, @p0, @p1, 30, 2.5, 'K 101', 0.8, NULL), (903, 5, 31, @p0, @p1, 7, 1, 'K 101', 0, NULL); SET IDENTITY_INSERT dbo.tblTeleEinsatz OFF",
             New Date(2026, 1, 5, 4, 0, 0), New Date(2026, 1, 5, 5, 30, 0))
-        Sql("INSERT INTO dbo.[tbl NK Abschnitte] (ClientID, Klasse, Zwischen, [NK-Abschnitt]) VALUES (5, 'K', 'Hauptstraße', 'A1'), (5, 'L', 'Ringweg', 'A2')")
-        Sql("INSERT INTO dbo.tblTeleGPS (TeleEinsatzID, NKAbschnittID, StrassenID) VALUES (901, 1, 7), (901, 2, NULL), (902, 2, 8)")
+        Dim nk1 = cyneren.base.Telematik.WritePOI("Hauptstraße", 1, "3xxx|10.1|50.2|10.3|50.4|", 1010, 1030, 5020, 5040, "K", 4711, New Date(2026, 1, 1), 0, 5, Verbindung(), False)
+        Dim nk2 = cyneren.base.Telematik.WritePOI("Ringweg", 1, "3xxx|10.1|50.2|10.3|50.4|", 1010, 1030, 5020, 5040, "K", 4712, New Date(2026, 1, 1), 0, 5, Verbindung(), False)
+        Sql("INSERT INTO dbo.tblTeleGPS (TeleEinsatzID, NKAbschnittID, StrassenID) VALUES (901, @p0, -2), (901, @p1, NULL), (902, @p1, -3)", nk1, nk2)
         Sql("INSERT INTO dbo.tmptblFlexiFilterIDUser (UserID, FlexiFilterPK, FlexiFilterModulID) VALUES (7, 901, 64), (7, 902, 64), (8, 903, 64)")
     End Sub
 
-    ' 179-182: each sums the picked deployments by its own group (179 by Baulast: a line for K and one for L) through
+    ' 179-182: each sums the picked deployments by its own group (179 by Baulast: a line for 4711 and one for 4712) through
     ' its procedure and drops the tables after.
     <Fact>
     Public Sub Telematik_Summen_179_bis_182()
         Zwei_Einsaetze()
-        For Each eintrag In {(179L, "Baulast", {"K" & vbLf & CStr(12.5) & vbLf & "90", "L" & vbLf & CStr(2.5) & vbLf & "30"}), (180L, "Fahrzeugen", {"WE-XY 12" & vbLf & "15" & vbLf & "120"}),
+        For Each eintrag In {(179L, "Baulast", {"4711" & vbLf & CStr(12.5) & vbLf & "90", "4712" & vbLf & CStr(2.5) & vbLf & "30"}), (180L, "Fahrzeugen", {"WE-XY 12" & vbLf & "15" & vbLf & "120"}),
                              (181L, "Straßen", {"K 101" & vbLf & "15" & vbLf & "120"}), (182L, "Produkten", {"Salz" & vbLf & "15" & vbLf & "120"})}
             Dim strText = Drucke(Bericht(eintrag.Item1))
             Assert.Contains("Summenauswertung nach " & eintrag.Item2, strText)
@@ -126,17 +128,17 @@ Public Class BerichtsdatenTests
         End Using
     End Sub
 
-    ' 174 (detail by Baulast and Zwischenwert): a line per section of the deployments' first points, and each
+    ' 174 (detail by Baulast and Zwischenwert): a line per Baulast number and section of the deployments' first points, and each
     ' deployment's header with its staff, products and the share of its points on a road.
     <Fact>
     Public Sub Telematik_Detail_174_nach_Baulast_und_Zwischenwert()
         Zwei_Einsaetze()
         Dim strText = Drucke(Bericht(174))
-        Assert.Contains("K / Hauptstraße", strText)
-        Assert.Contains("L / Ringweg", strText)
+        Assert.Contains("4711 / Hauptstraße", strText)
+        Assert.Contains("4712 / Ringweg", strText)
         Assert.Contains("Max Muster", strText)
         Assert.Contains("Salz", strText)
-        Assert.Contains("50 %", strText)
+        Assert.Contains("Güte:" & vbLf & "50 %" & vbLf, strText)       ' the share once with its %
     End Sub
 
     ' 188: the detail report's PDF variant (by Baulast, Zwischenwert and NK section), its four tables dropped after.
