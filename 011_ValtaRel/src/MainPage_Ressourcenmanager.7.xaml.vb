@@ -55,6 +55,8 @@ Partial Public Class MainPage_Ressourcenmanager
 		' An article is offered as "Artikel (Einheit | EPreis €)"; its own column holds the name.
 		If strTyp = "A" AndAlso InStr(strRessource, " (") > 0 Then strRessource = Left(strRessource, InStr(strRessource, " (") - 1)
 		Dim Wert = Function(o As Object) If(o Is Nothing OrElse CStr(o) = "", DBNull.Value, o)
+		' Quantity and price go as numbers, read in the user's number format as the page reads the quantity.
+		Dim Zahl = Function(s As String) If(s = "", DBNull.Value, CObj(Convert.ToDouble(s)))
 		If boolFromNew Then
 			strSQL = "INSERT INTO dbo.tblfreieLagerausgabe (ClientID, [Year], Datum, Material, Kennzeichen, Artikel, Menge, Einheit, EPreis, Herausgeber, Empfänger, AuftragserinnID, SollZurück, geplRückgabeTermin, geplRückgabeDatum, Rückgabe, [User], [Timestamp])" &
 				" VALUES (@ClientID, @Year, @Datum, @Material, @Kennzeichen, @Artikel, @Menge, @Einheit, @EPreis, @Herausgeber, @Empfaenger, @Auftrag, @SollZurueck, @geplRueckgabe, @geplRueckgabeDatum, @Rueckgabe, @User, GETDATE()); SELECT SCOPE_IDENTITY()"
@@ -72,9 +74,9 @@ Partial Public Class MainPage_Ressourcenmanager
 				.AddWithValue("@Material", If(strTyp = "M", Wert(strRessource), DBNull.Value))
 				.AddWithValue("@Kennzeichen", If(strTyp = "F", Wert(strRessource), DBNull.Value))
 				.AddWithValue("@Artikel", If(strTyp = "A", Wert(strRessource), DBNull.Value))
-				.AddWithValue("@Menge", Wert(tb_Menge.Content.children(0).Text))
+				.AddWithValue("@Menge", Zahl(tb_Menge.Content.children(0).Text))
 				.AddWithValue("@Einheit", Wert(tb_Einheit.Content.children(0).Text))
-				.AddWithValue("@EPreis", Wert(tb_EPreis.Content.children(0).Text))
+				.AddWithValue("@EPreis", Zahl(tb_EPreis.Content.children(0).Text))
 				.AddWithValue("@Herausgeber", Wert(cb_Herausgeber.Content.children(0).SelectedValue))
 				.AddWithValue("@Empfaenger", Wert(cb_Empfänger.Content.children(0).SelectedValue))
 				.AddWithValue("@Auftrag", Wert(cb_Auftrag.Content.children(0).SelectedValue))

@@ -1,6 +1,7 @@
 ' Ressourcenmanager (1) laid out from its own MainPage_Ressourcenmanager.xaml, its buttons and search box run by the
 ' handlers that XAML names: Neu opens the new-booking page, whose last step (Weiter on its Ressource tab) hands the
-' booking to the page, and Speichern puts it into tblfreieLagerausgabe, so that the grid (source 1) shows it.
+' booking to the page, and Speichern puts it into tblfreieLagerausgabe, so that the grid (source 1) shows it; a booking
+' selected in the grid fills the page, a billed one locked.
 Imports System.IO
 Imports System.Windows
 Imports System.Windows.Controls
@@ -14,12 +15,13 @@ Public Class RessourcenmanagerNeuTests
         MyBase.New(Fixture)
     End Sub
 
-    ''' <summary>Runs the handler that the page's own XAML names for the event of the element (as WPF hooks it).</summary>
+    ''' <summary>Runs the handler that the page's own XAML names for the event of the element (as WPF hooks it, by
+    ''' Visual Basic's name, whatever its case).</summary>
     Private Shared Sub Ausloesen(Seite As Object, Datei As String, Element As String, Ereignis As String)
         Dim x As XNamespace = "http://schemas.microsoft.com/winfx/2006/xaml"
         Dim Name = XDocument.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Datei)).Descendants().
             First(Function(e) CStr(e.Attribute(x + "Name")) = Element).Attribute(Ereignis).Value
-        Dim m = Seite.GetType().GetMethod(Name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
+        Dim m = Seite.GetType().GetMethod(Name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.IgnoreCase)
         m.Invoke(Seite, If(m.GetParameters().Length = 0, {}, {Nothing, New RoutedEventArgs}))
     End Sub
 
@@ -30,6 +32,8 @@ Public Class RessourcenmanagerNeuTests
         strActModul = "Ressourcenmanager"
         Zeile("dbo.tblMaterial", "ClientID", c, "Material", "Streusalz", "Einheit", "t")
         Dim a = Zeile("dbo.tblAuftragserinnerung", "ClientID", c, "Auftrag", "Streuen", "AuftrUnterscheid", 1000)
+        Dim abgerechnet = Zeile("dbo.tblfreieLagerausgabe", "ClientID", c, "Year", lngActYear, "Datum", #3/1/2026#, "Material", "Streusalz", "Menge", 1.0, "Herausgeber", "0815")
+        Zeile("dbo.tblAbrechnBerichte", "FreieLagerID", abgerechnet, "ClientID", c)
         Dim p As New MainPage_Ressourcenmanager
         XamlStandIn.Load(p, "MainPage_Ressourcenmanager.xaml")
         Rufe(p, "Grid_Page_Initialized", p, EventArgs.Empty)
@@ -44,15 +48,24 @@ Public Class RessourcenmanagerNeuTests
         Ausloesen(New SubPage_Ressourcenmanager_Neu, "SubPage_Ressourcenmanager_Neu.xaml", "btnWeiter_Ressource", "Click")
         Assert.True(CBool(p.RB_M.IsChecked))
         Innen(p.cb_Ressource).SelectedValue = "Streusalz"
-        Innen(p.tb_Menge).Text = "2"
-        Innen(p.tb_EPreis).Text = "3.5"
+        ' typed in the program's German number format
+        Innen(p.tb_Menge).Text = "3,5"
+        Innen(p.tb_EPreis).Text = "42,50"
         Ausloesen(p, "MainPage_Ressourcenmanager.xaml", "btnSave", "Click")
 
-        Dim dt = Abfrage(GridSource(1, 1))
-        Assert.Equal(1, dt.Rows.Count)
-        Dim r = dt.Rows(0)
+        Dim r = Abfrage(GridSource(1, 1)).Select("FreieLagerID <> " & abgerechnet).Single
         Assert.Equal({"Streusalz", "0815", "05.03.2026"}, {CStr(r("Ressource")), CStr(r("Herausgeber")), CStr(r("DatDate"))})
-        Assert.Equal({2.0, 3.5, 12.0, CDbl(a)}, {CDbl(r("Menge")), CDbl(r("EPreis")), CDbl(r("Empfänger")), CDbl(r("AuftragsNR"))})
+        ' stored as numbers: read without the German format (a stored text "3,5" would read 35)
+        Assert.Equal({3.5, 42.5, 12.0, CDbl(a)}, {r("Menge"), r("EPreis"), r("Empfänger"), r("AuftragsNR")}.Select(Function(v) Convert.ToDouble(v, Globalization.CultureInfo.InvariantCulture)))
         Assert.Contains("Datensatz gespeichert", lstStatusInfos)
+
+        ' selected in the grid (after Aktualisieren), the booking fills the page, open; the billed one is locked
+        Ausloesen(p, "MainPage_Ressourcenmanager.xaml", "btnRefresh", "Click")
+        p.UC_Flexi.SetFocusonID(CLng(r("FreieLagerID")))
+        Assert.Equal({"Streusalz", "3,5", "42,5000", "05.03.2026"}, {CStr(Innen(p.cb_Ressource).SelectedValue), Innen(p.tb_Menge).Text, Innen(p.tb_EPreis).Text, CDate(Innen(p.UC_Date).SelectedDate).ToShortDateString})
+        Assert.True(p.cb_Herausgeber.IsEnabled)
+        p.UC_Flexi.SetFocusonID(abgerechnet)
+        Assert.Equal({"1", "01.03.2026"}, {Innen(p.tb_Menge).Text, CDate(Innen(p.UC_Date).SelectedDate).ToShortDateString})
+        Assert.False(p.cb_Herausgeber.IsEnabled)
     End Sub
 End Class

@@ -50,7 +50,7 @@ Public Class RessourcenmanagerTests
 
         Dim dt = Abfrage(GridSource(1, 1))
         Assert.Equal({offen, abgerechnet}, dt.AsEnumerable.Select(Function(r) CLng(r("FreieLagerID"))))
-        Assert.Equal({"", "gebl"}, dt.AsEnumerable.Select(Function(r) If(IsDBNull(r("blockedFlag")), "", CStr(r("blockedFlag")))))
+        Assert.Equal({"frei", "gebl"}, dt.AsEnumerable.Select(Function(r) CStr(r("blockedFlag"))))
         Assert.Equal({"Sand", "02.03.2026"}, {CStr(dt.Rows(0)("Ressource")), CStr(dt.Rows(0)("DatDate"))})
     End Sub
 
