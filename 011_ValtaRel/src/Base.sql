@@ -896,7 +896,7 @@ INSERT INTO tblFlexiColumns (FlexiColumnID, FlexiSourceID, ColumnName, ColumnCap
 -- IDs and get no rows here.
 WITH m (Pos, Parent, MenuName, Fn, Sep, Admin, Del, Flexi, Merk, Sources) AS (VALUES
  (10, 0, 'Datensatz kopieren', 'CopyDGRow', 0, 0, 0, 1, 1, ',2,4,5,7,8,9,10,11,14,15,16,17,25,26,28,29,32,34,35,37,38,40,47,49,'),
- (20, 0, 'Datensatz löschen', 'DeleteDGRow', 1, 0, 0, 1, 1, ',1,2,4,5,7,8,9,10,11,14,15,16,17,25,26,28,29,32,34,35,37,38,40,47,49,'),
+ (20, 0, 'Datensatz löschen', 'DeleteDGRow', 1, 0, 0, 1, 1, ',1,2,4,5,7,8,9,10,11,14,15,16,17,25,26,28,29,32,34,35,38,40,47,49,'),
  (25, 0, 'Datensatz aktivieren', 'RestoreDataset', 1, 0, 1, 0, 0, ',4,5,8,14,15,16,17,'),
  (30, 0, 'Kostenaufstellung', 'FuncKostenaufstellung', 0, 0, 0, 1, 1, ',1,35,'),
  (30, 0, 'Aufmaß als Excel-Arbeitsmappe', 'CreateWWExcelReport', 0, 0, 0, 1, 1, ',47,'),

@@ -157,8 +157,8 @@ Public Class MainPage_Admin_POI
             ' reminder list below is updated with the ID of the deleted row.
             Dim ActId = MainPagePropertys.lngActID
 
-            strSQL = "DELETE FROM tblObjectNotes
-            WHERE ((tblObjectNotes.ObjectNotesID) = " & MainPagePropertys.lngActID & ")"
+            strSQL = "DELETE FROM tblTelePOI
+            WHERE ((tblTelePOI.TelePOIID) = " & MainPagePropertys.lngActID & ")"
             SQL.ExecuteSQLString(strSQL, SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False, True, Nothing, -1), 0, Nothing)
 
             UC_Flexi.BuildGrid(strActModul, lngActSourceID, MainPagePropertys.lngDBObjectID, True, -1, -1, 0, False)

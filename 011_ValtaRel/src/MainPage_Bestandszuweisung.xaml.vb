@@ -253,8 +253,8 @@ Partial Public Class MainPage_Bestandszuweisung
             Dim lngSelect As Long = MainPagePropertys.lngActID
 
             'Delete SQL
-            strSQL = "DELETE FROM tblObjectNotes
-            WHERE ((tblObjectNotes.ObjectNotesID) = " & MainPagePropertys.lngActID & ")"
+            strSQL = "DELETE FROM tblBestand
+            WHERE ((tblBestand.Bestandsnr) = " & MainPagePropertys.lngActID & ")"
             SQL.ExecuteSQLString(strSQL, SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False, True, Nothing, -1), 0, Nothing)
 
             UC_Flexi.BuildGrid(strActModul, lngActSourceID, MainPagePropertys.lngDBObjectID, True, -1, -1, 0, False)

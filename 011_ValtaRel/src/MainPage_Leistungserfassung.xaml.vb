@@ -695,8 +695,8 @@ Public Class MainPage_Leistungserfassung
             ' The deleted ID is kept here so it can be taken out of the Merkliste after the grid
             ' has been rebuilt and reselected.
             Dim lngOldObjID As Long = MainPagePropertys.lngActID
-            strSQL = "DELETE FROM tblObjectNotes
-            WHERE ((tblObjectNotes.ObjectNotesID) = " & MainPagePropertys.lngActID & ")"
+            strSQL = "DELETE FROM [tbl Nachkalkulation]
+            WHERE (([tbl Nachkalkulation].[Blatt Nr]) = " & MainPagePropertys.lngActID & ")"
             SQL.ExecuteSQLString(strSQL, SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False, True, Nothing, -1))
 
             UC_Flexi.BuildGrid(strActModul, lngActSourceID, MainPagePropertys.lngDBObjectID, True)

@@ -109,8 +109,8 @@ Public Class MainPage_Tourenzuweisung
 
 		If Await ShowMessageBox(CurrentWindow, "Löschen", "Sollen die selektierten Datensätze wirklich gelöscht werden?", "Ja", "Nein", "", "") = True Then
 
-			Mod_Ressourcenmanager_Funktionen.strSQL = "DELETE FROM tblObjectNotes
-            WHERE ((tblObjectNotes.ObjectNotesID) = " & MainPagePropertys.lngActID & ")"
+			Mod_Ressourcenmanager_Funktionen.strSQL = "DELETE FROM tblWDTourenStrecken
+            WHERE ((tblWDTourenStrecken.TStreckID) = " & MainPagePropertys.lngActID & ")"
 			ExecuteSQLString(Mod_Ressourcenmanager_Funktionen.strSQL, MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False), 0)
 
 			UC_Flexi.BuildGrid(strActModul, lngActSourceID, MainPagePropertys.lngDBObjectID, True)

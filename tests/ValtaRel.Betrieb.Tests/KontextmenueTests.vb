@@ -1,6 +1,7 @@
 ' The grids' context menus as UC_Flexi builds them from the shipped Base.db (tblFlexiContextMenu, CreateContextMenu)
 ' for the open page, and an entry of each clicked (CtmMain_OpenContext calling ClsDynamicContextMenu): Tourenzuweisung
-' copies its selected stretch, the Aufmaßübersicht writes its workbook, Prüftermine marks a date done and writes the next.
+' copies its selected stretch, the Aufmaßübersicht writes its workbook, Prüftermine marks a date done and writes the next;
+' "Datensatz löschen" deletes the selected record of Leistungserfassung, Bestandszuweisung and Tourenzuweisung.
 Imports System.IO
 Imports System.Windows
 Imports System.Windows.Controls
@@ -43,6 +44,32 @@ Public Class KontextmenueTests
         Assert.Equal({"Datensatz kopieren", "Datensatz löschen", "Tourreihenfolge"}.Concat(Allgemein), Menue(p.UC_Flexi, "Datensatz kopieren"))
         Assert.True(p.MainPagePropertys.boolNew AndAlso p.MainPagePropertys.boolCopy)
         Assert.Equal({"Nord", "K12", "3,5", "km"}, {Innen(p.UC_TourID).Text, Innen(p.UC_Abschnitt).Text, Innen(p.UC_Menge).Text, Innen(p.UC_Einheit).Text})
+    End Sub
+
+    ''' <summary>
+    ''' "Datensatz löschen" (DeleteDGRow, the page's DeleteFlexiRow) removes the selected record from the page's own table
+    ''' and leaves the note of the same number; Unfalldokumentation's orders have no such entry.
+    ''' </summary>
+    <Fact>
+    Public Sub Datensatz_loeschen_loescht_den_Datensatz_nicht_die_Notiz()
+        Dim c = NeuerMandant()
+        Dim Loeschen = Sub(Grid As UC_Flexi, Tabelle As String, IDFeld As String, ID As Long)
+                           Assert.Contains("Datensatz löschen", Menue(Grid, "Datensatz löschen"))
+                           Assert.Equal({0, 1}, {CInt(Wert("SELECT COUNT(*) FROM " & Tabelle & " WHERE " & IDFeld & " = @id", "@id", ID)), CInt(Wert("SELECT COUNT(*) FROM dbo.tblObjectNotes WHERE ObjectNotesID = @id", "@id", ID))})
+                       End Sub
+        Dim blatt = Zeile("dbo.[tbl Nachkalkulation]", "ClientID", c, "Year", lngActYear, "Datum", #3/2/2026#)
+        Dim b = Zeile("dbo.tblBestand", "ClientID", c, "Abschnitt", "Park", "Bauwerk", "Rasen")
+        Dim s = Zeile("dbo.tblWDTourenStrecken", "ClientID", c, "TourID", Zeile("dbo.tblWDTouren", "ClientID", c, "TourNr", 1, "TourName", "Nord"), "Abschnitt", "K12")
+        ' a note of each record's number
+        For Each id In {blatt, b, s}.Distinct
+            Wert("SET IDENTITY_INSERT dbo.tblObjectNotes ON; INSERT INTO dbo.tblObjectNotes (ObjectNotesID, ClientID) VALUES (@id, @c); SET IDENTITY_INSERT dbo.tblObjectNotes OFF", "@id", id, "@c", c)
+        Next
+        Loeschen(New MainPage_Leistungserfassung().UC_Flexi, "dbo.[tbl Nachkalkulation]", "[Blatt Nr]", blatt)
+        Loeschen(New MainPage_Bestandszuweisung().UC_Flexi, "dbo.tblBestand", "Bestandsnr", b)
+        Loeschen(New MainPage_Tourenzuweisung().UC_Flexi, "dbo.tblWDTourenStrecken", "TStreckID", s)
+
+        Zeile("dbo.tblAuftragserinnerung", "ClientID", c, "Auftrag", "Auffahrunfall")
+        Assert.DoesNotContain("Datensatz löschen", Menue(New MainPage_Unfalldokumentation().UC_Flexi))
     End Sub
 
     <Fact>

@@ -187,7 +187,8 @@ Public Class VerwaltungsseitenTests
         End Using
     End Sub
 
-    ''' <summary>Eigene POIs: a POI shown, changed and saved into its table; a new one numbered by TelePOIID_up.</summary>
+    ''' <summary>Eigene POIs: a POI shown, changed and saved into its table; a new one numbered by TelePOIID_up; the grid's
+    ''' "Datensatz löschen" (DeleteDGRow, the page's DeleteFlexiRow) deletes the POI, not the note of its number.</summary>
     <Fact>
     Public Sub Eigene_POIs()
         Using conn = Verbinden(Db)
@@ -212,6 +213,11 @@ Public Class VerwaltungsseitenTests
             Meldungen.Clear()
             Aufruf(Maske, "SaveWithoutLockScreen")
             Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+
+            Wert("SET IDENTITY_INSERT tblObjectNotes ON; IF NOT EXISTS (SELECT 1 FROM tblObjectNotes WHERE ObjectNotesID = 2) INSERT INTO tblObjectNotes (ObjectNotesID, ClientID) VALUES (2, @C); SET IDENTITY_INSERT tblObjectNotes OFF", conn, "@C", Mandant)
+            Maske.UC_Flexi.SetFocusonID(2)
+            DicMainPages(lngActDBObjectID).DeleteFlexiRow()
+            Assert.Equal({0, 1}, {CInt(Wert("SELECT COUNT(*) FROM tblTelePOI WHERE TelePOIID = 2", conn)), CInt(Wert("SELECT COUNT(*) FROM tblObjectNotes WHERE ObjectNotesID = 2", conn))})
         End Using
     End Sub
 
