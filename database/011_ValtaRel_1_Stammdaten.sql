@@ -234,9 +234,11 @@ CREATE PROCEDURE dbo.Kunden_updateDependencies
 AS
 BEGIN
     SET NOCOUNT ON;
-    DECLARE @rows dbo.tblt_Stammdaten_Dependencies;
-    INSERT INTO @rows SELECT * FROM @dependenciesToUpdate;
-    EXEC dbo.Stammdaten_updateDependencies @dependencies = @rows;
+    -- only the road classes of the customer's own client (as the check found them)
+    UPDATE c SET Kunde = d.newValue
+    FROM dbo.Klasse c
+        INNER JOIN @dependenciesToUpdate d ON c.Kunde = d.currentValue
+        INNER JOIN dbo.tblKunden k ON k.Kundennummer = d.Kundennummer AND k.ClientID = c.ClientID;
 END
 GO
 

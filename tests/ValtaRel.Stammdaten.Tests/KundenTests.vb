@@ -28,10 +28,13 @@ Public Class KundenTests
             Assert.Empty(Meldungen.Where(Function(m) Not m.StartsWith("Soll das Modul jetzt für die erste Verwendung")))
             Assert.Equal({"Neil GmbH", "Hauptstraße 1", "Firma / Verein / Sonstiges"}, {Eingabe(Maske.UC_Name).Text, Eingabe(Maske.UC_Straße).Text, Maske.TeBlo_Anrede.Text})
 
+            ' the rename, confirmed, renames the road classes of the customer's client only (Kunden_updateDependencies)
+            Wert("INSERT INTO Klasse (ClientID, [Year], Klasse, Kunde) VALUES (@C, 2026, N'K', N'Neil GmbH'), (@C + 1, 2026, N'K', N'Neil GmbH')", conn, "@C", Mandant)
             Eingabe(Maske.UC_Name).Text = "Müller & Söhne"
             Eingabe(Maske.UC_Telefon).Text = "0815"
             Assert.Equal(ID, Aufruf(Maske, "SaveWithoutLockScreen"))
             Assert.Equal({"Müller & Söhne", "0815", "Hauptstraße 1"}, Ergebnisse("SELECT Name, Telefon, Straße FROM tblKunden WHERE Kundennummer = " & ID, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
+            Assert.Equal({"Müller & Söhne", "Neil GmbH"}, Ergebnisse("SELECT Kunde FROM Klasse WHERE Kunde IN (N'Neil GmbH', N'Müller & Söhne') ORDER BY ClientID", conn)(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToArray())
 
             Maske.btnNew_Click(Nothing, Nothing)
             Eingabe(Maske.UC_Name).Text = "Stadt Beispiel"
