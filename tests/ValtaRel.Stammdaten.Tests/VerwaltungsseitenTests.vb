@@ -101,15 +101,28 @@ Public Class VerwaltungsseitenTests
     <Fact>
     Public Sub Lohnzuschlaege()
         Using conn = Verbinden(Db)
-            Dim ID As Long = Wert("INSERT INTO [tblLohnzuschläge] (ClientID, [Year], Lohnzuschlag, Schlüssel, Lohngruppe) VALUES (@C, @J, N'Sonntag', N'S', N'E5'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
+            Dim B As Long = Wert("INSERT INTO [tblLohzuschlägeBesonderheiten] (ClientID, BesonderBeschreibung) VALUES (@C, N'Rufbereitschaft'), (@C, N'Schicht'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
+            Dim V As Long = Wert("INSERT INTO tblLohnVerarbeitungen (VerarbeitBeschreibung) VALUES (N'steuerfrei'), (N'steuerpflichtig'); SELECT SCOPE_IDENTITY()", conn)
+            Dim ID As Long = Wert("INSERT INTO [tblLohnzuschläge] (ClientID, [Year], Lohnzuschlag, Schlüssel, Lohngruppe, LohnBesonderheiten, Verarbeitung, Personengruppe) VALUES (@C, @J, N'Sonntag', N'S', N'E5', @B, @V, N'Personal'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr, "@B", B - 1, "@V", V - 1)
             Dim Maske = Seite(Of MainPage_Lohnzuschläge)(conn)
+            ' the three choices of the page's SetComboboxen (003's statements) under the first commit's column ids
+            For Each f In {(Maske.UC_LohnBesonderheiten, Anweisung("SetValues.vb", "FROM tblLohzuschlägeBesonderheiten", Mandant), "BesonderBeschreibung", "BesonderZuschl"),
+                           (Maske.UC_Verarbeitung, Anweisung("SetValues.vb", "FROM tblLohnVerarbeitungen"), "VerarbeitBeschreibung", "VerarbeitID"),
+                           (Maske.UC_Personengruppe, Anweisung("SetValues.vb", "FROM tblPersonengruppe"), "Personengruppe", "Personengruppe")}
+                Eingabe(f.Item1).ItemsSource = Ergebnisse(f.Item2, conn)(0) : Eingabe(f.Item1).DisplayMemberPath = f.Item3 : Eingabe(f.Item1).SelectedValuePath = f.Item4
+            Next
+            Assert.Equal({1574312433L, 810759559L, 1064809148L}, {Maske.UC_LohnBesonderheiten, Maske.UC_Verarbeitung, Maske.UC_Personengruppe}.Select(Function(f) CType(CType(f.Parent, StackPanel).Children(0), UC_TextblockTitle).UC_ColumnID))
             Maske.UC_Flexi.SetFocusonID(ID)
-            Assert.Equal({"Sonntag", "S", "E5"}, {Eingabe(Maske.UC_Lohnzuschlag).Text, Eingabe(Maske.UC_Schlüssel).Text, Eingabe(Maske.UC_Lohngruppe).Text})
+            Assert.Equal({"Sonntag", "S", "E5", "Rufbereitschaft", "steuerfrei", "Personal"}, {Eingabe(Maske.UC_Lohnzuschlag).Text, Eingabe(Maske.UC_Schlüssel).Text, Eingabe(Maske.UC_Lohngruppe).Text,
+                         Eingabe(Maske.UC_LohnBesonderheiten).Text, Eingabe(Maske.UC_Verarbeitung).Text, Eingabe(Maske.UC_Personengruppe).Text})
 
             Eingabe(Maske.UC_Schlüssel).Text = "SO"
             Eingabe(Maske.UC_Lohngruppe).Text = "E6"
+            Eingabe(Maske.UC_LohnBesonderheiten).SelectedValue = B
+            Eingabe(Maske.UC_Verarbeitung).SelectedValue = V
+            Eingabe(Maske.UC_Personengruppe).SelectedValue = "Außer Dienst"
             Aufruf(Maske, "SaveWithoutLockScreen")
-            Assert.Equal({"SO", "E6", "Sonntag"}, Spalten(conn, "tblLohnzuschläge", "LohnzuschlagID", ID, "Schlüssel", "Lohngruppe", "Lohnzuschlag"))
+            Assert.Equal({"SO", "E6", "Sonntag", CStr(B), CStr(V), "Außer Dienst"}, Spalten(conn, "tblLohnzuschläge", "LohnzuschlagID", ID, "Schlüssel", "Lohngruppe", "Lohnzuschlag", "LohnBesonderheiten", "Verarbeitung", "Personengruppe"))
 
             Maske.btnNew_Click(Nothing, Nothing)
             Eingabe(Maske.UC_Lohnzuschlag).Text = "Nacht"
@@ -133,24 +146,28 @@ Public Class VerwaltungsseitenTests
             Maske.UC_Flexi.SetFocusonID(ID)
             Assert.Equal({"B", "12", "3", "B 12  3"}, {Eingabe(Maske.UC_Klasse).Text, Eingabe(Maske.UC_Zwischen).Text, Eingabe(Maske.UC_NKAbschnitt).Text, Eingabe(Maske.UC_Abschnitt).Text})
 
-            ' the page composes the section's name (Abschnitt) from class, Zwischen and number, and refuses a name in use
+            ' the page composes the section's name (Abschnitt) from class, Zwischen and number; its copied check of the
+            ' changed fields' ids (Lohnzuschläge's) leaves a changed record unchecked, a new one with a name in use is refused
             Eingabe(Maske.UC_Zwischen).Text = "14"
             Eingabe(Maske.UC_NKAbschnitt).Text = "4"
+            Wert("INSERT INTO [tbl NK Abschnitte] (ClientID, Abschnitt) VALUES (@C, N'B 14  4')", conn, "@C", Mandant)
             Aufruf(Maske, "SaveWithoutLockScreen")
             Assert.Equal({"14", "4", "B 14  4"}, Spalten(conn, "tbl NK Abschnitte", "NKAbschnittID", ID, "Zwischen", "NK-Abschnitt", "Abschnitt"))
-            Eingabe(Maske.UC_NKAbschnitt).Text = "5"
-            Wert("INSERT INTO [tbl NK Abschnitte] (ClientID, Abschnitt) VALUES (@C, N'B 14  5')", conn, "@C", Mandant)
-            Meldungen.Clear()
-            Aufruf(Maske, "SaveWithoutLockScreen")
-            Assert.Equal({"Der Speichervorgang kann nicht abgeschlossen werden."}, Meldungen)
 
-            ' the refused change keeps Neu hidden until it is aborted
-            Aufruf(Maske, "BtnAbort_Click", Nothing, Nothing)
             Maske.btnNew_Click(Nothing, Nothing)
             Eingabe(Maske.UC_Zwischen).Text = "7"
             Eingabe(Maske.UC_NKAbschnitt).Text = "1"
             Aufruf(Maske, "SaveWithoutLockScreen")
             Assert.Equal({"7", "1", " 7  1", CStr(Mandant)}, Spalten(conn, "tbl NK Abschnitte", "NKAbschnittID", CLng(Wert("SELECT MAX(NKAbschnittID) FROM [tbl NK Abschnitte]", conn)), "Zwischen", "NK-Abschnitt", "Abschnitt", "ClientID"))
+            Maske.btnNew_Click(Nothing, Nothing)
+            Eingabe(Maske.UC_Zwischen).Text = "7"
+            Eingabe(Maske.UC_NKAbschnitt).Text = "1"
+            Meldungen.Clear()
+            Aufruf(Maske, "SaveWithoutLockScreen")
+            Assert.Equal({"Der Speichervorgang kann nicht abgeschlossen werden."}, Meldungen)
+
+            ' the refused record keeps Neu hidden until it is aborted
+            Aufruf(Maske, "BtnAbort_Click", Nothing, Nothing)
 
             Maske.btnNew_Click(Nothing, Nothing)
             Eingabe(Maske.UC_Zwischen).Text = "9"
