@@ -234,9 +234,11 @@ CREATE PROCEDURE dbo.Kunden_updateDependencies
 AS
 BEGIN
     SET NOCOUNT ON;
-    DECLARE @rows dbo.tblt_Stammdaten_Dependencies;
-    INSERT INTO @rows SELECT * FROM @dependenciesToUpdate;
-    EXEC dbo.Stammdaten_updateDependencies @dependencies = @rows;
+    -- only the road classes of the customer's own client (as the check found them)
+    UPDATE c SET Kunde = d.newValue
+    FROM dbo.Klasse c
+        INNER JOIN @dependenciesToUpdate d ON c.Kunde = d.currentValue
+        INNER JOIN dbo.tblKunden k ON k.Kundennummer = d.Kundennummer AND k.ClientID = c.ClientID;
 END
 GO
 
@@ -2356,8 +2358,8 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
     (1102003, 1102, N'Lohnzuschlag', 0, N'Lohnzuschlag', 0, 1),
     (1102004, 1102, N'ZuschlagsArtID', 4, N'Zuschlagsart', 0, 0),
     (1102005, 1102, N'Schlüssel', 0, N'Schlüssel', 0, 0),
-    (1102006, 1102, N'LohnBesonderheiten', 4, N'Besonderheit', 0, 0),
-    (1102007, 1102, N'Verarbeitung', 4, N'Verarbeitung', 0, 0),
+    (1574312433, 1102, N'LohnBesonderheiten', 4, N'Besonderheit', 0, 0),
+    (810759559, 1102, N'Verarbeitung', 4, N'Verarbeitung', 0, 0),
     (1102008, 1102, N'Euro', 4, N'Euro', 0, 0),
     (1102009, 1102, N'StandardÜabfeiern', 1, N'Standard Überstunden abfeiern', 0, 0),
     (1102010, 1102, N'BesRB', 4, N'Rufbereitschaft', 0, 0),
@@ -2366,7 +2368,7 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
     (1102013, 1102, N'AutoBuchAbUeStd', 0, N'Automatisch buchen ab Überstunden', 0, 0),
     (1102014, 1102, N'StandardEZ', 0, N'Standard-Erschwerniszuschlag', 0, 0),
     (1102015, 1102, N'ZuschlagsNr', 0, N'Zuschlagsnummer', 0, 0),
-    (1102016, 1102, N'Personengruppe', 0, N'Personengruppe', 0, 0),
+    (1064809148, 1102, N'Personengruppe', 0, N'Personengruppe', 0, 0),
     (1102017, 1102, N'LohnzuschlagID', 4, N'ID', 0, 0),
     (1103001, 1103, N'Username', 0, N'Benutzer', 0, 0),
     (1103002, 1103, N'Timestamp', 8, N'Zeitstempel', 0, 0),
@@ -2387,9 +2389,9 @@ INSERT INTO dbo.tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType, L
     (1104003, 1104, N'ClientID', 4, N'Mandant', 0, 0),
     (1104004, 1104, N'IsDeleted', 1, N'Deaktiviert', 0, 0),
     (1104005, 1104, N'NKAbschnittID', 4, N'ID', 0, 0),
-    (1574312433, 1104, N'Klasse', 0, N'Klasse', 0, 0),
-    (810759559, 1104, N'Zwischen', 0, N'Zwischen', 0, 0),
-    (1064809148, 1104, N'NK-Abschnitt', 0, N'NK-Abschnitt', 0, 1),
+    (1104006, 1104, N'Klasse', 0, N'Klasse', 0, 0),
+    (1104007, 1104, N'Zwischen', 0, N'Zwischen', 0, 0),
+    (1104008, 1104, N'NK-Abschnitt', 0, N'NK-Abschnitt', 0, 1),
     (1104009, 1104, N'Sonstiges', 0, N'Sonstiges', 0, 0),
     (1104010, 1104, N'BetriebsID', 4, N'Betriebszweig', 0, 0),
     (1104011, 1104, N'ScanID', 4, N'Scan-ID', 0, 0),
