@@ -57,7 +57,7 @@ Public Class FremdgeraeteTests
             Eingabe(Dialog.UC_Kopfdaten_Kennzeichen).Text = "Radlader 3"
             Assert.True(Dialog.btnAddObject.IsEnabled)
             Aufruf(Dialog, "btnAddObject_Click", Nothing, Nothing)
-            Assert.Equal("Kennzeichen: Radlader 3", CType(Dialog.WP_CheckChanges.Children.Single(), TextBlock).Text)
+            Assert.Equal({"Kennzeichen", "Radlader 3"}, FindLogicalChildren(Of TextBlock)(Dialog.WP_CheckChanges).Select(Function(t) t.Text).ToArray())
             Aufruf(Dialog, "btnSave_Click", Nothing, Nothing)
             Dim ID As Long = Wert("SELECT IDFremd FROM tblFremdgeräte WHERE Kennzeichen = N'Radlader 3' AND ClientID = @C AND [Year] = @J", conn, "@C", Mandant, "@J", Jahr)
 
@@ -67,7 +67,7 @@ Public Class FremdgeraeteTests
             Eingabe(Maske.UC_von).Text = "Verleih Nord"
             Dialog = New SubPage_Fremdgeraete_Neu
             Aufruf(Dialog, "Page_IsVisibleChanged", Nothing, New DependencyPropertyChangedEventArgs With {.NewValue = True})
-            Assert.Equal({"Beschreibung: Knicklenker", "Verleiher: Verleih Nord"}, Dialog.WP_CheckChanges.Children.Cast(Of TextBlock).Select(Function(t) t.Text).ToArray())
+            Assert.Equal({"Beschreibung", "Knicklenker", "Verleiher", "Verleih Nord"}, FindLogicalChildren(Of TextBlock)(Dialog.WP_CheckChanges).Select(Function(t) t.Text).ToArray())
             Aufruf(Dialog, "btnSave_Click", Nothing, Nothing)
             Assert.Equal({"Knicklenker", "Verleih Nord"}, Ergebnisse("SELECT Fahrzeugbeschreibung, von FROM tblFremdgeräte WHERE IDFremd = " & ID, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
             Assert.Equal(2, CInt(Wert("SELECT COUNT(*) FROM tblUpdateHistory WHERE DS_PKID = @ID AND ColumnID IN (1004006, 1004009)", conn, "@ID", ID)))

@@ -1,7 +1,7 @@
 ' Test-only stand-ins for the 011 names that the files compiled into this project (Mod_Fields, Mod_Save, Mod_PageSettings,
-' Mod_Funktionen.3/.5/.11, the master-data pages) use beyond them: the input user controls as their own XAML builds them (a
+' Mod_Funktionen.3/.4/.5/.11, the master-data pages) use beyond them: the input user controls as their own XAML builds them (a
 
-' Grid holding the inner control), the field title, UC_Flexi (the page's grid: its Base.db source run on the SQL Server,
+' Grid holding the inner control), the field title (its own XAML), UC_Flexi (the page's grid: its Base.db source run on the SQL Server,
 ' rows as DataRowViews), the other page user controls as plain holders, and the members of Mod_Funktionen and other
 ' modules (state the tests set; windows, menus and animations do nothing). MsgBox texts go to Meldungen.
 Imports System.Windows
@@ -30,6 +30,7 @@ Public Class clsThememanager
     Public Shared Property Color_Default_Red As Color
     Public Shared Property Color_Default_Green_Light1 As Color
     Public Shared Property Color_Default_Blue_Light3 As Color
+    Public Shared Property Color_BorderLine_Gray As Color
 End Class
 
 ''' <summary>The base of 011's user controls (clsGUIItem).</summary>
@@ -133,7 +134,11 @@ End Class
 ''' <summary>The field title: the column ID, caption and the symbols Mod_Fields sets (all collapsed at first).</summary>
 Public Class UC_TextblockTitle
     Inherits clsGUIItem
-    Public ReadOnly Property TeBloTitle As New TextBlock
+    ''' <summary>Its content from its own XAML (UC_TextblockTitle.xaml), as its InitializeComponent builds it.</summary>
+    Public Sub New()
+        XamlStandIn.Load(Me, "UC_TextblockTitle.xaml")
+    End Sub
+    Friend TeBloTitle As TextBlock
     Public ReadOnly Property TextBoxControl As TextBlock
         Get
             Return TeBloTitle
@@ -259,6 +264,7 @@ Public Class UC_TabItemHaeder
     Public Property UC_SymbolForecolor As Object
     Public Property UC_TitleForecolor As Object
     Public Property UC_FontWeight As FontWeights
+    Public Property UC_ShowWarning As Visibility
 End Class
 Public Class UC_ElementAssigned
     Inherits UserControl
@@ -339,6 +345,7 @@ End Class
 Public Class MainWindow
     Inherits MahApps.Metro.Controls.MetroWindow
     Public BrdStatusInfo As New Border, ImgStatusInfo As New Image, TeBloStatusInfo As New TextBlock, btnCloseStatusInfo As New Button, MI_OpenNotice As New MenuItem
+    Public TabControl_Main As New TabControl
 End Class
 Public Class UC_EditTableValues
 
@@ -364,7 +371,7 @@ Partial Public Module Mod_Funktionen
     ' As 011's: the program's folder with its closing separator (the test host gives it without).
     Public strActApplicationPath As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c) & "/"
 
-    Public lngActUserID, lngActDBObjectID, lngActClientID, lngActSourceID, lngActUserClientAccessID As Long
+    Public lngActUserID, lngActDBObjectID, lngActClientID, lngActSourceID, lngActUserClientAccessID, lngActSourceZusatzID As Long
     Public lngActYear As Long = Now.Year
     Public dblActZoomValue As Double = 1
     Public DicClsMainBUColumnDetails As New Dictionary(Of Long, BUColumnDetails)
@@ -436,12 +443,6 @@ Partial Public Module Mod_Funktionen
     Public Function GetActMenuID(ParamArray a() As Object) As Long
         Return 0
     End Function
-    Public Sub MarkSearchFields(TeBloSearch As TextBox, depObject As DependencyObject)
-    End Sub
-    ''' <summary>The change list of a save dialog: one line "caption: value" per changed field.</summary>
-    Public Sub CreateChangesBorder(Kategorie As String, Title As String, Value As String, WP_CheckChanges As WrapPanel)
-        WP_CheckChanges.Children.Add(New TextBlock With {.Text = Title & ": " & Value})
-    End Sub
     Public Sub ShowLoading_Page(Show As Boolean, LoadingObject As Object)
     End Sub
     ''' <summary>The modules the user may open beyond the page (011: tblUserObjectAccess); the tests grant them here.</summary>

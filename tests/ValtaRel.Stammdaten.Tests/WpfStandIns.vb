@@ -322,10 +322,27 @@ Namespace Global.System.Windows.Media
         Public Property ScaleX As Double
         Public Property ScaleY As Double
     End Class
+    Public Class FontFamily
+        Public Sub New(Name As String)
+        End Sub
+    End Class
     Public Class VisualTreeHelper
         Public Shared Function GetParent(o As Object) As DependencyObject
             Return LogicalTreeHelper.GetParent(o)
         End Function
+    End Class
+End Namespace
+
+Namespace Global.System.Windows.Media.Effects
+    Public Enum RenderingBias
+        Performance
+        Quality
+    End Enum
+    Public Class DropShadowEffect
+        Public Property BlurRadius As Double
+        Public Property ShadowDepth As Double
+        Public Property Color As Object
+        Public Property RenderingBias As RenderingBias
     End Class
 End Namespace
 
@@ -532,6 +549,8 @@ Namespace Global.System.Windows.Controls
         Public Property BorderBrush As Object
         Public Property CornerRadius As CornerRadius
         Public Property Padding As Thickness
+        Public Property BorderThickness As Thickness
+        Public Property Effect As Object
         Private _Child As Object
         Public Property Child As Object
             Get
@@ -557,6 +576,7 @@ Namespace Global.System.Windows.Controls
         Public Property TextTrimming As TextTrimming
         Public Property TextWrapping As TextWrapping
         Public Property TextAlignment As TextAlignment
+        Public Property FontFamily As Object
         Public ReadOnly Property Inlines As New List(Of Documents.Run)
     End Class
 
@@ -726,6 +746,24 @@ Namespace Global.MahApps.Metro.Controls
     Public Class MetroTabItem : Inherits TabItem : End Class
     Public Class MetroAnimatedTabControl : Inherits TabControl : End Class
     Public Class MetroAnimatedSingleRowTabControl : Inherits TabControl : End Class
+    ''' <summary>The badge a tab's header gets (MarkSearchFields' search mark).</summary>
+    Public Class Badged
+        Inherits FrameworkElement
+        Public Property Badge As Object
+        Public Property BadgeBackground As Object
+        Public Property BadgeFontSize As Double
+        Public Property BadgeFontWeight As FontWeights
+    End Class
+    ''' <summary>The first ancestor of a type in the logical tree.</summary>
+    Public Class TreeHelper
+        Public Shared Function TryFindParent(Of T As Class)(o As Object) As T
+            Dim p = LogicalTreeHelper.GetParent(o)
+            Do Until p Is Nothing OrElse TypeOf p Is T
+                p = LogicalTreeHelper.GetParent(p)
+            Loop
+            Return TryCast(p, T)
+        End Function
+    End Class
     Public Class MetroProgressBar
         Inherits Control
         Public Property Value As Double
