@@ -74,7 +74,7 @@ Public Class UC_TextblockTitle
                 If Not Double.IsNaN(value) Then
                     ' Once a fixed width is set, the title row is pulled up by 14.5. Setting the
                     ' width back to NaN leaves this margin in place.
-                    LayoutRoot.Margin = New Thickness(0, -14.5, 0, 0)
+                    CObj(TeBloTitle.Parent).Margin = New Thickness(0, -14.5, 0, 0)
                 End If
             End If
         End Set
