@@ -13,6 +13,8 @@ Public Class AdminKnoepfeTests
         Db = Fixture
         strActServer = Db.Server
         strActDatabase = SqlServerFixture.Database
+        ' the main window, whose loading notes (Mod_Funktionen.vb's SetLoadingMainWindowMini) the buttons show
+        MainWindow_Global = New MainWindow
         Meldungen.Clear()
         Antwort = True
     End Sub

@@ -1,6 +1,6 @@
-' Test-only stand-ins for the names that 011's MainWindow.5.xaml.vb, Mod_Funktionen.9.vb, ClsDynamicFunctions.vb,
-' clsModuleUpdater.vb, Mod_DBTransfer.vb and Mod_CreateMenu.vb (compiled into this project) touch: WPF's elements and
-' MahApps' window (WPF does not load under Mono), 011's pages, and the members of 011's Mod_Funktionen and other modules
+' Test-only stand-ins for the names that 011's MainWindow.5.xaml.vb, Mod_Funktionen.vb, Mod_Funktionen.9.vb,
+' ClsDynamicFunctions.vb, clsModuleUpdater.vb, Mod_DBTransfer.vb and Mod_CreateMenu.vb (compiled into this project) touch:
+' WPF's elements and MahApps' window (WPF does not load under Mono), 011's pages, and the members of 011's other modules
 ' (their fields are of WPF types). Message boxes are written down and answered with Antwort.
 Public Enum Visibility
     Visible
@@ -27,6 +27,39 @@ Public Class Element
     Public Property SelectedIndex As Integer
     Public Property BorderThickness As Thickness
     Public Property Opacity As Double
+    Public Property TabIndex As Integer
+    Public Property Value As Double
+    Public Property Margin As Thickness
+End Class
+
+Public Class Grid
+    Public Shared Sub SetRow(E As Element, Row As Integer)
+    End Sub
+    Public Shared Sub SetRowSpan(E As Element, RowSpan As Integer)
+    End Sub
+End Class
+
+Namespace Input
+    Public Class Cursors
+        Public Shared Wait, Arrow As New Object
+    End Class
+End Namespace
+
+' the WPF and MahApps types of Mod_Funktionen.vb's fields (with WPF's, the module would not load)
+Public Class Frame
+    Inherits Element
+End Class
+
+Public Class Slider
+End Class
+
+Public Class SolidColorBrush
+End Class
+
+Public Class UserControl
+End Class
+
+Public Class MetroWindow
 End Class
 
 Public Class Border
@@ -81,6 +114,7 @@ Public Class FrameworkElement
 End Class
 
 Public Class clsThememanager
+    Public Shared Default_Red, Default_Green As Object
     Public Shared Sub Initialize()
     End Sub
 End Class
@@ -92,9 +126,13 @@ Public Class Application
 End Class
 
 Partial Public Class MainWindow
-    Public btnNotificationcenter, brdLoadingStart, TeBloVersion, brdLockScreen, BrdCenterSmall, Frame_CenterSmall,
-        GrUpdateHinweis, brdMATC, MATC_Loading, txtLoadingDetail_Loadingstatus, MI_StartAdminMode As New Element
-    Public TabControl_Main, GridMainWindow, LayoutTransform, TeBloZoom, BrdZoom, FlyoutNotificationCenter As Object
+    Inherits MetroWindow
+    Public btnNotificationcenter, brdLoadingStart, TeBloVersion, GrUpdateHinweis, brdMATC, MATC_Loading,
+        txtLoadingDetail_Loadingstatus, MI_StartAdminMode, txtLoading, MTI_LoadingScreen, PB_Loading, Percent_Loading,
+        txtLoadingMini, GrLoadingMini As New Element
+    Public brdLockScreen, BrdCenterSmall As New Border
+    Public Frame_CenterSmall As New Frame
+    Public TabControl_Main, GridMainWindow, LayoutTransform, TeBloZoom, BrdZoom, FlyoutNotificationCenter, BadgeUser, Cursor As Object
     Public Property Visibility As Visibility
     Public Property WindowState As WindowState
 
@@ -130,26 +168,41 @@ End Class
 Public Class Page_MapOwnPOI
 End Class
 
+Public Class Page_SearchResults
+End Class
+
+Public Class MainPage_Ressourcenmanager
+End Class
+
+Public Class MainPage_Kataster
+End Class
+
+Public Class Widget_FavoritePicture
+End Class
+
+Public Class WeatherData
+End Class
+
+Public Class BUColumnDetails
+End Class
+
 Partial Public Module Mod_Funktionen
-    Public strSQL, strActOpenArgs, strLastActModul, strActModul, strActIniPath, strActClientname, strActServer,
-        strActDatabase, strActSQLiteDatabase, strActBackendPath, strActBackendPathINI, strActFrontendPath,
-        strActFrontendPathBasis, strActTemplatepath, strActVersionsNumber As String
-    Public strActSQLUser As String = "Dinob"
-    Public strActSQLPassword As String = ""
-    Public strActApplicationTitle As String = "DINOB"
-    Public strActApplicationPath As String = AppDomain.CurrentDomain.BaseDirectory
-    Public lngActDBObjectID, lngActUserID, lngActClientID, lngActCustomerID, lngActGISVersion As Long
-    Public lngActYear As Long = Now.Year
-    Public dblActZoomValue As Double
+    ''' <summary>Before the fields of Mod_Funktionen.vb (this file is compiled first): the exe's folder ends with a
+    ''' separator as on Windows (the test host under Mono gives it without); ValtaRel.exe, whose version the module reads,
+    ''' is the test assembly copied there by the project.</summary>
+    Private ReadOnly ExeOrdner As String = ExeOrdnerMitTrenner()
+
+    Private Function ExeOrdnerMitTrenner() As String
+        If Not AppDomain.CurrentDomain.BaseDirectory.EndsWith(IO.Path.DirectorySeparatorChar) Then
+            Dim Setup = CType(GetType(AppDomain).GetProperty("SetupInformationNoCopy", Reflection.BindingFlags.NonPublic Or
+                Reflection.BindingFlags.Instance).GetValue(AppDomain.CurrentDomain), AppDomainSetup)
+            Setup.ApplicationBase = AppDomain.CurrentDomain.BaseDirectory & IO.Path.DirectorySeparatorChar
+        End If
+        Return AppDomain.CurrentDomain.BaseDirectory
+    End Function
+
+    Public strSQL As String
     Public boolShowUpdateHinweis As Boolean
-    Public ParameterArgs As New List(Of String)
-    Public DicMainPages As New Dictionary(Of Long, Object)
-    Public MainWindow_Global As MainWindow
-    Public CurrentWindow As Object
-    Public Page_Portal_Global As Page_Portal
-    Public ActBorderLock, ActBorderSmallCenter, ActFrameSmallCenter As Object
-    Public lstAllMenus As New List(Of MenuItem)
-    Public boolAdminMode As Boolean
 
     ''' <summary>What the program showed: the titles and texts of its message boxes, then the MsgBox texts.</summary>
     Public Meldungen As New List(Of String)
@@ -169,12 +222,6 @@ Partial Public Module Mod_Funktionen
 
     Public Sub CloseApplication()
         Beendet = True
-    End Sub
-
-    Public Sub SetLoadingMainWindow(Show As Boolean, Optional Loadingtext As String = "", Optional SleepTime As Integer = 30, Optional ShowProgressbar As Boolean = False, Optional dblProgress As Double = 0, Optional RecalcAll As Boolean = True)
-    End Sub
-
-    Public Sub SetLoadingMainWindowMini(Show As Boolean, Optional Loadingtext As String = "", Optional SleepTime As Integer = 30, Optional ShowWaitCursor As Boolean = True)
     End Sub
 
     Public Sub ShowStatusInfo(Text As String, Optional Farbe As String = "Green", Optional Seconds As Double = 1, Optional ShowCloseButton As Boolean = False)
@@ -201,24 +248,6 @@ Partial Public Module Mod_Funktionen
         Return ""
     End Function
 
-    Public Sub DeleteFavMenu(MenuID As Long)
-    End Sub
-
-    ''' <summary>As 011's (Mod_Funktionen.vb): admin mode and the objects 83, 81, 87, 119 always, else the function's
-    ''' own statement, read from its file, finds an access row joined to the customer's row of the object.</summary>
-    Public Function CheckIsModulShow(DBObjectID As Long) As Boolean
-        Return boolAdminMode OrElse {83L, 81L, 87L, 119L}.Contains(DBObjectID) OrElse Zugriff("SELECT tblSQLObject.DBObjectID", DBObjectID)
-    End Function
-
-    Public Function CheckIsModulAccess(DBObjectID As Long) As Boolean
-        Return boolAdminMode OrElse {83L, 81L, 87L, 119L}.Contains(DBObjectID) OrElse Zugriff("AND ((tblUserObjectAccess.UserID)=@UserID))", DBObjectID)
-    End Function
-
-    Private Function Zugriff(Anfang As String, DBObjectID As Long) As Boolean
-        Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
-            Return Zeilen(conn, Anweisung("Mod_Funktionen.vb", Anfang).Replace("@ObjectID", "@p0").Replace("@UserID", "@p1"), DBObjectID, lngActUserID) > 0
-        End Using
-    End Function
 End Module
 
 Public Module ModExcel
@@ -251,11 +280,6 @@ End Module
 
 Public Module Mod_GIS
     Public Sub SaveAsOwnPOI(lstReturnedValues As List(Of String))
-    End Sub
-End Module
-
-Partial Public Module Mod_Funktionen
-    Public Sub Thread_FlushMemory()
     End Sub
 End Module
 

@@ -3,7 +3,7 @@
 ' then the server check and the licence check of MainWindow.6 with 003's calls: without the machine's key in
 ' tblsFehler the licence is refused, at every start. Behind it: Page_Login's checks, MainInitialized's customer
 ' (tblDinobClientActual.DinobKunde looked up in Base.db's tblDBCustomer by Mod_Startup.GetCustomerID's statement), the
-' Base.db transfer and the main menu of a normal user (Mod_CreateMenu, CheckIsModulShow/CheckIsModulAccess).
+' Base.db transfer and the main menu of a normal user (Mod_CreateMenu, Mod_Funktionen's CheckIsModulShow/CheckIsModulAccess).
 Imports System.IO
 Imports System.Threading
 
@@ -31,12 +31,6 @@ Public Class StartTests
 
     ''' <summary>Runs MainWindow's Initialized handler with Config.ini beside the exe, as the program starts.</summary>
     Friend Shared Function Starten(Db As SqlServerFixture, ParamArray Argumente As String()) As Exception
-        ' The exe's folder ends with a separator on Windows; the test host under Mono gives it without.
-        If Not AppDomain.CurrentDomain.BaseDirectory.EndsWith(Path.DirectorySeparatorChar) Then
-            Dim Setup = CType(GetType(AppDomain).GetProperty("SetupInformationNoCopy", Reflection.BindingFlags.NonPublic Or
-                Reflection.BindingFlags.Instance).GetValue(AppDomain.CurrentDomain), AppDomainSetup)
-            Setup.ApplicationBase = AppDomain.CurrentDomain.BaseDirectory & Path.DirectorySeparatorChar
-        End If
         Dim strIni = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Config.ini")
         File.WriteAllLines(strIni, {"server=" & Db.Server, "database=" & SqlServerFixture.Database, "backendpfad=" & Path.GetTempPath()})
         ParameterArgs.Clear()
