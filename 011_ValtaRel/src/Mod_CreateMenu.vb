@@ -60,10 +60,11 @@ Module Mod_CreateMenu
             End If
         Next
 
-        ' A folder left without any entry below it and without a function of its own is not shown.
-        For Each itm In lstParents
+        ' A folder left without any shown entry below it and without a function of its own is not shown; from the last
+        ' entry back, so a folder's subfolders (read after it) are decided first.
+        For Each itm In Enumerable.Reverse(lstParents)
             Dim lngDBObjectID As Long = Split(itm.Item1.Tag, "|")(3)
-            If itm.Item1.Items.Count = 0 AndAlso lngDBObjectID = 0 Then itm.Item1.Visibility = Visibility.Collapsed
+            If itm.Item1.Items.Cast(Of MenuItem).All(Function(c) c.Visibility = Visibility.Collapsed) AndAlso lngDBObjectID = 0 Then itm.Item1.Visibility = Visibility.Collapsed
         Next
     End Sub
 

@@ -3,7 +3,8 @@
 ' then the server check and the licence check of MainWindow.6 with 003's calls: without the machine's key in
 ' tblsFehler the licence is refused, at every start. Behind it: Page_Login's checks, MainInitialized's customer
 ' (tblDinobClientActual.DinobKunde looked up in Base.db's tblDBCustomer by Mod_Startup.GetCustomerID's statement), the
-' Base.db transfer and the main menu of a normal user (Mod_CreateMenu, Mod_Funktionen's CheckIsModulShow/CheckIsModulAccess).
+' Base.db transfer and the main menu of a normal user and of one without rights (Mod_CreateMenu, Mod_Funktionen's
+' CheckIsModulShow/CheckIsModulAccess).
 Imports System.IO
 Imports System.Threading
 
@@ -73,13 +74,14 @@ Public Class StartTests
         End Using
         ' Started again: still no licence.
         Assert.Null(Starten(Db))
+        Dim lngOhneRechte As Long
         Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Assert.False(clsLicense.CheckLicense(Nothing, Nothing, "00007", False, conn))
 
-            ' Behind the licence: the installation's customer, a client and two users with a password.
+            ' Behind the licence: the installation's customer, a client and three users, mmuster with a password.
             Lies(conn, "INSERT INTO tblDinobClientActual (DinobKunde) VALUES ('Testkunde'); INSERT INTO tblClient (Client, ClientDescription, [Level]) VALUES ('Muster', 'Muster GmbH', 1)")
             Dim lngClient = CLng(Lies(conn, "SELECT ClientID FROM tblClient").Rows(0)(0))
-            Lies(conn, "INSERT INTO tblUser (NTUser, LastClientID) VALUES ('mmuster', @p0), ('ebeispiel', @p0); INSERT INTO tblUserClientAccess (UserID, ClientID) SELECT UserID, LastClientID FROM tblUser", lngClient)
+            Lies(conn, "INSERT INTO tblUser (NTUser, LastClientID) VALUES ('mmuster', @p0), ('ebeispiel', @p0), ('kmeier', @p0); INSERT INTO tblUserClientAccess (UserID, ClientID) SELECT UserID, LastClientID FROM tblUser", lngClient)
             SetValues.SetLoginPassword("mmuster", "Geheim-1", conn)
             lngActUserID = clsCheck.CheckLogin("mmuster", "Geheim-1", conn)
             lngActClientID = GetValues.GetClientIDByUserID(lngActUserID, conn)
@@ -101,10 +103,16 @@ Public Class StartTests
                 SELECT u.UserID, o.DinobObjectID, CASE WHEN o.DBObjectID = 10 THEN NULL ELSE c.DBObjectCustomerID END
                 FROM tblUser u, tblSQLObject o INNER JOIN tblSQLObjectCustomer c ON c.DBObjectID = o.DBObjectID
                 WHERE (u.NTUser = 'mmuster' AND o.DBObjectID IN (69, 70, 10)) OR (u.NTUser = 'ebeispiel' AND o.DBObjectID = 9)")
+            lngOhneRechte = CLng(Lies(conn, "SELECT UserID FROM tblUser WHERE NTUser = 'kmeier'").Rows(0)(0))
         End Using
         boolAdminMode = False
         CreateMainMenu()
         ' Start menu and settings are always there.
         Assert.Equal({83L, 69L, 70L, 81L}, lstAllMenus.Select(Function(m) CLng(Split(m.Tag, "|")(3))).Where(Function(i) i > 0))
+
+        ' The user without rights: Stammdaten and Betrieb, with only their emptied subfolders below them, are not shown.
+        lngActUserID = lngOhneRechte
+        CreateMainMenu()
+        Assert.Equal({"Startmenü", "Verwaltung"}, MainWindow_Global.MenuMain.Items.Where(Function(m) m.Visibility <> Visibility.Collapsed).Select(Function(m) CStr(m.Header)))
     End Function
 End Class
