@@ -78,6 +78,7 @@ CREATE TABLE dbo.tblPersonaldetails (
     PersSpecialSchalter nvarchar(20) NULL,
     Geburtstag datetime NULL,
     [beschäftigt seit] datetime NULL,
+    Freisetzung datetime NULL,
     Urlaubsanspruch float NULL,
     Resturlaub float NULL,
     ÜStdVortrag float NULL
@@ -237,7 +238,9 @@ GO
 IF OBJECT_ID(N'dbo.vw_Personaldaten') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_Personaldaten AS
 SELECT p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], p.Name, p.Vorname, p.EMail_geschaeftlich, p.Löschen, d.NTUser, u.UserID,
-    p.PersID, p.Name + N'', '' + p.Vorname AS NameVorname, ISNULL(p.Löschen, 0) AS IsDeleted, d.Personengruppe, d.KolID
+    p.PersID, p.Name + N'', '' + p.Vorname AS NameVorname, ISNULL(p.Löschen, 0) AS IsDeleted, d.Personengruppe, d.KolID, d.BetriebsID,
+    p.Vorname + N'' '' + p.Name AS VorNam, p.[Year] - YEAR(d.Geburtstag) AS [Alter],
+    ISNULL(d.[beschäftigt seit], ''19000101'') AS GültigVon, ISNULL(d.Freisetzung, ''99991231'') AS GültigBis
 FROM dbo.[tbl Personaldaten] p
     LEFT JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = p.[Pers Nr] AND d.ClientID = p.ClientID AND d.[Year] = p.[Year]
     LEFT JOIN dbo.tblUser u ON u.NTUser = d.NTUser')

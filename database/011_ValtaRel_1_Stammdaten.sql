@@ -1504,7 +1504,7 @@ ALTER TABLE dbo.[tbl Personaldaten] ADD PLZ nvarchar(20) NULL, Wohnort nvarchar(
 
 GO
 ALTER TABLE dbo.tblPersonaldetails ADD PersExtern float NULL, SchwerbehindertenUrlaub float NULL, VerwKostenstID int NULL,
-    SaisonVon datetime NULL, SaisonBis datetime NULL, Dienstzeitseit datetime NULL, BeginnATZ datetime NULL, Freisetzung datetime NULL, ModellID int NULL,
+    SaisonVon datetime NULL, SaisonBis datetime NULL, Dienstzeitseit datetime NULL, BeginnATZ datetime NULL, ModellID int NULL,
     RAZMin float NULL, RAZMax float NULL, Lohngruppe nvarchar(50) NULL, LohngruppeZuschlagsrelevant bit NOT NULL DEFAULT (0), WochenAZ float NULL,
     Lohnverarbeitung bit NOT NULL DEFAULT (0), IsTagegeld bit NOT NULL DEFAULT (0), SchnittID int NULL, TBID int NULL, RessourceGruppe nvarchar(50) NULL,
     RessourceNr int NULL, RepPin nvarchar(20) NULL, PZELogik int NULL, KommtRundung int NULL, GehtRundung int NULL,

@@ -20,13 +20,21 @@ Public Class PersonaldatenTests
         Using conn = Verbinden(Db)
             Dim ID As Long = Wert("INSERT INTO [tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname, Löschen) VALUES (N'123', @C, @J, N'Muster', N'Max', 0);
                 SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
-            Wert("INSERT INTO tblPersonaldetails ([Pers Nr], ClientID, [Year], PersID, Euro, PersExtern, Personengruppe) VALUES (N'123', @C, @J, @ID, 42.5, 50, N'Personal');
+            Wert("INSERT INTO tblPersonaldetails ([Pers Nr], ClientID, [Year], PersID, Euro, PersExtern, Personengruppe, Geburtstag, NTUser) VALUES (N'123', @C, @J, @ID, 42.5, 50, N'Personal', '19800315', N'mmax');
+                INSERT INTO tblKalenderdetails ([Date], KWYear) VALUES ('20260105', @J);
+                INSERT INTO tblUser (NTUser, LastYear) VALUES (N'mmax', @J); INSERT INTO tblUserClientAccess (UserID, ClientID) VALUES (SCOPE_IDENTITY(), @C);
 
                 INSERT INTO [tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (@C, @J, 100, '20260105');
                 INSERT INTO [tbl Nachk Personal] ([Blatt Nr], Name, Std) VALUES (SCOPE_IDENTITY(), N'123', 8)", conn, "@C", Mandant, "@J", Jahr, "@ID", ID)
             Dim Maske = Seite(Of MainPage_Personaldaten)(conn)
             Maske.UC_Flexi.SetFocusonID(ID)
             Assert.Equal({"Muster", "Max", "123", "42,50"}, {Eingabe(Maske.UC_Name).Text, Eingabe(Maske.UC_Vorname).Text, Eingabe(Maske.UC_PersNr).Text, Eingabe(Maske.UC_Euro).Text})
+            ' the age tiles (SetAltersentwicklung): the person's age in the year
+            Assert.Equal({"46 Jahre", "46 Jahre", "46 Jahre"}, {Maske.IB_Jüngster1.UC_Title, Maske.IB_Ältester1.UC_Title, Maske.IB_AlterDurchschnitt1.UC_Title})
+            ' the Windows user chosen anew: the persons it is already given to (UC_NTUser_SelectionChanged)
+            Eingabe(Maske.UC_NTUser).SelectedIndex = -1
+            Eingabe(Maske.UC_NTUser).SelectedValue = "mmax"
+            Assert.Contains("Max Muster", Meldungen.Last())
 
             ' a changed Pers Nr: the page asks, the recorded work follows (..._updateDependencies), then SQL_SaveOrUpdate
             Eingabe(Maske.UC_PersNr).Text = "777"

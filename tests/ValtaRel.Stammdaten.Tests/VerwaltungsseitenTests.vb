@@ -250,11 +250,12 @@ Public Class VerwaltungsseitenTests
             Dim D2 As Long = Wert("INSERT INTO tblErsatzteilDetails (ErsatzGrID, Langtext) VALUES (@G, N'Atemschutz'); SELECT SCOPE_IDENTITY()", conn, "@G", Gruppe)
             Wert("INSERT INTO tblFahrzeugeErsatzteile (ClientID, Kennzeichen, FzErsatzDetail, Datum) VALUES (@C, N'A1', @D, '20250101')", conn, "@C", Mandant, "@D", D2)
             Dim ID As Long = Wert("INSERT INTO tblFahrzeugeErsatzteile (ClientID, Kennzeichen, FzErsatzDetail, Datum, Besonderheiten) VALUES (@C, N'S7', @D, '20250301', N'Kurs'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@D", D1)
+            ' the persons 003's SetComboSource_Personaldaten lists (by PersNr): the group Personal employed today, not one released
+            Wert("INSERT INTO [tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname, Löschen) VALUES (N'A1', @C, @J, N'Alt', N'Anna', 0), (N'S7', @C, @J, N'Muster', N'Max', 0), (N'W9', @C, @J, N'Weg', N'Willi', 0);
+                  INSERT INTO tblPersonaldetails ([Pers Nr], ClientID, [Year], Personengruppe, Freisetzung) VALUES (N'A1', @C, @J, N'Personal', NULL), (N'S7', @C, @J, N'Personal', NULL), (N'W9', @C, @J, N'Personal', '20200101')", conn, "@C", Mandant, "@J", Jahr)
             Dim Maske = Seite(Of MainPage_Spezialitäten)(conn)
-            ' the persons 003's SetComboSource_Personaldaten lists (by PersNr)
             Dim Pers = Eingabe(Maske.UC_Pers)
-            Pers.ItemsSource = Ergebnisse("SELECT N'A1' AS PersNr, N'Alt, Anna' AS NameVorname UNION ALL SELECT N'S7', N'Muster, Max'", conn)(0)
-            Pers.SelectedValuePath = "PersNr" : Pers.DisplayMemberPath = "NameVorname"
+            Assert.Equal({"A1", "S7"}, CType(Pers.ItemsSource, DataView).Cast(Of DataRowView).Select(Function(r) CStr(r("PersNr"))))
             Maske.UC_Flexi.SetFocusonID(ID)
             Assert.Equal({"01.03.2025", "Kurs", "Muster, Max", CStr(D1)}, {Eingabe(Maske.UC_Datum).Text, Eingabe(Maske.UC_Besonderheit).Text, Pers.Text, CStr(Eingabe(Maske.UC_Ersatzteil).SelectedValue)})
 

@@ -189,9 +189,9 @@ Namespace Global.System.Windows
         Public Shared Property Current As New Application
         Public Property MainWindow As Window
         Public ReadOnly Property Resources As New ResourceDictionary
-        ''' <summary>A resource of the program's dictionaries (brushes, styles, sizes): a plain stand-in value.</summary>
+        ''' <summary>A resource of the program's dictionaries (brushes, colours, styles, sizes): a plain stand-in value.</summary>
         Public Function FindResource(key As Object) As Object
-            If Not Resources.ContainsKey(key) Then Resources(key) = If(CStr(key).StartsWith("Sizes_"), CObj(12.0), If(CStr(key).StartsWith("Template_"), New Controls.ControlTemplate, New Media.SolidColorBrush))
+            If Not Resources.ContainsKey(key) Then Resources(key) = If(CStr(key).StartsWith("Sizes_"), CObj(12.0), If(CStr(key).StartsWith("Template_"), New Controls.ControlTemplate, If(CStr(key).StartsWith("Color_"), CObj(New Media.Color), New Media.SolidColorBrush)))
 
             Return Resources(key)
         End Function
