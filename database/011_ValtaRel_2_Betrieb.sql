@@ -112,7 +112,8 @@ CREATE TYPE dbo.tblt_Auftrag_AuftragsErinnID AS TABLE (AuftragsErinnID int NOT N
 GO
 
 -- Writes one column of one order from its text value (NULL for an empty value). The order's status comes by its
--- grid name AuftragsstatusID (the grid's Status is the routing status).
+-- grid name AuftragsstatusID (the grid's Status is the routing status); a field only the grid's view has (BuchPers) is
+-- not written.
 IF OBJECT_ID(N'dbo.Auftrag_SetColumn') IS NOT NULL DROP PROCEDURE dbo.Auftrag_SetColumn
 GO
 CREATE PROCEDURE dbo.Auftrag_SetColumn @AuftragsErinnID int, @ColumnName nvarchar(128), @Value nvarchar(max)
@@ -120,6 +121,7 @@ AS
 BEGIN
     SET NOCOUNT ON;
     IF @ColumnName = N'AuftragsstatusID' SET @ColumnName = N'Status';
+    IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblAuftragserinnerung' AND COLUMN_NAME = @ColumnName) RETURN;
     DECLARE @sql nvarchar(max) = N'UPDATE dbo.tblAuftragserinnerung SET [' + REPLACE(@ColumnName, N']', N']]') + N'] = NULLIF(@v, N'''') WHERE AuftragsErinnID = @id';
     EXEC sp_executesql @sql, N'@v nvarchar(max), @id int', @v = @Value, @id = @AuftragsErinnID;
 END
@@ -724,7 +726,7 @@ GO
 
 IF OBJECT_ID(N'dbo.vw_Prüftermine') IS NULL
 EXEC(N'CREATE VIEW dbo.[vw_Prüftermine] AS
-SELECT t.PrüfTerminID, t.ClientID, t.Kennzeichen, f.Fahrzeugbeschreibung, f.BetriebsID, ISNULL(f.Löschen, 0) AS FZGelöscht,
+SELECT t.PrüfTerminID, t.ClientID, t.Kennzeichen, f.Fahrzeugbeschreibung, f.FuGID, f.BetriebsID, ISNULL(f.Löschen, 0) AS FZGelöscht,
     t.PrüfID, a.Prüfart, a.alle AS IntervallinJahren, a.KMService, a.BetrStdService, a.Farbe,
     t.PrüfStatusID, CASE t.PrüfStatusID WHEN 1 THEN N''offen'' ELSE N''erledigt'' END AS Prüfstatus,
     t.PrüfTermin AS AktPrüftermin, t.PrüfTermin AS AktPrüfDatum, t.PrüfTermin AS NächstPrüfdatum,

@@ -46,12 +46,15 @@ Public Class AuftragsmanagerTests
         Assert.Equal({"Rohrbruch", "in Arbeit", "Am Markt", "avogel"}, {Innen(p.UC_Auftragsbeschreibung).Text, Innen(p.UC_Auftragsstatus).Text, Innen(p.UC_Ortsbeschr).Text, Innen(p.UC_User).Text})
         Assert.Equal(#3/2/2026#, Innen(p.UC_Datum).SelectedDate)
 
-        ' two fields typed in and saved by the page's save: only they change
+        ' fields typed in and saved by the page's save: only they change; the status (the grid's AuftragsstatusID) is the
+        ' order's Status, the booked staff (only the grid's view has it) is not written
         Innen(p.UC_Auftragsbeschreibung).Text = "Rohrbruch Hauptstraße"
         Innen(p.UC_MWSt).Text = "7"
+        Innen(p.UC_Auftragsstatus).SelectedValue = 1
+        Innen(p.UC_BuchPers).Text = "Meier"
         Rufe(p, "SaveWithoutLockScreen")
         Dim r = Abfrage("SELECT Auftrag, MWSt, Ortsbeschr, Status FROM dbo.tblAuftragserinnerung WHERE AuftragsErinnID = @id", "@id", id).Rows(0)
-        Assert.Equal({"Rohrbruch Hauptstraße", "7", "Am Markt", "2"}, {CStr(r(0)), CStr(CInt(r(1))), CStr(r(2)), CStr(r(3))})
+        Assert.Equal({"Rohrbruch Hauptstraße", "7", "Am Markt", "1"}, {CStr(r(0)), CStr(CInt(r(1))), CStr(r(2)), CStr(r(3))})
 
         ' a new order: its typed text and the status "angefragt" reach Auftrag_INSERT with the client and the user
         p.btnNew_Click(Nothing, Nothing)
