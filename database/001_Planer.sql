@@ -44,7 +44,8 @@ GO
 IF OBJECT_ID(N'dbo.tblUserObjectAccess') IS NULL
 CREATE TABLE dbo.tblUserObjectAccess (
     UserID int NOT NULL,
-    ObjectID nvarchar(50) NOT NULL
+    ObjectID nvarchar(50) NOT NULL,
+    Modus tinyint NULL -- 1: the user may only read the module (011 CheckIsModulLesend)
 )
 GO
 
@@ -79,6 +80,8 @@ CREATE TABLE dbo.tblPersonaldetails (
     Geburtstag datetime NULL,
     [beschäftigt seit] datetime NULL,
     Freisetzung datetime NULL,
+    Euro decimal(18,2) NULL, -- the person's price (internal, external)
+    PersExtern float NULL,
     Urlaubsanspruch float NULL,
     Resturlaub float NULL,
     ÜStdVortrag float NULL
@@ -141,7 +144,8 @@ CREATE TABLE dbo.[tbl Nachkalkulation] (
     [TimeStamp] datetime NULL,
     Benutzer nvarchar(100) NULL,
     Antrag bit NULL, -- 1: a request (Antragsplaner / deputy), shown in the open requests
-    Bemerkung nvarchar(255) NULL
+    Bemerkung nvarchar(255) NULL,
+    [NK-Abschnitt] nvarchar(255) NULL -- the section's name ([tbl NK Abschnitte].Abschnitt; 011 Orte's statistics)
 )
 GO
 
@@ -237,10 +241,10 @@ GO
 
 IF OBJECT_ID(N'dbo.vw_Personaldaten') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_Personaldaten AS
-SELECT p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], p.Name, p.Vorname, p.EMail_geschaeftlich, p.Löschen, d.NTUser, u.UserID,
+SELECT p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], p.Name, p.Vorname, p.EMail_geschaeftlich, p.EMail_geschaeftlich AS EMail, p.Löschen, d.NTUser, u.UserID,
     p.PersID, p.Name + N'', '' + p.Vorname AS NameVorname, ISNULL(p.Löschen, 0) AS IsDeleted, d.Personengruppe, d.KolID, d.BetriebsID,
     p.Vorname + N'' '' + p.Name AS VorNam, p.[Year] - YEAR(d.Geburtstag) AS [Alter],
-    ISNULL(d.[beschäftigt seit], ''19000101'') AS GültigVon, ISNULL(d.Freisetzung, ''99991231'') AS GültigBis
+    ISNULL(d.[beschäftigt seit], ''19000101'') AS GültigVon, ISNULL(d.Freisetzung, ''99991231'') AS GültigBis, d.Euro, d.PersExtern
 FROM dbo.[tbl Personaldaten] p
     LEFT JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = p.[Pers Nr] AND d.ClientID = p.ClientID AND d.[Year] = p.[Year]
     LEFT JOIN dbo.tblUser u ON u.NTUser = d.NTUser')

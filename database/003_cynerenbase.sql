@@ -961,7 +961,7 @@ IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tbl
 ALTER TABLE dbo.[tbl Leistungsbereiche] ADD Tätigkeit nvarchar(255) NULL
 GO
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblPersonaldetails' AND COLUMN_NAME = N'PersID')
-ALTER TABLE dbo.tblPersonaldetails ADD PersID int NULL, Transponder nvarchar(50) NULL, Euro decimal(18,2) NULL
+ALTER TABLE dbo.tblPersonaldetails ADD PersID int NULL, Transponder nvarchar(50) NULL
 GO
 
 -- Travel allowance a person is entitled to (GetValues.getWegegeldID).
@@ -1154,6 +1154,7 @@ CREATE TABLE dbo.[tblPrioritäten] (
     ZustandsID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     Priorität nvarchar(100) NULL,
     PrioZahl int NULL,
+    Zustand nvarchar(100) NULL,
     ClientID int NULL
 )
 GO
@@ -1267,6 +1268,7 @@ CREATE TABLE dbo.tblVerwKategorie (
     VerwCode nvarchar(50) NULL,
     VerwBeschreib nvarchar(255) NULL,
     VerwEbene int NULL,
+    VerwParentID int NULL, -- the category one level up (SetComboSource_Kostentraeger)
     isDeleted bit NOT NULL DEFAULT (0)
 )
 GO

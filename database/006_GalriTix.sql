@@ -50,14 +50,19 @@ CREATE TABLE dbo.tblGISKartenInfos (
 GO
 
 -- Shape import (Page_ShapeImport): the shapefile's attribute rows are bulk-copied into tblShapeImport (rebuilt
--- per file with one NVARCHAR(MAX) column per attribute, then these four), the map rows built from them into
+-- per file with one NVARCHAR(MAX) column per attribute, then the four cyneren ones; 011's Page_MapShapeImport the four
+-- dinob ones), the map rows built from them into
 -- tblKartenInfosTEMP, which is moved into tblGISKartenInfos and dropped.
 IF OBJECT_ID(N'dbo.tblShapeImport') IS NULL
 CREATE TABLE dbo.tblShapeImport (
     cynerenX nvarchar(max) NULL,
     cynerenY nvarchar(max) NULL,
     cynerenGeoString nvarchar(max) NULL,
-    cynerenTyp nvarchar(max) NULL
+    cynerenTyp nvarchar(max) NULL,
+    dinobX nvarchar(max) NULL,
+    dinobY nvarchar(max) NULL,
+    dinobGeoString nvarchar(max) NULL,
+    dinobTyp nvarchar(max) NULL
 )
 GO
 

@@ -1505,7 +1505,7 @@ ALTER TABLE dbo.[tbl Personaldaten] ADD PLZ nvarchar(20) NULL, Wohnort nvarchar(
     Straße nvarchar(255) NULL, Mobiltelefongeschäftlich nvarchar(100) NULL, IsReisekostenfähig bit NOT NULL DEFAULT (0)
 
 GO
-ALTER TABLE dbo.tblPersonaldetails ADD PersExtern float NULL, SchwerbehindertenUrlaub float NULL, VerwKostenstID int NULL,
+ALTER TABLE dbo.tblPersonaldetails ADD SchwerbehindertenUrlaub float NULL, VerwKostenstID int NULL,
     SaisonVon datetime NULL, SaisonBis datetime NULL, Dienstzeitseit datetime NULL, BeginnATZ datetime NULL, ModellID int NULL,
     RAZMin float NULL, RAZMax float NULL, Lohngruppe nvarchar(50) NULL, LohngruppeZuschlagsrelevant bit NOT NULL DEFAULT (0), WochenAZ float NULL,
     Lohnverarbeitung bit NOT NULL DEFAULT (0), IsTagegeld bit NOT NULL DEFAULT (0), SchnittID int NULL, TBID int NULL, RessourceGruppe nvarchar(50) NULL,

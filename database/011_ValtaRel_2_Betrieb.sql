@@ -1132,6 +1132,7 @@ CREATE TABLE dbo.tblWDTourenStrecken (
     Abschnitt nvarchar(50) NULL,
     Einheit nvarchar(50) NULL,
     Menge float NULL, -- the quantity of the section on the tour (MainPage_Orte, tab Touren; Tourenzuweisung)
+    AuftragserinnID int NULL, -- the order (tblAuftragsErinnerung)
     Sorting int NULL,
     ClientID int NULL,
     Bemerkungen nvarchar(max) NULL

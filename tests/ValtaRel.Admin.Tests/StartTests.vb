@@ -4,7 +4,7 @@
 ' tblsFehler the licence is refused, at every start. Behind it: Page_Login's checks, MainInitialized's customer
 ' (tblDinobClientActual.DinobKunde looked up in Base.db's tblDBCustomer by Mod_Startup.GetCustomerID's statement), the
 ' Base.db transfer and the main menu of a normal user and of one without rights (Mod_CreateMenu, Mod_Funktionen's
-' CheckIsModulShow/CheckIsModulAccess).
+' CheckIsModulShow/CheckIsModulAccess/CheckIsModulLesend).
 Imports System.IO
 Imports System.Threading
 
@@ -99,8 +99,8 @@ Public Class StartTests
 
             ' The user's rights to Lieferanten and Kunden (through the customer's row of each), to Leistungserfassung
             ' without it; the other user's right to Personaldaten.
-            Lies(conn, "INSERT INTO tblUserObjectAccess (UserID, ObjectID, DBObjectCustomerID)
-                SELECT u.UserID, o.DinobObjectID, CASE WHEN o.DBObjectID = 10 THEN NULL ELSE c.DBObjectCustomerID END
+            Lies(conn, "INSERT INTO tblUserObjectAccess (UserID, ObjectID, DBObjectCustomerID, Modus)
+                SELECT u.UserID, o.DinobObjectID, CASE WHEN o.DBObjectID = 10 THEN NULL ELSE c.DBObjectCustomerID END, CASE WHEN o.DBObjectID = 69 THEN 1 ELSE 0 END
                 FROM tblUser u, tblSQLObject o INNER JOIN tblSQLObjectCustomer c ON c.DBObjectID = o.DBObjectID
                 WHERE (u.NTUser = 'mmuster' AND o.DBObjectID IN (69, 70, 10)) OR (u.NTUser = 'ebeispiel' AND o.DBObjectID = 9)")
             lngOhneRechte = CLng(Lies(conn, "SELECT UserID FROM tblUser WHERE NTUser = 'kmeier'").Rows(0)(0))
@@ -109,6 +109,11 @@ Public Class StartTests
         CreateMainMenu()
         ' Start menu and settings are always there.
         Assert.Equal({83L, 69L, 70L, 81L}, lstAllMenus.Select(Function(m) CLng(Split(m.Tag, "|")(3))).Where(Function(i) i > 0))
+        ' Lieferanten only to be read (its right's Modus 1), Kunden not (CheckIsModulLesend)
+        lngActDBObjectID = 69
+        Assert.True(CheckIsModulLesend())
+        lngActDBObjectID = 70
+        Assert.False(CheckIsModulLesend())
 
         ' The user without rights: Stammdaten and Betrieb, with only their emptied subfolders below them, are not shown.
         lngActUserID = lngOhneRechte

@@ -41,10 +41,18 @@ Public Class AuftragsmanagerTests
         Zeile("dbo.tblFieldValue", "Group", "Auftragsstatus", "ClientID", c, "FieldIdentity", 2, "FieldValue", "in Arbeit")
         Dim id = Zeile("dbo.tblAuftragserinnerung", "ClientID", c, "Auftrag", "Rohrbruch", "Status", 2, "MWSt", 19D, "Ortsbeschr", "Am Markt",
                        "MerkDatum", #3/2/2026#, "User", "avogel")
+        Zeile("dbo.tblPrioritäten", "ClientID", c, "Priorität", "hoch", "Zustand", "dringend")
+        Dim k = Zeile("dbo.tblVerwKategorie", "ClientID", c, "Year", lngActYear, "VerwCode", "1")
+        For Each Code In {"12", "123", "1234"}
+            k = Zeile("dbo.tblVerwKategorie", "ClientID", c, "Year", lngActYear, "VerwCode", Code, "VerwBeschreib", "Kehren", "VerwParentID", k)
+        Next
         ' the page opens with the client's order selected: its fields filled by their columns (User by the grid's ErstelltVon)
         Dim p As New MainPage_Auftragsmanager
         Assert.Equal({"Rohrbruch", "in Arbeit", "Am Markt", "avogel"}, {Innen(p.UC_Auftragsbeschreibung).Text, Innen(p.UC_Auftragsstatus).Text, Innen(p.UC_Ortsbeschr).Text, Innen(p.UC_User).Text})
         Assert.Equal(#3/2/2026#, Innen(p.UC_Datum).SelectedDate)
+        ' its lists: the client's priorities (with their state), the cost units three levels below the top
+        Assert.Equal("hoch dringend", String.Join(" ", CType(Innen(p.UC_Priorität).Items(0), DataRowView).Row.ItemArray.Skip(1)))
+        Assert.Equal({"1234 Kehren"}, CType(Innen(p.UC_VerwHauhsID).Items, IEnumerable).Cast(Of DataRowView).Select(Function(x) CStr(x("KostentrCode"))))
 
         ' fields typed in and saved by the page's save: only they change; the status (the grid's AuftragsstatusID) is the
         ' order's Status, the booked staff (only the grid's view has it) is not written

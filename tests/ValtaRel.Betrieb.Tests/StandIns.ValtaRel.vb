@@ -482,7 +482,9 @@ Namespace Global.cyneren.base
         End Sub
         Public Shared Sub SetComboSource_Kostenstellen(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Kostenstellen2(ParamArray a() As Object) : End Sub
-        Public Shared Sub SetComboSource_Kostentraeger(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Kostentraeger(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, Conn_SQL As SqlClient.SqlConnection, ClientID As Long, Year As Long)
+            SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "SELECT tblVerwKategorie.VerwHauhsID", ClientID, Year), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
+        End Sub
         Public Shared Sub SetComboSource_Kunden(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Leistungsbereiche(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Material(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection, Optional Year As Long = 0)
@@ -495,7 +497,9 @@ Namespace Global.cyneren.base
         Public Shared Sub SetComboSource_Personalkolonne(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection)
             SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "FROM tblPersonalkolonne", ClientID), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
         End Sub
-        Public Shared Sub SetComboSource_Prioritäten(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Prioritäten(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection)
+            SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "SELECT tblPrioritäten.ZustandsID", ClientID), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
+        End Sub
         Public Shared Sub SetComboSource_Sachkonto(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Wetter(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection)
             SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "[Group])='Wetter'", ClientID), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)

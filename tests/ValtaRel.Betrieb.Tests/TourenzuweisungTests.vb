@@ -18,7 +18,10 @@ Public Class TourenzuweisungTests
         Dim sued = Zeile("dbo.tblWDTouren", "ClientID", c, "TourNr", 2, "TourName", "Süd")
         Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "Abschnitt", "K12")
         Dim k13 = Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "Abschnitt", "K13")
-        Dim id = Zeile("dbo.tblWDTourenStrecken", "ClientID", c, "TourID", nord, "Abschnitt", "K12", "Menge", 3.5, "Einheit", "km", "Sorting", 1, "Bemerkungen", "räumen")
+        Dim id = Zeile("dbo.tblWDTourenStrecken", "ClientID", c, "TourID", nord, "Abschnitt", "K12", "Menge", 3.5, "Einheit", "km", "Sorting", 1, "Bemerkungen", "räumen", "AuftragserinnID", 7)
+        ' the tour's stretches as its sort subpage lists them (SubPage_Tourenzuweisung_Sort.2's LoadTour), with their order
+        Dim t = Abfrage(Anweisung("SubPage_Tourenzuweisung_Sort.2.xaml.vb", "SELECT tblWDTouren.TourName"), "@TourID", nord).Rows(0)
+        Assert.Equal({"Nord", "K12", "7"}, {CStr(t("TourName")), CStr(t("Abschnitt")), CStr(t("AuftragserinnID"))})
 
         Dim p As New MainPage_Tourenzuweisung
         Assert.Equal({"Nord", "K12", "3,5", "km", "1", "räumen"}, {Innen(p.UC_TourID).Text, Innen(p.UC_Abschnitt).Text, Innen(p.UC_Menge).Text,

@@ -54,6 +54,10 @@ Public Class PersonaldatenTests
             Assert.True(Neu > ID)
             Assert.Equal({"Beispiel", "124", CStr(Mandant), CStr(Jahr)}, Ergebnisse("SELECT Name, [Pers Nr], ClientID, [Year] FROM [tbl Personaldaten] WHERE PersID = " & Neu, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
             Assert.Equal({"Personal", "0.0001"}, Ergebnisse("SELECT Personengruppe, CAST(Euro AS nvarchar(20)) FROM tblPersonaldetails WHERE PersID = " & Neu, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
+            ' Anz0er: the persons of the year with a price 0 or none (the new person's 0,0001 is not), from vw_Personaldaten
+            Assert.Equal(0L, CLng(Aufruf(Maske, "Anz0er")))
+            Wert("UPDATE tblPersonaldetails SET PersExtern = 0 WHERE PersID = " & Neu, conn)
+            Assert.Equal(1L, CLng(Aufruf(Maske, "Anz0er")))
 
             ' without a Pers Nr: the page's message
             Maske.btnNew_Click(Nothing, Nothing)

@@ -154,6 +154,15 @@ Public Class VerwaltungsseitenTests
             Aufruf(Maske, "SaveWithoutLockScreen")
             Assert.Equal({"14", "4", "B 14  4"}, Spalten(conn, "tbl NK Abschnitte", "NKAbschnittID", ID, "Zwischen", "NK-Abschnitt", "Abschnitt"))
 
+            ' the section's costs per year for the chart (GetSQLString): its day reports by the section's name
+            Dim Blatt As Long = Wert("INSERT INTO [tbl Nachkalkulation] (ClientID, [Year], [NK-Abschnitt]) VALUES (@C, @J, N'B 14  4'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
+            Wert("INSERT INTO [tbl Nachk Personal] ([Blatt Nr], Euro) VALUES (@B, 100); INSERT INTO [tbl Nachk Material] ([Blatt Nr], Euro) VALUES (@B, 20);
+                INSERT INTO [tbl Nachk Geräte] ([Blatt Nr], Euro) VALUES (@B, 5)", conn, "@B", Blatt)
+            Using r As SqlClient.SqlDataReader = Aufruf(Maske, "GetSQLString", CStr(ID), conn)
+                Assert.True(r.Read())
+                Assert.Equal({CStr(ID), "B 14  4", CStr(Jahr), "125"}, {CStr(r(0)), CStr(r(1)), CStr(r(2)), CStr(CDbl(r(3)))})
+            End Using
+
             Maske.btnNew_Click(Nothing, Nothing)
             Eingabe(Maske.UC_Zwischen).Text = "7"
             Eingabe(Maske.UC_NKAbschnitt).Text = "1"
