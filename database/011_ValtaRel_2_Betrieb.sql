@@ -1135,8 +1135,41 @@ CREATE TABLE dbo.tblWDTourenStrecken (
     AuftragserinnID int NULL, -- the order (tblAuftragsErinnerung)
     Sorting int NULL,
     ClientID int NULL,
-    Bemerkungen nvarchar(max) NULL
+    Bemerkungen nvarchar(max) NULL,
+    HaltungsID int NULL, -- the sewer section of the stretch (tblNK_Haltung)
+    Beginn nvarchar(255) NULL,
+    Ende nvarchar(255) NULL
 )
+GO
+-- The sewer sections (Haltungen) of a section (tbl NK Abschnitte) with their measurements (the tour's sort subpage).
+IF OBJECT_ID(N'dbo.tblNK_Haltung') IS NULL
+CREATE TABLE dbo.tblNK_Haltung (
+    HaltungID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    NKAbschnittID int NULL,
+    Durchm float NULL,
+    Ansicht nvarchar(255) NULL,
+    HoeheG1 float NULL,
+    HoeheG2 float NULL,
+    Hoehe3 float NULL,
+    HoeheG4 float NULL,
+    LHZO1 float NULL,
+    LHZO2 float NULL,
+    LHZO3 float NULL,
+    LHZO4 float NULL,
+    LHZO5 float NULL,
+    LHZO6 float NULL,
+    LHZO7 float NULL,
+    LHZO8 float NULL,
+    LHZO9 float NULL,
+    LHZO10 float NULL
+)
+GO
+-- A tour's stretches with their section (by its name, as the stretch holds it): RechNKAbschnittID its id.
+IF OBJECT_ID(N'dbo.tblWDTourenStrecken_View') IS NULL
+EXEC(N'CREATE VIEW dbo.tblWDTourenStrecken_View AS
+SELECT s.TStreckID, s.TourID, s.HaltungsID, n.NKAbschnittID AS RechNKAbschnittID, n.Abschnitt, s.Beginn, s.Ende, s.Sorting, s.ClientID
+FROM dbo.tblWDTourenStrecken s
+    LEFT JOIN dbo.[tbl NK Abschnitte] n ON n.ClientID = s.ClientID AND n.Abschnitt = s.Abschnitt')
 GO
 
 -- ===================================================================================================

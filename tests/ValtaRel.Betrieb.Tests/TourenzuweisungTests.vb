@@ -16,12 +16,18 @@ Public Class TourenzuweisungTests
         Dim c = NeuerMandant()
         Dim nord = Zeile("dbo.tblWDTouren", "ClientID", c, "TourNr", 1, "TourName", "Nord", "Farbe", "#FF00FF00")
         Dim sued = Zeile("dbo.tblWDTouren", "ClientID", c, "TourNr", 2, "TourName", "Süd")
-        Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "Abschnitt", "K12")
+        Dim k12 = Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "Abschnitt", "K12")
         Dim k13 = Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "Abschnitt", "K13")
-        Dim id = Zeile("dbo.tblWDTourenStrecken", "ClientID", c, "TourID", nord, "Abschnitt", "K12", "Menge", 3.5, "Einheit", "km", "Sorting", 1, "Bemerkungen", "räumen", "AuftragserinnID", 7)
+        Dim h = Zeile("dbo.tblNK_Haltung", "NKAbschnittID", k12, "Durchm", 300, "HoeheG1", 1.5, "LHZO10", 2)
+        Dim id = Zeile("dbo.tblWDTourenStrecken", "ClientID", c, "TourID", nord, "Abschnitt", "K12", "Menge", 3.5, "Einheit", "km", "Sorting", 1, "Bemerkungen", "räumen", "AuftragserinnID", 7,
+                       "HaltungsID", h, "Beginn", "S1", "Ende", "S2")
         ' the tour's stretches as its sort subpage lists them (SubPage_Tourenzuweisung_Sort.2's LoadTour), with their order
         Dim t = Abfrage(Anweisung("SubPage_Tourenzuweisung_Sort.2.xaml.vb", "SELECT tblWDTouren.TourName"), "@TourID", nord).Rows(0)
         Assert.Equal({"Nord", "K12", "7"}, {CStr(t("TourName")), CStr(t("Abschnitt")), CStr(t("AuftragserinnID"))})
+        ' and with their sewer sections in the section chosen (the sort subpage's ShowNoticeFlexi)
+        Dim l = Abfrage(Anweisung("SubPage_Tourenzuweisung_Sort.xaml.vb", "SELECT tblWDTourenStrecken_View.Abschnitt", nord, k12)).Rows(0)
+        Assert.Equal({"K12", "S1", "S2", "300", "1,5", "2", CStr(id), CStr(k12)}, {CStr(l("Leitung")), CStr(l("Beginn")), CStr(l("Ende")), CStr(l("Durchm")),
+                     CStr(l("HoeheG1")), CStr(l("LHZO10")), CStr(l("TStreckID")), CStr(l("RechNKAbschnittID"))})
 
         Dim p As New MainPage_Tourenzuweisung
         Assert.Equal({"Nord", "K12", "3,5", "km", "1", "räumen"}, {Innen(p.UC_TourID).Text, Innen(p.UC_Abschnitt).Text, Innen(p.UC_Menge).Text,
