@@ -107,7 +107,8 @@ GO
 
 -- ===================================================================================================
 -- Orders: the booked staff hours of an order with their price (rptAuftragKostenaufstellung, the invoice
--- tables), and the gross costs of an order per year (rptAuftragsblatt, rptUnfallblatt).
+-- tables; staff hours carry no flag of their own and always show on the invoice: VisibleInRechnung 1), and the gross
+-- costs of an order per year (rptAuftragsblatt, rptUnfallblatt).
 -- ===================================================================================================
 IF OBJECT_ID(N'dbo.vw_AuftragsAbrechnBuchungen') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_AuftragsAbrechnBuchungen AS
@@ -115,7 +116,7 @@ SELECT a.AuftragsErinnID, ISNULL(a.FreiAuftNr, CAST(a.AuftragsErinnID AS nvarcha
     N''Personal'' AS Art, ISNULL(p.Name, N'''') + N'' '' + ISNULL(p.Vorname, N'''') AS Nam, N''Std'' AS Einheit, np.Std,
     CASE WHEN ISNULL(np.Std, 0) <> 0 THEN ROUND(ISNULL(np.Euro, 0) / np.Std, 2) ELSE 0 END AS RabEPreis,
     ISNULL(np.Euro, 0) AS RabGesamtPreis, ISNULL(a.MWSt, 0) AS AuftrMwSt,
-    n.ProbNr, l.Leistungsbereich AS ProbNrBeschreibung, l.Leistungsbereich AS Tätigkeit
+    n.ProbNr, l.Leistungsbereich AS ProbNrBeschreibung, l.Leistungsbereich AS Tätigkeit, CAST(1 AS bit) AS VisibleInRechnung
 FROM dbo.[tbl Nachk Personal] np
     INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = np.[Blatt Nr]
     INNER JOIN dbo.tblAuftragserinnerung a ON a.AuftragsErinnID = n.AuftrErinnID

@@ -735,10 +735,11 @@ SELECT t.PrüfTerminID, t.ClientID, t.Kennzeichen, f.Fahrzeugbeschreibung, f.FuG
     CASE WHEN t.PrüfStatusID = 1 AND t.PrüfTermin < GETDATE() THEN N''überfällig''
          WHEN t.PrüfStatusID = 1 AND DATEDIFF(day, GETDATE(), t.PrüfTermin) <= a.Vorlauftage THEN N''fällig in '' + CAST(DATEDIFF(day, GETDATE(), t.PrüfTermin) AS nvarchar(10)) + N'' Tagen'' END AS Warnung,
     t.KM, t.BetrStd, f.aktKMStand, f.aktBetrStand, t.KM - f.aktKMStand AS KMBisTermin, t.BetrStd - f.aktBetrStand AS BetrStdBisTermin,
-    t.ErledigtVon, t.ErledigtAm, t.Notiz, t.nächsterPrüftermin, 18 AS DBObjectID, t.AuftragsErinnID
+    t.ErledigtVon, t.ErledigtAm, t.Notiz, t.nächsterPrüftermin, 18 AS DBObjectID, t.AuftragsErinnID, b.NameVorname AS Betriebszweig, t.Notiz AS Kurznotiz
 FROM dbo.[tblFahrzeugPrüfTermine] t
     LEFT JOIN dbo.[tblPrüfarten] a ON a.PrüfID = t.PrüfID
-    LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.Kennzeichen = t.Kennzeichen AND f.ClientID = t.ClientID AND f.[Year] = YEAR(GETDATE())')
+    LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.Kennzeichen = t.Kennzeichen AND f.ClientID = t.ClientID AND f.[Year] = YEAR(GETDATE())
+    LEFT JOIN dbo.tblBetriebszweige b ON b.BetriebsID = f.BetriebsID')
 GO
 
 IF TYPE_ID(N'dbo.tblt_Prueftermine_Buchung_Parameter_ValidationResult') IS NULL

@@ -139,7 +139,8 @@ GO
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'vw_Arbeitszeiten' AND COLUMN_NAME = N'TypID')
 EXEC(N'ALTER VIEW dbo.vw_Arbeitszeiten AS
 SELECT k.[Date], a.PersNr, p.ClientID, p.[Year], ISNULL(a.NettoStd, t.NettoStd) AS NettoStd, ISNULL(k.Feiertag, '''') AS Feiertag,
-       ISNULL(p.Löschen, 0) AS Löschen, a.TypID, t.UhrzeitVon, t.UhrzeitBis, ISNULL(t.Pause, 0) AS Pause
+       ISNULL(p.Löschen, 0) AS Löschen, a.TypID, t.UhrzeitVon, t.UhrzeitBis, ISNULL(t.Pause, 0) AS Pause,
+       ISNULL(p.Name, N'''') + N'' '' + ISNULL(p.Vorname, N'''') AS Nam, k.DayName, MONTH(k.[Date]) AS [Month]
 FROM dbo.tblArbeitszeitTypPersNr a
     INNER JOIN dbo.tblKalenderdetails k ON k.[Date] = a.Datum
     INNER JOIN dbo.[tbl Personaldaten] p ON p.[Pers Nr] = a.PersNr AND p.[Year] = YEAR(a.Datum) AND (a.ClientID IS NULL OR a.ClientID = p.ClientID)
@@ -566,7 +567,7 @@ GO
 IF OBJECT_ID(N'dbo.vw_Lohnzuschlagsbuchungen') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_Lohnzuschlagsbuchungen AS
 SELECT np.Name AS PersNr, n.ClientID, n.[Year], n.Datum, n.[Blatt Nr], z.Lohnzuschlag, z.Lohnzuschlag AS LohnzuschlagID,
-    l.Lohnzuschlag AS Ansicht, l.Lohnzuschlag AS Zuschlagsart, N''Std'' AS Einheit, z.InklUmgZuschläge, z.InklUmgZuschläge AS Stunden
+    l.Lohnzuschlag AS Ansicht, l.Lohnzuschlag AS Zuschlagsart, N''Std'' AS Einheit, z.InklUmgZuschläge, z.InklUmgZuschläge AS Stunden, l.Schlüssel
 FROM dbo.[tblNachkLohnzuschläge] z
     INNER JOIN dbo.[tbl Nachk Personal] np ON np.ID = z.ID
     INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = np.[Blatt Nr]

@@ -96,6 +96,37 @@ Public Class BerichtsdatenTests
         Assert.Contains(CStr(7.5), strText)
     End Sub
 
+    ' The reports outside FillDicReport's list, made as the designer makes them, on the views' added columns: the wage types
+    ' (Lohnartenübersicht, month 3 in the open arguments) with the person's name (vw_Arbeitszeiten.Nam), joined by the day's
+    ' Month and sorted by the surcharge's Schlüssel; the inspection dates with the vehicle's branch (vw_Prüftermine.Betriebszweig)
+    ' and the date's note (Kurznotiz) in the report's query.
+    <Fact>
+    Public Sub Lohnarten_und_Prueftermine_ausserhalb_der_Liste()
+        Sql("INSERT INTO dbo.[tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname) VALUES ('P1', 5, 2026, 'Muster', 'Max')")
+        Sql("INSERT INTO dbo.tblKalenderdetails ([Date], DayName) VALUES (@p0, 'Sa')", New Date(2026, 3, 7))
+        Sql("INSERT INTO dbo.tblArbeitszeitTypPersNr (PersNr, ClientID, Datum, NettoStd) VALUES ('P1', 5, @p0, 0)", New Date(2026, 3, 7))
+        Sql("INSERT INTO dbo.[tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (5, 2026, 11, @p0)", New Date(2026, 3, 7))
+        Sql("INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std) VALUES ((SELECT MAX([Blatt Nr]) FROM dbo.[tbl Nachkalkulation]), 'P1', 6)")
+        Sql("INSERT INTO dbo.[tblLohnzuschläge] (ClientID, [Year], Lohnzuschlag, Schlüssel) VALUES (5, 2026, 'Samstagszuschlag', '120')")
+        Sql("INSERT INTO dbo.[tblNachkLohnzuschläge] (ID, Lohnzuschlag, InklUmgZuschläge) VALUES (1, 1, 6)")
+        Sql("INSERT INTO dbo.tmptblMonatLohnPersNr_A (UserID, [Pers Nr], Mon, ClientID, [Year]) VALUES (7, 'P1', 3, 5, 2026)")
+        Functions.strOpenArgs = "3"
+
+        Dim strText = Drucke(New rptLohnartenübersicht)
+        Assert.Contains("Muster Max, P1", strText)      ' the cross tab of the stand-in draws nothing
+
+        Sql("INSERT INTO dbo.tblBetriebszweige (ClientID, NameVorname) VALUES (5, 'Straßenmeisterei Nord')")
+        Sql("INSERT INTO dbo.[tblFahrzeugeundGeräte] (ClientID, [Year], Kennzeichen, Fahrzeugbeschreibung, BetriebsID) VALUES (5, @p0, 'WE-XY 12', 'Unimog U 400', 1)", Date.Today.Year)
+        Sql("INSERT INTO dbo.[tblPrüfarten] (ClientID, Prüfart) VALUES (5, 'Hauptuntersuchung')")
+        Sql("INSERT INTO dbo.[tblFahrzeugPrüfTermine] (ClientID, Kennzeichen, PrüfID, PrüfTermin, PrüfStatusID, Notiz) VALUES (5, 'WE-XY 12', 1, @p0, 1, 'Bremsen prüfen')", New Date(2026, 9, 30))
+
+        Dim rpt As New rptPrüftermine       ' its data only: printing reaches System.Windows.MessageBox, which Mono lacks
+        rpt.SqlDataSource1.Fill()
+        Dim zeile = rpt.SqlDataSource1.Result("Query").Single()
+        Assert.Equal("Straßenmeisterei Nord", zeile("Betrzweig"))
+        Assert.Equal("Bremsen prüfen", zeile("Kurznotiz"))
+    End Sub
+
     ' Two picked deployments of one vehicle on K 101 (salt spread), their first GPS points on two class-K roads with
     ' Baulast numbers 4711 and 4712 and their sections (written by 003's Telematik.WritePOI); the other's deployment
     ' is not picked.
