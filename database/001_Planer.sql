@@ -255,23 +255,8 @@ FROM dbo.tblArbeitszeitTypPersNr a
     INNER JOIN dbo.[tbl Personaldaten] p ON p.[Pers Nr] = a.PersNr AND p.[Year] = YEAR(a.Datum) AND (a.ClientID IS NULL OR a.ClientID = p.ClientID)')
 GO
 
--- Running leave (type 2, days) and overtime (type 3, hours) balances per person and calendar day.
-IF OBJECT_ID(N'dbo.vw_TagesSalden') IS NULL
-EXEC(N'CREATE VIEW dbo.vw_TagesSalden AS
-SELECT d.[Pers Nr] AS PersNr, d.ClientID, k.[Date],
-       ISNULL(d.Urlaubsanspruch, 0) + ISNULL(d.Resturlaub, 0)
-         - (SELECT COUNT(*) FROM dbo.[tbl Nachkalkulation] n
-               INNER JOIN dbo.[tbl Nachk Personal] np ON np.[Blatt Nr] = n.[Blatt Nr]
-               INNER JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]
-            WHERE np.Name = d.[Pers Nr] AND n.ClientID = d.ClientID AND n.[Year] = d.[Year] AND l.Besonderheiten = 2 AND n.Datum <= k.[Date]) AS lfdUrlaubSumme,
-       ISNULL(d.ÜStdVortrag, 0)
-         - (SELECT ISNULL(SUM(np.Std), 0) FROM dbo.[tbl Nachkalkulation] n
-               INNER JOIN dbo.[tbl Nachk Personal] np ON np.[Blatt Nr] = n.[Blatt Nr]
-               INNER JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]
-            WHERE np.Name = d.[Pers Nr] AND n.ClientID = d.ClientID AND n.[Year] = d.[Year] AND l.Besonderheiten = 3 AND n.Datum <= k.[Date]) AS lfdÜStdSumme
-FROM dbo.tblPersonaldetails d
-    INNER JOIN dbo.tblKalenderdetails k ON YEAR(k.[Date]) = d.[Year]')
-GO
+-- vw_TagesSalden (the running leave and overtime balances) comes with 011_ValtaRel_3_Planen.sql, from the carry-over
+-- table and the planner bookings 011 keeps there.
 
 -- 1 while the payroll of the month of @Datum is open for the person, 0 once it is closed.
 IF OBJECT_ID(N'dbo.Check_Lohn_Erledigt') IS NOT NULL DROP FUNCTION dbo.Check_Lohn_Erledigt

@@ -561,6 +561,37 @@ FROM (SELECT p.PersID, p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], m.[Month], I
           INNER JOIN (SELECT DISTINCT YEAR([Date]) AS [Year], MONTH([Date]) AS [Month] FROM dbo.tblKalenderdetails) m ON m.[Year] = p.[Year]) s
 GO
 
+-- needed by 001 (the planner's negative leave/overtime notice) and 011 (UC_UrlaubUeberstunden's cards): per person and
+-- calendar day of the year, from vw_Salden_Monatsstand's sources: the carry-over (tblÜberstundenVorjahr), the entitlement,
+-- the day's leave (absence 2), overtime added (the overtime surcharge) and taken off (absence 3); paid overtime has no
+-- account here (0); and the running leave and overtime balances up to the day.
+IF OBJECT_ID(N'dbo.vw_TagesSalden') IS NOT NULL DROP VIEW dbo.vw_TagesSalden
+GO
+CREATE VIEW dbo.vw_TagesSalden AS
+SELECT r.PersNr, r.ClientID, r.[Year], r.[Date], r.UVorjahr, r.UAnspruch, r.UGenommen, r.ÜVorjahr, r.ÜStdgemacht, r.ÜStdAbgefeiert,
+       0.0 AS ÜStdbezahlt, r.UVorjahr + r.UAnspruch - r.UGenommenBis AS lfdUrlaubSumme, r.ÜVorjahr + r.ÜStdBis AS lfdÜStdSumme
+FROM (SELECT s.PersNr, s.ClientID, s.[Year], s.[Date], s.UVorjahr, s.UAnspruch, s.UGenommen, s.ÜVorjahr, s.ÜStdgemacht, s.ÜStdAbgefeiert,
+             SUM(s.UGenommen) OVER (PARTITION BY s.PersNr, s.ClientID, s.[Year] ORDER BY s.[Date]) AS UGenommenBis,
+             SUM(s.ÜStdgemacht - s.ÜStdAbgefeiert) OVER (PARTITION BY s.PersNr, s.ClientID, s.[Year] ORDER BY s.[Date]) AS ÜStdBis
+FROM (SELECT p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], k.[Date], ISNULL(d.Urlaubsanspruch, 0) AS UAnspruch,
+             (SELECT ISNULL(SUM(v.UTage), 0) FROM dbo.[tblÜberstundenVorjahr] v WHERE v.[Name] = p.[Pers Nr] AND v.ClientID = p.ClientID AND v.[Year] = p.[Year]) AS UVorjahr,
+             (SELECT ISNULL(SUM(v.ÜStd), 0) FROM dbo.[tblÜberstundenVorjahr] v WHERE v.[Name] = p.[Pers Nr] AND v.ClientID = p.ClientID AND v.[Year] = p.[Year]) AS ÜVorjahr,
+             (SELECT COUNT(*) FROM dbo.vw_Planer_Buchungen b WHERE b.PlanerArt = N'Personalplaner' AND b.TypID = 2 AND b.strPK = p.[Pers Nr]
+                  AND b.ClientID = p.ClientID AND b.Datum = k.[Date]) AS UGenommen,
+             (SELECT ISNULL(SUM(z.InklUmgZuschläge), 0) FROM dbo.[tbl Nachkalkulation] n
+                  INNER JOIN dbo.[tbl Nachk Personal] np ON np.[Blatt Nr] = n.[Blatt Nr]
+                  INNER JOIN dbo.[tblNachkLohnzuschläge] z ON z.ID = np.ID
+                  INNER JOIN dbo.[tblLohnzuschläge] lz ON lz.LohnzuschlagID = z.Lohnzuschlag AND lz.ClientID = n.ClientID AND lz.[Year] = n.[Year]
+              WHERE lz.ÜStdAbfeiern = N'Überstunden abfeiern' AND np.Name = p.[Pers Nr] AND n.ClientID = p.ClientID AND n.Datum = k.[Date]) AS ÜStdgemacht,
+             (SELECT ISNULL(SUM(np.Std), 0) FROM dbo.[tbl Nachkalkulation] n
+                  INNER JOIN dbo.[tbl Nachk Personal] np ON np.[Blatt Nr] = n.[Blatt Nr]
+                  INNER JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]
+              WHERE l.Besonderheiten = 3 AND np.Name = p.[Pers Nr] AND n.ClientID = p.ClientID AND n.Datum = k.[Date]) AS ÜStdAbgefeiert
+      FROM dbo.[tbl Personaldaten] p
+          LEFT JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = p.[Pers Nr] AND d.ClientID = p.ClientID AND d.[Year] = p.[Year]
+          INNER JOIN dbo.tblKalenderdetails k ON YEAR(k.[Date]) = p.[Year]) s) r
+GO
+
 -- needed by 005 EvtaTix (payroll summary 143, wage types) and 011 (Lohnzuschläge page): the wage surcharges booked
 -- on the day reports' staff rows, per person and day.
 IF OBJECT_ID(N'dbo.vw_Lohnzuschlagsbuchungen') IS NULL

@@ -22,7 +22,14 @@ Public Module XamlStandIn
             Dim p = target.GetType().GetProperty(e.Name.LocalName.Split("."c)(1))
             If p Is Nothing Then Continue For
             For Each c In e.Elements().Where(Function(d) made.ContainsKey(d))
-                If TypeOf p.GetValue(target) Is IList Then CType(p.GetValue(target), IList).Add(made(c)) Else p.SetValue(target, made(c))
+                If TypeOf p.GetValue(target) Is IList Then
+                    CType(p.GetValue(target), IList).Add(made(c))
+                ElseIf TypeOf p.GetValue(target) Is IDictionary AndAlso Not p.PropertyType.IsInstanceOfType(made(c)) Then
+                    ' a resource (<UserControl.Resources><Style .../>) under its x:Key, else its TargetType as WPF keys it
+                    CType(p.GetValue(target), IDictionary)(If(c.Attribute(X + "Key"), c.Attribute("TargetType"))?.Value) = made(c)
+                Else
+                    p.SetValue(target, made(c))
+                End If
             Next
         Next
         For Each kv In made.Where(Function(n) n.Key IsNot root)

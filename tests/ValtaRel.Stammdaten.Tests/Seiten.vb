@@ -273,3 +273,14 @@ Partial Public Class MainPage_Kunden
     Friend Chart_Analyse As UC_Statistik
     Friend GrSplit_Horizontal, GrSplit_Vertical As GridSplitter
 End Class
+
+Partial Public Class UC_UrlaubUeberstunden
+    Inherits UserControl
+    Public Sub New()
+        XamlStandIn.Load(Me, "UC_UrlaubUeberstunden.xaml")
+    End Sub
+    Friend GrUrlaubUeberstunden As Grid
+    Friend UC_Search As UC_TextboxSearch
+    Friend SV_UrlaubUeberstunden As ScrollViewer
+    Friend SP_Main_Urlaub, SP_Hinweis As StackPanel
+End Class

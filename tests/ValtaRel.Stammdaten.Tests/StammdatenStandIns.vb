@@ -388,6 +388,7 @@ Partial Public Module Mod_Funktionen
     Public strActApplicationLogPath As String = IO.Path.GetTempPath(), strActVersionsNumber As String = "", strActFrontendPath As String = ""
     Public DicOld_Color, DicOld_SolidColorBrush As New Dictionary(Of String, String)
     Public strActClientname As String = ""
+    Public DT_UrlaubUeberstunden As DataTable
     ''' <summary>As 011's (Mod_Funktionen.6.vb): the open argument, else "0" ("" for a string ID).</summary>
     Public Function GetJumpToID(Optional StringID As Boolean = False) As String
         Return If(Len(strActOpenArgs) > 0, strActOpenArgs, If(StringID, "", "0"))

@@ -203,7 +203,6 @@ Namespace Global.System.Windows.Controls
     End Class
     Partial Public Class Expander
         Public Property Padding As Thickness
-        Public Property BorderThickness As Thickness
     End Class
 End Namespace
 

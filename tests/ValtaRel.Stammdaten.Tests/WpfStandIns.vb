@@ -397,6 +397,19 @@ Namespace Global.System.Windows.Documents
         Public Property BaselineAlignment As BaselineAlignment
         Public Property Foreground As Object
     End Class
+    Public Class InlineCollection
+        Inherits List(Of Run)
+        Public ReadOnly Property FirstInline As Run
+            Get
+                Return Me(0)
+            End Get
+        End Property
+        Public ReadOnly Property LastInline As Run
+            Get
+                Return Me(Count - 1)
+            End Get
+        End Property
+    End Class
 End Namespace
 
 Namespace Global.System.Windows.Markup
@@ -467,6 +480,7 @@ Namespace Global.System.Windows.Controls
         Public Property Background As Object
         Public Property Foreground As Object
         Public Property BorderBrush As Object
+        Public Property BorderThickness As Thickness
         Public Property FontSize As Double
         Public Property FontWeight As FontWeights
         Public Property Padding As Thickness
@@ -537,6 +551,7 @@ Namespace Global.System.Windows.Controls
         Public Property IsExpanded As Boolean
     End Class
     Public Class GroupBox : Inherits HeaderedContentControl : End Class
+    Public Class Separator : Inherits Control : End Class
     Public Class GridSplitter
         Inherits Control
         Public Shadows Event PreviewMouseUp(sender As Object, e As Input.MouseButtonEventArgs)
@@ -577,7 +592,7 @@ Namespace Global.System.Windows.Controls
         Public Property TextWrapping As TextWrapping
         Public Property TextAlignment As TextAlignment
         Public Property FontFamily As Object
-        Public ReadOnly Property Inlines As New List(Of Documents.Run)
+        Public ReadOnly Property Inlines As New Documents.InlineCollection
     End Class
 
     ''' <summary>Setting Text raises TextChanged when it changes, as WPF does for code and typing alike.</summary>
@@ -763,6 +778,10 @@ Namespace Global.MahApps.Metro.Controls
             Loop
             Return TryCast(p, T)
         End Function
+    End Class
+    ''' <summary>The attached header properties of an Expander (UC_UrlaubUeberstunden's cards).</summary>
+    Public Class HeaderedControlHelper
+        Public Shared HeaderFontWeightProperty, HeaderForegroundProperty, HeaderBackgroundProperty As New DependencyProperty
     End Class
     Public Class MetroProgressBar
         Inherits Control
