@@ -150,7 +150,7 @@ public static class Conv
                     if (v is string si && !long.TryParse(si.Trim(), NumberStyles.Integer, Inv, out _)) throw new TsqlException(245, $"Conversion failed when converting the nvarchar value '{si}' to data type int.");
                     return ToLong(v);
                 case "bit": return ToBool(v) ? 1L : 0L;
-                case "float": case "real": case "double": return ToDouble(v);
+                case "float": case "real": case "double": return v is string sf && sf.Trim().Length == 0 ? 0.0 : ToDouble(v);
                 case "decimal": case "numeric": case "money": case "smallmoney":
                     {
                         var d = ToDouble(v);

@@ -112,6 +112,7 @@ Public Class ReportDataTests
         Assert.Contains("Muster, Max", strText)
         Assert.Contains(CStr(8.25), strText)     ' IstStd of the month
         Assert.Contains(CStr(7.5), strText)      ' SollStd
+        Assert.Contains("0:00 (Std:Min)", strText)     ' no overtime carried into the next month, as ConvertHoursToHHMM shows it
     End Sub
 
     ' 142: the telematics detail report has its procedure write the four tables named for report and user, reads them
