@@ -569,11 +569,10 @@ GO
 IF OBJECT_ID(N'dbo.vw_TagesSalden') IS NOT NULL DROP VIEW dbo.vw_TagesSalden
 GO
 CREATE VIEW dbo.vw_TagesSalden AS
-SELECT r.PersNr, r.ClientID, r.[Year], r.[Date], r.UVorjahr, r.UAnspruch, r.UGenommen, r.ÜVorjahr, r.ÜStdgemacht, r.ÜStdAbgefeiert,
-       0.0 AS ÜStdbezahlt, r.UVorjahr + r.UAnspruch - r.UGenommenBis AS lfdUrlaubSumme, r.ÜVorjahr + r.ÜStdBis AS lfdÜStdSumme
-FROM (SELECT s.PersNr, s.ClientID, s.[Year], s.[Date], s.UVorjahr, s.UAnspruch, s.UGenommen, s.ÜVorjahr, s.ÜStdgemacht, s.ÜStdAbgefeiert,
-             SUM(s.UGenommen) OVER (PARTITION BY s.PersNr, s.ClientID, s.[Year] ORDER BY s.[Date]) AS UGenommenBis,
-             SUM(s.ÜStdgemacht - s.ÜStdAbgefeiert) OVER (PARTITION BY s.PersNr, s.ClientID, s.[Year] ORDER BY s.[Date]) AS ÜStdBis
+SELECT s.PersNr, s.ClientID, s.[Year], s.[Date], s.UVorjahr, s.UAnspruch, s.UGenommen, s.ÜVorjahr, s.ÜStdgemacht, s.ÜStdAbgefeiert,
+       0.0 AS ÜStdbezahlt,
+       s.UVorjahr + s.UAnspruch - SUM(s.UGenommen) OVER (PARTITION BY s.PersNr, s.ClientID, s.[Year] ORDER BY s.[Date]) AS lfdUrlaubSumme,
+       s.ÜVorjahr + SUM(s.ÜStdgemacht - s.ÜStdAbgefeiert) OVER (PARTITION BY s.PersNr, s.ClientID, s.[Year] ORDER BY s.[Date]) AS lfdÜStdSumme
 FROM (SELECT p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], k.[Date], ISNULL(d.Urlaubsanspruch, 0) AS UAnspruch,
              (SELECT ISNULL(SUM(v.UTage), 0) FROM dbo.[tblÜberstundenVorjahr] v WHERE v.[Name] = p.[Pers Nr] AND v.ClientID = p.ClientID AND v.[Year] = p.[Year]) AS UVorjahr,
              (SELECT ISNULL(SUM(v.ÜStd), 0) FROM dbo.[tblÜberstundenVorjahr] v WHERE v.[Name] = p.[Pers Nr] AND v.ClientID = p.ClientID AND v.[Year] = p.[Year]) AS ÜVorjahr,
@@ -590,7 +589,7 @@ FROM (SELECT p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], k.[Date], ISNULL(d.Url
               WHERE l.Besonderheiten = 3 AND np.Name = p.[Pers Nr] AND n.ClientID = p.ClientID AND n.Datum = k.[Date]) AS ÜStdAbgefeiert
       FROM dbo.[tbl Personaldaten] p
           LEFT JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = p.[Pers Nr] AND d.ClientID = p.ClientID AND d.[Year] = p.[Year]
-          INNER JOIN dbo.tblKalenderdetails k ON YEAR(k.[Date]) = p.[Year]) s) r
+          INNER JOIN dbo.tblKalenderdetails k ON YEAR(k.[Date]) = p.[Year]) s
 GO
 
 -- needed by 005 EvtaTix (payroll summary 143, wage types) and 011 (Lohnzuschläge page): the wage surcharges booked

@@ -595,6 +595,8 @@ public sealed class Translator
             // dotted names and function calls
             while (i + 1 < ns.Count && ns[i].T != null && ns[i].T.Kind == K.Dot) { r.Add(ns[i++]); r.Add(ns[i++]); }
             if (i < ns.Count && ns[i].IsGroup && !ns[i].IsCase && r[^1].T != null && (r[^1].T.Kind == K.Word || r[^1].T.Kind == K.QIdent)) r.Add(ns[i++]);
+            // a window function's OVER (...) belongs to its call
+            if (i + 1 < ns.Count && ns[i].T != null && ns[i].T.Kind == K.Word && ns[i].T.Text.Equals("OVER", StringComparison.OrdinalIgnoreCase) && ns[i + 1].IsGroup) { r.Add(ns[i++]); r.Add(ns[i++]); }
             if (i < ns.Count && ns[i].T != null && ns[i].Out == null && (ns[i].T.IsOp("*") || ns[i].T.IsOp("/") || ns[i].T.IsOp("%"))) { r.Add(ns[i++]); continue; }
             return r;
         }
