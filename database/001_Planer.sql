@@ -253,8 +253,7 @@ GO
 -- Target hours per person and day (working-time types of tblArbeitszeitTypPersNr).
 IF OBJECT_ID(N'dbo.vw_Arbeitszeiten') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_Arbeitszeiten AS
-SELECT k.[Date], a.PersNr, p.ClientID, p.[Year], ISNULL(a.NettoStd, 0) AS NettoStd, ISNULL(k.Feiertag, '''') AS Feiertag, ISNULL(p.Löschen, 0) AS Löschen,
-    ISNULL(p.Name, N'''') + N'' '' + ISNULL(p.Vorname, N'''') AS Nam, k.DayName, MONTH(k.[Date]) AS [Month]
+SELECT k.[Date], a.PersNr, p.ClientID, p.[Year], ISNULL(a.NettoStd, 0) AS NettoStd, ISNULL(k.Feiertag, '''') AS Feiertag, ISNULL(p.Löschen, 0) AS Löschen
 FROM dbo.tblArbeitszeitTypPersNr a
     INNER JOIN dbo.tblKalenderdetails k ON k.[Date] = a.Datum
     INNER JOIN dbo.[tbl Personaldaten] p ON p.[Pers Nr] = a.PersNr AND p.[Year] = YEAR(a.Datum) AND (a.ClientID IS NULL OR a.ClientID = p.ClientID)')
