@@ -138,7 +138,7 @@ GO
 -- Working time per person and day (001's columns, and the model's times and pause).
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'vw_Arbeitszeiten' AND COLUMN_NAME = N'TypID')
 EXEC(N'ALTER VIEW dbo.vw_Arbeitszeiten AS
-SELECT k.[Date], a.PersNr, p.ClientID, p.[Year], ISNULL(a.NettoStd, t.NettoStd) AS NettoStd, ISNULL(k.Feiertag, '''') AS Feiertag,
+SELECT k.[Date], a.PersNr, p.ClientID, p.[Year], ISNULL(a.NettoStd, t.NettoStd) AS NettoStd, k.Feiertag,
        ISNULL(p.Löschen, 0) AS Löschen, a.TypID, t.UhrzeitVon, t.UhrzeitBis, ISNULL(t.Pause, 0) AS Pause,
        ISNULL(p.Name, N'''') + N'' '' + ISNULL(p.Vorname, N'''') AS Nam, k.DayName, MONTH(k.[Date]) AS [Month]
 FROM dbo.tblArbeitszeitTypPersNr a

@@ -98,13 +98,15 @@ Public Class BerichtsdatenTests
 
     ' The reports outside FillDicReport's list, made as the designer makes them, on the views' added columns: the wage types
     ' (Lohnartenübersicht, month 3 in the open arguments) with the person's name (vw_Arbeitszeiten.Nam), joined by the day's
-    ' Month and sorted by the surcharge's Schlüssel; the inspection dates with the vehicle's branch (vw_Prüftermine.Betriebszweig)
+    ' Month and sorted by the surcharge's Schlüssel, shading only the holiday and the weekend; the inspection dates with the vehicle's branch (vw_Prüftermine.Betriebszweig)
     ' and the date's note (Kurznotiz) in the report's query.
     <Fact>
     Public Sub Lohnarten_und_Prueftermine_ausserhalb_der_Liste()
         Sql("INSERT INTO dbo.[tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname) VALUES ('P1', 5, 2026, 'Muster', 'Max')")
-        Sql("INSERT INTO dbo.tblKalenderdetails ([Date], DayName) VALUES (@p0, 'Sa')", New Date(2026, 3, 7))
-        Sql("INSERT INTO dbo.tblArbeitszeitTypPersNr (PersNr, ClientID, Datum, NettoStd) VALUES ('P1', 5, @p0, 0)", New Date(2026, 3, 7))
+        For Each tag In {"Mo", "Di", "Mi", "Do", "Fr", "Sa", "So"}.Select(Function(t, i) (t, New Date(2026, 3, 2 + i)))
+            Sql("INSERT INTO dbo.tblKalenderdetails ([Date], DayName, Feiertag) VALUES (@p0, @p1, @p2)", tag.Item2, tag.Item1, If(tag.Item1 = "Mi", "Testfeiertag", CObj(DBNull.Value)))
+            Sql("INSERT INTO dbo.tblArbeitszeitTypPersNr (PersNr, ClientID, Datum, NettoStd) VALUES ('P1', 5, @p0, 0)", tag.Item2)
+        Next
         Sql("INSERT INTO dbo.[tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (5, 2026, 11, @p0)", New Date(2026, 3, 7))
         Sql("INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std) VALUES ((SELECT MAX([Blatt Nr]) FROM dbo.[tbl Nachkalkulation]), 'P1', 6)")
         Sql("INSERT INTO dbo.[tblLohnzuschläge] (ClientID, [Year], Lohnzuschlag, Schlüssel) VALUES (5, 2026, 'Samstagszuschlag', '120')")
@@ -112,8 +114,10 @@ Public Class BerichtsdatenTests
         Sql("INSERT INTO dbo.tmptblMonatLohnPersNr_A (UserID, [Pers Nr], Mon, ClientID, [Year]) VALUES (7, 'P1', 3, 5, 2026)")
         Functions.strOpenArgs = "3"
 
-        Dim strText = Drucke(New rptLohnartenübersicht)
+        Dim lohnarten As New rptLohnartenübersicht
+        Dim strText = Drucke(lohnarten)
         Assert.Contains("Muster Max, P1", strText)      ' the cross tab of the stand-in draws nothing
+        Assert.Equal({4, 7, 8}, lohnarten.SqlDataSource2.Result("Query").Where(Function(r) CInt(r("FT")) = 1).Select(Function(r) CInt(r("Tag"))).OrderBy(Function(t) t))   ' the holiday, Saturday and Sunday
 
         Sql("INSERT INTO dbo.tblBetriebszweige (ClientID, NameVorname) VALUES (5, 'Straßenmeisterei Nord')")
         Sql("INSERT INTO dbo.[tblFahrzeugeundGeräte] (ClientID, [Year], Kennzeichen, Fahrzeugbeschreibung, BetriebsID) VALUES (5, @p0, 'WE-XY 12', 'Unimog U 400', 1)", Date.Today.Year)
