@@ -66,6 +66,32 @@ Public Class TelematikTests
         Assert.Equal({"B-TE " & c, "Muster Max"}, {CStr(dt.Rows(0)("Kennzeichen")), CStr(dt.Rows(0)("Personal"))})
     End Sub
 
+    ''' <summary>The Schadenmanager's grid source (46) as GetFlexiTableSource gives it to the page's UC_Flexi: the damage
+    ''' points of this and last year, and with "Jahresübergreifend" those of every year.</summary>
+    <Fact>
+    Public Sub Schadenmanager_dieses_und_letztes_Jahr_oder_jahresuebergreifend()
+        Dim c = NeuerMandant()
+        Dim k = Katalog("j" & c)
+        Dim Punkte = {0, 1, 2}.Select(Function(j)
+                                          Dim t = Einsatz(c, k)
+                                          Abfrage("UPDATE dbo.tblTeleEinsatz SET [Year] = @y WHERE TeleEinsatzID = @e", "@y", lngActYear - j, "@e", t.Einsatz)
+                                          Return t.Punkt
+                                      End Function).ToArray()
+        lngActDBObjectID = 169 : strActModul = "Schadenmanager"
+        DicMainPages(169) = New Schadenmanager
+        Dim Grid = Function(Alle As Boolean) Abfrage(GetFlexiTableSource(46, Alle)).AsEnumerable().Select(Function(r) CLng(r("TeleGPSID"))).OrderBy(Function(p) p)
+        Assert.Equal(Punkte.Take(2), Grid(False))
+        Assert.Equal(Punkte, Grid(True))
+        DicMainPages.Remove(169)
+    End Sub
+
+    ''' <summary>The Schadenmanager page (not compiled here) as GetFlexiTableSource reads it.</summary>
+    Private Class Schadenmanager
+        Public Function GetUC_Flexi() As UC_Flexi
+            Return Nothing
+        End Function
+    End Class
+
     ''' <summary>SubPage_Einsatzmanager_TeleBemerkung.SaveData: the batch with the value table for insert, update, and
     ''' the one with the ID table for delete.</summary>
     <Fact>
