@@ -552,8 +552,8 @@ CREATE TABLE dbo.[tbl Nachk Geräte] (
 )
 GO
 
--- Writes the day report of one tblKalkulation row (header, staff rows with their surcharges, vehicles, material) and
--- marks the row as written (KalkArtID 1); gives back the sheet number.
+-- Writes the day report of one tblKalkulation row (header with its section's name for 011 Orte's statistics, staff
+-- rows with their surcharges, vehicles, material) and marks the row as written (KalkArtID 1); gives back the sheet number.
 IF OBJECT_ID(N'dbo.TB_Save') IS NOT NULL DROP PROCEDURE dbo.TB_Save
 GO
 CREATE PROCEDURE dbo.TB_Save @KalkID int
@@ -561,11 +561,12 @@ AS
 BEGIN
     SET NOCOUNT ON;
     INSERT INTO dbo.[tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum, [TimeStamp], Benutzer, Bemerkung, AuftrErinnID,
-        NKAbschnittID, LBID, KalkID, EinleseVorgang)
+        NKAbschnittID, [NK-Abschnitt], LBID, KalkID, EinleseVorgang)
     SELECT k.ClientID, ISNULL(k.[Year], YEAR(k.Datum)), l.ProbNr, k.Datum, GETDATE(), u.NTUser, LEFT(k.Bemerk, 255), NULLIF(k.AuftrErinnID, 0),
-        k.NKAbschnittID, k.LBID, k.KalkID, k.EinleseVorgang
+        k.NKAbschnittID, a.Abschnitt, k.LBID, k.KalkID, k.EinleseVorgang
     FROM dbo.tblKalkulation k
         LEFT JOIN dbo.[tbl Leistungsbereiche] l ON l.LBID = k.LBID
+        LEFT JOIN dbo.[tbl NK Abschnitte] a ON a.NKAbschnittID = k.NKAbschnittID
         LEFT JOIN dbo.tblUser u ON u.UserID = k.UserID
     WHERE k.KalkID = @KalkID;
     DECLARE @BlattNr int = SCOPE_IDENTITY();

@@ -776,6 +776,8 @@ Public Class MainPage_Leistungserfassung
 
         ' SaveData returns the saved record's ID; a value above 0 is reported as success below.
         lngActID = SaveData(strSaveTablename, MainPagePropertys.strTableIDField, MainPagePropertys.lngActID, MainPagePropertys.boolNew, MainPagePropertys.boolCopy, MainPagePropertys.lngAreaID, MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, SQLConn, True)
+        ' A changed Ort also sets the section's name ([NK-Abschnitt]), by which Orte's statistics find the day report.
+        If lngActID > 0 AndAlso MainPagePropertys.lstCheckChanges.Contains(UC_Ort.Content.children(0)) Then cyneren.base.SQL.ExecuteSQLString_parameterized("UPDATE [tbl Nachkalkulation] SET [NK-Abschnitt] = (SELECT Abschnitt FROM [tbl NK Abschnitte] WHERE NKAbschnittID = [tbl Nachkalkulation].NKAbschnittID) WHERE [Blatt Nr] = @BlattNr", New Dictionary(Of String, Object) From {{"@BlattNr", lngActID}}, cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword))
         SQLConn.Close()
         SQLConn.Dispose()
 

@@ -1,6 +1,7 @@
 ' PWC (96) through Mod_PWC (compiled here): the time-clock files of the download folder are moved in by robocopy
 ' (stubs/cmd stand-in), read into tblPZE_Zeiten and archived, and written as day reports through tblKalkulation,
-' TB_Insert_Pers_PWC and TB_Save (TB_Delete for drafts left over); the PWC grid (source 49) shows the bookings.
+' TB_Insert_Pers_PWC and TB_Save (TB_Delete for drafts left over); the PWC grid (source 49) shows the bookings, Orte's
+' top ten (its statement read from MainPage_Orte.xaml.vb) the report's costs under its section, moved by Leistungserfassung.
 Imports System.Globalization
 Imports System.IO
 
@@ -30,7 +31,7 @@ Public Class PWCTests
     Private Sub Stammdaten(c As Long)
         Dim pers = Zeile("dbo.[tbl Personaldaten]", "Pers Nr", "4711", "ClientID", c, "Year", lngActYear, "Name", "Muster", "Vorname", "Max")
         Zeile("dbo.tblPersonaldetails", "Pers Nr", "4711", "ClientID", c, "Year", lngActYear, "PersID", pers, "Transponder", "0000000000815")
-        Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "STRABS_NR", "B" & c & "05")
+        Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "STRABS_NR", "B" & c & "05", "Abschnitt", "B" & c & "05")
         Zeile("dbo.[tbl Leistungsbereiche]", "ProbNr", 1200, "ClientID", c, "Year", lngActYear, "LBID", 77, "Leistungsbereich", "Winterdienst")
         Zeile("dbo.tblFieldValue", "Group", "ValtaRel_PWCDownloadPath", "ClientID", c, "FieldValue", Path.Combine(Ordner, "Download"))
     End Sub
@@ -68,6 +69,17 @@ Public Class PWCTests
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM dbo.tblKalkulation WHERE ClientID = @c AND KalkArtID = 99", "@c", c)))
         Assert.Contains("Es wurden 1 Tagesberichte eingelesen", lstStatusInfos)
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM dbo.tblFieldValue WHERE [Group] = 'ReadPWCData' AND ClientID = @c", "@c", c)))
+
+        ' with its costs, the report stands in Orte's top ten under its section's name; the Leistungserfassung page's Ort moves it
+        Abfrage("UPDATE dbo.[tbl Nachk Personal] SET Euro = 100 WHERE [Blatt Nr] = @b; INSERT INTO dbo.[tbl Nachk Material] ([Blatt Nr], Euro) VALUES (@b, 20);
+            INSERT INTO dbo.[tbl Nachk Geräte] ([Blatt Nr], Kennzeichen, Stunden, Euro, Gesamt) VALUES (@b, N'HH-1', 1, 5, 5)", "@b", Wert("SELECT [Blatt Nr] FROM dbo.[tbl Nachkalkulation] WHERE ClientID = @c", "@c", c))
+        Dim Orte = Function() Abfrage(Anweisung("MainPage_Orte.xaml.vb", "Select TOP 10", lngActYear, c)).AsEnumerable().Select(Function(r) r(1) & "|" & CDbl(r(2))).ToArray()
+        Assert.Equal({"B" & c & "05|125"}, Orte())
+        Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "Abschnitt", "A" & c)
+        Dim p As New MainPage_Leistungserfassung
+        Innen(p.UC_Ort).SelectedIndex = 0
+        Rufe(p, "SaveWithoutLockScreen")
+        Assert.Equal({"A" & c & "|125"}, Orte())
     End Sub
 
     <Fact>
