@@ -70,9 +70,8 @@ Public Class PWCTests
         Assert.Contains("Es wurden 1 Tagesberichte eingelesen", lstStatusInfos)
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM dbo.tblFieldValue WHERE [Group] = 'ReadPWCData' AND ClientID = @c", "@c", c)))
 
-        ' with its costs, the report stands in Orte's top ten under its section's name; the Leistungserfassung page's Ort moves it
-        Abfrage("UPDATE dbo.[tbl Nachk Personal] SET Euro = 100 WHERE [Blatt Nr] = @b; INSERT INTO dbo.[tbl Nachk Material] ([Blatt Nr], Euro) VALUES (@b, 20);
-            INSERT INTO dbo.[tbl Nachk Geräte] ([Blatt Nr], Kennzeichen, Stunden, Euro, Gesamt) VALUES (@b, N'HH-1', 1, 5, 5)", "@b", Wert("SELECT [Blatt Nr] FROM dbo.[tbl Nachkalkulation] WHERE ClientID = @c", "@c", c))
+        ' with its costs (staff, two materials, no vehicle), the report stands in Orte's top ten under its section's name; the Leistungserfassung page's Ort moves it
+        Abfrage("UPDATE dbo.[tbl Nachk Personal] SET Euro = 100 WHERE [Blatt Nr] = @b; INSERT INTO dbo.[tbl Nachk Material] ([Blatt Nr], Euro) VALUES (@b, 20), (@b, 5)", "@b", Wert("SELECT [Blatt Nr] FROM dbo.[tbl Nachkalkulation] WHERE ClientID = @c", "@c", c))
         Dim Orte = Function() Abfrage(Anweisung("MainPage_Orte.xaml.vb", "Select TOP 10", lngActYear, c)).AsEnumerable().Select(Function(r) r(1) & "|" & CDbl(r(2))).ToArray()
         Assert.Equal({"B" & c & "05|125"}, Orte())
         Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "Abschnitt", "A" & c)
