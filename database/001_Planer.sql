@@ -293,7 +293,8 @@ GO
 -- PW_login_adv / PW_set (login and password change) come with 011_ValtaRel.sql, shared with 003/011.
 
 -- Balances of one absence type for one person into tblOptionals_<client> (2 leave, 3 overtime,
--- 12 flexitime, 1 sickness, 14 special leave), counted up to @DateTo (default: end of the year).
+-- 12 flexitime, 1 sickness, 14 special leave), counted up to @DateTo (default: end of the year), requests included;
+-- leave and overtime start from the carry-over in tblÜberstundenVorjahr (created in 011_ValtaRel_3_Planen.sql).
 IF OBJECT_ID(N'dbo.Planer_updateTblOptionals') IS NOT NULL DROP PROCEDURE dbo.Planer_updateTblOptionals
 GO
 CREATE PROCEDURE dbo.Planer_updateTblOptionals @FehlID int, @PersNr nvarchar(20), @ClientID int, @Year int, @DateTo datetime = NULL
@@ -311,8 +312,9 @@ BEGIN
         INNER JOIN dbo.[tbl Nachk Personal] np ON np.[Blatt Nr] = n.[Blatt Nr]
         INNER JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]
     WHERE np.Name = @PersNr AND n.ClientID = @ClientID AND n.Datum >= DATEFROMPARTS(@Year, 1, 1) AND l.Besonderheiten = @FehlID
-    SELECT @Max = ISNULL(Urlaubsanspruch, 0) + ISNULL(Resturlaub, 0), @Vortrag = ISNULL(ÜStdVortrag, 0)
-    FROM dbo.tblPersonaldetails WHERE [Pers Nr] = @PersNr AND ClientID = @ClientID AND [Year] = @Year
+    SELECT @Max = ISNULL(Urlaubsanspruch, 0) FROM dbo.tblPersonaldetails WHERE [Pers Nr] = @PersNr AND ClientID = @ClientID AND [Year] = @Year
+    SELECT @Max = ISNULL(@Max, 0) + ISNULL(SUM(UTage), 0), @Vortrag = ISNULL(SUM(ÜStd), 0)
+    FROM dbo.[tblÜberstundenVorjahr] WHERE [Name] = @PersNr AND ClientID = @ClientID AND [Year] = @Year
     SELECT @TageJahr = ISNULL(@TageJahr, 0), @TageDat = ISNULL(@TageDat, 0), @TageAlle = ISNULL(@TageAlle, 0),
            @StdJahr = ISNULL(@StdJahr, 0), @StdDat = ISNULL(@StdDat, 0), @Max = ISNULL(@Max, 0), @Vortrag = ISNULL(@Vortrag, 0)
     SET @Set = CASE @FehlID

@@ -225,7 +225,7 @@ GROUP BY p.[Pers Nr], p.Name, p.Vorname, p.[Year], p.ClientID'
 END
 GO
 
--- Personalplanung (77): absences, with the leave entitlement and the sick days of the booking year.
+-- Personalplanung (77): absences, with the leave entitlement plus carry-over (tblÜberstundenVorjahr) and the sick days of the booking year.
 IF OBJECT_ID(N'dbo.PP_create_vw_Source') IS NOT NULL DROP PROCEDURE dbo.PP_create_vw_Source
 GO
 CREATE PROCEDURE dbo.PP_create_vw_Source @YearKalender int, @YearBuchung int, @clientID int
@@ -233,7 +233,8 @@ AS
 BEGIN
     SET NOCOUNT ON
     EXEC dbo.Planer_create_vw_Source N'PP', N'Personalplaner', @YearKalender, @YearBuchung, @clientID,
-        N', MAX(ISNULL(d.Urlaubsanspruch, 0) + ISNULL(d.Resturlaub, 0)) AS UTage_Max, COUNT(CASE WHEN b.TypID = 1 THEN 1 END) AS KTage_Jahr'
+        N', MAX(ISNULL(d.Urlaubsanspruch, 0))
+        + (SELECT ISNULL(SUM(v.UTage), 0) FROM dbo.[tblÜberstundenVorjahr] v WHERE v.[Name] = p.[Pers Nr] AND v.ClientID = p.ClientID AND v.[Year] = p.[Year]) AS UTage_Max, COUNT(CASE WHEN b.TypID = 1 THEN 1 END) AS KTage_Jahr'
 END
 GO
 
@@ -512,7 +513,7 @@ END
 GO
 
 -- Leave (days) and overtime (hours) per person and month of the year: the previous month's rest (month 1: the carry-over
--- and corrections of tblÜberstundenVorjahr), the entitlement (month 1), leave taken (absence 2), overtime added (the
+-- and corrections of tblÜberstundenVorjahr), the entitlement (month 1), leave taken (absence 2, requests included), overtime added (the
 -- overtime surcharge Lohn_TagBerechnen books) and taken off (absence 3), and the rest; there is no additional account.
 IF OBJECT_ID(N'dbo.vw_Salden_Monatsstand') IS NOT NULL DROP VIEW dbo.vw_Salden_Monatsstand
 GO
@@ -531,9 +532,9 @@ FROM (SELECT p.PersID, p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], m.[Month], I
              ISNULL(p.Löschen, 0) AS Löschen, ISNULL(d.Urlaubsanspruch, 0) AS UAnspruch,
              (SELECT ISNULL(SUM(v.UTage), 0) FROM dbo.[tblÜberstundenVorjahr] v WHERE v.[Name] = p.[Pers Nr] AND v.ClientID = p.ClientID AND v.[Year] = p.[Year]) AS UVortrag,
              (SELECT ISNULL(SUM(v.ÜStd), 0) FROM dbo.[tblÜberstundenVorjahr] v WHERE v.[Name] = p.[Pers Nr] AND v.ClientID = p.ClientID AND v.[Year] = p.[Year]) AS ÜVortrag,
-             (SELECT COUNT(*) FROM dbo.vw_Planer_Buchungen b WHERE b.PlanerArt = N'Personalplaner' AND b.TypID = 2 AND b.strPK = p.[Pers Nr]
+             (SELECT COUNT(*) FROM dbo.vw_Planer_Buchungen b WHERE b.PlanerArt IN (N'Personalplaner', N'Anträge') AND b.TypID = 2 AND b.strPK = p.[Pers Nr]
                   AND b.ClientID = p.ClientID AND b.[Year] = p.[Year] AND MONTH(b.Datum) < m.[Month]) AS UVorher,
-             (SELECT COUNT(*) FROM dbo.vw_Planer_Buchungen b WHERE b.PlanerArt = N'Personalplaner' AND b.TypID = 2 AND b.strPK = p.[Pers Nr]
+             (SELECT COUNT(*) FROM dbo.vw_Planer_Buchungen b WHERE b.PlanerArt IN (N'Personalplaner', N'Anträge') AND b.TypID = 2 AND b.strPK = p.[Pers Nr]
                   AND b.ClientID = p.ClientID AND b.[Year] = p.[Year] AND MONTH(b.Datum) = m.[Month]) AS UMonat,
              (SELECT ISNULL(SUM(z.InklUmgZuschläge), 0) FROM dbo.[tbl Nachkalkulation] n
                   INNER JOIN dbo.[tbl Nachk Personal] np ON np.[Blatt Nr] = n.[Blatt Nr]
@@ -564,7 +565,7 @@ GO
 
 -- needed by 001 (the planner's negative leave/overtime notice) and 011 (UC_UrlaubUeberstunden's cards): per person and
 -- calendar day of the year, from vw_Salden_Monatsstand's sources: the carry-over (tblÜberstundenVorjahr), the entitlement,
--- the day's leave (absence 2), overtime added (the overtime surcharge) and taken off (absence 3); paid overtime has no
+-- the day's leave (absence 2, requests included), overtime added (the overtime surcharge) and taken off (absence 3); paid overtime has no
 -- account here (0); and the running leave and overtime balances up to the day.
 IF OBJECT_ID(N'dbo.vw_TagesSalden') IS NOT NULL DROP VIEW dbo.vw_TagesSalden
 GO
@@ -576,7 +577,7 @@ SELECT s.PersNr, s.ClientID, s.[Year], s.[Date], s.UVorjahr, s.UAnspruch, s.UGen
 FROM (SELECT p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], k.[Date], ISNULL(d.Urlaubsanspruch, 0) AS UAnspruch,
              (SELECT ISNULL(SUM(v.UTage), 0) FROM dbo.[tblÜberstundenVorjahr] v WHERE v.[Name] = p.[Pers Nr] AND v.ClientID = p.ClientID AND v.[Year] = p.[Year]) AS UVorjahr,
              (SELECT ISNULL(SUM(v.ÜStd), 0) FROM dbo.[tblÜberstundenVorjahr] v WHERE v.[Name] = p.[Pers Nr] AND v.ClientID = p.ClientID AND v.[Year] = p.[Year]) AS ÜVorjahr,
-             (SELECT COUNT(*) FROM dbo.vw_Planer_Buchungen b WHERE b.PlanerArt = N'Personalplaner' AND b.TypID = 2 AND b.strPK = p.[Pers Nr]
+             (SELECT COUNT(*) FROM dbo.vw_Planer_Buchungen b WHERE b.PlanerArt IN (N'Personalplaner', N'Anträge') AND b.TypID = 2 AND b.strPK = p.[Pers Nr]
                   AND b.ClientID = p.ClientID AND b.Datum = k.[Date]) AS UGenommen,
              (SELECT ISNULL(SUM(z.InklUmgZuschläge), 0) FROM dbo.[tbl Nachkalkulation] n
                   INNER JOIN dbo.[tbl Nachk Personal] np ON np.[Blatt Nr] = n.[Blatt Nr]

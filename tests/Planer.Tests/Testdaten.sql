@@ -1,4 +1,4 @@
--- Rows a new user types in for the planner tests: client 1001001, year 2026, three persons,
+-- Rows a new user types in for the planner tests: client 1001001, year 2026, three persons (125 with 4 h overtime carried over),
 -- absence types with their performance areas, the 2026 calendar with working days Mon-Fri.
 INSERT INTO tblCynerenClientActual (CynerenKunde, Bundesland) VALUES (N'Testkunde', N'Bayern')
 INSERT INTO tblYear ([Year]) VALUES (2025)
@@ -20,6 +20,7 @@ INSERT INTO tblPersonaldetails ([Pers Nr], ClientID, [Year], NTUser, KolID, Tät
  (N'123', 1001001, 2026, N'mmuster', 1, N'Vorarbeiter', N'Arbeiter', '19800312', '20160301', 30, 2, 16),
  (N'124', 1001001, 2026, N'ebeispiel', 1, N'Gärtnerin', N'Arbeiter', '19920704', '20200115', 28, 0, 0),
  (N'125', 1001001, 2026, NULL, 1, N'Fahrer', N'Arbeiter', '19751130', '20100901', 30, 0, 4)
+INSERT INTO [tblÜberstundenVorjahr] ([Name], ClientID, [Year], UTage, ÜStd) VALUES (N'125', 1001001, 2026, 0, 4)
 SET IDENTITY_INSERT dbo.tblUser ON
 INSERT INTO tblUser (UserID, NTUser, LastClientID, [Password]) VALUES (1, N'mmuster', 1001001, N'geheim')
 SET IDENTITY_INSERT dbo.tblUser OFF
