@@ -39,11 +39,11 @@ Partial Public Class MainPage_Ressourcenmanager
                 End If
             Case "A"
                 Dim strZwischenZelleValue As String
-                ' The item's first column is expected to hold "name (unit | price €)". For
-                ' example, "X (Std | 12,50 €)" gives unit "Std" and price "12,50".
+                ' The item's first column is expected to hold "name (unit | price €)", the price as CONCAT writes
+                ' it: "X (Std | 12.5000 €)" gives unit "Std" and price "12,5000" in the user's number format (German).
                 strZwischenZelleValue = cb_Ressource.Content.children(0).SelectedItem(0).ToString.Split("(")(1)
                 tb_Einheit.Content.children(0).Text = Trim(strZwischenZelleValue.Split("|")(0))
-                tb_EPreis.Content.children(0).Text = Trim(Replace(strZwischenZelleValue.Split("|")(1), "€)", ""))
+                tb_EPreis.Content.children(0).Text = Replace(Trim(Replace(strZwischenZelleValue.Split("|")(1), "€)", "")), ".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
             Case "F"
                 tb_Einheit.IsEnabled = False
                 tb_EPreis.IsEnabled = False

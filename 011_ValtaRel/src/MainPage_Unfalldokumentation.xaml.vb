@@ -94,11 +94,6 @@ Public Class MainPage_Unfalldokumentation
                 ' reselecting row 0 can move lngActID to another record.
                 Dim lngDeletedID As Long = MainPagePropertys.lngActID
 
-                ' lngActID is a Long, so the concatenated ID can only contain digits.
-                strSQL = "DELETE FROM tblObjectNotes" & vbCrLf &
-                         "            WHERE ((tblObjectNotes.ObjectNotesID) = " & MainPagePropertys.lngActID & ")"
-                ExecuteSQLString(strSQL, MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False, True, Nothing, -1), 0, Nothing)
-
                 ' Grid neu aufbauen
                 UC_Flexi.BuildGrid(strActModul, lngActSourceID, MainPagePropertys.lngDBObjectID, True, -1, -1, 0, False)
 

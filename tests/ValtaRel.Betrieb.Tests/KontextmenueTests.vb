@@ -47,24 +47,31 @@ Public Class KontextmenueTests
     End Sub
 
     ''' <summary>
-    ''' "Datensatz löschen" (DeleteDGRow, the page's DeleteFlexiRow) removes the selected record from the page's own table
-    ''' and leaves the note of the same number; Unfalldokumentation's orders have no such entry.
+    ''' "Datensatz löschen" (DeleteDGRow, the page's DeleteFlexiRow) removes the record selected in the grid (not its
+    ''' first) from the page's own table and leaves the other record and the note of the same number; Unfalldokumentation's
+    ''' orders have no such entry.
     ''' </summary>
     <Fact>
     Public Sub Datensatz_loeschen_loescht_den_Datensatz_nicht_die_Notiz()
         Dim c = NeuerMandant()
-        Dim Loeschen = Sub(Grid As UC_Flexi, Tabelle As String, IDFeld As String, ID As Long)
+        Dim Anzahl = Function(Tabelle As String, IDFeld As String, ID As Long) CInt(Wert("SELECT COUNT(*) FROM " & Tabelle & " WHERE " & IDFeld & " = @id", "@id", ID))
+        Dim Loeschen = Sub(Grid As UC_Flexi, Tabelle As String, IDFeld As String, IDs As Long())
+                           Dim weg = IDs.First(Function(id) CStr(Grid.DGMain.Items(0)(0)) <> CStr(id))
+                           Grid.SetFocusonID(weg)
                            Assert.Contains("Datensatz löschen", Menue(Grid, "Datensatz löschen"))
-                           Assert.Equal({0, 1}, {CInt(Wert("SELECT COUNT(*) FROM " & Tabelle & " WHERE " & IDFeld & " = @id", "@id", ID)), CInt(Wert("SELECT COUNT(*) FROM dbo.tblObjectNotes WHERE ObjectNotesID = @id", "@id", ID))})
+                           Assert.Equal(IDs.Select(Function(id) If(id = weg, 0, 1)), IDs.Select(Function(id) Anzahl(Tabelle, IDFeld, id)))
+                           Assert.Equal(1, Anzahl("dbo.tblObjectNotes", "ObjectNotesID", weg))
                        End Sub
-        Dim blatt = Zeile("dbo.[tbl Nachkalkulation]", "ClientID", c, "Year", lngActYear, "Datum", #3/2/2026#)
-        Dim b = Zeile("dbo.tblBestand", "ClientID", c, "Abschnitt", "Park", "Bauwerk", "Rasen")
-        Dim s = Zeile("dbo.tblWDTourenStrecken", "ClientID", c, "TourID", Zeile("dbo.tblWDTouren", "ClientID", c, "TourNr", 1, "TourName", "Nord"), "Abschnitt", "K12")
+        Dim Blatt = Function() Zeile("dbo.[tbl Nachkalkulation]", "ClientID", c, "Year", lngActYear, "Datum", #3/2/2026#)
+        Dim Bestand = Function() Zeile("dbo.tblBestand", "ClientID", c, "Abschnitt", "Park", "Bauwerk", "Rasen")
+        Dim t = Zeile("dbo.tblWDTouren", "ClientID", c, "TourNr", 1, "TourName", "Nord")
+        Dim Strecke = Function() Zeile("dbo.tblWDTourenStrecken", "ClientID", c, "TourID", t, "Abschnitt", "K12")
+        Dim blaetter = {Blatt(), Blatt()}, b = {Bestand(), Bestand()}, s = {Strecke(), Strecke()}
         ' a note of each record's number
-        For Each id In {blatt, b, s}.Distinct
+        For Each id In blaetter.Concat(b).Concat(s).Distinct
             Wert("SET IDENTITY_INSERT dbo.tblObjectNotes ON; INSERT INTO dbo.tblObjectNotes (ObjectNotesID, ClientID) VALUES (@id, @c); SET IDENTITY_INSERT dbo.tblObjectNotes OFF", "@id", id, "@c", c)
         Next
-        Loeschen(New MainPage_Leistungserfassung().UC_Flexi, "dbo.[tbl Nachkalkulation]", "[Blatt Nr]", blatt)
+        Loeschen(New MainPage_Leistungserfassung().UC_Flexi, "dbo.[tbl Nachkalkulation]", "[Blatt Nr]", blaetter)
         Loeschen(New MainPage_Bestandszuweisung().UC_Flexi, "dbo.tblBestand", "Bestandsnr", b)
         Loeschen(New MainPage_Tourenzuweisung().UC_Flexi, "dbo.tblWDTourenStrecken", "TStreckID", s)
 

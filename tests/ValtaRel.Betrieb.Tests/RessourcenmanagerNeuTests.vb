@@ -1,7 +1,7 @@
 ' Ressourcenmanager (1) laid out from its own MainPage_Ressourcenmanager.xaml, its buttons and search box run by the
 ' handlers that XAML names: Neu opens the new-booking page, whose last step (Weiter on its Ressource tab) hands the
 ' booking to the page, and Speichern puts it into tblfreieLagerausgabe, so that the grid (source 1) shows it; a booking
-' selected in the grid fills the page, a billed one locked.
+' selected in the grid fills the page, a billed one locked; an article picked from the list is booked at its listed price.
 Imports System.IO
 Imports System.Windows
 Imports System.Windows.Controls
@@ -67,5 +67,17 @@ Public Class RessourcenmanagerNeuTests
         p.UC_Flexi.SetFocusonID(abgerechnet)
         Assert.Equal({"1", "01.03.2026"}, {Innen(p.tb_Menge).Text, CDate(Innen(p.UC_Date).SelectedDate).ToShortDateString})
         Assert.False(p.cb_Herausgeber.IsEnabled)
+
+        ' an article picked from the page's list ("Arbeitshandschuhe (Paar | 3.45 €)", the price as CONCAT writes it)
+        Dim artikel = Zeile("dbo.tblfreieLagerausgabe", "ClientID", c, "Year", lngActYear, "Artikel", "Arbeitshandschuhe", "Einheit", "Paar", "EPreis", 3.45D)
+        Ausloesen(p, "MainPage_Ressourcenmanager.xaml", "btnNew", "Click")
+        strNEWType = "A"
+        Ausloesen(New SubPage_Ressourcenmanager_Neu, "SubPage_Ressourcenmanager_Neu.xaml", "btnWeiter_Ressource", "Click")
+        Dim liste As ComboBox = Innen(p.cb_Ressource)
+        liste.Items.AddRange(CType(liste.ItemsSource, DataView).Cast(Of Object)) ' the list the page bound, as WPF shows it
+        liste.SelectedIndex = 0
+        Innen(p.tb_Menge).Text = "2"
+        Ausloesen(p, "MainPage_Ressourcenmanager.xaml", "btnSave", "Click")
+        Assert.Equal(3.45D, CDec(Wert("SELECT EPreis FROM dbo.tblfreieLagerausgabe WHERE ClientID = @c AND Artikel = N'Arbeitshandschuhe' AND FreieLagerID <> @id", "@c", c, "@id", artikel)))
     End Sub
 End Class

@@ -241,6 +241,11 @@ Partial Public Class MainPage_Ressourcenmanager
     Friend WithEvents RB_M As New RadioButton With {.Tag = "M"}
     Friend WithEvents RB_F As New RadioButton With {.Tag = "F"}
     Friend WithEvents RB_A As New RadioButton With {.Tag = "A"}
+    ''' <summary>The type choice in one panel, as the page's XAML holds it: one radio button checked at a time.</summary>
+    Public Sub New()
+        Dim g As New Grid
+        For Each rb In {RB_M, RB_F, RB_A} : g.Children.Add(rb) : Next
+    End Sub
     Friend cb_Ressource As Object
     Friend tb_Einheit As Object
     Friend tb_Menge As Object

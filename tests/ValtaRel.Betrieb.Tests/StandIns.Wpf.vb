@@ -403,13 +403,16 @@ Namespace Global.System.Windows.Controls
         Inherits ContentControl
         Public Event Checked(sender As Object, e As RoutedEventArgs)
         Private _IsChecked As Boolean?
-        ''' <summary>Raises Checked when it turns True, as WPF does.</summary>
+        ''' <summary>Raises Checked when it turns True, as WPF does; a radio button checked unchecks the others of its panel.</summary>
         Public Property IsChecked As Boolean?
             Get
                 Return _IsChecked
             End Get
             Set(value As Boolean?)
                 Dim wasChecked = _IsChecked.GetValueOrDefault
+                If value.GetValueOrDefault AndAlso TypeOf Me Is RadioButton AndAlso TypeOf Parent Is Panel Then
+                    For Each rb In CType(Parent, Panel).Children.OfType(Of RadioButton).Where(Function(r) r IsNot Me) : rb.IsChecked = False : Next
+                End If
                 _IsChecked = value
                 If value.GetValueOrDefault AndAlso Not wasChecked Then RaiseEvent Checked(Me, New RoutedEventArgs)
             End Set

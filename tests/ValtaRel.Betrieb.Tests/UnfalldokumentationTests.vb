@@ -1,6 +1,6 @@
 ' Unfalldokumentation (125): the page laid out from its own MainPage_Unfalldokumentation.xaml with its own code
 ' (MainPage_Unfalldokumentation.xaml.vb): an accident's order of grid 37 fills the titled documentation fields, typed
-' changes and a new documentation are saved by Mod_Save.SaveData on the order (tblAuftragserinnerung).
+' changes and a new documentation are saved by Mod_Save.SaveData on the order (tblAuftragserinnerung); the grid's Delete key deletes nothing.
 <Collection("Betrieb")>
 Public Class UnfalldokumentationTests
     Inherits BetriebTest
@@ -29,5 +29,19 @@ Public Class UnfalldokumentationTests
         Rufe(p, "SaveWithoutLockScreen")
         Assert.Equal("BRB-2", Wert("SELECT KFZ1 FROM dbo.tblAuftragserinnerung WHERE ClientID = @c AND Schäden = N'Leitplanke'", "@c", c))
         Assert.Empty(lstMessages)
+    End Sub
+
+    ''' <summary>The Delete key on the grid (Page_Flexi's DGMain_PreviewKeyDown calls the open page's DeleteFlexiRow, as
+    ''' here) deletes nothing: the order and the note of its number stay; the order leaves the watch list.</summary>
+    <Fact>
+    Public Sub Entf_laesst_Auftrag_und_Notiz()
+        Dim c = NeuerMandant()
+        Dim id = Zeile("dbo.tblAuftragserinnerung", "ClientID", c, "Auftrag", "Auffahrunfall")
+        Wert("SET IDENTITY_INSERT dbo.tblObjectNotes ON; INSERT INTO dbo.tblObjectNotes (ObjectNotesID, ClientID) VALUES (@id, @c); SET IDENTITY_INSERT dbo.tblObjectNotes OFF", "@id", id, "@c", c)
+        Dim p As New MainPage_Unfalldokumentation
+        p.MainPagePropertys.lstMerkliste.Add(id)
+        DicMainPages(lngActDBObjectID).DeleteFlexiRow()
+        Assert.Equal({1, 1}, {CInt(Wert("SELECT COUNT(*) FROM dbo.tblAuftragserinnerung WHERE AuftragsErinnID = @id", "@id", id)), CInt(Wert("SELECT COUNT(*) FROM dbo.tblObjectNotes WHERE ObjectNotesID = @id", "@id", id))})
+        Assert.Empty(p.MainPagePropertys.lstMerkliste)
     End Sub
 End Class
