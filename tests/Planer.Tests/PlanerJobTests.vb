@@ -3,18 +3,19 @@ Imports System.IO
 
 ''' <summary>
 ''' Starts the SQL Server stand-in with database/ and the rows of Testdaten.sql, opens the planner's
-''' main form and loads the staff planner (mode 0) for client 1001001, 2026, person 123, the way the
-''' form's constructor does after a command-line start.
+''' main form and loads the staff planner (mode 0) for client 1001001, the current year (which the planner reads, and
+''' which Testdaten.sql's 2026 becomes), person 123, the way the form's constructor does after a command-line start.
 ''' </summary>
 Public Class PlanerFixture
     Implements IDisposable
 
     Public ReadOnly Sql As New SqlServerFixture()
     Public ReadOnly Form As Personalplaner
+    Public ReadOnly Jahr As Integer = Date.Today.Year
 
     Public Sub New()
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE") ' the planner's users
-        Using c As New SqlConnection(ConnectionString), cmd As New SqlCommand(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Testdaten.sql")), c)
+        Using c As New SqlConnection(ConnectionString), cmd As New SqlCommand(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Testdaten.sql")).Replace("2026", CStr(Jahr)), c)
             c.Open()
             cmd.CommandTimeout = 300
             cmd.ExecuteNonQuery()
@@ -33,13 +34,19 @@ Public Class PlanerFixture
         End Get
     End Property
 
-    ''' <summary>Planner globals as InitializePlaner sets them for "0 01.03.2026 2026 1001001 123".</summary>
+    ''' <summary>Planner globals as InitializePlaner sets them for "0 01.03.<Jahr> <Jahr> 1001001 123".</summary>
     Public Sub Verbinden()
         strSQLServer = Sql.Server : strSQLDatabase = SqlServerFixture.Database
-        intPARGridMode = 0 : intPARClient = 1001001 : intPARBusYear = 2026 : intShownYear = 2026 : strPARPersNr = "123"
-        boolAwaitLogin = False : boolTimeframeYear = True : dateStart = New Date(2026, 3, 1)
+        intPARGridMode = 0 : intPARClient = 1001001 : intPARBusYear = Jahr : intShownYear = Jahr : strPARPersNr = "123"
+        boolAwaitLogin = False : boolTimeframeYear = True : dateStart = New Date(Jahr, 3, 1)
         SetDates()
     End Sub
+
+    ''' <summary>Day intTag (0 = Monday) of the week from the month's intWoche-th Monday in Jahr, as the grid's column name.</summary>
+    Public Function Tag(intMonat As Integer, intWoche As Integer, Optional intTag As Integer = 0, Optional strFormat As String = "yyyy-MM-dd") As String
+        Dim d As New Date(Jahr, intMonat, 1)
+        Return d.AddDays((8 - d.DayOfWeek) Mod 7 + 7 * (intWoche - 1) + intTag).ToString(strFormat)
+    End Function
 
     Public Function Wert(strSQL As String) As Object
         Using c As New SqlConnection(ConnectionString), cmd As New SqlCommand(strSQL, c)
@@ -103,7 +110,7 @@ Public Class PlanerJobTests
         Next
         Assert.Contains("123", listPersNr)
         Assert.Contains("125", listPersNr)
-        Assert.True(grid.Columns.Contains("2026-03-02"))
+        Assert.True(grid.Columns.Contains(fx.Tag(3, 1)))
         Assert.False(boolReadOnly) ' user mmuster (Pers Nr 123) holds PlanerSchreiben
         Assert.Equal("Testkunde", strKunde)
 
@@ -117,7 +124,7 @@ Public Class PlanerJobTests
         intPARGridMode = 8 ' Antragsplaner of Pers Nr 123, loaded as at its start
         Try
             Functions.Reload(fx.Form.gridPlaner, fx.Form.lblWaitMSG)
-            Markiere("125", "2026-03-03")
+            Markiere("125", fx.Tag(3, 1, 1))
             Assert.Equal("123", CStr(grid(0, grid.SelectedCells(0).RowIndex).Value))
         Finally
             intPARGridMode = 0
@@ -127,33 +134,35 @@ Public Class PlanerJobTests
 
     <Fact>
     Public Sub B_BookRangeFromMenu_ThenDelete_UpdatesBalance()
-        ' Mon 2 to Sun 8 March, flexitime (menu entry of type 12): five working days of 8 hours.
-        Markiere("124", "2026-03-02", "2026-03-03", "2026-03-04", "2026-03-05", "2026-03-06", "2026-03-07", "2026-03-08")
+        ' The first week of March Mon to Sun, flexitime (menu entry of type 12): five working days of 8 hours.
+        Dim woche = Enumerable.Range(0, 7).Select(Function(i) fx.Tag(3, 1, i)).ToArray()
+        Markiere("124", woche)
         changeGrid.FillSelected(Steuerung.arrayFehlzeiten(0).IndexOf(12), 0)
         Assert.Equal(5, Tage("124", 12))
         Assert.Equal(40.0, CDbl(fx.Wert("SELECT GZ_Std_Jahr FROM tblOptionals_1001001 WHERE [Pers Nr] = '124'")))
 
-        Markiere("124", "2026-03-02", "2026-03-03", "2026-03-04", "2026-03-05", "2026-03-06", "2026-03-07", "2026-03-08")
+        Markiere("124", woche)
         changeGrid.FillSelected(999, 1) ' "Löschen"
         Assert.Equal(0, Tage("124", 12))
     End Sub
 
     <Fact>
     Public Sub B_ColumnBooking_BooksEveryPersonOfTheDay()
-        changeGrid.ToSQL(Auswahl(14, "123@2026-06-10", "124@2026-06-10", "125@2026-06-10"), False, 0)
+        Dim zellen = {"123@", "124@", "125@"}.Select(Function(p) p & fx.Tag(6, 2, 2)).ToArray() ' a Wednesday in June
+        changeGrid.ToSQL(Auswahl(14, zellen), False, 0)
         Assert.Equal(1, Tage("123", 14))
         Assert.Equal(1, Tage("125", 14))
-        changeGrid.ColumnToSQL(Auswahl(14, "123@2026-06-10", "124@2026-06-10", "125@2026-06-10"), True)
+        changeGrid.ColumnToSQL(Auswahl(14, zellen), True)
         Assert.Equal(0, Tage("123", 14) + Tage("124", 14) + Tage("125", 14))
     End Sub
 
     <Fact>
     Public Sub B_RefusedBookings_GiveTheirCodes()
         ' Payroll of April closed: CheckLohnAbgerechnet stops the booking.
-        fx.Wert("INSERT INTO tblLohnErledigt (ClientID, [Year], Monat) VALUES (1001001, 2026, 4)")
+        fx.Wert("INSERT INTO tblLohnErledigt (ClientID, [Year], Monat) VALUES (1001001, " & fx.Jahr & ", 4)")
         strSavedPersNr = "125"
-        Assert.True(CheckLohnAbgerechnet(New Date(2026, 4, 15)))
-        Assert.False(CheckLohnAbgerechnet(New Date(2026, 5, 15)))
+        Assert.True(CheckLohnAbgerechnet(New Date(fx.Jahr, 4, 15)))
+        Assert.False(CheckLohnAbgerechnet(New Date(fx.Jahr, 5, 15)))
 
         Dim Buchen = Function(intFehlID As Integer, strVon As String, strBis As String) As Integer
                          Using c As New SqlConnection(fx.ConnectionString), cmd As New SqlCommand("Planer_PP_Buchen", c)
@@ -167,23 +176,24 @@ Public Class PlanerJobTests
                              Return CInt(cmd.Parameters("@ret").Value)
                          End Using
                      End Function
-        Assert.Equal(8, Buchen(2, "20260905", "20260906"))  ' weekend only: no working time
-        Assert.Equal(9, Buchen(20, "20260907", "20260907")) ' type synchronised by an interface
-        Assert.Equal(5, Buchen(99, "20260907", "20260907")) ' type without performance area
-        Assert.Equal(7, Buchen(1, "20260901", "20261030"))  ' more than 42 sick days: ask first
+        Dim Sep = Function(intTag As Integer) fx.Tag(9, 1, intTag, "yyyyMMdd") ' September's first week from Monday
+        Assert.Equal(8, Buchen(2, Sep(5), Sep(6)))  ' weekend only: no working time
+        Assert.Equal(9, Buchen(20, Sep(0), Sep(0))) ' type synchronised by an interface
+        Assert.Equal(5, Buchen(99, Sep(0), Sep(0))) ' type without performance area
+        Assert.Equal(7, Buchen(1, fx.Jahr & "0901", fx.Jahr & "1030"))  ' more than 42 sick days: ask first
         Assert.Equal(0, Tage("125", 1))
     End Sub
 
     <Fact>
     Public Sub C_CarryForward_RepeatsTheWeekPattern()
-        ' Flexitime on Monday 2 March, then the week Mon-Sun is carried forward to 22 March.
-        Markiere("125", "2026-03-02")
+        ' Flexitime on March's first Monday, then that week Mon-Sun is carried forward to the Sunday two weeks later.
+        Markiere("125", fx.Tag(3, 1))
         changeGrid.FillSelected(Steuerung.arrayFehlzeiten(0).IndexOf(12), 0)
         changeGrid.DeleteandReload() ' as the reload thread does after a booking
-        Markiere("125", "2026-03-02", "2026-03-03", "2026-03-04", "2026-03-05", "2026-03-06", "2026-03-07", "2026-03-08")
-        changeGrid.Fortschreiben2("22.03.2026")
+        Markiere("125", Enumerable.Range(0, 7).Select(Function(i) fx.Tag(3, 1, i)).ToArray())
+        changeGrid.Fortschreiben2(fx.Tag(3, 3, 6, "dd.MM.yyyy"))
         Assert.Equal(3, Tage("125", 12))
-        Assert.Equal(1, CInt(fx.Wert("SELECT COUNT(*) FROM [tbl Nachkalkulation] WHERE Datum = '20260316'")))
+        Assert.Equal(1, CInt(fx.Wert("SELECT COUNT(*) FROM [tbl Nachkalkulation] WHERE Datum = '" & fx.Tag(3, 3, 0, "yyyyMMdd") & "'")))
     End Sub
 
     <Fact>
@@ -212,7 +222,7 @@ Public Class PlanerJobTests
         Using wb As New ClosedXML.Excel.XLWorkbook(strXlsx)
             Dim texte = wb.Worksheet(1).CellsUsed().Select(Function(c) c.GetString().Trim()).ToList()
             Assert.Contains("Muster Max", texte)
-            Assert.Contains(texte, Function(t) t.Contains("02.03"))
+            Assert.Contains(texte, Function(t) t.Contains(fx.Tag(3, 1, 0, "dd.MM")))
         End Using
         File.Delete(strXlsx)
     End Sub
@@ -220,7 +230,8 @@ Public Class PlanerJobTests
     <Fact>
     Public Sub D_Recalculation_UpdatesTheBalanceColumns()
         ' A booking written elsewhere; "recalculate all" brings the overtime balance 4 - 8 = -4.
-        fx.Wert("EXEC Planer_PP_Buchen '125', 1001001, 3, 'test', '20260706', '20260706'")
+        Dim strTag = fx.Tag(7, 1, 0, "yyyyMMdd") ' July's first Monday
+        fx.Wert("EXEC Planer_PP_Buchen '125', 1001001, 3, 'test', '" & strTag & "', '" & strTag & "'")
         Assert.Equal(4.0, CDbl(fx.Wert("SELECT ÜStdRest_Jahr FROM tblOptionals_1001001 WHERE [Pers Nr] = '125'")))
         ThreadSteuerung.UpdateSelectedOptionals()
         Assert.Equal(-4.0, CDbl(fx.Wert("SELECT ÜStdRest_Jahr FROM tblOptionals_1001001 WHERE [Pers Nr] = '125'")))

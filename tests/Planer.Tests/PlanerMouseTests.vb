@@ -49,11 +49,11 @@ Public Class PlanerMouseTests
 
     <Fact>
     Public Sub Menu_Loeschen_DeletesTheSelectedDays()
-        Markiere("124", "2026-01-13", "2026-01-14")
+        Markiere("124", fx.Tag(1, 2, 1), fx.Tag(1, 2, 2)) ' Tuesday and Wednesday
         changeGrid.FillSelected(Steuerung.arrayFehlzeiten(0).IndexOf(14), 0)
         Assert.Equal(2, Tage("124", 14))
 
-        Markiere("124", "2026-01-13", "2026-01-14")
+        Markiere("124", fx.Tag(1, 2, 1), fx.Tag(1, 2, 2))
         fx.Form.showModeContext()
         Eintrag("Löschen").PerformClick()
         Assert.Equal(0, Tage("124", 14))
@@ -62,26 +62,27 @@ Public Class PlanerMouseTests
 
     <Fact>
     Public Sub RightClickOnARange_KeepsIt_MenuBooksEveryDay()
-        Markiere("123", "2026-01-20", "2026-01-21", "2026-01-22")
-        Klick(MouseButtons.Right, "2026-01-21", Zeile("123"))
+        Dim drei = {fx.Tag(1, 3, 1), fx.Tag(1, 3, 2), fx.Tag(1, 3, 3)} ' Tuesday to Thursday
+        Markiere("123", drei)
+        Klick(MouseButtons.Right, drei(1), Zeile("123"))
         Eintrag("Sonderurlaub").PerformClick()
         Assert.Equal(3, Tage("123", 14))
 
-        Markiere("123", "2026-01-20", "2026-01-21", "2026-01-22")
+        Markiere("123", drei)
         changeGrid.FillSelected(999, 1)
         Assert.Equal(0, Tage("123", 14))
     End Sub
 
     <Fact>
     Public Sub HeaderClick_SelectsTheDayOfEveryPerson_ColumnBooking()
-        Klick(MouseButtons.Left, "2026-01-08", 2) ' the day's header
+        Klick(MouseButtons.Left, fx.Tag(1, 1, 3), 2) ' the header of a Thursday
         Assert.Equal(3, grid.SelectedCells.Count)
         changeGrid.FillSelected(Steuerung.arrayFehlzeiten(0).IndexOf(14), 0)
         Assert.Equal(3, Tage("123", 14) + Tage("124", 14) + Tage("125", 14))
 
         Dim listTag As New ArrayList
         For Each strPersNr In {"123", "124", "125"}
-            listTag.Add(New ArrayList From {strPersNr, "2026-01-08", 14})
+            listTag.Add(New ArrayList From {strPersNr, fx.Tag(1, 1, 3), 14})
         Next
         changeGrid.ColumnToSQL(listTag, True)
         Assert.Equal(0, Tage("123", 14) + Tage("124", 14) + Tage("125", 14))
@@ -90,8 +91,8 @@ Public Class PlanerMouseTests
     <Fact>
     Public Sub Start_FocusesTheStartDate()
         boolMonthChosen = False
-        InitializePlaner({"0", "01.03.2026", "2026", "1001001", "123"})
+        InitializePlaner({"0", "01.03." & fx.Jahr, CStr(fx.Jahr), "1001001", "123"})
         FocusGrid(grid)
-        Assert.Equal(grid.Columns("2026-03-01").Index - 15, grid.FirstDisplayedScrollingColumnIndex)
+        Assert.Equal(grid.Columns(fx.Jahr & "-03-01").Index - 15, grid.FirstDisplayedScrollingColumnIndex)
     End Sub
 End Class

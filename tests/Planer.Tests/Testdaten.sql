@@ -1,7 +1,8 @@
 -- Rows a new user types in for the planner tests: client 1001001, year 2026, three persons (125 with 4 h overtime carried over),
--- absence types with their performance areas, the 2026 calendar with working days Mon-Fri.
+-- absence types with their performance areas, the 2026 calendar with working days Mon-Fri. The fixtures put the current
+-- year, which the planner reads, where it says 2026.
 INSERT INTO tblCynerenClientActual (CynerenKunde, Bundesland) VALUES (N'Testkunde', N'Bayern')
-INSERT INTO tblYear ([Year]) VALUES (2025)
+INSERT INTO tblYear ([Year]) VALUES (2026 - 1)
 INSERT INTO tblYear ([Year]) VALUES (2026)
 INSERT INTO tblFehlzeiten (FehlzeitenID, ClientID, Fehlzeiten, Farbe, HexFarbe, Kurzbez, bookEveryDay, isAntragTyp, Schnittstelle) VALUES
  (1, 1001001, N'Krankheit', 255, N'#FF0000', N'K', 0, 0, 0), (2, 1001001, N'Urlaub', 65280, N'#00FF00', N'U', 0, 1, 0),

@@ -12,23 +12,24 @@ Public Class ArbeitszeitenTests
 
     <Fact>
     Public Sub Arbeitszeitmodell_buchen()
+        Dim Samstag = PlanenDaten.Tag(3, 1, 5)
         Dim uc = Db.Oeffnen(121)
         Assert.Same(uc.GetPlanerDT(), uc.DGMain.ItemsSource)
         Assert.Equal({"124", "123", "125"}, uc.GetPlanerDT().Rows.Cast(Of DataRow).Select(Function(r) CStr(r("PersNr"))))
-        Assert.StartsWith("   8 ", PlanenDaten.Zelle(uc, "123", #3/2/2026#))
+        Assert.StartsWith("   8 ", PlanenDaten.Zelle(uc, "123", PlanenDaten.Tag(3, 1)))
 
-        PlanenDaten.Markieren(uc, "124", #3/7/2026#)
+        PlanenDaten.Markieren(uc, "124", Samstag)
         PlanenDaten.Ausloesen(uc, "DoBuchung", New MenuItem With {.Tag = 2L})
         Using c = Db.Verbindung()
-            Assert.Equal(2, PlanenDaten.Wert(c, "SELECT TypID FROM tblArbeitszeitTypPersNr WHERE PersNr = @p0 AND Datum = @p1", "124", #3/7/2026#))
+            Assert.Equal(2, PlanenDaten.Wert(c, "SELECT TypID FROM tblArbeitszeitTypPersNr WHERE PersNr = @p0 AND Datum = @p1", "124", Samstag))
         End Using
-        Assert.StartsWith("   6        |", PlanenDaten.Zelle(uc, "124", #3/7/2026#))
+        Assert.StartsWith("   6        |", PlanenDaten.Zelle(uc, "124", Samstag))
         Assert.Contains("Hinweis: Es wurde noch keine Rahmenarbeitszeit angelegt.", Meldungen)
 
         uc.DGMain.GetSelectedCells.Clear()
-        PlanenDaten.Markieren(uc, "124", #1/10/2026#)
+        PlanenDaten.Markieren(uc, "124", PlanenDaten.Tag(1, 1, 5))
         PlanenDaten.Ausloesen(uc, "DoBuchung", New MenuItem With {.Tag = 2L})
-        Assert.EndsWith("|-99", PlanenDaten.Zelle(uc, "124", #1/10/2026#))
-        Assert.Equal("Der Lohn für 01.2026 ist bereits abgerechnet.", uc.SP_Errors.Children.Cast(Of UC_ElementAssigned).Single().UC_SubTitle)
+        Assert.EndsWith("|-99", PlanenDaten.Zelle(uc, "124", PlanenDaten.Tag(1, 1, 5)))
+        Assert.Equal("Der Lohn für 01." & PlanenDaten.Jahr & " ist bereits abgerechnet.", uc.SP_Errors.Children.Cast(Of UC_ElementAssigned).Single().UC_SubTitle)
     End Sub
 End Class

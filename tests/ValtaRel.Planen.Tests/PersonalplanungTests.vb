@@ -14,20 +14,21 @@ Public Class PersonalplanungTests
 
     <Fact>
     Public Sub Fehlzeit_fortschreiben()
+        Dim Montag = PlanenDaten.Tag(3, 2), Dienstag = Montag.AddDays(1)
         Using c = Db.Verbindung()
             PlanenDaten.Sql(c, "EXEC dbo.Planer_PP_Buchen @PARstrPersNr = @p0, @PARlngClientID = @p1, @PARlngFehlzeitID = @p2, @PARstrUsername = @p3,
-                @PARdateVon = @p4, @PARdateBis = @p4", "125", PlanenDaten.Mandant, 2, "mmuster", #3/9/2026#)
+                @PARdateVon = @p4, @PARdateBis = @p4", "125", PlanenDaten.Mandant, 2, "mmuster", Montag)
         End Using
         Dim uc = Db.Oeffnen(77)
-        Assert.StartsWith("   U ", PlanenDaten.Zelle(uc, "125", #3/9/2026#))
+        Assert.StartsWith("   U ", PlanenDaten.Zelle(uc, "125", Montag))
 
-        PlanenDaten.Markieren(uc, "125", #3/9/2026#)
-        PlanenDaten.Markieren(uc, "125", #3/10/2026#)
+        PlanenDaten.Markieren(uc, "125", Montag)
+        PlanenDaten.Markieren(uc, "125", Dienstag)
         DialogManager.Antworten.Enqueue("bis Freitag")
-        DialogManager.Antworten.Enqueue("10.03.2026")
+        DialogManager.Antworten.Enqueue(Dienstag.ToString("dd.MM.yyyy"))
         PlanenDaten.Ausloesen(uc, "BuchungFortschreiben", Nothing)
         Assert.Equal({"Formatfehler: Falsches Zahlenformat"}, Meldungen)
-        Assert.StartsWith("   U ", PlanenDaten.Zelle(uc, "125", #3/10/2026#))
+        Assert.StartsWith("   U ", PlanenDaten.Zelle(uc, "125", Dienstag))
         Using c = Db.Verbindung()
             Assert.Equal(2, PlanenDaten.Wert(c, "SELECT COUNT(*) FROM vw_Planer_Buchungen WHERE strPK = @p0 AND PlanerArt = @p1 AND TypID = @p2", "125", "Personalplaner", 2))
         End Using

@@ -1,6 +1,7 @@
 ' Test helper: the SQL Server stand-in with database/ and the planner's sample rows (tests/Planer.Tests/Testdaten.sql:
 ' client 1001001, 2026, persons 123, 124, 125, absence types, the calendar, the Mon-Fri working days of type 1) and the
-' rows of 011's planning (Planen.sql); 011's globals after login, and a planning page opened as 011 opens it.
+' rows of 011's planning (Planen.sql), their 2026 made the current year (which the planner's SQL reads); 011's globals
+' after login, and a planning page opened as 011 opens it.
 Imports System.Data.SqlClient
 Imports System.Globalization
 Imports System.IO
@@ -9,12 +10,12 @@ Public Class PlanenDaten
     Inherits SqlServerFixture
 
     Public Const Mandant As Long = 1001001
-    Public Const Jahr As Long = 2026
+    Public Shared ReadOnly Jahr As Long = Date.Today.Year
 
     Public Sub New()
         Using c = Verbindung()
             For Each strDatei In {"Testdaten.sql", "Planen.sql"}
-                ExecuteSQLString(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, strDatei)), c)
+                ExecuteSQLString(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, strDatei)).Replace("2026", CStr(Jahr)), c)
             Next
         End Using
     End Sub
@@ -38,7 +39,13 @@ Public Class PlanenDaten
         End Using
     End Function
 
-    ''' <summary>011's globals after login (German machine, client 1001001, 2026, user 1), on the page with this object ID.</summary>
+    ''' <summary>Day intTag (0 = Monday) of the week from the month's intWoche-th Monday in Jahr.</summary>
+    Public Shared Function Tag(intMonat As Integer, intWoche As Integer, Optional intTag As Integer = 0) As Date
+        Dim d As New Date(CInt(Jahr), intMonat, 1)
+        Return d.AddDays((8 - d.DayOfWeek) Mod 7 + 7 * (intWoche - 1) + intTag)
+    End Function
+
+    ''' <summary>011's globals after login (German machine, client 1001001, Jahr, user 1), on the page with this object ID.</summary>
     Public Sub Anmelden(DBObjectID As Long)
         Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
         strActServer = Server : strActDatabase = Database : strActSQLUser = "sa" : strActSQLPassword = ""

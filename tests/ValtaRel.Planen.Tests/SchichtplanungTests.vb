@@ -11,7 +11,7 @@ Public Class SchichtplanungTests
     <Fact>
     Public Sub Schicht_anzeigen()
         Dim uc = Db.Oeffnen(120)
-        Assert.StartsWith("   F        |", PlanenDaten.Zelle(uc, "123", #3/2/2026#))
+        Assert.StartsWith("   F        |", PlanenDaten.Zelle(uc, "123", PlanenDaten.Tag(3, 1)))
         Assert.Equal("Frühschicht", uc.GetDicBuchungen().Values.Single()(4))
 
         Eingaben.Enqueue(New List(Of String) From {"3", "2020"})

@@ -29,10 +29,10 @@ Public Class UrlaubUeberstundenTests
         Dim dt As New DataTable, o As New DataTable
         Using c = Db.Verbindung()
             PlanenDaten.Sql(c, "EXEC dbo.Planer_PP_Buchen @PARstrPersNr = @p0, @PARlngClientID = @p1, @PARlngFehlzeitID = @p2, @PARstrUsername = @p3,
-                @PARdateVon = @p4, @PARdateBis = @p4", "123", PlanenDaten.Mandant, 2, "mmuster", #2/3/2026#)
-            For Each intFehlID In {2, 3} ' a leave request on 04.02., an overtime-off request on 05.02., then the planner's columns
+                @PARdateVon = @p4, @PARdateBis = @p4", "123", PlanenDaten.Mandant, 2, "mmuster", PlanenDaten.Tag(2, 1, 1))
+            For Each intFehlID In {2, 3} ' a leave request on the next day, an overtime-off request on the day after, then the planner's columns
                 PlanenDaten.Sql(c, "EXEC dbo.Planer_Antrag_buchen @PARstrPersNr = @p0, @PARlngClientID = @p1, @PARlngFehlzeitID = @p2, @PARstrUsername = @p3,
-                    @PARdateVon = @p4, @PARdateBis = @p4, @PARintFlagKrankheit = 0, @PARstrStellvertreter = @p5", "123", PlanenDaten.Mandant, intFehlID, "mmuster", #2/2/2026#.AddDays(intFehlID), "Stellvertreter: ")
+                    @PARdateVon = @p4, @PARdateBis = @p4, @PARintFlagKrankheit = 0, @PARstrStellvertreter = @p5", "123", PlanenDaten.Mandant, intFehlID, "mmuster", PlanenDaten.Tag(2, 1, intFehlID), "Stellvertreter: ")
                 PlanenDaten.Sql(c, "EXEC Planer_updateTblOptionals @p0, @p1, @p2, @p3", intFehlID, "123", PlanenDaten.Mandant, PlanenDaten.Jahr)
             Next
             Using cmd As New SqlClient.SqlCommand(s.Substring(i + 1, s.IndexOf(""""c, i + 1) - i - 1), c)
@@ -42,7 +42,7 @@ Public Class UrlaubUeberstundenTests
                 dt.Load(cmd.ExecuteReader())
             End Using
             Using cmd As New SqlClient.SqlCommand("SELECT o.UTage_Max, o.UTageRest_Jahr, s.lfdUrlaubSumme, o.ÜStd_Vortrag, o.ÜStdRest_Jahr, s.lfdÜStdSumme
-                FROM tblOptionals_1001001 o INNER JOIN vw_TagesSalden s ON s.PersNr = o.[Pers Nr] AND s.[Date] = '20261231' WHERE o.[Pers Nr] = '123'", c)
+                FROM tblOptionals_1001001 o INNER JOIN vw_TagesSalden s ON s.PersNr = o.[Pers Nr] AND s.[Date] = '" & PlanenDaten.Jahr & "1231' WHERE o.[Pers Nr] = '123'", c)
                 o.Load(cmd.ExecuteReader())
             End Using
         End Using

@@ -12,9 +12,10 @@ Public Class ZeiterfassungTests
 
     <Fact>
     Public Sub Zeiten_korrigieren()
+        Dim Mittwoch = PlanenDaten.Tag(3, 1, 2)
         Dim uc = Db.Oeffnen(101)
-        Assert.StartsWith("  8.5        |", PlanenDaten.Zelle(uc, "124", #3/4/2026#))
-        PlanenDaten.Markieren(uc, "124", #3/4/2026#)
+        Assert.StartsWith("  8.5        |", PlanenDaten.Zelle(uc, "124", Mittwoch))
+        PlanenDaten.Markieren(uc, "124", Mittwoch)
 
         Dim Seite As New SubPage_Zeiterfassung_Korrektur
         Dim Bis As StackPanel = CType(Seite.SPMain.Children.Single(), StackPanel).Children(1)
@@ -24,11 +25,11 @@ Public Class ZeiterfassungTests
             Assert.Equal(10.0, PlanenDaten.Wert(c, "SELECT Std FROM [tbl Nachk Personal] WHERE Name = @p0", "124"))
             Assert.Equal(2.0, PlanenDaten.Wert(c, "SELECT z.InklUmgZuschläge FROM [tblNachkLohnzuschläge] z INNER JOIN [tbl Nachk Personal] np ON np.ID = z.ID WHERE np.Name = @p0", "124"))
         End Using
-        Assert.StartsWith("  10        |", PlanenDaten.Zelle(uc, "124", #3/4/2026#))
+        Assert.StartsWith("  10        |", PlanenDaten.Zelle(uc, "124", Mittwoch))
         Assert.Equal(3, uc.GetPlanerDT().Rows.Count)
 
         uc.DGMain.GetSelectedCells.Clear()
-        PlanenDaten.Markieren(uc, "124", #3/4/2026#)
+        PlanenDaten.Markieren(uc, "124", Mittwoch)
         PlanenDaten.Ausloesen(uc, "DeleteBuchung", Nothing)
         Assert.Equal("Löschen nicht möglich: Das Löschen ist hier nicht möglich", Meldungen.Last())
     End Sub
