@@ -2,7 +2,9 @@ Imports System.Reflection
 Imports System.Windows.Forms
 
 ' "Backup erstellen" (BT_makeBackup) against the SQL Server stand-in: a backup folder the server cannot find gives
-' SafeUpload's own message, as SQL Server refuses the backup (3201, 3013).
+' SafeUpload's own message, as SQL Server refuses the backup (3201, 3013). Its message-box timer closes every other
+' form, so the upload tests share its collection instead of running beside it.
+<Collection("SafeUpload")>
 Public Class SafeUploadBackupTests
     Implements IClassFixture(Of SqlServerFixture)
 

@@ -8,6 +8,7 @@ Imports Microsoft.Extensions.DependencyInjection
 
 ' Jobs of SafeUpload: settings with the 3DES-encrypted proxy password, the name rule, the command line "1;name;file…"
 ' (decrypt) and the upload through WinSCP (here its stand-in) to a loopback FTP server.
+<Collection("SafeUpload")>
 Public Class SafeUploadTests
     Private Shared Function NewFolder() As String
         Dim strDir = Path.Combine(Path.GetTempPath(), "SafeUpload_" & Guid.NewGuid().ToString("N"))
