@@ -405,8 +405,15 @@ BEGIN
 END
 GO
 
+-- The calendar's week year, month and quarter, which 011's readers select by (written by checkKalender below).
+IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblKalenderdetails' AND COLUMN_NAME = N'KWYear')
+    ALTER TABLE dbo.tblKalenderdetails ADD KWYear int NULL, [Month] int NULL, Quarter int NULL
+GO
+
 -- "Kalenderdetails neu berechnen" (SQL_RecalcKalenderdetails) empties tblKalenderdetails and runs this for
--- every year of tblYear and the next year: one row per day of @intyear that is missing.
+-- every year of tblYear and the next year: one row per day of @intyear that is missing, as the readers read it
+-- whatever the session's language: the German month name, the ISO week (KW) and the year it belongs to (KWYear,
+-- the year of its Thursday), DayName "Mo" ... "So".
 IF OBJECT_ID(N'dbo.checkKalender') IS NOT NULL DROP PROCEDURE dbo.checkKalender
 GO
 CREATE PROCEDURE dbo.checkKalender
@@ -414,12 +421,17 @@ CREATE PROCEDURE dbo.checkKalender
 AS
 BEGIN
     SET NOCOUNT ON;
-    DECLARE @Tag datetime = DATEFROMPARTS(@intyear, 1, 1);
+    DECLARE @Tag datetime = DATEFROMPARTS(@intyear, 1, 1), @Wochentag int;
     WHILE YEAR(@Tag) = @intyear
     BEGIN
+        -- 1 = Monday ... 7 = Sunday, whatever SET DATEFIRST / SET LANGUAGE made the first day
+        SET @Wochentag = (DATEPART(weekday, @Tag) + @@DATEFIRST - 2) % 7 + 1;
         IF NOT EXISTS (SELECT 1 FROM dbo.tblKalenderdetails WHERE [Date] = @Tag)
-            INSERT INTO dbo.tblKalenderdetails ([Date], MonthName, KW, DayName)
-            VALUES (@Tag, DATENAME(month, @Tag), DATEPART(iso_week, @Tag), DATENAME(weekday, @Tag));
+            INSERT INTO dbo.tblKalenderdetails ([Date], MonthName, KW, DayName, KWYear, [Month], Quarter)
+            VALUES (@Tag, CHOOSE(MONTH(@Tag), N'Januar', N'Februar', N'März', N'April', N'Mai', N'Juni', N'Juli', N'August',
+                        N'September', N'Oktober', N'November', N'Dezember'), DATEPART(iso_week, @Tag),
+                    CHOOSE(@Wochentag, N'Mo', N'Di', N'Mi', N'Do', N'Fr', N'Sa', N'So'), YEAR(DATEADD(day, 4 - @Wochentag, @Tag)),
+                    MONTH(@Tag), DATEPART(quarter, @Tag));
         SET @Tag = DATEADD(day, 1, @Tag);
     END
 END

@@ -3,10 +3,7 @@
 -- the bookings view and the per-client/year source views of the planning grid, the booking, check and wage procedures,
 -- and the leave/overtime balances. Persons, absences and daily reports are 001_Planer.sql's tables.
 
--- Columns 011's planning reads on 001's tables.
-IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblKalenderdetails' AND COLUMN_NAME = N'KWYear')
-    ALTER TABLE dbo.tblKalenderdetails ADD KWYear int NULL, [Month] int NULL, Quarter int NULL
-GO
+-- Columns 011's planning reads on 001's tables (the calendar's KWYear, Month and Quarter: 011_ValtaRel.sql).
 IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = N'tblHolidayCalendar' AND COLUMN_NAME = N'Ferien')
     ALTER TABLE dbo.tblHolidayCalendar ADD Ferien nvarchar(100) NULL
 GO

@@ -139,7 +139,7 @@ Public Class AdminTests
     <Fact>
     Public Sub Adminbefehle_laufen()
         Using conn = SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, "sa", "", 5, True)
-            SQL.ExecuteSQLString("INSERT INTO tblYear ([Year]) VALUES (2025)", conn)
+            SQL.ExecuteSQLString("INSERT INTO tblYear ([Year]) VALUES (2025), (2026), (2027)", conn)
             SQL.ExecuteSQLString("INSERT INTO tblUser (UserID, NTUser, LastClientID) VALUES (9, 'neu', 5)", conn)
             SQL.ExecuteSQLString("INSERT INTO tblBUVersion DEFAULT VALUES", conn)
 
@@ -151,14 +151,21 @@ Public Class AdminTests
             SQL.ExecuteSQLString("DELETE FROM tblBUVersion", conn, 0, Nothing)
             Assert.Equal(0, Zeilen(conn, "SELECT * FROM tblBUVersion"))
 
-            ' Kalenderdetails neu berechnen: emptied, then each year of tblYear and the next one.
-            SQL.ExecuteSQLString("TRUNCATE TABLE tblKalenderdetails", conn, 0, Nothing)
-            For Each Jahr As DataRow In Lies(conn, "SELECT * FROM tblYear").Rows
-                SQL.ExecuteSQLString("EXECUTE dbo.checkKalender @intyear = " & Jahr("Year") & "", conn, 0, Nothing)
+            ' Kalenderdetails neu berechnen: emptied, then each year of tblYear and the next one, in 011's German session
+            ' and in an English one; the days as the readers read them, and Infocenter's month list of 2026 from them.
+            For Each Sprache In {"Deutsch", "us_english"}
+                SQL.ExecuteSQLString("SET LANGUAGE " & Sprache, conn, 0, Nothing)
+                SQL.ExecuteSQLString("TRUNCATE TABLE tblKalenderdetails", conn, 0, Nothing)
+                For Each Jahr As DataRow In Lies(conn, "SELECT * FROM tblYear").Rows
+                    SQL.ExecuteSQLString("EXECUTE dbo.checkKalender @intyear = " & Jahr("Year") & "", conn, 0, Nothing)
+                Next
+                SQL.ExecuteSQLString("EXECUTE dbo.checkKalender @intyear = " & Year(Now()) + 1 & "", conn, 0, Nothing)
+                Assert.Equal(365, Zeilen(conn, "SELECT [Date] FROM tblKalenderdetails WHERE YEAR([Date]) = 2025"))
+                Assert.Equal({"Mo 1 2026 12 4 Dezember", "Sa 51 2026 12 4 Dezember", "Fr 53 2026 1 1 Januar"},
+                    Lies(conn, "SELECT DayName, KW, KWYear, [Month], Quarter, MonthName FROM tblKalenderdetails WHERE [Date] IN ('20251229', '20261219', '20270101') ORDER BY [Date]").AsEnumerable().Select(Function(r) String.Join(" ", r.ItemArray)))
+                Assert.Equal(New Globalization.CultureInfo("de-DE").DateTimeFormat.MonthNames.Take(12),
+                    Lies(conn, Anweisung("MainPage_Infocenter.xaml.vb", "SELECT tblKalenderdetails.Month, tblKalenderdetails.MonthName").Replace("@Year", "@p0"), 2026).AsEnumerable().OrderBy(Function(r) CInt(r("Month"))).Select(Function(r) CStr(r("MonthName"))))
             Next
-            SQL.ExecuteSQLString("EXECUTE dbo.checkKalender @intyear = " & Year(Now()) + 1 & "", conn, 0, Nothing)
-            Assert.Equal(365, Zeilen(conn, "SELECT [Date] FROM tblKalenderdetails WHERE YEAR([Date]) = 2025"))
-            Assert.Equal(1, Zeilen(conn, "SELECT KW FROM tblKalenderdetails WHERE [Date] = '20251229' AND KW = 1"))
 
             ' Personal- und Fahrzeugkosten neu berechnen: the costs from the price valid on the day.
             SQL.ExecuteSQLString("INSERT INTO [tbl Nachkalkulation] (ClientID, [Year], Datum) VALUES (5, 2025, '20250310')", conn)
