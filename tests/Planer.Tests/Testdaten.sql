@@ -27,18 +27,12 @@ INSERT INTO tblUser (UserID, NTUser, LastClientID, [Password]) VALUES (1, N'mmus
 SET IDENTITY_INSERT dbo.tblUser OFF
 INSERT INTO tblUserObjectAccess (UserID, ObjectID) VALUES (1, N'PlanerSchreiben')
 INSERT INTO tblHolidayCalendar (Bundesland, FerienVon, FerienBis) VALUES (N'Bayern', '20260330', '20260410'), (N'Bayern', '20260803', '20260914')
-DECLARE @d datetime = '20260101', @w int
-WHILE @d <= '20261231'
-BEGIN
-    SET @w = DATEDIFF(day, '20251229', @d) % 7
-    INSERT INTO tblKalenderdetails ([Date], MonthName, KW, DayName, Feiertag) VALUES (@d,
-        CHOOSE(MONTH(@d), N'Januar', N'Februar', N'März', N'April', N'Mai', N'Juni', N'Juli', N'August', N'September', N'Oktober', N'November', N'Dezember'),
-        DATEPART(iso_week, @d), CHOOSE(@w + 1, N'Mo', N'Di', N'Mi', N'Do', N'Fr', N'Sa', N'So'),
-        CASE FORMAT(@d, 'MMdd') WHEN '0101' THEN N'Neujahr' WHEN '0501' THEN N'Tag der Arbeit' WHEN '1003' THEN N'Tag der Deutschen Einheit'
-            WHEN '1225' THEN N'1. Weihnachtstag' WHEN '1226' THEN N'2. Weihnachtstag' ELSE N'' END)
-    INSERT INTO tblArbeitszeitTypPersNr (PersNr, ClientID, Datum, TypID, NettoStd)
-        SELECT [Pers Nr], ClientID, @d, IIF(@w < 5, 1, 0), IIF(@w < 5, 8, 0) FROM [tbl Personaldaten]
-    SET @d = DATEADD(day, 1, @d)
-END
+-- The calendar as the admin's "Kalenderdetails neu berechnen" writes it, with its holidays.
+EXEC dbo.checkKalender 2026
+UPDATE tblKalenderdetails SET Feiertag = CASE FORMAT([Date], 'MMdd') WHEN '0101' THEN N'Neujahr' WHEN '0501' THEN N'Tag der Arbeit'
+    WHEN '1003' THEN N'Tag der Deutschen Einheit' WHEN '1225' THEN N'1. Weihnachtstag' WHEN '1226' THEN N'2. Weihnachtstag' ELSE N'' END
+INSERT INTO tblArbeitszeitTypPersNr (PersNr, ClientID, Datum, TypID, NettoStd)
+    SELECT p.[Pers Nr], p.ClientID, k.[Date], IIF(k.DayName IN (N'Sa', N'So'), 0, 1), IIF(k.DayName IN (N'Sa', N'So'), 0, 8)
+    FROM tblKalenderdetails k CROSS JOIN [tbl Personaldaten] p ORDER BY k.[Date], p.[Pers Nr]
 -- A new client gets its option table once; the planner drops and rebuilds it at every start.
 EXEC dbo.Planer_CreateTblOptionals 1001001

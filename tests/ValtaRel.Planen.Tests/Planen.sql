@@ -1,8 +1,6 @@
--- Rows 011's planning adds to the planner's sample rows (Testdaten.sql, client 1001001, 2026): the calendar's week year,
--- month and quarter, holiday names, working-time models 1 (8 h, the working days' type there) and 2, a frame-time
--- model, a shift of 123 on March's first Monday, 124's time-clock day on the Wednesday after, the overtime surcharge,
--- and January's payroll closed.
-UPDATE tblKalenderdetails SET KWYear = YEAR([Date]), [Month] = MONTH([Date]), Quarter = DATEPART(quarter, [Date])
+-- Rows 011's planning adds to the planner's sample rows (Testdaten.sql, client 1001001, 2026): holiday names,
+-- working-time models 1 (8 h, the working days' type there) and 2, a frame-time model, a shift of 123 on March's first
+-- Monday, 124's time-clock day on the Wednesday after, the overtime surcharge, and January's payroll closed.
 UPDATE tblHolidayCalendar SET Ferien = N'Schulferien'
 INSERT INTO tblArbeitszeitTyp (ClientID, Typ, UhrzeitVon, UhrzeitBis, NettoStd, Pause, HexFarbe) VALUES
  (1001001, N'Normal', '18991230 07:00', '18991230 15:30', 8, 0.5, N'#FF2E8B57'), (1001001, N'Früh', '18991230 06:00', '18991230 12:00', 6, 0, N'#FFFF8000')
