@@ -153,9 +153,9 @@ Public Class SubPage_Zeiterfassung_Wochensummen
                 Dim culture As CultureInfo = CultureInfo.CurrentCulture
                 Dim calendar As System.Globalization.Calendar = culture.Calendar
 
-                ' With FirstFullWeek and a Monday start, days before the first full Monday-based
-                ' week count as the last week of the previous year.
-                Dim lngKw As Integer = calendar.GetWeekOfYear(time, CalendarWeekRule.FirstFullWeek, DayOfWeek.Monday)
+                ' Weeks start on Monday, and week 1 is the first week with at least four days in the
+                ' new year, as Infocenter and the calendar's KW count them.
+                Dim lngKw As Integer = calendar.GetWeekOfYear(time, CalendarWeekRule.FirstFourDayWeek, DayOfWeek.Monday)
                 KW.Text = "KW " & lngKw
                 Dat.Text = startOfWeek.ToString("dd.MM.yyyy") & " - " & endOfWeek.ToString("dd.MM.yyyy")
 

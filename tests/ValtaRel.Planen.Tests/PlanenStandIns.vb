@@ -1,6 +1,7 @@
 ' Test-only stand-ins for the WPF, Syncfusion and MahApps names that 011's planning code (UC_PlanerGrid, Planer_ViewModel,
-' SubPage_Zeiterfassung_Korrektur, SubPage_UrlaubÜberstunden, compiled into this project) touches; WPF does not load under
-' Mono. Plain classes that keep what is set on them; the grid keeps its columns, ItemsSource and selected cells.
+' SubPage_Zeiterfassung_Korrektur and _Wochensummen, SubPage_UrlaubÜberstunden, compiled into this project) touches; WPF
+' does not load under Mono. Plain classes that keep what is set on them; the grid keeps its columns, ItemsSource and
+' selected cells.
 ' UC_PlanerGrid's named controls come from its own UC_PlanerGrid.xaml (XamlStandIn.vb).
 Imports System.Collections.ObjectModel
 
@@ -225,6 +226,7 @@ Namespace Global.System.Windows.Controls
         Inherits ContentControl
         Public Property IsChecked As Boolean? = False
     End Class
+    Public Class RadioButton : Inherits CheckBox : End Class
     Public Class MenuItem
         Inherits ContentControl
         Public Property Header As Object
@@ -464,6 +466,8 @@ Public Class UC_ElementAssigned
     Public Property UC_IsImageVisibility As Visibility
     Public Property UC_IsBorderVisibility As Visibility
     Public Property UC_ElementBackground As Object
+    Public Property UC_SubTitleRight As String
+    Public Property UC_SubTitleRightForeground As Object
 End Class
 
 Public Class clsThememanager

@@ -93,4 +93,20 @@ Partial Public Class SubPage_UrlaubÜberstunden
     Friend btnSave As System.Windows.Controls.Button
 End Class
 
-
+Partial Public Class SubPage_Zeiterfassung_Wochensummen
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "subpage_Zeiterfassung_Wochensummen.xaml")
+    End Sub
+    Friend Grid_Page As System.Windows.Controls.Grid
+    Friend TeBloTitle As System.Windows.Controls.TextBlock
+    Friend Dat As System.Windows.Controls.TextBlock
+    Friend KW As System.Windows.Controls.TextBlock
+    Friend RB_All As System.Windows.Controls.RadioButton
+    Friend RB_OK As System.Windows.Controls.RadioButton
+    Friend RB_Minus As System.Windows.Controls.RadioButton
+    Friend RB_Plus As System.Windows.Controls.RadioButton
+    Friend SPMain As System.Windows.Controls.StackPanel
+    Friend brdLoading As System.Windows.Controls.Border
+    Friend TeBloSpeichern As System.Windows.Controls.TextBlock
+End Class

@@ -1,6 +1,7 @@
-' Zeiterfassung (101): a person's time-clock day shows in the grid; its correction page (SubPage_Zeiterfassung_Korrektur,
-' opened for the marked cell) writes the new time, recalculates the sheet and the day's wage (Lohn_TagBerechnen: the
-' hours over the working-time model as overtime) and redraws the grid; deleting is refused here.
+' Zeiterfassung (101): a person's time-clock day shows in the grid; the week sums (SubPage_Zeiterfassung_Wochensummen,
+' opened for the marked cell) show its hours under the day's calendar week; its correction page (SubPage_Zeiterfassung_
+' Korrektur) writes the new time, recalculates the sheet and the day's wage (Lohn_TagBerechnen: the hours over the
+' working-time model as overtime) and redraws the grid; deleting is refused here.
 Public Class ZeiterfassungTests
     Implements IClassFixture(Of PlanenDaten)
 
@@ -16,6 +17,15 @@ Public Class ZeiterfassungTests
         Dim uc = Db.Oeffnen(101)
         Assert.StartsWith("  8.5        |", PlanenDaten.Zelle(uc, "124", Mittwoch))
         PlanenDaten.Markieren(uc, "124", Mittwoch)
+
+        Using Folge As New Dispatcherfolge
+            Dim Summen As New SubPage_Zeiterfassung_Wochensummen
+            Folge.Abarbeiten()
+            Using c = Db.Verbindung()
+                Assert.Equal("KW " & PlanenDaten.Wert(c, "SELECT KW FROM tblKalenderdetails WHERE [Date] = @p0", Mittwoch), Summen.KW.Text)
+            End Using
+            Assert.Equal("Arbeitsstunden: 08:30", CType(Summen.SPMain.Children.Single(), UC_ElementAssigned).UC_SubTitle)
+        End Using
 
         Dim Seite As New SubPage_Zeiterfassung_Korrektur
         Dim Bis As StackPanel = CType(Seite.SPMain.Children.Single(), StackPanel).Children(1)
