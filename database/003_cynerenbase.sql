@@ -655,7 +655,8 @@ GO
 -- One row per damage recorded by the Stramot sensor: the damage point (TeleGPSID), the point that ends the
 -- stretch (BisTeleGPSID; the damage point itself and SchadpunktFehlerhaft 1 when no end was recorded), the
 -- catalogue path of the damage by group (GruppeN: the entry of catalogue group N, Gruppe0 the catalogue,
--- Gruppe4 the damage, Gruppe5 the entry that ended the stretch), the remark, and the work order made from it
+-- Gruppe4 the damage, Gruppe5 the entry that ended the stretch), the remark (on BisTeleGPSID, where
+-- Create_Streck_Bemerkungen writes it), and the work order made from it
 -- (AuftrStatus: the status text, which the pages show and colour by).
 IF OBJECT_ID(N'dbo.vw_TeleSchaeden') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_TeleSchaeden AS
@@ -671,7 +672,7 @@ SELECT e.TeleEinsatzID, e.ClientID, e.[Year], d.TeleGPSID, ISNULL(d.EndeID, d.Te
     (SELECT TOP 1 tb.TeleBemerkung FROM dbo.tblTeleGPSGeraet gr2
         INNER JOIN dbo.tblTeleSensorWert sw2 ON sw2.TeleGPSGeraetID = gr2.TeleGPSGeraetID AND sw2.TeleSensorID = 159
         INNER JOIN dbo.tblTeleBemerkungen tb ON tb.TeleBemerkID = sw2.SensorWert
-     WHERE gr2.TeleGPSID = d.TeleGPSID) AS TeleBemerkung,
+     WHERE gr2.TeleGPSID = ISNULL(d.EndeID, d.TeleGPSID)) AS TeleBemerkung,
     a.AuftragsErinnID, st.FieldValue AS AuftrStatus,
     nk.Abschnitt AS Ortsbezeichnung, d.Station AS StationsBereich, d.Hoehe AS Höhe
 FROM (SELECT g.TeleGPSID, g.TeleEinsatzID, g.Zeitstempel, g.Station, g.Hoehe, g.StrassenID, sw.SensorWert AS KatalogID,

@@ -936,26 +936,29 @@ FROM dbo.tblTeleGPS g
     LEFT JOIN dbo.[tbl NK Abschnitte] n ON n.NKAbschnittID = g.NKAbschnittID')
 GO
 
--- A remark on a damage point (and the points up to it): stored once in tblTeleBemerkungen and read on the point as
--- sensor 159 (a point keeps one remark, a new one replaces it).
+-- An Ergänzung of a damage stretch, on the point that ends it (@BisTeleGPSID; vw_TeleSchaeden reads it there): stored
+-- once in tblTeleBemerkungen and read on the point as sensor 159; a further one is added to the remark there.
 IF OBJECT_ID(N'dbo.Create_Streck_Bemerkungen') IS NOT NULL DROP PROCEDURE dbo.Create_Streck_Bemerkungen
 GO
 CREATE PROCEDURE dbo.Create_Streck_Bemerkungen @BisTeleGPSID int, @Bemerkung nvarchar(max), @intUserID int = NULL
 AS
 BEGIN
     SET NOCOUNT ON;
+    IF ISNULL(@Bemerkung, N'') = N'' RETURN;
+    UPDATE tb SET TeleBemerkung = tb.TeleBemerkung + N' ' + @Bemerkung
+    FROM dbo.tblTeleBemerkungen tb
+        INNER JOIN dbo.tblTeleSensorWert sw ON sw.SensorWert = tb.TeleBemerkID AND sw.TeleSensorID = 159
+        INNER JOIN dbo.tblTeleGPSGeraet gr ON gr.TeleGPSGeraetID = sw.TeleGPSGeraetID
+    WHERE gr.TeleGPSID = @BisTeleGPSID;
+    IF @@ROWCOUNT > 0 RETURN;
     DECLARE @geraet int = (SELECT TOP 1 TeleGPSGeraetID FROM dbo.tblTeleGPSGeraet WHERE TeleGPSID = @BisTeleGPSID ORDER BY TeleGPSGeraetID);
     IF @geraet IS NULL
     BEGIN
         INSERT INTO dbo.tblTeleGPSGeraet (TeleGPSID) VALUES (@BisTeleGPSID);
         SET @geraet = SCOPE_IDENTITY();
     END
-    DELETE FROM dbo.tblTeleSensorWert WHERE TeleSensorID = 159 AND TeleGPSGeraetID IN (SELECT TeleGPSGeraetID FROM dbo.tblTeleGPSGeraet WHERE TeleGPSID = @BisTeleGPSID);
-    IF ISNULL(@Bemerkung, N'') <> N''
-    BEGIN
-        INSERT INTO dbo.tblTeleBemerkungen (TeleBemerkung) VALUES (@Bemerkung);
-        INSERT INTO dbo.tblTeleSensorWert (TeleGPSGeraetID, TeleSensorID, SensorWert) VALUES (@geraet, 159, SCOPE_IDENTITY());
-    END
+    INSERT INTO dbo.tblTeleBemerkungen (TeleBemerkung) VALUES (@Bemerkung);
+    INSERT INTO dbo.tblTeleSensorWert (TeleGPSGeraetID, TeleSensorID, SensorWert) VALUES (@geraet, 159, SCOPE_IDENTITY());
 END
 GO
 

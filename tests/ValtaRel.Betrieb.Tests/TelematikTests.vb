@@ -119,10 +119,15 @@ Public Class TelematikTests
         Dim grid = Abfrage(GridSource(46, 169))
         Assert.Equal({CStr(t.Punkt), "L0s" & c, "L5s" & c}, {CStr(grid.Rows(0)("TeleGPSID")), CStr(grid.Rows(0)("Gruppe0")), CStr(grid.Rows(0)("Gruppe5"))})
 
-        ' SubPage_Einsatzmanager_ChangeErgaenzungen: the remark, read back as GetOldErgaenzung does
-        Abfrage("EXEC [dbo].[Create_Streck_Bemerkungen] @BisTeleGPSID = @BisTeleGPSID, @Bemerkung = @Bemerkung, @intUserID = @intUserID",
-                "@BisTeleGPSID", t.Punkt, "@Bemerkung", "Schlagloch tief", "@intUserID", lngActUserID)
-        Assert.Equal("Schlagloch tief", Wert("SELECT TeleBemerkung FROM vw_TeleSchaeden where TeleGPSID=@TeleGPSID", "@TeleGPSID", t.Punkt))
+        ' SubPage_Einsatzmanager_ChangeErgaenzungen, opened with the damage's end point (the view's BisTeleGPSID) as the
+        ' Schadenmanager opens it: two Ergänzungen, both in the remark read back as GetOldErgaenzung does
+        Dim Bis = Wert("SELECT BisTeleGPSID FROM vw_TeleSchaeden WHERE TeleGPSID = @p", "@p", t.Punkt)
+        Assert.NotEqual(t.Punkt, CLng(Bis))
+        For Each Ergaenzung In {"Schlagloch tief", "Rand abgebrochen"}
+            Abfrage("EXEC [dbo].[Create_Streck_Bemerkungen] @BisTeleGPSID = @BisTeleGPSID, @Bemerkung = @Bemerkung, @intUserID = @intUserID",
+                    "@BisTeleGPSID", Bis, "@Bemerkung", Ergaenzung, "@intUserID", lngActUserID)
+        Next
+        Assert.Equal("Schlagloch tief Rand abgebrochen", Wert("SELECT TeleBemerkung FROM vw_TeleSchaeden where TeleGPSID=@TeleGPSID", "@TeleGPSID", t.Punkt))
 
         ' the order of the damage point (CreateAuftrag's row) and Auftrag_SK_Update after it
         Zeile("dbo.tblFieldValue", "Group", "Auftragsstatus", "ClientID", c, "FieldIdentity", 6, "FieldValue", "offen")

@@ -205,7 +205,7 @@ Public Class SchemaJobTests
                 SELECT TeleGPSGeraetID, @p1, @p2 FROM tblTeleGPSGeraet WHERE TeleGPSID = @p0"
             Wert(c, "INSERT INTO tblTeleGPSGeraet (TeleGPSID) VALUES (@p0), (@p1)", lngSchaden, lngEnde)
             Wert(c, strSensor, lngSchaden, 158, lngRiss)
-            Wert(c, strSensor, lngSchaden, 159, lngBemerkung)
+            Wert(c, strSensor, lngEnde, 159, lngBemerkung)
             Wert(c, strSensor, lngEnde, 158, lngEndeKat)
             Dim lngAuftrag = CInt(Wert(c, "INSERT INTO tblAuftragserinnerung (ClientID, TeleEinsatzID) OUTPUT Inserted.AuftragsErinnID VALUES (12, @p0)", lngSchaden))
 
