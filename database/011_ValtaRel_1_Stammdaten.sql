@@ -66,25 +66,31 @@ END
 GO
 
 -- Shared: hands a dependent value on (a row that a ...checkForDependenciesWithValidation returned): the column
--- dependentColumnName of the table dependentTableName takes newValue where it holds currentValue.
+-- dependentColumnName of the table dependentTableName takes newValue where it holds currentValue, in the day reports
+-- (the table is [tbl Nachkalkulation] or one of its rows by [Blatt Nr]) of the record's client and year only.
 IF OBJECT_ID(N'dbo.Stammdaten_updateDependency') IS NOT NULL DROP PROCEDURE dbo.Stammdaten_updateDependency
 GO
 CREATE PROCEDURE dbo.Stammdaten_updateDependency
     @tableName sysname,
     @columnName sysname,
     @currentValue nvarchar(max),
-    @newValue nvarchar(max)
+    @newValue nvarchar(max),
+    @clientID int,
+    @year int
 AS
 BEGIN
     SET NOCOUNT ON;
     IF NOT EXISTS (SELECT 1 FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = @tableName AND COLUMN_NAME = @columnName)
         RETURN;
-    DECLARE @sql nvarchar(max) = N'UPDATE dbo.[' + @tableName + N'] SET [' + @columnName + N'] = @newValue WHERE [' + @columnName + N'] = @currentValue';
-    EXEC sp_executesql @sql, N'@currentValue nvarchar(max), @newValue nvarchar(max)', @currentValue = @currentValue, @newValue = @newValue;
+    DECLARE @sql nvarchar(max) = N'UPDATE dbo.[' + @tableName + N'] SET [' + @columnName + N'] = @newValue WHERE [' + @columnName + N'] = @currentValue'
+        + N' AND [Blatt Nr] IN (SELECT [Blatt Nr] FROM dbo.[tbl Nachkalkulation] WHERE ClientID = @clientID AND [Year] = @year)';
+    EXEC sp_executesql @sql, N'@currentValue nvarchar(max), @newValue nvarchar(max), @clientID int, @year int',
+        @currentValue = @currentValue, @newValue = @newValue, @clientID = @clientID, @year = @year;
 END
 GO
 
--- Shared: the dependency rows of a page, each handed on by Stammdaten_updateDependency.
+-- Shared: the dependency rows of a page, each handed on by Stammdaten_updateDependency for the client and year of
+-- its record (ID in the row's tableName, by @idColumn).
 IF TYPE_ID(N'dbo.tblt_Stammdaten_Dependencies') IS NULL
 CREATE TYPE dbo.tblt_Stammdaten_Dependencies AS TABLE (ID int NULL, tableName nvarchar(128) NULL, ColumnName nvarchar(128) NULL,
     dependentTableName nvarchar(128) NULL, dependentColumnName nvarchar(128) NULL, currentValue nvarchar(max) NULL, newValue nvarchar(max) NULL)
@@ -93,19 +99,24 @@ GO
 IF OBJECT_ID(N'dbo.Stammdaten_updateDependencies') IS NOT NULL DROP PROCEDURE dbo.Stammdaten_updateDependencies
 GO
 CREATE PROCEDURE dbo.Stammdaten_updateDependencies
-    @dependencies dbo.tblt_Stammdaten_Dependencies READONLY
+    @dependencies dbo.tblt_Stammdaten_Dependencies READONLY,
+    @idColumn sysname
 AS
 BEGIN
     SET NOCOUNT ON;
-    DECLARE @n int = 1, @count int, @table sysname, @column sysname, @current nvarchar(max), @new nvarchar(max);
-    DECLARE @rows TABLE (RowNr int IDENTITY(1,1), dependentTableName nvarchar(128), dependentColumnName nvarchar(128), currentValue nvarchar(max), newValue nvarchar(max));
-    INSERT INTO @rows (dependentTableName, dependentColumnName, currentValue, newValue)
-    SELECT dependentTableName, dependentColumnName, currentValue, newValue FROM @dependencies;
+    DECLARE @n int = 1, @count int, @table sysname, @column sysname, @current nvarchar(max), @new nvarchar(max),
+        @id int, @recordTable sysname, @client int, @year int, @sql nvarchar(max);
+    DECLARE @rows TABLE (RowNr int IDENTITY(1,1), ID int, tableName nvarchar(128), dependentTableName nvarchar(128), dependentColumnName nvarchar(128), currentValue nvarchar(max), newValue nvarchar(max));
+    INSERT INTO @rows (ID, tableName, dependentTableName, dependentColumnName, currentValue, newValue)
+    SELECT ID, tableName, dependentTableName, dependentColumnName, currentValue, newValue FROM @dependencies;
     SET @count = (SELECT COUNT(*) FROM @rows);
     WHILE @n <= @count
     BEGIN
-        SELECT @table = dependentTableName, @column = dependentColumnName, @current = currentValue, @new = newValue FROM @rows WHERE RowNr = @n;
-        EXEC dbo.Stammdaten_updateDependency @tableName = @table, @columnName = @column, @currentValue = @current, @newValue = @new;
+        SELECT @id = ID, @recordTable = tableName, @table = dependentTableName, @column = dependentColumnName, @current = currentValue, @new = newValue FROM @rows WHERE RowNr = @n;
+        SELECT @client = NULL, @year = NULL;
+        SET @sql = N'SELECT @client = ClientID, @year = [Year] FROM dbo.[' + @recordTable + N'] WHERE [' + @idColumn + N'] = @id';
+        EXEC sp_executesql @sql, N'@id int, @client int OUTPUT, @year int OUTPUT', @id = @id, @client = @client OUTPUT, @year = @year OUTPUT;
+        EXEC dbo.Stammdaten_updateDependency @tableName = @table, @columnName = @column, @currentValue = @current, @newValue = @new, @clientID = @client, @year = @year;
         SET @n = @n + 1;
     END
 END
@@ -1364,7 +1375,7 @@ BEGIN
     SET NOCOUNT ON;
     DECLARE @rows dbo.tblt_Stammdaten_Dependencies;
     INSERT INTO @rows SELECT * FROM @dependenciesToUpdate;
-    EXEC dbo.Stammdaten_updateDependencies @dependencies = @rows;
+    EXEC dbo.Stammdaten_updateDependencies @dependencies = @rows, @idColumn = N'IDFremd';
 END
 GO
 
@@ -1492,7 +1503,7 @@ BEGIN
     SET NOCOUNT ON;
     DECLARE @rows dbo.tblt_Stammdaten_Dependencies;
     INSERT INTO @rows SELECT * FROM @dependenciesToUpdate;
-    EXEC dbo.Stammdaten_updateDependencies @dependencies = @rows;
+    EXEC dbo.Stammdaten_updateDependencies @dependencies = @rows, @idColumn = N'LBID';
 END
 GO
 
@@ -1682,7 +1693,7 @@ BEGIN
     SET NOCOUNT ON;
     DECLARE @rows dbo.tblt_Stammdaten_Dependencies;
     INSERT INTO @rows SELECT * FROM @dependenciesToUpdate;
-    EXEC dbo.Stammdaten_updateDependencies @dependencies = @rows;
+    EXEC dbo.Stammdaten_updateDependencies @dependencies = @rows, @idColumn = N'PersID';
 END
 GO
 
@@ -2016,7 +2027,7 @@ BEGIN
     SET NOCOUNT ON;
     DECLARE @rows dbo.tblt_Stammdaten_Dependencies;
     INSERT INTO @rows SELECT * FROM @dependenciesToUpdate;
-    EXEC dbo.Stammdaten_updateDependencies @dependencies = @rows;
+    EXEC dbo.Stammdaten_updateDependencies @dependencies = @rows, @idColumn = N'FuGID';
 END
 GO
 

@@ -1,7 +1,8 @@
 ' Fahrzeuge und Geräte (DBObjectID 18, Flexi source 5) through the page's own code and XAML: a vehicle of the grid shown
-' in its fields, a changed Kennzeichen (the page asks, its recorded work follows) saved by MainPage_FahrzeugeUndGeraete.9's
-' SQL_SaveOrUpdate in its transaction, a new vehicle, one without Kennzeichen refused with the page's message; its
-' write-off per year, the prices recalculated; the page's start procedures (prices of the price history, notes merged).
+' in its fields, a changed Kennzeichen (the page asks, its recorded work of its client and year follows, not another's)
+' saved by MainPage_FahrzeugeUndGeraete.9's SQL_SaveOrUpdate in its transaction, a new vehicle, one without Kennzeichen
+' refused with the page's message; its write-off per year, the prices recalculated; the page's start procedures (prices
+' of the price history, notes merged).
 Imports System.Data.SqlClient
 
 Public Class FahrzeugeTests
@@ -18,7 +19,9 @@ Public Class FahrzeugeTests
         Using conn = Verbinden(Db)
             Dim ID As Long = Wert("INSERT INTO tblFahrzeugeundGeräte (ClientID, [Year], Kennzeichen, Fahrzeugbeschreibung, Preis, txtProzente, Extern, TBID, Anschaffungsdatum, Anschaffungspreis, NutzungsdauerJahre)
                 VALUES (@C, @J, N'M-AB 1', N'Unimog', 20, 50, 30, 5, '20240201', 50000, 5); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
-            Wert("INSERT INTO [tbl Nachk Geräte] ([Blatt Nr], Kennzeichen, Stunden) VALUES (1, N'M-AB 1', 3)", conn)
+            ' its day report, and another client's and the year before's with the same Kennzeichen
+            Wert("INSERT INTO [tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (@C, @J, 100, '20260105'), (@C + 1, @J, 100, '20260105'), (@C, @J - 1, 100, '20250105');
+                  INSERT INTO [tbl Nachk Geräte] ([Blatt Nr], Kennzeichen, Stunden) SELECT [Blatt Nr], N'M-AB 1', 3 FROM [tbl Nachkalkulation]", conn, "@C", Mandant, "@J", Jahr)
             Dim Maske = Seite(Of MainPage_FahrzeugeUndGeraete)(conn)
             Maske.UC_Flexi.SetFocusonID(ID)
             Assert.Equal({"M-AB 1", "Unimog", "20,00", "30,00"}, {Eingabe(Maske.UC_Kennzeichen).Text, Eingabe(Maske.UC_Fahrzeugbeschreibung).Text, Eingabe(Maske.UC_Preis).Text, Eingabe(Maske.UC_Extern).Text})
@@ -30,7 +33,7 @@ Public Class FahrzeugeTests
             Assert.Equal(ID, Aufruf(Maske, "SaveWithoutLockScreen"))
             Assert.StartsWith("Soll das Kennzeichen wirklich geändert werden?", Meldungen(0))
             Assert.Equal({"M-XY 9", "Mercedes"}, Ergebnisse("SELECT Kennzeichen, Hersteller FROM tblFahrzeugeundGeräte WHERE FuGID = " & ID, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
-            Assert.Equal("M-XY 9", Wert("SELECT Kennzeichen FROM [tbl Nachk Geräte]", conn))
+            Assert.Equal({"M-XY 9", "M-AB 1", "M-AB 1"}, Ergebnisse("SELECT Kennzeichen FROM [tbl Nachk Geräte] ORDER BY [Blatt Nr]", conn)(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToArray())
 
             ' a new vehicle (the prices left empty are saved as 0), then one without Kennzeichen: the page's message
             Maske.btnNew_Click(Nothing, Nothing)
@@ -54,8 +57,6 @@ Public Class FahrzeugeTests
             End Using
 
             ' Preise nachrechnen: the vehicle's work of the period at its price
-            Wert("INSERT INTO [tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (@C, @J, 100, '20260105');
-                  UPDATE [tbl Nachk Geräte] SET [Blatt Nr] = SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
             Dim Fahrzeuge As New DataTable("fugCostToUp")
             Fahrzeuge.Columns.Add("fugId", GetType(Integer)) : Fahrzeuge.Columns.Add("fromDate", GetType(String)) : Fahrzeuge.Columns.Add("toDate", GetType(String))
             Fahrzeuge.Rows.Add(ID, FormatDateToSQLDate(New Date(2026, 1, 1)), FormatDateToSQLDate(New Date(2026, 12, 31)))

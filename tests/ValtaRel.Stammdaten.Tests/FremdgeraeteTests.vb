@@ -17,7 +17,8 @@ Public Class FremdgeraeteTests
         Using conn = Verbinden(Db)
             Dim ID As Long = Wert("INSERT INTO tblFremdgeräte (ClientID, [Year], Kennzeichen, JAP, Preis) VALUES (@C, @J, N'Bagger 7', N'Std', 65.5); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
             Wert("INSERT INTO tblEinheiten (ClientID, Einheit) VALUES (@C, N'Tag'), (@C, N'Std')", conn, "@C", Mandant)
-            Wert("INSERT INTO tblNachkFremdgeräte ([Blatt Nr], Kennzeichen, [FremdGeräte Std]) VALUES (1, N'Bagger 7', 4)", conn)
+            Wert("INSERT INTO [tbl Nachkalkulation] (ClientID, [Year], Datum) VALUES (@C, @J, '20260105');
+                  INSERT INTO tblNachkFremdgeräte ([Blatt Nr], Kennzeichen, [FremdGeräte Std]) VALUES (SCOPE_IDENTITY(), N'Bagger 7', 4)", conn, "@C", Mandant, "@J", Jahr)
             Dim Maske = Seite(Of MainPage_Fremdgeraete)(conn)
             Maske.UC_Flexi.SetFocusonID(ID)
             Assert.Equal({"Bagger 7", "Std", "65,5"}, {Eingabe(Maske.UC_Kennzeichen).Text, Eingabe(Maske.UC_JAP).SelectedValue, Eingabe(Maske.UC_Preis).Text})
