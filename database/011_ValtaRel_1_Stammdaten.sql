@@ -754,9 +754,9 @@ BEGIN
     END
 
     INSERT INTO dbo.tblRechnungen (ClientID, [Year], LieferantJD, Datum, ExImDatum, Art, Bemerk, Artikel, Preis, MWST, Faelligkeit, FremdID, ExImport, [User], [Timestamp])
-    SELECT l.ClientID, YEAR(CAST(@date AS datetime)), @lieferantJD, CAST(@date AS datetime), GETDATE(),
+    SELECT l.ClientID, YEAR(CONVERT(datetime, @date, 23)), @lieferantJD, CONVERT(datetime, @date, 23), GETDATE(),
         CASE WHEN @type = N'381' THEN N'Gutschrift' ELSE N'Auszahlung' END, N'E-Rechnung ' + @nr, @item,
-        CAST(@net AS float), CAST(@rate AS float), CAST(@due AS datetime), @nr, 1, u.NTUser, GETDATE()
+        CAST(@net AS float), CAST(@rate AS float), CONVERT(datetime, @due, 23), @nr, 1, u.NTUser, GETDATE()
     FROM dbo.tblLieferanten l
         LEFT JOIN dbo.tblUser u ON u.UserID = @userId
     WHERE l.LieferantJD = @lieferantJD;
