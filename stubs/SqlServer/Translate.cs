@@ -144,6 +144,7 @@ public sealed class Translator
 
     void Transform(List<Node> ns)
     {
+        Pivot(ns);
         Geography(ns);
         for (int i = 0; i < ns.Count; i++)
         {
@@ -257,6 +258,33 @@ public sealed class Translator
             ns.RemoveRange(j, e - j);
             ns.Insert(j, raw);
             i = j;
+        }
+    }
+
+    // ---------- source [AS] s PIVOT (AGG(col) FOR f IN ([v1], ...)) -> (SELECT <the source's other columns>,
+    // AGG(CASE WHEN f = 'v1' THEN col END) AS [v1], ... FROM source [AS] s GROUP BY <the other columns>) ----------
+    void Pivot(List<Node> ns)
+    {
+        for (int p = 1; p + 1 < ns.Count; p++)
+        {
+            if (!ns[p].Word("PIVOT") || !ns[p + 1].IsGroup) continue;
+            var spec = ns[p + 1].Kids;
+            int f = spec.FindIndex(n => n.Word("FOR"));
+            if (f != 2 || !spec[1].IsGroup || f + 3 >= spec.Count || !spec[f + 2].Word("IN") || !spec[f + 3].IsGroup) continue;
+            // the source: a table or a bracketed query, and its alias
+            int s = p - 1;
+            if (s > 0 && IsName(ns[s]) && (ns[s - 1].Word("AS") || ns[s - 1].IsGroup || IsName(ns[s - 1]) && !ns[s - 1].Word("FROM") && !ns[s - 1].Word("JOIN")))
+                s -= ns[s - 1].Word("AS") ? 2 : 1;
+            var cols = ns[s].IsGroup ? Args(ns[s].Kids.Skip(1).TakeWhile(n => !n.Word("FROM")).ToList()).Select(a => a.LastOrDefault(IsName)?.T.Text)
+                : _s.ColumnTypes(ns[s].T.Text).Keys;
+            string col = spec[1].Kids.Last(IsName).T.Text, by = spec[f + 1].T.Text;
+            var keep = cols.Where(c => c != null && !c.Equals(col, StringComparison.OrdinalIgnoreCase) && !c.Equals(by, StringComparison.OrdinalIgnoreCase)).Select(QI).ToList();
+            var values = Args(spec[f + 3].Kids).Select(a => $"{Emit(spec[0])}(CASE WHEN {QI(by)} = {Q(a[0].T.Text)} THEN {QI(col)} END) AS {QI(a[0].T.Text)}");
+            var sel = new List<Node> { Node.Raw("SELECT " + string.Join(", ", keep.Concat(values))), Node.Leaf(new Tok { Kind = K.Word, Text = "FROM" }) };
+            sel.AddRange(ns.GetRange(s, p - s));
+            if (keep.Count > 0) sel.Add(Node.Raw("GROUP BY " + string.Join(", ", keep)));
+            ns.RemoveRange(s, p + 2 - s);
+            ns.Insert(s, new Node { Kids = sel });
         }
     }
 
