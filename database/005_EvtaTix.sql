@@ -6,7 +6,8 @@
 -- ===================================================================================================
 -- Payroll summary (rptLohndatenzusammenfassung and its subreports). The report writes one row per user into
 -- tmptblMonatLohnPersNr_A (person, payroll month and its first/last day), then Lohn_Abrechnung works out that
--- person's month into tmptblLohnMonatSummen (hours and leave by Thema) and tmptblLohnMonatRBBerechnung (absences).
+-- person's month into tmptblLohnMonatSummen (hours, leave and overtime by Thema), tmptblLohnMonatWochenÜStd (the
+-- month's calendar weeks) and tmptblLohnMonatRBBerechnung (absence and on-call areas).
 -- ===================================================================================================
 IF OBJECT_ID(N'dbo.tmptblMonatLohnPersNr_A') IS NULL
 CREATE TABLE dbo.tmptblMonatLohnPersNr_A (
@@ -36,8 +37,33 @@ IF OBJECT_ID(N'dbo.tmptblLohnMonatRBBerechnung') IS NULL
 CREATE TABLE dbo.tmptblLohnMonatRBBerechnung (
     UserID int NOT NULL,
     PersNr nvarchar(20) NULL,
-    Thema nvarchar(100) NULL,
+    Thema nvarchar(100) NULL, -- the area, as the absence summary (subrptLohndatenFehlzeitenzusammenfassung) groups it
+    Bezeichnung nvarchar(100) NULL,
+    Std float NULL,
+    Einheit nvarchar(20) NULL,
+    IntervallStart datetime NULL,
+    IntervallEnde datetime NULL,
     Menge float NULL
+)
+GO
+
+-- Per calendar week (KW) of the month its days in the month (VonDatum-BisDatum) with their worked, target and difference
+-- hours, the on-call hours among them (ArbRBStd) and the paid ones (BezStd: paid overtime has no account, 0); where the
+-- week runs into the next month, that part's worked and target hours (IstStdFolgeWoche, SollStdFolgeWoche).
+IF OBJECT_ID(N'dbo.tmptblLohnMonatWochenÜStd') IS NULL
+CREATE TABLE dbo.[tmptblLohnMonatWochenÜStd] (
+    UserID int NOT NULL,
+    PersNr nvarchar(20) NULL,
+    KW int NULL,
+    VonDatum datetime NULL,
+    BisDatum datetime NULL,
+    IstStd float NULL,
+    SollStd float NULL,
+    DiffStd float NULL,
+    ArbRBStd float NULL,
+    BezStd float NULL,
+    IstStdFolgeWoche float NULL,
+    SollStdFolgeWoche float NULL
 )
 GO
 
@@ -64,27 +90,51 @@ END
 GO
 
 -- Works out the month of the user's row in tmptblMonatLohnPersNr_A: worked hours (IstStd, the day reports' staff
--- hours), target hours (SollStd, the working-time model's hours), their difference, and the hours of each absence
--- area (a Leistungsbereich with Besonderheiten) in the month.
+-- hours), target hours (SollStd, the working-time model's hours), their difference, the month's leave (days) and overtime
+-- (hours) from vw_Salden_Monatsstand (UVormonat: the rest of the month before with the year's entitlement in January;
+-- ÜStdRest: the overtime of the month before, ÜStandFolgemonat: what is carried into the next month; paid overtime has
+-- no account, 0), the same hours per calendar week of the month, and per absence or on-call area (a Leistungsbereich
+-- with Besonderheiten) of the month its hours, its first and last day and its number of days.
 IF OBJECT_ID(N'dbo.Lohn_Abrechnung') IS NOT NULL DROP PROCEDURE dbo.Lohn_Abrechnung
 GO
 CREATE PROCEDURE dbo.Lohn_Abrechnung @intClientID int, @UserID int, @bitLohnweitergabe bit = 0
 AS
 BEGIN
     SET NOCOUNT ON;
-    DECLARE @PersNr nvarchar(20), @Von datetime, @Bis datetime, @Ist float, @Soll float;
+    DECLARE @PersNr nvarchar(20), @Von datetime, @Bis datetime, @Ist float, @Soll float,
+        @UVormonat float, @UVerbraucht float, @URest float, @UeVormonat float, @UeGemacht float, @UeAbgef float, @UeRest float;
     SELECT TOP 1 @PersNr = [Pers Nr], @Von = VonDatum, @Bis = BisDatum FROM dbo.tmptblMonatLohnPersNr_A WHERE UserID = @UserID;
     DELETE FROM dbo.tmptblLohnMonatSummen WHERE UserID = @UserID;
+    DELETE FROM dbo.[tmptblLohnMonatWochenÜStd] WHERE UserID = @UserID;
     DELETE FROM dbo.tmptblLohnMonatRBBerechnung WHERE UserID = @UserID;
     SELECT @Ist = ISNULL(SUM(np.Std), 0)
     FROM dbo.[tbl Nachk Personal] np INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = np.[Blatt Nr]
     WHERE np.Name = @PersNr AND n.ClientID = @intClientID AND n.Datum BETWEEN @Von AND @Bis;
     SELECT @Soll = ISNULL(SUM(NettoStd), 0) FROM dbo.vw_Arbeitszeiten
     WHERE PersNr = @PersNr AND ClientID = @intClientID AND [Date] BETWEEN @Von AND @Bis;
+    SELECT @UVormonat = UrlaubVormonat + UrlaubAnspruch, @UVerbraucht = UrlaubGenommen, @URest = UrlaubRest,
+        @UeVormonat = ÜStdVormonat, @UeGemacht = ÜStdZugang, @UeAbgef = ÜStdAbgang, @UeRest = ÜStdRest
+    FROM dbo.vw_Salden_Monatsstand WHERE PersNr = @PersNr AND ClientID = @intClientID AND [Year] = YEAR(@Von) AND [Month] = MONTH(@Von);
     INSERT INTO dbo.tmptblLohnMonatSummen (UserID, PersNr, Thema, Menge)
-    VALUES (@UserID, @PersNr, 'IstStd', @Ist), (@UserID, @PersNr, 'SollStd', @Soll), (@UserID, @PersNr, 'DiffStd', @Ist - @Soll);
-    INSERT INTO dbo.tmptblLohnMonatRBBerechnung (UserID, PersNr, Thema, Menge)
-    SELECT @UserID, @PersNr, l.Leistungsbereich, SUM(np.Std)
+    VALUES (@UserID, @PersNr, 'IstStd', @Ist), (@UserID, @PersNr, 'SollStd', @Soll), (@UserID, @PersNr, 'DiffStd', @Ist - @Soll),
+        (@UserID, @PersNr, 'UVormonat', @UVormonat), (@UserID, @PersNr, 'UVerbraucht', @UVerbraucht), (@UserID, @PersNr, 'URest', @URest),
+        (@UserID, @PersNr, 'ÜStdRest', @UeVormonat), (@UserID, @PersNr, 'ÜStdgemacht', @UeGemacht), (@UserID, @PersNr, 'ÜStdabgef', @UeAbgef),
+        (@UserID, @PersNr, 'ÜStdausbezahlt', 0), (@UserID, @PersNr, 'ÜStandFolgemonat', @UeRest);
+    INSERT INTO dbo.[tmptblLohnMonatWochenÜStd] (UserID, PersNr, KW, VonDatum, BisDatum, IstStd, SollStd, DiffStd, ArbRBStd, BezStd, IstStdFolgeWoche, SollStdFolgeWoche)
+    SELECT @UserID, @PersNr, KW, VonDatum, BisDatum, IstStd, SollStd, IstStd - SollStd, ArbRBStd, 0, IstStdFolgeWoche, SollStdFolgeWoche
+    FROM (SELECT k.KW, MIN(k.[Date]) AS VonDatum, MAX(IIF(k.[Date] <= @Bis, k.[Date], NULL)) AS BisDatum,
+              SUM(IIF(k.[Date] <= @Bis, ISNULL(i.SummevonStd, 0), 0)) AS IstStd, SUM(IIF(k.[Date] <= @Bis, ISNULL(a.NettoStd, 0), 0)) AS SollStd,
+              SUM(IIF(k.[Date] <= @Bis, ISNULL(i.RB, 0), 0)) AS ArbRBStd,
+              SUM(IIF(k.[Date] > @Bis, ISNULL(i.SummevonStd, 0), 0)) AS IstStdFolgeWoche, SUM(IIF(k.[Date] > @Bis, ISNULL(a.NettoStd, 0), 0)) AS SollStdFolgeWoche
+          FROM dbo.tblKalenderdetails k
+              LEFT JOIN dbo.vw_PersTagSollIst i ON i.PersNr = @PersNr AND i.ClientID = @intClientID AND i.[Date] = k.[Date]
+              LEFT JOIN (SELECT [Date], SUM(NettoStd) AS NettoStd FROM dbo.vw_Arbeitszeiten WHERE PersNr = @PersNr AND ClientID = @intClientID
+                         GROUP BY [Date]) a ON a.[Date] = k.[Date]
+          WHERE k.[Date] BETWEEN @Von AND DATEADD(day, 6, @Bis)
+          GROUP BY k.KW
+          HAVING MIN(k.[Date]) <= @Bis) w;
+    INSERT INTO dbo.tmptblLohnMonatRBBerechnung (UserID, PersNr, Thema, Bezeichnung, Std, Einheit, IntervallStart, IntervallEnde, Menge)
+    SELECT @UserID, @PersNr, l.Leistungsbereich, l.Leistungsbereich, SUM(np.Std), 'Tage', MIN(n.Datum), MAX(n.Datum), COUNT(DISTINCT n.Datum)
     FROM dbo.[tbl Nachk Personal] np
         INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = np.[Blatt Nr]
         INNER JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]

@@ -63,6 +63,11 @@ Public Class ReportDataTests
         End Using
     End Function
 
+    ''' <summary>Whole lines of a PDF's text, one after the other.</summary>
+    Private Shared Function Zeilen(ParamArray z As String()) As String
+        Return vbLf & String.Join(vbLf, z) & vbLf
+    End Function
+
     Private Sub Auftrag(lngID As Integer, intArt As Integer, strText As String, strNr As String)
         Sql("SET IDENTITY_INSERT dbo.tblAuftragserinnerung ON; INSERT INTO dbo.tblAuftragserinnerung (AuftragsErinnID, ClientID, [Year], Auftrag, FreiAuftNr, InterneAuftrArt, MWSt) VALUES (@p0, 5, 2026, @p1, @p2, @p3, 19); SET IDENTITY_INSERT dbo.tblAuftragserinnerung OFF",
             lngID, strText, strNr, intArt)
@@ -88,31 +93,64 @@ Public Class ReportDataTests
     End Sub
 
     ' 143: the payroll summary prepares the user's month (getLohnAbrechnMonat, tmptblMonatLohnPersNr_A, Lohn_Abrechnung)
-    ' when its data is asked for; "Einzel-PDFs exportieren" then writes one PDF per person of that table.
+    ' when its data is asked for; "Einzel-PDFs exportieren" then writes one PDF per person of that table. Person P7 (user 7;
+    ' the other tests book P1) in March 2026: 5 leave days and 10 h overtime carried over, 30 days' entitlement, a 9.5 h
+    ' day report on Monday 2nd (7.5 h target: 2 h overtime made), leave on the 3rd, overtime taken off on the 4th, 3 h on
+    ' call on Tuesday 31st, 6 h on 1 April (in the week of the 31st).
     <Fact>
     Public Sub Lohndaten_143_und_Einzel_PDFs_je_Person()
         Sql("INSERT INTO dbo.tblUser (UserID, NTUser) VALUES (7, 'mmuster')")
-        Sql("INSERT INTO dbo.[tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname) VALUES ('P1', 5, 2026, 'Muster', 'Max')")
-        Sql("INSERT INTO dbo.tblPersonaldetails ([Pers Nr], ClientID, [Year], NTUser) VALUES ('P1', 5, 2026, 'mmuster')")
-        For Each tag In {2, 3}
-            Sql("INSERT INTO dbo.tblKalenderdetails ([Date], DayName) VALUES (@p0, @p1)", New Date(2026, 3, tag), If(tag = 2, "Mo", "Di"))
+        Sql("INSERT INTO dbo.[tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname) VALUES ('P7', 5, 2026, 'Muster', 'Max')")
+        Sql("INSERT INTO dbo.tblPersonaldetails ([Pers Nr], ClientID, [Year], NTUser, Urlaubsanspruch) VALUES ('P7', 5, 2026, 'mmuster', 30)")
+        Sql("INSERT INTO dbo.[tblÜberstundenVorjahr] (Name, ClientID, [Year], UTage, ÜStd) VALUES ('P7', 5, 2026, 5, 10)")
+        Sql("INSERT INTO dbo.[tbl Leistungsbereiche] (ProbNr, ClientID, [Year], Leistungsbereich, Besonderheiten) VALUES (21, 5, 2026, 'Grünpflege', 0), (22, 5, 2026, 'Urlaub', 2), (23, 5, 2026, 'ÜStd. abfeiern', 3), (24, 5, 2026, 'Rufbereitschaft', 7)")
+        Sql("INSERT INTO dbo.tblFehlzeiten (FehlzeitenID, ClientID, Fehlzeiten) VALUES (2, 5, 'Urlaub'), (3, 5, 'ÜStd. abfeiern')")
+        Sql("INSERT INTO dbo.[tblLohnzuschläge] (ClientID, [Year], Lohnzuschlag, ÜStdAbfeiern) VALUES (5, 2026, 'Überstunden', 'Überstunden abfeiern')")
+        Sql("INSERT INTO dbo.tblArbeitszeitTyp (ClientID, Typ, NettoStd) VALUES (5, 'Tag', 7.5)")
+        Sql("EXEC dbo.checkKalender 2026")
+        For Each az In {(New Date(2026, 3, 2), New Date(2026, 3, 4)), (New Date(2026, 4, 1), New Date(2026, 4, 1))}     ' the working-time model
+            Sql("EXEC dbo.AZ_Buchung 5, 2026, 'P7', @p0, @p1, 1", az.Item1, az.Item2)
         Next
-        Sql("INSERT INTO dbo.tblArbeitszeitTypPersNr (PersNr, ClientID, Datum, NettoStd) VALUES ('P1', 5, @p0, 7.5)", New Date(2026, 3, 2))
-        Sql("INSERT INTO dbo.[tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (5, 2026, 11, @p0)", New Date(2026, 3, 2))
-        Sql("INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std) VALUES ((SELECT MAX([Blatt Nr]) FROM dbo.[tbl Nachkalkulation]), 'P1', 8.25)")
+        For Each tag In {(New Date(2026, 3, 2), 21, 9.5), (New Date(2026, 3, 31), 24, 3.0), (New Date(2026, 4, 1), 21, 6.0)}   ' day, area, hours
+            Sql("INSERT INTO dbo.[tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (5, 2026, @p0, @p1)", tag.Item2, tag.Item1)
+            Sql("INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std) VALUES ((SELECT MAX([Blatt Nr]) FROM dbo.[tbl Nachkalkulation]), 'P7', @p0)", tag.Item3)
+        Next
+        Sql("EXEC dbo.Lohn_TagBerechnen 'P7', @p0, 5", New Date(2026, 3, 2))
+        For Each fehlzeit In {2, 3}
+            Sql("EXEC dbo.Planer_PP_Buchen 'P7', 5, @p0, 'mmuster', @p1, @p1", fehlzeit, New Date(2026, 3, fehlzeit + 1))
+        Next
+        Functions.bolLohnBerechnung = True      ' "Details"
 
         Dim rpt = Bericht(143, "0;3;2026")
         rpt.CreateDocument(True)
 
-        ReportHelpers.ExportiereEinzelPdfsProPersId(7, cyneren.base.SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, Functions.strActSQLUser, "", 5, False), Ordner)
+        For Each bolUhrzeit In {False, True}
+            Functions.bolUhrzeitformat = bolUhrzeit
+            ReportHelpers.ExportiereEinzelPdfsProPersId(7, cyneren.base.SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, Functions.strActSQLUser, "", 5, False), Ordner)
 
-        Dim strText = PdfText(Path.Combine(Ordner, "Muster_ Max_P1.pdf"))     ' vw_Personaldaten's "Name, Vorname", comma made "_"
-        Assert.Empty(Meldungen.Texte)
-        Assert.Contains("P1", strText)
-        Assert.Contains("Muster, Max", strText)
-        Assert.Contains(CStr(8.25), strText)     ' IstStd of the month
-        Assert.Contains(CStr(7.5), strText)      ' SollStd
-        Assert.Contains("0:00 (Std:Min)", strText)     ' no overtime carried into the next month, as ConvertHoursToHHMM shows it
+            Dim strText = Zeilen(PdfText(Path.Combine(Ordner, "Muster_ Max_P7.pdf")).Split({vbLf, vbFormFeed}, StringSplitOptions.RemoveEmptyEntries))    ' vw_Personaldaten's "Name, Vorname", comma made "_"; the pages' lines
+            Assert.Empty(Meldungen.Texte)
+            Assert.Contains("P7", strText)
+            Assert.Contains("Muster, Max", strText)
+            ' DiffStd, SollStd, IstStd; ÜStandFolgemonat, ÜStdausbezahlt, ÜStdabgef, ÜStdgemacht, ÜStdRest (hours); URest, UVerbraucht, UVormonat (days)
+            If bolUhrzeit Then
+                Assert.Contains(Zeilen("5:00", "22:30", "27:30"), strText)
+                Assert.Contains(Zeilen("4:30 Std.", "0:00 Std.", "ÜStd. Rest :", "7:30 Std.", "2:00 Std.", "10:00 Std.", "34 Tage", "1 Tage", "35 Tage"), strText)
+            Else
+                Assert.Contains(Zeilen("5", CStr(22.5), CStr(27.5)), strText)
+                Assert.Contains(Zeilen(CStr(4.5) & " Std.", "0 Std.", "ÜStd. Rest :", CStr(7.5) & " Std.", "2 Std.", "10 Std.", "34 Tage", "1 Tage", "35 Tage"), strText)
+                Assert.Contains(Zeilen("4:30 (Std:Min)"), strText)
+            End If
+            ' "Details": KW, days in the month, Soll, Ist, Diff, Soll and Ist in April, paid, on call; each absence area's days, hours, count
+            Assert.Contains(Zeilen("10", "02.03.2026", "08.03.2026", CStr(22.5), CStr(24.5), "2", "0", "0", "0", "0"), strText)
+            Assert.Contains(Zeilen("14", "30.03.2026", "31.03.2026", "0", "3", "3", CStr(7.5), "6", "0", "3"), strText)
+            For Each fehlzeit In {(31, "Rufbereitschaft", 3.0), (3, "Urlaub", 7.5), (4, "ÜStd. abfeiern", 7.5)}
+                Dim strTag = New Date(2026, 3, fehlzeit.Item1).ToString("ddd, dd.MM. '('HH:mm')'")
+                Assert.Contains(Zeilen(strTag, strTag, fehlzeit.Item3.ToString("N2"), fehlzeit.Item2, 1.ToString("N2") & " Tage"), strText)
+            Next
+        Next
+        Functions.bolUhrzeitformat = False
+        Functions.bolLohnBerechnung = False
     End Sub
 
     ' 142: the telematics detail report has its procedure write the four tables named for report and user, reads them
