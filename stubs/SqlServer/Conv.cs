@@ -323,6 +323,8 @@ public static class Conv
         c.CreateFunction("tsql_eomonth", (object d, object add) => { if (IsNull(d)) return null; var dt = ToDate(d).AddMonths((int)ToLong(add)); return DateText(new DateTime(dt.Year, dt.Month, DateTime.DaysInMonth(dt.Year, dt.Month))); }, isDeterministic: true);
         c.CreateFunction("tsql_isdate", (object v) => !IsNull(v) && TryDate(v is string ? v : ToText(v), out _) ? 1L : 0L, isDeterministic: true);
         c.CreateFunction("tsql_isnumeric", (object v) => v is long or double ? 1L : v is string str && double.TryParse(str.Trim(), NumberStyles.Any, Inv, out _) ? 1L : 0L, isDeterministic: true);
+        // the length of LEFT and SUBSTRING: a negative one is refused
+        c.CreateFunction("tsql_length", (object n) => !IsNull(n) && ToDouble(n) < 0 ? throw new TsqlException(537, "Invalid length parameter passed to the LEFT or SUBSTRING function.") : n, isDeterministic: true);
         c.CreateFunction("tsql_right", (object v, object n) => { if (IsNull(v) || IsNull(n)) return null; var str = ToText(v); int k = (int)Math.Max(0, ToLong(n)); return k >= str.Length ? str : str[^k..]; }, isDeterministic: true);
         c.CreateFunction("tsql_charindex", (object f, object v, object st) =>
         {

@@ -540,6 +540,7 @@ public sealed partial class Session : IDisposable
         var msg = m;
         int q1 = m.IndexOf('\''), q2 = m.LastIndexOf('\'');
         if (m.StartsWith("SQLite Error") && q1 >= 0 && q2 > q1) msg = m[(q1 + 1)..q2];
+        if (TsqlException.Last is { } raised && raised.Message == msg) return raised;
         if (msg.StartsWith("no such table: ")) return new TsqlException(208, $"Invalid object name '{msg[15..].Replace("main.", "")}'.");
         if (msg.StartsWith("no such column: ")) return new TsqlException(207, $"Invalid column name '{msg[16..].Split(" - should")[0].Replace("\"", "")}'.");
         if (msg.StartsWith("UNIQUE constraint failed")) return new TsqlException(2627, "Violation of PRIMARY KEY or UNIQUE KEY constraint. Cannot insert duplicate key (" + msg[25..] + ").", 14);

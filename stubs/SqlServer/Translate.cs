@@ -432,9 +432,9 @@ public sealed class Translator
             case "LEN": return $"length(rtrim({A(0)}, ' '))";
             case "QUOTENAME": return $"('[' || replace({A(0)}, ']', ']]') || ']')";
             case "DATALENGTH": return $"length({A(0)})";
-            case "LEFT": return $"substr({A(0)}, 1, {A(1)})";
+            case "LEFT": return $"substr({A(0)}, 1, tsql_length({A(1)}))";
             case "RIGHT": return $"tsql_right({A(0)}, {A(1)})";
-            case "SUBSTRING": return $"substr({A(0)}, {A(1)}, {A(2)})";
+            case "SUBSTRING": return $"substr({A(0)}, {A(1)}, tsql_length({A(2)}))";
             case "CHARINDEX": return $"tsql_charindex({A(0)}, {A(1)}, {(a.Count > 2 ? A(2) : "1")})";
             case "PATINDEX": return null;
             case "CONVERT": return $"tsql_convert({Q(TypeText(a[0]))}, {A(1)}, {(a.Count > 2 ? A(2) : "NULL")})";
@@ -660,6 +660,7 @@ public sealed class Translator
         Output(ns, k, ns.Count);
         // wrap values of date/bit columns so that they are stored in the canonical form
         int v = ns.FindIndex(n => n.Word("VALUES"));
+        if (v < 0 && cols != null && table != null) { InsertSelect(ns, k, table, cols); return; }
         if (v < 0 || table == null) return;
         var types = _s.ColumnTypes(table);
         if (cols == null) cols = types.Keys.ToList();
@@ -685,6 +686,30 @@ public sealed class Translator
             }
             ns[j].Kids = newKids;
         }
+    }
+
+    // INSERT t (cols) SELECT ...: the selected values of date/bit columns are stored in the canonical form as well (SQL Server
+    // converts them to the column's type), the SELECT read as WITH __ins(__c0, ...) AS (SELECT ...) SELECT f(__c0), ... FROM __ins
+    void InsertSelect(List<Node> ns, int from, string table, List<string> cols)
+    {
+        int s = ns.FindIndex(from, n => n.Word("SELECT"));
+        if (s < 0) return;
+        var types = _s.ColumnTypes(table);
+        var funcs = cols.Select(c => c != null && types.TryGetValue(c, out var ty) ? Conv.StoreFunc(ty) : null).ToList();
+        if (funcs.All(f => f == null)) return;
+        // the first SELECT's list must give one value per column (no *)
+        int n = 1;
+        for (int j = s + 1; j < ns.Count && !(ns[j].Word("FROM") || ns[j].Word("UNION") || ns[j].Word("WHERE")); j++)
+        {
+            if (ns[j].T?.Kind == K.Comma) n++;
+            else if (ns[j].T != null && ns[j].T.IsOp("*") && (ns[j - 1].Word("SELECT") || ns[j - 1].T?.Kind is K.Comma or K.Dot)) return;
+        }
+        if (n != cols.Count) return;
+        var inner = new Node { Kids = ns.GetRange(s, ns.Count - s) };
+        ns.RemoveRange(s, ns.Count - s);
+        ns.Add(Node.Raw("WITH __ins(" + string.Join(", ", cols.Select((_, c) => "__c" + c)) + ") AS"));
+        ns.Add(inner);
+        ns.Add(Node.Raw("SELECT " + string.Join(", ", funcs.Select((f, c) => f == null ? "__c" + c : $"{f}(__c{c}, NULL)")) + " FROM __ins"));
     }
 
     void Output(List<Node> ns, int from, int to)

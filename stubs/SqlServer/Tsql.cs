@@ -510,5 +510,7 @@ public sealed class Parser
 public sealed class TsqlException : Exception
 {
     public int Number; public byte Class; public int State = 1;
-    public TsqlException(int number, string msg, byte cls = 16) : base(msg) { Number = number; Class = cls; }
+    // the last one raised on this thread: of one that a built-in function throws inside SQLite only the message comes back
+    [ThreadStatic] public static TsqlException Last;
+    public TsqlException(int number, string msg, byte cls = 16) : base(msg) { Number = number; Class = cls; Last = this; }
 }

@@ -99,6 +99,9 @@ END", c)
             Dim sqlEx = Assert.Throws(Of SqlException)(Sub() cmd.ExecuteScalar())
             Assert.Equal(207, sqlEx.Number)
             Assert.Equal("Invalid column name 'gibtsnicht'.", sqlEx.Errors(0).Message)
+            ' a negative length in LEFT (CHARINDEX of a missing separator, less 1) is refused (537)
+            sqlEx = Assert.Throws(Of SqlException)(Sub() Call New SqlCommand("SELECT LEFT(N'abc', CHARINDEX(N'|', N'abc') - 1)", c).ExecuteScalar())
+            Assert.Equal({"537: Invalid length parameter passed to the LEFT or SUBSTRING function."}, sqlEx.Errors.Cast(Of SqlError).Select(Function(e) e.Number & ": " & e.Message))
         End Using
     End Sub
 End Class
