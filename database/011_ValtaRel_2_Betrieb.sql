@@ -611,7 +611,8 @@ END
 GO
 
 -- ===================================================================================================
--- PWC (96): the time-clock bookings (tblPZE_Zeiten: transponder, time, K kommen / G gehen, IP "Ort|ProbNr") and
+-- PWC (96): the time-clock bookings (tblPZE_Zeiten: transponder, time, K kommen / G gehen, IP "Ort|ProbNr"; one
+-- without "|", such as Tisoware's, has no Ort) and
 -- per person, day and work number the first coming and last leaving time; TB_Bezug 1 once a day report was
 -- written from it (EinleseVorgang = ID).
 -- ===================================================================================================
@@ -631,7 +632,7 @@ SELECT g.*, CASE WHEN EXISTS (SELECT 1 FROM dbo.[tbl Nachkalkulation] n WHERE n.
 FROM (SELECT d.[Pers Nr], d.ClientID, MIN(z.PZEID) AS ID, CAST(CAST(z.Date_Time AS date) AS datetime) AS PZEDatum,
         MIN(CASE WHEN z.Kennung = ''K'' THEN z.Date_Time END) AS PZE_K, MAX(CASE WHEN z.Kennung = ''G'' THEN z.Date_Time END) AS PZE_G,
         ROUND(DATEDIFF(minute, MIN(CASE WHEN z.Kennung = ''K'' THEN z.Date_Time END), MAX(CASE WHEN z.Kennung = ''G'' THEN z.Date_Time END)) / 60.0, 2) AS BruttoStd,
-        ISNULL(MIN(CASE WHEN z.Kennung = ''K'' THEN LEFT(z.IP, CHARINDEX(''|'', z.IP) - 1) END), MIN(LEFT(z.IP, CHARINDEX(''|'', z.IP) - 1))) AS PWC_Ort,
+        ISNULL(MIN(CASE WHEN z.Kennung = ''K'' THEN LEFT(z.IP, NULLIF(CHARINDEX(''|'', z.IP), 0) - 1) END), MIN(LEFT(z.IP, NULLIF(CHARINDEX(''|'', z.IP), 0) - 1))) AS PWC_Ort,
         SUBSTRING(z.IP, CHARINDEX(''|'', z.IP) + 1, 100) AS PWC_ArbNr
     FROM dbo.tblPZE_Zeiten z
         INNER JOIN dbo.tblPersonaldetails d ON d.Transponder = z.Transponder AND d.[Year] = YEAR(z.Date_Time)

@@ -1,7 +1,8 @@
 ' PWC (96) through Mod_PWC (compiled here): the time-clock files of the download folder are moved in by robocopy
 ' (stubs/cmd stand-in), read into tblPZE_Zeiten and archived, and written as day reports through tblKalkulation,
 ' TB_Insert_Pers_PWC and TB_Save (TB_Delete for drafts left over); the PWC grid (source 49) shows the bookings, Orte's
-' top ten (its statement read from MainPage_Orte.xaml.vb) the report's costs under its section, moved by Leistungserfassung.
+' top ten (its statement read from MainPage_Orte.xaml.vb) the report's costs under its section, moved by Leistungserfassung;
+' Tisoware's stamps (without Ort) stand in the grid beside them.
 Imports System.Globalization
 Imports System.IO
 
@@ -79,6 +80,13 @@ Public Class PWCTests
         Innen(p.UC_Ort).SelectedIndex = 0
         Rufe(p, "SaveWithoutLockScreen")
         Assert.Equal({"A" & c & "|125"}, Orte())
+
+        ' the person's Tisoware times of the day (Tisoware import, Schnittstelle_Tisoware_PZE: stamps without Ort) are listed beside them
+        Zeile("dbo.tblSchnittstelle_Tisoware", "ClientID", c, "PersNr", "4711", "Datum", Tag, "Kommen", Tag.AddHours(7), "Gehen", Tag.AddHours(15))
+        Wert("EXEC dbo.Schnittstelle_Tisoware_PZE")
+        grid = Abfrage(GridSource(49, 96))
+        Assert.Equal(GetType(Date), grid.Columns("PZE_K").DataType)
+        Assert.Equal({"|Tisoware|07:00", "B" & c & "05|1200|05:57"}, grid.AsEnumerable().Select(Function(r) r("PWC_Ort") & "|" & r("PWC_ArbNr") & "|" & CDate(r("PZE_K")).ToString("HH:mm")).OrderBy(Function(x) x).ToArray())
     End Sub
 
     <Fact>
