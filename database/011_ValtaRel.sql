@@ -427,14 +427,15 @@ GO
 
 -- "Personalkosten neu berechnen" (Recalc_Personalkosten): the costs (Euro) of the staff bookings of the
 -- client between the dates, of one staff number or of all, from the internal price valid on the day
--- (tblEPreisHistorie).
+-- (tblEPreisHistorie), and the reports' totals (Tagesbericht_Summen); @BlattNr: of that day report only (TB_Save).
 IF OBJECT_ID(N'dbo.PersonalCostsRecalc') IS NOT NULL DROP PROCEDURE dbo.PersonalCostsRecalc
 GO
 CREATE PROCEDURE dbo.PersonalCostsRecalc
     @strPersNr nvarchar(20) = NULL,
     @vonDatum datetime,
     @bisDatum datetime,
-    @intClientID int
+    @intClientID int,
+    @BlattNr int = NULL
 AS
 BEGIN
     SET NOCOUNT ON;
@@ -445,7 +446,8 @@ BEGIN
                      ORDER BY h.GueltigVon DESC), 0), 2)
     FROM dbo.[tbl Nachk Personal] INNER JOIN dbo.[tbl Nachkalkulation] AS nk ON nk.[Blatt Nr] = [tbl Nachk Personal].[Blatt Nr]
     WHERE nk.ClientID = @intClientID AND nk.Datum >= @vonDatum AND nk.Datum <= @bisDatum
-      AND (@strPersNr IS NULL OR [tbl Nachk Personal].Name = @strPersNr);
+      AND (@strPersNr IS NULL OR [tbl Nachk Personal].Name = @strPersNr) AND (@BlattNr IS NULL OR nk.[Blatt Nr] = @BlattNr);
+    EXEC dbo.Tagesbericht_Summen @intClientID, @vonDatum, @bisDatum, @BlattNr;
 END
 GO
 
@@ -457,7 +459,8 @@ CREATE PROCEDURE dbo.FahrzeugCostsRecalc
     @strKennzeichen nvarchar(50) = NULL,
     @vonDatum datetime,
     @bisDatum datetime,
-    @intClientID int
+    @intClientID int,
+    @BlattNr int = NULL
 AS
 BEGIN
     SET NOCOUNT ON;
@@ -468,7 +471,8 @@ BEGIN
                      ORDER BY h.GueltigVon DESC), 0), 2)
     FROM dbo.[tbl Nachk Geräte] INNER JOIN dbo.[tbl Nachkalkulation] AS nk ON nk.[Blatt Nr] = [tbl Nachk Geräte].[Blatt Nr]
     WHERE nk.ClientID = @intClientID AND nk.Datum >= @vonDatum AND nk.Datum <= @bisDatum
-      AND (@strKennzeichen IS NULL OR [tbl Nachk Geräte].Kennzeichen = @strKennzeichen);
+      AND (@strKennzeichen IS NULL OR [tbl Nachk Geräte].Kennzeichen = @strKennzeichen) AND (@BlattNr IS NULL OR nk.[Blatt Nr] = @BlattNr);
+    EXEC dbo.Tagesbericht_Summen @intClientID, @vonDatum, @bisDatum, @BlattNr;
 END
 GO
 

@@ -2102,7 +2102,8 @@ BEGIN
 END
 GO
 
--- Recorded work of the given vehicles between the dates is charged again at the vehicles' current prices.
+-- Recorded work of the given vehicles between the dates is charged again at the vehicles' current prices (with the
+-- reports' totals, Tagesbericht_Summen).
 IF OBJECT_ID(N'dbo.FahrzeugUndGeraete_updateReportCosts') IS NOT NULL DROP PROCEDURE dbo.FahrzeugUndGeraete_updateReportCosts
 GO
 CREATE PROCEDURE dbo.FahrzeugUndGeraete_updateReportCosts
@@ -2118,11 +2119,13 @@ BEGIN
                         INNER JOIN dbo.[tblFahrzeugeundGeräte] f ON f.ClientID = n.ClientID AND f.[Year] = n.[Year]
                         INNER JOIN @fugIdsToUpdate u ON u.fugId = f.FuGID
                     WHERE n.Datum >= CAST(u.fromDate AS datetime) AND n.Datum <= CAST(u.toDate AS datetime)) x ON x.[Blatt Nr] = g.[Blatt Nr] AND x.Kennzeichen = g.Kennzeichen;
+    DECLARE @von datetime = (SELECT MIN(CAST(fromDate AS datetime)) FROM @fugIdsToUpdate), @bis datetime = (SELECT MAX(CAST(toDate AS datetime)) FROM @fugIdsToUpdate);
+    EXEC dbo.Tagesbericht_Summen NULL, @von, @bis;
 END
 GO
 
 -- Preise nachrechnen (SubPage_Personaldaten_PreiseNachrechnen): the recorded work of the given persons between
--- the dates is charged again at their current price.
+-- the dates is charged again at their current price (with the reports' totals, Tagesbericht_Summen).
 IF OBJECT_ID(N'dbo.Personaldaten_updateReportCosts') IS NOT NULL DROP PROCEDURE dbo.Personaldaten_updateReportCosts
 GO
 CREATE PROCEDURE dbo.Personaldaten_updateReportCosts
@@ -2138,6 +2141,8 @@ BEGIN
                         INNER JOIN dbo.tblPersonaldetails d ON d.PersID = p.PersID
                         INNER JOIN @persIdsToUpdate u ON u.persId = p.PersID
                     WHERE n.Datum >= CAST(u.fromDate AS datetime) AND n.Datum <= CAST(u.toDate AS datetime)) x ON x.[Blatt Nr] = np.[Blatt Nr] AND x.[Pers Nr] = np.Name;
+    DECLARE @von datetime = (SELECT MIN(CAST(fromDate AS datetime)) FROM @persIdsToUpdate), @bis datetime = (SELECT MAX(CAST(toDate AS datetime)) FROM @persIdsToUpdate);
+    EXEC dbo.Tagesbericht_Summen NULL, @von, @bis;
 END
 GO
 

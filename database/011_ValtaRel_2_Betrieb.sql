@@ -343,8 +343,22 @@ CREATE TABLE dbo.tblAbrechnBerichte (
 )
 GO
 
--- The price of a material issue on @dateDatum: the internal price of tblEPreisHistorie valid then, else the
--- material's price. With @nurPreisErmittlung = 1 only the price is given back (one value).
+-- The price of a material on @dateDatum: the internal price of tblEPreisHistorie valid then, else the material's
+-- price (NULL without either); MaterialAbgang, MaterialRecalc and TB_Save price with it.
+IF OBJECT_ID(N'dbo.MaterialEPreis') IS NOT NULL DROP FUNCTION dbo.MaterialEPreis
+GO
+CREATE FUNCTION dbo.MaterialEPreis (@intClientID int, @strMaterial nvarchar(255), @dateDatum datetime)
+RETURNS decimal(18,4)
+AS
+BEGIN
+    RETURN ISNULL((SELECT TOP 1 h.InternEPreis FROM dbo.tblEPreisHistorie h
+                   WHERE h.ClientID = @intClientID AND h.Material = @strMaterial AND h.GueltigVon <= @dateDatum ORDER BY h.GueltigVon DESC),
+                  (SELECT TOP 1 m.Euro FROM dbo.tblMaterial m WHERE m.ClientID = @intClientID AND m.Material = @strMaterial))
+END
+GO
+
+-- The price of a material issue on @dateDatum (MaterialEPreis). With @nurPreisErmittlung = 1 only the price is given
+-- back (one value).
 IF OBJECT_ID(N'dbo.MaterialAbgang') IS NOT NULL DROP PROCEDURE dbo.MaterialAbgang
 GO
 CREATE PROCEDURE dbo.MaterialAbgang @strMaterial nvarchar(255), @strHerkunft nvarchar(50), @dateDatum datetime, @intClientID int,
@@ -352,9 +366,7 @@ CREATE PROCEDURE dbo.MaterialAbgang @strMaterial nvarchar(255), @strHerkunft nva
 AS
 BEGIN
     SET NOCOUNT ON;
-    DECLARE @EPreis decimal(18,4) = (SELECT TOP 1 h.InternEPreis FROM dbo.tblEPreisHistorie h
-        WHERE h.ClientID = @intClientID AND h.Material = @strMaterial AND h.GueltigVon <= @dateDatum ORDER BY h.GueltigVon DESC);
-    IF @EPreis IS NULL SET @EPreis = (SELECT TOP 1 Euro FROM dbo.tblMaterial WHERE ClientID = @intClientID AND Material = @strMaterial);
+    DECLARE @EPreis decimal(18,4) = dbo.MaterialEPreis(@intClientID, @strMaterial, @dateDatum);
     IF @nurPreisErmittlung = 0 AND @intBuchPK > 0 AND @strHerkunft = N'Freie_Lagerausgabe'
         UPDATE dbo.tblfreieLagerausgabe SET EPreis = @EPreis, Menge = @dblBuchMenge WHERE FreieLagerID = @intBuchPK;
     SELECT ISNULL(@EPreis, 0) AS EPreis;
@@ -371,10 +383,7 @@ AS
 BEGIN
     SET NOCOUNT ON;
     UPDATE dbo.tblfreieLagerausgabe
-    SET EPreis = ISNULL((SELECT TOP 1 h.InternEPreis FROM dbo.tblEPreisHistorie h
-                         WHERE h.ClientID = tblfreieLagerausgabe.ClientID AND h.Material = tblfreieLagerausgabe.Material
-                           AND h.GueltigVon <= tblfreieLagerausgabe.Datum ORDER BY h.GueltigVon DESC),
-                        (SELECT TOP 1 m.Euro FROM dbo.tblMaterial m WHERE m.ClientID = tblfreieLagerausgabe.ClientID AND m.Material = tblfreieLagerausgabe.Material))
+    SET EPreis = dbo.MaterialEPreis(ClientID, Material, Datum)
     WHERE ClientID = @intClientID AND Material = @strMaterial AND Datum >= @dateInitDatum;
     SELECT CAST(@@ROWCOUNT AS nvarchar(20));
 END
@@ -554,6 +563,8 @@ GO
 
 -- Writes the day report of one tblKalkulation row (header with its section's name for 011 Orte's statistics, staff
 -- rows with their surcharges, vehicles, material) and marks the row as written (KalkArtID 1); gives back the sheet number.
+-- Each row gets its cost as the recalculations give it (staff and vehicles: PersonalCostsRecalc/FahrzeugCostsRecalc of
+-- this report; material: its amount at MaterialEPreis of the day), and the report its totals (Tagesbericht_Summen).
 IF OBJECT_ID(N'dbo.TB_Save') IS NOT NULL DROP PROCEDURE dbo.TB_Save
 GO
 CREATE PROCEDURE dbo.TB_Save @KalkID int
@@ -585,11 +596,16 @@ BEGIN
     SELECT @BlattNr, g.Kennzeichen, f.Std
     FROM dbo.tblKalkFuG f INNER JOIN dbo.[tblFahrzeugeundGeräte] g ON g.FuGID = f.FuGID
     WHERE f.KalkID = @KalkID;
-    INSERT INTO dbo.[tbl Nachk Material] ([Blatt Nr], Material, LagerArtID, Menge)
-    SELECT @BlattNr, lm.Material, lm.LagerID, m.Menge
+    INSERT INTO dbo.[tbl Nachk Material] ([Blatt Nr], Material, LagerArtID, Menge, Euro)
+    SELECT @BlattNr, lm.Material, lm.LagerID, m.Menge, ROUND(ISNULL(m.Menge, 0) * ISNULL(dbo.MaterialEPreis(k.ClientID, lm.Material, k.Datum), 0), 2)
     FROM dbo.tblKalkMaterial m INNER JOIN dbo.tblLagerMaterial lm ON lm.LagerMatID = m.LagerMatID
+        INNER JOIN dbo.tblKalkulation k ON k.KalkID = m.KalkID
     WHERE m.KalkID = @KalkID;
     UPDATE dbo.tblKalkulation SET KalkArtID = 1 WHERE KalkID = @KalkID;
+    DECLARE @ClientID int, @Datum datetime;
+    SELECT @ClientID = ClientID, @Datum = Datum FROM dbo.[tbl Nachkalkulation] WHERE [Blatt Nr] = @BlattNr;
+    EXEC dbo.PersonalCostsRecalc @vonDatum = @Datum, @bisDatum = @Datum, @intClientID = @ClientID, @BlattNr = @BlattNr;
+    EXEC dbo.FahrzeugCostsRecalc @vonDatum = @Datum, @bisDatum = @Datum, @intClientID = @ClientID, @BlattNr = @BlattNr;
     SELECT @BlattNr AS [Blatt Nr];
 END
 GO
@@ -664,6 +680,30 @@ CREATE TABLE dbo.[tbl Nachk Material] (
     Euro decimal(18,4) NULL,
     GesamtMaterial decimal(18,2) NULL
 )
+GO
+
+-- The totals of day reports as the Leistungserfassung page reads them: a staff, vehicle or material row's GesamtPersonal,
+-- Gesamt, GesamtMaterial is its cost (Euro; a repair's spare parts stay apart in Ersatzteilkosten), the report's
+-- PersonalEuro, LKWEuro (all its vehicles) and MaterialEuro their sums; for the reports of the client (of every client
+-- with NULL) between the dates, or of those only the one @BlattNr. TB_Save and the cost recalculations end with it.
+IF OBJECT_ID(N'dbo.Tagesbericht_Summen') IS NOT NULL DROP PROCEDURE dbo.Tagesbericht_Summen
+GO
+CREATE PROCEDURE dbo.Tagesbericht_Summen @intClientID int, @vonDatum datetime, @bisDatum datetime, @BlattNr int = NULL
+AS
+BEGIN
+    SET NOCOUNT ON;
+    DECLARE @Berichte TABLE ([Blatt Nr] int PRIMARY KEY);
+    INSERT INTO @Berichte SELECT [Blatt Nr] FROM dbo.[tbl Nachkalkulation]
+    WHERE (@intClientID IS NULL OR ClientID = @intClientID) AND Datum >= @vonDatum AND Datum <= @bisDatum AND (@BlattNr IS NULL OR [Blatt Nr] = @BlattNr);
+    UPDATE dbo.[tbl Nachk Personal] SET GesamtPersonal = Euro WHERE [Blatt Nr] IN (SELECT [Blatt Nr] FROM @Berichte);
+    UPDATE dbo.[tbl Nachk Geräte] SET Gesamt = Euro WHERE [Blatt Nr] IN (SELECT [Blatt Nr] FROM @Berichte);
+    UPDATE dbo.[tbl Nachk Material] SET GesamtMaterial = Euro WHERE [Blatt Nr] IN (SELECT [Blatt Nr] FROM @Berichte);
+    UPDATE dbo.[tbl Nachkalkulation]
+    SET PersonalEuro = (SELECT SUM(p.GesamtPersonal) FROM dbo.[tbl Nachk Personal] p WHERE p.[Blatt Nr] = [tbl Nachkalkulation].[Blatt Nr]),
+        LKWEuro = (SELECT SUM(g.Gesamt) FROM dbo.[tbl Nachk Geräte] g WHERE g.[Blatt Nr] = [tbl Nachkalkulation].[Blatt Nr]),
+        MaterialEuro = (SELECT SUM(m.GesamtMaterial) FROM dbo.[tbl Nachk Material] m WHERE m.[Blatt Nr] = [tbl Nachkalkulation].[Blatt Nr])
+    WHERE [Blatt Nr] IN (SELECT [Blatt Nr] FROM @Berichte);
+END
 GO
 
 -- Per person and day of the day reports: worked (Ist) and target (Soll) hours; for 005's time recording (144) also the
@@ -1203,7 +1243,7 @@ FROM (
         LEFT JOIN dbo.tblVerwFachbereiche vb ON vb.VerwFachberID = d.VerwFachberID AND vb.ClientID = n.ClientID
     UNION ALL
     SELECT 3, m.ID, n.AuftrErinnID, ks.VerwKostenstCode, a.FreiAuftNr, m.Material, ISNULL(a.Ortsbeschr, a.StraßenID), n.Bemerkung, n.Datum,
-        N''Sonst. Kosten'', mt.Einheit, m.Menge, m.Euro, m.GesamtMaterial, NULL, n.[Year], n.ClientID
+        N''Sonst. Kosten'', mt.Einheit, m.Menge, m.GesamtMaterial / NULLIF(m.Menge, 0), m.GesamtMaterial, NULL, n.[Year], n.ClientID
     FROM dbo.[tbl Nachk Material] m
         INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = m.[Blatt Nr]
         INNER JOIN dbo.tblAuftragserinnerung a ON a.AuftragsErinnID = n.AuftrErinnID

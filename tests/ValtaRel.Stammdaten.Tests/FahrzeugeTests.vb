@@ -65,7 +65,7 @@ Public Class FahrzeugeTests
                 param.TypeName = "dbo.tblt_FahrzeugUndGeraete_fugIdsFromTo"
                 cmd.ExecuteNonQuery()
             End Using
-            Assert.Equal(60.0, CDbl(Wert("SELECT Euro FROM [tbl Nachk Geräte]", conn)))
+            Assert.Equal({60.0, 60.0, 60.0}, Ergebnisse("SELECT g.Euro, g.Gesamt, n.LKWEuro FROM [tbl Nachk Geräte] g INNER JOIN [tbl Nachkalkulation] n ON n.[Blatt Nr] = g.[Blatt Nr]", conn)(0).Rows(0).ItemArray.Select(Function(v) CDbl(v)))
         End Using
     End Sub
 

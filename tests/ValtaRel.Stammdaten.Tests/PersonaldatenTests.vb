@@ -76,7 +76,7 @@ Public Class PersonaldatenTests
                 procParam.TypeName = "dbo.tblt_Personaldaten_persIdsFromTo"
                 cmd.ExecuteNonQuery()
             End Using
-            Assert.Equal(340.0, CDbl(Wert("SELECT Euro FROM [tbl Nachk Personal]", conn)))
+            Assert.Equal({340.0, 340.0, 340.0}, Ergebnisse("SELECT p.Euro, p.GesamtPersonal, n.PersonalEuro FROM [tbl Nachk Personal] p INNER JOIN [tbl Nachkalkulation] n ON n.[Blatt Nr] = p.[Blatt Nr]", conn)(0).Rows(0).ItemArray.Select(Function(v) CDbl(v)))
 
             ' the new record given up (Abbrechen), then DeleteFlexiRow: Löschen 1 after the questions, the person among the deleted rows
             Aufruf(Maske, "BtnAbort_Click", Nothing, Nothing)
