@@ -389,9 +389,28 @@ BEGIN
 END
 GO
 
+-- Takes a person's absences off one day: the person's rows on that day's sheets of absence areas (Besonderheiten
+-- other than 0 and 7, standby), and those of the sheets that are left without a row; other day reports stay.
+IF OBJECT_ID(N'dbo.Planer_FehlzeitEntfernen') IS NOT NULL DROP PROCEDURE dbo.Planer_FehlzeitEntfernen
+GO
+CREATE PROCEDURE dbo.Planer_FehlzeitEntfernen @PersNr nvarchar(20), @ClientID int, @Tag datetime
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Berichte TABLE ([Blatt Nr] int PRIMARY KEY)
+    INSERT INTO @Berichte SELECT DISTINCT n.[Blatt Nr] FROM dbo.[tbl Nachkalkulation] n
+        INNER JOIN dbo.[tbl Nachk Personal] np ON np.[Blatt Nr] = n.[Blatt Nr]
+        INNER JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]
+    WHERE np.Name = @PersNr AND n.ClientID = @ClientID AND n.Datum = @Tag AND ISNULL(l.Besonderheiten, 0) NOT IN (0, 7)
+    DELETE FROM dbo.[tbl Nachk Personal] WHERE Name = @PersNr AND [Blatt Nr] IN (SELECT [Blatt Nr] FROM @Berichte)
+    DELETE FROM dbo.[tbl Nachkalkulation] WHERE [Blatt Nr] IN (SELECT [Blatt Nr] FROM @Berichte)
+        AND NOT EXISTS (SELECT 1 FROM dbo.[tbl Nachk Personal] np WHERE np.[Blatt Nr] = [tbl Nachkalkulation].[Blatt Nr])
+END
+GO
+
 -- Books absence type @PARlngFehlzeitID for a person on every working day from/to (either order):
 -- one sheet in [tbl Nachkalkulation] (the type's performance area) with one [tbl Nachk Personal]
--- row holding the day's target hours; an absence already on that day is replaced.
+-- row holding the day's target hours (from 00:00, bis after those hours); an absence already on that day is replaced.
 -- Return: 0 booked, 5 no performance area for the type, 9 synchronised type, 8 no working time in
 -- the range, 1 a request of another type is on one of the days, 7 more than 42 sick days (ask first).
 IF OBJECT_ID(N'dbo.Planer_PP_Buchen') IS NOT NULL DROP PROCEDURE dbo.Planer_PP_Buchen
@@ -428,17 +447,12 @@ BEGIN
         WHERE a.PersNr = @PARstrPersNr AND a.Datum = @Tag AND (a.ClientID IS NULL OR a.ClientID = @PARlngClientID)
         IF @EveryDay = 1 OR (@Frei = 0)
         BEGIN
-            DELETE FROM dbo.[tbl Nachk Personal] WHERE Name = @PARstrPersNr AND [Blatt Nr] IN (
-                SELECT n.[Blatt Nr] FROM dbo.[tbl Nachkalkulation] n
-                    INNER JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]
-                WHERE n.ClientID = @PARlngClientID AND n.Datum = @Tag AND ISNULL(l.Besonderheiten, 0) NOT IN (0, 7))
-            DELETE FROM dbo.[tbl Nachkalkulation] WHERE ClientID = @PARlngClientID AND Datum = @Tag
-                AND NOT EXISTS (SELECT 1 FROM dbo.[tbl Nachk Personal] np WHERE np.[Blatt Nr] = [tbl Nachkalkulation].[Blatt Nr])
+            EXEC dbo.Planer_FehlzeitEntfernen @PARstrPersNr, @PARlngClientID, @Tag
             INSERT INTO dbo.[tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum, [TimeStamp], Benutzer, Antrag, Bemerkung)
             VALUES (@PARlngClientID, @Year, @ProbNr, @Tag, GETDATE(), @PARstrUsername, @PARintAntrag, @PARstrBemerkung)
             SET @Blatt = SCOPE_IDENTITY()
-            INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std, von, KrankFlag)
-            VALUES (@Blatt, @PARstrPersNr, ISNULL(@Std, 0), @Tag, @PARintFlagKrankheit)
+            INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std, von, bis, KrankFlag)
+            VALUES (@Blatt, @PARstrPersNr, ISNULL(@Std, 0), @Tag, DATEADD(minute, ROUND(ISNULL(@Std, 0) * 60, 0), @Tag), @PARintFlagKrankheit)
             SET @Anzahl = @Anzahl + 1
         END
         SET @Tag = DATEADD(day, 1, @Tag)
@@ -480,12 +494,7 @@ BEGIN
                    INNER JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]
                WHERE np.Name = @PARstrPersNr AND n.ClientID = @PARlngClientID AND n.Datum = @PARaktdate AND ISNULL(l.Besonderheiten, 0) <> 0)
         RETURN 2
-    DELETE FROM dbo.[tbl Nachk Personal] WHERE Name = @PARstrPersNr AND [Blatt Nr] IN (
-        SELECT n.[Blatt Nr] FROM dbo.[tbl Nachkalkulation] n
-            INNER JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]
-        WHERE n.ClientID = @PARlngClientID AND n.Datum = @PARaktdate AND ISNULL(l.Besonderheiten, 0) NOT IN (0, 7))
-    DELETE FROM dbo.[tbl Nachkalkulation] WHERE ClientID = @PARlngClientID AND Datum = @PARaktdate
-        AND NOT EXISTS (SELECT 1 FROM dbo.[tbl Nachk Personal] np WHERE np.[Blatt Nr] = [tbl Nachkalkulation].[Blatt Nr])
+    EXEC dbo.Planer_FehlzeitEntfernen @PARstrPersNr, @PARlngClientID, @PARaktdate
     RETURN 0
 END
 GO

@@ -2,7 +2,8 @@
 ' (MainPage_Leistungserfassung.xaml.vb), its Async loaders run one at a time as under WPF (Dispatcherfolge): a day report
 ' written by TB_Save fills the titled fields, its person's times give the day overview (target against booked hours,
 ' vw_PersTagSollIst), staff, vehicle and material with their costs and the total, again after a price change and the
-' recalculation; typed changes and a new day report are saved into [tbl Nachkalkulation].
+' recalculation; typed changes and a new day report are saved into [tbl Nachkalkulation]. An absence the planner (001)
+' books shows with its hours, and neither its booking nor its clearing takes another report of the day.
 <Collection("Betrieb")>
 Public Class LeistungserfassungTests
     Inherits BetriebTest
@@ -94,5 +95,36 @@ Public Class LeistungserfassungTests
         End Using
         Assert.Equal("Regen", Wert("SELECT Wetter FROM dbo.[tbl Nachkalkulation] WHERE ClientID = @c AND Datum = @d", "@c", c, "@d", #3/4/2026#))
         Assert.Empty(lstMessages)
+    End Sub
+
+    <Fact>
+    Public Sub Fehlzeit_des_Planers_mit_Stunden_und_der_Fahrzeugbericht_des_Tages_bleibt()
+        Dim c = NeuerMandant()
+        Dim nr = "P" & c
+        Dim s = Stammdaten(c)
+        Zeile("dbo.tblFehlzeiten", "FehlzeitenID", 2, "ClientID", c, "Fehlzeiten", "Urlaub", "Kurzbez", "U")
+        Zeile("dbo.[tbl Leistungsbereiche]", "ProbNr", 950, "ClientID", c, "Year", lngActYear, "Leistungsbereich", "Urlaub", "Besonderheiten", 2)
+        Zeile("dbo.tblArbeitszeitTypPersNr", "PersNr", nr, "ClientID", c, "Datum", #3/2/2026#, "TypID", 1, "NettoStd", 8.0)
+        Dim Fahrzeugbericht = TBSave(c, 0, s.FuG, 4, 0)
+        Dim Berichte = Function() Abfrage("SELECT n.[Blatt Nr], n.ProbNr, (SELECT SUM(g.Stunden) FROM dbo.[tbl Nachk Geräte] g WHERE g.[Blatt Nr] = n.[Blatt Nr]) FROM dbo.[tbl Nachkalkulation] n WHERE n.ClientID = @c AND n.Datum = '20260302' ORDER BY n.[Blatt Nr]", "@c", c).
+            AsEnumerable().Select(Function(z) z(1) & "|" & z(2)).ToArray()
+
+        ' the leave booked in the planner's cell (changeGrid.ToSQL), shown on its sheet with its hours
+        Dim Planer = Sub(Befehl As String) Wert(Befehl, "@PersNr", nr, "@ClientID", CStr(c), "@FehlId", "2", "@User", "mmuster", "@DatumVon", "20260302", "@DatumBis", "20260302", "@Datum", "20260302")
+        Planer("EXEC Planer_PP_Buchen @PersNr, @ClientID, @FehlId, @User, @DatumVon, @DatumBis")
+        Assert.Equal({"1200|4", "950|"}, Berichte())
+        Using Folge As New Dispatcherfolge
+            Dim p As New MainPage_Leistungserfassung
+            Folge.Abarbeiten()
+            p.UC_Flexi.SetFocusonID(CLng(Wert("SELECT MAX([Blatt Nr]) FROM dbo.[tbl Nachkalkulation] WHERE ClientID = @c", "@c", c)))
+            p.GoSetData(Nothing, Nothing)
+            Folge.Abarbeiten()
+            Assert.Equal("Muster, Erika", p.SP_DetPersonal.Children(0).UC_Title)
+            Assert.Equal(#3/2/2026#.ToShortTimeString & " - " & #3/2/2026 8:00:00 AM#.ToShortTimeString & " = 8 Std.", p.SP_DetPersonal.Children(0).UC_SubTitle)
+        End Using
+
+        ' the leave cleared in the planner: the vehicle report stays with its vehicle
+        Planer("EXEC Planer_deleteEntry @Datum, @PersNr, @ClientID")
+        Assert.Equal({"1200|4"}, Berichte())
     End Sub
 End Class
