@@ -445,7 +445,7 @@ public sealed partial class Session : IDisposable
         }
         if (i < toks.Count && toks[i].Is("WITH")) while (i < toks.Count && !toks[i].Is("AS")) i++;
         int end = i;
-        for (int k = st; k < i; k++) if (toks[k].Is("RETURNS")) { if (end > k) end = k; def.ReturnType = toks[k + 1].Text + (toks[k + 2].Kind == K.LP ? "(" + toks[k + 3].Text + ")" : ""); break; }
+        for (int k = st; k < i; k++) if (toks[k].Is("RETURNS")) { if (end > k) end = k; def.ReturnType = toks[k + 1].Text + (toks[k + 2].Kind == K.LP ? src[toks[k + 2].Start..toks[toks.FindIndex(k + 2, t => t.Kind == K.RP)].End] : ""); break; }
         if (paren) { int j = end - 1; while (j > st && toks[j].Kind != K.RP) j--; if (j > st) end = j; }
         var ptext = end > st ? src[toks[st].Start..toks[end - 1].End] : "";
         def.Params = ParseParamDefs(ptext);
