@@ -445,7 +445,7 @@ public sealed partial class Session : IDisposable
         }
         if (i < toks.Count && toks[i].Is("WITH")) while (i < toks.Count && !toks[i].Is("AS")) i++;
         int end = i;
-        for (int k = st; k < i; k++) if (toks[k].Is("RETURNS")) { if (end > k) end = k; def.ReturnType = toks[k + 1].Text + (toks[k + 2].Kind == K.LP ? "(" + toks[k + 3].Text + ")" : ""); break; }
+        for (int k = st; k < i; k++) if (toks[k].Is("RETURNS")) { if (end > k) end = k; def.ReturnType = toks[k + 1].Text + (toks[k + 2].Kind == K.LP ? src[toks[k + 2].Start..toks[toks.FindIndex(k + 2, t => t.Kind == K.RP)].End] : ""); break; }
         if (paren) { int j = end - 1; while (j > st && toks[j].Kind != K.RP) j--; if (j > st) end = j; }
         var ptext = end > st ? src[toks[st].Start..toks[end - 1].End] : "";
         def.Params = ParseParamDefs(ptext);
@@ -540,6 +540,7 @@ public sealed partial class Session : IDisposable
         var msg = m;
         int q1 = m.IndexOf('\''), q2 = m.LastIndexOf('\'');
         if (m.StartsWith("SQLite Error") && q1 >= 0 && q2 > q1) msg = m[(q1 + 1)..q2];
+        if (TsqlException.Last is { } raised && raised.Message == msg) return raised;
         if (msg.StartsWith("no such table: ")) return new TsqlException(208, $"Invalid object name '{msg[15..].Replace("main.", "")}'.");
         if (msg.StartsWith("no such column: ")) return new TsqlException(207, $"Invalid column name '{msg[16..].Split(" - should")[0].Replace("\"", "")}'.");
         if (msg.StartsWith("UNIQUE constraint failed")) return new TsqlException(2627, "Violation of PRIMARY KEY or UNIQUE KEY constraint. Cannot insert duplicate key (" + msg[25..] + ").", 14);
