@@ -313,6 +313,8 @@ public static class Conv
         c.CreateFunction("tsql_dateadd", (string p, object n, object d) => IsNull(n) || IsNull(d) ? null : DateText(DateAdd(p, ToLong(n), ToDate(d))), isDeterministic: true);
         c.CreateFunction("tsql_datediff", (string p, object a, object b) => IsNull(a) || IsNull(b) ? null : (object)DateDiff(p, ToDate(a), ToDate(b)), isDeterministic: true);
         c.CreateFunction("tsql_datepart", (string p, object d) => IsNull(d) ? null : (object)(long)DatePart(p, ToDate(d), s.DateFirst));
+        // YEAR, MONTH, DAY: deterministic, as in SQL Server (a computed column may use them)
+        c.CreateFunction("tsql_ymd", (string p, object d) => IsNull(d) ? null : (object)(long)DatePart(p, ToDate(d), 7), isDeterministic: true);
         c.CreateFunction("tsql_datename", (string p, object d) =>
         {
             if (IsNull(d)) return null;

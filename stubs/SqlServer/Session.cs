@@ -43,6 +43,8 @@ public sealed partial class Session : IDisposable
     public CultureInfo Culture = CultureInfo.GetCultureInfo("en-US");
     public string ServerName => _srv.Name;
     bool _noCount;
+    /// <summary>The table whose IDENTITY column takes explicit values (SET IDENTITY_INSERT t ON), or null.</summary>
+    public string IdentityInsert;
     long _tranId;
     static readonly Dictionary<string, ProcDef> ProcCache = new();
 
@@ -97,7 +99,7 @@ public sealed partial class Session : IDisposable
             foreach (var t in temps.Where(t => t.StartsWith('#'))) Raw($"DROP TABLE temp.\"{t}\"");
         }
         catch { }
-        _noCount = false; _fmtOnly = false; _bulk = null; TableVars.Clear();
+        _noCount = false; _fmtOnly = false; _bulk = null; IdentityInsert = null; TableVars.Clear();
         // sp_reset_connection: back to the login's database and language (the client expects no ENVCHANGE)
         if (!string.Equals(Database, _loginDatabase, StringComparison.OrdinalIgnoreCase)) try { Open(_loginDatabase); } catch (TsqlException) { }
         SetLanguage(string.IsNullOrEmpty(_loginLanguage) ? "us_english" : _loginLanguage);
@@ -210,9 +212,9 @@ public sealed partial class Session : IDisposable
                     frame.Vars[name] = v;
                     if (p != null && p.IsOutput) outputs.Add((pars.IndexOf(p), p, () => v.Value));
                 }
-                bool noCount = _noCount;
+                bool noCount = _noCount; var identityInsert = IdentityInsert;
                 ExecuteBatch(stmt, w, frame, true);
-                _noCount = noCount;
+                _noCount = noCount; IdentityInsert = identityInsert;
             }
             else
             {
@@ -358,10 +360,10 @@ public sealed partial class Session : IDisposable
             frame.Vars[pn] = new Var { Type = type, Value = v };
         }
         int status = 0;
-        bool noCount = _noCount; // SET options made in a procedure end with it
+        bool noCount = _noCount; var identityInsert = IdentityInsert; // SET options made in a procedure end with it
         try { RunList(def.Body, frame, w); }
         catch (ReturnSignal r) { status = r.Value == null || r.Value is DBNull ? 0 : (int)Conv.ToLong(r.Value); }
-        finally { _noCount = noCount; }
+        finally { _noCount = noCount; IdentityInsert = identityInsert; }
         foreach (var p in def.Params) if (p.output) outs[p.name] = frame.Vars[p.name].Value;
         return (status, outs);
     }
@@ -778,6 +780,7 @@ public sealed partial class Session : IDisposable
             case "FMTONLY": _fmtOnly = val != null && val.Is("ON"); break;
             case "DATEFIRST": DateFirst = (int)Conv.ToLong(val.Text); break;
             case "LANGUAGE": SetLanguage(val.Text); break;
+            case "IDENTITY_INSERT": IdentityInsert = val.Is("ON") ? toks[^2].Text : null; break; // SET IDENTITY_INSERT [dbo.]t ON|OFF
         }
     }
 
@@ -1016,7 +1019,7 @@ public sealed partial class Session : IDisposable
     }
 
     /// <summary>The IDENTITY column of a table (the stand-in makes it SQLite's INTEGER PRIMARY KEY AUTOINCREMENT), or null.</summary>
-    string IdentityColumn(string table)
+    public string IdentityColumn(string table)
     {
         using var cmd = _c.CreateCommand();
         cmd.CommandText = "SELECT p.name FROM pragma_table_info($t) p WHERE p.pk = 1 AND p.type = 'INTEGER' AND (SELECT count(*) FROM pragma_table_info($t) WHERE pk > 0) = 1 " +

@@ -427,7 +427,12 @@ public sealed class Translator
         {
             case "GETDATE": case "SYSDATETIME": return NowSql;
             case "GETUTCDATE": case "SYSUTCDATETIME": return "strftime('%Y-%m-%d %H:%M:%f','now')";
-            case "ISNULL": return $"ifnull({A(0)}, {A(1)})";
+            case "ISNULL":
+                // ISNULL has its first argument's type: a column's value comes through a subquery whose last part names the
+                // column, so that SQLite gives the result that column's declared type (decimal(18,2) stays decimal(18,2))
+                if (a[0].Count is 1 or 3 && a[0].Where((n, i) => i % 2 == 0 ? IsName(n) && n.Out == null && !n.Word("NULL") : n.T?.Kind == K.Dot).Count() == a[0].Count)
+                    return $"(SELECT {A(1)} WHERE {A(0)} IS NULL UNION ALL SELECT {A(0)} WHERE {A(0)} IS NOT NULL)";
+                return $"ifnull({A(0)}, {A(1)})";
             case "IIF": return $"(CASE WHEN {A(0)} THEN {A(1)} ELSE {A(2)} END)";
             case "LEN": return $"length(rtrim({A(0)}, ' '))";
             case "QUOTENAME": return $"('[' || replace({A(0)}, ']', ']]') || ']')";
@@ -443,9 +448,9 @@ public sealed class Translator
             case "DATEDIFF": return $"tsql_datediff({PartName(a[0])}, {A(1)}, {A(2)})";
             case "DATEPART": return $"tsql_datepart({PartName(a[0])}, {A(1)})";
             case "DATENAME": return $"tsql_datename({PartName(a[0])}, {A(1)})";
-            case "YEAR": return $"tsql_datepart('year', {A(0)})";
-            case "MONTH": return $"tsql_datepart('month', {A(0)})";
-            case "DAY": return $"tsql_datepart('day', {A(0)})";
+            case "YEAR": return $"tsql_ymd('year', {A(0)})";
+            case "MONTH": return $"tsql_ymd('month', {A(0)})";
+            case "DAY": return $"tsql_ymd('day', {A(0)})";
             case "DATEFROMPARTS": return $"tsql_datefromparts({A(0)}, {A(1)}, {A(2)})";
             case "EOMONTH": return $"tsql_eomonth({A(0)}, {(a.Count > 1 ? A(1) : "0")})";
             case "ISDATE": return $"tsql_isdate({A(0)})";
@@ -657,6 +662,10 @@ public sealed class Translator
         k++;
         List<string> cols = null;
         if (k < ns.Count && ns[k].IsGroup) { cols = Args(ns[k].Kids).Select(a => a.LastOrDefault()?.T?.Text).ToList(); k++; }
+        // an IDENTITY column takes a value only while SET IDENTITY_INSERT is ON for its table
+        if (cols != null && table != null && _s.IdentityColumn(table) is string idc && cols.Contains(idc, StringComparer.OrdinalIgnoreCase)
+            && !string.Equals(_s.IdentityInsert, table, StringComparison.OrdinalIgnoreCase))
+            throw new TsqlException(544, $"Cannot insert explicit value for identity column in table '{table}' when IDENTITY_INSERT is set to OFF.");
         Output(ns, k, ns.Count);
         // wrap values of date/bit columns so that they are stored in the canonical form
         int v = ns.FindIndex(n => n.Word("VALUES"));

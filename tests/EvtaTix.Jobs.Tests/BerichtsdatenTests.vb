@@ -12,8 +12,8 @@ Public Class BerichtsdatenTests
     ' the control's photo; 160 (tasks) takes its pictures from the media of area 11 instead.
     <Fact>
     Public Sub Objektblatt_89_mit_Werten_und_Bildern_160_mit_Aufgabenbildern()
-        Sql("INSERT INTO dbo.tblUser (UserID, NTUser) VALUES (7, 'mmuster')")
-        Sql("INSERT INTO dbo.tblClient (ClientID, ClientDescription) VALUES (5, 'Stadt Muster')")
+        Sql("SET IDENTITY_INSERT dbo.tblUser ON; INSERT INTO dbo.tblUser (UserID, NTUser) VALUES (7, 'mmuster'); SET IDENTITY_INSERT dbo.tblUser OFF")
+        Sql("SET IDENTITY_INSERT dbo.tblClient ON; INSERT INTO dbo.tblClient (ClientID, ClientDescription) VALUES (5, 'Stadt Muster'); SET IDENTITY_INSERT dbo.tblClient OFF")
         Sql("INSERT INTO dbo.tblDinobClientActual (Backendpfad) VALUES ('/srv/be/')")
         Sql("INSERT INTO dbo.tblObjectKataster (ObjectKatasterStandardID, ClientID) VALUES (1, 5)")
         Sql("INSERT INTO dbo.tblObjectServerKontrollField (ClientID, KatasterName, ObjectKatasterStandardID, KatasterKategorie, ObjectKontrollCategoryID, LabelCaption, TabIndex) VALUES (5, 'Bruecken', 1, 'Bauwerk', 3, 'Zustand', 1)")
@@ -80,7 +80,7 @@ Public Class BerichtsdatenTests
         Assert.Equal(0, Environment.Beendet)
 
         Meldungen.Texte.Clear()
-        Sql("INSERT INTO dbo.tblUser (UserID, NTUser) VALUES (7, 'mmuster')")
+        Sql("SET IDENTITY_INSERT dbo.tblUser ON; INSERT INTO dbo.tblUser (UserID, NTUser) VALUES (7, 'mmuster'); SET IDENTITY_INSERT dbo.tblUser OFF")
         Sql("INSERT INTO dbo.[tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname) VALUES ('P1', 5, 2026, 'Muster', 'Max')")
         Sql("INSERT INTO dbo.tblPersonaldetails ([Pers Nr], ClientID, [Year], NTUser) VALUES ('P1', 5, 2026, 'mmuster')")
         Sql("INSERT INTO dbo.tblKalenderdetails ([Date], DayName) VALUES (@p0, 'Mo')", New Date(2026, 3, 2))

@@ -91,7 +91,7 @@ Public Class ReportDataTests
     ' when its data is asked for; "Einzel-PDFs exportieren" then writes one PDF per person of that table.
     <Fact>
     Public Sub Lohndaten_143_und_Einzel_PDFs_je_Person()
-        Sql("INSERT INTO dbo.tblUser (UserID, NTUser) VALUES (7, 'mmuster')")
+        Sql("SET IDENTITY_INSERT dbo.tblUser ON; INSERT INTO dbo.tblUser (UserID, NTUser) VALUES (7, 'mmuster'); SET IDENTITY_INSERT dbo.tblUser OFF")
         Sql("INSERT INTO dbo.[tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname) VALUES ('P1', 5, 2026, 'Muster', 'Max')")
         Sql("INSERT INTO dbo.tblPersonaldetails ([Pers Nr], ClientID, [Year], NTUser) VALUES ('P1', 5, 2026, 'mmuster')")
         For Each tag In {2, 3}

@@ -172,7 +172,7 @@ Public Class KarteTests
         Assert.Equal("10|1", D.Tabelle("SELECT PufferMeter, POITypID
                 From tblTelePOI
                 Where TelePOIID=@p0", D.TelePOIID).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)) & "|" & CStr(r(1))).Single())
-        D.Sql("INSERT INTO tblKunden (Kundennummer, ClientID, Name) VALUES (4711, @p0, @p1)", D.ClientID, "Landkreis")
+        D.Sql("SET IDENTITY_INSERT tblKunden ON; INSERT INTO tblKunden (Kundennummer, ClientID, Name) VALUES (4711, @p0, @p1); SET IDENTITY_INSERT tblKunden OFF", D.ClientID, "Landkreis")
         Assert.Equal("Landkreis", D.Tabelle("Select tblKunden.Kundennummer, tblKunden.Name
 		FROM tblKunden
 		WHERE tblKunden.ClientID=" & lngActClientID & " and IsDeleted=0

@@ -13,7 +13,7 @@ Public Class SensorikTests
 
     <Fact>
     Public Sub Sensorik_der_Einsatzpunkte_kommt_aus_003()
-        D.Sql("INSERT INTO tblUser (UserID, NTUser) VALUES (41, @p0)", D.Benutzer)
+        D.Sql("SET IDENTITY_INSERT tblUser ON; INSERT INTO tblUser (UserID, NTUser) VALUES (41, @p0); SET IDENTITY_INSERT tblUser OFF", D.Benutzer)
         D.Sql("INSERT INTO tblUserClientAccess (UserID, ClientID) VALUES (41, @p0)", D.ClientID)
         Dim Gruppe = D.Sql("INSERT INTO tblGerätegruppe (ClientID, Gerätegruppe, TeleEinsatzTypID) VALUES (@p0, @p1, 1); SELECT SCOPE_IDENTITY()", D.ClientID, "Streuer")
         D.Sql("UPDATE tblFahrzeugeundGeräte SET GeräteGrID = @p0 WHERE FuGID = @p1", Gruppe, D.FuGID)

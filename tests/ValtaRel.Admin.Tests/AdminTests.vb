@@ -18,7 +18,7 @@ Public Class AdminTests
     <Fact>
     Public Sub Verwaltungsseiten_laden()
         Using conn = SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, "sa", "", 5, True)
-            SQL.ExecuteSQLString("INSERT INTO tblUser (UserID, NTUser, LastClientID, isDeleted) VALUES (7, 'mmuster', 5, 0), (8, 'alt', 5, 1)", conn)
+            SQL.ExecuteSQLString("SET IDENTITY_INSERT tblUser ON; INSERT INTO tblUser (UserID, NTUser, LastClientID, isDeleted) VALUES (7, 'mmuster', 5, 0), (8, 'alt', 5, 1); SET IDENTITY_INSERT tblUser OFF", conn)
             SQL.ExecuteSQLString("INSERT INTO tblUserClientAccess (UserID, ClientID) VALUES (7, 5), (8, 5)", conn)
             SQL.ExecuteSQLString("INSERT INTO tblLogUser ([User], eingelogged) VALUES ('mmuster', GETDATE())", conn)
             SQL.ExecuteSQLString("INSERT INTO tblSQLObject (DBObjectID, DinobObjectID, CynerenObjectID, ObjectMenuDescription) VALUES (143, 143, 143, 'Bericht Personal')", conn)
@@ -140,7 +140,7 @@ Public Class AdminTests
     Public Sub Adminbefehle_laufen()
         Using conn = SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, "sa", "", 5, True)
             SQL.ExecuteSQLString("INSERT INTO tblYear ([Year]) VALUES (2025)", conn)
-            SQL.ExecuteSQLString("INSERT INTO tblUser (UserID, NTUser, LastClientID) VALUES (9, 'neu', 5)", conn)
+            SQL.ExecuteSQLString("SET IDENTITY_INSERT tblUser ON; INSERT INTO tblUser (UserID, NTUser, LastClientID) VALUES (9, 'neu', 5); SET IDENTITY_INSERT tblUser OFF", conn)
             SQL.ExecuteSQLString("INSERT INTO tblBUVersion DEFAULT VALUES", conn)
 
             ' Statistiken aktualisieren, Indizes reorganisieren, BU-Version löschen.

@@ -16,7 +16,7 @@ Public Class ShellTests
         Using conn = SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, "sa", "", 5, True)
             SQL.ExecuteSQLString("INSERT INTO tblClient (Client, ClientDescription, [Level]) VALUES ('Muster', 'Muster GmbH', 1)", conn)
             Dim lngClient = CLng(Lies(conn, "SELECT ClientID FROM tblClient").Rows(0)(0))
-            Lies(conn, "INSERT INTO tblUser (UserID, NTUser, LastClientID, ChristianName, LastName, [Timeout]) VALUES (7, 'mmuster', @p0, 'Max', 'Muster', 30)", lngClient)
+            Lies(conn, "SET IDENTITY_INSERT tblUser ON; INSERT INTO tblUser (UserID, NTUser, LastClientID, ChristianName, LastName, [Timeout]) VALUES (7, 'mmuster', @p0, 'Max', 'Muster', 30); SET IDENTITY_INSERT tblUser OFF", lngClient)
             Lies(conn, "INSERT INTO tblUserClientAccess (UserID, ClientID) VALUES (7, @p0)", lngClient)
             SQL.ExecuteSQLString("INSERT INTO tblYear ([Year]) VALUES (2025), (2026)", conn)
 

@@ -31,8 +31,7 @@ Public Class GridQuellenTests
         Dim Einsatz As Long = 0
         If Quelle.Contains("=@EinsatzID") Then
             ' the terminal: the unconfirmed deployment of the driver logged on
-            Dim u = 90000 + c
-            Zeile("dbo.tblUser", "UserID", u, "NTUser", "fahrer" & c)
+            Dim u = Zeile("dbo.tblUser", "NTUser", "fahrer" & c)
             Zeile("dbo.tblPersonaldetails", "Pers Nr", "77", "ClientID", c, "Year", lngActYear, "NTUser", "fahrer" & c)
             Zeile("dbo.[tbl Personaldaten]", "Pers Nr", "77", "ClientID", c, "Year", lngActYear, "Name", "Muster", "Vorname", "Max")
             Zeile("dbo.tblTeleEinsatzStatusTypStatic", "TeleEinsatzStatusTypID", c, "EinsatzStatusTyp", "Unbestätigt")

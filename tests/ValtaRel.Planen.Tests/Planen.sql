@@ -13,5 +13,7 @@ INSERT INTO tblSchichtTermine (ClientID, Name, Tag, Level, Schichtbeschreibung)
 INSERT INTO [tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum, Antrag)
     SELECT 1001001, 2026, 100, DATEADD(day, 2, MIN([Date])), 0 FROM tblKalenderdetails WHERE [Month] = 3 AND DayName = N'Mo'
 INSERT INTO [tbl Nachk Personal] ([Blatt Nr], Name, Std, von, bis) VALUES (SCOPE_IDENTITY(), N'124', 8.5, '18991230 07:00', '18991230 16:00')
+SET IDENTITY_INSERT dbo.[tblLohnzuschläge] ON
 INSERT INTO [tblLohnzuschläge] (LohnzuschlagID, ClientID, [Year], Lohnzuschlag, ÜStdAbfeiern) VALUES (1, 1001001, 2026, N'Überstunden', N'Überstunden abfeiern')
+SET IDENTITY_INSERT dbo.[tblLohnzuschläge] OFF
 INSERT INTO tblLohnErledigt (ClientID, [Year], Monat) VALUES (1001001, 2026, 1)

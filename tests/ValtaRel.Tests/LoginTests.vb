@@ -13,7 +13,7 @@ Public Class LoginTests
     <Fact>
     Public Sub Login_nur_mit_richtigem_Passwort_aktivem_Benutzer_und_Mandantenzugang()
         Using conn = SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, "sa", "", 5, True)
-            SQL.ExecuteSQLString("INSERT INTO tblUser (UserID, NTUser, LastClientID) VALUES (7, 'mmuster', 5), (8, 'geloescht', 5)", conn)
+            SQL.ExecuteSQLString("SET IDENTITY_INSERT tblUser ON; INSERT INTO tblUser (UserID, NTUser, LastClientID) VALUES (7, 'mmuster', 5), (8, 'geloescht', 5); SET IDENTITY_INSERT tblUser OFF", conn)
             SQL.ExecuteSQLString("UPDATE tblUser SET isDeleted = 1 WHERE UserID = 8", conn)
             SQL.ExecuteSQLString("INSERT INTO tblUserClientAccess (UserID, ClientID) VALUES (7, 5), (8, 5)", conn)
             SetValues.SetLoginPassword("mmuster", "Geheim-1", conn)

@@ -94,7 +94,7 @@ Public Class InterfacesSqlTests
             Sql(ConnSQL, "SET IDENTITY_INSERT [tbl Personaldaten] ON; INSERT INTO [tbl Personaldaten] (PersID, [Pers Nr], ClientID, [Year], Name, Vorname) VALUES (41, 'M1', 5, 2026, 'Mobil', 'Mia'); SET IDENTITY_INSERT [tbl Personaldaten] OFF")
             Sql(ConnSQL, "INSERT INTO tblPersonaldetails ([Pers Nr], ClientID, [Year], PersID) VALUES ('M1', 5, 2026, 41)")
             Sql(ConnSQL, "INSERT INTO tblWegegeldPersonal ([Pers Nr], ClientID, WegegeldID) VALUES ('M1', 5, 3)")
-            Sql(ConnSQL, "INSERT INTO tblLohnzuschläge (LohnzuschlagID, ClientID, [Year], Lohnzuschlag, Verarbeitung) VALUES (8, 5, 2026, 'Nacht', 0), (9, 5, 2026, 'Umlage', -100)")
+            Sql(ConnSQL, "SET IDENTITY_INSERT tblLohnzuschläge ON; INSERT INTO tblLohnzuschläge (LohnzuschlagID, ClientID, [Year], Lohnzuschlag, Verarbeitung) VALUES (8, 5, 2026, 'Nacht', 0), (9, 5, 2026, 'Umlage', -100); SET IDENTITY_INSERT tblLohnzuschläge OFF")
             Sql(ConnSQL, "SET IDENTITY_INSERT [tblFahrzeugeundGeräte] ON; INSERT INTO [tblFahrzeugeundGeräte] (FuGID, ClientID, [Year], Kennzeichen) VALUES (52, 5, 2026, 'WE-TB 5'); SET IDENTITY_INSERT [tblFahrzeugeundGeräte] OFF")
             Sql(ConnSQL, "INSERT INTO tblMaterial (ClientID, Material) VALUES (5, 'Splitt')")
             Sql(ConnSQL, "INSERT INTO tblLagerMaterial (ClientID, LagerID, Material, Bestand) VALUES (5, 1, 'Splitt', 10)")

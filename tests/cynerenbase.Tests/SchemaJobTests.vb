@@ -141,7 +141,7 @@ Public Class SchemaJobTests
         Using c = Conn()
             Dim k = Kataster_anlegen(c, 10)
             Dim lngClient = CInt(Wert(c, "INSERT INTO tblClient (ClientDescription) OUTPUT Inserted.ClientID VALUES (N'Land Ost')"))
-            Wert(c, "INSERT INTO tblUser (UserID, NTUser) VALUES (10, N'tester10')")
+            Wert(c, "SET IDENTITY_INSERT tblUser ON; INSERT INTO tblUser (UserID, NTUser) VALUES (10, N'tester10'); SET IDENTITY_INSERT tblUser OFF")
             Dim lngObjekt = Kataster.CreateObject(5, 1, k.Abschnitt, k.Kataster, 0, 0, 0, "", c)
             Kataster.SaveKatasterKontrolle(lngObjekt, k.Kontrollart, New Date(2026, 3, 2), New Date(2027, 3, 2), "0", New List(Of String), False, 10, 10, c)
             Dim strBackend = NeuerOrdner()
@@ -281,7 +281,7 @@ Public Class SchemaJobTests
             Assert.Equal("M-AB 12", GetValues.GetKennzeichen(lngFuG, c))
             Assert.Equal("Unimog", GetValues.GetFahrzeugbeschreibung(lngFuG, c))
 
-            Wert(c, "INSERT INTO [tbl Personaldaten] (PersID, [Pers Nr], ClientID, [Year], Name) VALUES (501, N'4711', @p0, 2026, N'Muster')", lngClient)
+            Wert(c, "SET IDENTITY_INSERT [tbl Personaldaten] ON; INSERT INTO [tbl Personaldaten] (PersID, [Pers Nr], ClientID, [Year], Name) VALUES (501, N'4711', @p0, 2026, N'Muster'); SET IDENTITY_INSERT [tbl Personaldaten] OFF", lngClient)
             Wert(c, "INSERT INTO tblWegegeldPersonal ([Pers Nr], ClientID, WegegeldID, km) VALUES (N'4711', @p0, 6, 12)", lngClient)
             Wert(c, "INSERT INTO [tbl Leistungsbereiche] (ProbNr, ClientID, [Year], Leistungsbereich) VALUES (30, @p0, 2026, N'Streuen')", lngClient)
             Assert.Equal(6, GetValues.getWegegeldID(501, lngClient, New Date(2026, 3, 2), "30", c))

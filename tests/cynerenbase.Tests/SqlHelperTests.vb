@@ -99,6 +99,9 @@ END", c)
             Dim sqlEx = Assert.Throws(Of SqlException)(Sub() cmd.ExecuteScalar())
             Assert.Equal(207, sqlEx.Number)
             Assert.Equal("Invalid column name 'gibtsnicht'.", sqlEx.Errors(0).Message)
+            ' so is an explicit value for an IDENTITY column while IDENTITY_INSERT is off (544)
+            cmd.CommandText = "INSERT INTO tblUser (UserID, NTUser) VALUES (5, 'x')"
+            Assert.Equal(544, Assert.Throws(Of SqlException)(Sub() cmd.ExecuteNonQuery()).Number)
         End Using
     End Sub
 End Class
