@@ -1164,10 +1164,11 @@ GO
 -- is in 011_ValtaRel_2_Betrieb.sql after the tables it reads).
 IF OBJECT_ID(N'dbo.tblLagerart') IS NULL
 CREATE TABLE dbo.tblLagerart (
-    LagerArtID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    LagerArtID int NOT NULL, -- the client's next number (011's "Lager verwalten": getNextNumber)
     ClientID int NOT NULL,
     Lagerart nvarchar(255) NULL,
-    Farbe nvarchar(20) NULL
+    Farbe nvarchar(20) NULL,
+    PRIMARY KEY (ClientID, LagerArtID)
 )
 GO
 

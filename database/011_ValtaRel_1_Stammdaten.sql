@@ -1123,17 +1123,20 @@ CREATE TABLE dbo.tblLagerMaterial (
 )
 GO
 
--- Stock receipts (Menge > 0) and issues (Menge < 0) of a material in a store.
+-- Stock receipts (Menge > 0) and issues (Menge < 0) of a material, as the Material page's "Zu/Abgänge verwalten"
+-- saves them: its date, material, amount and remark (no store; the year is the date's, by which it lists them).
 IF OBJECT_ID(N'dbo.tblLager') IS NULL
 CREATE TABLE dbo.tblLager (
     LagerID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     ClientID int NOT NULL,
-    [Year] int NOT NULL,
-    LagerArtID int NOT NULL,
+    [Year] AS YEAR(Datum),
+    LagerArtID int NULL,
     Material nvarchar(255) NULL,
     Datum datetime NULL,
     Menge float NULL,
-    [User] nvarchar(100) NULL
+    Bemerkung nvarchar(255) NULL,
+    [User] nvarchar(100) NULL,
+    [Timestamp] datetime NULL
 )
 GO
 

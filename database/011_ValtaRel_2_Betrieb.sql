@@ -314,21 +314,22 @@ CREATE TABLE dbo.tblfreieLagerausgabe (
 )
 GO
 
--- The stock of a material's store place per year: its receipts and issues (tblLager, "Zu/Abgänge") less the
--- free issues from that store (tblfreieLagerausgabe). 003's SetValues names it too; it stands here, after the tables
--- it reads.
+-- The stock of a material's store place per year: its receipts and issues (tblLager, "Zu/Abgänge"; one saved
+-- without a store counts at the material's first store place) less the free issues from that store
+-- (tblfreieLagerausgabe). 003's SetValues names it too; it stands here, after the tables it reads.
 IF OBJECT_ID(N'dbo.vw_LagerMaterialJahressummen') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_LagerMaterialJahressummen AS
 SELECT lm.LagerMatID, lm.LagerID, lm.ClientID, lm.Material, y.[Year], m.Einheit, ISNULL(m.KraftstoffID, 0) AS KraftstoffID,
     ISNULL(m.[Delete], 0) AS isDeleted, lm.Material + N'' ('' + ISNULL(l.Lagerart, N'''') + N'')'' AS Kombo,
     ISNULL((SELECT SUM(z.Menge) FROM dbo.tblLager z
-        WHERE z.ClientID = lm.ClientID AND z.Material = lm.Material AND z.LagerArtID = lm.LagerID AND z.[Year] = y.[Year]), 0)
+        WHERE z.ClientID = lm.ClientID AND z.Material = lm.Material AND z.[Year] = y.[Year] AND (z.LagerArtID = lm.LagerID
+            OR z.LagerArtID IS NULL AND lm.LagerMatID = (SELECT MIN(e.LagerMatID) FROM dbo.tblLagerMaterial e WHERE e.ClientID = lm.ClientID AND e.Material = lm.Material))), 0)
     - ISNULL((SELECT SUM(f.Menge) FROM dbo.tblfreieLagerausgabe f
         WHERE f.ClientID = lm.ClientID AND f.Material = lm.Material AND f.LagerArtID = lm.LagerID AND f.[Year] = y.[Year]), 0) AS Restmeng
 FROM dbo.tblLagerMaterial lm
     CROSS JOIN dbo.tblYear y
     LEFT JOIN dbo.tblMaterial m ON m.ClientID = lm.ClientID AND m.Material = lm.Material
-    LEFT JOIN dbo.tblLagerart l ON l.LagerArtID = lm.LagerID')
+    LEFT JOIN dbo.tblLagerart l ON l.ClientID = lm.ClientID AND l.LagerArtID = lm.LagerID')
 GO
 
 -- Stock issues billed in a cost statement (Kostenaufstellung); such an issue is locked ("gebl").

@@ -67,7 +67,8 @@ Public Class RessourcenmanagerTests
     ''' <summary>A material on a store place of the client for the year (what the page's material list shows).</summary>
     Private Function Lagermaterial(Material As String, Euro As Decimal) As Long
         Zeile("dbo.tblMaterial", "ClientID", lngActClientID, "Material", Material, "Einheit", "t", "Euro", Euro)
-        Dim lager = Zeile("dbo.tblLagerart", "ClientID", lngActClientID, "Lagerart", "Hof")
+        Dim lager = 1 ' the client's first store ("Lager verwalten" numbers them)
+        Zeile("dbo.tblLagerart", "LagerArtID", lager, "ClientID", lngActClientID, "Lagerart", "Hof")
         Zeile("dbo.tblLagerMaterial", "ClientID", lngActClientID, "LagerID", lager, "Material", Material)
         Wert("IF NOT EXISTS (SELECT 1 FROM dbo.tblYear WHERE [Year] = @y) INSERT INTO dbo.tblYear ([Year]) VALUES (@y)", "@y", lngActYear)
         Return lager

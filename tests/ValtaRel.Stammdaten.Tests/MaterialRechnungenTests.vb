@@ -1,7 +1,7 @@
 ' Material (DBObjectID 21, Flexi source 9) and Kreditorenrechnungen (DBObjectID 104, Flexi source 34) save through
 ' Mod_Save.SaveData as their pages call it (compiled here): a new record with the client, year and user columns its
-' table has, then a change; the material's price history and its stock per store place (the Lager tab's statement);
-' the supplier invoice deleted by the page's statement.
+' table has, then a change; the material's price history and its stock per store place (the page's Lager tab);
+' the supplier invoice deleted by the page's statement; the Material page's store and stock editors (UC_EditTableValues).
 Public Class MaterialRechnungenTests
     Implements IClassFixture(Of SqlServerFixture)
 
@@ -34,21 +34,44 @@ Public Class MaterialRechnungenTests
             Assert.Equal(New Date(2026, 6, 30), CDate(Historie.Rows(0)("GueltigBis")))
             Assert.True(IsDBNull(Historie.Rows(1)("GueltigBis")))
 
-            ' SetMateriallager: stock of a store place = receipts less issues of the year
-            Wert("INSERT INTO tblLagerart (ClientID, Lagerart, Farbe) VALUES (@C, N'Halle 1', N'#14A4F9');
-                  INSERT INTO tblLagerMaterial (ClientID, LagerID, Material, LagerMatPuffer) VALUES (@C, 1, N'Streusalz', 100);
-                  INSERT INTO tblLager (ClientID, [Year], LagerArtID, Material, Menge, Datum) VALUES (@C, @J, 1, N'Streusalz', 500, '20260110'), (@C, @J, 1, N'Streusalz', -120, '20260120')",
-                 conn, "@C", Mandant, "@J", Jahr)
-            Using cmd As New SqlClient.SqlCommand("SELECT IIf(Len([tblLagerart].[Lagerart])>19,Left([tblLagerart].[Lagerart],19)+'...',[tblLagerart].[Lagerart]) AS LAGER, tblLagerMaterial.Material, tblLagerMaterial.LagerMatPuffer AS PUFFER, tblLagerMaterial.LagerID, tblLagerart.Farbe, vw_LagerMaterialJahressummen.Restmeng, vw_LagerMaterialJahressummen.Einheit
-                FROM vw_LagerMaterialJahressummen INNER JOIN (tblLagerMaterial INNER JOIN tblLagerart ON (tblLagerart.ClientID = tblLagerMaterial.ClientID) AND (tblLagerMaterial.LagerID = tblLagerart.LagerArtID)) ON (tblLagerMaterial.ClientID = vw_LagerMaterialJahressummen.ClientID) AND (vw_LagerMaterialJahressummen.LagerMatID = tblLagerMaterial.LagerMatID)
-                WHERE (((tblLagerMaterial.Material)=@Material) AND ((vw_LagerMaterialJahressummen.Year)=" & Jahr & ") AND ((tblLagerart.ClientID)=" & Mandant & "))", conn)
-                Wert("INSERT INTO tblYear ([Year]) VALUES (@J)", conn, "@J", Jahr)
-                cmd.Parameters.AddWithValue("@Material", "Streusalz")
-                Dim r = Ergebnisse(cmd)(0).Rows(0)
-                Assert.Equal({"Halle 1", "380", "kg"}, {CStr(r("LAGER")), CStr(r("Restmeng")), CStr(r("Einheit"))})
-            End Using
+            ' the page's "Lager verwalten": a new store under the number getNextNumber gives; "Zu/Abgänge verwalten": a receipt
+            ' of 20 and an issue of 3 (listed by their date's year); SetMateriallager: the store place's stock 17
+            Dim Maske = Seite(Of MainPage_Material)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Dim Lager = Editor(Maske, "MI_EditMateriallager_Click", New Dictionary(Of String, String) From {{"Lagerart", "Halle 1"}})
+            Dim LagerID As Long = Wert("SELECT LagerArtID FROM tblLagerart WHERE ClientID = @C AND Lagerart = N'Halle 1'", conn, "@C", Mandant)
+            Assert.Equal(Split(Lager.DicTableFields("LagerArtID"), "++")(0), CStr(LagerID))
+            Wert("INSERT INTO tblLagerMaterial (ClientID, LagerID, Material, LagerMatPuffer) VALUES (@C, @L, N'Streusalz', 100);
+                  IF NOT EXISTS (SELECT 1 FROM tblYear WHERE [Year] = @J) INSERT INTO tblYear ([Year]) VALUES (@J)", conn, "@C", Mandant, "@L", LagerID, "@J", Jahr)
+            Dim Zugaenge = Editor(Maske, "MI_EditMaterialZugänge_Click",
+                                  New Dictionary(Of String, String) From {{"Datum", "10.01." & Jahr}, {"Material", "Streusalz"}, {"Menge", "20"}, {"Bemerkung", "Lieferung"}},
+                                  New Dictionary(Of String, String) From {{"Datum", "20.01." & Jahr}, {"Material", "Streusalz"}, {"Menge", "-3"}})
+            Assert.Equal(2, Zugaenge.DG.Items.Count)
+            Aufruf(Maske, "SetMateriallager")
+            Dim Platz As UC_ElementAssigned = Maske.SP_Materiallager.Children(0)
+            Assert.Equal({"Halle 1", "17 kg"}, {Platz.UC_Title, Platz.UC_SubTitleRight})
         End Using
     End Sub
+
+    ''' <summary>UC_EditTableValues as the page's menu entry opens it (SwitchLockScreen), new entries typed in: "Neu", the
+    ''' fields, "Speichern".</summary>
+    Private Shared Function Editor(Maske As Object, Menue As String, ParamArray Eintraege() As Dictionary(Of String, String)) As UC_EditTableValues
+        Aufruf(Maske, Menue, Nothing, Nothing)
+        Using Folge As New Dispatcherfolge
+            Dim UC As New UC_EditTableValues
+            Folge.Abarbeiten()
+            For Each Werte In Eintraege
+                Aufruf(UC, "BtnAddNew_Click", Nothing, Nothing)
+                Folge.Abarbeiten()
+                For Each Feld As StackPanel In UC.SP_NewFields.Children
+                    If Werte.ContainsKey(CStr(Feld.Tag)) Then Eingabe(Feld.Children(1)).Text = Werte(CStr(Feld.Tag))
+                Next
+                Aufruf(UC, "BtnSaveNew_Click", Nothing, Nothing)
+                Folge.Abarbeiten()
+            Next
+            Return UC
+        End Using
+    End Function
 
     <Fact>
     Public Sub Kreditorenrechnung_speichern_und_loeschen()

@@ -69,6 +69,37 @@ Partial Public Class MainPage_Fremdgeraete
     Friend GrSplit_Horizontal, GrSplit_Vertical As GridSplitter
 End Class
 
+Partial Public Class SubPage_FahrzeugeUndGeraete_Aendern
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "SubPage_FahrzeugeUndGeraete_Preiseaendern.xaml")
+    End Sub
+    Friend Grid_Page As Grid
+    Friend TeBloTitle, TeBlo_TitleElements, TeBloSpeichern As TextBlock
+    Friend SP_Elements, SP_Spezial1 As StackPanel
+    Friend UC_Preis, UC_txtProzente, UC_Extern As UC_TextboxNumbers
+    Friend btnCalcExtern, btnAbort, btnSave As Button
+    Friend CBInfo As Object
+    Friend brdLoading As Border
+End Class
+
+Partial Public Class UC_EditTableValues
+    Inherits UserControl
+    Public Sub New()
+        XamlStandIn.Load(Me, "uc_edittablevalues.xaml")
+    End Sub
+    Friend Grid_Page As Grid
+    Friend Col As ColumnDefinition
+    Friend TeBloTitle, TeBloCounter As TextBlock
+    Friend MATC As MetroAnimatedTabControl
+    Friend MTI_List, MTI_AddNew As MetroTabItem
+    Friend brdList As Border
+    Friend DG As DataGrid
+    Friend SP_Search, SP_NewFields As StackPanel
+    Friend btnAddNew, btnSave, btnBack, btnSaveNew As Button
+    Friend UC_AddNew As UC_TextboxText
+End Class
+
 Partial Public Class SubPage_Lieferanten_Ansprechpartner
     Inherits Page
     Public Sub New()

@@ -99,6 +99,12 @@ Public Class UC_TextboxSearch
         MyBase.New(New TextBox)
     End Sub
 End Class
+Public Class UC_TextboxSearchFlexi
+    Inherits UC_Eingabe
+    Public Sub New()
+        MyBase.New(New TextBox)
+    End Sub
+End Class
 Public Class UC_TextboxPassword
     Inherits UC_Eingabe
     Public Sub New()
@@ -346,17 +352,6 @@ Public Class MainWindow
     Inherits MahApps.Metro.Controls.MetroWindow
     Public BrdStatusInfo As New Border, ImgStatusInfo As New Image, TeBloStatusInfo As New TextBlock, btnCloseStatusInfo As New Button, MI_OpenNotice As New MenuItem
     Public TabControl_Main As New TabControl
-End Class
-Public Class UC_EditTableValues
-
-
-
-    Inherits UserControl
-    Public strEditTable, strTitle, strTitleForNew, strQuery, strError As String
-    Public DicTableFields, strlst As Object
-    Public boolError, ShowOnlyNew As Boolean
-    Public Sub SetValues(ParamArray a() As Object)
-    End Sub
 End Class
 Public Class Page_CheckAndShowMassenänderung : Inherits Page : End Class
 Public Class SubPage_Personaldaten_Wegegeld : Inherits Page : End Class

@@ -205,7 +205,7 @@ Namespace Global.System.Windows
         Public Shared Function GetChildren(o As Object) As IEnumerable
             Dim lst As New List(Of Object)
             For Each name In {"Children", "Items"}
-                Dim p = o.GetType().GetProperty(name)
+                Dim p = o.GetType().GetProperties().FirstOrDefault(Function(x) x.Name = name) ' the grid's Items shadows ItemsControl's
                 If p IsNot Nothing AndAlso TypeOf p.GetValue(o) Is IEnumerable Then lst.AddRange(CType(p.GetValue(o), IEnumerable).Cast(Of Object))
             Next
             For Each name In {"Content", "Child", "Header"}
@@ -330,6 +330,12 @@ Namespace Global.System.Windows.Media
         Public Shared Function GetParent(o As Object) As DependencyObject
             Return LogicalTreeHelper.GetParent(o)
         End Function
+        Public Shared Function GetChildrenCount(o As DependencyObject) As Integer
+            Return LogicalTreeHelper.GetChildren(o).Cast(Of Object).Count
+        End Function
+        Public Shared Function GetChild(o As DependencyObject, i As Integer) As DependencyObject
+            Return TryCast(LogicalTreeHelper.GetChildren(o).Cast(Of Object).ElementAt(i), DependencyObject)
+        End Function
     End Class
 End Namespace
 
@@ -425,6 +431,16 @@ Namespace Global.System.Windows.Navigation
     End Class
 End Namespace
 
+Namespace Global.System.Windows.Data
+    Public Class Binding
+        Public Sub New(Path As String)
+            Me.Path = Path
+        End Sub
+        Public Property Path As String
+        Public Property StringFormat As String
+    End Class
+End Namespace
+
 Namespace Global.System.Windows.Input
 
     Public Class MouseEventArgs : Inherits RoutedEventArgs : End Class
@@ -441,6 +457,9 @@ Namespace Global.System.Windows.Input
     Public Class KeyEventArgs
         Inherits RoutedEventArgs
         Public Property Key As Key
+    End Class
+    Public Class Cursors
+        Public Shared ReadOnly Property Hand As New Object
     End Class
 End Namespace
 
@@ -740,7 +759,8 @@ Namespace Global.System.Windows.Controls
         Inherits ItemsControl
         Public Property IsOpen As Boolean
     End Class
-    ''' <summary>The grid of a page (UC_Flexi's DGMain): its rows as DataRowViews of ItemsSource.</summary>
+    ''' <summary>The grid of a page (UC_Flexi's DGMain, UC_EditTableValues' list): its rows as DataRowViews of ItemsSource,
+    ''' the columns its code adds.</summary>
     Public Class DataGrid
         Inherits Selector
         Public Shadows ReadOnly Property Items As IList
@@ -748,11 +768,67 @@ Namespace Global.System.Windows.Controls
                 Return Liste()
             End Get
         End Property
+        Public ReadOnly Property Columns As New List(Of DataGridColumn)
+        Public Property HeadersVisibility As DataGridHeadersVisibility
+        Public Property ColumnHeaderHeight As Double
+        Public Property CanUserAddRows As Boolean
+        Public Property CanUserResizeRows As Boolean
+        Public Property AutoGenerateColumns As Boolean
+        Public Property IsReadOnly As Boolean
+        Public Property VerticalScrollBarVisibility As ScrollBarVisibility
+        Public ReadOnly Property ItemContainerGenerator As New ItemContainerGenerator
         Public Sub ScrollIntoView(a As Object, Optional b As Object = Nothing)
         End Sub
         Public Sub UnselectAll()
             SelectedIndex = -1
         End Sub
+        Public Sub BeginEdit()
+        End Sub
+        Public Event KeyUp(sender As Object, e As Input.KeyEventArgs)
+        Public Event MouseRightButtonUp(sender As Object, e As Input.MouseButtonEventArgs)
+    End Class
+    Public Enum DataGridHeadersVisibility
+        All
+        None
+    End Enum
+    Public Enum ScrollBarVisibility
+        Disabled
+        Auto
+        Hidden
+        Visible
+    End Enum
+    ''' <summary>The row and cell containers: the stand-in grid makes none.</summary>
+    Public Class ItemContainerGenerator
+        Public Function ContainerFromItem(item As Object) As DependencyObject
+            Return Nothing
+        End Function
+        Public Function ContainerFromIndex(index As Integer) As DependencyObject
+            Return Nothing
+        End Function
+    End Class
+    Public Class DataGridRow : Inherits Control : End Class
+    Public Class DataGridCell : Inherits Control : End Class
+    Public Class DataGridCellsPresenter
+        Inherits ItemsControl
+        Public ReadOnly Property ItemContainerGenerator As New ItemContainerGenerator
+    End Class
+    Public Class DataGridColumn
+        Public Property Header As Object
+        Public Property Width As Double
+        Public Property IsReadOnly As Boolean
+        Public Property CellStyle As Object
+    End Class
+    Public Class DataGridTextColumn
+        Inherits DataGridColumn
+        Public Property Binding As Data.Binding
+    End Class
+    Public Class DataGridComboBoxColumn
+        Inherits DataGridColumn
+        Public Property EditingElementStyle As Object
+        Public Property ItemsSource As Object
+        Public Property SelectedValueBinding As Object
+        Public Property DisplayMemberPath As String
+        Public Property SelectedValuePath As String
     End Class
 End Namespace
 
