@@ -1,6 +1,6 @@
 ' Ressourcenmanager (1) and Ressourcen buchen (106), through the pages' own code: the type choice reloads the
 ' resource list (RB_M/RB_F/RB_A with their XAML tags), the page's temp table and grid 1 with the billed issues
-' locked, grid 35, the material price (MaterialAbgang) and the delete with its recalculation (MaterialRecalc).
+' locked and the cost unit and centre as "code | name", grid 35, the material price (MaterialAbgang) and the delete with its recalculation (MaterialRecalc).
 Imports System.Windows.Controls
 
 <Collection("Betrieb")>
@@ -41,10 +41,14 @@ Public Class RessourcenmanagerTests
 
     <Fact>
     Public Sub Tabelle_und_Grid_mit_abgerechneten_Ausgaben()
-        NeuerMandant()
+        Dim c = NeuerMandant()
         Dim offen = Ausgabe("Sand", #3/2/2026#, 2)
         Dim abgerechnet = Ausgabe("Kies", #3/1/2026#, 5)
         Zeile("dbo.tblAbrechnBerichte", "FreieLagerID", abgerechnet, "ClientID", lngActClientID)
+        ' the open issue's cost unit and cost centre, as the page's lists offer them
+        Wert("UPDATE dbo.tblfreieLagerausgabe SET VerwHausID = @kt, VerwKostenstID = @ks WHERE FreieLagerID = @id", "@id", offen,
+             "@kt", Zeile("dbo.tblVerwKategorie", "ClientID", c, "Year", lngActYear, "VerwCode", "5100", "VerwBeschreib", "Winterdienst", "VerwEbene", 4),
+             "@ks", Zeile("dbo.tblVerwKostenstelle", "ClientID", c, "Year", lngActYear, "VerwKostenstCode", "KS-1", "VerwKostenstBeschreib", "Bauhof"))
         Dim p As New MainPage_Ressourcenmanager
         p.FillTempTable()
 
@@ -52,6 +56,12 @@ Public Class RessourcenmanagerTests
         Assert.Equal({offen, abgerechnet}, dt.AsEnumerable.Select(Function(r) CLng(r("FreieLagerID"))))
         Assert.Equal({"frei", "gebl"}, dt.AsEnumerable.Select(Function(r) CStr(r("blockedFlag"))))
         Assert.Equal({"Sand", "02.03.2026"}, {CStr(dt.Rows(0)("Ressource")), CStr(dt.Rows(0)("DatDate"))})
+
+        ' the page's grid as its start lays it out (SetDGMainIndividualLayout): "code | name", blank for none, ✔ for the billed
+        p.UC_Flexi.BuildGrid(strActModul, p.MainPagePropertys.lngSourceID, p.MainPagePropertys.lngDBObjectID)
+        SetDGMainIndividualLayout(p.UC_Flexi.GetDT, p.UC_Flexi.GetDGMain)
+        Assert.Equal({"5100 | Winterdienst", "KS-1 | Bauhof", "", ""}, p.UC_Flexi.GetDT.AsEnumerable.SelectMany(Function(r) {CStr(r("Kostenträger")), CStr(r("Kostenstelle"))}).ToArray())
+        Assert.Equal({"", "✔"}, p.UC_Flexi.GetDT.AsEnumerable.Select(Function(r) CStr(r("blockedFlag"))))
     End Sub
 
     <Fact>

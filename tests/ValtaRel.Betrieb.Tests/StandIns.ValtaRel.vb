@@ -6,7 +6,8 @@ Imports System.Windows
 Imports System.Windows.Controls
 
 ''' <summary>The grid of a page: BuildGrid runs the grid source of Base.db (as GetFlexiTableSource gives it) on the
-''' SQL Server stand-in and shows its rows; SetFocusonID selects the row of an ID (first column), else the first.</summary>
+''' SQL Server stand-in and shows its rows, a column for each of the source's tblFlexiColumns headed by its ColumnName (as
+''' SetDatagridStyles makes them); SetFocusonID selects the row of an ID (first column), else the first.</summary>
 Public Class UC_Flexi
     Inherits UserControl
     Public DGMain As New DataGrid
@@ -28,6 +29,17 @@ Public Class UC_Flexi
         DGMain.Items.Clear()
         DGMain.Items.AddRange(dt.DefaultView.Cast(Of Object))
         DGMain.ItemsSource = dt.DefaultView
+        DGMain.Columns.Clear()
+        Using conn As New System.Data.SQLite.SQLiteConnection("Data Source=" & IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Base.db") & ";Read Only=True"),
+              cmd As New System.Data.SQLite.SQLiteCommand("SELECT ColumnName FROM tblFlexiColumns WHERE FlexiSourceID = @id ORDER BY OrderPosition", conn)
+            conn.Open()
+            cmd.Parameters.AddWithValue("@id", SourceID)
+            Using rd = cmd.ExecuteReader()
+                While rd.Read()
+                    DGMain.Columns.Add(New DataGridColumn With {.Header = rd.GetString(0)})
+                End While
+            End Using
+        End Using
         If FocusID > 0 Then SetFocusonID(FocusID)
     End Sub
     Public Sub SetFocusonID(ID As Long, Optional i As Integer = 0, Optional s As String = "", Optional b As Boolean = False)
