@@ -1553,12 +1553,13 @@ CREATE TABLE dbo.tblWegegeld (
 )
 GO
 
--- The staff grid (Flexi source 4) and the page's fields: a person with its details of the year.
+-- The staff grid (Flexi source 4) and the page's fields: a person with its details of the year (a price not set
+-- given as 0, as "Preise ändern" reads it).
 IF OBJECT_ID(N'dbo.vw_PersonaldatenStammdaten') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_PersonaldatenStammdaten AS
 SELECT p.*, p.[Pers Nr] AS PersNr, p.Name + N'', '' + ISNULL(p.Vorname, N'''') AS NameVorname, d.NTUser, d.KolID, d.BetriebsID, d.VerwFachberID,
     d.Tätigkeit, d.Kostenstelle, d.Personengruppe, d.Kommentar, d.Kennzeichen, d.PersSpecialSchalter, d.Geburtstag, d.[beschäftigt seit],
-    d.Urlaubsanspruch, d.Resturlaub, d.ÜStdVortrag, d.Euro, d.PersExtern, d.SchwerbehindertenUrlaub, d.VerwKostenstID, d.SaisonVon, d.SaisonBis,
+    d.Urlaubsanspruch, d.Resturlaub, d.ÜStdVortrag, ISNULL(d.Euro, 0) AS Euro, ISNULL(d.PersExtern, 0) AS PersExtern, d.SchwerbehindertenUrlaub, d.VerwKostenstID, d.SaisonVon, d.SaisonBis,
     d.Dienstzeitseit, d.BeginnATZ, d.Freisetzung, d.ModellID, d.RAZMin, d.RAZMax, d.Lohngruppe, d.LohngruppeZuschlagsrelevant, d.WochenAZ,
     d.Lohnverarbeitung, d.IsTagegeld, d.SchnittID, d.TBID, d.RessourceGruppe, d.RessourceNr, d.RepPin, d.Transponder, d.PZELogik,
     d.KommtRundung, d.GehtRundung, d.KommtPuffer, d.GehtPuffer, d.PZEVerarbeitung, d.Pausenregel
@@ -1855,12 +1856,18 @@ FROM dbo.tblTanken t
     LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.ClientID = t.ClientID AND f.[Year] = t.[Year] AND f.Kennzeichen = t.Kennzeichen')
 GO
 
--- The vehicles with their group and the plausibility notes on their prices (none when a price is set); for 005's
--- vehicle sheet also their department, cost centre and Sachkonto, the write-off of the row's year and the value left
--- after it (as FahrzeugUndGeraete_getYearlyWriteOff), and whether an inspection date is open.
+-- The vehicles with their group and the plausibility notes on their prices (none when a price is set; a price not
+-- set is given as 0, as "Preise ändern" reads it); for 005's vehicle sheet also their department, cost centre and
+-- Sachkonto, the write-off of the row's year and the value left after it (as FahrzeugUndGeraete_getYearlyWriteOff),
+-- and whether an inspection date is open.
 IF OBJECT_ID(N'dbo.vw_FahrzeugundGeräte') IS NULL
 EXEC(N'CREATE VIEW dbo.[vw_FahrzeugundGeräte] AS
-SELECT f.*, g.Gerätegruppe,
+SELECT f.FuGID, f.ClientID, f.[Year], f.Kennzeichen, f.Fahrzeugbeschreibung, f.Hersteller, f.Zulassung, f.Fahrgestellnummer, f.KENummer,
+    f.JAP, f.Sonstiges, f.Kommentar, f.GeräteGrID, f.Kostenstelle, f.VerwKostenstID, f.SchnittID, f.TankID, f.TBID, f.RessourceGruppe,
+    f.RessourceNr, f.Breite, f.heimTanker, f.FuerReporter, f.Anschaffungsdatum, f.Anschaffungspreis, f.NutzungsdauerJahre,
+    f.BetriebsstdJahr, f.BetriebsstoffeStd, f.ReparaturJahr, ISNULL(f.Preis, 0) AS Preis, ISNULL(f.Extern, 0) AS Extern, f.txtProzente,
+    f.Preishinweis, f.Löschen, f.BetriebsID, f.aktKMStand, f.aktBetrStand, f.VerwHausID, f.EigeneJD, f.für, f.KartenFugID,
+    f.BaujahrDatum, f.Subunternehmer, f.DAU, f.Buchungsregister, f.[User], f.[Timestamp], g.Gerätegruppe,
     CASE WHEN ISNULL(f.Preis, 0) = 0 THEN N''Kein interner Preis'' END AS PlausiInternPreis,
     CASE WHEN ISNULL(f.Extern, 0) = 0 THEN N''Kein externer Preis'' END AS PlausiExternPreis,
     f.Kennzeichen + N'' '' + ISNULL(f.Fahrzeugbeschreibung, N'''') AS Kombo,

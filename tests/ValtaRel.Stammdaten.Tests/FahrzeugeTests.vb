@@ -1,7 +1,7 @@
 ' Fahrzeuge und Geräte (DBObjectID 18, Flexi source 5) through the page's own code and XAML: a vehicle of the grid shown
 ' in its fields, a changed Kennzeichen (the page asks, its recorded work follows) saved by MainPage_FahrzeugeUndGeraete.9's
 ' SQL_SaveOrUpdate in its transaction, a new vehicle, one without Kennzeichen refused with the page's message; its
-' write-off per year, the prices recalculated; the page's start procedures (prices of the price history, notes merged).
+' write-off per year, the prices recalculated, "Preise ändern" on a vehicle without prices; the page's start procedures (prices of the price history, notes merged).
 Imports System.Data.SqlClient
 
 Public Class FahrzeugeTests
@@ -39,6 +39,11 @@ Public Class FahrzeugeTests
             Dim Neu As Long = Aufruf(Maske, "SaveWithoutLockScreen")
             Assert.True(Neu > ID)
             Assert.Equal({"M-AB 2", "Radlader", "0", CStr(Mandant), CStr(Jahr)}, Ergebnisse("SELECT Kennzeichen, Fahrzeugbeschreibung, CAST(CAST(Preis AS int) AS nvarchar(10)), ClientID, [Year] FROM tblFahrzeugeundGeräte WHERE FuGID = " & Neu, conn)(0).Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
+            ' a vehicle stored without prices: "Preise ändern" (OpenChangePreise's page) on it shows 0 €
+            Dim OhnePreis As Long = Wert("INSERT INTO tblFahrzeugeundGeräte (ClientID, [Year], Kennzeichen) VALUES (@C, @J, N'M-AB 3'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
+            Maske.UC_Flexi.BuildGrid(strActModul, 5, 18, True, OhnePreis)
+            Dim Preise As New SubPage_FahrzeugeUndGeraete_Aendern
+            Assert.Equal("Intern: 0,00€ | Differenz: 0% | Extern: 0,00€", CType(CType(Preise.SP_Elements.Children.Single(), UC_ElementAssigned).GrObjects.Children(0), TextBlock).Text)
             Maske.btnNew_Click(Nothing, Nothing)
             Eingabe(Maske.UC_Fahrzeugbeschreibung).Text = "Anhänger"
             Meldungen.Clear()
