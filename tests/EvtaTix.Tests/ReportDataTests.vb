@@ -99,7 +99,7 @@ Public Class ReportDataTests
     ' call on Tuesday 31st, 6 h on 1 April (in the week of the 31st).
     <Fact>
     Public Sub Lohndaten_143_und_Einzel_PDFs_je_Person()
-        Sql("INSERT INTO dbo.tblUser (UserID, NTUser) VALUES (7, 'mmuster')")
+        Sql("SET IDENTITY_INSERT dbo.tblUser ON; INSERT INTO dbo.tblUser (UserID, NTUser) VALUES (7, 'mmuster'); SET IDENTITY_INSERT dbo.tblUser OFF")
         Sql("INSERT INTO dbo.[tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname) VALUES ('P7', 5, 2026, 'Muster', 'Max')")
         Sql("INSERT INTO dbo.tblPersonaldetails ([Pers Nr], ClientID, [Year], NTUser, Urlaubsanspruch) VALUES ('P7', 5, 2026, 'mmuster', 30)")
         Sql("INSERT INTO dbo.[tblÜberstundenVorjahr] (Name, ClientID, [Year], UTage, ÜStd) VALUES ('P7', 5, 2026, 5, 10)")

@@ -102,6 +102,9 @@ END", c)
             ' a negative length in LEFT (CHARINDEX of a missing separator, less 1) is refused (537)
             sqlEx = Assert.Throws(Of SqlException)(Sub() Call New SqlCommand("SELECT LEFT(N'abc', CHARINDEX(N'|', N'abc') - 1)", c).ExecuteScalar())
             Assert.Equal({"537: Invalid length parameter passed to the LEFT or SUBSTRING function."}, sqlEx.Errors.Cast(Of SqlError).Select(Function(e) e.Number & ": " & e.Message))
+            ' an explicit value for an IDENTITY column while IDENTITY_INSERT is off is refused (544)
+            cmd.CommandText = "INSERT INTO tblUser (UserID, NTUser) VALUES (5, 'x')"
+            Assert.Equal(544, Assert.Throws(Of SqlException)(Sub() cmd.ExecuteNonQuery()).Number)
         End Using
     End Sub
 End Class
