@@ -99,7 +99,7 @@ public sealed partial class Session : IDisposable
             foreach (var t in temps.Where(t => t.StartsWith('#'))) Raw($"DROP TABLE temp.\"{t}\"");
         }
         catch { }
-        _noCount = false; _fmtOnly = false; _bulk = null; IdentityInsert = null; TableVars.Clear();
+        _noCount = false; _fmtOnly = false; _browse = false; _bulk = null; IdentityInsert = null; TableVars.Clear();
         // sp_reset_connection: back to the login's database and language (the client expects no ENVCHANGE)
         if (!string.Equals(Database, _loginDatabase, StringComparison.OrdinalIgnoreCase)) try { Open(_loginDatabase); } catch (TsqlException) { }
         SetLanguage(string.IsNullOrEmpty(_loginLanguage) ? "us_english" : _loginLanguage);
@@ -779,6 +779,7 @@ public sealed partial class Session : IDisposable
         {
             case "NOCOUNT": _noCount = val != null && val.Is("ON"); break;
             case "FMTONLY": _fmtOnly = val != null && val.Is("ON"); break;
+            case "NO_BROWSETABLE": _browse = val != null && val.Is("ON"); break;
             case "DATEFIRST": DateFirst = (int)Conv.ToLong(val.Text); break;
             case "LANGUAGE": SetLanguage(val.Text); break;
             case "IDENTITY_INSERT": IdentityInsert = val.Is("ON") ? toks[^2].Text : null; break; // SET IDENTITY_INSERT [dbo.]t ON|OFF
@@ -964,6 +965,7 @@ public sealed partial class Session : IDisposable
         var decl = new string[n];
         var identity = new bool[n];
         var baseCol = new string[n];
+        var tables = new List<string>(); var tableNum = new int[n]; var status = new byte[n]; var computed = new bool[n];
         bool first = true;
         while (!metadataOnly && r.Read())
         {
@@ -977,14 +979,22 @@ public sealed partial class Session : IDisposable
         {
             var schema = r.GetSchemaTable();
             var cache = new Dictionary<string, Dictionary<string, string>>(StringComparer.OrdinalIgnoreCase);
+            var roles = new Dictionary<string, Dictionary<string, (bool key, bool computed)>>(StringComparer.OrdinalIgnoreCase);
             for (int i = 0; i < n && i < schema.Rows.Count; i++)
             {
                 var tbl = schema.Rows[i]["BaseTableName"] as string; var col = schema.Rows[i]["BaseColumnName"] as string;
+                status[i] = 0x04; // browse mode: an expression, unless a table's column
                 if (string.IsNullOrEmpty(tbl) || string.IsNullOrEmpty(col)) continue;
                 baseCol[i] = col;
                 if (!cache.TryGetValue(tbl, out var types)) cache[tbl] = types = ColumnTypes(tbl);
                 if (types.TryGetValue(col, out var full) && !string.IsNullOrEmpty(full)) decl[i] = full;
                 identity[i] = string.Equals(IdentityColumn(tbl), col, StringComparison.OrdinalIgnoreCase);
+                if (!roles.TryGetValue(tbl, out var role)) roles[tbl] = role = ColumnRoles(tbl);
+                role.TryGetValue(col, out var ro);
+                computed[i] = ro.computed;
+                if (!tables.Contains(tbl, StringComparer.OrdinalIgnoreCase)) tables.Add(tbl);
+                tableNum[i] = tables.FindIndex(t => string.Equals(t, tbl, StringComparison.OrdinalIgnoreCase)) + 1;
+                status[i] = (byte)((ro.key ? 0x08 : 0) | (string.Equals(r.GetName(i), col, StringComparison.OrdinalIgnoreCase) ? 0 : 0x20));
             }
         }
         catch { }
@@ -996,19 +1006,20 @@ public sealed partial class Session : IDisposable
             // SQLite's text of an unnamed expression, which SQL Server sends without a name
             if (!IsPlainName(name) && !string.Equals(name, baseCol[i], StringComparison.OrdinalIgnoreCase)) name = "";
             var t = TypeOf(decl[i], rows, i);
-            t.Identity = identity[i];
+            t.Identity = identity[i]; t.Computed = computed[i];
             cols.Add((name, t));
         }
-        SendTable(cols, rows, w, doneTok);
+        SendTable(cols, rows, w, doneTok, _browse ? tw => tw.BrowseInfo(tables, tableNum, status, baseCol) : null);
     }
 
     /// <summary>One result set: COLMETADATA, the rows, DONE with the row count.</summary>
-    void SendTable(List<(string, TdsType)> cols, List<object[]> rows, TokenWriter w, byte doneTok)
+    void SendTable(List<(string, TdsType)> cols, List<object[]> rows, TokenWriter w, byte doneTok, Action<TokenWriter> browseInfo = null)
     {
         var tw = new TokenWriter();
         try
         {
             tw.ColMetadata(cols);
+            browseInfo?.Invoke(tw);
             var types = cols.Select(c => c.Item2).ToList();
             foreach (var row in rows) tw.Row(types, row);
         }
@@ -1029,6 +1040,18 @@ public sealed partial class Session : IDisposable
         return cmd.ExecuteScalar() as string;
     }
 
+    /// <summary>A table's columns by name: part of its primary key, computed (SQLite's generated column).</summary>
+    Dictionary<string, (bool key, bool computed)> ColumnRoles(string table)
+    {
+        var d = new Dictionary<string, (bool, bool)>(StringComparer.OrdinalIgnoreCase);
+        using var cmd = _c.CreateCommand();
+        cmd.CommandText = "SELECT name, pk, hidden FROM pragma_table_xinfo($t)";
+        cmd.Parameters.AddWithValue("$t", table);
+        using var rd = cmd.ExecuteReader();
+        while (rd.Read()) d[rd.GetString(0)] = (rd.GetInt64(1) > 0, rd.GetInt64(2) is 2 or 3);
+        return d;
+    }
+
     /// <summary>The columns of a table in their order, as SELECT * gives them: name, declared type, default (SQL), NOT NULL.</summary>
     List<(string name, string type, string dflt, bool notNull)> TableColumns(string table)
     {
@@ -1045,6 +1068,7 @@ public sealed partial class Session : IDisposable
     sealed class BulkTarget { public string Table; public bool KeepNulls; }
     BulkTarget _bulk;
     bool _fmtOnly;
+    bool _browse; // SET NO_BROWSETABLE ON (SqlClient's CommandBehavior.KeyInfo): result sets carry TABNAME and COLINFO
 
     void InsertBulk(List<Tok> toks, TokenWriter w)
     {

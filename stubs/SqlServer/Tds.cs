@@ -13,6 +13,7 @@ public sealed class TdsType
     public byte Prec, Scale;
     public string SqlName = "nvarchar";
     public bool Identity;      // result column is an IDENTITY column (COLMETADATA flag)
+    public bool Computed;      // result column is a computed column: read-only (COLMETADATA flags)
     public TdsType Copy() => (TdsType)MemberwiseClone();
 
     public static TdsType NVarChar(bool max) => new() { Code = 0xE7, Len = max ? 0xFFFF : 8000, SqlName = "nvarchar" };
@@ -614,10 +615,22 @@ public sealed class TokenWriter
         B(0x81); U16((ushort)cols.Count);
         foreach (var (name, t) in cols)
         {
-            I32(0); U16((ushort)(0x0001 | 0x0008 | (t.Identity ? 0x0010 : 0))); // nullable, updateable unknown, identity
+            I32(0); U16((ushort)(0x0001 | (t.Computed ? 0x0020 : 0x0008) | (t.Identity ? 0x0010 : 0))); // nullable, updateable unknown or (computed) read-only, identity
             TypeInfo(t);
             BVarChar(name ?? "");
         }
+    }
+
+    /// <summary>Browse mode, after COLMETADATA: TABNAME (the base tables, one-part names) and COLINFO (per column its
+    /// table's number, 0 for an expression; status 0x04 expression, 0x08 key, 0x20 named other than its base column).</summary>
+    public void BrowseInfo(IList<string> tables, int[] tableNum, byte[] status, string[] baseCol)
+    {
+        var b = new TokenWriter();
+        foreach (var t in tables) { b.B(1); b.USVarChar(t); }
+        var a = b.ToArray(); B(0xA4); U16((ushort)a.Length); Bytes(a);
+        b = new TokenWriter();
+        for (int i = 0; i < status.Length; i++) { b.B((byte)(i + 1)); b.B((byte)tableNum[i]); b.B(status[i]); if ((status[i] & 0x20) != 0) b.BVarChar(baseCol[i]); }
+        a = b.ToArray(); B(0xA5); U16((ushort)a.Length); Bytes(a);
     }
 
     public void TypeInfo(TdsType t)
