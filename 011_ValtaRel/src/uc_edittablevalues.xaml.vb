@@ -148,7 +148,6 @@ Public Class UC_EditTableValues
         Next
         Reader.Close()
         Conn_SQL.Close()
-        Conn_SQL.Dispose()
 
         SetAnzahl(Nothing, DT)
         Me.brdList.Child = DG

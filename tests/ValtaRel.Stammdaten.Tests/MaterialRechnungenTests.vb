@@ -50,6 +50,15 @@ Public Class MaterialRechnungenTests
             Aufruf(Maske, "SetMateriallager")
             Dim Platz As UC_ElementAssigned = Maske.SP_Materiallager.Children(0)
             Assert.Equal({"Halle 1", "17 kg"}, {Platz.UC_Title, Platz.UC_SubTitleRight})
+
+            ' the issue changed to 5 in the editor's grid, "Änderungen speichern" (SqlCommandBuilder's UPDATE): stock 15
+            Zugaenge.DG.Items(1)("Menge") = -5
+            Using Folge As New Dispatcherfolge
+                Aufruf(Zugaenge, "BtnSaveChanges_Click", Nothing, Nothing)
+                Folge.Abarbeiten()
+            End Using
+            Aufruf(Maske, "SetMateriallager")
+            Assert.Equal("15 kg", CType(Maske.SP_Materiallager.Children(0), UC_ElementAssigned).UC_SubTitleRight)
         End Using
     End Sub
 
