@@ -14,7 +14,7 @@ Public Class KundenTests
     ''' <summary>The page showing a customer of the grid; GoSetData (the page's timer) sets the salutation type.</summary>
     Private Shared Function Zeigen(Maske As MainPage_Kunden, ID As Long) As MainPage_Kunden
         Maske.UC_Flexi.SetFocusonID(ID)
-        Maske.GoSetData(Nothing, Nothing)
+        Aufruf(Maske, "GoSetData", Nothing, Nothing)
         Return Maske
     End Function
 
@@ -83,7 +83,6 @@ Public Class KundenTests
 
             ' the page's list of contacts (SetAnsprechpartner, which reads them on a worker thread), then "Löschen" in its menu
             Aufruf(Maske, "SetAnsprechpartner")
-            Threading.SpinWait.SpinUntil(Function() Maske.SP_Ansprechpartner.Children.Count > 0, 10000)
 
             Assert.Equal("Erika Beispiel", CType(Maske.SP_Ansprechpartner.Children(0), UC_ElementAssigned).UC_Title)
             Aufruf(Maske, "MI_DeleteAnsprechpartner_Click", New MenuItem With {.Tag = AnsprechJD}, Nothing)

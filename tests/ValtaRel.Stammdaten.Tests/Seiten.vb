@@ -100,6 +100,18 @@ Partial Public Class SubPage_Fremdgeraete_Neu
     Friend brdLoading As Border
 End Class
 
+' the leave and overtime charts of Personaldaten, which run their statements (SetStatistik)
+Partial Public Class UC_Statistik_LineChart
+    Inherits UserControl
+    Private Sub InitializeComponent()
+        XamlStandIn.Load(Me, "UC_Statistik_LineChart.xaml")
+    End Sub
+    Friend TeBloChartTitle As TextBlock
+    Friend LineChart As CartesianChart
+    Friend AxisX, AxisY As Axis
+    Friend brdNoData As Border
+End Class
+
 Partial Public Class MainPage_Personaldaten
     Public Sub InitializeComponent() Implements System.Windows.Markup.IComponentConnector.InitializeComponent
         XamlStandIn.Load(Me, "MainPage_Personaldaten.xaml")

@@ -31,13 +31,17 @@ Public Module Stammdaten
 
     ''' <summary>
     ''' A page as the menu opens it: the field definitions loaded as at the program's start (initializeBUColumns), then
-    ''' the page built from its own XAML; its Initialized handler loads the grid and fills the fields from the first row.
+    ''' the page built from its own XAML; its Initialized handler loads the grid and fills the fields from the first row,
+    ''' then the work it queued (GoSetData's loaders) runs one at a time, as WPF runs it on the page's thread.
     ''' </summary>
     Public Function Seite(Of T As New)(conn As SqlConnection) As T
         Meldungen.Clear()
         DicPageUCs.Clear()
         initializeBUColumns(conn)
-        Return New T
+        Using Folge As New Dispatcherfolge
+            Seite = New T
+            Folge.Abarbeiten()
+        End Using
     End Function
 
     ''' <summary>The inner control of a field (UC_TextboxText: its TextBox ...), as the pages reach it.</summary>
@@ -45,9 +49,14 @@ Public Module Stammdaten
         Return CType(Feld.Content, Panel).Children(0)
     End Function
 
-    ''' <summary>A private member of a page (its save function ...), awaited.</summary>
+    ''' <summary>A private member of a page (its save function ...), awaited, its Async Subs and queued work run to their end
+    ''' one at a time on this thread, as on WPF's UI thread.</summary>
     Public Function Aufruf(Seite As Object, Methode As String, ParamArray Parameter() As Object) As Object
-        Dim Ergebnis = Seite.GetType().GetMethod(Methode, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).Invoke(Seite, Parameter)
+        Dim Ergebnis As Object
+        Using Folge As New Dispatcherfolge
+            Ergebnis = Seite.GetType().GetMethod(Methode, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).Invoke(Seite, Parameter)
+            Folge.Abarbeiten(Bis:=TryCast(Ergebnis, Task))
+        End Using
         If TypeOf Ergebnis Is Task Then CType(Ergebnis, Task).Wait() : Return Ergebnis.GetType().GetProperty("Result")?.GetValue(Ergebnis)
         Return Ergebnis
     End Function

@@ -25,6 +25,7 @@ Public Class clsThememanager
     Public Shared Property Default_Green_Light1 As New SolidColorBrush
     Public Shared Property Default_Blue_Light As New SolidColorBrush
     Public Shared Property Default_Blue_Light3 As New SolidColorBrush
+    Public Shared Property Default_Transparent As New SolidColorBrush
     Public Shared Property BorderLine_GrayLight As New SolidColorBrush
     Public Shared Property Color_Default_Blue_Light As Color
     Public Shared Property Color_Default_Red As Color
@@ -294,11 +295,6 @@ Public Class UC_ElementAssigned
     Public Event MouseLeftButtonUp As EventHandler
 End Class
 Public Class UC_Statistik_Series
-    Inherits UserControl
-    Public Sub SetStatistik(ParamArray a() As Object)
-    End Sub
-End Class
-Public Class UC_Statistik_LineChart
     Inherits UserControl
     Public Sub SetStatistik(ParamArray a() As Object)
     End Sub

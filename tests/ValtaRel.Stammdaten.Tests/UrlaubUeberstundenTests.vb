@@ -31,11 +31,7 @@ Public Class UrlaubUeberstundenTests
         End Using
         strActModul = "Startmenu"
         Dim Karten As New UC_UrlaubUeberstunden
-        Karten.Load_UrlaubsUeberstundenDetails()
-        Dim Ende = Now.AddSeconds(30)
-        Do Until Karten.SP_Main_Urlaub.Children.Count > 0 OrElse Karten.SP_Hinweis.Visibility = Visibility.Visible OrElse Now > Ende
-            Threading.Thread.Sleep(50)
-        Loop
+        Aufruf(Karten, "Load_UrlaubsUeberstundenDetails")
 
         Dim Karte As Panel = CType(Karten.SP_Main_Urlaub.Children.Single(), Border).Child
         Dim Konten As Panel = CType(Karte.Children(0), Expander).Content

@@ -226,7 +226,7 @@ Namespace Global.System.Windows.Threading
             Return New DispatcherProcessingDisabled
         End Function
         Public Function InvokeAsync(a As Action, Optional p As DispatcherPriority = DispatcherPriority.Normal) As Object
-            a()
+            Global.ValtaRel.Dispatcherfolge.Einreihen(a)
             Return Nothing
         End Function
         Public Sub Invoke(a As Action, Optional p As DispatcherPriority = DispatcherPriority.Normal)
@@ -269,6 +269,12 @@ Namespace Global.System.Windows.Media
         Public Shared Function FromRgb(r As Byte, g As Byte, b As Byte) As Color
             Return New Color
         End Function
+        Public Shared Operator =(a As Color, b As Color) As Boolean
+            Return a.Equals(b)
+        End Operator
+        Public Shared Operator <>(a As Color, b As Color) As Boolean
+            Return Not a.Equals(b)
+        End Operator
     End Structure
     Public Class Brush
         Inherits DependencyObject
@@ -815,6 +821,13 @@ End Namespace
 Namespace Global.LiveCharts
     Public Class SeriesCollection : Inherits List(Of Object) : End Class
     Public Class ChartValues(Of T) : Inherits List(Of T) : End Class
+    Public Enum LegendLocation
+        None
+        Top
+        Bottom
+        Left
+        Right
+    End Enum
 End Namespace
 
 Namespace Global.LiveCharts.Wpf
@@ -824,6 +837,10 @@ Namespace Global.LiveCharts.Wpf
         Public Property Values As Object
         Public Property Stroke As Object
         Public Property Fill As Object
+    End Class
+    Public Class ColumnSeries
+        Inherits LineSeries
+        Public Property StrokeThickness As Double
     End Class
     Public Class Axis
         Public Property Labels As Object
