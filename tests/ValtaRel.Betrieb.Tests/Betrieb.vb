@@ -89,19 +89,24 @@ Public MustInherit Class BetriebTest
         Return uc
     End Function
 
-    ''' <summary>Waits for what an Async Sub of a page does after its awaits (10 s at most).</summary>
-    Protected Shared Sub Warte(Bedingung As Func(Of Boolean))
-        Dim bis = Date.Now.AddSeconds(10)
-        Do Until Bedingung() OrElse Date.Now > bis
-            Threading.Thread.Sleep(20)
-        Loop
-        Assert.True(Bedingung())
-    End Sub
+    ''' <summary>A page as the menu opens it: built from its XAML, then the loaders its Initialized handler queued (GoSetData)
+    ''' run one at a time on this thread, as on WPF's UI thread.</summary>
+    Protected Shared Function Seite(Of T As New)() As T
+        Using Folge As New Dispatcherfolge
+            Seite = New T
+            Folge.Abarbeiten()
+        End Using
+    End Function
 
-    ''' <summary>Calls a private member of a compiled page (an Async Function is awaited).</summary>
+    ''' <summary>Calls a private member of a compiled page (an Async Function is awaited); its Async Subs and queued work run
+    ''' to their end one at a time on this thread, as on WPF's UI thread.</summary>
     Protected Shared Function Rufe(Ziel As Object, Name As String, ParamArray Args() As Object) As Object
         Dim m = Ziel.GetType().GetMethod(Name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
-        Dim r = m.Invoke(Ziel, Args)
+        Dim r As Object
+        Using Folge As New Dispatcherfolge
+            r = m.Invoke(Ziel, Args)
+            Folge.Abarbeiten(Bis:=TryCast(r, Task))
+        End Using
         If TypeOf r Is Task Then
             CType(r, Task).Wait()
             Dim p = r.GetType().GetProperty("Result")

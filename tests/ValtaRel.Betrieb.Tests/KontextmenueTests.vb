@@ -71,7 +71,7 @@ Public Class KontextmenueTests
         For Each id In blaetter.Concat(b).Concat(s).Distinct
             Wert("SET IDENTITY_INSERT dbo.tblObjectNotes ON; INSERT INTO dbo.tblObjectNotes (ObjectNotesID, ClientID) VALUES (@id, @c); SET IDENTITY_INSERT dbo.tblObjectNotes OFF", "@id", id, "@c", c)
         Next
-        Loeschen(New MainPage_Leistungserfassung().UC_Flexi, "dbo.[tbl Nachkalkulation]", "[Blatt Nr]", blaetter)
+        Loeschen(Seite(Of MainPage_Leistungserfassung)().UC_Flexi, "dbo.[tbl Nachkalkulation]", "[Blatt Nr]", blaetter)
         Loeschen(New MainPage_Bestandszuweisung().UC_Flexi, "dbo.tblBestand", "Bestandsnr", b)
         Loeschen(New MainPage_Tourenzuweisung().UC_Flexi, "dbo.tblWDTourenStrecken", "TStreckID", s)
 

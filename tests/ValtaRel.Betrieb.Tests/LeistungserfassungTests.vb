@@ -21,18 +21,15 @@ Public Class LeistungserfassungTests
                           "MaterialEuro", 20.5D, "erstellt von", nr, "Wetter", "sonnig")
         Zeile("dbo.[tbl Nachk Personal]", "Blatt Nr", blatt, "Name", nr, "von", #3/2/2026 7:00:00 AM#, "bis", #3/2/2026 3:30:00 PM#, "Std", 8.5, "GesamtPersonal", 212.5D)
 
-        ' the page opens on the day report: its date and responsible person drive the overview
-        Dim p As New MainPage_Leistungserfassung
+        ' the page opens on the day report: its date and responsible person drive the overview, staff and costs (GoSetData)
+        Dim p = Seite(Of MainPage_Leistungserfassung)()
         Assert.Equal({"02.03.2026", nr, "sonnig"}, {Innen(p.UC_Datum).Text, Innen(p.UC_Verantwortlicher).SelectedValue, Innen(p.UC_Wetter).Text})
-        Rufe(p, "SetTagesGauge")
-        Warte(Function() p.TebloTÜTitle.Text = "Tagesübersicht | Muster Erika")
-        Rufe(p, "SetTagesübersicht")
-        Warte(Function() p.SP_TÜ_04.Children.Count = 1)
+        Assert.Equal(1, p.SP_TÜ_04.Children.Count)
         Assert.Equal("1200", p.SP_TÜ_04.Children(0).Text)
-        Rufe(p, "SetPersonal")
-        Warte(Function() p.TeBlo_Personal.Text = "Personal (1)")
-        Rufe(p, "SetGesamtkosten")
-        Warte(Function() p.TebloGesamtSumme.Text = (120.5).ToString("F2") & " €")
+        Assert.Equal("Personal (1)", p.TeBlo_Personal.Text)
+        Assert.Equal((120.5).ToString("F2") & " €", p.TebloGesamtSumme.Text)
+        Rufe(p, "SetTagesGauge")
+        Assert.Equal("Tagesübersicht | Muster Erika", p.TebloTÜTitle.Text)
         Assert.Equal((0.5).ToString, CStr(Wert("SELECT Diff FROM dbo.vw_PersTagSollIst WHERE PersNr = @p AND ClientID = @c", "@p", nr, "@c", c)))
 
         ' two fields changed and saved by the page

@@ -75,7 +75,7 @@ Public Class PWCTests
         Dim Orte = Function() Abfrage(Anweisung("MainPage_Orte.xaml.vb", "Select TOP 10", lngActYear, c)).AsEnumerable().Select(Function(r) r(1) & "|" & CDbl(r(2))).ToArray()
         Assert.Equal({"B" & c & "05|125"}, Orte())
         Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "Abschnitt", "A" & c)
-        Dim p As New MainPage_Leistungserfassung
+        Dim p = Seite(Of MainPage_Leistungserfassung)()
         Innen(p.UC_Ort).SelectedIndex = 0
         Rufe(p, "SaveWithoutLockScreen")
         Assert.Equal({"A" & c & "|125"}, Orte())

@@ -175,7 +175,7 @@ End Namespace
 Namespace Global.System.Windows.Threading
     Public Class Dispatcher
         Public Function InvokeAsync(a As Action) As Object
-            a()
+            Global.ValtaRel.Betrieb.Tests.Dispatcherfolge.Einreihen(a)
             Return Nothing
         End Function
         Public Sub Invoke(a As Action)
