@@ -57,14 +57,18 @@ Public Class PlanenDaten
 
     ''' <summary>
     ''' Opens a planning page as 011 does: the page's UC_PlanerGrid is built from its XAML, the page registers itself and
-    ''' builds the grid at Page_Initialized (UC_Planer.BuildGrid), and the grid is shown (Loaded).
+    ''' builds the grid at Page_Initialized (UC_Planer.BuildGrid), and the grid is shown (Loaded); what their Async Subs
+    ''' (DeletePlanerError) await ends before the test goes on, as on WPF's UI thread.
     ''' </summary>
     Public Function Oeffnen(DBObjectID As Long) As UC_PlanerGrid
         Anmelden(DBObjectID)
         Dim uc As New UC_PlanerGrid
         DicMainPages(DBObjectID) = New PlanerPage With {.UC = uc}
-        uc.BuildGrid(DBObjectID)
-        XamlStandIn.Raise(uc, "UC_PlanerGrid.xaml", "Loaded")
+        Using Folge As New Dispatcherfolge
+            uc.BuildGrid(DBObjectID)
+            XamlStandIn.Raise(uc, "UC_PlanerGrid.xaml", "Loaded")
+            Folge.Abarbeiten()
+        End Using
         Return uc
     End Function
 
