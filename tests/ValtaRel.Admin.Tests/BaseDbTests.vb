@@ -18,7 +18,7 @@ Public Class BaseDbTests
 
     <Fact>
     Public Sub Datensicherung_aus_dem_Menue_geht_an_SafeUpload()
-        Assert.Null(StartTests.Starten(Db))
+        StartTests.Starten(Db)
         strActApplicationPath = AppDomain.CurrentDomain.BaseDirectory
         strActClientname = "Muster GmbH"
         Dim strSafeUpload = Path.Combine(strActIniPath, "SafeUpload", "SafeUpload.exe")
@@ -32,22 +32,17 @@ Public Class BaseDbTests
         Environment.CurrentDirectory = Path.GetDirectoryName(strSafeUpload)
         Dim Kultur = Thread.CurrentThread.CurrentCulture
         Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Dim Fang As New StartTests.Fehlerfang
-        SynchronizationContext.SetSynchronizationContext(Fang)
-        Try
-            MakeFunction(8, "")
-        Finally
-            SynchronizationContext.SetSynchronizationContext(Nothing)
-            Thread.CurrentThread.CurrentCulture = Kultur
-        End Try
-        For t = 1 To 300
-            If File.Exists(strSafeUpload & ".args") AndAlso Directory.GetFiles(strSicherungen).Length = 0 Then Exit For
-            Thread.Sleep(100)
-        Next
-        Environment.CurrentDirectory = strOrdner
+        Using Folge As New Dispatcherfolge
+            Try
+                MakeFunction(8, "")
+                Folge.Abarbeiten()
+            Finally
+                Thread.CurrentThread.CurrentCulture = Kultur
+                Environment.CurrentDirectory = strOrdner
+            End Try
+        End Using
         Dim Zeilen = File.ReadAllLines(strSafeUpload & ".args")
         Directory.Delete(Path.GetDirectoryName(strSafeUpload), True)
-        Assert.Null(Fang.Fehler)
         Assert.Equal("Datenbanksicherung: Soll nun eine Datenbanksicherung erstellt werden?", Meldungen.Single)
 
         ' SafeUpload reads "<mode>;<name>;<file>;…": mode 0 lists the file for upload under the client's name.

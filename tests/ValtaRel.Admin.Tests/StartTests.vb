@@ -6,7 +6,6 @@
 ' Base.db transfer and the main menu of a normal user and of one without rights (Mod_CreateMenu, Mod_Funktionen's
 ' CheckIsModulShow/CheckIsModulAccess/CheckIsModulLesend).
 Imports System.IO
-Imports System.Threading
 
 Public Class StartTests
     Implements IClassFixture(Of SqlServerFixture)
@@ -17,42 +16,29 @@ Public Class StartTests
         Db = Fixture
     End Sub
 
-    ' Catches what an Async Sub throws, which would otherwise end the test host.
-    Friend Class Fehlerfang
-        Inherits SynchronizationContext
-        Public Fehler As Exception
-        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
-            Try
-                d(state)
-            Catch ex As Exception
-                Fehler = ex
-            End Try
-        End Sub
-    End Class
-
-    ''' <summary>Runs MainWindow's Initialized handler with Config.ini beside the exe, as the program starts.</summary>
-    Friend Shared Function Starten(Db As SqlServerFixture, ParamArray Argumente As String()) As Exception
+    ''' <summary>Runs MainWindow's Initialized handler with Config.ini beside the exe, as the program starts (its Async Subs
+    ''' to their end; what one of them throws fails the test).</summary>
+    Friend Shared Sub Starten(Db As SqlServerFixture, ParamArray Argumente As String())
         Dim strIni = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Config.ini")
         File.WriteAllLines(strIni, {"server=" & Db.Server, "database=" & SqlServerFixture.Database, "backendpfad=" & Path.GetTempPath()})
         ParameterArgs.Clear()
         ParameterArgs.AddRange(Argumente)
         Meldungen.Clear()
         Beendet = False
-        Dim Fang As New Fehlerfang
-        SynchronizationContext.SetSynchronizationContext(Fang)
-        Try
-            MainWindow_Global = New MainWindow
-            MainWindow_Global.Initialisieren()
-        Finally
-            SynchronizationContext.SetSynchronizationContext(Nothing)
-            File.Delete(strIni)
-        End Try
-        Return Fang.Fehler
-    End Function
+        Using Folge As New Dispatcherfolge
+            Try
+                MainWindow_Global = New MainWindow
+                MainWindow_Global.Initialisieren()
+                Folge.Abarbeiten()
+            Finally
+                File.Delete(strIni)
+            End Try
+        End Using
+    End Sub
 
     <Fact>
     Public Async Function Start_Lizenz_ohne_Schluessel_abgelehnt_dahinter_Anmeldung_Kunde_und_Menue() As Task
-        Assert.Null(Starten(Db, "0"))
+        Starten(Db, "0")
         Assert.True(Meldungen.Count = 0, String.Join("|", Meldungen))
         Assert.False(Beendet)
         Assert.Equal(Db.Server, strActServer)
@@ -73,7 +59,7 @@ Public Class StartTests
             Assert.Equal(0, Zeilen(conn, "SELECT * FROM tblsFehler ORDER by sFehlTimestamp DESC"))
         End Using
         ' Started again: still no licence.
-        Assert.Null(Starten(Db))
+        Starten(Db)
         Dim lngOhneRechte As Long
         Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Assert.False(clsLicense.CheckLicense(Nothing, Nothing, "00007", False, conn))

@@ -32,12 +32,11 @@ Public Class ShapeExportTests
         ' 011 runs in German: the "." of the stored coordinates is swapped for "," before CDbl.
         Dim Kultur = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Dim Fang As New Fehlerfang
-        Threading.SynchronizationContext.SetSynchronizationContext(Fang)
-        ExportShape(DG)
-        Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
+        Using Folge As New Dispatcherfolge
+            ExportShape(DG)
+            Folge.Abarbeiten()
+        End Using
         Threading.Thread.CurrentThread.CurrentCulture = Kultur
-        Assert.Null(Fang.Fehler)
 
         Dim strShp = Path.Combine(strWurzel, "Backend", "Shapes", "Musterstadt", "5", "Kataster-Baum")
         Dim punkte As IEnumerable(Of NetTopologySuite.Features.Feature) = Nothing
@@ -53,17 +52,4 @@ Public Class ShapeExportTests
         ' MakeShape takes the first three letters of a column name for its type (str, lng, dbl ...).
         Assert.Equal({"17", "Linde", "gut"}, punkte.Single.Attributes.GetValues().Select(Function(v) Trim(CStr(v))))
     End Sub
-
-    ' Catches what the Async Sub throws, which would otherwise end the test host.
-    Friend Class Fehlerfang
-        Inherits Threading.SynchronizationContext
-        Public Fehler As Exception
-        Public Overrides Sub Post(d As Threading.SendOrPostCallback, state As Object)
-            Try
-                d(state)
-            Catch ex As Exception
-                Fehler = ex
-            End Try
-        End Sub
-    End Class
 End Class
