@@ -69,13 +69,18 @@ Partial Public Class SafeUploadTests
                          Dim btn = CType(Member(frm, "btnDateienUebertragen"), Button)
                          ' While the upload runs, a click on the button's middle must reach the button ("Abbrechen").
                          Dim boolOben As Boolean? = Nothing
+                         ' A failed upload shows its MsgBox on the upload thread and the click waits for it: it is answered
+                         ' and its text kept, so the test fails on it instead of waiting for ever.
+                         Dim Meldungen As New List(Of String)
                          Dim timer As New Windows.Forms.Timer With {.Interval = 1}
                          AddHandler timer.Tick, Sub()
                                                     If btn.Text = "Abbrechen" AndAlso boolOben Is Nothing Then boolOben = frm.GetChildAtPoint(New Drawing.Point(btn.Left + btn.Width \ 2, btn.Top + btn.Height \ 2)) Is btn
+                                                    MeldungenSchliessen(frm, Meldungen)
                                                 End Sub
                          timer.Start()
                          btn.PerformClick() ' "Hochladen": runs until the upload is done
                          timer.Stop()
+                         Assert.Empty(Meldungen)
                          Assert.True(boolOben)
                          Assert.Equal("Beenden", btn.Text)
                          Assert.Single(Directory.GetFiles(Path.Combine(strRoot, "httpdocs", "CynerenFTP", "Datenbanken_SafeUpload"), "daten.bin*.cyneren", SearchOption.AllDirectories))

@@ -26,12 +26,7 @@ Public Class SafeUploadBackupTests
             dict("BackupPath") = strFehlt
             ' MsgBox waits for a click: its text is kept and the box closed
             Using timer As New Timer With {.Interval = 50}
-                AddHandler timer.Tick, Sub()
-                                           For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot frm).ToList()
-                                               Meldungen.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f)))
-                                               f.Close()
-                                           Next
-                                       End Sub
+                AddHandler timer.Tick, Sub() SafeUploadTests.MeldungenSchliessen(frm, Meldungen)
                 timer.Start()
                 t.GetMethod("Button1_Click_2", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
             End Using

@@ -23,6 +23,15 @@ Public Class SafeUploadTests
         Return t.GetMethod(strName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
     End Function
 
+    ''' <summary>Answers the message boxes open beside frm as a user would (MsgBox waits for a click on the thread that
+    ''' showed it): their texts go to Meldungen, the boxes are closed.</summary>
+    Friend Shared Sub MeldungenSchliessen(frm As Form, Meldungen As List(Of String))
+        For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot frm).ToList()
+            Meldungen.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f)))
+            f.Invoke(New MethodInvoker(AddressOf f.Close))
+        Next
+    End Sub
+
     <Fact>
     Public Sub Settings_ProxyPasswordIsStoredEncryptedAndReadBack()
         Dim strIni = Path.Combine(NewFolder(), "Config.ini")
@@ -129,7 +138,8 @@ Public Class SafeUploadTests
                                                                                          started.Set()
                                                                                      End Sub
             provider.GetRequiredService(Of IFtpServerHost)().StartAsync(CancellationToken.None).Wait()
-            started.Wait(10000)
+            ' (A port another program holds leaves the listener unstarted: the upload would go to that program.)
+            Assert.True(started.Wait(10000), "The FTP server's listener did not start.")
         End Using
         Return intPort
     End Function
