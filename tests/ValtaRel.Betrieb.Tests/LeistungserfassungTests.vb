@@ -58,43 +58,38 @@ Public Class LeistungserfassungTests
         ' the responsible person and the weather, as the page's fields set them
         Abfrage("UPDATE dbo.[tbl Nachkalkulation] SET [erstellt von] = @p, Wetter = N'sonnig' WHERE [Blatt Nr] = @b", "@p", nr, "@b", blatt)
 
-        Using Folge As New Dispatcherfolge
-            ' the page opens on the day report: the titled fields, the person's day, the lines with their costs
-            ' (8.5 h at 40, 2.5 h at 30, 1.5 at the material's 12) and the total
-            Dim p As New MainPage_Leistungserfassung
-            Folge.Abarbeiten()
-            Assert.Equal({"02.03.2026", nr, "sonnig"}, {Innen(p.UC_Datum).Text, Innen(p.UC_Verantwortlicher).SelectedValue, Innen(p.UC_Wetter).Text})
-            Assert.Equal("1200", p.SP_TÜ_04.Children(0).Text)
-            Assert.Equal({"Personal (1)", "Fahrzeuge (1)", "Material (1)"}, {p.TeBlo_Personal.Text, p.TeBlo_Fahrzeuge.Text, p.TeBlo_Material.Text})
-            Assert.Equal({"340,00 €", "75,00 €", "18,00 €", "433,00 €"}, Kosten(p))
-            Rufe(p, "SetTagesGauge")
-            Folge.Abarbeiten()
-            Assert.Equal("Tagesübersicht | Muster Erika", p.TebloTÜTitle.Text)
-            Assert.Equal((0.5).ToString, CStr(Wert("SELECT Diff FROM dbo.vw_PersTagSollIst WHERE PersNr = @p AND ClientID = @c", "@p", nr, "@c", c)))
+        ' the page opens on the day report: the titled fields, the person's day, the lines with their costs
+        ' (8.5 h at 40, 2.5 h at 30, 1.5 at the material's 12) and the total
+        Dim p = Seite(Of MainPage_Leistungserfassung)()
+        Assert.Equal({"02.03.2026", nr, "sonnig"}, {Innen(p.UC_Datum).Text, Innen(p.UC_Verantwortlicher).SelectedValue, Innen(p.UC_Wetter).Text})
+        Assert.Equal(1, p.SP_TÜ_04.Children.Count)
+        Assert.Equal("1200", p.SP_TÜ_04.Children(0).Text)
+        Assert.Equal({"Personal (1)", "Fahrzeuge (1)", "Material (1)"}, {p.TeBlo_Personal.Text, p.TeBlo_Fahrzeuge.Text, p.TeBlo_Material.Text})
+        Assert.Equal({"340,00 €", "75,00 €", "18,00 €", "433,00 €"}, Kosten(p))
+        Rufe(p, "SetTagesGauge")
+        Assert.Equal("Tagesübersicht | Muster Erika", p.TebloTÜTitle.Text)
+        Assert.Equal((0.5).ToString, CStr(Wert("SELECT Diff FROM dbo.vw_PersTagSollIst WHERE PersNr = @p AND ClientID = @c", "@p", nr, "@c", c)))
 
-            ' new prices from 1 March and the costs recalculated (the admin's Personal-/Fahrzeugkosten neu berechnen)
-            Preis(c, "@strPersNr", nr, #3/1/2026#, 44)
-            Preis(c, "@strKennzeichen", "BRB-" & c, #3/1/2026#, 32)
-            Wert("EXECUTE dbo.PersonalCostsRecalc @vonDatum = '20260301', @bisDatum = '20260331', @intClientID = @c", "@c", c)
-            Wert("EXECUTE dbo.FahrzeugCostsRecalc @vonDatum = '20260301', @bisDatum = '20260331', @intClientID = @c", "@c", c)
-            p.GoSetData(Nothing, Nothing)
-            Folge.Abarbeiten()
-            Assert.Equal({"374,00 €", "80,00 €", "18,00 €", "472,00 €"}, Kosten(p))
+        ' new prices from 1 March and the costs recalculated (the admin's Personal-/Fahrzeugkosten neu berechnen)
+        Preis(c, "@strPersNr", nr, #3/1/2026#, 44)
+        Preis(c, "@strKennzeichen", "BRB-" & c, #3/1/2026#, 32)
+        Wert("EXECUTE dbo.PersonalCostsRecalc @vonDatum = '20260301', @bisDatum = '20260331', @intClientID = @c", "@c", c)
+        Wert("EXECUTE dbo.FahrzeugCostsRecalc @vonDatum = '20260301', @bisDatum = '20260331', @intClientID = @c", "@c", c)
+        Rufe(p, "GoSetData", Nothing, Nothing)
+        Assert.Equal({"374,00 €", "80,00 €", "18,00 €", "472,00 €"}, Kosten(p))
 
-            ' two fields changed and saved by the page
-            Innen(p.UC_Datum).SelectedDate = #3/3/2026#
-            Innen(p.UC_Wetter).SelectedIndex = 0
-            Rufe(p, "SaveWithoutLockScreen")
-            Dim r = Abfrage("SELECT Datum, Wetter, ProbNr FROM dbo.[tbl Nachkalkulation] WHERE [Blatt Nr] = @b", "@b", blatt).Rows(0)
-            Assert.Equal({"03.03.2026", "Regen", "1200"}, {CDate(r(0)).ToShortDateString, CStr(r(1)), CStr(r(2))})
+        ' two fields changed and saved by the page
+        Innen(p.UC_Datum).SelectedDate = #3/3/2026#
+        Innen(p.UC_Wetter).SelectedIndex = 0
+        Rufe(p, "SaveWithoutLockScreen")
+        Dim r = Abfrage("SELECT Datum, Wetter, ProbNr FROM dbo.[tbl Nachkalkulation] WHERE [Blatt Nr] = @b", "@b", blatt).Rows(0)
+        Assert.Equal({"03.03.2026", "Regen", "1200"}, {CDate(r(0)).ToShortDateString, CStr(r(1)), CStr(r(2))})
 
-            ' a new day report
-            p.btnNew_Click(Nothing, Nothing)
-            Innen(p.UC_Datum).SelectedDate = #3/4/2026#
-            Innen(p.UC_Wetter).SelectedIndex = 0
-            Rufe(p, "SaveWithoutLockScreen")
-            Folge.Abarbeiten()
-        End Using
+        ' a new day report
+        p.btnNew_Click(Nothing, Nothing)
+        Innen(p.UC_Datum).SelectedDate = #3/4/2026#
+        Innen(p.UC_Wetter).SelectedIndex = 0
+        Rufe(p, "SaveWithoutLockScreen")
         Assert.Equal("Regen", Wert("SELECT Wetter FROM dbo.[tbl Nachkalkulation] WHERE ClientID = @c AND Datum = @d", "@c", c, "@d", #3/4/2026#))
         Assert.Empty(lstMessages)
     End Sub
@@ -115,15 +110,11 @@ Public Class LeistungserfassungTests
         Dim Planer = Sub(Befehl As String) Wert(Befehl, "@PersNr", nr, "@ClientID", CStr(c), "@FehlId", "2", "@User", "mmuster", "@DatumVon", "20260302", "@DatumBis", "20260302", "@Datum", "20260302")
         Planer("EXEC Planer_PP_Buchen @PersNr, @ClientID, @FehlId, @User, @DatumVon, @DatumBis")
         Assert.Equal({"1200|4", "950|"}, Berichte())
-        Using Folge As New Dispatcherfolge
-            Dim p As New MainPage_Leistungserfassung
-            Folge.Abarbeiten()
-            p.UC_Flexi.SetFocusonID(CLng(Wert("SELECT MAX([Blatt Nr]) FROM dbo.[tbl Nachkalkulation] WHERE ClientID = @c", "@c", c)))
-            p.GoSetData(Nothing, Nothing)
-            Folge.Abarbeiten()
-            Assert.Equal("Muster, Erika", p.SP_DetPersonal.Children(0).UC_Title)
-            Assert.Equal(#3/2/2026#.ToShortTimeString & " - " & #3/2/2026 8:00:00 AM#.ToShortTimeString & " = 8 Std.", p.SP_DetPersonal.Children(0).UC_SubTitle)
-        End Using
+        Dim p = Seite(Of MainPage_Leistungserfassung)()
+        p.UC_Flexi.SetFocusonID(CLng(Wert("SELECT MAX([Blatt Nr]) FROM dbo.[tbl Nachkalkulation] WHERE ClientID = @c", "@c", c)))
+        Rufe(p, "GoSetData", Nothing, Nothing)
+        Assert.Equal("Muster, Erika", p.SP_DetPersonal.Children(0).UC_Title)
+        Assert.Equal(#3/2/2026#.ToShortTimeString & " - " & #3/2/2026 8:00:00 AM#.ToShortTimeString & " = 8 Std.", p.SP_DetPersonal.Children(0).UC_SubTitle)
 
         ' the leave cleared in the planner: the vehicle report stays with its vehicle
         Planer("EXEC Planer_deleteEntry @Datum, @PersNr, @ClientID")
