@@ -53,10 +53,7 @@ Public Class MaterialRechnungenTests
 
             ' the issue changed to 5 in the editor's grid, "Änderungen speichern" (SqlCommandBuilder's UPDATE): stock 15
             Zugaenge.DG.Items(1)("Menge") = -5
-            Using Folge As New Dispatcherfolge
-                Aufruf(Zugaenge, "BtnSaveChanges_Click", Nothing, Nothing)
-                Folge.Abarbeiten()
-            End Using
+            Aufruf(Zugaenge, "BtnSaveChanges_Click", Nothing, Nothing)
             Aufruf(Maske, "SetMateriallager")
             Assert.Equal("15 kg", CType(Maske.SP_Materiallager.Children(0), UC_ElementAssigned).UC_SubTitleRight)
         End Using
