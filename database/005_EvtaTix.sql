@@ -7,7 +7,7 @@
 -- Payroll summary (rptLohndatenzusammenfassung and its subreports). The report writes one row per user into
 -- tmptblMonatLohnPersNr_A (person, payroll month and its first/last day), then Lohn_Abrechnung works out that
 -- person's month into tmptblLohnMonatSummen (hours, leave and overtime by Thema), tmptblLohnMonatWochenÜStd (the
--- month's calendar weeks) and tmptblLohnMonatRBBerechnung (absence and on-call areas).
+-- month's calendar weeks) and tmptblLohnMonatRBBerechnung (the on-call rows).
 -- ===================================================================================================
 IF OBJECT_ID(N'dbo.tmptblMonatLohnPersNr_A') IS NULL
 CREATE TABLE dbo.tmptblMonatLohnPersNr_A (
@@ -93,8 +93,8 @@ GO
 -- hours), target hours (SollStd, the working-time model's hours), their difference, the month's leave (days) and overtime
 -- (hours) from vw_Salden_Monatsstand (UVormonat: the rest of the month before with the year's entitlement in January;
 -- ÜStdRest: the overtime of the month before, ÜStandFolgemonat: what is carried into the next month; paid overtime has
--- no account, 0), the same hours per calendar week of the month, and per absence or on-call area (a Leistungsbereich
--- with Besonderheiten) of the month its hours, its first and last day and its number of days.
+-- no account, 0), the same hours per calendar week of the month, and the month's on-call rows (a Leistungsbereich with
+-- Besonderheiten 7, Rufbereitschaft), each with its start, end and hours, one day each.
 IF OBJECT_ID(N'dbo.Lohn_Abrechnung') IS NOT NULL DROP PROCEDURE dbo.Lohn_Abrechnung
 GO
 CREATE PROCEDURE dbo.Lohn_Abrechnung @intClientID int, @UserID int, @bitLohnweitergabe bit = 0
@@ -134,12 +134,11 @@ BEGIN
           GROUP BY k.KW
           HAVING MIN(k.[Date]) <= @Bis) w;
     INSERT INTO dbo.tmptblLohnMonatRBBerechnung (UserID, PersNr, Thema, Bezeichnung, Std, Einheit, IntervallStart, IntervallEnde, Menge)
-    SELECT @UserID, @PersNr, l.Leistungsbereich, l.Leistungsbereich, SUM(np.Std), 'Tage', MIN(n.Datum), MAX(n.Datum), COUNT(DISTINCT n.Datum)
+    SELECT @UserID, @PersNr, l.Leistungsbereich, l.Leistungsbereich, np.Std, 'Tage', np.von, np.bis, 1
     FROM dbo.[tbl Nachk Personal] np
         INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = np.[Blatt Nr]
         INNER JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]
-    WHERE np.Name = @PersNr AND n.ClientID = @intClientID AND n.Datum BETWEEN @Von AND @Bis AND ISNULL(l.Besonderheiten, 0) <> 0
-    GROUP BY l.Leistungsbereich;
+    WHERE np.Name = @PersNr AND n.ClientID = @intClientID AND n.Datum BETWEEN @Von AND @Bis AND l.Besonderheiten = 7;
 END
 GO
 

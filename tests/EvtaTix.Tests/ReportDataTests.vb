@@ -96,7 +96,7 @@ Public Class ReportDataTests
     ' when its data is asked for; "Einzel-PDFs exportieren" then writes one PDF per person of that table. Person P7 (user 7;
     ' the other tests book P1) in March 2026: 5 leave days and 10 h overtime carried over, 30 days' entitlement, a 9.5 h
     ' day report on Monday 2nd (7.5 h target: 2 h overtime made), leave on the 3rd, overtime taken off on the 4th, 3 h on
-    ' call on Tuesday 31st, 6 h on 1 April (in the week of the 31st).
+    ' call on Tuesday 31st (16:00-19:00), 6 h on 1 April (in the week of the 31st).
     <Fact>
     Public Sub Lohndaten_143_und_Einzel_PDFs_je_Person()
         Sql("SET IDENTITY_INSERT dbo.tblUser ON; INSERT INTO dbo.tblUser (UserID, NTUser) VALUES (7, 'mmuster'); SET IDENTITY_INSERT dbo.tblUser OFF")
@@ -111,9 +111,9 @@ Public Class ReportDataTests
         For Each az In {(New Date(2026, 3, 2), New Date(2026, 3, 4)), (New Date(2026, 4, 1), New Date(2026, 4, 1))}     ' the working-time model
             Sql("EXEC dbo.AZ_Buchung 5, 2026, 'P7', @p0, @p1, 1", az.Item1, az.Item2)
         Next
-        For Each tag In {(New Date(2026, 3, 2), 21, 9.5), (New Date(2026, 3, 31), 24, 3.0), (New Date(2026, 4, 1), 21, 6.0)}   ' day, area, hours
-            Sql("INSERT INTO dbo.[tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (5, 2026, @p0, @p1)", tag.Item2, tag.Item1)
-            Sql("INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std) VALUES ((SELECT MAX([Blatt Nr]) FROM dbo.[tbl Nachkalkulation]), 'P7', @p0)", tag.Item3)
+        For Each tag In {(New Date(2026, 3, 2, 7, 0, 0), 21, 9.5), (New Date(2026, 3, 31, 16, 0, 0), 24, 3.0), (New Date(2026, 4, 1, 7, 0, 0), 21, 6.0)}   ' start, area, hours
+            Sql("INSERT INTO dbo.[tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (5, 2026, @p0, @p1)", tag.Item2, tag.Item1.Date)
+            Sql("INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std, von, bis) VALUES ((SELECT MAX([Blatt Nr]) FROM dbo.[tbl Nachkalkulation]), 'P7', @p0, @p1, @p2)", tag.Item3, tag.Item1, tag.Item1.AddHours(tag.Item3))
         Next
         Sql("EXEC dbo.Lohn_TagBerechnen 'P7', @p0, 5", New Date(2026, 3, 2))
         For Each fehlzeit In {2, 3}
@@ -141,13 +141,12 @@ Public Class ReportDataTests
                 Assert.Contains(Zeilen(CStr(4.5) & " Std.", "0 Std.", "ÜStd. Rest :", CStr(7.5) & " Std.", "2 Std.", "10 Std.", "34 Tage", "1 Tage", "35 Tage"), strText)
                 Assert.Contains(Zeilen("4:30 (Std:Min)"), strText)
             End If
-            ' "Details": KW, days in the month, Soll, Ist, Diff, Soll and Ist in April, paid, on call; each absence area's days, hours, count
+            ' "Details": KW, days in the month, Soll, Ist, Diff, Soll and Ist in April, paid, on call; the on-call shift (no leave)
             Assert.Contains(Zeilen("10", "02.03.2026", "08.03.2026", CStr(22.5), CStr(24.5), "2", "0", "0", "0", "0"), strText)
             Assert.Contains(Zeilen("14", "30.03.2026", "31.03.2026", "0", "3", "3", CStr(7.5), "6", "0", "3"), strText)
-            For Each fehlzeit In {(31, "Rufbereitschaft", 3.0), (3, "Urlaub", 7.5), (4, "ÜStd. abfeiern", 7.5)}
-                Dim strTag = New Date(2026, 3, fehlzeit.Item1).ToString("ddd, dd.MM. '('HH:mm')'")
-                Assert.Contains(Zeilen(strTag, strTag, fehlzeit.Item3.ToString("N2"), fehlzeit.Item2, 1.ToString("N2") & " Tage"), strText)
-            Next
+            Assert.Contains(Zeilen(New Date(2026, 3, 31, 16, 0, 0).ToString("ddd, dd.MM. '('HH:mm')'"), New Date(2026, 3, 31, 19, 0, 0).ToString("ddd, dd.MM. '('HH:mm')'"),
+                                   3.ToString("N2"), "Rufbereitschaft", 1.ToString("N2") & " Tage"), strText)
+            Assert.DoesNotContain(New Date(2026, 3, 3).ToString("ddd, dd.MM."), strText)     ' the leave day
         Next
         Functions.bolUhrzeitformat = False
         Functions.bolLohnBerechnung = False
