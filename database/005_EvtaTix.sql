@@ -37,7 +37,7 @@ IF OBJECT_ID(N'dbo.tmptblLohnMonatRBBerechnung') IS NULL
 CREATE TABLE dbo.tmptblLohnMonatRBBerechnung (
     UserID int NOT NULL,
     PersNr nvarchar(20) NULL,
-    Thema nvarchar(100) NULL, -- the area, as the absence summary (subrptLohndatenFehlzeitenzusammenfassung) groups it
+    Thema nvarchar(100) NULL, -- the on-call area
     Bezeichnung nvarchar(100) NULL,
     Std float NULL,
     Einheit nvarchar(20) NULL,

@@ -1,7 +1,7 @@
-Imports DevExpress.XtraReports.UI
+﻿Imports DevExpress.XtraReports.UI
 
 ''' <summary>
-''' Fehlzeiten des Abrechnungsmonats (Themen von tmptblLohnMonatRBBerechnung).
+''' Fehlzeiten des Abrechnungsmonats: Tage je Leistungsbereich mit Besonderheiten.
 ''' </summary>
 Public Class subrptLohndatenFehlzeitenzusammenfassung
     Inherits DevExpress.XtraReports.UI.XtraReport
@@ -51,9 +51,12 @@ Public Class subrptLohndatenFehlzeitenzusammenfassung
         Me.SqlDataSource1.ConnectionName = "localhost_Dinob_Connection"
         Me.SqlDataSource1.Name = "SqlDataSource1"
         CustomSqlQuery1.Name = "Query"
-        CustomSqlQuery1.Sql = "SELECT UserID, PersNr, Thema, SUM(Menge) AS Menge" & vbCrLf &
-            "FROM dbo.tmptblLohnMonatRBBerechnung" & vbCrLf &
-            "GROUP BY UserID, PersNr, Thema" & vbCrLf &
+        CustomSqlQuery1.Sql = "SELECT a.UserID, a.[Pers Nr] AS PersNr, l.Leistungsbereich AS Thema, COUNT(DISTINCT n.Datum) AS Menge" & vbCrLf &
+            "FROM dbo.tmptblMonatLohnPersNr_A a INNER JOIN dbo.[tbl Nachk Personal] np ON np.Name = a.[Pers Nr]" & vbCrLf &
+            "INNER JOIN dbo.[tbl Nachkalkulation] n ON n.[Blatt Nr] = np.[Blatt Nr] AND n.ClientID = a.ClientID AND n.Datum BETWEEN a.VonDatum AND a.BisDatum" & vbCrLf &
+            "INNER JOIN dbo.[tbl Leistungsbereiche] l ON l.ProbNr = n.ProbNr AND l.ClientID = n.ClientID AND l.[Year] = n.[Year]" & vbCrLf &
+            "WHERE ISNULL(l.Besonderheiten, 0) <> 0" & vbCrLf &
+            "GROUP BY a.UserID, a.[Pers Nr], l.Leistungsbereich" & vbCrLf &
             "ORDER BY Thema"
         Me.SqlDataSource1.Queries.AddRange(New DevExpress.DataAccess.Sql.SqlQuery() {CustomSqlQuery1})
         '

@@ -1,4 +1,4 @@
-Imports System.Data.SqlClient
+﻿Imports System.Data.SqlClient
 Imports System.IO
 
 ' 005's reports on rows made here: each report's own SQL runs on the SQL Server stand-in when the DevExpress stand-in
@@ -147,6 +147,7 @@ Public Class ReportDataTests
             Assert.Contains(Zeilen(New Date(2026, 3, 31, 16, 0, 0).ToString("ddd, dd.MM. '('HH:mm')'"), New Date(2026, 3, 31, 19, 0, 0).ToString("ddd, dd.MM. '('HH:mm')'"),
                                    3.ToString("N2"), "Rufbereitschaft", 1.ToString("N2") & " Tage"), strText)
             Assert.DoesNotContain(New Date(2026, 3, 3).ToString("ddd, dd.MM."), strText)     ' the leave day
+            Assert.Contains(Zeilen("Urlaub", 1.ToString("N2"), "ÜStd. abfeiern", 1.ToString("N2")), strText)     ' the absence summary's days
         Next
         Functions.bolUhrzeitformat = False
         Functions.bolLohnBerechnung = False
