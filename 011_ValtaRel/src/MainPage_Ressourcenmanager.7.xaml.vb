@@ -57,12 +57,14 @@ Partial Public Class MainPage_Ressourcenmanager
 		Dim Wert = Function(o As Object) If(o Is Nothing OrElse CStr(o) = "", DBNull.Value, o)
 		' Quantity and price go as numbers, read in the user's number format as the page reads the quantity.
 		Dim Zahl = Function(s As String) If(s = "", DBNull.Value, CObj(Convert.ToDouble(s)))
+		' The booking takes its order's Kostenträger and Kostenstelle (GetAuftrDetails), none without an order.
+		If IsDBNull(Wert(cb_Auftrag.Content.children(0).SelectedValue)) Then strKostenträgerID = "" : strKostenstelleID = "" Else GetAuftrDetails(cb_Auftrag.Content.children(0).SelectedValue)
 		If boolFromNew Then
-			strSQL = "INSERT INTO dbo.tblfreieLagerausgabe (ClientID, [Year], Datum, Material, Kennzeichen, Artikel, Menge, Einheit, EPreis, Herausgeber, Empfänger, AuftragserinnID, SollZurück, geplRückgabeTermin, geplRückgabeDatum, Rückgabe, [User], [Timestamp])" &
-				" VALUES (@ClientID, @Year, @Datum, @Material, @Kennzeichen, @Artikel, @Menge, @Einheit, @EPreis, @Herausgeber, @Empfaenger, @Auftrag, @SollZurueck, @geplRueckgabe, @geplRueckgabeDatum, @Rueckgabe, @User, GETDATE()); SELECT SCOPE_IDENTITY()"
+			strSQL = "INSERT INTO dbo.tblfreieLagerausgabe (ClientID, [Year], Datum, Material, Kennzeichen, Artikel, Menge, Einheit, EPreis, Herausgeber, Empfänger, AuftragserinnID, VerwHausID, VerwKostenstID, SollZurück, geplRückgabeTermin, geplRückgabeDatum, Rückgabe, [User], [Timestamp])" &
+				" VALUES (@ClientID, @Year, @Datum, @Material, @Kennzeichen, @Artikel, @Menge, @Einheit, @EPreis, @Herausgeber, @Empfaenger, @Auftrag, @VerwHausID, @VerwKostenstID, @SollZurueck, @geplRueckgabe, @geplRueckgabeDatum, @Rueckgabe, @User, GETDATE()); SELECT SCOPE_IDENTITY()"
 		Else
 			strSQL = "UPDATE dbo.tblfreieLagerausgabe SET [Year] = @Year, Datum = @Datum, Material = @Material, Kennzeichen = @Kennzeichen, Artikel = @Artikel, Menge = @Menge, Einheit = @Einheit, EPreis = @EPreis," &
-				" Herausgeber = @Herausgeber, Empfänger = @Empfaenger, AuftragserinnID = @Auftrag, SollZurück = @SollZurueck, geplRückgabeTermin = @geplRueckgabe, geplRückgabeDatum = @geplRueckgabeDatum, Rückgabe = @Rueckgabe," &
+				" Herausgeber = @Herausgeber, Empfänger = @Empfaenger, AuftragserinnID = @Auftrag, VerwHausID = @VerwHausID, VerwKostenstID = @VerwKostenstID, SollZurück = @SollZurueck, geplRückgabeTermin = @geplRueckgabe, geplRückgabeDatum = @geplRueckgabeDatum, Rückgabe = @Rueckgabe," &
 				" [User] = @User, [Timestamp] = GETDATE() WHERE FreieLagerID = @FreieLagerID; SELECT @FreieLagerID"
 		End If
 		Using sqlConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1),
@@ -80,6 +82,8 @@ Partial Public Class MainPage_Ressourcenmanager
 				.AddWithValue("@Herausgeber", Wert(cb_Herausgeber.Content.children(0).SelectedValue))
 				.AddWithValue("@Empfaenger", Wert(cb_Empfänger.Content.children(0).SelectedValue))
 				.AddWithValue("@Auftrag", Wert(cb_Auftrag.Content.children(0).SelectedValue))
+				.AddWithValue("@VerwHausID", Wert(strKostenträgerID))
+				.AddWithValue("@VerwKostenstID", Wert(strKostenstelleID))
 				.AddWithValue("@SollZurueck", check_SollZurück.IsChecked = True)
 				.AddWithValue("@geplRueckgabe", Wert(tb_geplRückgabe.Content.children(0).Text))
 				.AddWithValue("@geplRueckgabeDatum", Wert(tb_geplRückgabeDatum.Content.children(0).SelectedDate))

@@ -165,6 +165,8 @@ Public Class MainPage_Ressourcenmanager2
 
     Public Sub cboAuftrag_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
         Dim SQLString As String
+        ' The order's Kostenträger, Kostenstelle and intern/extern, by which a vehicle is priced (cboKennzeichen_SelectionChanged).
+        If sender.selectedindex >= 0 Then GetAuftrDetails(sender.selectedValue)
 
         ' Skipped while DGrid_Flexi_SelectionChanged loads a record, so a stored customer is not
         ' replaced by the order's customer.

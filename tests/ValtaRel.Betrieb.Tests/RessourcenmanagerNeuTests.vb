@@ -1,6 +1,6 @@
 ' Ressourcenmanager (1) laid out from its own MainPage_Ressourcenmanager.xaml, its buttons and search box run by the
 ' handlers that XAML names: Neu opens the new-booking page, whose last step (Weiter on its Ressource tab) hands the
-' booking to the page, and Speichern puts it into tblfreieLagerausgabe, so that the grid (source 1) shows it; a booking
+' booking to the page, and Speichern puts it into tblfreieLagerausgabe, so that the grid (source 1) shows it (with its order's cost unit and centre); a booking
 ' selected in the grid fills the page, a billed one locked; an article picked from the list is booked at its listed price.
 Imports System.IO
 Imports System.Windows
@@ -31,7 +31,10 @@ Public Class RessourcenmanagerNeuTests
         Mod_Ressourcenmanager_Funktionen.intYear = CInt(lngActYear)
         strActModul = "Ressourcenmanager"
         Zeile("dbo.tblMaterial", "ClientID", c, "Material", "Streusalz", "Einheit", "t")
-        Dim a = Zeile("dbo.tblAuftragserinnerung", "ClientID", c, "Auftrag", "Streuen", "AuftrUnterscheid", 1000)
+        ' the order with its Kostenträger and Kostenstelle
+        Dim a = Zeile("dbo.tblAuftragserinnerung", "ClientID", c, "Auftrag", "Streuen", "AuftrUnterscheid", 1000,
+                      "VerwHauhsID", Zeile("dbo.tblVerwKategorie", "ClientID", c, "Year", lngActYear, "VerwCode", "5100", "VerwBeschreib", "Winterdienst", "VerwEbene", 4),
+                      "VerwKostenstID", Zeile("dbo.tblVerwKostenstelle", "ClientID", c, "Year", lngActYear, "VerwKostenstCode", "KS-1", "VerwKostenstBeschreib", "Bauhof"))
         Dim abgerechnet = Zeile("dbo.tblfreieLagerausgabe", "ClientID", c, "Year", lngActYear, "Datum", #3/1/2026#, "Material", "Streusalz", "Menge", 1.0, "Herausgeber", "0815")
         Zeile("dbo.tblAbrechnBerichte", "FreieLagerID", abgerechnet, "ClientID", c)
         Dim p As New MainPage_Ressourcenmanager
@@ -58,6 +61,8 @@ Public Class RessourcenmanagerNeuTests
         ' stored as numbers: read without the German format (a stored text "3,5" would read 35)
         Assert.Equal({3.5, 42.5, 12.0, CDbl(a)}, {r("Menge"), r("EPreis"), r("Empfänger"), r("AuftragsNR")}.Select(Function(v) Convert.ToDouble(v, Globalization.CultureInfo.InvariantCulture)))
         Assert.Contains("Datensatz gespeichert", lstStatusInfos)
+        ' with its order's Kostenträger and Kostenstelle
+        Assert.Equal({"5100 | Winterdienst", "KS-1 | Bauhof"}, {CStr(r("Kostenträger")), CStr(r("Kostenstelle"))})
 
         ' selected in the grid (after Aktualisieren), the booking fills the page, open; the billed one is locked
         Ausloesen(p, "MainPage_Ressourcenmanager.xaml", "btnRefresh", "Click")

@@ -1,6 +1,6 @@
 ' Ressourcenmanager (1) and Ressourcen buchen (106), through the pages' own code: the type choice reloads the
 ' resource list (RB_M/RB_F/RB_A with their XAML tags), the page's temp table and grid 1 with the billed issues
-' locked and the cost unit and centre as "code | name", grid 35, the material price (MaterialAbgang) and the delete with its recalculation (MaterialRecalc).
+' locked and the cost unit and centre as "code | name", grid 35, the material price (MaterialAbgang), a vehicle's price by its order (intern/extern) and the delete with its recalculation (MaterialRecalc).
 Imports System.Windows.Controls
 
 <Collection("Betrieb")>
@@ -111,6 +111,21 @@ Public Class RessourcenmanagerTests
         Assert.Equal({3.0, 10.0, CDbl(lager)}, {CDbl(neu(0)), CDbl(neu(1)), CDbl(neu(2))})
         Assert.Equal(Today, CDate(neu(3)))
         Assert.Empty(lstMessages)
+    End Sub
+
+    <Fact>
+    Public Sub Fahrzeug_fuer_externen_Auftrag_mit_Externpreis()
+        Dim c = NeuerMandant()
+        Mod_Ressourcenmanager_Funktionen.intYear = CInt(lngActYear)
+        Zeile("dbo.[tblFahrzeugeundGeräte]", "ClientID", c, "Year", lngActYear, "Kennzeichen", "B-RM 2", "Preis", 40D, "Extern", 55D)
+        Dim extern = Zeile("dbo.tblAuftragserinnerung", "ClientID", c, "Auftrag", "Fremdfirma", "AuftrUnterscheid", 1000, "AuftragFür", 1)
+        Mod_Ressourcenmanager_Funktionen.strIntExt = "intern" ' as a new internal order on SubPage_Ressourcenmanager_Neu leaves it
+        Dim p As New MainPage_Ressourcenmanager2
+        Rufe(p, "btnNew_Click", Nothing, Nothing)
+        Rufe(p, "DDB_Fahrzeuge_Click", Nothing, Nothing)
+        Innen(p.UC_AuftragserinnID).SelectedValue = extern
+        Innen(p.UC_Kennzeichen).SelectedValue = "B-RM 2"
+        Assert.Equal(55D, CDec(Innen(p.UC_EPreis).Text))
     End Sub
 
     <Fact>

@@ -488,7 +488,9 @@ Namespace Global.cyneren.base
         End Sub
         Public Shared Sub SetComboSource_Auftragsart(ParamArray a() As Object) : End Sub
         Public Shared Sub SetComboSource_Aufträge(ParamArray a() As Object) : End Sub
-        Public Shared Sub SetComboSource_Aufträge_Ressourcenmanager(ParamArray a() As Object) : End Sub
+        Public Shared Sub SetComboSource_Aufträge_Ressourcenmanager(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection)
+            SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "WHERE ClientID= "" & lngClientID & "" AND AuftrUnterscheid", ClientID), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
+        End Sub
         Public Shared Sub SetComboSource_FahrzeugeUndGeräte(cbo As Object, Tag As String, strDisplayMemberPath As String, strSelectedValuePath As String, ClientID As Long, Conn_SQL As SqlClient.SqlConnection, Optional Year As Long = Nothing)
             SetComboSource(cbo, Global.ValtaRel.Betrieb.Tests.Anweisung("SetValues.vb", "THEN Kennzeichen + ' (' + Fahrzeugbeschreibung", ClientID, Year), Tag, strDisplayMemberPath, strSelectedValuePath, Conn_SQL)
         End Sub
