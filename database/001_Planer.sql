@@ -81,7 +81,7 @@ CREATE TABLE dbo.tblPersonaldetails (
     [beschäftigt seit] datetime NULL,
     Freisetzung datetime NULL,
     Euro decimal(18,2) NULL, -- the person's price (internal, external)
-    PersExtern float NULL,
+    PersExtern decimal(18,2) NULL,
     Urlaubsanspruch float NULL,
     Resturlaub float NULL,
     ÜStdVortrag float NULL

@@ -1,5 +1,5 @@
 ' Personaldaten (DBObjectID 9, Flexi source 4) through the page's own code and XAML: a person of the grid shown in its
-' fields, a changed Pers Nr (the page asks; Personaldaten_checkForDependenciesWithValidation, the recorded work handed on
+' fields and in "Preise ändern", a changed Pers Nr (the page asks; Personaldaten_checkForDependenciesWithValidation, the recorded work handed on
 ' by Personaldaten_updateDependencies) saved by MainPage_Personaldaten.2.vb's SQL_SaveOrUpdate in its transaction, a new
 ' person (Personaldaten_Insert), one without Pers Nr refused with the page's message, the prices recalculated, a
 ' deactivated person; and a new absence type of the Fehlzeiten subpage (Planer_Create_Fehlzeit).
@@ -29,6 +29,9 @@ Public Class PersonaldatenTests
             Dim Maske = Seite(Of MainPage_Personaldaten)(conn)
             Maske.UC_Flexi.SetFocusonID(ID)
             Assert.Equal({"Muster", "Max", "123", "42,50"}, {Eingabe(Maske.UC_Name).Text, Eingabe(Maske.UC_Vorname).Text, Eingabe(Maske.UC_PersNr).Text, Eingabe(Maske.UC_Euro).Text})
+            ' "Preise ändern" on the person: both prices with their cents
+            Dim Preise As New SubPage_Personaldaten_PreiseAendern
+            Assert.Equal("Intern: 42,50€ | Extern: 50,00€", CType(CType(Preise.SP_Elements.Children.Single(), UC_ElementAssigned).GrObjects.Children(0), TextBlock).Text)
             ' the age tiles (SetAltersentwicklung): the person's age in the year
             Assert.Equal({"46 Jahre", "46 Jahre", "46 Jahre"}, {Maske.IB_Jüngster1.UC_Title, Maske.IB_Ältester1.UC_Title, Maske.IB_AlterDurchschnitt1.UC_Title})
             ' the Windows user chosen anew: the persons it is already given to (UC_NTUser_SelectionChanged)

@@ -83,6 +83,20 @@ Partial Public Class SubPage_FahrzeugeUndGeraete_Aendern
     Friend brdLoading As Border
 End Class
 
+Partial Public Class SubPage_Personaldaten_PreiseAendern
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "SubPage_Personaldaten_PreiseAendern.xaml")
+    End Sub
+    Friend Grid_Page As Grid
+    Friend TeBloTitle, TeBlo_TitleElements, TeBloSpeichern As TextBlock
+    Friend SP_Elements, SP_Spezial1 As StackPanel
+    Friend UC_Preis, UC_Extern As UC_TextboxNumbers
+    Friend btnAbort, btnSave As Button
+    Friend CBInfo As Object
+    Friend brdLoading As Border
+End Class
+
 Partial Public Class UC_EditTableValues
     Inherits UserControl
     Public Sub New()
