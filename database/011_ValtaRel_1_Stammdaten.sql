@@ -1135,7 +1135,8 @@ CREATE TABLE dbo.tblLagerMaterial (
 GO
 
 -- Stock receipts (Menge > 0) and issues (Menge < 0) of a material, as the Material page's "Zu/Abgänge verwalten"
--- saves them: its date, material, amount and remark (no store; the year is the date's, by which it lists them).
+-- saves them: its date, material, amount and remark (no store: the trigger below gives one; the year is the date's,
+-- by which it lists them).
 IF OBJECT_ID(N'dbo.tblLager') IS NULL
 CREATE TABLE dbo.tblLager (
     LagerID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
@@ -1149,6 +1150,20 @@ CREATE TABLE dbo.tblLager (
     [User] nvarchar(100) NULL,
     [Timestamp] datetime NULL
 )
+GO
+
+-- A row saved without a store gets the material's first store place (where vw_LagerMaterialJahressummen counts it),
+-- so the Material page's Zu/Abgänge tab, which joins the store by LagerArtID, lists it there.
+IF OBJECT_ID(N'dbo.tblLager_Lagerplatz') IS NOT NULL DROP TRIGGER dbo.tblLager_Lagerplatz
+GO
+CREATE TRIGGER dbo.tblLager_Lagerplatz ON dbo.tblLager AFTER INSERT
+AS
+BEGIN
+    SET NOCOUNT ON;
+    UPDATE dbo.tblLager SET LagerArtID = (SELECT lm.LagerID FROM dbo.tblLagerMaterial lm WHERE lm.LagerMatID = (SELECT MIN(e.LagerMatID)
+        FROM dbo.tblLagerMaterial e WHERE e.ClientID = tblLager.ClientID AND e.Material = tblLager.Material))
+    WHERE LagerArtID IS NULL AND LagerID IN (SELECT LagerID FROM inserted);
+END
 GO
 
 -- Price history of materials, vehicles and staff (UC_Preishistorie); Set_EPreisHistory starts a price on a

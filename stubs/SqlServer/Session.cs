@@ -865,8 +865,8 @@ public sealed partial class Session : IDisposable
         if (toks.Count == 0) return;
         var first = toks[0].U;
         if (first is "GRANT" or "DENY" or "REVOKE" or "WAITFOR" or "OPEN" or "CLOSE" or "DEALLOCATE" or "FETCH") return;
-        if (first is "CREATE" or "ALTER" && toks.Count > 1 && (toks[1].Is("FUNCTION") || toks[1].Is("TRIGGER")))
-            throw new TsqlException(50000, "CREATE FUNCTION/TRIGGER is not supported by this SQL Server stand-in");
+        if (first is "CREATE" or "ALTER" && toks.Count > 1 && toks[1].Is("FUNCTION"))
+            throw new TsqlException(50000, "CREATE FUNCTION is not supported by this SQL Server stand-in");
         byte done = f.InProc ? (byte)0xFF : (byte)0xFD;
         switch (first)
         {
@@ -949,11 +949,49 @@ public sealed partial class Session : IDisposable
             } while (r.NextResult());
             return;
         }
+        var triggers = kind == "INSERT" && tr.InsertTable != null ? Triggers(tr.InsertTable, "INSERT") : null;
+        long before = triggers != null ? MaxRowid(tr.InsertTable) : 0;
         int affected = cmd.ExecuteNonQuery();
         ushort curCmd = kind switch { "INSERT" => 0xC3, "UPDATE" => 0xC5, "DELETE" => 0xC4, "SELECTINTO" => 0xC1, _ => 0 };
         RowCount = curCmd == 0 ? 0 : Math.Max(affected, 0);
         if (kind == "SELECTINTO") { using var c2 = _c.CreateCommand(); c2.CommandText = "SELECT changes()"; RowCount = Conv.ToLong(c2.ExecuteScalar()); }
+        if (triggers != null) FireTriggers(triggers, tr.InsertTable, before, w);
         w.Done(doneTok, (ushort)(curCmd != 0 && !_noCount ? 0x10 : 0), curCmd, RowCount);
+    }
+
+    // ---------- AFTER (FOR) INSERT triggers: run once after the statement, "inserted" holding its new rows ----------
+    static readonly System.Text.RegularExpressions.Regex TriggerHead = new(@"^\s*(?:CREATE|ALTER)\s+(?:OR\s+ALTER\s+)?TRIGGER\s+\S+\s+ON\s+(?:\[?dbo\]?\.)?(?:\[(?<t>[^\]]+)\]|(?<t>[^\s\[\]]+))\s+(?:AFTER|FOR)\s+(?<e>\w+(?:\s*,\s*\w+)*)\s+AS\s(?<b>.*)$",
+        System.Text.RegularExpressions.RegexOptions.IgnoreCase | System.Text.RegularExpressions.RegexOptions.Singleline);
+
+    /// <summary>The bodies of the table's triggers on the event; null if it has none.</summary>
+    List<ProcDef> Triggers(string table, string ev)
+    {
+        List<ProcDef> r = null;
+        using var cmd = _c.CreateCommand();
+        cmd.CommandText = "SELECT name, src FROM __procs WHERE substr(src, 1, 40) LIKE '%TRIGGER%'";
+        using var rd = cmd.ExecuteReader();
+        while (rd.Read())
+        {
+            var src = rd.GetString(1);
+            var m = TriggerHead.Match(src);
+            if (!m.Success || !m.Groups["t"].Value.Equals(table, StringComparison.OrdinalIgnoreCase)
+                || !m.Groups["e"].Value.Split(',').Any(e => e.Trim().Equals(ev, StringComparison.OrdinalIgnoreCase))) continue;
+            ProcDef def;
+            lock (ProcCache) if (!ProcCache.TryGetValue(src, out def)) ProcCache[src] = def = new ProcDef { Name = rd.GetString(0), Body = new Parser(m.Groups["b"].Value).ParseAll() };
+            (r ??= new()).Add(def);
+        }
+        return r;
+    }
+
+    long MaxRowid(string table) { using var cmd = _c.CreateCommand(); cmd.CommandText = $"SELECT ifnull(max(rowid), 0) FROM main.\"{table.Replace("\"", "\"\"")}\""; return Conv.ToLong(cmd.ExecuteScalar()); }
+
+    void FireTriggers(List<ProcDef> triggers, string table, long before, TokenWriter w)
+    {
+        // the statement's new rows: SQLite numbers them after the highest rowid the table had
+        Raw($"DROP VIEW IF EXISTS temp.inserted; CREATE TEMP VIEW inserted AS SELECT * FROM main.\"{table.Replace("\"", "\"\"")}\" WHERE rowid > {before} AND rowid <= {MaxRowid(table)}");
+        bool noCount = _noCount; long rows = RowCount; // a trigger's SET options and row counts end with it
+        try { foreach (var t in triggers) try { RunList(t.Body, new Frame { InProc = true }, w); } catch (ReturnSignal) { } }
+        finally { _noCount = noCount; RowCount = rows; Raw("DROP VIEW IF EXISTS temp.inserted"); }
     }
 
     static bool IsPlainName(string n) => n.Length > 0 && n[0] != '@' && n.All(ch => char.IsLetterOrDigit(ch) || ch == '_' || ch == ' ' || ch == '#' || ch == '@' || ch == '$' || ch == '-' || ch == '.') && !n.Contains('(');

@@ -23,6 +23,7 @@ public sealed class Translator
     readonly Session _s;
     public readonly HashSet<string> UsedVars = new();
     public readonly List<(string param, string seq)> Sequences = new();
+    public string InsertTable; // the table an INSERT writes to (its triggers fire after it)
     public Translator(Session s) { _s = s; }
 
     static readonly HashSet<string> Hints = new(StringComparer.OrdinalIgnoreCase)
@@ -686,7 +687,7 @@ public sealed class Translator
         int k = 1;
         if (k < ns.Count && ns[k].Word("INTO")) k++;
         if (k >= ns.Count) return;
-        var table = ns[k].T?.Text;
+        var table = InsertTable = ns[k].T?.Text;
         k++;
         List<string> cols = null;
         if (k < ns.Count && ns[k].IsGroup) { cols = Args(ns[k].Kids).Select(a => a.LastOrDefault()?.T?.Text).ToList(); k++; }
@@ -997,7 +998,7 @@ public sealed class Translator
             bool ifExists = ns.Count > 3 && ns[2].Word("IF");
             int nameAt = ifExists ? 4 : 2;
             var names = Args(ns.GetRange(nameAt, ns.Count - nameAt)).Select(a => a.Last().T.Text).ToList();
-            if (what is "PROCEDURE" or "PROC" or "FUNCTION") return string.Join("; ", names.Select(n => $"DELETE FROM __procs WHERE name = {Q(n)} COLLATE NOCASE"));
+            if (what is "PROCEDURE" or "PROC" or "FUNCTION" or "TRIGGER") return string.Join("; ", names.Select(n => $"DELETE FROM __procs WHERE name = {Q(n)} COLLATE NOCASE"));
             if (what == "SEQUENCE") return string.Join("; ", names.Select(n => $"DELETE FROM __seq WHERE name = {Q(n)} COLLATE NOCASE"));
             if (what == "INDEX") return string.Join("; ", names.Select(n => $"DROP INDEX IF EXISTS {QI(n)}"));
             if (what == "TABLE")

@@ -323,7 +323,7 @@ public sealed class Parser
                     int k = 1;
                     if (Peek()?.U == "OR" && Peek(2)?.U == "ALTER") k = 3;
                     var what = Peek(k)?.U;
-                    if (what is "PROCEDURE" or "PROC" or "FUNCTION")
+                    if (what is "PROCEDURE" or "PROC" or "FUNCTION" or "TRIGGER")
                     {
                         int nameAt = _p + k + 1;
                         var name = ObjName(ref nameAt);
@@ -340,7 +340,7 @@ public sealed class Parser
                         var def = TypeName();
                         return new TypeStmt { Name = name, Def = def.StartsWith("TABLE(", StringComparison.OrdinalIgnoreCase) ? def : null };
                     }
-                    if (what is "VIEW" or "TRIGGER")
+                    if (what == "VIEW")
                     {
                         int st = _p; _p = _t.Count;
                         return new SqlStmt { Toks = _t.GetRange(st, _p - st), First = u };

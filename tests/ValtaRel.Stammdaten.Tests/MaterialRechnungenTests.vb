@@ -1,6 +1,6 @@
 ' Material (DBObjectID 21, Flexi source 9) and Kreditorenrechnungen (DBObjectID 104, Flexi source 34) save through
 ' Mod_Save.SaveData as their pages call it (compiled here): a new record with the client, year and user columns its
-' table has, then a change; the material's price history and its stock per store place (the page's Lager tab);
+' table has, then a change; the material's price history and its stock per store place (the page's Lager tab, its receipts on the Zu/Abgänge tab);
 ' the supplier invoice deleted by the page's statement; the Material page's store and stock editors (UC_EditTableValues).
 Public Class MaterialRechnungenTests
     Implements IClassFixture(Of SqlServerFixture)
@@ -50,6 +50,11 @@ Public Class MaterialRechnungenTests
             Aufruf(Maske, "SetMateriallager")
             Dim Platz As UC_ElementAssigned = Maske.SP_Materiallager.Children(0)
             Assert.Equal({"Halle 1", "17 kg"}, {Platz.UC_Title, Platz.UC_SubTitleRight})
+            ' the Zu/Abgänge tab (SetMaterialZugänge): the receipt listed under that store place
+            Aufruf(Maske, "SetMaterialZugänge")
+            Assert.Equal("Zu/Abgänge (2)", CType(Maske.mti_MaterialZugänge.Header, UC_TabItemHaeder).UC_Title)
+            Dim Zugang As UC_ElementAssigned = Maske.SP_MaterialZugänge.Children(0)
+            Assert.Equal({"+20 kg", "Halle 1"}, {Zugang.UC_SubTitle, Zugang.UC_SubTitleRight})
 
             ' the issue changed to 5 in the editor's grid, "Änderungen speichern" (SqlCommandBuilder's UPDATE): stock 15
             Zugaenge.DG.Items(1)("Menge") = -5
