@@ -148,7 +148,7 @@ Public Class Page_EditTables
         DG.HeadersVisibility = DataGridHeadersVisibility.Column
         DG.ColumnHeaderHeight = 45
 
-        Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser,
+        Dim SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser,
                                                              strActSQLPassword, 5, True, True, Nothing, -1)
 
 
@@ -175,7 +175,7 @@ Public Class Page_EditTables
             ' object were assigned.
             DG.ItemsSource = Nothing
             DG.ItemsSource = DT.DefaultView
-        End Using
+        SQLConn.Close()
 
 
         SetAnzahl(DT.DefaultView, DT)

@@ -327,3 +327,21 @@ Partial Public Class UC_UrlaubUeberstunden
     Friend SV_UrlaubUeberstunden As ScrollViewer
     Friend SP_Main_Urlaub, SP_Hinweis As StackPanel
 End Class
+
+Partial Public Class Page_EditTables
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "Page_EditTables.xaml")
+    End Sub
+    Friend Grid_Page As Grid
+    Friend Col As ColumnDefinition
+    Friend TeBloTitle, TeBloCounter As TextBlock
+    Friend MATC As MetroAnimatedTabControl
+    Friend MTI_List, MTI_AddNew As MetroTabItem
+    Friend brdList As Border
+    Friend DG As DataGrid
+    Friend SP_Search As StackPanel
+    Friend btnSave As Button
+    Friend UC_Tables As UC_Combobox
+    Friend UC_AddNew As UC_TextboxText
+End Class

@@ -90,6 +90,16 @@ Namespace Global.System.Windows
     End Class
     Public Class Style
     End Class
+    ''' <summary>A binding's path (Page_EditTables sets it so), read as its text.</summary>
+    Public Class PropertyPath
+        Public ReadOnly Path As String
+        Public Sub New(Path As String)
+            Me.Path = Path
+        End Sub
+        Public Shared Widening Operator CType(p As PropertyPath) As String
+            Return p.Path
+        End Operator
+    End Class
     Public Class ResourceDictionary
         Inherits Dictionary(Of Object, Object)
         Public ReadOnly Property MergedDictionaries As New List(Of ResourceDictionary)
@@ -439,6 +449,8 @@ End Namespace
 
 Namespace Global.System.Windows.Data
     Public Class Binding
+        Public Sub New()
+        End Sub
         Public Sub New(Path As String)
             Me.Path = Path
         End Sub
@@ -782,6 +794,7 @@ Namespace Global.System.Windows.Controls
         Public Property AutoGenerateColumns As Boolean
         Public Property IsReadOnly As Boolean
         Public Property VerticalScrollBarVisibility As ScrollBarVisibility
+        Public Property HorizontalScrollBarVisibility As ScrollBarVisibility
         Public ReadOnly Property ItemContainerGenerator As New ItemContainerGenerator
         Public Sub ScrollIntoView(a As Object, Optional b As Object = Nothing)
         End Sub
@@ -795,6 +808,7 @@ Namespace Global.System.Windows.Controls
     End Class
     Public Enum DataGridHeadersVisibility
         All
+        Column
         None
     End Enum
     Public Enum ScrollBarVisibility
