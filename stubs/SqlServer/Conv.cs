@@ -12,6 +12,8 @@ public static class Conv
     public const string DateFormat = "yyyy-MM-dd HH:mm:ss.fff";
 
     public static string DateText(DateTime d) => d.ToString(DateFormat, Inv);
+    /// <summary>A datetime as SQL Server holds it: rounded to 1/300 s (.000, .003, .007), in whole milliseconds as SqlClient reads it.</summary>
+    public static DateTime Round300(DateTime d) { long t = ((d - d.Date).Ticks * 3 + 50000) / 100000; return d.Date.AddTicks((t * 10 + 1) / 3 * TimeSpan.TicksPerMillisecond); }
 
     public static bool IsTextType(string t)
     {
@@ -28,7 +30,7 @@ public static class Conv
     public static string StoreFunc(string declType)
     {
         var t = declType.ToLowerInvariant().Split('(')[0].Trim();
-        if (IsDateType(t)) return t == "date" ? "tsql_store_date" : "tsql_store_datetime";
+        if (IsDateType(t)) return t == "date" ? "tsql_store_date" : t == "datetime" ? "tsql_store_datetime" : "tsql_store_datetime2";
         if (t == "bit") return "tsql_store_bit";
         if (t == "uniqueidentifier") return "tsql_store_guid";
         return null;
@@ -160,7 +162,8 @@ public static class Conv
                         else if (inner == null && b is "decimal" or "numeric") scale = 0;
                         return Math.Round(d, scale, MidpointRounding.AwayFromZero);
                     }
-                case "datetime": case "smalldatetime": case "datetime2": case "datetimeoffset":
+                case "datetime": return DateText(Round300(ParseDate(v, style)));
+                case "smalldatetime": case "datetime2": case "datetimeoffset":
                     return DateText(ParseDate(v, style));
                 case "date": return DateText(ParseDate(v, style).Date);
                 case "time": return ParseDate(v, style).ToString("HH:mm:ss", Inv);
@@ -306,7 +309,8 @@ public static class Conv
         }, isDeterministic: true);
         c.CreateFunction("tsql_convert", (string type, object v, object style) => Sql(Coerce(v, type, style)), isDeterministic: true);
         c.CreateFunction("tsql_tryconvert", (string type, object v, object style) => { try { return Sql(Coerce(v, type, style)); } catch { return null; } }, isDeterministic: true);
-        c.CreateFunction("tsql_store_datetime", (object v, object _) => IsNull(v) ? null : v is string s && s.Length == 0 ? DateText(new DateTime(1900, 1, 1)) : DateText(ToDate(v)), isDeterministic: true);
+        c.CreateFunction("tsql_store_datetime", (object v, object _) => IsNull(v) ? null : v is string s && s.Length == 0 ? DateText(new DateTime(1900, 1, 1)) : DateText(Round300(ToDate(v))), isDeterministic: true);
+        c.CreateFunction("tsql_store_datetime2", (object v, object _) => IsNull(v) ? null : v is string s && s.Length == 0 ? DateText(new DateTime(1900, 1, 1)) : DateText(ToDate(v)), isDeterministic: true);
         c.CreateFunction("tsql_store_date", (object v, object _) => IsNull(v) ? null : DateText(ToDate(v).Date), isDeterministic: true);
         c.CreateFunction("tsql_store_bit", (object v, object _) => IsNull(v) ? null : (object)(ToBool(v) ? 1L : 0L), isDeterministic: true);
         c.CreateFunction("tsql_store_guid", (object v, object _) => IsNull(v) ? null : ToGuid(v).ToString().ToUpperInvariant(), isDeterministic: true);

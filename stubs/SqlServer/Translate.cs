@@ -217,7 +217,7 @@ public sealed class Translator
             if (t.Kind == K.Word)
             {
                 var u = t.U;
-                if (u is "CURRENT_TIMESTAMP") { n.Out = NowSql; continue; }
+                if (u is "CURRENT_TIMESTAMP") { n.Out = GetDateSql; continue; }
                 if (u is "SYSTEM_USER" or "CURRENT_USER" or "SESSION_USER") { n.Out = Q(_s.User); continue; }
                 if (u == "TRUE" || u == "FALSE") continue;
                 if (i + 1 < ns.Count && ns[i + 1].IsGroup && !ns[i + 1].IsCase && (i == 0 || ns[i - 1].T == null || ns[i - 1].T.Kind != K.Dot))
@@ -390,6 +390,8 @@ public sealed class Translator
     static bool IsCompare(Node n) => n.T != null && n.Out == null && (n.T.IsOp("=") || n.T.IsOp("<>") || n.T.IsOp("!="));
 
     string NowSql => "strftime('%Y-%m-%d %H:%M:%f','now','localtime')";
+    // GETDATE(), CURRENT_TIMESTAMP: a datetime (1/300 s), as SQL Server gives it; SYSDATETIME() a datetime2
+    string GetDateSql => "tsql_store_datetime(" + NowSql + ", NULL)";
 
     string GlobalVar(string g) => g.ToUpperInvariant() switch
     {
@@ -453,8 +455,10 @@ public sealed class Translator
         foreach (var arg in a) Transform(arg);
         switch (u)
         {
-            case "GETDATE": case "SYSDATETIME": return NowSql;
-            case "GETUTCDATE": case "SYSUTCDATETIME": return "strftime('%Y-%m-%d %H:%M:%f','now')";
+            case "GETDATE": return GetDateSql;
+            case "SYSDATETIME": return NowSql;
+            case "GETUTCDATE": return "tsql_store_datetime(strftime('%Y-%m-%d %H:%M:%f','now'), NULL)";
+            case "SYSUTCDATETIME": return "strftime('%Y-%m-%d %H:%M:%f','now')";
             case "ISNULL":
                 // ISNULL has its first argument's type: a column's value comes through a subquery whose last part names the
                 // column, so that SQLite gives the result that column's declared type (decimal(18,2) stays decimal(18,2))

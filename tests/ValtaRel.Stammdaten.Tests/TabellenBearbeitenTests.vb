@@ -1,5 +1,7 @@
 ' Admin > "Tabellen bearbeiten" (clsDynamicAdminFunctions.EditTables opens Page_EditTables): a table chosen in its box,
-' a value changed in its grid and "Speichern" (SqlCommandBuilder's UPDATE through the adapter Fill_DG made) stores it.
+' a value changed in its grid and "Speichern" (SqlCommandBuilder's UPDATE through the adapter Fill_DG made) stores it;
+' so does a day report that TB_Save wrote, its [TimeStamp] from GETDATE() and its Datum given to the millisecond (SQL
+' Server holds datetime in 1/300 s: .132 as .133, and the UPDATE's WHERE compares the grid's values with the held ones).
 Public Class TabellenBearbeitenTests
     Implements IClassFixture(Of SqlServerFixture)
 
@@ -23,6 +25,16 @@ Public Class TabellenBearbeitenTests
             Dim ID As Long = Wert("INSERT INTO tblEinheiten (ClientID, Einheit) VALUES (@C, N'Std'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
             Aendern(conn, "tblEinheiten", "EinhID", ID, "Einheit", "h")
             Assert.Equal("h", Wert("SELECT Einheit FROM tblEinheiten WHERE EinhID = @ID", conn, "@ID", ID))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Tagesbericht_von_TB_Save_aendern()
+        Using conn = Verbinden(Db)
+            Dim KalkID As Long = Wert("INSERT INTO tblKalkulation (ClientID, [Year], Datum) VALUES (@C, @J, '20260302 07:00:00.132'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
+            Dim Blatt As Long = Wert("EXEC dbo.TB_Save @KalkID = @K", conn, "@K", KalkID)
+            Aendern(conn, "tbl Nachkalkulation", "Blatt Nr", Blatt, "Bemerkung", "Streudienst")
+            Assert.Equal("Streudienst", Wert("SELECT Bemerkung FROM [tbl Nachkalkulation] WHERE [Blatt Nr] = @B", conn, "@B", Blatt))
         End Using
     End Sub
 End Class
