@@ -84,7 +84,8 @@ CREATE TABLE dbo.tblPersonaldetails (
     PersExtern float NULL,
     Urlaubsanspruch float NULL,
     Resturlaub float NULL,
-    ÜStdVortrag float NULL
+    ÜStdVortrag float NULL,
+    RessourceNr int NULL -- the person's Telematik-Nr. (011's Einsatzmanager finds the driver by it)
 )
 GO
 
@@ -244,7 +245,7 @@ EXEC(N'CREATE VIEW dbo.vw_Personaldaten AS
 SELECT p.[Pers Nr] AS PersNr, p.ClientID, p.[Year], p.Name, p.Vorname, p.EMail_geschaeftlich, p.EMail_geschaeftlich AS EMail, p.Löschen, d.NTUser, u.UserID,
     p.PersID, p.Name + N'', '' + p.Vorname AS NameVorname, ISNULL(p.Löschen, 0) AS IsDeleted, d.Personengruppe, d.KolID, d.BetriebsID,
     p.Vorname + N'' '' + p.Name AS VorNam, p.[Year] - YEAR(d.Geburtstag) AS [Alter],
-    ISNULL(d.[beschäftigt seit], ''19000101'') AS GültigVon, ISNULL(d.Freisetzung, ''99991231'') AS GültigBis, d.Euro, d.PersExtern
+    ISNULL(d.[beschäftigt seit], ''19000101'') AS GültigVon, ISNULL(d.Freisetzung, ''99991231'') AS GültigBis, d.Euro, d.PersExtern, d.RessourceNr
 FROM dbo.[tbl Personaldaten] p
     LEFT JOIN dbo.tblPersonaldetails d ON d.[Pers Nr] = p.[Pers Nr] AND d.ClientID = p.ClientID AND d.[Year] = p.[Year]
     LEFT JOIN dbo.tblUser u ON u.NTUser = d.NTUser')

@@ -1523,7 +1523,7 @@ ALTER TABLE dbo.tblPersonaldetails ADD SchwerbehindertenUrlaub float NULL, VerwK
     SaisonVon datetime NULL, SaisonBis datetime NULL, Dienstzeitseit datetime NULL, BeginnATZ datetime NULL, ModellID int NULL,
     RAZMin float NULL, RAZMax float NULL, Lohngruppe nvarchar(50) NULL, LohngruppeZuschlagsrelevant bit NOT NULL DEFAULT (0), WochenAZ float NULL,
     Lohnverarbeitung bit NOT NULL DEFAULT (0), IsTagegeld bit NOT NULL DEFAULT (0), SchnittID int NULL, TBID int NULL, RessourceGruppe nvarchar(50) NULL,
-    RessourceNr int NULL, RepPin nvarchar(20) NULL, PZELogik int NULL, KommtRundung int NULL, GehtRundung int NULL,
+    RepPin nvarchar(20) NULL, PZELogik int NULL, KommtRundung int NULL, GehtRundung int NULL,
     KommtPuffer int NULL, GehtPuffer int NULL, PZEVerarbeitung bit NOT NULL DEFAULT (0), Pausenregel int NULL
 GO
 

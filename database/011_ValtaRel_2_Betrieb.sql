@@ -940,11 +940,12 @@ FROM dbo.tblTeleEinsatz e
     LEFT JOIN dbo.[tblFahrzeugeundGeräte] f ON f.FuGID = e.FUGID')
 GO
 
+-- The driver of an Einsatz: Personal ("Name, Vorname (nr)") without its number, and the person of that name.
 IF OBJECT_ID(N'dbo.vw_TeleEinsatzPersonal') IS NULL
 EXEC(N'CREATE VIEW dbo.vw_TeleEinsatzPersonal AS
-SELECT e.TeleEinsatzID, e.Personal AS FahrerName, e.ClientID, p.PersNr AS FahrerPersNr
-FROM dbo.tblTeleEinsatz e
-    LEFT JOIN dbo.vw_Personaldaten p ON p.NameVorname = e.Personal AND p.ClientID = e.ClientID AND p.[Year] = e.[Year]')
+SELECT e.TeleEinsatzID, e.FahrerName, e.ClientID, p.PersNr AS FahrerPersNr
+FROM (SELECT TeleEinsatzID, ClientID, [Year], RTRIM(LEFT(Personal, CHARINDEX(''('', Personal + ''('') - 1)) AS FahrerName FROM dbo.tblTeleEinsatz) e
+    LEFT JOIN dbo.vw_Personaldaten p ON p.NameVorname = e.FahrerName AND p.ClientID = e.ClientID AND p.[Year] = e.[Year]')
 GO
 
 -- One row per GPS point of an Einsatz with its type and road section (also 006's Telematik points).

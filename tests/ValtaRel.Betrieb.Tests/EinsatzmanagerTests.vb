@@ -1,7 +1,8 @@
 ' Einsatzmanager (64/73) with the statements its page sends (read from its files): on the page's start the stretches
 ' of a deployment give it its duration, distance, standing time and end (RepairTeleEinsatzzeiten); in admin mode a
 ' deployment whose stretch takes in another one's GPS points is listed as broken (GetAllBrokenEinsatzIDs); a status
-' given to a deployment goes to the deployment manager's status table too (fctChangeTeleEinsatzstatus).
+' given to a deployment goes to the deployment manager's status table too (fctChangeTeleEinsatzstatus); "Auftrag erstellen"
+' finds the driver of Personal "Name, Vorname (nr)", as the Schadenmanager's does (CreateAuftragFromSchaden).
 <Collection("Betrieb")>
 Public Class EinsatzmanagerTests
     Inherits BetriebTest
@@ -36,5 +37,16 @@ Public Class EinsatzmanagerTests
         Zeile("dbo.tblMedes_CynerenEinsatzmanager", "EinsatzNr", e, "Einsatzstatus", "offen")
         Abfrage(Anweisung("MainPage_Einsatzmanager.8.xaml.vb", "UPDATE tblMedes_CynerenEinsatzmanager"), "@Einsatzstatus", "geprüft", "@EinsatzNr", e)
         Assert.Equal("geprüft", Wert("SELECT Einsatzstatus FROM dbo.tblMedes_CynerenEinsatzmanager WHERE EinsatzNr = @e", "@e", e))
+    End Sub
+
+    <Fact>
+    Public Sub Fahrer_fuer_den_Auftrag_aus_dem_Schadpunkt()
+        Dim c = NeuerMandant()
+        Zeile("dbo.[tbl Personaldaten]", "Pers Nr", "P" & c, "ClientID", c, "Year", lngActYear, "Name", "Fahrer" & c, "Vorname", "Max")
+        Zeile("dbo.tblPersonaldetails", "Pers Nr", "P" & c, "ClientID", c, "Year", lngActYear, "RessourceNr", c)
+        Dim e = Zeile("dbo.tblTeleEinsatz", "ClientID", c, "Year", lngActYear, "Personal", "Fahrer" & c & ", Max (" & c & ")")
+        For Each s In {Anweisung("MainPage_Einsatzmanager.9.xaml.vb", "SELECT p.PersNr"), Anweisung("MainPage_Schadenmanager.xaml.vb", "SELECT vw_Personaldaten.PersNr")}
+            Assert.Equal("P" & c, Wert(s, "@TeleEinsatzID", e))
+        Next
     End Sub
 End Class
