@@ -562,8 +562,9 @@ CREATE TABLE dbo.[tbl Nachk Geräte] (
 )
 GO
 
--- Writes the day report of one tblKalkulation row (header with its section's name for 011 Orte's statistics, staff
--- rows with their surcharges, vehicles, material) and marks the row as written (KalkArtID 1); gives back the sheet number.
+-- Writes the day report of one tblKalkulation row (header with its section's name for 011 Orte's statistics and the
+-- Pers Nr of its responsible person VerantwID, a PersID, as [erstellt von]; staff rows with their surcharges, vehicles,
+-- material) and marks the row as written (KalkArtID 1); gives back the sheet number.
 -- Each row gets its cost as the recalculations give it (staff and vehicles: PersonalCostsRecalc/FahrzeugCostsRecalc of
 -- this report; material: its amount at MaterialEPreis of the day), and the report its totals (Tagesbericht_Summen).
 IF OBJECT_ID(N'dbo.TB_Save') IS NOT NULL DROP PROCEDURE dbo.TB_Save
@@ -573,13 +574,14 @@ AS
 BEGIN
     SET NOCOUNT ON;
     INSERT INTO dbo.[tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum, [TimeStamp], Benutzer, Bemerkung, AuftrErinnID,
-        NKAbschnittID, [NK-Abschnitt], LBID, KalkID, EinleseVorgang)
+        NKAbschnittID, [NK-Abschnitt], LBID, KalkID, EinleseVorgang, [erstellt von])
     SELECT k.ClientID, ISNULL(k.[Year], YEAR(k.Datum)), l.ProbNr, k.Datum, GETDATE(), u.NTUser, LEFT(k.Bemerk, 255), NULLIF(k.AuftrErinnID, 0),
-        k.NKAbschnittID, a.Abschnitt, k.LBID, k.KalkID, k.EinleseVorgang
+        k.NKAbschnittID, a.Abschnitt, k.LBID, k.KalkID, k.EinleseVorgang, v.[Pers Nr]
     FROM dbo.tblKalkulation k
         LEFT JOIN dbo.[tbl Leistungsbereiche] l ON l.LBID = k.LBID
         LEFT JOIN dbo.[tbl NK Abschnitte] a ON a.NKAbschnittID = k.NKAbschnittID
         LEFT JOIN dbo.tblUser u ON u.UserID = k.UserID
+        LEFT JOIN dbo.[tbl Personaldaten] v ON v.PersID = k.VerantwID
     WHERE k.KalkID = @KalkID;
     DECLARE @BlattNr int = SCOPE_IDENTITY();
     INSERT INTO dbo.[tbl Nachk Personal] ([Blatt Nr], Name, Std, von, bis, Pause, WegegeldID)

@@ -22,9 +22,9 @@ Public Class LeistungserfassungTests
 
     ''' <summary>A day report of 2 March in area 1200 as 012's import and 011's PWC import write it (tblKalkulation,
     ''' TB_Insert_Pers 7:00-15:30 when a PersID is given, TB_Insert_FuG, TB_Insert_Mat 1.5 when a LagerMatID is given,
-    ''' TB_Save); gives back its Blatt Nr.</summary>
+    ''' TB_Save), the person its responsible one (VerantwID); gives back its Blatt Nr.</summary>
     Private Function TBSave(c As Long, Pers As Long, FuG As Long, Std As Double, LagerMat As Long) As Long
-        Dim k = Zeile("dbo.tblKalkulation", "ClientID", c, "Year", lngActYear, "Datum", #3/2/2026#, "LBID", c, "KalkArtID", 99)
+        Dim k = Zeile("dbo.tblKalkulation", "ClientID", c, "Year", lngActYear, "Datum", #3/2/2026#, "LBID", c, "KalkArtID", 99, "VerantwID", Pers)
         If Pers <> 0 Then Wert("EXEC dbo.TB_Insert_Pers @KalkID = @k, @PersID = @p, @dtVon = '20260302 07:00:00', @dtBis = '20260302 15:30:00'", "@k", k, "@p", Pers)
         Wert("EXEC dbo.TB_Insert_FuG @FUGID = @f, @Std = @s, @KalkID = @k", "@f", FuG, "@s", Std, "@k", k)
         If LagerMat <> 0 Then Wert("EXEC dbo.TB_Insert_Mat @LagerMatID = @m, @KalkID = @k, @amount = 1.5", "@m", LagerMat, "@k", k)
@@ -55,8 +55,8 @@ Public Class LeistungserfassungTests
         Preis(c, "@strPersNr", nr, #1/1/2026#, 40)
         Preis(c, "@strKennzeichen", "BRB-" & c, #1/1/2026#, 30)
         Dim blatt = TBSave(c, s.Pers, s.FuG, 2.5, mat)
-        ' the responsible person and the weather, as the page's fields set them
-        Abfrage("UPDATE dbo.[tbl Nachkalkulation] SET [erstellt von] = @p, Wetter = N'sonnig' WHERE [Blatt Nr] = @b", "@p", nr, "@b", blatt)
+        ' the weather, as the page's field sets it (the responsible person is the import's VerantwID)
+        Abfrage("UPDATE dbo.[tbl Nachkalkulation] SET Wetter = N'sonnig' WHERE [Blatt Nr] = @b", "@b", blatt)
 
         ' the page opens on the day report: the titled fields, the person's day, the lines with their costs
         ' (8.5 h at 40, 2.5 h at 30, 1.5 at the material's 12) and the total
