@@ -1345,7 +1345,8 @@ BEGIN
 END
 GO
 
--- Kennzeichen may not be emptied (error); a changed Kennzeichen still held by recorded hours is a dependency.
+-- Kennzeichen may not be emptied nor be another's of its client and year (error); a changed Kennzeichen still held by
+-- recorded hours is a dependency.
 IF OBJECT_ID(N'dbo.Fremdgeraete_checkForDependenciesWithValidation') IS NOT NULL DROP PROCEDURE dbo.Fremdgeraete_checkForDependenciesWithValidation
 GO
 CREATE PROCEDURE dbo.Fremdgeraete_checkForDependenciesWithValidation
@@ -1355,7 +1356,13 @@ BEGIN
     SET NOCOUNT ON;
     SELECT N'error' AS msgType, 1 AS msgNumber, N'Das Fremdgerät braucht ein Kennzeichen.' AS msgText
     FROM @fremdgeraeteValuesToValidateAndCheckForDepend
-    WHERE fremdgeraeteColumnName = N'Kennzeichen' AND NULLIF(LTRIM(RTRIM(fremdgeraeteValue)), N'') IS NULL;
+    WHERE fremdgeraeteColumnName = N'Kennzeichen' AND NULLIF(LTRIM(RTRIM(fremdgeraeteValue)), N'') IS NULL
+    UNION ALL
+    SELECT N'error', 2, N'Das Kennzeichen ' + v.fremdgeraeteValue + N' gibt es schon.'
+    FROM @fremdgeraeteValuesToValidateAndCheckForDepend v
+        INNER JOIN dbo.[tblFremdgeräte] f ON f.IDFremd = v.IDFremd
+    WHERE v.fremdgeraeteColumnName = N'Kennzeichen'
+        AND EXISTS (SELECT 1 FROM dbo.[tblFremdgeräte] o WHERE o.ClientID = f.ClientID AND o.[Year] = f.[Year] AND o.IDFremd <> f.IDFremd AND o.Kennzeichen = v.fremdgeraeteValue);
 
     DECLARE @dependencies dbo.tblt_Stammdaten_Dependencies;
     IF OBJECT_ID(N'dbo.tblNachkFremdgeräte') IS NOT NULL

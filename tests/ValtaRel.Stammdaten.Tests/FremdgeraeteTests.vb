@@ -1,8 +1,8 @@
 ' Fremdgeräte (DBObjectID 71, Flexi source 16) through the page's own code: the page built from its XAML, a device of
 ' the grid shown in its fields (SetFields, the unit selected in its list), Kennzeichen and Preis changed and saved
-' (the check asks before the hours booked under the old Kennzeichen follow it), a new device, an empty Preis refused
-' with the page's message; the dialog SubPage_Fremdgeraete_Neu (its own XAML and code) saving a new device and the
-' page's changed fields (Mod_Save.SaveData, with the old values in tblUpdateHistory).
+' (the check asks before the hours booked under the old Kennzeichen follow it), a new device, another's Kennzeichen
+' and an empty Preis refused with the page's message; the dialog SubPage_Fremdgeraete_Neu (its own XAML and code)
+' saving a new device and the page's changed fields (Mod_Save.SaveData, with the old values in tblUpdateHistory).
 Public Class FremdgeraeteTests
     Implements IClassFixture(Of SqlServerFixture)
 
@@ -44,6 +44,14 @@ Public Class FremdgeraeteTests
             Meldungen.Clear()
             Assert.Equal(0L, Aufruf(Maske, "SaveWithoutLockScreen"))
             Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+
+            ' Bagger 8 renamed to the client's Walze 1 of that year: refused with the check's answer
+            Aufruf(Maske, "BtnAbort_Click", Nothing, Nothing)
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Eingabe(Maske.UC_Kennzeichen).Text = "Walze 1"
+            Assert.Equal(0L, Aufruf(Maske, "SaveWithoutLockScreen"))
+            Assert.Equal("Das Kennzeichen Walze 1 gibt es schon.", Meldungen.Last)
+            Assert.Equal("Bagger 8", Wert("SELECT Kennzeichen FROM tblFremdgeräte WHERE IDFremd = " & ID, conn))
         End Using
     End Sub
 
