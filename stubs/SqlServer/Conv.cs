@@ -33,6 +33,7 @@ public static class Conv
         if (IsDateType(t)) return t == "date" ? "tsql_store_date" : t == "datetime" ? "tsql_store_datetime" : "tsql_store_datetime2";
         if (t == "bit") return "tsql_store_bit";
         if (t == "uniqueidentifier") return "tsql_store_guid";
+        if (t is "decimal" or "numeric" or "money" or "smallmoney") return "tsql_store_dec" + (t.EndsWith("money") ? "4" : Regex.Match(declType, @",\s*(\d+)").Groups[1].Value is { Length: > 0 } sc ? sc : "0");
         return null;
     }
 
@@ -160,7 +161,7 @@ public static class Conv
                         var inner = t.Contains('(') ? t[(t.IndexOf('(') + 1)..].TrimEnd(')').Split(',') : null;
                         if (inner != null && inner.Length > 1) int.TryParse(inner[1], out scale);
                         else if (inner == null && b is "decimal" or "numeric") scale = 0;
-                        return Math.Round(d, scale, MidpointRounding.AwayFromZero);
+                        return Math.Abs(d) < 1e28 ? (double)Math.Round((decimal)d, Math.Min(scale, 28), MidpointRounding.AwayFromZero) : d; // rounded as a decimal: 1.005 gives 1.01, as in SQL Server
                     }
                 case "datetime": return DateText(Round300(ParseDate(v, style)));
                 case "smalldatetime": case "datetime2": case "datetimeoffset":
@@ -313,6 +314,7 @@ public static class Conv
         c.CreateFunction("tsql_store_datetime2", (object v, object _) => IsNull(v) ? null : v is string s && s.Length == 0 ? DateText(new DateTime(1900, 1, 1)) : DateText(ToDate(v)), isDeterministic: true);
         c.CreateFunction("tsql_store_date", (object v, object _) => IsNull(v) ? null : DateText(ToDate(v).Date), isDeterministic: true);
         c.CreateFunction("tsql_store_bit", (object v, object _) => IsNull(v) ? null : (object)(ToBool(v) ? 1L : 0L), isDeterministic: true);
+        for (int k = 0; k <= 38; k++) { var sc = k; c.CreateFunction("tsql_store_dec" + sc, (object v, object _) => Sql(Coerce(v, $"decimal(38,{sc})")), isDeterministic: true); }
         c.CreateFunction("tsql_store_guid", (object v, object _) => IsNull(v) ? null : ToGuid(v).ToString().ToUpperInvariant(), isDeterministic: true);
         c.CreateFunction("tsql_dateadd", (string p, object n, object d) => IsNull(n) || IsNull(d) ? null : DateText(DateAdd(p, ToLong(n), ToDate(d))), isDeterministic: true);
         c.CreateFunction("tsql_datediff", (string p, object a, object b) => IsNull(a) || IsNull(b) ? null : (object)DateDiff(p, ToDate(a), ToDate(b)), isDeterministic: true);
