@@ -80,8 +80,8 @@ CREATE TABLE dbo.tblPersonaldetails (
     Geburtstag datetime NULL,
     [beschäftigt seit] datetime NULL,
     Freisetzung datetime NULL,
-    Euro decimal(18,2) NULL, -- the person's price (internal, external)
-    PersExtern decimal(18,2) NULL,
+    Euro decimal(18,4) NULL, -- the person's price (internal, external; a new person's empty price is saved as 0,0001)
+    PersExtern decimal(18,4) NULL,
     Urlaubsanspruch float NULL,
     Resturlaub float NULL,
     ÜStdVortrag float NULL,

@@ -28,7 +28,7 @@ Public Class PersonaldatenTests
                 INSERT INTO [tbl Nachk Personal] ([Blatt Nr], Name, Std) VALUES (SCOPE_IDENTITY(), N'123', 8)", conn, "@C", Mandant, "@J", Jahr, "@ID", ID)
             Dim Maske = Seite(Of MainPage_Personaldaten)(conn)
             Maske.UC_Flexi.SetFocusonID(ID)
-            Assert.Equal({"Muster", "Max", "123", "42,50"}, {Eingabe(Maske.UC_Name).Text, Eingabe(Maske.UC_Vorname).Text, Eingabe(Maske.UC_PersNr).Text, Eingabe(Maske.UC_Euro).Text})
+            Assert.Equal({"Muster", "Max", "123", "42,5000"}, {Eingabe(Maske.UC_Name).Text, Eingabe(Maske.UC_Vorname).Text, Eingabe(Maske.UC_PersNr).Text, Eingabe(Maske.UC_Euro).Text})
             ' "Preise ändern" on the person: both prices with their cents
             Dim Preise As New SubPage_Personaldaten_PreiseAendern
             Assert.Equal("Intern: 42,50€ | Extern: 50,00€", CType(CType(Preise.SP_Elements.Children.Single(), UC_ElementAssigned).GrObjects.Children(0), TextBlock).Text)
