@@ -700,7 +700,7 @@ public sealed class Translator
             && !string.Equals(_s.IdentityInsert, table, StringComparison.OrdinalIgnoreCase))
             throw new TsqlException(544, $"Cannot insert explicit value for identity column in table '{table}' when IDENTITY_INSERT is set to OFF.");
         Output(ns, k, ns.Count);
-        // wrap values of date/bit columns so that they are stored in the canonical form
+        // wrap values of date, bit and decimal columns so that they are stored in the canonical form (Conv.StoreFunc)
         int v = ns.FindIndex(n => n.Word("VALUES"));
         if (v < 0 && cols != null && table != null) { InsertSelect(ns, k, table, cols); return; }
         if (v < 0 || table == null) return;
@@ -730,7 +730,7 @@ public sealed class Translator
         }
     }
 
-    // INSERT t (cols) SELECT ...: the selected values of date/bit columns are stored in the canonical form as well (SQL Server
+    // INSERT t (cols) SELECT ...: the selected values of date, bit and decimal columns are stored in the canonical form as well (SQL Server
     // converts them to the column's type), the SELECT read as WITH __ins(__c0, ...) AS (SELECT ...) SELECT f(__c0), ... FROM __ins
     void InsertSelect(List<Node> ns, int from, string table, List<string> cols)
     {
@@ -820,7 +820,7 @@ public sealed class Translator
             }
         }
         var types = real != null ? _s.ColumnTypes(real) : new();
-        // SET col = value: no qualifier on the left (SQLite), date/bit values in their stored form
+        // SET col = value: no qualifier on the left (SQLite), date, bit and decimal values in their stored form
         int setEnd = new[] { from, where, ns.FindIndex(setAt + 1, n => n.Word("OUTPUT")), ns.FindIndex(setAt + 1, n => n.Out == "WHERE rowid IN") }.Where(x => x > 0).DefaultIfEmpty(ns.Count).Min();
         var assigns = Args(ns.GetRange(setAt + 1, setEnd - setAt - 1));
         var rebuilt = new List<Node>();
