@@ -126,8 +126,10 @@ Public Class Page_EditTables
     Private Sub Fill_DG(strSQL As String, lstHeader As List(Of String))
 
         ' A fresh DataGrid is built for every table, so columns and handlers from the previous
-        ' table are not carried over.
+        ' table are not carried over; its search boxes and sort headers are emptied likewise.
         brdList.Child = Nothing
+        SP_Search.Children.Clear()
+        lstSearchFields.Clear()
 
         DG = New DataGrid With {
         .Background = clsThememanager.Default_WhiteSmoke,
@@ -264,6 +266,10 @@ Public Class Page_EditTables
             txt_col.BorderThickness = New Thickness(0)
 
             txt_col.Margin = New Thickness(0, 1, 0, 1)
+
+            ' Search.CreateRowFilterV2 reads the box's field and type from its Tag ("field|type").
+            Dim ColType As Type = DT.Columns(Split(lstHeader(i), "|")(1)).DataType
+            txt_col.Tag = Split(lstHeader(i), "|")(1) & "|" & If(ColType Is GetType(String), "Text", If(ColType Is GetType(Date), "Datum", "Zahl"))
 
             ' Every keystroke in any search box rebuilds the filtered view.
             AddHandler txt_col.TextChanged, AddressOf ChangeSource
@@ -429,7 +435,6 @@ Public Class Page_EditTables
                 ' Marks the saved rows as unchanged, so the next GetChanges does not send them
                 ' again.
                 DT.AcceptChanges()
-                adapter.Dispose()
 
             End If
 

@@ -1,7 +1,8 @@
 ' Admin > "Tabellen bearbeiten" (clsDynamicAdminFunctions.EditTables opens Page_EditTables): a table chosen in its box,
-' a value changed in its grid and "Speichern" (SqlCommandBuilder's UPDATE through the adapter Fill_DG made) stores it;
-' so does a day report that TB_Save wrote, its [TimeStamp] from GETDATE() and its Datum given to the millisecond (SQL
-' Server holds datetime in 1/300 s: .132 as .133, and the UPDATE's WHERE compares the grid's values with the held ones).
+' a value changed in its grid and "Speichern" (SqlCommandBuilder's UPDATE through the adapter Fill_DG made) stores it,
+' again in the same opening; so does a day report that TB_Save wrote, its [TimeStamp] from GETDATE() and its Datum given
+' to the millisecond (SQL Server holds datetime in 1/300 s: .132 as .133, and the UPDATE's WHERE compares the grid's
+' values with the held ones). The search row above the grid holds the chosen table's columns and filters it.
 Public Class TabellenBearbeitenTests
     Implements IClassFixture(Of SqlServerFixture)
 
@@ -19,12 +20,32 @@ Public Class TabellenBearbeitenTests
         Aufruf(Maske, "BtnSaveChanges_Click", Nothing, Nothing)
     End Sub
 
+    ''' <summary>Two saves in one opening both store; the next table chosen gets a search row of its own columns only,
+    ''' and its search boxes filter it.</summary>
     <Fact>
     Public Sub Wert_aendern_und_speichern()
         Using conn = Verbinden(Db)
             Dim ID As Long = Wert("INSERT INTO tblEinheiten (ClientID, Einheit) VALUES (@C, N'Std'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
-            Aendern(conn, "tblEinheiten", "EinhID", ID, "Einheit", "h")
-            Assert.Equal("h", Wert("SELECT Einheit FROM tblEinheiten WHERE EinhID = @ID", conn, "@ID", ID))
+            Dim ID2 As Long = Wert("INSERT INTO tblEinheiten (ClientID, Einheit) VALUES (@C, N'km'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
+            Wert("INSERT INTO tblFremdgeräte (ClientID, [Year], Kennzeichen) VALUES (@C, @J, N'Bagger 8'), (@C, @J, N'Radlader 3')", conn, "@C", Mandant, "@J", Jahr)
+            Dim Maske = Seite(Of Page_EditTables)(conn)
+            Dim Tabellen = CType(Eingabe(Maske.UC_Tables), ComboBox)
+            Tabellen.SelectedValue = "tblEinheiten"
+            For Each Aenderung In {(ID, "h"), (ID2, "Kilometer")}
+                Maske.DG.Items.Cast(Of DataRowView).Single(Function(r) CLng(r("EinhID")) = Aenderung.Item1)("Einheit") = Aenderung.Item2
+                Aufruf(Maske, "BtnSaveChanges_Click", Nothing, Nothing)
+                Assert.Equal(Aenderung.Item2, Wert("SELECT Einheit FROM tblEinheiten WHERE EinhID = @ID", conn, "@ID", Aenderung.Item1))
+            Next
+            ' Each column's header: its caption above its search box (Fill_DG).
+            Dim Koepfe = Function() Maske.SP_Search.Children.Cast(Of Border).Select(Function(b) CType(b.Child, StackPanel))
+            Dim Suche = Function(Spalte As String) CType(Eingabe(Koepfe().Single(Function(k) CType(k.Children(0), TextBlock).Text = Spalte).Children(1)), TextBox)
+            Suche("Einheit").Text = "zz"
+            Tabellen.SelectedValue = "tblFremdgeräte"
+            Dim Spalten = CType(Maske.DG.ItemsSource, DataView).Table.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName)
+            Assert.Contains("Kennzeichen", Spalten)
+            Assert.Equal(Spalten, Koepfe().Select(Function(k) CType(k.Children(0), TextBlock).Text))
+            Suche("Kennzeichen").Text = "bagger"
+            Assert.Equal("Bagger 8", Maske.DG.Items.Cast(Of DataRowView).Single()("Kennzeichen"))
         End Using
     End Sub
 
