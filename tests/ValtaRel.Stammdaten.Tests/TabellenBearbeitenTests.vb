@@ -12,10 +12,15 @@ Public Class TabellenBearbeitenTests
         Db = Fixture
     End Sub
 
-    ''' <summary>The page as the menu opens it, the table chosen, the row's column changed in the grid, "Speichern".</summary>
-    Private Shared Sub Aendern(conn As SqlClient.SqlConnection, Tabelle As String, IDFeld As String, ID As Long, Spalte As String, Neu As Object)
+    ''' <summary>The page as the menu opens it, the table chosen in its box.</summary>
+    Private Shared Function Oeffnen(conn As SqlClient.SqlConnection, Tabelle As String) As Page_EditTables
         Dim Maske = Seite(Of Page_EditTables)(conn)
         CType(Eingabe(Maske.UC_Tables), ComboBox).SelectedValue = Tabelle
+        Return Maske
+    End Function
+
+    ''' <summary>The row's column changed in the page's grid, "Speichern".</summary>
+    Private Shared Sub Aendern(Maske As Page_EditTables, IDFeld As String, ID As Long, Spalte As String, Neu As Object)
         Maske.DG.Items.Cast(Of DataRowView).Single(Function(r) CLng(r(IDFeld)) = ID)(Spalte) = Neu
         Aufruf(Maske, "BtnSaveChanges_Click", Nothing, Nothing)
     End Sub
@@ -28,19 +33,16 @@ Public Class TabellenBearbeitenTests
             Dim ID As Long = Wert("INSERT INTO tblEinheiten (ClientID, Einheit) VALUES (@C, N'Std'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
             Dim ID2 As Long = Wert("INSERT INTO tblEinheiten (ClientID, Einheit) VALUES (@C, N'km'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
             Wert("INSERT INTO tblFremdgeräte (ClientID, [Year], Kennzeichen) VALUES (@C, @J, N'Bagger 8'), (@C, @J, N'Radlader 3')", conn, "@C", Mandant, "@J", Jahr)
-            Dim Maske = Seite(Of Page_EditTables)(conn)
-            Dim Tabellen = CType(Eingabe(Maske.UC_Tables), ComboBox)
-            Tabellen.SelectedValue = "tblEinheiten"
+            Dim Maske = Oeffnen(conn, "tblEinheiten")
             For Each Aenderung In {(ID, "h"), (ID2, "Kilometer")}
-                Maske.DG.Items.Cast(Of DataRowView).Single(Function(r) CLng(r("EinhID")) = Aenderung.Item1)("Einheit") = Aenderung.Item2
-                Aufruf(Maske, "BtnSaveChanges_Click", Nothing, Nothing)
+                Aendern(Maske, "EinhID", Aenderung.Item1, "Einheit", Aenderung.Item2)
                 Assert.Equal(Aenderung.Item2, Wert("SELECT Einheit FROM tblEinheiten WHERE EinhID = @ID", conn, "@ID", Aenderung.Item1))
             Next
             ' Each column's header: its caption above its search box (Fill_DG).
             Dim Koepfe = Function() Maske.SP_Search.Children.Cast(Of Border).Select(Function(b) CType(b.Child, StackPanel))
             Dim Suche = Function(Spalte As String) CType(Eingabe(Koepfe().Single(Function(k) CType(k.Children(0), TextBlock).Text = Spalte).Children(1)), TextBox)
             Suche("Einheit").Text = "zz"
-            Tabellen.SelectedValue = "tblFremdgeräte"
+            CType(Eingabe(Maske.UC_Tables), ComboBox).SelectedValue = "tblFremdgeräte"
             Dim Spalten = CType(Maske.DG.ItemsSource, DataView).Table.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName)
             Assert.Contains("Kennzeichen", Spalten)
             Assert.Equal(Spalten, Koepfe().Select(Function(k) CType(k.Children(0), TextBlock).Text))
@@ -54,7 +56,7 @@ Public Class TabellenBearbeitenTests
         Using conn = Verbinden(Db)
             Dim KalkID As Long = Wert("INSERT INTO tblKalkulation (ClientID, [Year], Datum) VALUES (@C, @J, '20260302 07:00:00.132'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
             Dim Blatt As Long = Wert("EXEC dbo.TB_Save @KalkID = @K", conn, "@K", KalkID)
-            Aendern(conn, "tbl Nachkalkulation", "Blatt Nr", Blatt, "Bemerkung", "Streudienst")
+            Aendern(Oeffnen(conn, "tbl Nachkalkulation"), "Blatt Nr", Blatt, "Bemerkung", "Streudienst")
             Assert.Equal("Streudienst", Wert("SELECT Bemerkung FROM [tbl Nachkalkulation] WHERE [Blatt Nr] = @B", conn, "@B", Blatt))
         End Using
     End Sub
