@@ -105,9 +105,12 @@ namespace FixVerweise
                 try
                 {
                     var process = Process.Start(startInfo);
-                    Thread.Sleep(450);
+                    process.WaitForExit();
                     File.Delete(Application.StartupPath + @"\registerMSCOM.cmd");
-                    MessageBox.Show("Die Verweise wurden neu registriert.", "FixVerweise", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                    if (process.ExitCode == 0)
+                        MessageBox.Show("Die Verweise wurden neu registriert.", "FixVerweise", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                    else
+                        Interaction.MsgBox("Fehler beim Aktualisieren der Verweise | Exitcode " + process.ExitCode, MsgBoxStyle.OkOnly);
                 }
                 catch (Exception ex)
                 {
@@ -123,10 +126,10 @@ namespace FixVerweise
                 var startInfo = new ProcessStartInfo() { Verb = "runas", FileName = Application.StartupPath + @"\registerMSCOM.cmd" };
                 try
                 {
-                    // Process.Start does not wait for the script; the following sleeps are the
-                    // only delay before the recheck and before the files it uses are deleted.
+                    // Process.Start does not wait for the script; WaitForExit holds the recheck
+                    // and the deletion of the files it uses until the script has ended.
                     var process = Process.Start(startInfo);
-                    Thread.Sleep(1000);
+                    process.WaitForExit();
                     CheckMSCOM();
                     Thread.Sleep(1500);
                     File.Delete(Application.StartupPath + @"\registerMSCOM.cmd");
