@@ -44,7 +44,12 @@ namespace EInvoiceValidator_4_8
             using (java.io.StringReader stringReader = new java.io.StringReader(xmlString))
             {
                 InputSource source = new InputSource(stringReader);
-                var saxSrc = new SAXSource(source);
+                var factory = javax.xml.parsers.SAXParserFactory.newInstance();
+                factory.setNamespaceAware(true);
+                factory.setFeature("http://xml.org/sax/features/external-general-entities", false);
+                factory.setFeature("http://xml.org/sax/features/external-parameter-entities", false);
+                factory.setFeature("http://apache.org/xml/features/nonvalidating/load-external-dtd", false);
+                var saxSrc = new SAXSource(factory.newSAXParser().getXMLReader(), source);
                 return Processor.newDocumentBuilder().build(saxSrc);
             }
         }
@@ -70,8 +75,8 @@ namespace EInvoiceValidator_4_8
         {
             bool isXrechnung = false;
             bool isUbl = false;
-            // GetTempFileName creates an empty file on disk. Nothing here deletes it, so each call
-            // leaves one file behind.
+            // GetTempFileName creates an empty file on disk. It is deleted once the transformation
+            // output has been read back.
             string tempPath = Path.GetTempFileName();
 
             // Convert XmlDocument to XdmNode
@@ -199,7 +204,14 @@ namespace EInvoiceValidator_4_8
 
             // Validate the Transformed document
             XmlDocument doc2 = new XmlDocument();
-            doc2.Load(tempPath);
+            try
+            {
+                doc2.Load(tempPath);
+            }
+            finally
+            {
+                File.Delete(tempPath);
+            }
             
             var errorBuilder = new XmlValidationErrorBuilder();
             errorBuilder.ParseValidationTransformation(doc2, isXrechnung);

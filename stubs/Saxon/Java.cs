@@ -1,6 +1,7 @@
-// Stands in for the Java classes that IKVM gives .NET code (java.io, org.xml.sax, javax.xml.transform)
-// as far as the s9api callers of 010_EInvoiceValidator48 use them.
+// Stands in for the Java classes that IKVM gives .NET code (java.io, org.xml.sax, javax.xml.parsers,
+// javax.xml.transform) as far as the s9api callers of 010_EInvoiceValidator48 use them.
 using System;
+using System.Collections.Generic;
 
 namespace java.io
 {
@@ -62,6 +63,60 @@ namespace org.xml.sax
             Reader = characterStream;
         }
     }
+
+    /// <summary>The SAX parser's settings; the Saxon stand-in hands its features on to the Java parse.</summary>
+    public class XMLReader
+    {
+        internal readonly Dictionary<string, bool> Features;
+
+        internal XMLReader(Dictionary<string, bool> features)
+        {
+            Features = new Dictionary<string, bool>(features);
+        }
+    }
+}
+
+namespace javax.xml.parsers
+{
+    public class SAXParserFactory
+    {
+        private readonly Dictionary<string, bool> features = new Dictionary<string, bool>();
+
+        public static SAXParserFactory newInstance()
+        {
+            return new SAXParserFactory();
+        }
+
+        public void setNamespaceAware(bool awareness)
+        {
+            features["http://xml.org/sax/features/namespaces"] = awareness;
+        }
+
+        public void setFeature(string name, bool value)
+        {
+            features[name] = value;
+        }
+
+        public SAXParser newSAXParser()
+        {
+            return new SAXParser(new org.xml.sax.XMLReader(features));
+        }
+    }
+
+    public class SAXParser
+    {
+        private readonly org.xml.sax.XMLReader reader;
+
+        internal SAXParser(org.xml.sax.XMLReader reader)
+        {
+            this.reader = reader;
+        }
+
+        public org.xml.sax.XMLReader getXMLReader()
+        {
+            return reader;
+        }
+    }
 }
 
 namespace javax.xml.transform
@@ -77,9 +132,16 @@ namespace javax.xml.transform.sax
     public class SAXSource : Source
     {
         internal readonly org.xml.sax.InputSource InputSource;
+        internal readonly org.xml.sax.XMLReader XMLReader;
 
         public SAXSource(org.xml.sax.InputSource inputSource)
         {
+            InputSource = inputSource;
+        }
+
+        public SAXSource(org.xml.sax.XMLReader reader, org.xml.sax.InputSource inputSource)
+        {
+            XMLReader = reader;
             InputSource = inputSource;
         }
     }

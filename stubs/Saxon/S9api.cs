@@ -11,14 +11,16 @@ using javax.xml.transform.stream;
 
 namespace net.sf.saxon.om
 {
-    /// <summary>A parsed document, held as its XML text.</summary>
+    /// <summary>A parsed document, held as its XML text and the SAX features it is parsed with.</summary>
     public class NodeInfo : Source
     {
         internal readonly string Xml;
+        internal readonly org.xml.sax.XMLReader XMLReader;
 
-        internal NodeInfo(string xml)
+        internal NodeInfo(string xml, org.xml.sax.XMLReader reader)
         {
             Xml = xml;
+            XMLReader = reader;
         }
     }
 }
@@ -71,8 +73,12 @@ namespace net.sf.saxon.s9api
         public XdmNode build(Source source)
         {
             string xml;
+            org.xml.sax.XMLReader reader = null;
             if (source is SAXSource sax)
+            {
                 xml = sax.InputSource.Reader.ReadAll();
+                reader = sax.XMLReader;
+            }
             else if (source is StreamSource stream)
                 xml = File.ReadAllText(stream.File.Path);
             else
@@ -87,7 +93,7 @@ namespace net.sf.saxon.s9api
             {
                 throw new SaxonApiException(ex.Message, ex);
             }
-            return new XdmNode(new NodeInfo(xml));
+            return new XdmNode(new NodeInfo(xml, reader));
         }
     }
 
@@ -198,7 +204,8 @@ namespace net.sf.saxon.s9api
                     throw new SaxonApiException("Unsupported source: " + source);
 
                 var psi = new ProcessStartInfo("java", Quote("-cp", Processor.SaxonJar) + " net.sf.saxon.Transform "
-                    + Quote("-s:" + inputPath) + " " + Quote("-xsl:" + stylesheetPath) + " " + Quote("-o:" + serializer.OutputPath))
+                    + Quote("-s:" + inputPath) + " " + Quote("-xsl:" + stylesheetPath) + " " + Quote("-o:" + serializer.OutputPath)
+                    + ParserFeatures((source as NodeInfo)?.XMLReader))
                 {
                     UseShellExecute = false,
                     RedirectStandardError = true,
@@ -220,6 +227,16 @@ namespace net.sf.saxon.s9api
                 if (source is NodeInfo && inputPath != null)
                     File.Delete(inputPath);
             }
+        }
+
+        // Saxon's command line sets a feature of the source parser as --parserFeature?uri=<escaped name>:<value>.
+        private static string ParserFeatures(org.xml.sax.XMLReader reader)
+        {
+            string args = "";
+            if (reader != null)
+                foreach (var feature in reader.Features)
+                    args += " " + Quote("--parserFeature?uri=" + Uri.EscapeDataString(feature.Key) + ":" + (feature.Value ? "true" : "false"));
+            return args;
         }
 
         private static string Quote(params string[] args)

@@ -1,5 +1,7 @@
 using System;
 using System.IO;
+using System.Linq;
+using System.Threading;
 using System.Xml;
 using EInvoiceValidator_4_8;
 using Xunit;
@@ -31,8 +33,18 @@ public class EInvoiceValidatorTests
     [InlineData("cii-en16931.xml")]
     public void ValidInvoicePasses(string file)
     {
+        var before = SvrlTempFiles();
         NewValidator().Validate(Path.Combine(Dir, file));
+
+        // The Schematron report goes to a temp file, which is gone once it is read back
+        // (another test run's report lives only for that moment).
+        Thread.Sleep(500);
+        Assert.Empty(SvrlTempFiles().Except(before));
     }
+
+    private static string[] SvrlTempFiles() => Directory.GetFiles(Path.GetTempPath(), "tmp*.tmp")
+        .Where(f => { try { return File.ReadAllText(f).Contains("schematron-output"); } catch (IOException) { return false; } })
+        .ToArray();
 
     [Fact]
     public void InvoiceWithoutNumberIsRefused()
