@@ -214,10 +214,8 @@ Partial Module ModFunctions
 
             If iChecked > 0 Then
                 If System.IO.File.Exists(strActApplicationPath & "MakeShape.exe") Then
-                    Process.Start(strActApplicationPath & "MakeShape.exe")
-                    ' Process.Start does not wait for the converter to exit, so a fixed pause
-                    ' gives it time to create the output folder first.
-                    Thread.Sleep(2000)
+                    ' The output folder is looked for once the converter has ended.
+                    Process.Start(strActApplicationPath & "MakeShape.exe").WaitForExit()
                     Dim found As Boolean = False
 
                     ' strObjectArt holds the value of the last row processed. The folder is looked

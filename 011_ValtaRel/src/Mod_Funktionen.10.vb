@@ -337,10 +337,8 @@ Partial Module Mod_Funktionen
         ' including modules that write no rows.
         If i > 0 Then
 
-            Process.Start(strActApplicationPath & "MakeShape.exe")
-            ' Process.Start does not wait for the converter. If it needs longer than these two
-            ' seconds, the folder checks below fail.
-            System.Threading.Thread.Sleep(2000)
+            ' The folder checks below run once the converter has ended.
+            Process.Start(strActApplicationPath & "MakeShape.exe").WaitForExit()
             ' The application path is checked before the backend path.
             If Directory.Exists(strActApplicationPath & "Shapes\" & strActClientname & "\" & lngActClientID & "\" & strActModul & "\") Then
                 Process.Start("explorer.exe", strActApplicationPath & "Shapes\" & strActClientname & "\" & lngActClientID & "\" & strActModul & "\")

@@ -631,11 +631,8 @@ Public Class Page_MapOwnPOI
             D.Dispose()
 
             If lngCounter > 0 Then
-                Process.Start(strActApplicationPath & "MakeShape.exe")
-                ' Process.Start does not wait for the tool to exit. The output folder is checked
-                ' after a fixed 2 seconds, blocking the UI thread, and a slower run ends in the
-                ' "not found" message.
-                System.Threading.Thread.Sleep(2000)
+                ' The output folder is checked once the tool has ended, blocking the UI thread.
+                Process.Start(strActApplicationPath & "MakeShape.exe").WaitForExit()
                 ' vzname holds the title of the last row read. The application path is checked
                 ' first, then the backend path.
                 If Directory.Exists(strActApplicationPath & "Shapes\" & strActClientname & "\" & lngActClientID & "\" & vzname & "\") Then
