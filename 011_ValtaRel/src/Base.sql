@@ -128,7 +128,7 @@ VALUES (1, 0, 83, 'Startmenü', 1, 0);
 -- window's MI_OpenNotice; no menu row (GetModulName falls back to ObjectTitle 'Notizen').
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
 VALUES (87, 'Modul', 'OpenPage(Notizen, /ValtaRel;component/MainPage_Notizen.xaml|87)', 'Notizen', 'Notizen', 'Notizen Eigene Notizen', 0, 0, 87);
--- Master data (issue 14; menu IDs 14xx): the Stammdaten folder, its pages (OpenPage(<name>, <pack path>|<DBObjectID>))
+-- Master data (menu IDs 14xx): the Stammdaten folder, its pages (OpenPage(<name>, <pack path>|<DBObjectID>))
 -- and the e-invoice import/export subpages (OpenChildPage(<module>, <pack path>)).
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
 VALUES (9, 'Modul', 'OpenPage(Personaldaten, /ValtaRel;component/Module/Stammdaten/Personaldaten/MainPage_Personaldaten.xaml|9)', 'Personaldaten', 'Personaldaten', 'Stammdaten Personaldaten', 0, 0, 9);
@@ -176,7 +176,7 @@ INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMe
 VALUES (502, 'Funktion', 'OpenChildPage(Kunden, /ValtaRel;component/Module/Stammdaten/Kunden/SubPage_ExportERechnung.xaml)', 'E-Rechnung exportieren', 'E-Rechnung exportieren', 'Stammdaten E-Rechnung XRechnung Export', 0, 0, 502);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1414, 1400, 501, 'E-Rechnung importieren', 1, 0);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1415, 1400, 502, 'E-Rechnung exportieren', 1, 0);
--- Lookup tables of the master data (issue 14): OpenChildPage functions under Stammdaten > Tabellen; 137 is also the
+-- Lookup tables of the master data: OpenChildPage functions under Stammdaten > Tabellen; 137 is also the
 -- spare-parts management that MainPage_FahrzeugeUndGeraete's btnVerwErsatzteile opens.
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1420, 1400, NULL, 'Tabellen', 1, 0);
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
@@ -261,7 +261,7 @@ INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Vis
 INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Visible, OnlyAdminMode, DefaultShowFirstTime) VALUES (19, 'Wetter', 'Widget_Wetter.xaml', 19, 1, 0, 1);
 INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Visible, OnlyAdminMode, DefaultShowFirstTime) VALUES (20, 'Gesamtkosten', 'widget_Gesamtkosten.xaml', 20, 1, 0, 0);
 INSERT INTO tblDBWidgets (DBWidgetID, WidgetCaption, PageName, MenuPosition, Visible, OnlyAdminMode, DefaultShowFirstTime) VALUES (21, 'Heatmap Leistungen', 'widget_HeatmapLeistungen.xaml', 21, 1, 0, 0);
--- Admin and settings area (issue 16). MainPage_MainSettings reads tblDBAdminCommands for its admin
+-- Admin and settings area. MainPage_MainSettings reads tblDBAdminCommands for its admin
 -- buttons; DynamicFunction is a public method of clsDynamicAdminFunctions ("Method" or "Method|Parameter").
 CREATE TABLE tblDBAdminCommands (
     DBAdminCommandID INTEGER PRIMARY KEY,
@@ -406,7 +406,7 @@ CREATE TABLE tbl_Invoice_Iso_6523_ICD_list (
     ICD TEXT NOT NULL,
     Bezeichnung TEXT
 );
--- Operations (issue 15; menu IDs 15xx): the Betrieb folder and its pages (OpenPage(<name>, <pack path>|<DBObjectID>)),
+-- Operations (menu IDs 15xx): the Betrieb folder and its pages (OpenPage(<name>, <pack path>|<DBObjectID>)),
 -- each with the DBObjectID its page passes to clsMainPagePropertys (96: Enumeratoren.dinobTable.PWC).
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1500, 0, NULL, 'Betrieb', 1, 0);
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
@@ -466,7 +466,7 @@ INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, M
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
 VALUES (185, 'Modul', 'OpenPage(Aufmaßübersicht, /ValtaRel;component/MainPage_Aufma__bersicht.xaml|185)', 'Aufmaßübersicht', 'Aufmaßübersicht', 'Betrieb Aufmaßübersicht', 0, 0, 185);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1519, 1500, 185, 'Aufmaßübersicht', 1, 0);
--- The planning pages (issue 15) in the Betrieb > Planen folder, each with the DBObjectID that UC_PlanerGrid switches on.
+-- The planning pages in the Betrieb > Planen folder, each with the DBObjectID that UC_PlanerGrid switches on.
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1520, 1500, NULL, 'Planen', 1, 0);
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
 VALUES (121, 'Modul', 'OpenPage(Arbeitszeiten, /ValtaRel;component/MainPage_Arbeitszeiten.xaml|121)', 'Arbeitszeiten', 'Arbeitszeiten', 'Betrieb Planen Arbeitszeiten', 0, 0, 121);
@@ -494,7 +494,7 @@ INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, M
 INSERT INTO tblDBObject (DBObjectID, ObjectType, ObjectCodeDescription, ObjectMenuDescription, ObjectTitle, Flag, Login, IsModulAccess, DinobObjectID)
 VALUES (154, 'Funktion', 'OpenChildPage(PZE-Korrekturanträge, /ValtaRel;component/MainPage_PZE_Korrekturantrag.xaml)', 'PZE-Korrekturanträge', 'PZE-Korrekturanträge', 'Betrieb Planen PZE Korrektur', 0, 0, 154);
 INSERT INTO tblDBObjectMenu (DBObjectMenuID, DBObjectMenuParentID, DBObjectID, MenuName, Visible, OnlyAdminMode) VALUES (1528, 1520, 154, 'PZE-Korrekturanträge', 1, 0);
--- Master data (issue 23): the Flexi grids' sources (tblFlexiSource, run on SQL Server after @ClientID, @Year, @UserID
+-- Master data: the Flexi grids' sources (tblFlexiSource, run on SQL Server after @ClientID, @Year, @UserID
 -- and @DBObjectID are replaced; DeletedSource for the deactivated rows), their columns (tblFlexiColumns, the key
 -- column marked PrimaryKey), the supplementary sources and context menus of a grid, the Excel export layouts and
 -- the business-term texts of the e-invoice export.
@@ -675,7 +675,7 @@ INSERT INTO tblDBBusinessTerms (BusinessTerm, Ausgabe) VALUES
  ('BT-53', 'PLZ des Kunden'),
  ('BT-84', 'IBAN des Verkäufers (Mandanteninfos)');
 
--- Operations (issue 24): the grid sources of the Betrieb pages, and the telematics (64 Telematik, 73
+-- Operations: the grid sources of the Betrieb pages, and the telematics (64 Telematik, 73
 -- Streckenkontrolle: MainPage_Einsatzmanager) and object register (MainPage_Kataster, opened by its menu name
 -- "Kataster-<register>") pages in the Betrieb menu.
 INSERT INTO tblFlexiSource (FlexiSourceID, Modul, Source) VALUES

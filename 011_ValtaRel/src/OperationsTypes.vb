@@ -1,4 +1,4 @@
-' Enumerations and small types that the operations screens (issue 15) use and nobody defined.
+' Enumerations and small types that the operations screens use and nobody defined.
 
 ''' <summary>
 ''' Passed to ShowMessageBox as DefaultButtonFocus (0 Affirmative, 1 Negative, ...): a question with

@@ -1,4 +1,4 @@
-' The XAML-named fields of the pages compiled for issue 31 (Tourenzuweisung, Prüftermine, the Infocenter's and the
+' The XAML-named fields of the pages compiled here (Tourenzuweisung, Prüftermine, the Infocenter's and the
 ' Ressourcenmanager's new-entry pages), from each page's .xaml as in StandIns.Fields.vb; a page with a constructor here
 ' is built from its own .xaml.
 Imports System.Windows.Controls
