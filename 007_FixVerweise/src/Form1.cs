@@ -39,7 +39,7 @@ namespace FixVerweise
                     // fall to the default branch.
                     switch (File.GetLastWriteTime(strPathToMSCOM).Year.ToString())
                     {
-                        case var @case when string.CompareOrdinal(@case, "2019") < 0:
+                        case var year when string.CompareOrdinal(year, "2019") < 0:
                         {
                             break;
                         }
@@ -67,7 +67,7 @@ namespace FixVerweise
             // Prüfen ob eine neue MSCOMCTL.OCX im Systemordner liegt
             switch (File.GetLastWriteTime(strPathToMSCOM).Year.ToString())
             {
-                case var case1 when string.CompareOrdinal(case1, "2019") < 0:
+                case var year when string.CompareOrdinal(year, "2019") < 0:
                     {
                         // Ist noch alte MSCOMCTL.OCX
                         LabelMessage.Text = "Die Verweise für Cyneren sind nicht aktuell!" + "\r\n" + "Klicken sie auf 'Verweise aktualisieren' um dies zu beheben." + "\r\n" + "Für diesen Schritt benötigen sie Adminrechte.";
