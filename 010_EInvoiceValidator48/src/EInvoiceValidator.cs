@@ -121,7 +121,6 @@ namespace EInvoiceValidator_4_8
                     // Records the error for the Visual Basic runtime and rethrows it unchanged, so
                     // schema load failures still reach the caller.
                     ProjectData.SetProjectError(ex);
-                    Exception exception = ex;
                     throw;
                 }
             }

@@ -27,8 +27,7 @@ namespace EInvoiceValidator_4_8
                 // The error message, which may list many rule failures, is written to the console
                 // instead of ending the program.
                 ProjectData.SetProjectError(ex);
-                Exception exception = ex;
-                Console.WriteLine(exception.Message);
+                Console.WriteLine(ex.Message);
                 ProjectData.ClearProjectError();
             }
         }
