@@ -39,7 +39,7 @@ namespace FixVerweise
                     // fall to the default branch.
                     switch (File.GetLastWriteTime(strPathToMSCOM).Year.ToString())
                     {
-                        case var @case when string.CompareOrdinal(@case, "2019") < 0:
+                        case var year when string.CompareOrdinal(year, "2019") < 0:
                         {
                             break;
                         }
@@ -67,7 +67,7 @@ namespace FixVerweise
             // Prüfen ob eine neue MSCOMCTL.OCX im Systemordner liegt
             switch (File.GetLastWriteTime(strPathToMSCOM).Year.ToString())
             {
-                case var case1 when string.CompareOrdinal(case1, "2019") < 0:
+                case var year when string.CompareOrdinal(year, "2019") < 0:
                     {
                         // Ist noch alte MSCOMCTL.OCX
                         LabelMessage.Text = "Die Verweise für Cyneren sind nicht aktuell!" + "\r\n" + "Klicken sie auf 'Verweise aktualisieren' um dies zu beheben." + "\r\n" + "Für diesen Schritt benötigen sie Adminrechte.";
@@ -105,9 +105,12 @@ namespace FixVerweise
                 try
                 {
                     var process = Process.Start(startInfo);
-                    Thread.Sleep(450);
+                    process.WaitForExit();
                     File.Delete(Application.StartupPath + @"\registerMSCOM.cmd");
-                    MessageBox.Show("Die Verweise wurden neu registriert.", "FixVerweise", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                    if (process.ExitCode == 0)
+                        MessageBox.Show("Die Verweise wurden neu registriert.", "FixVerweise", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                    else
+                        Interaction.MsgBox("Fehler beim Aktualisieren der Verweise | Exitcode " + process.ExitCode, MsgBoxStyle.OkOnly);
                 }
                 catch (Exception ex)
                 {
@@ -123,10 +126,10 @@ namespace FixVerweise
                 var startInfo = new ProcessStartInfo() { Verb = "runas", FileName = Application.StartupPath + @"\registerMSCOM.cmd" };
                 try
                 {
-                    // Process.Start does not wait for the script; the following sleeps are the
-                    // only delay before the recheck and before the files it uses are deleted.
+                    // Process.Start does not wait for the script; WaitForExit holds the recheck
+                    // and the deletion of the files it uses until the script has ended.
                     var process = Process.Start(startInfo);
-                    Thread.Sleep(1000);
+                    process.WaitForExit();
                     CheckMSCOM();
                     Thread.Sleep(1500);
                     File.Delete(Application.StartupPath + @"\registerMSCOM.cmd");
