@@ -131,7 +131,6 @@ namespace FixVerweise
                     var process = Process.Start(startInfo);
                     process.WaitForExit();
                     CheckMSCOM();
-                    Thread.Sleep(1500);
                     File.Delete(Application.StartupPath + @"\registerMSCOM.cmd");
                     // The written OCX is deleted after registration, so the script is expected to
                     // have copied it elsewhere by then.
