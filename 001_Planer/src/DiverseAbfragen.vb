@@ -550,11 +550,11 @@ Where [PersNr] = @PersNr
 
         If Timeout > 0 Then Command_SQL.CommandTimeout = Timeout
         Try
-            DR_SQL = Command_SQL.ExecuteReader()
+            DR_SQL = If(blnConOpen, Command_SQL.ExecuteReader(CommandBehavior.CloseConnection), Command_SQL.ExecuteReader())
             Command_SQL.Dispose()
         Catch ex As Exception
         Finally
-            If blnConOpen Then
+            If blnConOpen AndAlso DR_SQL Is Nothing Then
                 Conn_SQL.Dispose()
             End If
 
