@@ -360,8 +360,8 @@ Module ExportToExcel
 
             ' The blanket width and height must come first, because the grundlagen columns are
             ' widened to 35 and autofitted afterwards.
-            Worksheet.Range("A1", "HH250").ColumnWidth = 5
-            Worksheet.Range("A1", "HH250").RowHeight = 20
+            Worksheet.Range("A1", ColumnName(Math.Max(216, Worksheet.Cells.SpecialCells(Microsoft.Office.Interop.Excel.XlCellType.xlCellTypeLastCell).Column)) & "250").ColumnWidth = 5
+            Worksheet.Range("A1", ColumnName(Math.Max(216, Worksheet.Cells.SpecialCells(Microsoft.Office.Interop.Excel.XlCellType.xlCellTypeLastCell).Column)) & "250").RowHeight = 20
             Worksheet.Columns("A:" & posGLTopRight.Substring(0, 1)).columnwidth = 35
 
             ''Grundlagen Autofit
@@ -398,6 +398,12 @@ Module ExportToExcel
             If tryagain = False Then
                 Excel.DisplayAlerts = False
                 If boolSplitNow Then
+                    Dim strOldName As String = Worksheet.Name
+                    Dim oldSheet As Excel._Worksheet = Worksheet
+                    Excel.Worksheets.Add(Before:=oldSheet)
+                    Worksheet = Excel.ActiveSheet
+                    oldSheet.Delete()
+                    Worksheet.Name = strOldName
                 Else
                     Excel.Quit()
                 End If
@@ -631,13 +637,13 @@ Module ExportToExcel
                 horizontalAlignment = "left"
                 verticalAlignment = "middle"
             Case DataGridViewContentAlignment.MiddleCenter
-                horizontalAlignment = "centre"
+                horizontalAlignment = "center"
                 verticalAlignment = "middle"
             Case DataGridViewContentAlignment.TopCenter
-                horizontalAlignment = "centre"
+                horizontalAlignment = "center"
                 verticalAlignment = "top"
             Case DataGridViewContentAlignment.BottomCenter
-                horizontalAlignment = "centre"
+                horizontalAlignment = "center"
                 verticalAlignment = "bottom"
             Case DataGridViewContentAlignment.TopLeft
                 horizontalAlignment = "left"

@@ -117,11 +117,11 @@ Namespace Microsoft.Office.Interop.Excel
             _book = book
             _app = app
         End Sub
-        ' Like Excel, a new sheet goes before the active one and becomes active.
-        Public Function Add() As _Worksheet
+        ' Like Excel, a new sheet goes before the given one (else the active one) and becomes active.
+        Public Function Add(Optional Before As Object = Nothing) As _Worksheet
             Dim ws As New Worksheet(_app)
             ws.Name = "Tabelle" & (List.Count + 1).ToString
-            Dim pos = If(_book.ActiveSheet Is Nothing, List.Count, List.IndexOf(_book.ActiveSheet))
+            Dim pos = If(Before IsNot Nothing, List.IndexOf(DirectCast(Before, _Worksheet)), If(_book.ActiveSheet Is Nothing, List.Count, List.IndexOf(_book.ActiveSheet)))
             List.Insert(pos, ws)
             _book.ActiveSheet = ws
             Return ws
@@ -157,6 +157,16 @@ Namespace Microsoft.Office.Interop.Excel
 
         Friend Sub New(app As Application)
             Application = app
+        End Sub
+
+        ' Removes the sheet from its workbook; a deleted active sheet hands over to the first one left.
+        Public Sub Delete()
+            For Each wb In Application.Workbooks.List
+                If wb.Worksheets.List.Remove(Me) Then
+                    If wb.ActiveSheet Is Me Then wb.ActiveSheet = If(wb.Worksheets.List.Count > 0, wb.Worksheets.List(0), Nothing)
+                    Exit For
+                End If
+            Next
         End Sub
 
         Public ReadOnly Property Cells As Range
