@@ -171,7 +171,7 @@ Module Functions
     End Sub
 
     Public Sub FocusOnDay(ByVal day As Date)
-        Dim datePickedColName As String = Format(datePicked, "yyyy-MM-dd")
+        Dim datePickedColName As String = Format(day, "yyyy-MM-dd")
         If grid.Columns.Contains(datePickedColName) Then
 
             Dim colIndex As Integer = grid.Columns(datePickedColName).Index
@@ -564,7 +564,8 @@ Module Functions
             Next
             ' Scrolls with a lead of 10 columns, then 5, then none, without going left of the
             ' first date column.
-            If intFoundDate - 10 >= intFirstColumnIndex Then
+            If intFoundDate = -1 Then
+            ElseIf intFoundDate - 10 >= intFirstColumnIndex Then
                 grid.FirstDisplayedScrollingColumnIndex = intFoundDate - 10
             Else
                 If intFoundDate - 5 >= intFirstColumnIndex Then
@@ -593,6 +594,9 @@ Module Functions
         End Try
 
 
+        If intlngDay = -1 Then
+            Return
+        End If
         ' Start and end are the same cell, so exactly one day is marked.
         Dim struct As New Marked
         struct.intStart = intlngDay
@@ -892,9 +896,8 @@ Module Functions
             ' When the year changes, CreateLog starts a new file named after the year.
             If Not strLogPath.Contains(Date.Now.Year) Then
                 Call CreateLog()
-            Else
-                IO.File.AppendAllText(strLogPath, Environment.NewLine & Date.Now() & " | " & strText)
             End If
+            IO.File.AppendAllText(strLogPath, Environment.NewLine & Date.Now() & " | " & strText)
 
         Catch ex As Exception
         End Try
@@ -954,6 +957,8 @@ Module Functions
                 SQLcmd.CommandTimeout = 999999
                 SQLcmd.ExecuteNonQuery()
             Catch ex As Exception
+                MessageBox.Show("Fehler beim aktualisieren der Daten.", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                WriteToLog(ex.Message)
             End Try
             SQL_Conn.Close()
         Catch ex As Exception
