@@ -461,6 +461,9 @@ Module LoadGrid_Personalplaner
             Exit Sub
         End If
 
+        Do While PanelModes.Controls.Count > 0
+            PanelModes.Controls(0).Dispose()
+        Loop
         PanelModes.Controls.Clear()
 
         arrayIndex = arrayFehlzeiten(0)
