@@ -73,6 +73,8 @@ Partial Public Class Personalplaner
                 Dim brush As SolidBrush = New System.Drawing.SolidBrush(col)
                 Dim flag As Graphics = Graphics.FromImage(b)
                 flag.FillRectangle(brush, 0, 0, boxW, boxH)
+                flag.Dispose()
+                brush.Dispose()
                 Dim itemModi As New ToolStripMenuItem(item, b)
                 itemModi.Tag = intC
                 itemModi.ImageScaling = ToolStripItemImageScaling.None
@@ -99,6 +101,8 @@ Partial Public Class Personalplaner
                 Dim kBG As New SolidBrush(ColorTranslator.FromWin32(arrayFehlzeitBGColors(0)))
                 Dim kFlag As Graphics = Graphics.FromImage(krankbox)
                 kFlag.FillRectangle(kBG, 0, 0, boxW, boxH)
+                kFlag.Dispose()
+                kBG.Dispose()
 
                 Dim itemKrank As New ToolStripMenuItem("Krankmeldung", krankbox)
                 itemKrank.ImageScaling = ToolStripItemImageScaling.None
@@ -140,7 +144,11 @@ Partial Public Class Personalplaner
         End If
 
 
+        Dim oldContextGrid As ContextMenuStrip = gridPlaner.ContextMenuStrip
         gridPlaner.ContextMenuStrip = ContextGrid
+        If oldContextGrid IsNot Nothing AndAlso oldContextGrid IsNot ContextGrid Then
+            oldContextGrid.Dispose()
+        End If
 
     End Sub
     Public Sub ClickContextModiFortschreiben(ByVal sender As Object, ByVal e As EventArgs)
@@ -497,8 +505,8 @@ tlp:
         ' The saved position is used only when both values are non-zero. It is then reset, so it
         ' applies once.
         If Not intSavedPositionColumn = 0 And Not intSavedPositionRow = 0 Then
-            grid.FirstDisplayedScrollingColumnIndex = intSavedPositionColumn
-            grid.FirstDisplayedScrollingRowIndex = intSavedPositionRow
+            columnindex = intSavedPositionColumn
+            rowindex = intSavedPositionRow
             intSavedPositionColumn = Nothing
             intSavedPositionRow = Nothing
         End If
