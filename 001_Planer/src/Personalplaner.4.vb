@@ -201,6 +201,9 @@ Partial Public Class Personalplaner
 
                     ConnectionSQL.Close()
                 Catch ex As Exception
+                    ConnectionSQL.Close()
+                    CommandSQL.Dispose()
+                    ConnectionSQL.Dispose()
                     MsgBox("SQL Server nicht erreichbar! Änderungen wurden nicht gespeichert.")
                     ' On the first failing row the whole close is abandoned. Rows before it are
                     ' already saved, the rest are not, and the panel stays open so the user can
