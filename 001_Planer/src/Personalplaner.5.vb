@@ -18,6 +18,7 @@ Partial Public Class Personalplaner
         If PanelMonth.Visible = True Then
             PanelMonth.Visible = False
             PanelTransScreen.Visible = False
+            SplitContainer.Enabled = True
 
         Else
             lblYear.Text = dateMid.Year
@@ -126,9 +127,11 @@ Partial Public Class Personalplaner
         Caption2.Visible = boolVisible
         Caption3.Visible = boolVisible
 
-        ' Any slide leaves carry-forward mode, so its border and caption are always hidden here.
+        ' Any slide leaves carry-forward mode, so its border and caption are always hidden here
+        ' and its button shows the closed state.
         BorderFort.Visible = False
         CaptionFort.Visible = False
+        btFortschreiben.Text = "Fortschreiben"
 
 
         ''Row-Positionsfixing
@@ -144,6 +147,12 @@ Partial Public Class Personalplaner
                 grid.FirstDisplayedScrollingRowIndex = intsavedRow
 
             End If
+
+        Catch ex As Exception
+
+        End Try
+
+        Try
 
 
             If intPARGridMode = 8 Then
@@ -550,19 +559,23 @@ Partial Public Class Personalplaner
 
     End Sub
 
+    Private reloadThread As Thread
+
     Public Sub startThreadReloadEntireSQL()
 
         Dim thread As New Thread(AddressOf sqlReload)
 
         thread.IsBackground = True
 
-        If thread.IsAlive = True Then
+        If reloadThread IsNot Nothing AndAlso reloadThread.IsAlive = True Then
             Timer_RetryReload.Stop()
             Timer_RetryReload.Start()
 
         Else
             ''start
             If boolUpdating = False Then
+                boolUpdating = True
+                reloadThread = thread
                 thread.Start()
 
             End If
@@ -581,7 +594,14 @@ Partial Public Class Personalplaner
         boolUpdating = True
         fillAntraege()
 
-        arrayRows = getGrid_Left(arrayFiller, intPARBusYear, intPARGridMode, intPARClient)
+        Dim rows = getGrid_Left(arrayFiller, intPARBusYear, intPARGridMode, intPARClient)
+
+        ' The rows are handed over on the UI thread, where the grid reads them.
+        Try
+            Me.Invoke(New MethodInvoker(Sub() arrayRows = rows))
+        Catch ex As Exception
+            Exit Sub
+        End Try
 
         startThreadRefreshScreen()
 
