@@ -21,6 +21,7 @@ Partial Public Class Personalplaner
         End If
 
         boolDiffModus = True
+        Try
         LockAndLoad(True)
         Dim datstart As String = Format(dateStart, "yyyyMMdd")
         Dim datend As String = Format(dateEnd, "yyyyMMdd")
@@ -249,6 +250,10 @@ WHERE [vw_Arbeitszeiten].[Date] >= @von
         stepProgressBar()
         setDiffDesign()
         LockAndLoad(False)
+        Catch ex As Exception
+            SwitchDiffModus(False)
+            Throw
+        End Try
     End Sub
     ''' <summary>
     ''' Lays labels exactly over the mode and request panels so those controls are covered while the
