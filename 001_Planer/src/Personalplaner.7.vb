@@ -23,6 +23,7 @@ Partial Public Class Personalplaner
             blend.Positions = {0.0F, 0.2F, 1.0F}
             brush.InterpolationColors = blend
             e.Graphics.FillRectangle(brush, SplitContainer.Panel2.ClientRectangle)
+            brush.Dispose()
         End If
 
 
@@ -208,7 +209,7 @@ Partial Public Class Personalplaner
                 End If
 
             Catch ex As Exception
-
+                MsgBox("Fehler beim Öffnen des Tagesberichts.")
             End Try
 
         End If
@@ -320,7 +321,8 @@ Partial Public Class Personalplaner
 
             End If
         Catch ex As Exception
-
+            Timer_RemoveHighlight.Stop()
+            arrayMarkedList.Clear()
         End Try
 
     End Sub
