@@ -89,6 +89,8 @@ Partial Public Class Personalplaner
                 objAccess = Nothing
             End If
         Catch ex As Exception
+            MsgBox("Fehler beim löschen der Schichtplaner-Daten. " & ex.Message)
+            Exit Sub
         Finally
             conSchicht.Dispose()
         End Try
@@ -331,6 +333,7 @@ Partial Public Class Personalplaner
                 AppActivate("D I N O B  (Der innovative Bauhof)")
                 objAccess.Run("docKrankMeldung", strPersNr, strFirstDate, strLastDate)
             Catch ex As Exception
+                MsgBox("Fehler beim Erstellen der Krankmeldung. " & ex.Message)
 
             Finally
                 objAccess = Nothing
