@@ -36,10 +36,10 @@ Module Suche
             For yz As Integer = 0 To intFirstColumnIndex - 1
 
                 Try
-                    ' A value the column type rejects is stored as an empty string.
+                    ' A value the column type rejects is stored as an empty value.
                     dr(yz) = grid.Rows(y).Cells(yz).Value
                 Catch ex As Exception
-                    dr(yz) = ""
+                    dr(yz) = DBNull.Value
                 End Try
             Next
             df.Rows.Add(dr)
@@ -92,7 +92,13 @@ Module Suche
                         If cellValue.Length > 1 Then
                             If cellValue.Contains("<") Or cellValue.Contains(">") Or cellValue.Contains("=") Then
                                 If cellValue.Contains("<>") Then
-                                    If cellValue.Length > 2 Then strSearchQuery &= " AND " & colName & cellValue
+                                    If cellValue.Length > 2 Then
+                                        If IsNumeric(cellValue) Then
+                                            strSearchQuery &= " AND " & colName & cellValue
+                                        Else
+                                            strSearchQuery &= " AND " & "Convert(" & colName & ", System.String) NOT LIKE '%" & cellValue.Replace("<>", "").Replace("'", "''") & "%'"
+                                        End If
+                                    End If
                                 Else
                                     strSearchQuery &= " AND " & colName & cellValue
                                 End If
