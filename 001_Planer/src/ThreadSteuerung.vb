@@ -5,6 +5,11 @@ Module ThreadSteuerung
 
 
 
+        If ThreadUpdateFehl IsNot Nothing AndAlso ThreadUpdateFehl.IsAlive Then
+            cmdUpdateSelected.Cancel()
+            ThreadUpdateFehl.Join()
+        End If
+
         Try
             ' Drops queued items and cancels the batch of an earlier run before a new thread
             ' refills the shared queue.
