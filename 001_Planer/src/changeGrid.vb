@@ -233,11 +233,11 @@ pass:
                     Else
                         Dim intIDcount As Integer = arrayFehlzeiten.IndexOf(item.Value)
                         If intIDcount = -1 Then
-                            arraytmpData.Add(arrayFarben.IndexOf(ColorTranslator.ToWin32(item.InheritedStyle.BackColor)))
-                            If arraytmpData(2) = -1 Then
+                            intIDcount = arrayFarben.IndexOf(ColorTranslator.ToWin32(item.InheritedStyle.BackColor))
+                            If intIDcount = -1 Then
                                 Continue For
                             End If
-                            arraySelCells.Add(arraytmpData)
+                            arraytmpData.Add(arraytmpFehlzeitID(intIDcount))
                         Else
                             arraytmpData.Add(arraytmpFehlzeitID(intIDcount))
                         End If
@@ -576,6 +576,7 @@ pass:
         If CheckLohnAbgerechnet(dateBis) = True Then
             MsgBox("Der Monat " & DateAndTime.MonthName(Month(dateBis)) & " ist bereits lohnrelevant abgerechnet, es kann nicht gebucht werden!")
             DeleteandReload()
+            boolFortschreiben = False
             Exit Sub
         End If
 
@@ -776,6 +777,9 @@ pass:
             Catch ex As Exception
                 MsgBox("Buchung fehlgeschlagen! " & ex.Message)
                 WriteToLog(ex.Message)
+                If Not boolFortschreiben = True Then
+                    tmpConnection.Close()
+                End If
                 DeleteandReload()
             End Try
         Else
@@ -787,7 +791,7 @@ pass:
             ' cleared on every pass. Errors are ignored per entry so the remaining days are still
             ' processed.
             For Each item As ArrayList In arraySelectedCells
-                DelitemDATE = CDate(item(1))
+                DelitemDATE = CDate(Split(item(1), "|")(0))
                 DelitemPersoneNr = item(0)
                 Dim strDatumBis2 As String = Format(CDate(DelitemDATE), "yyyyMMdd")
 
@@ -906,7 +910,7 @@ pass:
             End If
             reader.Close()
 
-            cmd = New SqlClient.SqlCommand("SELECT [EMail_geschaeftlich] FROM vw_Personaldaten WHERE Year = " & intShownYear & " AND ClientID = " & intPARClient & " AND PersNr = @PersNr AND EMail is not null", con)
+            cmd = New SqlClient.SqlCommand("SELECT [EMail_geschaeftlich] FROM vw_Personaldaten WHERE Year = " & intShownYear & " AND ClientID = " & intPARClient & " AND PersNr = @PersNr AND [EMail_geschaeftlich] is not null", con)
             cmd.Parameters.AddWithValue("@PersNr", strPersonalNrGrid)
             reader = cmd.ExecuteReader
             ' Without an e-mail address only a notice is shown. The assistant still starts, with
@@ -922,6 +926,8 @@ pass:
 
         Catch ex As Exception
             MsgBox("Fehler beim Abrufen der Daten.")
+        Finally
+            con.Dispose()
         End Try
 
 
