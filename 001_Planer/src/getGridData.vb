@@ -140,7 +140,7 @@ FROM
             WriteToLog(strSQL)
         End Try
 
-        If intGridMode = 8 Then
+        If intGridMode = 8 AndAlso grid_Data.Count > 0 Then
             For i As Integer = 0 To grid_Data(0).Count - 1
                 If Not IsDBNull(grid_Data(0)(i)) Then
                     ' Rows with a null name are left unchanged. Every person other than
