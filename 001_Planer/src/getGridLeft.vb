@@ -81,7 +81,7 @@ Module getGridLeft
                     End If
                 End If
             Case 1
-                strSQL = "SELECT [tbl Personaldaten].[Pers Nr] AS [V|0|Left|PersNr|String|Nday]," &
+                strGridSQL = "SELECT [tbl Personaldaten].[Pers Nr] AS [V|0|Left|PersNr|String|Nday]," &
                       " [tbl Personaldaten].[Name] + '  ' + [Vorname] AS [V|100|Left|Mitarbeiter|String|Nday]," &
                       " tblBetriebszweige.NameVorname AS [O|100|Left|Betriebszweig|String|Nday]," &
                       " tblPersonalKolonne.Kolonne AS [O|100|Left|Kolonne|String|Nday]," &
