@@ -82,6 +82,7 @@ Module getGridTop
 
         Dim conn As New SqlConnection("Data Source= " & strSQLServer & ";Database=" & strSQLDatabase & ";User ID=" & strSQLUser & ";Password= " & strSQLPassword & ";Connection Timeout=2")
         conn.Open()
+        Try
         Dim cmd As New SqlCommand(strSql, conn)
         cmd.Parameters.AddWithValue("@Start", strStart)
         cmd.Parameters.AddWithValue("@End", strEnd)
@@ -145,7 +146,9 @@ Module getGridTop
             Entries.Add(itemsList)
             rd = cmd.ExecuteReader()
         Next
+        Finally
         conn.Close()
+        End Try
         ' Dropping the trailing Date column leaves seven lists, as in mode 1.
         If intGridMode = 0 Or intGridMode = 8 Then
             Entries.RemoveAt(Entries.Count - 1)
