@@ -12,8 +12,8 @@ Module getHolidays
         Dim strDateStart As String = Format(dateStart, "yyyyMMdd")
         Dim strDateEnd As String = Format(dateEnd, "yyyyMMdd")
 
-        ' A period is picked when its start or its end falls in the range.
-        Dim strSqlHoliday As String = "select FerienVon,FerienBis from tblHolidayCalendar where ((FerienVon>= '" & strDateStart & "' AND FerienVon<='" & strDateEnd & "') OR (FerienBis<='" & strDateEnd & "' AND FerienBis>='" & strDateStart & "')) AND Bundesland LIKE (Select Bundesland from [tblCynerenClientActual]) ORDER BY FerienVon"
+        ' A period is picked when its start or its end falls in the range, or when it spans the whole range.
+        Dim strSqlHoliday As String = "select FerienVon,FerienBis from tblHolidayCalendar where ((FerienVon>= '" & strDateStart & "' AND FerienVon<='" & strDateEnd & "') OR (FerienBis<='" & strDateEnd & "' AND FerienBis>='" & strDateStart & "') OR (FerienVon<'" & strDateStart & "' AND FerienBis>'" & strDateEnd & "')) AND Bundesland LIKE (Select Bundesland from [tblCynerenClientActual]) ORDER BY FerienVon"
 
         Dim Entries As New ArrayList
 
