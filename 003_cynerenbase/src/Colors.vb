@@ -165,6 +165,7 @@ Public Class Colors
             Dim _SQL As String = "SELECT EinsatzTypColor
             FROM tblTeleEinsatzTypStatic
             WHERE EinsatzTyp=@EinsatzTyp"
+            Try
             Using command As New SqlCommand(_SQL, SQLConn)
                 command.Parameters.AddWithValue("@EinsatzTyp", EinsatzArt)
                 Using reader As SqlDataReader = command.ExecuteReader()
@@ -180,7 +181,9 @@ Public Class Colors
                     Loop
                 End Using
             End Using
-            If Not wasOpen Then SQLConn.Close()
+            Finally
+                If Not wasOpen Then SQLConn.Close()
+            End Try
         Else
             ' Matching is case-insensitive, and unknown types are gray. EinsatzArt must not be
             ' Nothing here.
@@ -289,7 +292,7 @@ Public Class Colors
                 End Using
             Catch
             Finally
-                If WasOpen Then Conn_SQL.Dispose()
+                If WasOpen Then Conn_SQL.Close()
             End Try
 
             ' On the database path there is no fallback to the built-in table. A status
