@@ -185,6 +185,9 @@ Public Class DragAndDrop
                         ElseIf FileType = "Video" Then
                             fntTYP = ""
                             strFolderTYP = "Videos"
+                        ElseIf FileType = "VoiceMemo" Then
+                            fntTYP = ""
+                            strFolderTYP = "Sprachmemos"
                         Else
                             fntTYP = ""
                             strFolderTYP = "Unknown"
@@ -245,6 +248,9 @@ Public Class DragAndDrop
                 End Using
             Finally
                 Command_SQL.Dispose()
+                If blnCloseConn = True Then
+                    Conn_SQL.Close()
+                End If
             End Try
 
         Else
@@ -425,12 +431,15 @@ Public Class DragAndDrop
             strSQL = "INSERT INTO tblObjectPhoto ( createUserID, Height, ObjectKontrollID, relativPath, isPortrait, FileSize, isDeleted, isReference, Width, createDate, [Note], FileType, Extension, DocCatID)
             SELECT " & lngUserID & " AS Ausdr1, " & lngHeight & " AS Ausdr2, " & photoKontrollID & " AS Ausdr3, @relativPath AS Ausdr4, " & boolPortrait & " AS Ausdr5, " & lngFileSize & " AS Ausdr6, " & 0 & " AS Ausdr7, " & 0 & " AS Ausdr8, " & lngWidth & " AS Ausdr9, '" & Functions.FormatDateToSQLDateTime(fileCreateDate) & "' AS Ausdr10, @Note AS Ausdr11, '" & FileType & "' AS Ausdr12, @Extension AS Ausdr13, " & DocCatID & " AS Ausdr14"
 
+            Dim Max_ID As Long
+            strSQL = strSQL & "; SELECT CAST(SCOPE_IDENTITY() AS bigint)"
+
             Using Command_SQL As New SqlClient.SqlCommand(strSQL, Conn_SQL)
                 Command_SQL.Parameters.AddWithValue("@relativPath", If(force_dirPath, ""))
                 Command_SQL.Parameters.AddWithValue("@Note", If(Picturecopy, ""))
                 Command_SQL.Parameters.AddWithValue("@Extension", If(Replace(Fileending.ToUpper, ".", ""), ""))
                 Try
-                    Command_SQL.ExecuteNonQuery()
+                    Max_ID = Command_SQL.ExecuteScalar
                 Catch ex As Exception
                     ' If the insert fails, nothing is copied.
                     Exit Sub
@@ -469,16 +478,7 @@ Public Class DragAndDrop
                 End Using
             End If
 
-            ' The highest ObjectPhotoID is taken as the new row's id. It must equal the inserted
-            ' row, because it names the file and is used for the rollback delete.
-            strSQL = "SELECT MAX(ObjectPhotoID) AS Expr1
-            FROM tblObjectPhoto"
-
-            Dim Max_ID As Long
-
-            Using Command_SQL As New SqlClient.SqlCommand(strSQL, Conn_SQL)
-                Max_ID = Command_SQL.ExecuteScalar
-            End Using
+            ' The id of the inserted row names the file and is used for the rollback delete.
 
             If FileType = "Photo" Then
                 ' A photo is not copied if a file with the source's name already exists in the
@@ -564,6 +564,9 @@ Public Class DragAndDrop
             SELECT " & lngAreaID & ", '" & Functions.FormatDateToSQLDateTime(fileCreateDate) & "', @Note, @Username, @FullPath, @relativPath, " & lngWidth & ", " & lngHeight & ",'" & lngClientID & "', @StrID, " & lngID & ", " & FileSize & ", @Extension, '" & FileType & "', " & DocCatID & ""
 
 
+            Dim Max_ID As Long
+            strSQL = strSQL & "; SELECT CAST(SCOPE_IDENTITY() AS bigint)"
+
             Using Command_SQL As New SqlClient.SqlCommand(strSQL, Conn_SQL)
                 Command_SQL.Parameters.AddWithValue("@Note", If(Note, ""))
                 Command_SQL.Parameters.AddWithValue("@Username", If(strUsername, ""))
@@ -572,20 +575,14 @@ Public Class DragAndDrop
                 Command_SQL.Parameters.AddWithValue("@StrID", If(strID, ""))
                 Command_SQL.Parameters.AddWithValue("@Extension", If(Replace(Fileending.ToUpper, ".", ""), ""))
                 Try
-                    Command_SQL.ExecuteNonQuery()
+                    Max_ID = Command_SQL.ExecuteScalar
                 Catch ex As Exception
+                    If blnCloseConn = True Then
+                        Conn_SQL.Close()
+                    End If
+                    MsgBox(ex.Message)
                     Exit Sub
                 End Try
-            End Using
-
-
-            strSQL = "SELECT MAX(PrimaryKey) AS Expr1
-            FROM tblDragAndDrop"
-
-            Dim Max_ID As Long
-
-            Using Command_SQL As New SqlClient.SqlCommand(strSQL, Conn_SQL)
-                Max_ID = Command_SQL.ExecuteScalar
             End Using
 
 
@@ -642,7 +639,7 @@ Public Class DragAndDrop
         End If
 
         If blnCloseConn = True Then
-            Conn_SQL.Dispose()
+            Conn_SQL.Close()
         End If
 
     End Sub
@@ -1055,7 +1052,7 @@ Public Class DragAndDrop
         End Using
 
         If blnCloseConn = True Then
-            Conn_SQL.Dispose()
+            Conn_SQL.Close()
         End If
 
     End Sub
@@ -1109,7 +1106,11 @@ Public Class DragAndDrop
         Dim objPicture As System.Windows.Media.Imaging.BitmapImage
         Try
             ico = Icon.ExtractAssociatedIcon(strActBackendPath)
-            objPicture = ToBitmapImage(ico.ToBitmap)
+            Using ico
+                Using bmp As Bitmap = ico.ToBitmap
+                    objPicture = ToBitmapImage(bmp)
+                End Using
+            End Using
             Return objPicture
         Catch ex As Exception
             Return Nothing
