@@ -14,7 +14,7 @@ Public Class DragAndDropImageWithPath
     ''' </summary>
     Public Shared Function GetWinIconWithPath(filePath As String, saveDirectory As String) As DragAndDropImageWithPath
         Try
-            Dim icon As Drawing.Icon = Drawing.Icon.ExtractAssociatedIcon(filePath)
+            Using icon As Drawing.Icon = Drawing.Icon.ExtractAssociatedIcon(filePath)
 
             If icon Is Nothing Then
                 Return CreateFallbackResult()
@@ -39,6 +39,7 @@ Public Class DragAndDropImageWithPath
                 End If
 
                 Return CreateBitmapImageResult(savePath)
+            End Using
             End Using
         Catch
             Return CreateFallbackResult()
