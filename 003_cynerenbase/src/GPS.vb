@@ -156,7 +156,7 @@ Public Class GPS
                             If values(0) = "GPGGA" Or values(0) = "GNGGA" Then
                                 'Satelittendaten auslesen
 
-                                If intValues >= 7 Then byteSatellites = CByte(CLng(values(7))) ' sat count
+                                If intValues >= 8 Then byteSatellites = CByte(CLng(values(7))) ' sat count
                             End If
 
                             'wenn Satelliten gefunden, dann weiterarbeiten
@@ -165,11 +165,11 @@ Public Class GPS
                                 'check for available values
 
                                 'latitude
-                                If intValues >= 4 Then
+                                If intValues >= 2 Then
                                     ' CDbl parses with the current culture, so the dot is
                                     ' swapped for a comma. This assumes a culture whose
                                     ' decimal separator is a comma.
-                                    dblLatitude = CDbl(Replace(values(4), ".", ",")) / 100.0
+                                    dblLatitude = CDbl(Replace(values(2), ".", ",")) / 100.0
                                     ' NMEA gives ddmm.mmmm, so after /100 the fraction holds
                                     ' minutes/100. Example: 4807.038 gives 48.07038, and 48 +
                                     ' 0.07038/0.6 = 48.1173 degrees.
@@ -177,8 +177,8 @@ Public Class GPS
                                 End If
 
                                 'longitude                        
-                                If intValues >= 2 Then
-                                    dblLongitude = CDbl(Replace(values(2), ".", ",")) / 100.0
+                                If intValues >= 4 Then
+                                    dblLongitude = CDbl(Replace(values(4), ".", ",")) / 100.0
                                     dblLongitude = (Fix(dblLongitude)) + ((dblLongitude - Fix(dblLongitude)) / 0.6)
                                 End If
 
@@ -192,6 +192,13 @@ Public Class GPS
                                     byteAccuracy = CByte(100 - (HDOP * 10.101))
                                 Else
                                     byteAccuracy = 0
+                                End If
+
+                                'altitude
+                                If intValues >= 10 AndAlso Len(values(9)) > 0 Then
+                                    lngAltitude = CLng(CDbl(Replace(values(9), ".", ",")))
+                                Else
+                                    lngAltitude = 0
                                 End If
 
                                 DataOK = True
@@ -227,6 +234,8 @@ Public Class GPS
             lngAltitude = 0
             byteSatellites = 0
         End Try
+
+        If ClosePort AndAlso SerialPort.IsOpen Then SerialPort.Close()
 
         ' The order is longitude, latitude, satellites, altitude, accuracy, then longitude
         ' again; callers index by position.
