@@ -39,14 +39,11 @@ Public Class GetValues
         Dim strReturn As String = ""
         Try
             Dim paths As List(Of String)
-            ' The Using block disposes the caller's connection when it ends, so it cannot be used
-            ' after this call.
-            Using Conn_SQL
-                paths = Functions.GetFieldValue("", "", lngClientID, DBObjectID, "", "ValtaRel_DefaultOrderText", "", "", Conn_SQL)
-                If paths.Count > 0 Then
-                    strReturn = paths(0)
-                End If
-            End Using
+            ' The caller's connection stays open, so it can still be used after this call.
+            paths = Functions.GetFieldValue("", "", lngClientID, DBObjectID, "", "ValtaRel_DefaultOrderText", "", "", Conn_SQL)
+            If paths.Count > 0 Then
+                strReturn = paths(0)
+            End If
         Catch ex As Exception
 
         End Try
@@ -735,7 +732,7 @@ Public Class GetValues
 
     Public Shared Function GetWindowsVersion() As String
         Try
-            Dim rkey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\Microsoft\\Windows NT\\CurrentVersion")
+            Using rkey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\Microsoft\\Windows NT\\CurrentVersion")
             If rkey IsNot Nothing Then
                 Dim productName As String = rkey.GetValue("ProductName", "Unbekannt").ToString()
                 Dim releaseId As String = rkey.GetValue("ReleaseId", "").ToString()
@@ -752,6 +749,7 @@ Public Class GetValues
                 ' Rückgabewert mit Build-Nummer formatieren
                 Return $"{productName} (Build: {build})"
             End If
+            End Using
 
             ' Falls etwaig nicht das Richtige gefunden wurde
         Catch ex As Exception
