@@ -153,7 +153,7 @@ Public Class Kataster
 
         Finally
             If closeNeeded Then
-                Conn_SQL.Dispose()
+                Conn_SQL.Close()
             End If
         End Try
     End Sub
@@ -336,8 +336,9 @@ Public Class Kataster
         strFieldsSQL += " INNER JOIN dbo.tblObjectKontrollDetail ON tblObjectKontrollDetail.ObjectKontrollDetailID=tblObjectKontrollRelation.ObjectkontrollDetailID AND tblObjectKontrollDetail.ObjectKontrollFieldID=maxGenField.ObjectKontrollFieldID"
         strFieldsSQL += " WHERE tblObjectKontrolle.ObjectID=@ObjectID"
         strFieldsSQL += " ORDER BY maxGenField.ObjectKontrollFieldID;"
+        Dim dr As SqlClient.SqlDataReader = Nothing
+        Dim drFields As SqlClient.SqlDataReader = Nothing
         Try
-            Dim dr As SqlClient.SqlDataReader
             Using cm As New SqlClient.SqlCommand(strSQL, Conn_SQL)
                 cm.Parameters.AddWithValue("@ObjectID", ObjectID)
                 cm.Parameters.Add("@ClientID", SqlDbType.Int).Value = ClientID
@@ -347,7 +348,6 @@ Public Class Kataster
             ' Both readers stay open together on Conn_SQL, which SqlClient allows only with
             ' MultipleActiveResultSets enabled. Disposing a SqlCommand does not close a reader it
             ' produced.
-            Dim drFields As SqlClient.SqlDataReader
             Using cm As New SqlClient.SqlCommand(strFieldsSQL, Conn_SQL)
                 cm.Parameters.AddWithValue("@ObjectID", ObjectID)
                 cm.Parameters.AddWithValue("@Generation", Generation)
@@ -380,6 +380,8 @@ Public Class Kataster
         Catch ex As Exception
             Return Nothing
         Finally
+            If dr IsNot Nothing Then dr.Close()
+            If drFields IsNot Nothing Then drFields.Close()
             If closeNeeded Then
                 Conn_SQL.Close()
             End If
@@ -679,8 +681,9 @@ Public Class Kataster
         ' maximum that fails to convert, returns 0.
         Dim strSQL As String = "SELECT Max(tblObject.externObjectID) AS MaxvonexternObjectID
         FROM tblObject
-        GROUP BY tblObject.ObjectKatasterID, tblObject.deleteUserID
-        HAVING (((tblObject.ObjectKatasterID)=@ObjectKatasterID) AND ((tblObject.deleteUserID) Is Null Or (tblObject.deleteUserID)=0))"
+        WHERE ((tblObject.deleteUserID) Is Null Or (tblObject.deleteUserID)=0)
+        GROUP BY tblObject.ObjectKatasterID
+        HAVING (((tblObject.ObjectKatasterID)=@ObjectKatasterID))"
         Try
             Dim lngID As Long
             Using cm As New SqlClient.SqlCommand(strSQL, Conn_SQL)
@@ -790,6 +793,8 @@ Public Class Kataster
             cm.Dispose()
             Return lngID + 1
         Catch
+            If dr IsNot Nothing Then dr.Close()
+            cm.Dispose()
             Return 0
         End Try
     End Function
@@ -1026,10 +1031,10 @@ Public Class Kataster
                         cmMelder.Parameters.AddWithValue("@Laenge", 0)
                         cmMelder.Parameters.AddWithValue("@Breite", 0)
                     End If
-                    ' Kostenträger holds at most 254 characters and is cut back to the last ", "
-                    ' within them, so no field entry is split. For example, if character 254 lies
+                    ' Kostenträger holds at most 254 characters. Longer text is cut back to the last ", "
+                    ' within them, so no field entry is split unless the first one alone is longer. For example, if character 254 lies
                     ' inside the third entry, only the first two are kept.
-                    If strAuftragsErinnDetails.Contains(", ") Then
+                    If strAuftragsErinnDetails.Length > 254 AndAlso InStrRev(Left(strAuftragsErinnDetails, 254), ", ") > 1 Then
                         cmMelder.Parameters.AddWithValue("@Kostenträger", Left(Left(strAuftragsErinnDetails, 254), InStrRev(Left(strAuftragsErinnDetails, 254), ", ") - 1))
                     Else
                         cmMelder.Parameters.AddWithValue("@Kostenträger", Left(strAuftragsErinnDetails, 254))
@@ -1066,6 +1071,7 @@ Public Class Kataster
                 strSQL = "UPDATE dbo.tblObjectKontrolle SET AuftragsErinnID = " & lngAuftragsErinnID & " WHERE ObjectKontrollID = " & lngObjectKontrollID & ""
                 SQL.ExecuteSQLString(strSQL, Conn_SQL, 0, Nothing)
             End If
+            Try
             If Not lngAuftragsErinnID <= 0 Then
                 strClientName = GetValues.GetClientName(lngClientID, Conn_SQL)
                 strClientName = Replace(strClientName, " ", "")
@@ -1097,11 +1103,11 @@ Public Class Kataster
                                     strExt = "Dokumente"
                                 End If
                                 ' The path is <backend>\KE\<client name without spaces>\Bilder or
-                                ' Dokumente\<relativPath>\. A missing folder throws and stops the
-                                ' copying of all remaining files.
+                                ' Dokumente\<relativPath>\. A missing folder is skipped and the
+                                ' remaining files are still copied.
                                 strPfad = strBackendPath.TrimEnd("\") & "\KE\" & strClientName & "\" & strExt & "\" & drFiles.GetValue(0) & "\"
                                 Dim di As New IO.DirectoryInfo(strPfad)
-                                Dim aryFi As IO.FileInfo() = di.GetFiles()
+                                Dim aryFi As IO.FileInfo() = If(di.Exists, di.GetFiles(), New IO.FileInfo() {})
                                 Dim fi As IO.FileInfo
                                 For Each fi In aryFi
                                     If strExt = "Bilder" Then
@@ -1120,6 +1126,8 @@ Public Class Kataster
                     End Using
                 End If
             End If
+            Catch
+            End Try
             Auftraege.UpdateKostenstelle(lngClientID, Conn_SQL)
         Catch ex As Exception
 
@@ -1243,14 +1251,13 @@ Public Class Kataster
             End If
 
             ' With Sunday as the first day, DatePart gives 7 for Saturday and 1 for Sunday. A
-            ' result on a Saturday moves back to Friday. Otherwise, if the control itself was on a
-            ' Sunday, the result moves one day later wherever it lands. Example: offset 7 from a
-            ' Sunday control lands on a Sunday and becomes Monday, while offset 1 from a Saturday
-            ' control lands on a Sunday and stays there.
+            ' result on a Saturday moves back to Friday, and a result on a Sunday moves on to
+            ' Monday. Example: offset 7 from a Sunday control lands on a Sunday and becomes
+            ' Monday, while offset 1 from a Friday control lands on a Saturday and becomes Friday.
             datNextVisit = DateAdd("d", intOffsetDays, datKontroll)
             If DatePart("w", datNextVisit, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) = 7 Then
                 datNextVisit = DateAdd("d", -1, datNextVisit)
-            ElseIf DatePart("w", datKontroll, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) = 1 Then
+            ElseIf DatePart("w", datNextVisit, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) = 1 Then
                 datNextVisit = DateAdd("d", 1, datNextVisit)
             End If
         Catch ex As Exception
@@ -1365,7 +1372,7 @@ Public Class Kataster
             datNextVisit = DateAdd("d", intOffsetDays, datKontroll)
             If DatePart("w", datNextVisit, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) = 7 Then
                 datNextVisit = DateAdd("d", -1, datNextVisit)
-            ElseIf DatePart("w", datKontroll, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) = 1 Then
+            ElseIf DatePart("w", datNextVisit, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) = 1 Then
                 datNextVisit = DateAdd("d", 1, datNextVisit)
             End If
         Catch ex As Exception
