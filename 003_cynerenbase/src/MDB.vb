@@ -145,6 +145,7 @@ Public Class MDB
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            Throw
         End Try
     End Sub
     Public Shared Sub UpdateTable(Tablename As String, WHERE_TableField As String, WHERE_lngID As Long,
@@ -177,6 +178,7 @@ Public Class MDB
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            Throw
         End Try
     End Sub
     Public Shared Function GetMaxID(tbl As String, Col As String, MDBConn As OleDbConnection) As Long
@@ -259,6 +261,7 @@ Public Class MDB
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            Throw
         Finally
             If Not wasAlreadyOpen Then MDBConn.Dispose()
         End Try
@@ -285,6 +288,8 @@ Public Class MDB
             strRet = ""
         Finally
             GetSingleStringFromSQL = strRet
+            If Rs IsNot Nothing Then Rs.Close()
+            MDBCmd.Dispose()
             If Not wasAlreadyOpen Then MDBConn.Dispose()
         End Try
     End Function
@@ -317,6 +322,8 @@ Public Class MDB
             ret = 0
         Finally
             GetSingleIntFromSQL = ret
+            If rs IsNot Nothing Then rs.Close()
+            cmd.Dispose()
             If wasClosed Then
                 MDBConn.Dispose()
             End If
@@ -351,6 +358,8 @@ Public Class MDB
             ret = 0
         Finally
             GetSingleLongFromSQL = ret
+            If rs IsNot Nothing Then rs.Close()
+            cmd.Dispose()
             If wasClosed Then
                 MDBConn.Dispose()
             End If
@@ -385,6 +394,8 @@ Public Class MDB
             ret = Date.MinValue
         Finally
             GetSingleDateFromSQL = ret
+            If rs IsNot Nothing Then rs.Close()
+            cmd.Dispose()
             If wasClosed Then
                 MDBConn.Dispose()
             End If
