@@ -78,10 +78,11 @@ Module ModGraphics
 
     Public Function GetHtmlColor(ByVal strHtml As String) As String
 
-        Dim br As SolidBrush = New SolidBrush(ColorTranslator.FromHtml(strHtml))
+        Using br As SolidBrush = New SolidBrush(ColorTranslator.FromHtml(strHtml))
 
-        ' "#FF8000" gives "255;128;0".
-        Return br.Color.R & ";" & br.Color.G & ";" & br.Color.B
+            ' "#FF8000" gives "255;128;0".
+            Return br.Color.R & ";" & br.Color.G & ";" & br.Color.B
+        End Using
 
     End Function
 
