@@ -74,7 +74,7 @@ Public Class SQLite
             Using CmdSQL As New SQLiteCommand(strSQL, SQLiteConn)
                 Using dr As SQLiteDataReader = CmdSQL.ExecuteReader()
                     While dr.Read()
-                        strMenuName = dr.GetValue(0)
+                        strMenuName = Nz(dr.GetValue(0), "")
                     End While
                 End Using
             End Using
@@ -170,7 +170,7 @@ Public Class SQLite
     Public Shared Function MakeNewSQLiteConnection(strDatabasefile As String, Optional strPassword As String = "", Optional OpenSQLiteConnection As Boolean = False) As SQLiteConnection
         Dim SQLiteConn As SQLiteConnection = Nothing
         Try
-            SQLiteConn = New SQLiteConnection("Data Source=" & strDatabasefile & "", True)
+            SQLiteConn = New SQLiteConnection("Data Source=" & strDatabasefile & If(String.IsNullOrEmpty(strPassword), "", ";Password=" & strPassword), True)
             If OpenSQLiteConnection = True Then SQLiteConn.Open()
         Catch ex As Exception
             MsgBox(ex.Message)
