@@ -37,7 +37,7 @@ Public Class Search
         End If
         Dim strSQL As String
         Dim strFieldname As String = ""
-        ' SearchFieldname may list several columns separated by "|". Each column becomes its own
+        ' SearchFieldname may list several columns separated by "|". Each column with a condition becomes its own
         ' bracketed clause. The first clause is prefixed with WHERE because sResult starts empty,
         ' and later ones are joined with OR. For "Name|Ort" the result is WHERE ([T].[Name] ...)
         ' OR ([T].[Ort] ...).
@@ -62,15 +62,17 @@ Public Class Search
                 End Using
             End Using
 
+            Dim sCondition As String = CheckFilterOperator(Type, Searchtext, FilterOperator)
+            If sCondition = "" Then Continue For
             If InStr(sResult, "WHERE") > 0 Then
                 operators = " AND "
             Else
                 operators = " WHERE "
             End If
             If Len(sResult & "") > 0 Then
-                sResult = sResult & " OR  (" & field & CheckFilterOperator(Type, Searchtext, FilterOperator) & ")"
+                sResult = sResult & " OR  (" & field & sCondition & ")"
             Else
-                sResult = " " & operators & " (" & field & CheckFilterOperator(Type, Searchtext, FilterOperator) & ")"
+                sResult = " " & operators & " (" & field & sCondition & ")"
             End If
 
 
@@ -90,7 +92,7 @@ Public Class Search
     Private Shared Function CheckFilterOperator(Type As String, SearchText As String, FilterOperator As String) As String
         Dim sResult As String = ""
         Select Case Type
-            Case "nvarchar", "ntext"
+            Case "nvarchar", "ntext", "varchar", "text", "nchar", "char"
 
                 ' ToLower is used only for matching. The operator text itself goes into the SQL
                 ' unchanged.
@@ -102,7 +104,7 @@ Public Class Search
                     Case ">", "<", "=", "<>"
                         sResult = " " & FilterOperator & " '" & Replace(SearchText, "'", "''") & "'"
                 End Select
-            Case "float", "int", "money", "bit", "binary"
+            Case "float", "int", "money", "bit", "binary", "decimal", "numeric", "bigint", "smallint", "tinyint", "real", "smallmoney"
 
                 Select Case FilterOperator.ToLower
 
@@ -113,14 +115,14 @@ Public Class Search
                         ' NumericLiteral.
                         sResult = " " & FilterOperator & " " & NumericLiteral(SearchText) & ""
                 End Select
-            Case "datetime"
+            Case "datetime", "date", "datetime2", "smalldatetime"
                 Select Case FilterOperator.ToLower
                     Case ">", "<", "=", "<>"
                         ' CDate throws on text it cannot parse. The Date is turned back into text
-                        ' in the current culture's format, and CONVERT then reads it with style
+                        ' as dd/MM/yyyy HH:mm:ss, and CONVERT then reads it with style
                         ' 103, which puts the day first. LIKE is not handled for datetime, so it
                         ' yields "".
-                        sResult = " " & FilterOperator & " CONVERT(DATETIME, '" & CDate(SearchText) & "', 103)"
+                        sResult = " " & FilterOperator & " CONVERT(DATETIME, '" & CDate(SearchText).ToString("dd/MM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "', 103)"
                 End Select
         End Select
         Return sResult
@@ -224,7 +226,7 @@ Public Class Search
         ' Items are late-bound and need Text and Tag properties. Tag has the form "Field|Type",
         ' with an optional third part that links this box to the previous one.
         Dim sResult As String = ""
-        ' Any exception stops processing, and the text built up to that point is returned.
+        ' Any exception stops processing and is passed on to the caller.
         Try
             For i = 0 To lstTBSearch.Count - 1
                 If Len(lstTBSearch(i).Text & Nothing) > 0 Then
@@ -302,7 +304,7 @@ Public Class Search
                                             End If
                                         End If
                                     Case Else
-                                        sResult = sResult & "[" & strDataField & "] LIKE '*" & lstSearchItems(j) & "*' "
+                                        sResult = sResult & "[" & strDataField & "] LIKE '*" & Replace(lstSearchItems(j), "'", "''") & "*' "
                                 End Select
                             Else
                                 If strDataType = "Datum" Then
@@ -339,7 +341,7 @@ Public Class Search
                 End If
             Next
         Catch
-
+            Throw
         End Try
         Return sResult
     End Function
@@ -351,7 +353,7 @@ Public Class Search
     ''' <returns></returns>
     Public Shared Function CreateRowFilterV2(lstTBSearch As List(Of Object)) As String
         Dim sResult As String = ""
-        ' Any exception stops processing, and the text built up to that point is returned.
+        ' Any exception stops processing and is passed on to the caller.
         Try
             For i = 0 To lstTBSearch.Count - 1
                 If Len(lstTBSearch(i).Text & Nothing) > 0 Then
@@ -439,7 +441,7 @@ Public Class Search
                                                         ' The day is checked against the month length in the
                                                         ' current year, so 29.2 is accepted only in a leap
                                                         ' year. An invalid value throws, and the outer Catch
-                                                        ' returns the filter built so far.
+                                                        ' passes the exception on to the caller.
                                                         Dim maxD = Date.DaysInMonth(dtCurrentYear, mo)
                                                         If d < 1 OrElse d > maxD Then Throw New ArgumentException("Ungültiger Tag: " & token)
                                                         myStartDateD = New Date(dtCurrentYear, mo, d)
@@ -482,7 +484,7 @@ Public Class Search
                                             End If
                                         End If
                                     Case Else
-                                        sResult = sResult & "[" & strDataField & "] LIKE '*" & lstSearchItems(j) & "*' "
+                                        sResult = sResult & "[" & strDataField & "] LIKE '*" & Replace(lstSearchItems(j), "'", "''") & "*' "
                                 End Select
                             Else
                                 If strDataType = "Datum" Then
@@ -515,7 +517,7 @@ Public Class Search
                 End If
             Next
         Catch ex As Exception
-
+            Throw
         End Try
         Return sResult
     End Function
@@ -532,6 +534,10 @@ Public Class Search
         sTerms = ""
         Dim myOPPAR As Object
         For i = 0 To lstTBSearch.Count - 1
+            If Not IsNothing(myOPPAR) Then
+                lstTBSearch(i - 1).Tag = myOPPAR
+                myOPPAR = Nothing
+            End If
             If Len(lstTBSearch(i).Text & Nothing) > 0 Then
                 ' A Filtergenerator item whose Tag is not a string gets the plain Tag
                 ' "ColumnCaption|Text", so the Split calls below find a field and a type. myOPPAR
@@ -552,6 +558,7 @@ Public Class Search
                         ' y. Each operator takes the following part as its value, and an and/or
                         ' part becomes the joiner for the next clause.
                         Dim searchTerms() As String = lstTBSearch(i).Text.tolower.Split({":"c, "/"c, " "c})
+                        Dim sPrevious As String = sResult
                         sResult = ""
                         ' Exit Function returns the implicit function-name value, which is still
                         ' Nothing here. sResult was also cleared above, so nothing from earlier
@@ -560,9 +567,8 @@ Public Class Search
                         For n As Integer = 0 To searchTerms.Length - 1
                             If searchTerms(n).Contains(">") Or searchTerms(n).Contains("<") Or searchTerms(n).Contains("=") Then
                                 sOperator = searchTerms(n)
-                                ' If an operator is the last part, n + 1 runs past the array. The
-                                ' IndexOutOfRangeException then reaches the caller, because this
-                                ' method has no Try.
+                                ' An operator that is the last part has no value and is skipped.
+                                If n + 1 >= searchTerms.Length Then Continue For
                                 sTerms = searchTerms(n + 1)
                                 If Len(sTerms & "") = 0 Then Continue For
                                 If Len(sResult) > 0 Then
@@ -589,6 +595,9 @@ Public Class Search
                                 End If
                             End If
                         Next
+                        If Len(sPrevious) > 0 Then
+                            sResult = sPrevious & If(Len(sResult) > 0, " AND (" & sResult & ")", "")
+                        End If
                         Continue For
                     End If
                 Else
@@ -673,7 +682,7 @@ Public Class Search
                                         sResult = sResult & " AND "
                                     End If
 
-                                    sResult = sResult & "[" & Split(lstTBSearch(i).Tag, "|")(0) & "] " & sOperator & " '*" & sTerms & "*'"
+                                    sResult = sResult & "[" & Split(lstTBSearch(i).Tag, "|")(0) & "] " & sOperator & " '*" & Replace(sTerms, "'", "''") & "*'"
                                 End If
                         End Select
                 End Select
@@ -683,6 +692,10 @@ Public Class Search
                 myOPPAR = Nothing
             End If
         Next
+        If Not IsNothing(myOPPAR) Then
+            lstTBSearch(lstTBSearch.Count - 1).Tag = myOPPAR
+            myOPPAR = Nothing
+        End If
         ' Assigning to the function name sets the return value.
         CreateRowFilter = sResult
     End Function
