@@ -57,9 +57,9 @@ Public Class SetValues
         Catch ex As Exception
 
         Finally
-            ' The connection is disposed only when this call opened it. A connection the caller
+            ' The connection is closed only when this call opened it. A connection the caller
             ' had already opened stays open for further use.
-            If IsOpen Then Conn_SQL.Dispose()
+            If IsOpen Then Conn_SQL.Close()
         End Try
     End Sub
 
