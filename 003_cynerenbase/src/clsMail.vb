@@ -21,7 +21,7 @@ Public Class clsMail
             ' erhält man immer beim Versenden einer Email ohne Internetverbindung.
             If CheckInternetConnection() Then
                 ' Mailserver
-                Dim smtp As New SmtpClient(MailServer)
+                Using smtp As New SmtpClient(MailServer)
                 Dim networkCredential As New System.Net.NetworkCredential(Username, Passwort)
                 smtp.Credentials = networkCredential
 
@@ -31,7 +31,7 @@ Public Class clsMail
 
 
                 ' E-Mail-Nachricht erstellen
-                Dim mail As New MailMessage()
+                Using mail As New MailMessage()
                 mail.From = New MailAddress(AbsenderMail)
                 mail.To.Add(EmpfängerMail)
                 mail.Subject = subject
@@ -55,6 +55,8 @@ Public Class clsMail
                 End If
 
                 SendEmail = "E-Mail erfolgreich gesendet!"
+                End Using
+                End Using
             Else
                 If boolSaveLocallyWhenNoConnection Then
                     SendEmail = SaveEmailLocally(AbsenderMail, EmpfängerMail, subject, message, attachments, ErrorFile)
@@ -97,7 +99,7 @@ Public Class clsMail
 
             'Name File
             Dim strNow As String
-            strNow = Replace(Replace(Replace(Now, ":", "_"), ".", "_"), " ", "-") & ".txt"
+            strNow = Replace(Replace(Replace(Now, ":", "_"), ".", "_"), " ", "-") & "_" & Guid.NewGuid().ToString("N") & ".txt"
             Dim objEfile As FileStream = Nothing
             objEfile = File.Create(strActApplicationPath & "MailArchive\" & lngActClientID & "\" & strNow)
 
@@ -148,6 +150,7 @@ Public Class clsMail
 
                 Try
                     Dim lines As String() = System.IO.File.ReadAllLines(file)
+                    Dim boolNachricht As Boolean = False
 
                     For Each line As String In lines
                         If (Left(line.ToString.ToLower, 9) = "sender:::") Then
@@ -164,13 +167,18 @@ Public Class clsMail
 
                         If (Left(line.ToString.ToLower, 12) = "nachricht:::") Then
                             Nachricht = line.ToString.Substring(12)
+                            boolNachricht = True
+                        ElseIf boolNachricht AndAlso Left(line.ToString.ToLower, 13) <> "attachment:::" Then
+                            Nachricht = Nachricht & vbCrLf & line
                         End If
 
                         If (Left(line.ToString.ToLower, 13) = "attachment:::") Then
+                            boolNachricht = False
                             Attachments.Add(line.ToString.Substring(13))
                         End If
                     Next
                 Catch ex As Exception
+                    Continue For
                 End Try
 
                 SendEmailLocally = SendEmail(Sender, Empfänger, Betreff, Nachricht, Attachments, MailServer, Username, Passwort, True, file)
@@ -185,13 +193,14 @@ Public Class clsMail
 
     Public Function SaveMailCredentials(AbsenderMail As String, MailServer As String, Username As String, Passwort As String, ConnSQL As SqlClient.SqlConnection, Optional Port As Integer = 587) As String
         SaveMailCredentials = "Absender erfolgreich eingetragen!"
+        Dim blnCloseConn As Boolean = False
 
         Try
             If ConnSQL.State = ConnectionState.Closed Then
                 ConnSQL.Open()
+                blnCloseConn = True
             End If
 
-            Using ConnSQL
                 Dim EVID As List(Of String)
                 EVID = Functions.GetFieldValue("", "", lngActClientID, "", "", "ValtaRel_MailAbsender", "", "", ConnSQL)
                 If EVID.Count = 0 Then
@@ -204,10 +213,11 @@ Public Class clsMail
                     Functions.DeleteFieldValue(EVID(1), "", "", "", "", "", "", "", "", ConnSQL)
                     Functions.SetFieldValue(MailServer, AbsenderMail, lngActClientID, Port, "", "ValtaRel_MailAbsender", Username, Passwort, ConnSQL)
                 End If
-            End Using
 
         Catch ex As Exception
             SaveMailCredentials = ex.Message
+        Finally
+            If blnCloseConn Then ConnSQL.Close()
         End Try
     End Function
 
@@ -255,6 +265,7 @@ Public Class clsMail
     End Sub
 
     Private Sub WriteHistory(ByVal MM As MailMessage, ByVal ConnSQL As SqlClient.SqlConnection)
+        Dim blnCloseConn As Boolean = False
         Try
             Dim strText, strSubject, strMailsender, strRecipient, strAttachments As String
             Dim dc As Dictionary(Of String, String)
@@ -288,12 +299,13 @@ Public Class clsMail
 
             If ConnSQL.State = ConnectionState.Closed Then
                 ConnSQL.Open()
+                blnCloseConn = True
             End If
-            Using ConnSQL
-                Base.SQL.InsertInto("tblMailHistorie", dc, ConnSQL)
-            End Using
+            Base.SQL.InsertInto("tblMailHistorie", dc, ConnSQL)
 
         Catch ex As Exception
+        Finally
+            If blnCloseConn Then ConnSQL.Close()
         End Try
     End Sub
 
