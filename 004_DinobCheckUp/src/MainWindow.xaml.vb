@@ -105,7 +105,6 @@ Ende:
 
         Using connection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, Me.TeBo_ServerPasswort.Password, 5, True, False, Nothing, -1)
             If connection.State.ToString = "Open" Then
-                blnOpenConnection = True
                 Using command As New SqlCommand(strSQL, connection)
                     command.Parameters.AddWithValue("@name", If(strDatabase, ""))
 
@@ -116,6 +115,7 @@ Ende:
                         End If
                     End Using
                 End Using
+                blnOpenConnection = True
 
             End If
         End Using
@@ -467,11 +467,12 @@ Ende:
     End Function
 
     Private Async Function GetCPUUsage() As Task(Of Single)
-        Dim cpuCounter As New PerformanceCounter("Processor", "% Processor Time", "_Total")
-        cpuCounter.NextValue()
-        Await Task.Delay(1000)
+        Using cpuCounter As New PerformanceCounter("Processor", "% Processor Time", "_Total")
+            cpuCounter.NextValue()
+            Await Task.Delay(1000)
 
-        Return cpuCounter.NextValue()
+            Return cpuCounter.NextValue()
+        End Using
     End Function
 #End Region
 
@@ -510,15 +511,16 @@ Ende:
             body &= "Ihr Support-Team"
 
 
-            Dim mailMessage As New MailMessage(absender, firstEmpfaenger)
-            mailMessage.Body = $"{body}" ' Text in die Nachricht einfügen
-            Dim mailClient As New SmtpClient(host, port) With {
-                .Credentials = New Net.NetworkCredential(benutzer, passwort),
-                .DeliveryMethod = SmtpDeliveryMethod.Network,
-                .EnableSsl = ssl
-            }
-            mailClient.Send(mailMessage)
-            mailClient.Dispose()
+            Using mailMessage As New MailMessage(absender, firstEmpfaenger)
+                mailMessage.Body = $"{body}" ' Text in die Nachricht einfügen
+                Using mailClient As New SmtpClient(host, port) With {
+                    .Credentials = New Net.NetworkCredential(benutzer, passwort),
+                    .DeliveryMethod = SmtpDeliveryMethod.Network,
+                    .EnableSsl = ssl
+                }
+                    mailClient.Send(mailMessage)
+                End Using
+            End Using
 
             System.Threading.Thread.Sleep(500)
 
