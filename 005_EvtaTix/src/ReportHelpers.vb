@@ -251,7 +251,8 @@ Public Class ReportHelpers
         Directory.CreateDirectory(zielOrdner)
 
         ' Each person gets their own report instance. A failure for one person is caught, no file
-        ' is written for them, and the loop goes on.
+        ' is written for them, and the loop goes on; the failures are passed on at the end.
+        Dim fehler As New List(Of String)
         For Each p In PersDatenFromUserID(userId, conn)
             Try
                 Using rpt As New rptLohndatenzusammenfassung()
@@ -268,8 +269,10 @@ Public Class ReportHelpers
                     rpt.ExportToPdf(fullPath)
                 End Using
             Catch ex As Exception
+                fehler.Add(p.persNr & ": " & ex.Message)
             End Try
         Next
+        If fehler.Count > 0 Then Throw New Exception("Kein PDF für " & String.Join("; ", fehler))
     End Sub
 
     Private Shared Function MakeSafeFileName(value As String) As String
