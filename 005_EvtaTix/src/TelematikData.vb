@@ -45,6 +45,7 @@ Public Class TelematikData
         End If
 
         ' RoundColumnToDecimals depending on type
+        If Me.dtReportData Is Nothing OrElse Me.dtReportColumns Is Nothing Then Exit Sub
         RoundColumnToDecimals(Me.dtReportData, "Strecke", 3)
 
         For Each dataRowColumn As DataRow In Me.dtReportColumns.Rows
@@ -91,8 +92,9 @@ Public Class TelematikData
                 End Using
             End Using
         Catch ex As Exception
-            ' Errors are only logged, so the caller gets the sets loaded so far, possibly none.
+            ' Errors are logged and passed on to the caller.
             Console.WriteLine($"Error: {ex.Message}")
+            Throw
         End Try
 
         Return recordSets
