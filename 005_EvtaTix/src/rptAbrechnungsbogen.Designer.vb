@@ -208,7 +208,7 @@ Partial Class rptAbrechnungsbogen
         SelectQuery1.Columns.Add(Column7)
         SelectQuery1.Columns.Add(Column8)
         SelectQuery1.Columns.Add(Column9)
-        SelectQuery1.FilterString = "[tmptblFlexiFilterIDUser.FlexiFilterModulID] = 18"
+        SelectQuery1.FilterString = "[tmptblFlexiFilterIDUser.FlexiFilterModulID] = 18 And [tmptblFlexiFilterIDUser.UserID] = ?pUserID"
         SelectQuery1.GroupFilterString = ""
         SelectQuery1.Name = "Query"
         QueryParameter1.Name = "pUserID"
@@ -248,7 +248,7 @@ Partial Class rptAbrechnungsbogen
         Me.GroupHeaderBand1.GroupFields.AddRange(New DevExpress.XtraReports.UI.GroupField() {New DevExpress.XtraReports.UI.GroupField("Kennzeichen", DevExpress.XtraReports.UI.XRColumnSortOrder.Ascending)})
         Me.GroupHeaderBand1.HeightF = 330.7292!
         Me.GroupHeaderBand1.Name = "GroupHeaderBand1"
-        Me.GroupHeaderBand1.PageBreak = DevExpress.XtraReports.UI.PageBreak.AfterBand
+        Me.GroupHeaderBand1.PageBreak = DevExpress.XtraReports.UI.PageBreak.BeforeBand
         '
         'XrLabel13
         '
