@@ -136,7 +136,7 @@ Partial Public Class rptEinsatzbericht
                         .Name = x.Item1,
                         .Grp = x.Item2,
                         .Cat = If(withHeader AndAlso grpGroupBy.Contains((x.Item2, x.Item3)), x.Item1, String.Empty)
-                    }).ToList
+                    }).Take(leadingCount).ToList
 
         ' Columns with no entry get empty text. The upper-row texts are overwritten again when the
         ' groups are merged.
@@ -256,6 +256,8 @@ Partial Public Class rptEinsatzbericht
         ' ---------- Einfügen in Band über Bands -----------------------------
         Dim bandG2 = TryCast(DetailReport1.Bands("GroupHeaderBand2"), GroupHeaderBand)
         If bandG2 IsNot Nothing Then
+            Dim oldSums As XRControl = bandG2.FindControl("XrTableSummen", False)
+            If oldSums IsNot Nothing Then bandG2.Controls.Remove(oldSums)
             bandG2.Controls.Add(tblSums)
             ' The band grows to the bottom edge of the inserted table.
             bandG2.HeightF = tblSums.LocationF.Y + tblSums.HeightF
