@@ -67,9 +67,8 @@ Partial Public Class rptEinsatzbericht
 
         Try
             Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, False, True, Nothing, -1)
-                ' If opening fails, no IDs are added at all, and the procedure is called with an
-                ' empty ID table.
-                Try : conn.Open() : Catch ex As Exception : tmpErfolg = False : End Try
+                ' If opening fails, the error is passed on and the procedure is not called.
+                Try : conn.Open() : Catch ex As Exception : tmpErfolg = False : Throw : End Try
                 ' Achtung ColumnName in tmtblFlexiFilterIDUser ist eigentlich der FlexiFilterModulID -> Die SMALLINT sind jedoch um 100ZigMillionen zu groß für Integer
                 If tmpErfolg Then
                     tmpResult = SQL.GetValuesFromSQL($"SELECT FlexiFilterPK" &
@@ -81,8 +80,7 @@ Partial Public Class rptEinsatzbericht
                     _tbl.Rows.Add(250100015)
                     For Each r As DataRow In tmpResult
                         ' Null and non-numeric values are skipped. A value beyond Integer range
-                        ' makes CInt throw, the outer Catch swallows it, and only the IDs read up
-                        ' to then are kept.
+                        ' makes CInt throw, and the error is passed on to the caller.
                         If r("FlexiFilterPK") IsNot Nothing AndAlso IsNumeric(r("FlexiFilterPK")) Then
                             _tbl.Rows.Add(CInt(r("FlexiFilterPK")))
                         End If
@@ -90,7 +88,7 @@ Partial Public Class rptEinsatzbericht
                 End If
             End Using
         Catch ex As Exception
-
+            Throw
         End Try
 
         Dim gbTable As New DataTable()
@@ -137,6 +135,7 @@ Partial Public Class rptEinsatzbericht
             End Using
         Catch ex As Exception
             Console.WriteLine($"Error: {ex.Message}")
+            Throw
         End Try
 
     End Sub
