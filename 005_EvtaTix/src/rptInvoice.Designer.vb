@@ -135,7 +135,7 @@ Partial Class rptInvoice
         Me.GroupHeaderBand1.HeightF = 45.0!
         Me.GroupHeaderBand1.Level = 1
         Me.GroupHeaderBand1.Name = "GroupHeaderBand1"
-        Me.GroupHeaderBand1.PageBreak = DevExpress.XtraReports.UI.PageBreak.AfterBand
+        Me.GroupHeaderBand1.PageBreak = DevExpress.XtraReports.UI.PageBreak.BeforeBand
         Me.GroupHeaderBand1.RepeatEveryPage = True
         '
         'XrPanel1
