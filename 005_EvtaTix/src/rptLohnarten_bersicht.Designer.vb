@@ -135,7 +135,7 @@ Partial Class rptLohnartenübersicht
         '
         Me.GroupHeaderBand1.Controls.AddRange(New DevExpress.XtraReports.UI.XRControl() {Me.lblPerson, Me.XrCrossTab1})
         Me.GroupHeaderBand1.Dpi = 96.0!
-        Me.GroupHeaderBand1.GroupFields.AddRange(New DevExpress.XtraReports.UI.GroupField() {New DevExpress.XtraReports.UI.GroupField("Nam", DevExpress.XtraReports.UI.XRColumnSortOrder.Ascending)})
+        Me.GroupHeaderBand1.GroupFields.AddRange(New DevExpress.XtraReports.UI.GroupField() {New DevExpress.XtraReports.UI.GroupField("Nam", DevExpress.XtraReports.UI.XRColumnSortOrder.Ascending), New DevExpress.XtraReports.UI.GroupField("PersNr", DevExpress.XtraReports.UI.XRColumnSortOrder.Ascending)})
         Me.GroupHeaderBand1.HeightF = 173.3!
         Me.GroupHeaderBand1.KeepTogether = True
         Me.GroupHeaderBand1.Name = "GroupHeaderBand1"
