@@ -379,7 +379,7 @@ Partial Class rptLohndatenzusammenfassung
         '
         Me.XrLine1.BorderColor = System.Drawing.Color.LightGray
         Me.XrLine1.Dpi = 254.0!
-        Me.XrLine1.ExpressionBindings.AddRange(New DevExpress.XtraReports.UI.ExpressionBinding() {New DevExpress.XtraReports.UI.ExpressionBinding("BeforePrint", "Visible", "Iif([WT]<>'So') OR [ReportItems.GroupFooterBand1].[Visible] = False")})
+        Me.XrLine1.ExpressionBindings.AddRange(New DevExpress.XtraReports.UI.ExpressionBinding() {New DevExpress.XtraReports.UI.ExpressionBinding("BeforePrint", "Visible", "Iif([WT]<>'So' OR [ReportItems.GroupFooterBand1].[Visible] = False, True, False)")})
         Me.XrLine1.ForeColor = System.Drawing.Color.LightGray
         Me.XrLine1.LocationFloat = New DevExpress.Utils.PointFloat(2.145218!, 45.19088!)
         Me.XrLine1.Name = "XrLine1"
