@@ -53,11 +53,13 @@ Partial Public Class rptTeleReportBy
                 DirectCast(ds, DevExpress.DataAccess.Sql.SqlDataSource).ConnectionOptions.DbCommandTimeout = 600
             End If
         Next
+    End Sub
 
 
-        ' The procedure runs in the constructor so the tables exist before DataSourceDemanded
-        ' selects from them. On failure the error is only written to the console and construction
-        ' continues.
+    ' The procedure runs at the start of DataSourceDemanded so the tables exist before it
+    ' selects from them, also when a rebuilt document asks again after AfterPrint dropped them.
+    ' On failure the error is written to the console and thrown again.
+    Private Sub FillTempTables()
         Try
             Using sqlConnection As SqlConnection = MakeNewSQLConnection(Functions.strActServer,
                                                             Functions.strActDatabase,
@@ -84,6 +86,7 @@ Partial Public Class rptTeleReportBy
 
         Catch ex As Exception
             Console.WriteLine(String.Format("Error: {0}", ex.Message))
+            Throw
         End Try
     End Sub
 
@@ -175,6 +178,7 @@ Partial Public Class rptTeleReportBy
     ' Handle the DataSourceDemanded event to load the temp tables into the data source
     Private Sub rptTeleReportBy_DataSourceDemanded(sender As Object, e As EventArgs) Handles Me.DataSourceDemanded
 
+        FillTempTables()
         Me.DataSource.ConnectionParameters = Functions.ReportconnectionParameters
 
         Dim sqlConnection As SqlConnection = MakeNewSQLConnection(Functions.strActServer,
