@@ -55,6 +55,7 @@ Partial Public Class rptTeleReportFilterByStreet
             End Using
         Catch ex As Exception
             Console.WriteLine($"Error: {ex.Message}")
+            Throw
         End Try
 
     End Sub
