@@ -73,6 +73,7 @@ Partial Public Class rptTeleReportPDF
             End Using
         Catch ex As Exception
             Console.WriteLine($"Error: {ex.Message}")
+            Throw
         End Try
     End Sub
 
