@@ -47,8 +47,8 @@ Partial Public Class rptTeleReportSummationBy
             End If
         Next
 
-        ' Failures are only written to the console, so the report still builds and its queries
-        ' then find no tables.
+        ' Failures are written to the console and passed on, so the report is not built without
+        ' its tables.
         Try
 
             ' Stored procedure call before providing data to the report
@@ -71,6 +71,7 @@ Partial Public Class rptTeleReportSummationBy
         Catch ex As Exception
             ' Handle any exceptions that occur during the execution
             Console.WriteLine($"Error: {ex.Message}")
+            Throw
         End Try
 
     End Sub
