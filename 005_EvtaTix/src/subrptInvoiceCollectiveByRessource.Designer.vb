@@ -381,7 +381,7 @@ Partial Class subrptInvoiceCollectiveByRessource
         Me.XrLabelBrutto.Padding = New DevExpress.XtraPrinting.PaddingInfo(0.5291666!, 0.5291666!, 0.0!, 0.0!, 25.4!)
         Me.XrLabelBrutto.SizeF = New System.Drawing.SizeF(24.00635!, 5.842!)
         Me.XrLabelBrutto.StylePriority.UseFont = False
-        XrSummary2.Running = DevExpress.XtraReports.UI.SummaryRunning.Page
+        XrSummary2.Running = DevExpress.XtraReports.UI.SummaryRunning.Report
         Me.XrLabelBrutto.Summary = XrSummary2
         Me.XrLabelBrutto.Text = "XrLabel1"
         Me.XrLabelBrutto.TextAlignment = DevExpress.XtraPrinting.TextAlignment.TopRight
@@ -410,7 +410,7 @@ Partial Class subrptInvoiceCollectiveByRessource
         Me.XrLabel4.Padding = New DevExpress.XtraPrinting.PaddingInfo(0.5291666!, 0.5291666!, 0.0!, 0.0!, 25.4!)
         Me.XrLabel4.SizeF = New System.Drawing.SizeF(24.00623!, 5.842!)
         Me.XrLabel4.StylePriority.UseFont = False
-        XrSummary3.Running = DevExpress.XtraReports.UI.SummaryRunning.Page
+        XrSummary3.Running = DevExpress.XtraReports.UI.SummaryRunning.Report
         Me.XrLabel4.Summary = XrSummary3
         Me.XrLabel4.Text = "XrLabel1"
         Me.XrLabel4.TextAlignment = DevExpress.XtraPrinting.TextAlignment.TopRight
@@ -439,7 +439,7 @@ Partial Class subrptInvoiceCollectiveByRessource
         Me.XrLabel2.Padding = New DevExpress.XtraPrinting.PaddingInfo(0.5291666!, 0.5291666!, 0.0!, 0.0!, 25.4!)
         Me.XrLabel2.SizeF = New System.Drawing.SizeF(24.00635!, 5.842!)
         Me.XrLabel2.StylePriority.UseFont = False
-        XrSummary4.Running = DevExpress.XtraReports.UI.SummaryRunning.Page
+        XrSummary4.Running = DevExpress.XtraReports.UI.SummaryRunning.Report
         Me.XrLabel2.Summary = XrSummary4
         Me.XrLabel2.Text = "XrLabel1"
         Me.XrLabel2.TextAlignment = DevExpress.XtraPrinting.TextAlignment.TopRight
