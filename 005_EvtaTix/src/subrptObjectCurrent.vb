@@ -13,12 +13,15 @@ Public Class subrptObjectCurrent
         Dim lstCategoryIDs As New List(Of String)
         For Each strCategoryID As String In Split(strOpenArgs, ",")
             Dim intCategoryID As Integer
-            ' Entries that are not integers are dropped, so only numbers reach the IN list; "3;
-            ' 5,x" yields "3,5".
+            ' Entries that are not integers are dropped, so only numbers (or NULL when none are
+            ' valid) reach the IN list; "3;5,x" yields "3,5".
             If Integer.TryParse(Trim(strCategoryID), intCategoryID) Then
                 lstCategoryIDs.Add(intCategoryID.ToString())
             End If
         Next
+        If lstCategoryIDs.Count = 0 Then
+            lstCategoryIDs.Add("NULL")
+        End If
 
         Dim strSQL As String = "SELECT tblObjectKontrolle.ObjectID, vw_ObjectValuesUebersetzt.LabelCaption AS LabelBeschriftung, vw_ObjectValuesUebersetzt.Value AS Val, Akt_Generation AS Generation, Kontrolleur, CreateUser, KontrollArt, Letzte_Kontrolle AS KontrollDatum, vw_Flexi" & strPARViewName & "_" & intPARClientID & ".createDate, tblObjectKontrolle.AuftragsErinnID, vw_ObjectValuesUebersetzt.KatasterKategorie, vw_ObjectValuesUebersetzt.ObjectGroup, vw_ObjectValuesUebersetzt.SortCategory, vw_ObjectValuesUebersetzt.TabIndex, tblObjectKontrollRelation.isActual"
         strSQL += " FROM(((dbo.tblObjectKontrolle tblObjectKontrolle"
