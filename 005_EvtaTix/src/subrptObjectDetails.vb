@@ -279,6 +279,8 @@ Public Class subrptObjectDetails
             ' SQL.
             If Long.TryParse(Trim(categoryPart), categoryId) Then categoryIds.Add(categoryId.ToString())
         Next
+        ' With no valid ID, IN (NULL) keeps the statement valid and matches no rows.
+        If categoryIds.Count = 0 Then categoryIds.Add("NULL")
         sqlQuery = sqlQuery & " WHERE (vw_ObjectValuesUebersetzt.ObjectKontrollCategoryID IN (" & String.Join(",", categoryIds) & "))"
 
         '****************************************************************************************************************************************************
