@@ -97,6 +97,7 @@ Public Class subrptPictures
             DataSource.Fill()
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 End Class
