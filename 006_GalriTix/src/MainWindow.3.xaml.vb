@@ -137,7 +137,7 @@ Partial Public Class MainWindow
                 rd_StartEnd.Close()
 
                 'Aktuell ältestes Datum
-                If dtmStartFirst.ToString = "01.01.0001 00:00:00" Then
+                If dtmStartFirst = Date.MinValue Then
                     dtmStartFirst = StartDate
                 ElseIf StartDate < dtmStartFirst Then
                     dtmStartFirst = StartDate
