@@ -96,15 +96,13 @@ Partial Public Class MainWindow
                     Dim timecurrent As String = Split(CType(Member_MainWindows.Slider_TrackingDrive.Tag, String), "|")(1)
                     Dim diffStr As String = Split(CType(CType(Tracking_Map_Points.Item(Symbols_Map_Points.Count - 1), Esri.ArcGISRuntime.Data.GeoElement).Attributes.Values(0), String), "|")(8)
 
-                    If DateDiff("n", timestart, timecurrent) > 15 Then
-                        CType(Symbols_Map_Points.Item(Symbols_Map_Points.Count - 1).Symbol, TextSymbol).BackgroundColor = System.Drawing.ColorTranslator.FromHtml("#fe8282")
-                    ElseIf DateDiff("n", timestart, timecurrent) > 30 Then
+                    If DateDiff("n", timestart, timecurrent) > 30 Then
                         CType(Symbols_Map_Points.Item(Symbols_Map_Points.Count - 1).Symbol, TextSymbol).BackgroundColor = System.Drawing.ColorTranslator.FromHtml("#ff1ed760")
+                    ElseIf DateDiff("n", timestart, timecurrent) > 15 Then
+                        CType(Symbols_Map_Points.Item(Symbols_Map_Points.Count - 1).Symbol, TextSymbol).BackgroundColor = System.Drawing.ColorTranslator.FromHtml("#fe8282")
                     Else
                         CType(Symbols_Map_Points.Item(Symbols_Map_Points.Count - 1).Symbol, TextSymbol).BackgroundColor = System.Drawing.ColorTranslator.FromHtml("#ecfc50")
                     End If
-
-                    CType(Symbols_Map_Points.Item(Symbols_Map_Points.Count - 1).Symbol, TextSymbol).BackgroundColor = System.Drawing.ColorTranslator.FromHtml("#fe8282")
                 Catch ex As Exception
 
                 End Try
