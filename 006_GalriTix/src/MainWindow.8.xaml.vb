@@ -91,7 +91,7 @@ Partial Public Class MainWindow
                     Dim outmpAreaSymbol As FillSymbol = New SimpleFillSymbol(SimpleFillSymbolStyle.DiagonalCross, System.Drawing.Color.Red, CType(otmpsymbol, SimpleLineSymbol))
                     creationMode = SketchCreationMode.Polygon
                     boolForceVertex = False 'bei der Flächenberechnung ist es egal, ob die Stützpunkte gesetzt werden können
-                    ModFunctions.Member_Page_Gmap.myMapView.SketchEditor.Style.LineSymbol = outmpAreaSymbol
+                    ModFunctions.Member_Page_Gmap.myMapView.SketchEditor.Style.FillSymbol = outmpAreaSymbol
                 Case "AddPoints"
                     creationMode = SketchCreationMode.Point
                 Case "AddLines"

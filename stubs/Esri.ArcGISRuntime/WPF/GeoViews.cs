@@ -27,6 +27,7 @@ namespace Esri.ArcGISRuntime.UI
     public class SketchStyle
     {
         public Symbology.Symbol LineSymbol { get; set; } = new Symbology.SimpleLineSymbol(Symbology.SimpleLineSymbolStyle.Solid, System.Drawing.Color.Black, 2);
+        public Symbology.Symbol FillSymbol { get; set; } = new Symbology.SimpleFillSymbol(Symbology.SimpleFillSymbolStyle.Solid, System.Drawing.Color.FromArgb(64, System.Drawing.Color.Black), new Symbology.SimpleLineSymbol(Symbology.SimpleLineSymbolStyle.Solid, System.Drawing.Color.Black, 2));
     }
 
     public class GeometryChangedEventArgs : EventArgs
