@@ -121,15 +121,18 @@ Partial Public Class MainWindow
 
         Dim aConnection As SqlConnection = SQL.MakeNewSQLConnection(strServer, strDatabase, strUser, strPassword, 5, True, True, Nothing, -1)
 
-        ' If no Stationierungsbezeichnung is stored for this client, "Station" is written first,
-        ' so reading element 0 below always finds a value.
-        If Functions.GetFieldValue("", "", lngActClientID, 0, "", "Stationierungsbezeichnung", "", "", aConnection).Count = 0 Then
-            Functions.SetFieldValue("", "Station", lngActClientID, 0, "", "Stationierungsbezeichnung", "", "", aConnection)
-        End If
-        Stationierungsbezeichnung = Functions.GetFieldValue("", "", lngActClientID, 0, "", "Stationierungsbezeichnung", "", "", aConnection)(0)
-        ' This separate connection is only for the station name and is closed here. conn_SQL stays
-        ' open.
-        aConnection.Close()
+        Try
+            ' If no Stationierungsbezeichnung is stored for this client, "Station" is written first,
+            ' so reading element 0 below always finds a value.
+            If Functions.GetFieldValue("", "", lngActClientID, 0, "", "Stationierungsbezeichnung", "", "", aConnection).Count = 0 Then
+                Functions.SetFieldValue("", "Station", lngActClientID, 0, "", "Stationierungsbezeichnung", "", "", aConnection)
+            End If
+            Stationierungsbezeichnung = Functions.GetFieldValue("", "", lngActClientID, 0, "", "Stationierungsbezeichnung", "", "", aConnection)(0)
+        Finally
+            ' This separate connection is only for the station name and is closed here. conn_SQL stays
+            ' open.
+            aConnection.Close()
+        End Try
 
         ActBorderLock = brdLockScreen
         ActBorderSmallCenter = BrdCenterSmall
