@@ -65,10 +65,8 @@ Partial Public Class MainWindow
                     ' uses the scene view, not myMapView.
                     If Not bool3D Then
 
-                        ' Both calls start without being awaited: first the scale, then the center
-                        ' point.
-                        Member_Page_Gmap.myMapView.SetViewpointScaleAsync(dblScale)
-                        Member_Page_Gmap.myMapView.SetViewpointCenterAsync(MyExtend)
+                        ' The center point and the scale are set together as one viewpoint.
+                        Member_Page_Gmap.myMapView.SetViewpoint(New Esri.ArcGISRuntime.Mapping.Viewpoint(DirectCast(MyExtend, Geometry.MapPoint), dblScale))
                     End If
                 End If
 
@@ -112,11 +110,18 @@ Partial Public Class MainWindow
             myCommand.Parameters.AddWithValue("@User", Environment.UserName)
             myCommand.Parameters.AddWithValue("@ClientID", lngActClientID)
             myReader = myCommand.ExecuteReader()
-            If myReader.HasRows Then
+            Dim boolHasRows As Boolean
+            Try
+                boolHasRows = myReader.HasRows
+            Finally
+                myReader.Close()
+            End Try
+            If boolHasRows Then
 
-                ' The poll timer is stopped during the reload and started again only after the
-                ' request rows are deleted.
+                ' The poll timer is stopped during the reload and started again when the
+                ' reload ends.
                 TimerCheckShellParameter.Stop()
+                Try
                 boolUpdateParameter = True
                 CloseFlyouts()
                 FlyoutDrive.IsOpen = False
@@ -170,7 +175,9 @@ Partial Public Class MainWindow
                 Me.Topmost = False
 
 
-                TimerCheckShellParameter.Start()
+                Finally
+                    TimerCheckShellParameter.Start()
+                End Try
 
 
 

@@ -219,6 +219,7 @@ namespace Esri.ArcGISRuntime.UI.Controls
             if (viewpoint.TargetGeometry is MapPoint p) return Navigate(p, viewpoint.TargetScale, viewpoint.Rotation);
             return SetViewpointGeometryAsync(viewpoint.TargetGeometry);
         }
+        public void SetViewpoint(Viewpoint viewpoint) => SetViewpointAsync(viewpoint);
         public Task<bool> SetViewpointAsync(Viewpoint viewpoint, TimeSpan duration) => SetViewpointAsync(viewpoint);
         public Task<bool> SetViewpointCenterAsync(MapPoint center) => Navigate(center, null, null);
         public Task<bool> SetViewpointCenterAsync(MapPoint center, double scale) => Navigate(center, scale, null);
