@@ -295,6 +295,7 @@ Partial Module ModFunctions
         Dim ZoomOverlayExtended As New GraphicsOverlay
         Dim bool_ZoomToOverlay As Boolean = False
         System.Windows.Forms.Application.DoEvents()
+        Dim intThreadCount As Integer = lstActiveThreads.Count
 
 
         ' Whenever any finished thread is found, all overlays pending at that moment are added to
@@ -364,8 +365,8 @@ Partial Module ModFunctions
 
         System.Windows.Forms.Application.DoEvents()
 
-        ' Finishing runs only once no tracked worker is alive.
-        If boolThreadRun = False Then
+        ' Finishing runs only once no tracked worker is alive and none was added during this tick.
+        If boolThreadRun = False AndAlso lstActiveThreads.Count = intThreadCount Then
             Sender.stop()
             lstActiveThreads.Clear()
 
