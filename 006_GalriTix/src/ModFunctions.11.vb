@@ -208,8 +208,9 @@ Partial Module ModFunctions
                         For Each xcNode In xNode.ChildNodes
                             ' The attribute text is converted to Boolean, so it must read "true"
                             ' or "false".
-                            If xcNode.Attributes(0).name.tolower = "enabled" Then boolUseProxy = (xcNode.Attributes(0).value)
+                            If xcNode.Attributes IsNot Nothing AndAlso xcNode.Attributes.Count > 0 AndAlso xcNode.Attributes(0).name.tolower = "enabled" Then boolUseProxy = (xcNode.Attributes(0).value)
                             For Each xccNode In xcNode.childnodes
+                                If xccNode.Attributes Is Nothing OrElse xccNode.Attributes.Count = 0 Then Continue For
                                 If xccNode.Attributes(0).name.tolower = "proxyaddress" Then strActProxyServer = (xccNode.Attributes(0).value)
                             Next
                         Next
