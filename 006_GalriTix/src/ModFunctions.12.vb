@@ -175,6 +175,9 @@ Partial Module ModFunctions
                                 End If
                             End If
 
+                            'Click mit Identify bestimmen und angezeigt Grafiken merken und Werte an Flyout-Panel übergeben!
+                            LoadPoiInfo(myGraphic)
+
                         End If
                     End If
 
