@@ -68,6 +68,7 @@ Partial Module ModFunctions
                 mySettings.AnimateHide = False
                 mySettings.AnimateShow = False
                 Dim result = Await DialogManager.ShowMessageAsync(System.Windows.Application.Current.MainWindow, "Bearbeiten nicht möglich", "Das bearbeiten dieses Objektes ist nicht möglich!", MessageDialogStyle.Affirmative, mySettings)
+                Exit Sub
         End Select
 
         If arrPoiParams(6) = "TelePOI" Then
