@@ -160,7 +160,7 @@ Partial Module ModFunctions
                     If Split(CStr(rs_SQL.GetValue(1)), "(").Length > 1 Then
                         If IsNumeric(Split(CStr(rs_SQL.GetValue(1)), "(")(1).Split(")"c)(0)) Then
                             strTag = "(" + Split(CStr(rs_SQL.GetValue(1)), "(")(1).Split(")"c)(0) + ")"
-                        Else
+                        ElseIf Split(CStr(rs_SQL.GetValue(1)), "(").Length > 2 Then
                             strTag = "(" + Split(CStr(rs_SQL.GetValue(1)), "(")(2).Split(")"c)(0) + ")"
                         End If
                     Else
@@ -285,6 +285,7 @@ Partial Module ModFunctions
                 ButtonBefore = rs_SQL.GetValue(3)
             End If
         End While
+        rs_SQL.Close()
 
         Member_Page_Gmap.Visibility = Windows.Visibility.Visible
 
