@@ -184,6 +184,8 @@ Partial Module ModFunctions
                     Dim m_objCachePath As TileCache = New TileCache(d)
                     Dim m_objLayer As ArcGISTiledLayer = New ArcGISTiledLayer(m_objCachePath)
                     Member_Page_Gmap.myMapView.Map = New Map(New Basemap(m_objLayer))
+                    Member_Page_Gmap.MySceneView.Visibility = Visibility.Collapsed
+                    Member_Page_Gmap.myMapView.Visibility = Visibility.Visible
 
                 ElseIf FI.Extension.ToLower = ".vtpk" Then
 
@@ -192,6 +194,8 @@ Partial Module ModFunctions
                     Dim m_objCachePath As VectorTileCache = New VectorTileCache(d)
                     Dim m_objLayer As ArcGISVectorTiledLayer = New ArcGISVectorTiledLayer(m_objCachePath)
                     Member_Page_Gmap.myMapView.Map = New Map(New Basemap(m_objLayer))
+                    Member_Page_Gmap.MySceneView.Visibility = Visibility.Collapsed
+                    Member_Page_Gmap.myMapView.Visibility = Visibility.Visible
 
                 End If
         End Select
