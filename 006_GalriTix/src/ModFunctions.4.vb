@@ -64,11 +64,12 @@ Module ModFunctions
                         Do Until Member_Page_Gmap.myMapView.Map.LoadStatus <> LoadStatus.Loading
                             System.Windows.Forms.Application.DoEvents()
                         Loop
-                        Member_Page_Gmap.myMapView.SetViewpointGeometryAsync(PoiSearchOverlay.Extent, 15)
-                        ' Zero height means all graphics share one Y, such as a single point, so a
-                        ' fixed 1:500 scale follows the geometry zoom.
+                        ' Zero height means all graphics share one Y, such as a single point, so the
+                        ' view is centered on it at a fixed 1:500 scale instead of the geometry zoom.
                         If PoiSearchOverlay.Extent.Height = 0 Then
-                            Member_Page_Gmap.myMapView.SetViewpointScaleAsync(500)
+                            Member_Page_Gmap.myMapView.SetViewpointAsync(New Viewpoint(PoiSearchOverlay.Extent.GetCenter(), 500))
+                        Else
+                            Member_Page_Gmap.myMapView.SetViewpointGeometryAsync(PoiSearchOverlay.Extent, 15)
                         End If
                         PoiSearchOverlay.SelectionColor = System.Drawing.ColorTranslator.FromHtml(Member_MainWindows.FindResource("Color_Map_SelectedPOI").ToString)
                         If boolAutoGenerateScreenshot = False Then PoiSearchOverlay.SelectGraphics(PoiSearchOverlay.Graphics)
@@ -133,7 +134,7 @@ Module ModFunctions
 
             If bool3D = True Then
                 For i = 0 To lstOverlays.Count - 1
-                    Member_Page_Gmap.MySceneView.GraphicsOverlays.Remove(lstOverlays(i))
+                    Member_Page_Gmap.myMapView.GraphicsOverlays.Remove(lstOverlays(i))
                 Next
             Else
                 For i = 0 To lstOverlays.Count - 1
@@ -155,7 +156,7 @@ Module ModFunctions
                 Next
             Else
                 For i = 0 To lstOverlays.Count - 1
-                    Member_Page_Gmap.myMapView.GraphicsOverlays.Remove(lstOverlays(i))
+                    Member_Page_Gmap.MySceneView.GraphicsOverlays.Remove(lstOverlays(i))
                 Next
             End If
             lstOverlays.Clear()
