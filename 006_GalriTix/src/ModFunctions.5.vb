@@ -97,6 +97,7 @@ Partial Module ModFunctions
 
                             If testkart <> myoverlayitem.Id Then
                                 lyrinfoDB.Clear()
+                                testkart = myoverlayitem.Id
                             End If
 
                             ' Marker is 1, line is 2, anything else is 3. Type 3 is cast to
@@ -237,7 +238,7 @@ Partial Module ModFunctions
 
                                 ' Row columns are read as 0 for the ID, 1 for the type, 2 for km
                                 ' and 3 for hours. The Object values are converted implicitly.
-                                If QueryString.Contains(DataTable_Legende.Rows(icount)(0)) Then
+                                If Array.IndexOf(Split(QueryString, ","), CStr(DataTable_Legende.Rows(icount)(0))) >= 0 Then
 
                                     If mydic.ContainsKey(DataTable_Legende.Rows(icount)(1)) Then
 
@@ -303,7 +304,7 @@ Partial Module ModFunctions
                                 sp_mync.Children.Add(t2)
 
 
-                                sp_mync.Tag = DataTable_Legende.Rows(icount)(1)
+                                sp_mync.Tag = TypListe(icount)
 
                                 Dim mybutt As New Controls.Button()
 
@@ -353,6 +354,7 @@ Partial Module ModFunctions
             For Each myoverlayitem As GraphicsOverlay In Member_Page_Gmap.myMapView.GraphicsOverlays
                 If lstCheckedKarteninfos.Contains(Replace(myoverlayitem.Id, "Karteninfo_", "")) Then ' it is a Karteninfo
                     ObjektenCount = 0
+                    lyrinfoDB.Clear()
 
                     If Split(myoverlayitem.Id, " ").Count > 1 Then
                         If Split(myoverlayitem.Id, " ")(0) = "Karteninfo_Einsatz" Then
@@ -373,7 +375,7 @@ Partial Module ModFunctions
                             Dim sp As Symbol = GraphicItem.Symbol
 
                             ' testkart holds the Id of the overlay processed last. lyrinfoDB is
-                            ' therefore reset only at the first graphic of a new overlay.
+                            ' reset when an overlay starts and again at its first graphic.
                             If testkart <> myoverlayitem.Id Then
                                 lyrinfoDB.Clear()
                             End If
@@ -491,7 +493,7 @@ Partial Module ModFunctions
 
                                 ' Row columns are read as 0 for the ID, 1 for the type, 2 for km
                                 ' and 3 for hours, converted implicitly from Object.
-                                If QueryString.Contains(DataTable_Legende.Rows(icount)(0)) Then
+                                If Array.IndexOf(Split(QueryString, ","), CStr(DataTable_Legende.Rows(icount)(0))) >= 0 Then
 
                                     If mydic.ContainsKey(DataTable_Legende.Rows(icount)(1)) Then
 
@@ -554,7 +556,7 @@ Partial Module ModFunctions
                                 t2.Foreground = Colors.Default_Black
                                 sp_mync.Children.Add(t2)
 
-                                sp_mync.Tag = DataTable_Legende.Rows(icount)(1)
+                                sp_mync.Tag = TypListe(icount)
 
 
                                 Dim mybutt As New Controls.Button()
