@@ -80,22 +80,25 @@ Partial Module ModFunctions
                 Dim sqlc2 As New SqlCommand(Sql, conn_SQL)
                 sqlc2.Parameters.AddWithValue("@TeleEinsatzID", lngActTeleEinsatzID)
                 sda = sqlc2.ExecuteReader
-                While sda.Read()
-                    Dim DoubleValues As New ChartValues(Of Double)
-                    DoubleValues.Add(sda.GetValue(1))
-                    Dim psTemp As New PieSeries
-                    psTemp.Title = sda.GetValue(0)
-                    psTemp.Values = DoubleValues
-                    psTemp.DataLabels = True
-                    ' Every usage type returned needs an entry in DicTeleEinsatzTypColors, or Item
-                    ' throws.
-                    psTemp.Fill = DicTeleEinsatzTypColors.Item(psTemp.Title)
-                    Member_Page_TelematikStatistik_Stunden.Chart_Statistik.Series.Add(psTemp)
-                    ' Tag is set only when a row comes back, so a deployment with no statistics
-                    ' rows is queried again on every call.
-                    Member_Page_TelematikStatistik_Stunden.Chart_Statistik.Tag = lngActTeleEinsatzID
-                End While
-                sda.Close()
+                Try
+                    While sda.Read()
+                        Dim DoubleValues As New ChartValues(Of Double)
+                        DoubleValues.Add(sda.GetValue(1))
+                        Dim psTemp As New PieSeries
+                        psTemp.Title = sda.GetValue(0)
+                        psTemp.Values = DoubleValues
+                        psTemp.DataLabels = True
+                        ' Every usage type returned needs an entry in DicTeleEinsatzTypColors, or Item
+                        ' throws.
+                        psTemp.Fill = DicTeleEinsatzTypColors.Item(psTemp.Title)
+                        Member_Page_TelematikStatistik_Stunden.Chart_Statistik.Series.Add(psTemp)
+                        ' Tag is set only when a row comes back, so a deployment with no statistics
+                        ' rows is queried again on every call.
+                        Member_Page_TelematikStatistik_Stunden.Chart_Statistik.Tag = lngActTeleEinsatzID
+                    End While
+                Finally
+                    sda.Close()
+                End Try
 
             Case 1
                 If IsNothing(Member_Page_TelematikStatistik_Kilometer) Then Member_Page_TelematikStatistik_Kilometer = New Page_TelematikStatistik_Kilometer
@@ -125,18 +128,21 @@ Partial Module ModFunctions
                 Dim sqlc2 As New SqlCommand(Sql, conn_SQL)
                 sqlc2.Parameters.AddWithValue("@TeleEinsatzID", lngActTeleEinsatzID)
                 sda = sqlc2.ExecuteReader
-                While sda.Read()
-                    Dim DoubleValues As New ChartValues(Of Double)
-                    DoubleValues.Add(sda.GetValue(1))
-                    Dim psTemp As New PieSeries
-                    psTemp.Title = sda.GetValue(0)
-                    psTemp.Values = DoubleValues
-                    psTemp.DataLabels = True
-                    psTemp.Fill = DicTeleEinsatzTypColors.Item(psTemp.Title)
-                    Member_Page_TelematikStatistik_Kilometer.Chart_Statistik.Series.Add(psTemp)
-                    Member_Page_TelematikStatistik_Kilometer.Chart_Statistik.Tag = lngActTeleEinsatzID
-                End While
-                sda.Close()
+                Try
+                    While sda.Read()
+                        Dim DoubleValues As New ChartValues(Of Double)
+                        DoubleValues.Add(sda.GetValue(1))
+                        Dim psTemp As New PieSeries
+                        psTemp.Title = sda.GetValue(0)
+                        psTemp.Values = DoubleValues
+                        psTemp.DataLabels = True
+                        psTemp.Fill = DicTeleEinsatzTypColors.Item(psTemp.Title)
+                        Member_Page_TelematikStatistik_Kilometer.Chart_Statistik.Series.Add(psTemp)
+                        Member_Page_TelematikStatistik_Kilometer.Chart_Statistik.Tag = lngActTeleEinsatzID
+                    End While
+                Finally
+                    sda.Close()
+                End Try
 
         End Select
 
