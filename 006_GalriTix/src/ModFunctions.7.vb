@@ -43,6 +43,7 @@ Partial Module ModFunctions
             Dim stcpFotoInfo As New StackPanel
             stcpFotoInfo.Orientation = Orientation.Horizontal
             Member_MainWindows.BadgeMedia.Visibility = Visibility.Hidden
+            Member_MainWindows.BadgeMedia.Badge = 0
 
             Select Case strAttr
                 Case "Tracking"
