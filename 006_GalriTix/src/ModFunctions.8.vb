@@ -203,6 +203,7 @@ Partial Friend Module ModFunctions
 
         rd = comm.ExecuteReader()
 
+        Try
         Do While rd.Read
 
             If boolIsSchadpunkt = True Then
@@ -272,7 +273,9 @@ Partial Friend Module ModFunctions
             End If
         Loop
 
-        rd.Close()
+        Finally
+            rd.Close()
+        End Try
 
         j = 0
         ' j always equals i. Positions 0, 1, 2, 3, 6, 8 and 9 become blocks in that order, and
@@ -376,7 +379,7 @@ Partial Friend Module ModFunctions
             Dim tbHeaderSensorik As New TextBlock With {.Text = "Sensorik", .Foreground = Colors.Default_Black, .FontSize = 12,
                                                   .FontWeight = FontWeights.SemiBold}
 
-            SP_TeleInfo.Children.Add(tbHeaderSensorik)
+            If boolIsSchadpunkt = True Or lstInfoSensor.Count = 0 Then SP_TeleInfo.Children.Add(tbHeaderSensorik)
 
             Dim tbSensorik As New TextBlock With {.Text = strSensorik, .Foreground = Colors.Default_Black, .FontSize = 12}
             SP_TeleInfo.Children.Add(tbSensorik)
