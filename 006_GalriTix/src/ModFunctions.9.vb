@@ -96,6 +96,7 @@ Partial Module ModFunctions
         End If
 
         '2D
+        lst2DRemove.Clear()
         For Each X In Member_Page_Gmap.myMapView.GraphicsOverlays
             If X.Id = "OL_TimeSpan" Then lst2DRemove.Add(X)
         Next
@@ -103,7 +104,7 @@ Partial Module ModFunctions
         If RemoveAll Then
             If bool3D = True Then
                 If lst2DRemove.Count >= 1 Then
-                    Member_Page_Gmap.MySceneView.GraphicsOverlays.Remove(lst2DRemove(0))
+                    Member_Page_Gmap.myMapView.GraphicsOverlays.Remove(lst2DRemove(0))
                 End If
             Else
                 If lst2DRemove.Count >= 1 Then
@@ -114,7 +115,7 @@ Partial Module ModFunctions
             If bool3D = True Then
                 If lst2DRemove.Count > 1 Then
 
-                    Member_Page_Gmap.MySceneView.GraphicsOverlays.Remove(lst2DRemove(0))
+                    Member_Page_Gmap.myMapView.GraphicsOverlays.Remove(lst2DRemove(0))
                 End If
             Else
                 If lst2DRemove.Count > 1 Then
@@ -181,13 +182,13 @@ Partial Module ModFunctions
     End Sub
 
     ''' <summary>
-    ''' Counter_Drive runs one ahead of the slider. At 1 or less there is no step to take, so the
+    ''' Counter_Drive runs one ahead of the slider. At 0 or less there is no point to show, so the
     ''' timer stops.
     ''' </summary>
     Public Sub TimerDrive_Tick(Sender As Object, e As System.EventArgs)
         Dim boolEnd As Boolean = False
 
-        If Counter_Drive - 1 <= 0 Then
+        If Counter_Drive <= 0 Then
             Sender.stop()
             Exit Sub
         End If
@@ -271,6 +272,7 @@ Partial Module ModFunctions
         Dim conn_SQL = cyneren.base.SQL.MakeNewSQLConnection(strServer, strDatabase, strUser, strPassword, 5, False, True, Nothing, -1)
 
         conn_SQL.Open()
+        Try
 
         SQL = "Select tblKunden.Kundennummer, tblKunden.Name
 		FROM tblKunden
@@ -304,7 +306,10 @@ Partial Module ModFunctions
         Data = New DataTable()
         Data.Load(READER)
         READER.Close()
-        conn_SQL.Close()
+        Finally
+            If READER IsNot Nothing Then READER.Close()
+            conn_SQL.Close()
+        End Try
         Member_Page_Gmap.cboReferenzort.ItemsSource = Data.DefaultView
         Member_Page_Gmap.cboReferenzort.DisplayMemberPath = "Abschnitt"
         Member_Page_Gmap.cboReferenzort.SelectedValuePath = "RefNKAbschnID"
