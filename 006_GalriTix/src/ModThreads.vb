@@ -18,7 +18,7 @@ Imports System.Runtime.InteropServices
 Module ModThreads
 
     <DllImport("kernel32.dll", EntryPoint:="SetProcessWorkingSetSize", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)>
-    Private Function SetProcessWorkingSetSize(process As IntPtr, minimumWorkingSetSize As Integer, maximumWorkingSetSize As Integer) As Integer
+    Private Function SetProcessWorkingSetSize(process As IntPtr, minimumWorkingSetSize As IntPtr, maximumWorkingSetSize As IntPtr) As Integer
     End Function
 
 
@@ -32,7 +32,7 @@ Module ModThreads
         GC.WaitForPendingFinalizers()
         ' The kernel32 call exists only on the NT platform.
         If Environment.OSVersion.Platform = PlatformID.Win32NT Then
-            SetProcessWorkingSetSize(Process.GetCurrentProcess.Handle, -1, -1)
+            SetProcessWorkingSetSize(Process.GetCurrentProcess.Handle, New IntPtr(-1), New IntPtr(-1))
         End If
     End Sub
     ''' <summary>
@@ -138,7 +138,7 @@ Module ModThreads
         'Modul: Telematik / Streckenkontrolle
         strSQL = "SELECT Modul
         FROM tblGISKartenInfos
-        WHERE ([User] = @User) AND (Modul = 'Telematik') OR (Modul = 'Streckenkontrolle') OR (State = 'public')"
+        WHERE (([User] = @User) OR (State = 'public')) AND ((Modul = 'Telematik') OR (Modul = 'Streckenkontrolle'))"
 
         myCmd = New SqlClient.SqlCommand(strSQL, conn_SQL)
         myCmd.Parameters.AddWithValue("@User", Environment.UserName)
@@ -152,7 +152,7 @@ Module ModThreads
         'Modul = "TelePOI"
         strSQL = "SELECT Modul
         FROM tblGISKartenInfos
-        WHERE ([User] = @User) AND (Modul = 'TelePOI') OR (State = 'public')"
+        WHERE (([User] = @User) OR (State = 'public')) AND (Modul = 'TelePOI')"
 
         myCmd = New SqlClient.SqlCommand(strSQL, conn_SQL)
         myCmd.Parameters.AddWithValue("@User", Environment.UserName)
@@ -174,7 +174,7 @@ Module ModThreads
 
             strSQL = "SELECT ForeignKey, [User], State
             FROM tblGISKartenInfos
-            WHERE (Modul = 'Aufträge') AND (ClientID = " & lngActClientID & ") AND ([User] = @User) OR (State = 'public')"
+            WHERE (Modul = 'Aufträge') AND (ClientID = " & lngActClientID & ") AND (([User] = @User) OR (State = 'public'))"
 
             myCmd = New SqlClient.SqlCommand(strSQL, conn_SQL)
             myCmd.Parameters.AddWithValue("@User", Environment.UserName)
@@ -190,6 +190,7 @@ Module ModThreads
             myCmd.Cancel()
             SQLDR.Close()
 
+            If AuftragListe.Count > 0 Then
             'letztes Komma löschen
             AuftragsIDFilter = Left(AuftragsIDFilter, Len(AuftragsIDFilter) - 1)
 
@@ -216,6 +217,7 @@ Module ModThreads
             DataTable_Aufträge = New DataTable
             DataAdapter_Aufträge = New SqlClient.SqlDataAdapter(strSQL, conn_SQL)
             DataAdapter_Aufträge.Fill(DataTable_Aufträge)
+            End If
 
         End If
 
@@ -319,6 +321,7 @@ Module ModThreads
             For Counter = 0 To EinsatzList.Count - 1
 
                 ' Trackingmodus is set as soon as a row for this Einsatz has Unterscheid 2.
+                Trackingmodus = False
                 strSQL = "SELECT Unterscheid
                 FROM tblDorsatec_CynerenEinsatzmanager
                 WHERE (EinsatzNr = " & EinsatzList(Counter) & ") AND (ClientID = " & lngActClientID & ")"
@@ -411,8 +414,8 @@ Module ModThreads
                 DataAdapter_Telematik = New SqlClient.SqlDataAdapter(strSQL, conn_SQL)
                 DataAdapter_Telematik.Fill(DataTable_Telematik)
 
-                ' Sensor data is loaded only when Trackingmodus stayed False through the loop
-                ' above.
+                ' Sensor data is loaded only when the last Einsatz of the loop above was not in
+                ' Trackingmodus.
                 If Trackingmodus = False Then
                     LoadSensorik(Einsatz_Filter)
                 End If
@@ -1219,10 +1222,10 @@ Module ModThreads
                 ' A DicTeleInfo value is Zeitstempel|EinsatzTyp|Hoehe|..., with the query's first
                 ' column left out because it is the key. Field 1 is therefore the EinsatzTyp, and
                 ' field 12 used below is the sensor value (SensorWert).
-                tmpTeledatenInfo = Split(DicTeleInfo.Item(tmpTeleEinsatzID), "|")(1)
 
                 'Checken, ob Dokupunkt
                 If DicTeleInfo.ContainsKey(tmpTeleEinsatzID) = True Then
+                    tmpTeledatenInfo = Split(DicTeleInfo.Item(tmpTeleEinsatzID), "|")(1)
                     ' A "Dokumentation" point keeps its type only when it carries a sensor value,
                     ' and it is then drawn three times as large (radius 4 becomes 12). Without a
                     ' sensor value it is coloured as "Kontrollfahrt/Leerfahrt".
