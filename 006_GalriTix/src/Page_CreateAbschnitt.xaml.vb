@@ -48,7 +48,7 @@ Public Class Page_CreateAbschnitt
 
         Dim strAbschnitt As String = UC_Abschnitt.Content.children(0).text
         Dim strClass As String = UC_Klasse.Content.children(0).text
-        Dim lngNKAbschnittID As Long = UC_NKAbschnitt.Content.children(0).SelectedItem.row.itemarray(1)
+        Dim lngNKAbschnittID As Long = If(UC_NKAbschnitt.Content.children(0).SelectedItem Is Nothing, -1, UC_NKAbschnitt.Content.children(0).SelectedItem.row.itemarray(1))
 
         ' Tab 0 is "Neu" and stores a new section; tab 1 is "Bearbeiten" and replaces the shape of
         ' the selected section.
@@ -62,11 +62,12 @@ Public Class Page_CreateAbschnitt
         End Select
 
         Dim geometry = Member_Page_Gmap.myMapView.SketchEditor.Geometry
-        ' CLng rounds to a whole number, so XMin 8.2 becomes 8.1997 and is then stored as 8.
-        Dim dblXMin As Long = CLng(geometry.Extent.XMin - 3 / 10000)
-        Dim dblXMax As Long = CLng(geometry.Extent.XMax + 3 / 10000)
-        Dim dblYMin As Long = CLng(geometry.Extent.YMin - 3 / 10000)
-        Dim dblYMax As Long = CLng(geometry.Extent.YMax + 3 / 10000)
+        If geometry Is Nothing Then Exit Sub
+        ' Bounds are rounded outward to whole numbers, so XMin 8.2 becomes 8.1997 and is then stored as 8.
+        Dim dblXMin As Long = CLng(Math.Floor(geometry.Extent.XMin - 3 / 10000))
+        Dim dblXMax As Long = CLng(Math.Ceiling(geometry.Extent.XMax + 3 / 10000))
+        Dim dblYMin As Long = CLng(Math.Floor(geometry.Extent.YMin - 3 / 10000))
+        Dim dblYMax As Long = CLng(Math.Ceiling(geometry.Extent.YMax + 3 / 10000))
 
         Dim strGeometry As String = CreateGeoType(Member_Page_Gmap.myMapView.SketchEditor.Geometry)
 
