@@ -61,6 +61,7 @@ Public Class Page_GMap
             If Directory.Exists(strActApplicationPath & "Maps") Then
                 ' Each file in the Maps folder becomes an offline menu entry. The header is the
                 ' file name without its extension, and the Tag keeps the full path for loading.
+                Member_MainWindows.MI_Offline.Items.Clear()
                 For Each filename As String In My.Computer.FileSystem.GetFiles(strActApplicationPath & "Maps")
                     Dim tmp As New IO.FileInfo(filename)
                     Dim MI_Subtemp As New MenuItem With {
@@ -97,7 +98,7 @@ Public Class Page_GMap
         ORDER BY secondFieldValue"
 
             Dim comselect As New SqlClient.SqlCommand(strSelect, conn_SQL)
-            Dim datareader As SqlClient.SqlDataReader = comselect.ExecuteReader()
+            Using datareader As SqlClient.SqlDataReader = comselect.ExecuteReader()
 
             If datareader.HasRows = True Then
                 While datareader.Read()
@@ -149,6 +150,7 @@ Public Class Page_GMap
                     Member_MainWindows.MI_WMS.Items.Add(SP_WMSName)
                 End While
             End If
+            End Using
         End If
     End Sub
     ''' <summary>
@@ -373,7 +375,7 @@ Public Class Page_GMap
                     }
                     If lstSegments(i) >= 1000 Then
                         Result = Math.Round(lstSegments(i) / 1000, 2)
-                        TB_T2.Text = Result.ToString("N0") & " km"
+                        TB_T2.Text = Result.ToString("N") & " km"
                     Else
                         TB_T2.Text = Math.Round(lstSegments(i), 2) & " m"
                     End If
@@ -480,14 +482,13 @@ Public Class Page_GMap
         End If
     End Sub
     Private Sub TimerTick()
-        ' Stopped first so the tick handles one load only. The loading overlay is hidden only
-        ' after the map reports Loaded.
+        ' Stopped first and started again while the map is still loading. The loading overlay is
+        ' hidden only after the map reports Loaded.
         TimerLoadMap.Stop()
-        Do
-            If myMapView.Map.LoadStatus = LoadStatus.Loaded Then
-                Exit Do
-            End If
-        Loop
+        If myMapView.Map.LoadStatus <> LoadStatus.Loaded Then
+            If myMapView.Map.LoadStatus <> LoadStatus.FailedToLoad Then TimerLoadMap.Start()
+            Exit Sub
+        End If
         brdLoadingMap.Visibility = Visibility.Collapsed
 
     End Sub
