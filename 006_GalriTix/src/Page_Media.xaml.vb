@@ -84,6 +84,7 @@ Public Class Page_Media
                     Dim command22 As New SqlCommand(strSQL, conn_SQL)
                     command22.Parameters.AddWithValue("@SelectedID", lngSelectedID)
                     reader = command22.ExecuteReader
+                    Try
                     While reader.Read
                         Dim strFullPath As String = ""
                         Dim strFileFullPath As String = ""
@@ -116,9 +117,10 @@ Public Class Page_Media
                             'Datein im ordner auflisten
                             For Each sFile In My.Computer.FileSystem.GetFiles(strFolder)
                                 'Dateien durchlaufen bis der jewaillige check durchgelassen wird
-                                If InStr(Split(sFile, "\")(Split(sFile, "\").Count - 1), lngPrimaryKey) Then
+                                If System.Text.RegularExpressions.Regex.IsMatch(Split(sFile, "\")(Split(sFile, "\").Count - 1), "(?<!\d)0*" & lngPrimaryKey & "(?!\d)") Then
                                     ' Only reached when the file name contains the PrimaryKey as
-                                    ' text anywhere, so key 12 also matches "112H.jpg". The
+                                    ' a whole number (zero-padded as DragAndDrop names the files),
+                                    ' so key 12 matches "000012H.jpg" but not "000112H.jpg". The
                                     ' extension keeps its dot: for "4711H.jpg" this is ".jpg".
                                     strExtension = Microsoft.VisualBasic.Right(sFile.ToString, Len(sFile.ToString) - InStrRev(sFile.ToString, ".") + 1)
 
@@ -143,7 +145,9 @@ Public Class Page_Media
                             Next
                         End If
                     End While
-                    reader.Close()
+                    Finally
+                        reader.Close()
+                    End Try
                 Case "Aufträge"
                     ' Same folder scan as Telematik, but rows come through tblAuftragserinnerung
                     ' with AreaID 3.
