@@ -160,10 +160,10 @@ Partial Public Class UC_Combobox
     ''' Creates the not in list label.
     ''' </summary>
     Private Sub CreateNotInListLabel()
+        If Not IsNothing(brdToolTip) Then GrCombobox.Children.Remove(brdToolTip) : lstBrdToolTips.Remove(brdToolTip)
         brdToolTip = CreateNewToolTipBorder()
         brdToolTip.Child = CreateNewToolTipLabel("Kein Listeneintrag!")
 
-        If Not IsNothing(brdToolTip) Then GrCombobox.Children.Remove(brdToolTip)
         GrCombobox.Children.Add(brdToolTip)
         lstBrdToolTips.Add(brdToolTip)
 
@@ -185,10 +185,10 @@ Partial Public Class UC_Combobox
     ''' Creates the Sonderzeichen label.
     ''' </summary>
     Private Sub CreateSonderzeichenLabel()
+        If Not IsNothing(brdToolTip) Then GrCombobox.Children.Remove(brdToolTip) : lstBrdToolTips.Remove(brdToolTip)
         brdToolTip = CreateNewToolTipBorder()
         brdToolTip.Child = CreateNewToolTipLabel("keine Sonderzeichen erlaubt!")
 
-        If Not IsNothing(brdToolTip) Then GrCombobox.Children.Remove(brdToolTip)
         GrCombobox.Children.Add(brdToolTip)
         lstBrdToolTips.Add(brdToolTip)
 
@@ -242,7 +242,7 @@ Partial Public Class UC_Combobox
     Private Sub TimerToolTip_Tick()
         TimerToolTip.Stop()
 
-        ' Fades every badge ever added; badges already at opacity 0 simply stay hidden.
+        ' Fades every badge still in the list; badges already at opacity 0 simply stay hidden.
         If Not IsNothing(brdToolTip) Then
             For anz = 0 To (lstBrdToolTips.Count - 1)
                 Dim brdSingleToolTip = lstBrdToolTips(anz)
