@@ -74,6 +74,7 @@ Public Class UC_TextboxMail
             For i As Integer = 0 To lstBrdToolTips.Count - 1
                 GrTextboxMail.Children.Remove(lstBrdToolTips(i))
             Next
+            lstBrdToolTips.Clear()
         End If
     End Sub
     Private Sub CreateSonderzeichenLabel()
