@@ -294,14 +294,14 @@ Public Class frmCrypt
                     ' DirSearch returns the complete file list of the folder tree before any file
                     ' is processed, so files written during this loop are not visited again.
                     For Each FileName As String In DirSearch(Element.Text)
-                        If FileName.Contains(".cyneren") Then
+                        If FileName.EndsWith(".cyneren") Then
                             AES_Decrypt(FileName)
                         Else
                             AES_Encrypt(FileName)
                         End If
                     Next
                 Else 'File
-                    If Element.Text.Contains(".cyneren") Then
+                    If Element.Text.EndsWith(".cyneren") Then
                         AES_Decrypt(Element.Text)
                     Else
                         AES_Encrypt(Element.Text)
@@ -318,10 +318,12 @@ Public Class frmCrypt
             End If
 
         Catch ex As Exception
+            If intmode <> -1 Then Throw
             MsgBox("Fehler beim Verschlüsseln. " & ex.Message)
         End Try
 
-        ' This runs after the Try, so the dots animation also stops when processing fails.
+        ' This runs after the Try, so in the interactive mode the dots animation also stops when
+        ' processing fails.
         TimerWorking.Stop()
     End Sub
 
