@@ -183,9 +183,8 @@ Public Class ClsDynamicContextMenu
         Dim strPath As String = OpenModulFile("GalriTix")
         If Len(strPath) Then
             Dim dg As DataGrid = DicMainPages.Item(lngActDBObjectID).getUC_Flexi.GetDGMain
-            ' Branches are tested in order and match by substring, so any Modul text that contains
-            ' "Telematik" is taken by the Telematik branch below before the "Telematik
-            ' Straßenzuweisung" test is reached.
+            ' Branches are tested in order and match by substring. The Telematik branch below skips
+            ' Modul text that contains "Telematik Straßenzuweisung", which has its own branch.
             If InStr(1, Modul, "Kataster") > 0 Then
                 If dg.SelectedItems.Count > 100000 Then
                     MsgBox("Sie haben mehr als 100000 Datensätze ausgewählt." & vbNewLine & "Die Objekte werden für eine performante Anzeige zusammengefasst.", , )
@@ -197,7 +196,7 @@ Public Class ClsDynamicContextMenu
                 MarkerSize = 15
                 MarkerArt = 1
                 Opacity = 100
-            ElseIf InStr(1, Modul, "Telematik") > 0 Then
+            ElseIf InStr(1, Modul, "Telematik") > 0 AndAlso InStr(1, Modul, "Telematik Straßenzuweisung") = 0 Then
                 ' With 16 to 50 selected rows the markers are merged. Above 50 the action stops
                 ' before anything is written.
                 If dg.SelectedItems.Count > 15 Then
@@ -419,8 +418,8 @@ Public Class ClsDynamicContextMenu
                 If GISModul = "Aufträge" Then
                     ' The status colour lookup matches on Modul only, so it recolours every
                     ' Aufträge row in tblGISKartenInfos, not just the rows inserted above.
-                    strSQLString = "UPDATE (tblGISKartenInfos LEFT JOIN tblAuftragserinnerung ON tblGISKartenInfos.ForeignKey = tblAuftragserinnerung.AuftragsErinnID) LEFT JOIN tblFieldValue ON (tblAuftragserinnerung.ClientID = tblFieldValue.ClientID) AND (tblAuftragserinnerung.Status = tblFieldValue.FieldIdentity) SET tblGISKartenInfos.MarkerColor = [thirdFieldValue]"
-                    strSQLString = strSQLString & " WHERE (((tblGISKartenInfos.Modul)='Aufträge') AND ((tblFieldValue.Group)='Auftragsstatus'))"
+                    strSQLString = "UPDATE tblGISKartenInfos SET MarkerColor = [thirdFieldValue] FROM tblGISKartenInfos LEFT JOIN tblAuftragserinnerung ON tblGISKartenInfos.ForeignKey = tblAuftragserinnerung.AuftragsErinnID LEFT JOIN tblFieldValue ON (tblAuftragserinnerung.ClientID = tblFieldValue.ClientID) AND (tblAuftragserinnerung.Status = tblFieldValue.FieldIdentity)"
+                    strSQLString = strSQLString & " WHERE (((tblGISKartenInfos.Modul)='Aufträge') AND ((tblFieldValue.[Group])='Auftragsstatus'))"
                     Try
                         ExecuteSQLString(strSQLString, conn, 0, Nothing)
                     Catch ex As Exception
@@ -438,7 +437,7 @@ Public Class ClsDynamicContextMenu
                         MsgBox(ex.Message)
                     End Try
 
-                    strSQLString = "DELETE tblGISKartenInfos.Modul, tblGISKartenInfos.Breitengrad, tblGISKartenInfos.Laengengrad"
+                    strSQLString = "DELETE"
                     strSQLString = strSQLString & " FROM tblGISKartenInfos"
                     strSQLString = strSQLString & " WHERE (((tblGISKartenInfos.Modul)='Aufträge') AND ((tblGISKartenInfos.Breitengrad) Is Null) AND ((tblGISKartenInfos.Laengengrad) Is Null))"
                     Try
@@ -520,7 +519,9 @@ Public Class ClsDynamicContextMenu
                 strFeaturesToChange = strFeaturesToChange & dicFeaturesToChange.Keys(lngDicEntry) & "|" & ""
             Next
 
-            strFeaturesToChange = Left(strFeaturesToChange, Len(strFeaturesToChange) - 1)
+            If Len(strFeaturesToChange) > 0 Then
+                strFeaturesToChange = Left(strFeaturesToChange, Len(strFeaturesToChange) - 1)
+            End If
 
             ' Values are passed as ready-made SQL literals. Text is quoted, ClientID is not, and
             ' Timestamp uses the current culture's string form of Now.
@@ -597,6 +598,9 @@ Public Class ClsDynamicContextMenu
                     geoPolygon = Await UC.myMapView.SketchEditor.StartAsync(SketchCreationMode.Arrow, False)
                     ' A Nothing geometry ends the action without any lookup.
                     If geoPolygon Is Nothing Then
+                        UC.brdMap.BorderThickness = New Thickness(0)
+                        UC.brd_SketchSave.Visibility = Visibility.Collapsed
+                        UC.brdMapSettings.Visibility = Visibility.Visible
                         MainWindow_Global.Cursor = System.Windows.Input.Cursors.Arrow
                         Exit Sub
                     End If
@@ -642,6 +646,15 @@ Public Class ClsDynamicContextMenu
                     MainWindow_Global.Cursor = System.Windows.Input.Cursors.Arrow
                     UC.SetUCMap_Loading(False)
                 Catch ex As Exception
+                    ' A sketch cancelled by a new one leaves the map to that one; a cancelled sketch
+                    ' needs no message.
+                    If TypeOf ex Is TaskCanceledException AndAlso UC.myMapView.SketchEditor.CancelCommand.CanExecute(Nothing) Then Exit Sub
+                    UC.brdMap.BorderThickness = New Thickness(0)
+                    UC.brd_SketchSave.Visibility = Visibility.Collapsed
+                    UC.brdMapSettings.Visibility = Visibility.Visible
+                    MainWindow_Global.Cursor = System.Windows.Input.Cursors.Arrow
+                    UC.SetUCMap_Loading(False)
+                    If Not TypeOf ex Is TaskCanceledException Then MsgBox(ex.Message)
                 End Try
             End If
         End If
@@ -815,7 +828,7 @@ Public Class ClsDynamicContextMenu
             Using connAtlas As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
                 Try
                     Dim strFilePath As String = dlg.FileName
-                    Dim sw As System.IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(strFilePath, False)
+                    Using sw As System.IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(strFilePath, False)
 
                     Dim strSchnittNameSQL As String = Replace(strActSchnittName, "'", "''")
 
@@ -879,6 +892,7 @@ Public Class ClsDynamicContextMenu
                     Else
                         System.IO.File.Delete(strFilePath)
                     End If
+                    End Using
 
                 Catch ex As Exception
                     ' The error is only kept here. It is shown after the loading overlay is closed
