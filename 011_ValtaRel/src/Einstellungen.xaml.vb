@@ -161,7 +161,9 @@ Partial Public Class MainPage_MainSettings
             Dim key As String = "HARDWARE\DESCRIPTION\System\CentralProcessor\0"
             ' OpenSubKey returns Nothing for a missing key, so the call fails and the error is
             ' wrapped below.
-            Return Convert.ToUInt32(Registry.LocalMachine.OpenSubKey(key).GetValue("~MHz", 0))
+            Using cpuKey As RegistryKey = Registry.LocalMachine.OpenSubKey(key)
+                Return Convert.ToUInt32(cpuKey.GetValue("~MHz", 0))
+            End Using
         Catch ex As Exception
             ' Unlike the other readers, this one throws to the caller instead of returning a
             ' default.
@@ -172,13 +174,14 @@ Partial Public Class MainPage_MainSettings
         ' "?" remains when the key is absent, the value is empty or missing, or access fails.
         Dim ProducID As String = "?"
         Try
-            Dim regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion")
+            Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion")
             If regKey IsNot Nothing Then
                 Dim productId As String = regKey.GetValue("ProductId", "").ToString()
                 If Not String.IsNullOrEmpty(productId) Then
                     ProducID = productId
                 End If
             End If
+            End Using
         Catch
             'Handle any errors (e.g., permissions issues, registry key not found)
         End Try
@@ -188,13 +191,14 @@ Partial Public Class MainPage_MainSettings
         ' "?" remains when the key is absent, MachineGuid is empty or missing, or access fails.
         Dim GeraeteID As String = "?"
         Try
-            Dim regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Cryptography")
+            Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Cryptography")
             If regKey IsNot Nothing Then
                 Dim Computerguid As String = regKey.GetValue("MachineGuid", "").ToString()
                 If Not String.IsNullOrEmpty(Computerguid) Then
                     GeraeteID = Computerguid
                 End If
             End If
+            End Using
 
         Catch
             'Handle any errors (e.g., permissions issues, registry key not found)
