@@ -43,6 +43,8 @@ Public Class MainPage_Admin_ChangeLog
             ' "@ctx1" and "@ctx2" inside the IN list.
             Dim lstChangeContexts = strList.Select(Function(c, i) "@ctx" & i).ToList()
 
+            If strList.Count = 0 Then Exit Try
+
             ' Newest changes come first, and that order carries into the panel.
             strSQL = $"SELECT * FROM tbl_Cyneren_changelog WHERE ChangeContext IN ({String.Join(",", lstChangeContexts)}) ORDER BY changeTimestamp DESC"
 
@@ -110,6 +112,7 @@ Public Class MainPage_Admin_ChangeLog
             End Using
 
         Catch ex As Exception
+            ShowMessageBox(CurrentWindow, "Fehler", "Das Änderungsprotokoll konnte nicht geladen werden: " & ex.Message, "Ok", "", "", "", 0)
 
         End Try
 
