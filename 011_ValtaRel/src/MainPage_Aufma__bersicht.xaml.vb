@@ -373,7 +373,7 @@ Partial Public Class MainPage_Aufmassübersicht
                 UC_Flexi.ReloadMerkliste()
             End If
 
-            ShowStatusInfo("Datensatz deaktiviert", "Green", 1, False)
+            ShowStatusInfo("Datensatz aktiviert", "Green", 1, False)
 
         End If
 
@@ -531,7 +531,7 @@ Partial Public Class MainPage_Aufmassübersicht
                         Dim rowCount As Integer = dtWWAbrechnungBrandenburg.Rows.Count
 
                         ' Rows einfügen (so entstehen neue Zeilen mit Format/Formeln aus der Vorzeile)
-                        xlWsRechnungen.Range($"A{lngStartInsertRow}:A{lngStartInsertRow + rowCount - 1}").EntireRow.Insert(XlInsertShiftDirection.xlShiftDown)
+                        If rowCount > 1 Then xlWsRechnungen.Range($"A{lngStartInsertRow}:A{lngStartInsertRow + rowCount - 2}").EntireRow.Insert(XlInsertShiftDirection.xlShiftDown)
 
                         ' 2D-Array aus DataTable erzeugen
                         Dim arr = DataTableTo2DArray(dtWWAbrechnungBrandenburg)
