@@ -300,9 +300,10 @@ Public Class MainPage_Auftragsmanager
         MainPagePropertys.boolSaveAndNext = True
         Await SaveWithoutLockScreen()
 
-        ' Empty means validation passed and no mass change was declined. Only then is the form
-        ' cleared for the next order.
-        If Len(strCheckBeforeSave) = 0 Then
+        ' Empty means validation passed and no mass change was declined. boolSaveAndNext is reset
+        ' only after a save with a nonzero result. Only when both hold is the form cleared for the
+        ' next order.
+        If Len(strCheckBeforeSave) = 0 AndAlso Not MainPagePropertys.boolSaveAndNext Then
             SetFields_ToNew(Me, False, Nothing, MTC, MainPagePropertys.DGFlexi)
             ShowPageSaveButton(True, Me, False, btnAbort, btnSave, btnNew, btnSaveAndNext, UC_Flexi, 0)
         End If
@@ -922,13 +923,13 @@ Public Class MainPage_Auftragsmanager
                     While SQLReader.Read
                         Dim lngAuftragID As Long = SQLReader("AuftragsErinnID")
                         Dim strAuftrag As String = SQLReader("Auftrag")
-                        Dim strAuftragsstatus As String = SQLReader("Auftragsstatus")
-                        ' The status lookup needs FillDDBStatus to have run, since a status
-                        ' missing from the dictionary throws.
+                        Dim strAuftragsstatus As String = If(IsDBNull(SQLReader("Auftragsstatus")), "", CStr(SQLReader("Auftragsstatus")))
+                        ' The status lookup needs FillDDBStatus to have run. A status missing
+                        ' from the dictionary leaves the element without a colour.
                         Dim UC_Auftrag As New UC_ElementAssigned With {
                             .UC_Title = "Auftrag " & lngAuftragID,
                             .UC_SubTitle = strAuftrag,
-                            .UC_ElementBackground = DicAuftragsstatus(strAuftragsstatus),
+                            .UC_ElementBackground = If(DicAuftragsstatus.ContainsKey(strAuftragsstatus), DicAuftragsstatus(strAuftragsstatus), Nothing),
                             .Margin = New Thickness(0, 2.5, 0, 2.5),
                             .UC_SubTitleWrap = TextWrapping.NoWrap,
                             .UC_IsEditDDBVisibility = Visibility.Visible,
