@@ -480,6 +480,8 @@ Partial Public Class MainPage_Dokumentenmanager
         ' DokumentDetails objects. Controls are created after the Await, back on the UI thread,
         ' because WPF controls may only be touched on the thread that owns them.
         Dim details = Await Task.Run(Function() LoadDetailsData(actID))
+        ' If the selection moved on while loading, the data of the older document is discarded.
+        If actID <> MainPagePropertys.lngActID Then Return
         ' The panel is cleared only after the data has arrived, so the previous document's details
         ' stay visible while the next ones load.
         SP_Details.Children.Clear()
