@@ -58,6 +58,7 @@ Partial Public Class MainPage_Einsatzmanager
         Try
             access.run("docTelematikRechnung", True, True)
         Catch ex As Exception
+            MsgBox(ex.Message)
 
         Finally
             access = Nothing
