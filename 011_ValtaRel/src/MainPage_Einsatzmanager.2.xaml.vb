@@ -83,8 +83,11 @@ Partial Public Class MainPage_Einsatzmanager
             End Using
         End If
 
-        If MainPagePropertys.DGFlexi.SelectedItems.Count > 5 Then Exit Sub   ' bei mehr als 5 Einsätzen wird nicht navigiert
+        If MainPagePropertys.DGFlexi.SelectedItems.Count > 5 Then GoTo ende   ' bei mehr als 5 Einsätzen wird nicht navigiert
 
+        lngActTeleGPSID = 0
+        MainPagePropertys.lngActID = MainPagePropertys.DGFlexi.SelectedItem("TeleEinsatzID")
+        TeBoAdminTeleGPSID.Text = MainPagePropertys.lngActID
 
         ' This clears the damage highlight from the previous operation before the list is rebuilt.
         ActSelectedSchadenBorder = Nothing
@@ -95,16 +98,17 @@ Partial Public Class MainPage_Einsatzmanager
             LoadEinsatz()
         End If
 
-        lngActTeleGPSID = 0
-        MainPagePropertys.lngActID = MainPagePropertys.DGFlexi.SelectedItem("TeleEinsatzID")
-        TeBoAdminTeleGPSID.Text = MainPagePropertys.lngActID
-
         ListEinsatzPersonal = GetPersonalAndKFZ(MainPagePropertys.lngActID)
 
         ' Index 0 is the licence plate and index 1 the crew, in the order GetPersonalAndKFZ adds
         ' them.
-        strActKFZ = ListEinsatzPersonal(0)
-        strActPersonal = ListEinsatzPersonal(1)
+        If ListEinsatzPersonal.Count > 1 Then
+            strActKFZ = ListEinsatzPersonal(0)
+            strActPersonal = ListEinsatzPersonal(1)
+        Else
+            strActKFZ = Nothing
+            strActPersonal = Nothing
+        End If
 
 ende:
 
