@@ -172,6 +172,8 @@ Partial Public Class MainPage_Einsatzmanager
             brdLoadStatistik.Visibility = Visibility.Collapsed
 
         Catch ex As Exception
+            SP_Statistik.Visibility = Visibility.Visible
+            brdLoadStatistik.Visibility = Visibility.Collapsed
             MsgBox(ex.Message)
         End Try
 
@@ -259,6 +261,7 @@ Partial Public Class MainPage_Einsatzmanager
     ''' If the point is not found, i stays -1, so a step of +1 lands on the first point.
     ''' </summary>
     Private Sub MarkNextMarker(Optional intStep As Integer = 1)
+        If lstMappoints_Drive.Count = 0 Then Exit Sub
         Dim i As Long = -1
         For g As Integer = 0 To lstMappoints_Drive.Count - 1
             If CDbl(lstMappoints_Drive(g).Attributes.Keys(0)) = lngActTeleGPSID Then
@@ -464,10 +467,10 @@ Partial Public Class MainPage_Einsatzmanager
                 ActGeoView = UC_Map.myMapView
             End If
 
-            ActGeoView.GraphicsOverlays.Add(GraphicOverlay)
-
             'Sorgt dafür dass die Zeitbeschriftung beim Zoomen immer im Abstand x pixel bliebt
-            ActGeoView.GraphicsOverlays(1).RenderingMode = GraphicsRenderingMode.Dynamic
+            GraphicOverlay.RenderingMode = GraphicsRenderingMode.Dynamic
+
+            ActGeoView.GraphicsOverlays.Add(GraphicOverlay)
 
         Catch ex As Exception
             MsgBox(ex.Message)
