@@ -146,6 +146,9 @@ Partial Public Class MainPage_Einsatzmanager
             'Maximal 5 Einsätze gleichzeitig (außer im Adminmodus)
             If Not Mod_Funktionen.boolAdminMode AndAlso Me.MainPagePropertys.DGFlexi.SelectedItems.Count > 5 Then
                 Await Mod_Funktionen.ShowMessageBox(Mod_Funktionen.CurrentWindow, "Plausibilitätskonflikt", "Es können nur 5 Einsätze gleichzeitig markiert werden!", "Ok", "", "", "", 0)
+                Me.SetLoadEinsatzButton(True)
+                Me.boolAllowChanges = False
+                Me.ValuePopup.IsOpen = False
                 Exit Sub
             End If
 
