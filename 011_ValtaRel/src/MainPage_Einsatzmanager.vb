@@ -428,16 +428,17 @@ Partial Public Class MainPage_Einsatzmanager
         Using sqlVerbindung As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Dim SQL As String
             If (boolStramot) Then
+                Dim lngPunktEinsatzID As Long = cyneren.base.Telematik.GetTeleEinsatzIDFromTeleGPSID(TeleGPSID, sqlVerbindung)
 
                 ' TOP 1 with TeleGPSID greater than the selected ID, ordered ascending, picks the
-                ' first later point that carries sensor 158 in catalog group 5. The LEFT JOIN
+                ' first later point of the same job that carries sensor 158 in catalog group 5. The LEFT JOIN
                 ' keeps that point even when no sensor-159 remark exists, in which case
                 ' TeleBemerkung is NULL. Column 1 is Kurzname and column 2 is the remark.
                 SQL = "Select TOP 1 tblTeleGPSGeraet.TeleGPSID, tblTeleKatalog.Kurzname, Bemerk.TeleBemerkung
                 FROM ((tblTeleGPSGeraet LEFT JOIN (SELECT tblTeleGPSGeraet.TeleGPSID, tblTeleBemerkungen.TeleBemerkung 
                 FROM ((tblTeleGPSGeraet INNER JOIN tblTeleSensorWert ON tblTeleGPSGeraet.TeleGPSGeraetID = tblTeleSensorWert.TeleGPSGeraetID) INNER JOIN tblTeleGPS ON tblTeleGPSGeraet.TeleGPSID = tblTeleGPS.TeleGPSID) INNER JOIN tblTeleBemerkungen ON tblTeleSensorWert.SensorWert = tblTeleBemerkungen.TeleBemerkID 
-                WHERE (((tblTeleSensorWert.TeleSensorID)=159) AND ((tblTeleGPS.TeleEinsatzID)= " & MainPagePropertys.lngActID & ")))  AS Bemerk ON tblTeleGPSGeraet.TeleGPSID = Bemerk.TeleGPSID) INNER JOIN tblTeleSensorWert ON tblTeleGPSGeraet.TeleGPSGeraetID = tblTeleSensorWert.TeleGPSGeraetID) INNER JOIN tblTeleKatalog ON tblTeleSensorWert.SensorWert = tblTeleKatalog.TeleKatalogID
-                WHERE (((tblTeleGPSGeraet.TeleGPSID)>" & TeleGPSID & ") AND ((tblTeleSensorWert.TeleSensorID)=158) AND ((tblTeleKatalog.TeleKatalogGruppeID)=5))
+                WHERE (((tblTeleSensorWert.TeleSensorID)=159) AND ((tblTeleGPS.TeleEinsatzID)= " & lngPunktEinsatzID & ")))  AS Bemerk ON tblTeleGPSGeraet.TeleGPSID = Bemerk.TeleGPSID) INNER JOIN tblTeleSensorWert ON tblTeleGPSGeraet.TeleGPSGeraetID = tblTeleSensorWert.TeleGPSGeraetID) INNER JOIN tblTeleKatalog ON tblTeleSensorWert.SensorWert = tblTeleKatalog.TeleKatalogID
+                WHERE (((tblTeleGPSGeraet.TeleGPSID)>" & TeleGPSID & ") AND ((tblTeleSensorWert.TeleSensorID)=158) AND ((tblTeleKatalog.TeleKatalogGruppeID)=5) AND ((tblTeleGPSGeraet.TeleGPSID) IN (SELECT tblTeleGPS.TeleGPSID FROM tblTeleGPS WHERE tblTeleGPS.TeleEinsatzID=" & lngPunktEinsatzID & ")))
                 ORDER BY tblTeleGPSGeraet.TeleGPSID"
 
                 Using SQLcmd As SqlCommand = New SqlCommand(SQL, sqlVerbindung)
@@ -463,7 +464,7 @@ Partial Public Class MainPage_Einsatzmanager
                                     ' item 11 is "Stramot".
                                     Dim DTstramot As List(Of String) = DicTeleInfo_Neu(TeleGPSID)
                                     If (DTstramot(11) = "Stramot") Then
-                                        Dim list_schaden As List(Of String) = cyneren.base.Telematik.GetStramotSchaden(MainPagePropertys.lngActID, TeleGPSID, sqlVerbindung)
+                                        Dim list_schaden As List(Of String) = cyneren.base.Telematik.GetStramotSchaden(lngPunktEinsatzID, TeleGPSID, sqlVerbindung)
 
                                         If (Not IsNothing(list_schaden)) Then
                                             If (list_schaden.Count > 0) Then
