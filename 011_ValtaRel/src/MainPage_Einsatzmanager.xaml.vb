@@ -136,7 +136,7 @@ Partial Public Class MainPage_Einsatzmanager
                         teleEinsatzZeit.VonTeleGPSID = teleGpsVon.TeleGPSID
                         AND teleEinsatzZeit.TeleEinsatzID = teleGpsVon.TeleEinsatzID
                     WHERE
-                        ABS(DATEDIFF(YEAR, teleGpsVon.Zeitstempel, teleGpsBis.Zeitstempel)) < 1
+                        teleGpsBis.Zeitstempel < DATEADD(YEAR, 1, teleGpsVon.Zeitstempel) AND teleGpsVon.Zeitstempel < DATEADD(YEAR, 1, teleGpsBis.Zeitstempel)
                 ) teleEinsatzZeitTimeDiffFiltered
                 GROUP BY
                      teleEinsatzZeitTimeDiffFiltered.TeleEinsatzID
