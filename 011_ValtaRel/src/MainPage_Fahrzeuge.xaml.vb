@@ -13,9 +13,11 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
     Private Async Sub ExecStartUpProcedures()
         Try
             Using cn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
-                ' Each startup step has its own empty Catch, so one failing statement does not
-                ' stop the later ones. Only connection errors and the year dropdowns reach the
+                ' Each startup step has its own Catch, so one failing statement does not
+                ' stop the later ones, except that the parking update is skipped when an insert
+                ' fails. Only connection errors and the year dropdowns reach the
                 ' outer MsgBox.
+                Dim blnInsertFailed As Boolean = False
                 Try
                     ' Fills VerwKostenstID only where it is NULL or 0, matching the cost centre by
                     ' client, year and Kostenstelle code. Only Art 0 and 1 qualify.
@@ -44,6 +46,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
 				    ON Gebucht.ClientID = tblWDFzZuordnung.ClientID AND Gebucht.ProbNr = tblWDFzZuordnung.ProbNr AND Gebucht.Geräte = tblWDFzZuordnung.Frontgerät AND tblWDFzZuordnung.Fahrzeug = Gebucht.Fahrzeug
 		            WHERE tblWDFzZuordnung.ProbNr IS NOT NULL AND tblFahrzeugeundGeräte.Year =  YEAR(GETDATE()) AND tblWDFzZuordnung.Frontgerät IS NOT NULL AND Gebucht.Geräte IS Null", cn, 0, Nothing)
                 Catch ex As Exception
+                    blnInsertFailed = True
 
                 End Try
                 Try
@@ -61,6 +64,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
 				    AND tblWDFzZuordnung.Geräte IS NOT NULL) AS Gebucht ON Gebucht.ClientID = tblWDFzZuordnung.ClientID AND Gebucht.ProbNr = tblWDFzZuordnung.ProbNr AND Gebucht.Geräte = tblWDFzZuordnung.Aufbaugerät AND tblWDFzZuordnung.Fahrzeug = Gebucht.Fahrzeug
                     WHERE tblWDFzZuordnung.ProbNr IS NOT NULL AND tblFahrzeugeundGeräte.Year =  YEAR(GETDATE()) AND tblWDFzZuordnung.Aufbaugerät IS NOT NULL AND Gebucht.Geräte IS NULL", cn, 0, Nothing)
                 Catch ex As Exception
+                    blnInsertFailed = True
 
                 End Try
 
@@ -69,7 +73,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                     ' client. The <> 999999 check keeps reruns from touching rows already parked.
                     ' Parked rows no longer join to a vehicle of their client, so this step has to
                     ' follow the two inserts that read them.
-                    SQL.ExecuteSQLString("UPDATE dbo.tblWDFzZuordnung
+                    If Not blnInsertFailed Then SQL.ExecuteSQLString("UPDATE dbo.tblWDFzZuordnung
 		            SET tblWDFzZuordnung.ClientID = 999999
 		            FROM dbo.tblWDFzZuordnung
 		            WHERE tblWDFzZuordnung.Geräte IS NULL AND tblWDFzZuordnung.ClientID <> 999999", cn, 0, Nothing)
@@ -135,8 +139,9 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
         Else
             ShowStatusInfo("Selektierte Datensätze wurden nicht deaktiviert", "Red", 1, False)
         End If
-        ' This runs whatever the save returned. ReloadMerkliste is called once for each removed
+        ' This runs only when the save succeeded. ReloadMerkliste is called once for each removed
         ' ID.
+        If intret <= 0 Then Exit Sub
         For intcount As Integer = 0 To lstDeleted.Count - 1
             If MainPagePropertys.lstMerkliste.Contains(lstDeleted(intcount)) Then
                 MainPagePropertys.lstMerkliste.Remove(lstDeleted(intcount))
