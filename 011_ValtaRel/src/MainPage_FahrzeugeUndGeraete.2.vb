@@ -15,7 +15,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
 
     ''' <summary>
     ''' Repair total for the plate in lngActYear: staff euros plus gross extra costs, e.g. 120 +
-    ''' 30.5 = 150.5. Any exception returns 0.
+    ''' 30.5 = 150.5. Exceptions are passed on to the caller.
     ''' </summary>
     Private Async Function GetGesamtkosten(Kennzeichen As String, SQLConn As SqlConnection) As Task(Of Double)
         Try
@@ -30,7 +30,9 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                 $"ClientID={lngActClientID} AND [Year]= {lngActYear}" & "", SQLConn, 0), "0")
 
             Return CDbl(a1) + CDbl(a2)
-        Catch : End Try
+        Catch ex As Exception
+            Throw
+        End Try
         Return 0
     End Function
     ''' <summary>
