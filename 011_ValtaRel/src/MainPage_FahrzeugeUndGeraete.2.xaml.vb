@@ -298,7 +298,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
             ' Fields are filled from lngActID, which still holds the source record, and boolCopy
             ' is set after that.
             SetFields(MainPagePropertys.strTableIDField, Me, "", MainPagePropertys.lngActID, "", True): MainPagePropertys.boolCopy = True
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green", 1, False)
+            ShowStatusInfo("Datensatz kopiert", "Green", 1, False)
         End If
     End Sub
 
