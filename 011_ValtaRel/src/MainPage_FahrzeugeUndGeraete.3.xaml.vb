@@ -93,11 +93,11 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                                         .UC_IDOpenDataID = sqlrMain("FzErsatzDetID")
                                         }
                                     lstOverallGroups.Add(strEBene1)
-                                    ' Counts the names collected so far that contain this
-                                    ' category's text. The header is rewritten on every row, so
+                                    ' Counts the names collected so far that equal this
+                                    ' category's name. The header is rewritten on every row, so
                                     ' after the last row of a category it shows the count at that
                                     ' point.
-                                    Dim intCount As Integer = lstOverallGroups.FindAll(Function(s) s.Contains(strEBene1)).Count
+                                    Dim intCount As Integer = lstOverallGroups.FindAll(Function(s) s = strEBene1).Count
                                     lngCountOveralls += 1
                                     If Not lstActExpGroups.Contains(strEBene1) Then
                                         lstActExpGroups.Add(strEBene1)
@@ -348,7 +348,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
             ' year. COALESCE turns a sum over only null costs into 0.
             Dim strSQL As String = "SELECT Year, COALESCE (SUM(Kosten), 0) AS SummevonKosten" & vbCrLf &
             "            FROM tblTanken" & vbCrLf &
-            "            WHERE Kennzeichen=@Kennzeichen" & vbCrLf &
+            "            WHERE Kennzeichen=@Kennzeichen AND ClientID=@ClientID" & vbCrLf &
             "            GROUP BY Year"
 
             ' The connection only lives while SetStatistik runs. Anything that reads the command
