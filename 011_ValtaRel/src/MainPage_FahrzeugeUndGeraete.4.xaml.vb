@@ -73,7 +73,8 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                         Exp.Margin = New Thickness(0, 0, 0, 15)
                         Exp.Style = FindResource("StatusGroupExpander")
                         Exp.HorizontalAlignment = Windows.HorizontalAlignment.Stretch
-                        AddHandler Exp.PreviewMouseDown, AddressOf Exp_Expanded
+                        AddHandler Exp.Expanded, AddressOf Exp_Expanded
+                        AddHandler Exp.Collapsed, AddressOf Exp_Expanded
                         ' Restores a group the user had collapsed before this rebuild; otherwise
                         ' the group opens expanded.
                         If lstIsExpanded.Contains(strExpTitle) Then Exp.IsExpanded = False
@@ -109,8 +110,8 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                                     ' Only the first non-empty repair description of a sheet is
                                     ' kept; descriptions on later rows of the same sheet are
                                     ' ignored.
-                                    If Len(UC_RepNewTemp.UC_Reparaturbeschreibung) = 0 Then UC_RepNewTemp.UC_Reparaturbeschreibung = reader.Item("Reparaturbeschreibung")
-                                    .UC_Kosten &= If(String.IsNullOrEmpty(UC_RepNewTemp.UC_Kosten), "", vbCrLf) & Math.Round(CDbl(reader.Item("BruttoKosten")), 2, MidpointRounding.AwayFromZero).ToString("C2")
+                                    If Len(UC_RepNewTemp.UC_Reparaturbeschreibung) = 0 AndAlso IsDBNull(reader.Item("Reparaturbeschreibung")) = False Then UC_RepNewTemp.UC_Reparaturbeschreibung = reader.Item("Reparaturbeschreibung")
+                                    .UC_Kosten &= If(String.IsNullOrEmpty(UC_RepNewTemp.UC_Kosten), "", vbCrLf) & Math.Round(If(IsDBNull(reader.Item("BruttoKosten")), 0, CDbl(reader.Item("BruttoKosten"))), 2, MidpointRounding.AwayFromZero).ToString("C2")
                                 End With
                             End If
 
@@ -176,7 +177,8 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                             ExpDL.Margin = New Thickness(0, 0, 0, 15)
                             ExpDL.Style = FindResource("StatusGroupExpander")
                             ExpDL.HorizontalAlignment = Windows.HorizontalAlignment.Stretch
-                            AddHandler ExpDL.PreviewMouseDown, AddressOf Exp_Expanded
+                            AddHandler ExpDL.Expanded, AddressOf Exp_Expanded
+                            AddHandler ExpDL.Collapsed, AddressOf Exp_Expanded
                             If lstIsExpanded.Contains(strExpTitle) Then ExpDL.IsExpanded = False
 
                             Dim StPnlTemp As StackPanel = Nothing
@@ -246,13 +248,13 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
     End Sub
 
     ''' <summary>
-    ''' This runs on PreviewMouseDown, before the Expander toggles, so IsExpanded is still the state
-    ''' prior to the click. Adding the title when it reads True therefore records a group the user
-    ''' is collapsing, and removing it records one being reopened.
+    ''' This runs on Expanded and Collapsed, after the Expander has toggled, so IsExpanded is the
+    ''' new state. Adding the title when it reads False records a group the user has collapsed,
+    ''' and removing it records one being reopened.
     ''' </summary>
     Private Sub Exp_Expanded(sender As Object, e As RoutedEventArgs)
         Dim ThisExp As Controls.Expander = DirectCast(sender, Expander)
-        If ThisExp.IsExpanded Then
+        If Not ThisExp.IsExpanded Then
             If lstIsExpanded.Contains(ThisExp.Tag) = False Then lstIsExpanded.Add(ThisExp.Tag)
         Else
             If lstIsExpanded.Contains(ThisExp.Tag) Then lstIsExpanded.Remove(ThisExp.Tag)
@@ -293,7 +295,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                     UC_New.Margin = New Thickness(22.5, 0, 0, 0)
                     UCSP.Children.Add(UC_New)
 
-                    DblZusatzkosten += reader.Item("GesamtMaterial")
+                    DblZusatzkosten += If(IsDBNull(reader.Item("GesamtMaterial")), 0, reader.Item("GesamtMaterial"))
                 End While
             End Using
         End Using
@@ -342,6 +344,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
             ' treated as not yet written down, which is shown as 100 %.
             If Abschreibung = 0 And Restwert = 0 Then
                 Restwert = SPreis
+                strRestwert = String.Format("{0:n}", Restwert) & " €"
                 TeBloPercent.Text = "100 %"
             Else
 

@@ -583,9 +583,22 @@ Namespace Global.System.Windows.Controls
         Public Property Header As Object
     End Class
     Public Class TabItem : Inherits HeaderedContentControl : End Class
+    ''' <summary>Setting IsExpanded raises Expanded or Collapsed when it changes, as WPF does.</summary>
     Public Class Expander
         Inherits HeaderedContentControl
+        Private _IsExpanded As Boolean
         Public Property IsExpanded As Boolean
+            Get
+                Return _IsExpanded
+            End Get
+            Set(value As Boolean)
+                If value = _IsExpanded Then Exit Property
+                _IsExpanded = value
+                If value Then RaiseEvent Expanded(Me, New RoutedEventArgs) Else RaiseEvent Collapsed(Me, New RoutedEventArgs)
+            End Set
+        End Property
+        Public Event Expanded(sender As Object, e As RoutedEventArgs)
+        Public Event Collapsed(sender As Object, e As RoutedEventArgs)
     End Class
     Public Class GroupBox : Inherits HeaderedContentControl : End Class
     Public Class Separator : Inherits Control : End Class
