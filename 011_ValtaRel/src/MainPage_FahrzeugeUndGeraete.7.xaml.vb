@@ -250,9 +250,9 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                     Me.TeBloChaningPercent_Tankungen.Foreground = clsThememanager.Default_Green
                     Me.ImgChangingArrow_Tankungen.Source = New BitmapImage(New Uri("pack://application:,,,/ValtaRel;component/Medien/Icons/arrow_down_green_24px.png"))
                 ElseIf (dblGesamtkosten_LastYear < dblGesamtkosten_ThisYear) Then
-                    ' The base here is this year's total, not last year's: last 100 and this 150
-                    ' gives +33%. A zero last year with costs this year gives +100%.
-                    Me.TeBloChaningPercent_Tankungen.Text = "+" & CLng((dblGesamtkosten_LastYear - dblGesamtkosten_ThisYear) / Math.Abs(dblGesamtkosten_ThisYear) * -100) & "% zum Vorjahr"
+                    ' The base here is last year's total: last 100 and this 150 gives +50%. A zero
+                    ' last year with costs this year gives +100%.
+                    Me.TeBloChaningPercent_Tankungen.Text = "+" & CLng((dblGesamtkosten_LastYear - dblGesamtkosten_ThisYear) / Math.Abs(If(dblGesamtkosten_LastYear = 0, dblGesamtkosten_ThisYear, dblGesamtkosten_LastYear)) * -100) & "% zum Vorjahr"
                     Me.TeBloChaningPercent_Tankungen.Foreground = clsThememanager.Default_Red
                     Me.ImgChangingArrow_Tankungen.Source = New BitmapImage(New Uri("pack://application:,,,/ValtaRel;component/Medien/Icons/arrow_up_red_24px.png"))
                 Else
