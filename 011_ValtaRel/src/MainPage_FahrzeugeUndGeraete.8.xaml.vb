@@ -236,8 +236,9 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                 End Using
             End Using
         Catch ex As Exception
-            ' Any exception is only shown, and the function then returns True.
+            ' Any exception is shown, and the function then returns False.
             MsgBox(ex.Message)
+            boolResult = False
         End Try
 
         Return boolResult
