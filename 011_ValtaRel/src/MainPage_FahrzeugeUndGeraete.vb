@@ -210,6 +210,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                         End If
                     Catch ex As Exception
                         SetSP_PreisermittlungInfo(False, sp)
+                        MustShow = False
                     End Try
                 End If
                 If sp.Name = "SP_PreisermittlungInfo_UC_Anschaffungspreis" Then
@@ -223,6 +224,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                         End If
                     Catch ex As Exception
                         SetSP_PreisermittlungInfo(False, sp)
+                        MustShow = False
                     End Try
                 End If
                 If sp.Name = "SP_PreisermittlungInfo_UC_Nutzungsdauer" Then
@@ -236,6 +238,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                         End If
                     Catch ex As Exception
                         SetSP_PreisermittlungInfo(False, sp)
+                        MustShow = False
                     End Try
                 End If
                 If sp.Name = "SP_PreisermittlungInfo_UC_BetriebsstdJahr" Then
@@ -249,6 +252,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                         End If
                     Catch ex As Exception
                         SetSP_PreisermittlungInfo(False, sp)
+                        MustShow = False
                     End Try
                 End If
                 If sp.Name = "SP_PreisermittlungInfo_UC_BetriebsstoffeStd" Then
@@ -262,6 +266,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                         End If
                     Catch ex As Exception
                         SetSP_PreisermittlungInfo(False, sp)
+                        MustShow = False
                     End Try
                 End If
                 If sp.Name = "SP_PreisermittlungInfo_UC_ReparaturJahr" Then
@@ -275,6 +280,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                         End If
                     Catch ex As Exception
                         SetSP_PreisermittlungInfo(False, sp)
+                        MustShow = False
                     End Try
                 End If
             Next
