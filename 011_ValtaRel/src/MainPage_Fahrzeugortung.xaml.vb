@@ -136,7 +136,7 @@ Partial Public Class MainPage_Fahrzeugortung
     ''' </summary>
     Public Sub ShowTrackingKFZ(ByVal sender As Object, e As RoutedEventArgs)
 
-        Dim boolAction = CType(sender, CheckBox).IsChecked.Value
+        Dim boolAction As Boolean = If(TypeOf sender Is CheckBox, CType(sender, CheckBox).IsChecked.Value, CType(sender, MahApps.Metro.Controls.ToggleSwitch).IsOn)
         For Each GrpOverlay As Esri.ArcGISRuntime.UI.GraphicsOverlay In UC_Map.myMapView.GraphicsOverlays
             If Left(GrpOverlay.Id, 8) = "Tracking" Then
                 ' Ids have the form "TrackingPoints_n" or "TrackingSymbols_n"; the part after "_"
@@ -470,12 +470,14 @@ Partial Public Class MainPage_Fahrzeugortung
                 .Content = dicFahrzeuge.Keys(om),
                 .Foreground = clsThememanager.Default_SlateGray,
                 .FontWeight = FontWeights.SemiBold,
-                .Tag = Counter_TrackingFahrzeuge
+                .Tag = Counter_TrackingFahrzeuge,
+                .Visibility = Visibility.Collapsed
             }
             If lstHidden.Contains(CStr(dicFahrzeuge.Keys(om))) Then
                 lstToggleOff.Add(tsFahrzeug)
             End If
             AddHandler tsFahrzeug.Toggled, AddressOf ShowTrackingKFZ
+            SP_Tracking.Children.Add(tsFahrzeug)
 
             Dim strZeitraum As String = ""
             If ErsteZeit <> Date.MinValue AndAlso LetzteZeit <> Date.MinValue Then
@@ -496,6 +498,9 @@ Partial Public Class MainPage_Fahrzeugortung
             Dim chkFahrzeug As CheckBox = uc_Fahrzeug.Content.child.children(0).children(1)
             chkFahrzeug.Tag = Counter_TrackingFahrzeuge
             AddHandler chkFahrzeug.Click, AddressOf ShowTrackingKFZ
+            ' The hidden switch keeps the vehicle's state for the next reload, in step with the check box.
+            AddHandler chkFahrzeug.Click, Sub() tsFahrzeug.IsOn = chkFahrzeug.IsChecked.Value
+            AddHandler tsFahrzeug.Toggled, Sub() uc_Fahrzeug.UC_IsChecked = tsFahrzeug.IsOn
 
             Dim plBuilder As New PolylineBuilder(SpatialReferences.Wgs84)
             Dim boolVisible As Boolean = True
@@ -653,7 +658,7 @@ Partial Public Class MainPage_Fahrzeugortung
                     ' A height of zero (a single point, or points on one latitude) leaves no area
                     ' to fit, so a fixed scale of 5000 is set instead.
                     If GrpOverlay.Extent.Height = 0 Then
-                        UC_Map.myMapView.SetViewpointGeometryAsync(GrpOverlay.Extent, 100).Wait(2000)
+                        Await UC_Map.myMapView.SetViewpointGeometryAsync(GrpOverlay.Extent, 100)
                         UC_Map.myMapView.SetViewpointScaleAsync(5000)
                     End If
                 Else
@@ -719,7 +724,9 @@ Partial Public Class MainPage_Fahrzeugortung
     End Sub
     Private Sub TimerTrackingAutoload_Tick(Sender As Object, e As EventArgs)
         TimerTrackingAutoload.Interval = New TimeSpan(0, 0, 0, 30)
-        RefreshTracking(Nothing, True, CDate(DGFlexi.SelectedItem("Datum")))
+        If IsDate(cboDatum.SelectedValue) = True Then
+            RefreshTracking(Nothing, True, CDate(cboDatum.SelectedValue))
+        End If
 
     End Sub
     Public Sub ClearAllTracking()
@@ -988,6 +995,10 @@ Partial Public Class MainPage_Fahrzeugortung
         Else
             boolAutoloadTracking = False
             TimerRefreshTracking.Stop()
+            If TimerTrackingAutoload IsNot Nothing Then
+                TimerTrackingAutoload.Stop()
+                TimerTrackingAutoload = Nothing
+            End If
         End If
 
 
