@@ -7,6 +7,8 @@ Public Class MainPage_Grünflächenmanager
     Public MainPagePropertys As New clsMainPagePropertys(82) With {.lngSourceID = 24, .lngAreaID = 0, .strTableIDField = "RNr", .ObjPage = Me}
     Dim TimerSetData As New Windows.Threading.DispatcherTimer With {.Tag = "Start"}
     Public DicGrünflächenIDs As New Dictionary(Of Long, Object)
+    Private intBauobjekteRun As Integer = 0
+    Private intFlächeninfoRun As Integer = 0
 
     Private Sub Page_Initialized(sender As Object, e As EventArgs)
         Mod_PageSettings.PageLoadStartParameter(MainPagePropertys, txtStartmenuUser, Grid_Page, UC_Flexi, Nothing, Nothing, TabControl_More, btnClosePage, btnRefresh, btnNotchIn, btnNotchOut, btnFavorite, False, True, TimerSetData, 0, Nothing, True)
@@ -33,9 +35,8 @@ Public Class MainPage_Grünflächenmanager
                 SQLCmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 Using SQLDrR As SqlDataReader = SQLCmd.ExecuteReader
                     While SQLDrR.Read
-                        ' Dictionary.Add throws on a duplicate RNr. This loader runs once, from
-                        ' Page_Initialized, into a dictionary that starts empty.
-                        DicGrünflächenIDs.Add(SQLDrR("RNr"), SQLDrR("NKGeography"))
+                        ' Several rows for one RNr are possible; the last one read wins.
+                        DicGrünflächenIDs(SQLDrR("RNr")) = SQLDrR("NKGeography")
                     End While
                 End Using
             End Using
@@ -106,10 +107,12 @@ Public Class MainPage_Grünflächenmanager
         Me.Dispatcher.InvokeAsync(Sub() SetBauobjekte())
     End Sub
     Private Async Sub SetBauobjekte()
+        intBauobjekteRun += 1
+        Dim intRun As Integer = intBauobjekteRun
+        Dim exLoad As Exception = Nothing
         SP_Bauobjekte.Children.Clear()
 
-        ' If the lookup below returns no row, the ID from the previous area is reused, or 1 for
-        ' the first area.
+        ' If the lookup below returns no row, the area is skipped.
         Dim lngBestandID As Long = 1
 
         Try
@@ -120,6 +123,7 @@ Public Class MainPage_Grünflächenmanager
                     If MainPagePropertys.DGFlexi.SelectedItems.Count > 25 Then
                         Exit For
                     End If
+                    Dim boolBestandFound As Boolean = False
                     Dim strSQL = "SELECT NKAbschnittID FROM vw_GruenflaechenManagement_Soll_Ist
                     WHERE ClientID=@ClientID and rnr=@RNr"
                     Using Cmd As New SqlCommand(strSQL, Conn)
@@ -131,9 +135,11 @@ Public Class MainPage_Grünflächenmanager
                                 ' When the view returns several rows for one RNr, the last one
                                 ' read wins.
                                 lngBestandID = DrR("NKAbschnittID")
+                                boolBestandFound = True
                             End While
                         End Using
                     End Using
+                    If Not boolBestandFound Then Continue For
 
                     strSQL = "SELECT tblBestand.Bauwerk, tblBestand.[Größe/Menge], tblBauwerke.Einheit, tblBestand.Bestandsnr
                     FROM [tbl NK Abschnitte] INNER JOIN tblBestand ON [tbl NK Abschnitte].ClientID = tblBestand.ClientID AND [tbl NK Abschnitte].Abschnitt = tblBestand.Abschnitt INNER JOIN tblBauwerke ON tblBestand.ClientID = tblBauwerke.ClientID AND tblBestand.Bauwerk = tblBauwerke.Bauwerk
@@ -143,6 +149,7 @@ Public Class MainPage_Grünflächenmanager
                         Cmd.Parameters.AddWithValue("@NKAbschnittID", lngBestandID)
                         Using DrRBest As SqlDataReader = Await Cmd.ExecuteReaderAsync
                             While Await DrRBest.ReadAsync
+                                If intRun <> intBauobjekteRun Then Return
                                 ' A null Einheit is replaced by 0, so the subtitle then ends in
                                 ' "0".
                                 Dim UC_Beständepflegegänge As New UC_BeständePflegegänge With {.UC_Title = DrRBest.GetValue(0), .UC_IsEditDDBVisibility = Visibility.Visible, .UC_EditTag_Value = "97|Bestandsnr|" & DrRBest.GetValue(3) & "", .UC_SubTitle = "Größe/Menge: " & DrRBest.GetValue(1) & " " & Functions.Nz(DrRBest.GetValue(2), 0), .Margin = New Thickness(0, 0, 0, 5)}
@@ -157,10 +164,13 @@ Public Class MainPage_Grünflächenmanager
                 Next
             End Using
         Catch ex As Exception
-
+            exLoad = ex
         End Try
 
-        ' The count reflects the children actually added, including a partial list after an error.
+        If intRun <> intBauobjekteRun Then Return
+        If exLoad IsNot Nothing Then SP_Bauobjekte.Children.Clear()
+
+        ' The count reflects the children actually added; after an error the list is cleared.
         DirectCast(mti_Bestand.Header, UC_TabItemHaeder).UC_Title = "Bestände (" & SP_Bauobjekte.Children.Count & ")"
 
         If SP_Bauobjekte.Children.Count = 0 Then
@@ -168,9 +178,13 @@ Public Class MainPage_Grünflächenmanager
         Else
             UC_NoData.Visibility = Visibility.Collapsed
         End If
+        If exLoad IsNot Nothing Then Await ShowMessageBox(CurrentWindow, "Bestände", "Die Bestände konnten nicht geladen werden." & vbNewLine & exLoad.Message, "Ok", "", "", "", 0)
     End Sub
 
     Private Async Sub SetFlächeninfo()
+        intFlächeninfoRun += 1
+        Dim intRun As Integer = intFlächeninfoRun
+        Dim exLoad As Exception = Nothing
         Try
             SP_Flächeninfo.Children.Clear()
 
@@ -187,6 +201,7 @@ Public Class MainPage_Grünflächenmanager
                         SQLCmd.Parameters.AddWithValue("@ID", MainPagePropertys.DGFlexi.SelectedItems.Item(i).row.itemarray(0))
                         Using SQLDrR = Await SQLCmd.ExecuteReaderAsync
                             While Await SQLDrR.ReadAsync
+                                If intRun <> intFlächeninfoRun Then Return
                                 ' Rows whose first column equals "0" produce no entry, even though
                                 ' the query for them has already run.
                                 If Not MainPagePropertys.DGFlexi.SelectedItems.Item(i).row.itemarray(0) = "0" Then
@@ -195,11 +210,8 @@ Public Class MainPage_Grünflächenmanager
                                     Dim dblMenge As Double = SQLDrR("Menge")
                                     ' VB rounds the Double to the nearest Long, with halves going
                                     ' to the even neighbour. For example, Ist 37 against Soll 80
-                                    ' gives 46.25, shown as 46%. A SollMenge of 0 makes the
-                                    ' quotient infinite or NaN, and converting that to Long
-                                    ' throws. The Catch then ends the whole listing, keeping only
-                                    ' the areas added so far.
-                                    Dim lngMengeProzent As Long = dblMenge * 100 / dblSollMenge
+                                    ' gives 46.25, shown as 46%. A SollMenge of 0 gives 0%.
+                                    Dim lngMengeProzent As Long = If(dblSollMenge = 0, 0, dblMenge * 100 / dblSollMenge)
 
                                     Dim UC_FlächeninfoObj As New UC_ElementAssigned With {.UC_Title = strAbschnitt, .Margin = New Thickness(0, 0, 0, 5), .UC_IsBorderVisibility = Visibility.Collapsed}
                                     Dim SP_FlächeninfoDetails As New StackPanel With {.Orientation = Orientation.Vertical, .Margin = New Thickness(5, 0, 0, 5)}
@@ -210,8 +222,7 @@ Public Class MainPage_Grünflächenmanager
                                     SP_FlächeninfoDetails.Children.Add(New TextBlock With {.Text = "Tätigkeit: " & SQLDrR("Tätigkeit") & " (" & SQLDrR("ProbNr") & ")", .FontSize = 11, .FontWeight = FontWeights.SemiBold, .Foreground = clsThememanager.Default_SlateGray, .Opacity = 0.8, .TextWrapping = TextWrapping.Wrap})
 
                                     ' With Sort "0" neither the badge nor the gauge is built.
-                                    ' SP_FlächeninfoDetails is also never attached in that case,
-                                    ' so such an entry shows only its title.
+                                    ' SP_FlächeninfoDetails is still attached in that case.
                                     If SQLDrR("Sort") <> "0" Then
                                         Dim strBackground As Object
                                         Dim strBorderBrush As Object
@@ -248,6 +259,8 @@ Public Class MainPage_Grünflächenmanager
                                         SP_Gauge.Children.Add(GaugeOne)
                                         SP_Gauge.Children.Add(GaugeOneText)
                                         UC_FlächeninfoObj.GrObjects_Right.Children.Add(SP_Gauge)
+                                    Else
+                                        UC_FlächeninfoObj.GrObjects.Children.Add(SP_FlächeninfoDetails)
                                     End If
 
                                     SP_Flächeninfo.Children.Add(UC_FlächeninfoObj)
@@ -258,8 +271,11 @@ Public Class MainPage_Grünflächenmanager
                 Next
             End Using
         Catch ex As Exception
-
+            exLoad = ex
         End Try
+
+        If intRun <> intFlächeninfoRun Then Return
+        If exLoad IsNot Nothing Then SP_Flächeninfo.Children.Clear()
 
         ' Counts the entries built, not the rows read; rows with RNr "0" are skipped.
         DirectCast(mti_Flächeninfo.Header, UC_TabItemHaeder).UC_Title = "Flächeninfo (" & SP_Flächeninfo.Children.Count & ")"
@@ -269,6 +285,7 @@ Public Class MainPage_Grünflächenmanager
         Else
             UC_NoData_Flächeninfo.Visibility = Visibility.Collapsed
         End If
+        If exLoad IsNot Nothing Then Await ShowMessageBox(CurrentWindow, "Flächeninfo", "Die Flächeninfo konnte nicht geladen werden." & vbNewLine & exLoad.Message, "Ok", "", "", "", 0)
     End Sub
     Public Function GetUC_Flexi() As UC_Flexi
         Return UC_Flexi
