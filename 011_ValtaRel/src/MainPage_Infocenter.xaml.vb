@@ -51,7 +51,8 @@ Public Class MainPage_Infocenter
         strSQL = "SELECT tblKalenderdetails.Month, tblKalenderdetails.MonthName
         FROM tblKalenderdetails
         WHERE (((tblKalenderdetails.KWYear)=@Year))
-        GROUP BY tblKalenderdetails.Month, tblKalenderdetails.MonthName"
+        GROUP BY tblKalenderdetails.Month, tblKalenderdetails.MonthName
+        ORDER BY tblKalenderdetails.Month"
         Using MyConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             Using MyCommand As New Data.SqlClient.SqlCommand(strSQL, MyConnection)
                 MyCommand.Parameters.AddWithValue("@Year", lngActYear)
@@ -101,8 +102,8 @@ Public Class MainPage_Infocenter
         SwitchLockScreen(strActModul, "/ValtaRel;component/Module/Infocenter/SubPage_Infocenter_Neu.xaml", True)
     End Sub
 
-    Private Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
-        Call SaveWithoutLockScreen()
+    Private Async Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
+        Await SaveWithoutLockScreen()
     End Sub
 
     Private Async Sub BtnAbort_Click(sender As Object, e As RoutedEventArgs)
@@ -123,6 +124,10 @@ Public Class MainPage_Infocenter
     Private Async Sub btnSaveAndNext_Click(sender As Object, e As RoutedEventArgs)
         MainPagePropertys.boolSaveAndNext = True
         Await SaveWithoutLockScreen()
+        If MainPagePropertys.boolSaveAndNext Then
+            MainPagePropertys.boolSaveAndNext = False
+            Exit Sub
+        End If
         SetFields_ToNew(Me, False, Nothing, Nothing, Nothing)
     End Sub
 
@@ -133,9 +138,13 @@ Public Class MainPage_Infocenter
             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheck, "Ok", "", "", "", 0)
         Else
             Dim MyConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
-            Dim lngSavedID As Long = SaveData(strSaveTablename, MainPagePropertys.strTableIDField, MainPagePropertys.lngActID, MainPagePropertys.boolNew, MainPagePropertys.boolCopy, MainPagePropertys.lngAreaID, MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, MyConnection, True)
-            MyConnection.Close()
-            MyConnection.Dispose()
+            Dim lngSavedID As Long
+            Try
+                lngSavedID = SaveData(strSaveTablename, MainPagePropertys.strTableIDField, MainPagePropertys.lngActID, MainPagePropertys.boolNew, MainPagePropertys.boolCopy, MainPagePropertys.lngAreaID, MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, MyConnection, True)
+            Finally
+                MyConnection.Close()
+                MyConnection.Dispose()
+            End Try
 
             ' After save-and-next, the change list is refilled from SetFields_NoticeLockFields
             ' instead of being emptied.
@@ -474,7 +483,7 @@ Public Class MainPage_Infocenter
                 Dim hiddenCategories As String = Convert.ToString(DicPageSettings("strHiddenCategories"))
 
                 If Not String.IsNullOrWhiteSpace(hiddenCategories) Then
-                    lstHiddenCategories = hiddenCategories.ToLower.Split("|")
+                    lstHiddenCategories = hiddenCategories.ToLower.Split("|"c).Select(Function(x) x.Trim()).Where(Function(x) x.Length > 0).ToArray()
 
                     If lstHiddenCategories.Length > 0 Then
                         If Len(lstHiddenCategories(0)) = 0 Then lstHiddenCategories = Nothing
