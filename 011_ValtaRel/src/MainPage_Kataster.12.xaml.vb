@@ -158,7 +158,7 @@ Partial Public Class MainPage_Kataster
                                     bytMarkerArt = 1
                                     strGPSString = ""
 
-                                Case SketchCreationMode.Multipoint
+                                Case SketchCreationMode.Polygon
                                     ' Only the first part is read. Each vertex is projected to
                                     ' WGS84 and written as "x,y " with a trailing space, e.g.
                                     ' "8.1,47.2 8.3,47.4 ". The implicit Double-to-String
@@ -227,8 +227,8 @@ Partial Public Class MainPage_Kataster
                                 updCommand.Parameters.AddWithValue("@NKAbschnittID", lngNKAbschnittID)
                                 updCommand.Parameters.AddWithValue("@Breite", strBreitengrad)
                                 updCommand.Parameters.AddWithValue("@Laenge", strLaengengrad)
-                                updCommand.Parameters.AddWithValue("@Rechts", strN)
-                                updCommand.Parameters.AddWithValue("@Hoch", strE)
+                                updCommand.Parameters.AddWithValue("@Rechts", strE)
+                                updCommand.Parameters.AddWithValue("@Hoch", strN)
                                 ' firstDate is taken from the last-inspection date field.
                                 updCommand.Parameters.AddWithValue("@firstDate", FormatDateToSQLDate(datLetztesKontrolldatum.Text))
                                 updCommand.Parameters.AddWithValue("@NextVisitDate", FormatDateToSQLDate(datNaechstesKontrolldatum.Text))
@@ -317,7 +317,7 @@ Partial Public Class MainPage_Kataster
                             ' and matching ones are hidden.
                             For Each myOverly As GraphicsOverlay In UC_Map.myMapView.GraphicsOverlays
                                 For Each tempGraph As Graphic In myOverly.Graphics
-                                    If tempGraph.Geometry.ToString = myActSelectedGraphic.ToString Then
+                                    If myActSelectedGraphic IsNot Nothing AndAlso tempGraph.Geometry.ToString = myActSelectedGraphic.ToString Then
                                         tempGraph.IsVisible = False
                                     End If
                                 Next
