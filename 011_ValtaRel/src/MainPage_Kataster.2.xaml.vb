@@ -151,9 +151,9 @@ Partial Public Class MainPage_Kataster
         If Not (TimerSearchFlexiFields Is Nothing) Then
             TimerSearchFlexiFields.Stop()
         End If
-        ' The test is on TxtSearch, not TxtSearch_Kategorien. A zero interval makes the filter run
+        ' The test is on TxtSearch_Kategorien. A zero interval makes the filter run
         ' on the next dispatcher pass; otherwise it waits 1 second after the last keystroke.
-        If String.IsNullOrEmpty(TxtSearch.Text) Then
+        If String.IsNullOrEmpty(TxtSearch_Kategorien.Text) Then
             TimerSearchFlexiFields = New Threading.DispatcherTimer() With
                 {.Tag = sender,
                  .Interval = New TimeSpan(0, 0, 0)}
