@@ -362,7 +362,7 @@ Partial Public Class MainPage_Kataster
                     strSQL = "SELECT Kundennummer, [Name] + ' ' + ISNULL(Straße,'') + ' ' + isnull([PLz und Ort],'') + ' (' + convert(nvarchar,Kundennummer) + ')' AS Kunde
                     FROM tblKunden
                     WHERE (ClientID = " & lngActClientID & ")
-                    ORDER BY [Name] + ', ' + [Straße] + ', ' + [PLz und Ort]"
+                    ORDER BY [Name] + ', ' + ISNULL([Straße],'') + ', ' + ISNULL([PLz und Ort],'')"
                     strValuepath = "Kunde"
                     ' The tag has the form "display column|Text". The display column must match
                     ' the alias in the query and strValuepath.
