@@ -92,13 +92,14 @@ Partial Public Class MainPage_Kataster
                 Return False
             Else
 
-                ' Returns True when any cached row has this field ID and generation. The fourth
-                ' part of the stored string is not compared here.
+                ' Returns True when any cached row has this field ID and generation and its
+                ' fourth part, the isActual flag, is True.
                 For Each s As String In DicIsActual(objectID)
                     Dim splitStr() As String = s.Split(New Char() {"|"c})
-                    If splitStr.Length >= 3 AndAlso
+                    If splitStr.Length >= 4 AndAlso
                     splitStr(1) = kontrollFieldID.ToString AndAlso
-                    splitStr(2) = generation.ToString Then
+                    splitStr(2) = generation.ToString AndAlso
+                    String.Equals(splitStr(3), Boolean.TrueString, StringComparison.OrdinalIgnoreCase) Then
                         Return True
                     End If
                 Next
