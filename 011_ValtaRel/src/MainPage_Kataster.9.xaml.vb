@@ -18,13 +18,13 @@ Partial Public Class MainPage_Kataster
             If UC_Map.myMapView.SketchEditor.CreationMode = Esri.ArcGISRuntime.UI.SketchCreationMode.Polyline Then
                 ' Only the first part is checked. A line needs at least 2 points, so 1 or fewer
                 ' blocks the save.
-                If CType(UC_Map.myMapView.SketchEditor.Geometry, Esri.ArcGISRuntime.Geometry.Multipart).Parts(0).PointCount <= 1 Then
+                If UC_Map.myMapView.SketchEditor.Geometry Is Nothing OrElse CType(UC_Map.myMapView.SketchEditor.Geometry, Esri.ArcGISRuntime.Geometry.Multipart).Parts.Count = 0 OrElse CType(UC_Map.myMapView.SketchEditor.Geometry, Esri.ArcGISRuntime.Geometry.Multipart).Parts(0).PointCount <= 1 Then
                     Await ShowMessageBox(CurrentWindow, "Speichern nicht möglich", "Sie haben zu wenig Punkte für eine Linie gezeichnet." & vbNewLine & "Sie müssen mindestens 2 Punkte zeichnen.", "Ok", "", "", "", 0)
                     Exit Sub
                 End If
             ElseIf UC_Map.myMapView.SketchEditor.CreationMode = Esri.ArcGISRuntime.UI.SketchCreationMode.Polygon Then
                 ' A polygon needs at least 3 points, so 2 or fewer blocks the save.
-                If CType(UC_Map.myMapView.SketchEditor.Geometry, Esri.ArcGISRuntime.Geometry.Multipart).Parts(0).PointCount <= 2 Then
+                If UC_Map.myMapView.SketchEditor.Geometry Is Nothing OrElse CType(UC_Map.myMapView.SketchEditor.Geometry, Esri.ArcGISRuntime.Geometry.Multipart).Parts.Count = 0 OrElse CType(UC_Map.myMapView.SketchEditor.Geometry, Esri.ArcGISRuntime.Geometry.Multipart).Parts(0).PointCount <= 2 Then
                     Await ShowMessageBox(CurrentWindow, "Speichern nicht möglich", "Sie haben zu wenig Punkte für eine Fläche gezeichnet." & vbNewLine & "Sie müssen mindestens 3 Punkte zeichnen.", "Ok", "", "", "", 0)
                     Exit Sub
                 End If
