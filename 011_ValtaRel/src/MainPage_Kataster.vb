@@ -20,6 +20,7 @@ Partial Public Class MainPage_Kataster
         If MainPagePropertys.DGFlexi.SelectedItems.Count > 1 And Len(TxtSearch.Text) = 0 Then
             Exit Sub
         End If
+        Dim boolInitOpen As Boolean = False
         Try
             Dim lngObjektID As Long
             If IsNothing(MainPagePropertys.DGFlexi.SelectedItem) = False Then
@@ -152,6 +153,7 @@ Partial Public Class MainPage_Kataster
 
             ' This is paired with EndInit after all controls are placed.
             WP_KatasterFields.BeginInit()
+            boolInitOpen = True
             Dim boolGetSingleFields As Boolean = False
             Dim strTitelKategorie As String = ""
             Dim WP_Kategorie As WrapPanel = Nothing
@@ -206,7 +208,7 @@ Partial Public Class MainPage_Kataster
                 ' the outer catch.
                 lngActGeneration = Split(lstKatasterValues(3), "|")(1)
                 For i = 0 To DT.Rows.Count - 1
-                    If Not String.IsNullOrEmpty(TxtSearch.Text) OrElse CStr(DT.Rows(i)("LabelCaption")).IndexOf(TxtSearch.Text, StringComparison.OrdinalIgnoreCase) >= 0 Then
+                    If String.IsNullOrEmpty(TxtSearch.Text) OrElse CStr(DT.Rows(i)("LabelCaption")).IndexOf(TxtSearch.Text, StringComparison.OrdinalIgnoreCase) >= 0 Then
                         ' lngSteingruppen goes up for every row that is handled, whether the field
                         ' is added or skipped. It is zero only for the first row, so the first
                         ' group box is opened here and every later group is opened on a category
@@ -389,6 +391,7 @@ Partial Public Class MainPage_Kataster
                                                 If strTitelKategorie <> DT.Rows(i)("KatasterKategorie") Then
                                                     If strTitelKategorie <> DT.Rows(i)("KatasterKategorie") Then
                                                         DirectCast(grpScroll.Header, TextBlock).Text = DT.Rows(i)("KatasterKategorie")
+                                                        strTitelKategorie = DT.Rows(i)("KatasterKategorie")
                                                     End If
                                                 End If
                                             End If
@@ -486,6 +489,7 @@ Partial Public Class MainPage_Kataster
                                             Else
                                                 If strTitelKategorie <> DT.Rows(i)("KatasterKategorie") Then
                                                     DirectCast(grpScroll.Header, TextBlock).Text = DT.Rows(i)("KatasterKategorie")
+                                                    strTitelKategorie = DT.Rows(i)("KatasterKategorie")
                                                 End If
                                             End If
                                         End If
@@ -538,6 +542,7 @@ Partial Public Class MainPage_Kataster
                                             Else
                                                 If strTitelKategorie <> DT.Rows(i)("KatasterKategorie") Then
                                                     DirectCast(grpScroll.Header, TextBlock).Text = DT.Rows(i)("KatasterKategorie")
+                                                    strTitelKategorie = DT.Rows(i)("KatasterKategorie")
                                                 End If
                                             End If
                                         End If
@@ -628,6 +633,9 @@ Partial Public Class MainPage_Kataster
                                 ' Child 1 is the input control. The marker at child 2 exists only
                                 ' when a value entry matched during the build, and it is hidden
                                 ' here before the new value decides its state.
+                                If GrpInside.Children.Count < 2 Then
+                                    Exit For
+                                End If
                                 Dim lstLayer As UIElement = GrpInside.Children.Item(1)
                                 Dim Brd As Border = Nothing
                                 If GrpInside.Children.Count > 2 Then
@@ -809,9 +817,9 @@ Partial Public Class MainPage_Kataster
 
             ' The header loop reads indices 0 to intIDStarts. With the list "ObjectID|12",
             ' "Abschnitt|A", "ID5|x", intIDStarts is 2, so entries 0 and 1 are applied and entry 2
-            ' is skipped as a field value. With no ID entry at all, only entry 0 is read.
+            ' is skipped as a field value. With no ID entry at all, every entry is read.
             For i = 0 To lstKatasterValues.Count - 1 Step 1
-                If i > intIDStarts Then
+                If intIDStarts > 0 And i > intIDStarts Then
                     Exit For
                 End If
 
@@ -931,9 +939,15 @@ Partial Public Class MainPage_Kataster
                 SetKategorieTab()
             End If
 
+            boolInitOpen = False
             WP_KatasterFields.EndInit()
             SetLoadingKatasterFields(False)
         Catch ex As Exception
+            If boolInitOpen Then
+                boolInitOpen = False
+                WP_KatasterFields.EndInit()
+                SetLoadingKatasterFields(False)
+            End If
             MsgBox(ex.Message)
         End Try
     End Sub
