@@ -183,6 +183,7 @@ Public Class MainPage_Kreditorenrechnungen
         ' field so that btnSaveAndNext_Click can see whether the save went ahead.
         strCheckBeforeSave = CheckBeforeSave(Me, False, True)
         If Len(strCheckBeforeSave) > 0 Then
+            MainPagePropertys.boolSaveAndNext = False
             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheckBeforeSave, "Ok", "", "", "", 0)
             Exit Function
         End If
@@ -204,6 +205,13 @@ Public Class MainPage_Kreditorenrechnungen
         SQLConn.Close()
         SQLConn.Dispose()
 
+        If lngSaveID <= 0 AndAlso MainPagePropertys.boolNew Then
+            ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
+            MainPagePropertys.boolSaveAndNext = False
+            strCheckBeforeSave = "Datensatz nicht gespeichert!"
+            Exit Function
+        End If
+
         ' In save-and-next mode, the fields returned by SetFields_NoticeLockFields stay in
         ' lstCheckChanges as pending changes for the next record. In every other case the list is
         ' emptied.
@@ -217,7 +225,7 @@ Public Class MainPage_Kreditorenrechnungen
             MainPagePropertys.lstCheckChanges.Clear()
         End If
 
-        ' The record counts as no longer new even when lngSaveID is 0. The outcome reaches the
+        ' The record counts as no longer new once it has been saved. The outcome reaches the
         ' user only through the status line below.
         MainPagePropertys.boolNew = False
         SetFields_LockVisibility(Visibility.Collapsed, Me)
