@@ -101,9 +101,9 @@ Partial Public Class MainPage_Kunden
                 If Await SQL_CheckAbhaengigkeiten(If(MainPagePropertys.boolNew, 0, lngActRecordID), lngActYear) Then
                     ' Rows that fail the dependency check are skipped. lngID ends up holding the
                     ' ID of the last row that was saved.
-                    lngID = Await SQL_SaveOrUpdate(If(MainPagePropertys.boolNew, 0, lngActRecordID), lngActYear)
+                    Dim lngRowID As Long = Await SQL_SaveOrUpdate(If(MainPagePropertys.boolNew, 0, lngActRecordID), lngActYear)
                     'Kunden Objekte speichern
-                    If lngID > 0 Then SaveBTs(lngID)
+                    If lngRowID > 0 Then lngID = lngRowID : SaveBTs(lngID)
                 End If
             Next
         End If
