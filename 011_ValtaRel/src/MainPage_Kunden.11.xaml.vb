@@ -105,17 +105,16 @@ Partial Public Class MainPage_Kunden
                                                         .SetRowValue("currentValue", CStr(errRd("currentValue")))
                                                         .SetRowValue("newValue", CStr(errRd("newValue")))
                                                         .AddRow(.DataRow)
-
-                                                        'update now
-                                                        Using cmdUpdate As New SqlClient.SqlCommand(prcSave.ProcName, conn)
-                                                            cmdUpdate.CommandType = CommandType.StoredProcedure
-                                                            Dim dependenciesToUpdate = cmdUpdate.Parameters.AddWithValue(prcSave.ProcParameterName, prcSave.DT)
-                                                            dependenciesToUpdate.SqlDbType = SqlDbType.Structured
-                                                            dependenciesToUpdate.TypeName = prcSave.TableTypeName
-                                                            cmdUpdate.ExecuteNonQuery()
-                                                        End Using
-
                                                     End While
+
+                                                    'update now
+                                                    Using cmdUpdate As New SqlClient.SqlCommand(prcSave.ProcName, conn)
+                                                        cmdUpdate.CommandType = CommandType.StoredProcedure
+                                                        Dim dependenciesToUpdate = cmdUpdate.Parameters.AddWithValue(prcSave.ProcParameterName, prcSave.DT)
+                                                        dependenciesToUpdate.SqlDbType = SqlDbType.Structured
+                                                        dependenciesToUpdate.TypeName = prcSave.TableTypeName
+                                                        cmdUpdate.ExecuteNonQuery()
+                                                    End Using
                                                 End With
                                             End If
                                         End If
@@ -131,6 +130,7 @@ Partial Public Class MainPage_Kunden
             End With
         Catch ex As Exception
             MsgBox(ex.Message)
+            boolReturn = False
         End Try
 
         Return boolReturn
