@@ -92,7 +92,7 @@ Partial Public Class MainPage_Kunden
 										If plz.Length > 0 Then
 											ValidateCynerenKundeBusinessTermValue(MainPagePropertys.lngActID, BT, plz, lngActClientID, Now, VTStart, VTEnde, SQLConn)
 											' 🧩 Ländercode ableiten
-											Dim plz5 As String = plz.PadLeft(5, "0"c)
+											Dim plz5 As String = plz
 											' BT-55 is written only for codes accepted as German.
 											' For all other codes no country term is written.
 											If IstPLZInDeutschland(plz5) Then
@@ -161,7 +161,7 @@ Partial Public Class MainPage_Kunden
 	End Sub
 
 	''' <summary>
-	''' Accepts only 4 or 5 digits after non-digits are removed. Example: "D-1067" becomes "01067",
+	''' Accepts only 5 digits after non-digits are removed. Example: "D-01067" becomes "01067",
 	''' which is 1067 and returns True. "10100" returns False because of its "00" ending.
 	''' </summary>
 	Private Function IstPLZInDeutschland(plz As String) As Boolean
@@ -174,11 +174,9 @@ Partial Public Class MainPage_Kunden
 		' 1. Nur Ziffern extrahieren (entfernt z. B. „DE-“, „D“, Bindestriche etc.)
 		Dim digits As String = Regex.Replace(plz, "[^\d]", "")
 
-		' 2. Auto-Korrektur: auf 5 Stellen auffüllen
-		If digits.Length = 4 Then
-			digits = digits.PadLeft(5, "0"c)
-		ElseIf digits.Length <> 5 Then
-			Return False ' unvollständig oder falsch (z. B. 1011)
+		' 2. Deutsche PLZ haben immer 5 Stellen
+		If digits.Length <> 5 Then
+			Return False ' unvollständig, ausländisch oder falsch (z. B. 1011)
 		End If
 
 		' 3. Ausschluss typischer Fake-/Platzhalter-Werte
