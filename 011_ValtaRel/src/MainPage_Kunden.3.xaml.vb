@@ -390,7 +390,7 @@ Partial Public Class MainPage_Kunden
                     Next
                 End Using
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message)
             Finally
                 MainPagePropertys.boolAllowChanges = False
             End Try
