@@ -33,13 +33,13 @@ Partial Public Class MainPage_Kunden
             MainPagePropertys.strOpenArgs = ""
         End If
 
+        UseERechnung = CheckIsModulAccess(167)
         ExecStartUpProcedures()
         PageLoadStartParameter(MainPagePropertys, txtStartmenuUser, Grid_Page, UC_Flexi, UC_Search.Content.children(0), MTC, TabControl_More, btnClosePage, btnRefresh,
                                btnNotchIn, btnNotchOut, btnFavorite, False, True, TimerSetData, _lngActCustomerID, DDB_Help, True)
 
         TxtSearch_Ansprechpartner = UC_Search_Ansprechpartner.Content.children(0)
         AddHandler TxtSearch_Ansprechpartner.TextChanged, AddressOf TxtSearch_TextChanged
-        UseERechnung = CheckIsModulAccess(167)
         If UseERechnung = False Then
             MTI_Businessterms.Visibility = Visibility.Collapsed
         End If
@@ -164,6 +164,7 @@ Partial Public Class MainPage_Kunden
                                     Dim result = Await ShowMessageBox(CurrentWindow, "Frage", Err_Msg, "Ja", "Nein", "", "", 0)
                                     ' Answering "Nein" rolls back and returns 0 at once.
                                     If result = False Then
+                                        _SqlDataReader.Close()
                                         pgTrans.Rollback()
                                         Return 0
                                     End If
