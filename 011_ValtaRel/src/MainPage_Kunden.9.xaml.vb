@@ -104,6 +104,7 @@ Partial Public Class MainPage_Kunden
 
                 SP_Ansprechpartner.Children.Add(myAnsprechpartnerElement)
             End While
+            mySQLReader.Close()
             '   Combobox Ansprechpartner SetComboSource
             SetComboSource(UC_BT_Ansprechpartner.Content.children(0), "SELECT AnsprechPartner from tblLieferantenAnsprech where KundenID=" & MainPagePropertys.lngActID, "AnsprechPartner|Text", "AnsprechPartner", "AnsprechPartner", AdHCC)
         End Using
