@@ -77,7 +77,8 @@ Partial Public Class MainPage_Kunden
                     OR k.[Name] COLLATE Latin1_General_CI_AI LIKE N'%z.h.%'
                     OR k.[Name] COLLATE Latin1_General_CI_AI LIKE N'%z. h.%'
                     OR k.[Name] COLLATE Latin1_General_CI_AI LIKE N'%zh.%'
-                    OR k.[Name] COLLATE Latin1_General_CI_AI LIKE N'%z h%'
+                    OR k.[Name] COLLATE Latin1_General_CI_AI LIKE N'%[^a-z]z h[^a-z]%'
+                    OR k.[Name] COLLATE Latin1_General_CI_AI LIKE N'z h[^a-z]%'
                     OR k.[Name] COLLATE Latin1_General_CI_AI LIKE N'%z.h:%'
                 );"
                 ' The CI_AI collation makes these patterns case- and accent-insensitive. Unlike
@@ -230,7 +231,12 @@ Partial Public Class MainPage_Kunden
                 SET Name = CASE 
                     WHEN LTRIM(RTRIM(ISNULL(k.Anrede,N''))) <> N'' 
                          AND k.Anrede COLLATE Latin1_General_CI_AI NOT IN (N'Herr', N'Frau', N'Firma / Verein / Sonstiges')
-                    THEN LTRIM(RTRIM(k.Anrede)) + N' ' + LTRIM(RTRIM(k.Name))
+                    THEN LEFT(LTRIM(RTRIM(CONCAT_WS(N' ',
+                                NULLIF(LTRIM(RTRIM(k.Anrede)),   N''),
+                                NULLIF(LTRIM(RTRIM(k.Vorname)),  N''),
+                                NULLIF(LTRIM(RTRIM(k.Nachname)), N''),
+                                NULLIF(LTRIM(RTRIM(k.Name)),     N'')
+                            ))), 255)
                     ELSE k.Name
                 END,
                 Anrede   = NULL,
@@ -240,8 +246,8 @@ Partial Public Class MainPage_Kunden
                 WHERE k.ClientID = @ClientID
                   AND LTRIM(RTRIM(ISNULL(k.Anrede,N''))) <> N''
                   AND k.Anrede COLLATE Latin1_General_CI_AI NOT IN (N'Herr', N'Frau', N'Firma / Verein / Sonstiges');"
-                ' Every other salutation is put in front of Name. Vorname and Nachname are cleared
-                ' here without being copied into Name.
+                ' Every other salutation is put in front of Name. Vorname and Nachname are copied
+                ' into Name before they are cleared.
                 Using CMD As New SqlCommand(strSql, CN)
                     CMD.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                     CMD.ExecuteNonQuery()
@@ -296,7 +302,8 @@ Partial Public Class MainPage_Kunden
                 AND k.[Name] COLLATE Latin1_General_CI_AI NOT LIKE N'%z.h.%'
                 AND k.[Name] COLLATE Latin1_General_CI_AI NOT LIKE N'%z. h.%'
                 AND k.[Name] COLLATE Latin1_General_CI_AI NOT LIKE N'%zh.%'
-                AND k.[Name] COLLATE Latin1_General_CI_AI NOT LIKE N'%z h%'
+                AND k.[Name] COLLATE Latin1_General_CI_AI NOT LIKE N'%[^a-z]z h[^a-z]%'
+                AND k.[Name] COLLATE Latin1_General_CI_AI NOT LIKE N'z h[^a-z]%'
                 AND k.[Name] COLLATE Latin1_General_CI_AI NOT LIKE N'%z.h:%'"
                 Using CMD As New SqlCommand(strSql, CN)
                     CMD.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
