@@ -654,7 +654,7 @@ Public Class MainPage_Lieferanten
                     SQLProc.CreateRow()
                     SQLProc.SetRowValue("LieferantJD", Split(lstAllValues(i), "|")(0))
                     SQLProc.SetRowValue("lieferColumnName", Split(lstAllValues(i), "|")(1))
-                    SQLProc.SetRowValue("lieferValue", Split(lstAllValues(i), "|")(2))
+                    SQLProc.SetRowValue("lieferValue", Split(lstAllValues(i), "|", 3)(2))
                     SQLProc.AddRow(SQLProc.DataRow)
                 Next
 
@@ -703,6 +703,7 @@ Public Class MainPage_Lieferanten
                 End Using 'SQLConn
             Catch ex As Exception
                 MsgBox(ex.Message)
+                boolReturn = False
             End Try
         End If
 
