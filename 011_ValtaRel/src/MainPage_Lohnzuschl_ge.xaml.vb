@@ -68,7 +68,7 @@ Public Class MainPage_Lohnzuschläge
             SetFields(MainPagePropertys.strTableIDField, Me, "", MainPagePropertys.lngActID, "", True)
             MainPagePropertys.boolCopy = True
 
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green", 1, False)
+            ShowStatusInfo("Datensatz kopiert", "Green", 1, False)
         End If
     End Sub
 #End Region
@@ -268,6 +268,10 @@ Public Class MainPage_Lohnzuschläge
                 ' only one open reader, so both total queries must run after it and one after the
                 ' other on SQLConn.
                 lstGesamtstd = Await Task.Run(Function() GetGesamtstunden(lngActYear, SQLConn))
+                If IsNothing(lstGesamtstd) Then
+                    ShowStatusInfo("Gesamtstunden konnten nicht geladen werden!", "Red", 2, False)
+                    Exit Sub
+                End If
                 ' GetGesamtstunden returns a dictionary with exactly one entry: the hours as key
                 ' and the unit as value.
                 dblGesamtstunden = lstGesamtstd.Keys(0)
@@ -275,6 +279,10 @@ Public Class MainPage_Lohnzuschläge
 
                 Dim lstGesamtstd_Vorjahr As New Dictionary(Of Double, String)
                 lstGesamtstd_Vorjahr = Await Task.Run(Function() GetGesamtstunden(lngActYear - 1, SQLConn))
+                If IsNothing(lstGesamtstd_Vorjahr) Then
+                    ShowStatusInfo("Gesamtstunden konnten nicht geladen werden!", "Red", 2, False)
+                    Exit Sub
+                End If
                 dblGesamtstunden_Jahrvorher = lstGesamtstd_Vorjahr.Keys(0)
 
                 Gesamtkosten.Text = dblGesamtstunden.ToString("N") & " " & strEinheit
@@ -289,10 +297,10 @@ SetProzentChange:
                     TeBloChaningPercent.Foreground = Default_Green
                     ImgChangingArrow.Source = New Imaging.BitmapImage(New Uri("pack://application:,,,/ValtaRel;component/Medien/Icons/arrow_down_green_24px.png"))
                 ElseIf dblGesamtstunden_Jahrvorher < dblGesamtstunden Then
-                    ' Increase, taken relative to the current year: previous 100, current 150
-                    ' gives (100 - 150) / 150 * -100 = 33.33, which CLng rounds to 33, shown as
-                    ' "+33%". A previous total of 0 always shows "+100%".
-                    TeBloChaningPercent.Text = "+" & CLng((dblGesamtstunden_Jahrvorher - dblGesamtstunden) / Math.Abs(dblGesamtstunden) * -100) & "% zum Vorjahr"
+                    ' Increase, taken relative to the previous year: previous 100, current 150
+                    ' gives (150 - 100) / 100 * 100 = 50, shown as
+                    ' "+50%". A previous total of 0 always shows "+100%".
+                    TeBloChaningPercent.Text = "+" & CLng((dblGesamtstunden - dblGesamtstunden_Jahrvorher) / Math.Abs(If(dblGesamtstunden_Jahrvorher = 0, dblGesamtstunden, dblGesamtstunden_Jahrvorher)) * 100) & "% zum Vorjahr"
                     TeBloChaningPercent.Foreground = Default_Red
                     ImgChangingArrow.Source = New Imaging.BitmapImage(New Uri("pack://application:,,,/ValtaRel;component/Medien/Icons/arrow_up_red_24px.png"))
                 Else
@@ -376,6 +384,7 @@ SetProzentChange:
         strCheckBeforeSave = CheckBeforeSave(Me, False, True)
         If Len(strCheckBeforeSave) > 0 Then
             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheckBeforeSave, "Ok", "", "", "", 0)
+            MainPagePropertys.boolSaveAndNext = False
             Exit Function
         End If
 
@@ -424,7 +433,7 @@ SetProzentChange:
             ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
         End If
         ' btnSaveAndNext sets this flag before saving, so it must be cleared on the success path.
-        ' An early exit on a validation error leaves it set.
+        ' The early exit on a validation error clears it as well.
         MainPagePropertys.boolSaveAndNext = False
     End Function
 #End Region
