@@ -94,12 +94,14 @@ Partial Public Class MainPage_MainSettings
                 End Using
             End Using
         Catch ex As Exception
+            strExceptions = If(intCount = 0, ex.Message, strExceptions & vbNewLine & ex.Message)
+            intCount = intCount + 1
         End Try
 
 
         UC_SQL_CheckDB.UC_SubTitle = "durchgeführt um " & Now.ToShortTimeString & " Uhr"
         UC_SQL_CheckDB.UC_IsImageRightVisibility = Windows.Visibility.Visible
-        ' The warning icon and tooltip appear only if at least one row was read.
+        ' The warning icon and tooltip appear only if at least one row was read or the check failed.
         If intCount > 0 Then
             UC_SQL_CheckDB.ToolTip = strExceptions
             UC_SQL_CheckDB.SetValue(ToolTipService.InitialShowDelayProperty, FindResource("Main_ToolTipShowDelay"))
@@ -113,13 +115,14 @@ Partial Public Class MainPage_MainSettings
 
 #Region "CPU"
     Private Async Function GetCPUUsage() As Task(Of Single)
-        Dim PerfomanceCounterCPU As New PerformanceCounter("Processor", "% Processor Time", "_Total")
-        ' The first NextValue call only sets the baseline; a usable percentage needs a second
-        ' sample taken after a delay.
-        PerfomanceCounterCPU.NextValue()
-        Await Task.Delay(1000)
-        Dim CPUUsage As Single = PerfomanceCounterCPU.NextValue()
-        Return CPUUsage
+        Using PerfomanceCounterCPU As New PerformanceCounter("Processor", "% Processor Time", "_Total")
+            ' The first NextValue call only sets the baseline; a usable percentage needs a second
+            ' sample taken after a delay.
+            PerfomanceCounterCPU.NextValue()
+            Await Task.Delay(1000)
+            Dim CPUUsage As Single = PerfomanceCounterCPU.NextValue()
+            Return CPUUsage
+        End Using
     End Function
 
     Private Async Sub SetCPU()
