@@ -323,12 +323,12 @@ Public Class Search
                                     ' because a comparison with NULL would otherwise drop the row.
                                     If myOperator = "=!" Or myOperator = "<>" Then
                                         If myOperator = "=!" Then
-                                            sResult = sResult & "([" & strDataField & "] NOT LIKE '*" & Trim(lstSearchItems(j).Substring(intOperatorLength)) & "*' OR [" & strDataField & "] IS NULL) "
+                                            sResult = sResult & "([" & strDataField & "] NOT LIKE '*" & Replace(Trim(lstSearchItems(j).Substring(intOperatorLength)), "'", "''") & "*' OR [" & strDataField & "] IS NULL) "
                                         Else
-                                            sResult = sResult & "([" & strDataField & "] <> '" & Trim(lstSearchItems(j).Substring(intOperatorLength)) & "' OR [" & strDataField & "] IS NULL) "
+                                            sResult = sResult & "([" & strDataField & "] <> '" & Replace(Trim(lstSearchItems(j).Substring(intOperatorLength)), "'", "''") & "' OR [" & strDataField & "] IS NULL) "
                                         End If
                                     Else
-                                        sResult = sResult & "[" & strDataField & "] " & myOperator & " '" & Trim(lstSearchItems(j).Substring(intOperatorLength)) & "' "
+                                        sResult = sResult & "[" & strDataField & "] " & myOperator & " '" & Replace(Trim(lstSearchItems(j).Substring(intOperatorLength)), "'", "''") & "' "
                                     End If
                                 End If
                             End If
@@ -500,12 +500,12 @@ Public Class Search
                                 Else
                                     If myOperator = "=!" Or myOperator = "<>" Then
                                         If myOperator = "=!" Then
-                                            sResult = sResult & "([" & strDataField & "] NOT LIKE '*" & Trim(lstSearchItems(j).Substring(intOperatorLength)) & "*' OR [" & strDataField & "] IS NULL) "
+                                            sResult = sResult & "([" & strDataField & "] NOT LIKE '*" & Replace(Trim(lstSearchItems(j).Substring(intOperatorLength)), "'", "''") & "*' OR [" & strDataField & "] IS NULL) "
                                         Else
-                                            sResult = sResult & "([" & strDataField & "] <> '" & Trim(lstSearchItems(j).Substring(intOperatorLength)) & "' OR [" & strDataField & "] IS NULL) "
+                                            sResult = sResult & "([" & strDataField & "] <> '" & Replace(Trim(lstSearchItems(j).Substring(intOperatorLength)), "'", "''") & "' OR [" & strDataField & "] IS NULL) "
                                         End If
                                     Else
-                                        sResult = sResult & "[" & strDataField & "] " & myOperator & " '" & Trim(lstSearchItems(j).Substring(intOperatorLength)) & "' "
+                                        sResult = sResult & "[" & strDataField & "] " & myOperator & " '" & Replace(Trim(lstSearchItems(j).Substring(intOperatorLength)), "'", "''") & "' "
                                     End If
                                 End If
                             End If
@@ -618,7 +618,7 @@ Public Class Search
                         If Len(sResult) > 0 Then
                             sResult = sResult & " AND "
                         End If
-                        sResult = sResult & "[" & Split(lstTBSearch(i).Tag, "|")(0) & "] " & sOperator & " '" & sTerms & "'"
+                        sResult = sResult & "[" & Split(lstTBSearch(i).Tag, "|")(0) & "] " & sOperator & " '" & Replace(sTerms, "'", "''") & "'"
                     Case Else
 
                         ' The text has no space after the operator here. Two-character operators
@@ -632,7 +632,7 @@ Public Class Search
                                 If Len(sResult) > 0 Then
                                     sResult = sResult & " AND "
                                 End If
-                                sResult = sResult & "[" & Split(lstTBSearch(i).Tag, "|")(0) & "] " & sOperator & " '" & sTerms & "'"
+                                sResult = sResult & "[" & Split(lstTBSearch(i).Tag, "|")(0) & "] " & sOperator & " '" & Replace(sTerms, "'", "''") & "'"
                                 Continue For
                             Case ">="
                                 sOperator = Left(lstTBSearch(i).Text, 2)
@@ -641,7 +641,7 @@ Public Class Search
                                 If Len(sResult) > 0 Then
                                     sResult = sResult & " AND "
                                 End If
-                                sResult = sResult & "[" & Split(lstTBSearch(i).Tag, "|")(0) & "] " & sOperator & " '" & sTerms & "'"
+                                sResult = sResult & "[" & Split(lstTBSearch(i).Tag, "|")(0) & "] " & sOperator & " '" & Replace(sTerms, "'", "''") & "'"
                                 Continue For
                             Case "<="
                                 sOperator = Left(lstTBSearch(i).Text, 2)
@@ -650,7 +650,7 @@ Public Class Search
                                 If Len(sResult) > 0 Then
                                     sResult = sResult & " AND "
                                 End If
-                                sResult = sResult & "[" & Split(lstTBSearch(i).Tag, "|")(0) & "] " & sOperator & " '" & sTerms & "'"
+                                sResult = sResult & "[" & Split(lstTBSearch(i).Tag, "|")(0) & "] " & sOperator & " '" & Replace(sTerms, "'", "''") & "'"
                                 Continue For
                             Case Else
                                 Dim y As String = Left(lstTBSearch(i).Text, 1)
@@ -662,7 +662,7 @@ Public Class Search
                                         If Len(sResult) > 0 Then
                                             sResult = sResult & " AND "
                                         End If
-                                        sResult = sResult & "[" & Split(lstTBSearch(i).Tag, "|")(0) & "] " & sOperator & " '" & sTerms & "'"
+                                        sResult = sResult & "[" & Split(lstTBSearch(i).Tag, "|")(0) & "] " & sOperator & " '" & Replace(sTerms, "'", "''") & "'"
                                         Continue For
                                 End Select
 
