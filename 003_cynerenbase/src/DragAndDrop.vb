@@ -442,6 +442,10 @@ Public Class DragAndDrop
                     Max_ID = Command_SQL.ExecuteScalar
                 Catch ex As Exception
                     ' If the insert fails, nothing is copied.
+                    If blnCloseConn = True Then
+                        Conn_SQL.Close()
+                    End If
+                    MsgBox(ex.Message)
                     Exit Sub
                 End Try
             End Using
