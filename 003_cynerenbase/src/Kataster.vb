@@ -716,8 +716,9 @@ Public Class Kataster
         ' Same rule on ObjectID: the highest value plus 1, 1 when there is none, and 0 on error.
         Dim strSQL As String = "SELECT Max(tblObject.ObjectID) AS MaxvonObjectID
         FROM tblObject
-        GROUP BY tblObject.ObjectKatasterID, tblObject.deleteUserID
-        HAVING (((tblObject.ObjectKatasterID)=@ObjectKatasterID) AND ((tblObject.deleteUserID) Is Null Or (tblObject.deleteUserID)=0))"
+        WHERE ((tblObject.deleteUserID) Is Null Or (tblObject.deleteUserID)=0)
+        GROUP BY tblObject.ObjectKatasterID
+        HAVING (((tblObject.ObjectKatasterID)=@ObjectKatasterID))"
         Try
             Dim lngID As Long
             Using cm As New SqlClient.SqlCommand(strSQL, Conn_SQL)
