@@ -4,7 +4,7 @@ Imports System.IO
 ''' <summary>
 ''' Shared helpers for the object register. They create, soft-delete and restore objects, record
 ''' controls as generations with shared detail values, compute the next visit date and turn controls
-''' into work orders. Most methods open Conn_SQL when it is closed, and close or dispose it again
+''' into work orders. Most methods open Conn_SQL when it is closed, and close it again
 ''' only in that case.
 ''' </summary>
 Public Class Kataster
@@ -40,7 +40,7 @@ Public Class Kataster
         SQL.ExecuteSQLString("UPDATE dbo.tblObject SET deleteUserID = 0, deleteDate = Null WHERE ObjectID = " & lngObjectID & "", Conn_SQL, 0, Nothing)
     End Sub
     ''' <summary>
-    ''' Runs the stored procedure KatasterFlexi_Update for one object. The connection is disposed
+    ''' Runs the stored procedure KatasterFlexi_Update for one object. The connection is closed
     ''' afterwards only when this method opened it. A connection that cannot be opened ends the call
     ''' without action.
     ''' </summary>
@@ -64,7 +64,7 @@ Public Class Kataster
 
         Finally
             If closeNeeded Then
-                Conn_SQL.Dispose()
+                Conn_SQL.Close()
             End If
         End Try
     End Sub
@@ -419,7 +419,7 @@ Public Class Kataster
 
         Finally
             If closeNeeded Then
-                Conn_SQL.Dispose()
+                Conn_SQL.Close()
             End If
         End Try
         ' Reached only after an error, so Nothing signals failure.
@@ -1134,7 +1134,7 @@ Public Class Kataster
 
         Finally
             If closeNeeded Then
-                Conn_SQL.Dispose()
+                Conn_SQL.Close()
             End If
             ' Set in Finally, so the function returns the work-order ID, or 0 if none was made,
             ' even after an error.
@@ -1433,7 +1433,7 @@ Public Class Kataster
 
         Finally
             If closeNeeded = True Then
-                Conn_SQL.Dispose()
+                Conn_SQL.Close()
             End If
         End Try
 

@@ -126,7 +126,7 @@ Public Class SQL
             Throw
         Finally
             If booTakeParameterConnectionState = False Then
-                Call ConnSQL.Dispose()
+                Call ConnSQL.Close()
             End If
             ExecuteSQLString_rowsAffected = lngRowsAffected
         End Try
@@ -162,7 +162,7 @@ Public Class SQL
             MsgBox(ex.Message & " | Error SQL-4")
         Finally
             If booTakeParameterConnectionState = False Then
-                Call ConnSQL.Dispose()
+                Call ConnSQL.Close()
             End If
             ExecuteSQLString_parameterized = lngRowsAffected
         End Try
@@ -221,7 +221,7 @@ Public Class SQL
             MsgBox(ex.Message & " | Error SQL-5")
         Finally
             If booTakeParameterConnectionState = False Then
-                Call ConnSQL.Dispose()
+                Call ConnSQL.Close()
             End If
         End Try
         Return objReturn
@@ -270,7 +270,7 @@ Public Class SQL
             MsgBox(ex.Message & " | Error SQL-6")
         Finally
             If booTakeParameterConnectionState = False Then
-                Call ConnSQL.Dispose()
+                Call ConnSQL.Close()
             End If
         End Try
 
@@ -343,7 +343,7 @@ Public Class SQL
         Finally
             GetSingleIntFromSQL = result
             If weOpened Then
-                Conn_SQL.Dispose()
+                Conn_SQL.Close()
             End If
         End Try
 
@@ -389,7 +389,7 @@ Public Class SQL
         Finally
             GetSingleLongFromSQL = result
             If weOpened Then
-                Conn_SQL.Dispose()
+                Conn_SQL.Close()
             End If
         End Try
 
@@ -435,7 +435,7 @@ Public Class SQL
         Finally
             GetSingleDateFromSQL = result
             If weOpened Then
-                Conn_SQL.Dispose()
+                Conn_SQL.Close()
             End If
         End Try
 
@@ -490,7 +490,7 @@ Public Class SQL
         Finally
             GetValuesFromSQL = result
             If weOpened Then
-                Conn_SQL.Dispose()
+                Conn_SQL.Close()
             End If
         End Try
 
@@ -535,7 +535,7 @@ Public Class SQL
         Finally
             GetValuesFromSQLDT = result
             If weOpened Then
-                Conn_SQL.Dispose()
+                Conn_SQL.Close()
             End If
         End Try
 

@@ -149,7 +149,7 @@ Public Class SQLite
         Catch ex As Exception
         Finally
             If Object_Conn_SQLite_Opened = True Then
-                Conn_SQLite.Dispose()
+                Conn_SQLite.Close()
             End If
         End Try
     End Sub

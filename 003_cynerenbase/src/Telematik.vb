@@ -596,8 +596,8 @@ Public Class Telematik
 
             ExecuteSQLString("EXECUTE [fillGeography]", Conn_SQL, 0, Nothing)
 
-            ' The connection is disposed only if it was opened here, and only on this path.
-            If blnCloseConn Then Conn_SQL.Dispose()
+            ' The connection is closed only if it was opened here, and only on this path.
+            If blnCloseConn Then Conn_SQL.Close()
 
             ' Returns the new NKAbschnittID rather than a status code, unlike WritePOIThreadSafe.
             Return NK_ID
@@ -805,8 +805,8 @@ Public Class Telematik
 
         ExecuteSQLString(sql, Conn_SQL, 0, Nothing)
 
-        ' The connection is disposed only if this method opened it.
-        If blnCloseConn Then Conn_SQL.Dispose()
+        ' The connection is closed only if this method opened it.
+        If blnCloseConn Then Conn_SQL.Close()
 
     End Sub
 
