@@ -263,7 +263,7 @@ Public Class MDB
             MsgBox(ex.Message)
             Throw
         Finally
-            If Not wasAlreadyOpen Then MDBConn.Dispose()
+            If Not wasAlreadyOpen Then MDBConn.Close()
         End Try
     End Sub
     Public Shared Function GetSingleStringFromSQL(strSQL As String, MDBConn As OleDbConnection) As String
@@ -290,7 +290,7 @@ Public Class MDB
             GetSingleStringFromSQL = strRet
             If Rs IsNot Nothing Then Rs.Close()
             MDBCmd.Dispose()
-            If Not wasAlreadyOpen Then MDBConn.Dispose()
+            If Not wasAlreadyOpen Then MDBConn.Close()
         End Try
     End Function
     Public Shared Function GetSingleIntFromSQL(strSQL As String, MDBConn As OleDbConnection) As Integer
@@ -325,7 +325,7 @@ Public Class MDB
             If rs IsNot Nothing Then rs.Close()
             cmd.Dispose()
             If wasClosed Then
-                MDBConn.Dispose()
+                MDBConn.Close()
             End If
         End Try
     End Function
@@ -361,7 +361,7 @@ Public Class MDB
             If rs IsNot Nothing Then rs.Close()
             cmd.Dispose()
             If wasClosed Then
-                MDBConn.Dispose()
+                MDBConn.Close()
             End If
         End Try
     End Function
@@ -397,7 +397,7 @@ Public Class MDB
             If rs IsNot Nothing Then rs.Close()
             cmd.Dispose()
             If wasClosed Then
-                MDBConn.Dispose()
+                MDBConn.Close()
             End If
         End Try
     End Function
