@@ -135,9 +135,11 @@ Ende:
 
     Private Function GetCurrentClockSpeed() As UInteger
         Try
-            Dim i As UInteger = System.Convert.ToUInt32(Registry.LocalMachine.OpenSubKey("HARDWARE\DESCRIPTION\System\CentralProcessor\0").GetValue("~MHz", 0))
+            Using key As RegistryKey = Registry.LocalMachine.OpenSubKey("HARDWARE\DESCRIPTION\System\CentralProcessor\0")
+                Dim i As UInteger = System.Convert.ToUInt32(key.GetValue("~MHz", 0))
 
-            Return i
+                Return i
+            End Using
         Catch ex As Exception
             Throw New Exception("Fehler beim Auslesen der CPU-Geschwindigkeit: " & ex.Message)
         End Try
