@@ -45,6 +45,21 @@ Public Class CynerenBaseTests
         Assert.Equal("", AddBackslash(""))
     End Sub
 
+    Private Class Suchfeld
+        Public Property Text As String
+        Public Property Tag As Object
+    End Class
+
+    <Fact>
+    Public Sub Zeilenfilter_findet_Namen_mit_Apostroph()
+        Dim dt As New DataTable
+        dt.Columns.Add("Name")
+        dt.Rows.Add("O'Neil")
+        dt.Rows.Add("Meier")
+        Dim dv As New DataView(dt) With {.RowFilter = Search.CreateRowFilterV2(New List(Of Object) From {New Suchfeld With {.Text = "O'Neil", .Tag = "Name|Text"}})}
+        Assert.Equal("O'Neil", Assert.Single(dv.Cast(Of DataRowView)).Item("Name"))
+    End Sub
+
     <Fact>
     Public Sub Lizenzpruefung_lehnt_ohne_hinterlegten_Schluessel_ab()
         ' The typed keys are not trusted: without the machine's key in tblsFehler (here: no

@@ -72,6 +72,11 @@ Public Class SchemaJobTests
             Assert.Equal(1L, Kataster.GetMaxExternObjectID(k.Kataster, c))
             Kataster.RestoreObject(lngObjekt, c)
             Assert.Equal(18L, Kataster.GetMaxExternObjectID(k.Kataster, c))
+
+            ' A live object may hold NULL instead of 0 in deleteUserID; both count as live.
+            Wert(c, "UPDATE tblObject SET deleteUserID = NULL WHERE ObjectID = @p0", lngObjekt)
+            Kataster.CreateObject(30, 1, k.Abschnitt, k.Kataster, 2.5, 11.5, 48.25, "", c)
+            Assert.Equal(31L, Kataster.GetMaxExternObjectID(k.Kataster, c))
         End Using
     End Sub
 
@@ -91,6 +96,9 @@ Public Class SchemaJobTests
             Assert.Equal(New Date(2026, 4, 1), Kataster.GetNextVisitDate(k.Kataster, "Bruecken", 8, New Date(2026, 3, 2), lngObjekt,
                          New List(Of String) From {k.Riss & "|Riss"}, Server, SqlServerFixture.Database, "Dinob", "x"))
             Assert.Equal(New Date(2026, 5, 29), Kataster.GetNextVisitDate(k.Kataster, "Bruecken", 8, New Date(2026, 3, 2), lngObjekt,
+                         New List(Of String) From {k.Riss & "|heil"}, Server, SqlServerFixture.Database, "Dinob", "x"))
+            ' A control on Sunday 1 March 2026: 89 days later is Friday 29 May, which stays.
+            Assert.Equal(New Date(2026, 5, 29), Kataster.GetNextVisitDate(k.Kataster, "Bruecken", 8, New Date(2026, 3, 1), lngObjekt,
                          New List(Of String) From {k.Riss & "|heil"}, Server, SqlServerFixture.Database, "Dinob", "x"))
         End Using
     End Sub
@@ -133,6 +141,16 @@ Public Class SchemaJobTests
             DragAndDrop.DeleteMedia(1, False, felder(0), c)
             Assert.Empty(DragAndDrop.GetMedia(3, 42, "", strBackend, lngClient, c))
             Assert.False(File.Exists(strBackend & "KE\StadtNord\Dokumente\Auftraege\000001.PDF"))
+
+            ' A voice memo, saved and found through a closed connection, which each call opens and closes again.
+            Dim strMemo = NeuerOrdner() & "Anruf.M4A"
+            File.WriteAllText(strMemo, "m4a")
+            Using cZu = MakeNewSQLConnection(Server, SqlServerFixture.Database, "Dinob", "x", 5, False)
+                DragAndDrop.SaveMedia(3, 42, "", strMemo, strBackend, lngClient, 1, "tester", cZu)
+                felder = Assert.Single(DragAndDrop.GetMedia(3, 42, "", strBackend, lngClient, cZu)).Split("|"c)
+            End Using
+            Assert.EndsWith("KE\StadtNord\Sprachmemos\Auftraege\000002.M4A", felder(0))
+            Assert.Equal({"Sprachmemos", "True"}, {felder(3), felder(8)})
         End Using
     End Sub
 
