@@ -43,6 +43,20 @@ Public Class PrireDorTests
     End Sub
 
     <Fact>
+    Public Sub DoBoth_EncryptsAFileInAFolderNamedAfterTheExtension()
+        Dim strDir = Path.Combine(NewFolder(), "www.cyneren.de")
+        Directory.CreateDirectory(strDir)
+        File.WriteAllText(Path.Combine(strDir, "c.txt"), "Hallo")
+        clsCrypt.boolDelete = True
+        clsCrypt.boolError = False
+        Using frm As New PrireDor.frmCrypt
+            Process(frm, strDir)
+            Assert.Equal({"c.txt.cyneren"}, Directory.GetFiles(strDir).Select(Function(f) Path.GetFileName(f)))
+            Assert.False(clsCrypt.boolError)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DoBoth_DamagedFile_SetsErrorAndKeepsIt()
         Dim strDir = NewFolder()
         Dim strBad = Path.Combine(strDir, "kaputt.txt.cyneren")
