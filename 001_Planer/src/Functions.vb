@@ -921,7 +921,8 @@ Module Functions
                 SQLcmd.ExecuteNonQuery()
 
             Catch ex As Exception
-
+                MessageBox.Show("Fehler beim aktualisieren der Daten.", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                WriteToLog(ex.Message)
             End Try
 
             SQL_Conn.Close()
