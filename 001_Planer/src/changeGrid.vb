@@ -568,6 +568,7 @@ pass:
             If CheckLohnAbgerechnet(dateStart) = True Then
                 MsgBox("Der Monat " & DateAndTime.MonthName(Month(dateStart)) & " ist bereits lohnrelevant abgerechnet, es kann nicht gebucht werden!")
                 DeleteandReload()
+                boolFortschreiben = False
                 Exit Sub
             End If
 
