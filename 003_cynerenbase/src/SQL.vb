@@ -673,13 +673,13 @@ Public Class SQL
         If Timeout > 0 Then SQLCmd.CommandTimeout = Timeout
 
         Try
-            drSQL = SQLCmd.ExecuteReader()
+            drSQL = If(weOpened, SQLCmd.ExecuteReader(CommandBehavior.CloseConnection), SQLCmd.ExecuteReader())
             SQLCmd.Dispose()
         Catch ex As Exception
             lastError = ex
             Return Nothing
         Finally
-            If weOpened Then Conn_SQL.Close()
+            If weOpened AndAlso drSQL Is Nothing Then Conn_SQL.Close()
         End Try
 
         Return drSQL
