@@ -796,6 +796,7 @@ Public Class SafeUpload
                 IO.File.AppendAllText(strLogPath, Environment.NewLine & strText)
             Else
                 CreateLog()
+                IO.File.AppendAllText(strLogPath, Environment.NewLine & strText)
             End If
         Catch ex As Exception
 
