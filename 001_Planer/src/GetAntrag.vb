@@ -46,6 +46,9 @@ Module getAntrag
     Public Sub drawAntraege()
         ' Hidden while rebuilt and shown again at the end.
         PanelAntrag.Visible = False
+        Do While PanelAntrag.Controls.Count > 0
+            PanelAntrag.Controls(0).Dispose()
+        Loop
         PanelAntrag.Controls.Clear()
         Dim test As CustomListEntry2
         For Each Antrag As ArrayList In arrayAntraege
