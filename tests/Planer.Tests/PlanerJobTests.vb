@@ -228,6 +228,24 @@ Public Class PlanerJobTests
     End Sub
 
     <Fact>
+    Public Sub C_Search_TwoColumns_WithANotTerm()
+        ' Pers Nr containing "12" and a name that does not contain "Muster", typed into the search row.
+        Dim intSuche = intFirstRowINdex - 1
+        Try
+            grid(0, intSuche).Value = "12"
+            grid(1, intSuche).Value = "<>Muster"
+            Suche.Search(fx.Form, New KeyEventArgs(Keys.Shift))
+            Dim listSichtbar = arrayRowSearch.Cast(Of Integer).Select(Function(r) CStr(grid(1, r).Value)).ToList()
+            Assert.Equal(2, listSichtbar.Count)
+            Assert.DoesNotContain("Muster Max", listSichtbar)
+        Finally
+            grid(0, intSuche).Value = "Suche..."
+            grid(1, intSuche).Value = "Suche..."
+            Suche.Search(fx.Form, New KeyEventArgs(Keys.Shift))
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub D_Recalculation_UpdatesTheBalanceColumns()
         ' A booking written elsewhere; "recalculate all" brings the overtime balance 4 - 8 = -4.
         Dim strTag = fx.Tag(7, 1, 0, "yyyyMMdd") ' July's first Monday
