@@ -174,6 +174,11 @@ Public Class ReportDataTests
         Using conn = cyneren.base.SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, Functions.strActSQLUser, "", 5, True)
             Assert.Equal("", cyneren.base.SQL.GetSingleStringFromSQL("SELECT name FROM sys.objects WHERE name LIKE 'tmptblTeleReportBy%'", conn))
         End Using
+
+        ' The preview builds the document again (e.g. after a page setup change): the procedure fills the tables anew.
+        rpt.CreateDocument()
+        rpt.ExportToPdf(Path.Combine(Ordner, "Tele2.pdf"))
+        Assert.Contains("K 101", PdfText(Path.Combine(Ordner, "Tele2.pdf")))
     End Sub
 
 End Class
