@@ -36,12 +36,15 @@ Partial Public Class rptTeleReportFilterByStreet
                 ds.ConnectionOptions.DbCommandTimeout = 600
             End If
         Next
+    End Sub
 
+    Private Sub FillTempTables()
         Try
             Using sqlConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, False, True, Nothing, -1)
                 sqlConn.Open()
-                ' This must run before DataSourceDemanded, because the queries there select from
-                ' the tables this procedure fills.
+                ' This runs at the start of DataSourceDemanded, because the queries there select
+                ' from the tables this procedure fills, also for a rebuilt document after AfterPrint
+                ' dropped them.
                 Using cmd As New SqlCommand("tele_Report_getData_filterReportBystreet", sqlConn)
                     cmd.CommandType = CommandType.StoredProcedure
                     cmd.CommandTimeout = 120
@@ -89,6 +92,7 @@ Partial Public Class rptTeleReportFilterByStreet
     End Sub
 
     Private Sub rptTeleReportFilterByStreet_DataSourceDemanded(sender As Object, e As EventArgs) Handles Me.DataSourceDemanded
+        FillTempTables()
         Me.DataSource.ConnectionParameters = ReportconnectionParameters
         Dim sqlConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, False, True, Nothing, -1)
         ' Modify the SQL for each query based on strTableName

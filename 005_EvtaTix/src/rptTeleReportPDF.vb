@@ -47,10 +47,12 @@ Partial Public Class rptTeleReportPDF
                 ds.ConnectionOptions.DbCommandTimeout = 600
             End If
         Next
+    End Sub
 
+    Private Sub FillTempTables()
         Try
             ' The tables must exist before DataSourceDemanded selects from them, so the procedure
-            ' runs here in the constructor.
+            ' runs at its start, also for a rebuilt document after AfterPrint dropped them.
             Using sqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, False, True, Nothing, -1)
                 sqlConnection.Open()
                 Using sqlCommand As New SqlCommand(strStoredProcedure, sqlConnection)
@@ -114,6 +116,7 @@ Partial Public Class rptTeleReportPDF
 
     'Methode DataSourceDemanded (stellt die SQL-String zusammen)
     Private Sub rptTeleReportPDF_DataSourceDemanded(sender As Object, e As EventArgs) Handles Me.DataSourceDemanded
+        FillTempTables()
         ' Verbindungsparameter festlegen
         DataSource.ConnectionParameters = ReportconnectionParameters
         ' Verbindung aufbauen

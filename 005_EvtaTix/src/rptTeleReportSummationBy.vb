@@ -19,8 +19,8 @@ Partial Public Class rptTeleReportSummationBy
     Private strTableName3 As String = "tmptblTeleReportSummationBy3_" & lngDBObjectID & "_" & lngActUserID
     Private strStoredProcedure As String
     ''' <summary>
-    ''' The procedure runs here in the constructor, so the tables exist before DataSourceDemanded
-    ''' selects from them.
+    ''' The procedure runs at the start of DataSourceDemanded (FillTempTables), so the tables exist
+    ''' before it selects from them, also for a rebuilt document after AfterPrint dropped them.
     ''' </summary>
     Public Sub New()
         ' Only IDs 179 to 182 set a procedure. Any other ID leaves the name Nothing, and the call
@@ -46,7 +46,9 @@ Partial Public Class rptTeleReportSummationBy
                 Cntrl.ConnectionOptions.DbCommandTimeout = 600
             End If
         Next
+    End Sub
 
+    Private Sub FillTempTables()
         ' Failures are written to the console and passed on, so the report is not built without
         ' its tables.
         Try
@@ -125,6 +127,7 @@ Partial Public Class rptTeleReportSummationBy
     End Sub
 
     Private Sub rptTeleReportSummationBy_DataSourceDemanded(sender As Object, e As EventArgs) Handles Me.DataSourceDemanded
+        FillTempTables()
         DataSource.ConnectionParameters = ReportconnectionParameters
         Dim cn As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False, True, Nothing, -1)
         Dim strQueryBasic1 = $"SELECT * FROM {strTableName1};"
