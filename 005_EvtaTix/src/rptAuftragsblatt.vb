@@ -70,6 +70,8 @@ Partial Public Class rptAuftragsblatt
             Dim lngID As Long
             If Long.TryParse(Trim(strID), lngID) Then lstIDs.Add(lngID.ToString())
         Next
+        ' With no valid ID, IN (NULL) keeps the statement valid and matches no rows.
+        If lstIDs.Count = 0 Then lstIDs.Add("NULL")
 
         command = "Select vw_Aufträge_ohne_Prüftermine.AuftragsErinnID, vw_Aufträge_ohne_Prüftermine.Auftrag As Auftragstext, "
         command = command & " vw_Aufträge_ohne_Prüftermine.MerkDatum, vw_Aufträge_ohne_Prüftermine.ErstelltVon, vw_Aufträge_ohne_Prüftermine.ErstelltName, vw_Aufträge_ohne_Prüftermine.AuftragsDatum, "
