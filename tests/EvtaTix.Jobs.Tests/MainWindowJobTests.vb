@@ -30,6 +30,7 @@ Public Class MainWindowJobTests
         Assert.Contains("Schlagloch Hauptstraße", strText)
         Assert.Contains("A-17", strText)
         Assert.Contains("119", strText)            ' 100 net + 19 % VAT
+        Assert.Contains("Schlagloch Hauptstraße", strText.Split(vbFormFeed).First(Function(s) s.Contains("Auftrag Nr. 4711")))   ' the heading on its order's page
     End Sub
 
     ' 999 with open jobs in OutputMode 2: each job's invoice as PDF in Desktop\E-Rechnungen_<time>, its XML beside it,
