@@ -329,7 +329,7 @@ Partial Class rptAuftragKostenaufstellung
         Me.GroupHeaderBand1.GroupFields.AddRange(New DevExpress.XtraReports.UI.GroupField() {New DevExpress.XtraReports.UI.GroupField("AuftragsErinnID", DevExpress.XtraReports.UI.XRColumnSortOrder.Ascending)})
         Me.GroupHeaderBand1.HeightF = 73.025!
         Me.GroupHeaderBand1.Name = "GroupHeaderBand1"
-        Me.GroupHeaderBand1.PageBreak = DevExpress.XtraReports.UI.PageBreak.AfterBand
+        Me.GroupHeaderBand1.PageBreak = DevExpress.XtraReports.UI.PageBreak.BeforeBand
         '
         'XrLabel11
         '

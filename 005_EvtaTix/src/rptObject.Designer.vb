@@ -177,7 +177,7 @@ Partial Class rptObject
         Me.GroupHeaderObjectnummer.HeightF = 371.2004!
         Me.GroupHeaderObjectnummer.Level = 1
         Me.GroupHeaderObjectnummer.Name = "GroupHeaderObjectnummer"
-        Me.GroupHeaderObjectnummer.PageBreak = DevExpress.XtraReports.UI.PageBreak.AfterBand
+        Me.GroupHeaderObjectnummer.PageBreak = DevExpress.XtraReports.UI.PageBreak.BeforeBandExceptFirstEntry
         '
         'lblDoppelpfeil
         '
