@@ -28,13 +28,16 @@ Public Class subrptObjectCurrent
         strSQL += " INNER JOIN dbo.tblObjectKontrollRelation tblObjectKontrollRelation ON(tblObjectKontrollRelation.ObjectKontrollID=tblObjectKontrolle.ObjectKontrollID))"
         strSQL += " INNER JOIN dbo.vw_Flexi" & strPARViewName & "_" & intPARClientID & " vw_Flexi" & strPARViewName & "_" & intPARClientID & " ON(vw_Flexi" & strPARViewName & "_" & intPARClientID & ".ObjectID=tblObjectKontrolle.ObjectID))"
         strSQL += " INNER JOIN dbo.vw_ObjectValuesUebersetzt vw_ObjectValuesUebersetzt ON(vw_ObjectValuesUebersetzt.ObjectKontrollDetailID=tblObjectKontrollRelation.ObjectkontrollDetailID))"
-        strSQL += " INNER JOIN tmptblFlexiFilterIDUser ON tblObjectKontrolle.ObjectID=tmptblFlexiFilterIDUser.FlexiFilterPK"
+        strSQL += " INNER JOIN tmptblFlexiFilterIDUser ON tblObjectKontrolle.ObjectID=tmptblFlexiFilterIDUser.FlexiFilterPK AND tmptblFlexiFilterIDUser.UserID=@UserID"
         ' isActual=1 keeps only the current generation's values.
         strSQL += " WHERE((tblObjectKontrollRelation.isActual=1) AND (vw_ObjectValuesUebersetzt.ObjectKontrollCategoryID IN (" & String.Join(",", lstCategoryIDs) & ")));"
 
         ' The aliases must match what the designer bindings, grouping and sort use:
         ' LabelBeschriftung, Val, Generation, KontrollDatum, SortCategory, TabIndex, ObjectID.
         DirectCast(DataSource.Queries(0), DevExpress.DataAccess.Sql.CustomSqlQuery).Sql = strSQL
+        ' Only the running user's filter rows, so another user's pick of the same object does not repeat its values.
+        DataSource.Queries(0).Parameters.Clear()
+        DataSource.Queries(0).Parameters.Add(New DevExpress.DataAccess.Sql.QueryParameter("UserID", GetType(Long), lngActUserID))
         ' FilterString then narrows these rows to subrptObjectID.
         DataSource.Fill()
 

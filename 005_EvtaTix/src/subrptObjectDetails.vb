@@ -269,7 +269,7 @@ Public Class subrptObjectDetails
         sqlQuery = sqlQuery & " LEFT JOIN tblFieldValue ON tblObjectKontrolle.ObjectKontrollArtID=tblFieldValue.FieldValueID)"
         sqlQuery = sqlQuery & " INNER JOIN vw_ObjectValuesUebersetzt ON tblObjectKontrollRelation.ObjectkontrollDetailID=vw_ObjectValuesUebersetzt.ObjectKontrollDetailID"
         ' Only objects listed in the filter table are returned.
-        sqlQuery = sqlQuery & " INNER JOIN tmptblFlexiFilterIDUser ON tblObjectKontrolle.ObjectID=tmptblFlexiFilterIDUser.FlexiFilterPK"
+        sqlQuery = sqlQuery & " INNER JOIN tmptblFlexiFilterIDUser ON tblObjectKontrolle.ObjectID=tmptblFlexiFilterIDUser.FlexiFilterPK AND tmptblFlexiFilterIDUser.UserID=@UserID"
         ' only numeric category IDs are placed into the statement
         Dim categoryIds As New List(Of String)
         ' Blank and non-numeric parts are dropped, so "3, x,12" becomes "3,12".
@@ -287,6 +287,9 @@ Public Class subrptObjectDetails
 
 
         CType(DataSource.Queries(0), CustomSqlQuery).Sql = sqlQuery
+        ' Only the running user's filter rows, so another user's pick of the same object does not repeat its values.
+        DataSource.Queries(0).Parameters.Clear()
+        DataSource.Queries(0).Parameters.Add(New QueryParameter("UserID", GetType(Long), lngActUserID))
         ' Fill must come after the Sql is replaced, or the query stored in the resources runs
         ' instead.
         DataSource.Fill()
