@@ -24,7 +24,7 @@ Public Class BerichtsdatenTests
         Sql("INSERT INTO dbo.tblObjectPhoto (ObjectKontrollID, relativPath, FileType, Extension, isDeleted) VALUES (1, 'B1', 'Photo', 'jpg', 0)")
         Sql("INSERT INTO dbo.tblDragAndDrop (AreaID, ID, FullPath, FileType) VALUES (11, 1, '/srv/be/aufgabe.jpg', 'Photo')")
         Sql("EXEC dbo.KatasterFlexi_Update @p0", 1)
-        Sql("INSERT INTO dbo.tmptblFlexiFilterIDUser (UserID, FlexiFilterPK, FlexiFilterModul) VALUES (7, 1, 'Kataster-Bruecken')")
+        Sql("INSERT INTO dbo.tmptblFlexiFilterIDUser (UserID, FlexiFilterPK, FlexiFilterModul) VALUES (7, 1, 'Kataster-Bruecken'), (8, 1, 'Kataster-Bruecken')")     ' user 8 picked it too
         Functions.strPARModule = "Kataster-Bruecken"
         Functions.strPARViewName = "Bruecken"
         Functions.strPARReport = "Objekthistorie"
@@ -37,6 +37,7 @@ Public Class BerichtsdatenTests
         Assert.Contains("4242", strText)
         Assert.Contains("Zustand", strText)
         Assert.Contains("Risse im Widerlager", strText)
+        Assert.Equal(2, strText.Split({vbLf}, StringSplitOptions.None).Count(Function(z) z = "Risse im Widerlager"))    ' current value, value of its control: once each
         Dim bilder = CType(rpt.XrSubreport1.ReportSource, subrptPictures)
         Assert.Equal("/srv/be/KE\StadtMuster\Bilder\B1\000001O.jpg", bilder.XrPictureBox1.ImageUrl)
 
