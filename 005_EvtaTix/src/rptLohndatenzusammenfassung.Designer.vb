@@ -184,7 +184,7 @@ Partial Class rptLohndatenzusammenfassung
         '
         Me.GroupHeaderBand3.Controls.AddRange(New DevExpress.XtraReports.UI.XRControl() {Me.XrLabel16, Me.XrLabel15, Me.XrLabel2, Me.XrLabel1, Me.XrLabel9, Me.XrLabel8, Me.XrLabel7})
         Me.GroupHeaderBand3.Dpi = 254.0!
-        Me.GroupHeaderBand3.GroupFields.AddRange(New DevExpress.XtraReports.UI.GroupField() {New DevExpress.XtraReports.UI.GroupField("Vor_Nachname", DevExpress.XtraReports.UI.XRColumnSortOrder.Ascending)})
+        Me.GroupHeaderBand3.GroupFields.AddRange(New DevExpress.XtraReports.UI.GroupField() {New DevExpress.XtraReports.UI.GroupField("Vor_Nachname", DevExpress.XtraReports.UI.XRColumnSortOrder.Ascending), New DevExpress.XtraReports.UI.GroupField("PersNr", DevExpress.XtraReports.UI.XRColumnSortOrder.Ascending)})
         Me.GroupHeaderBand3.HeightF = 301.2083!
         Me.GroupHeaderBand3.Level = 4
         Me.GroupHeaderBand3.Name = "GroupHeaderBand3"
@@ -440,7 +440,7 @@ Partial Class rptLohndatenzusammenfassung
         'GroupHeaderBand4
         '
         Me.GroupHeaderBand4.Dpi = 254.0!
-        Me.GroupHeaderBand4.GroupFields.AddRange(New DevExpress.XtraReports.UI.GroupField() {New DevExpress.XtraReports.UI.GroupField("Vor_Nachname", DevExpress.XtraReports.UI.XRColumnSortOrder.Ascending)})
+        Me.GroupHeaderBand4.GroupFields.AddRange(New DevExpress.XtraReports.UI.GroupField() {New DevExpress.XtraReports.UI.GroupField("Vor_Nachname", DevExpress.XtraReports.UI.XRColumnSortOrder.Ascending), New DevExpress.XtraReports.UI.GroupField("PersNr", DevExpress.XtraReports.UI.XRColumnSortOrder.Ascending)})
         Me.GroupHeaderBand4.HeightF = 0.0!
         Me.GroupHeaderBand4.Level = 3
         Me.GroupHeaderBand4.Name = "GroupHeaderBand4"
