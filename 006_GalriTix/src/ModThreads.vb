@@ -250,7 +250,7 @@ Module ModThreads
             Dim KatasterIDFilter As String = ""
             strSQL = "SELECT ForeignKey, [User], State
             FROM tblGISKartenInfos
-            WHERE (Modul = 'Kataster') AND (ClientID = " & lngActClientID & ") AND ([User] = @User) OR (State = 'public')"
+            WHERE (Modul = 'Kataster') AND (ClientID = " & lngActClientID & ") AND (([User] = @User) OR (State = 'public'))"
 
             myCmd = New SqlClient.SqlCommand(strSQL, conn_SQL)
             myCmd.Parameters.AddWithValue("@User", Environment.UserName)
