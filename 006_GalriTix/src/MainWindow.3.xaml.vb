@@ -162,7 +162,7 @@ Partial Public Class MainWindow
                 rd_EndDate.Close()
 
                 'Aktuell jüngstes Datum
-                If dtmEndLast.ToString = "01.01.0001 00:00:00" Then
+                If dtmEndLast = Date.MinValue Then
                     dtmEndLast = EndDate
                 ElseIf EndDate > dtmEndLast Then
                     dtmEndLast = EndDate
