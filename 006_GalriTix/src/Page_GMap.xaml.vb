@@ -53,8 +53,7 @@ Public Class Page_GMap
             myMapView.Map = Maps
 
             Dim Home As New Esri.ArcGISRuntime.Geometry.MapPoint(1041616.96085587, 6678853.73554067)
-            myMapView.SetViewpointCenterAsync(Home)
-            myMapView.SetViewpointScaleAsync(7844585.592301898)
+            myMapView.SetViewpoint(New Viewpoint(Home, 7844585.592301898))
             ScaleLine.MapView = myMapView
 
             'Lese Offline Karten einlesen

@@ -169,11 +169,9 @@ Partial Public Class Page_GMap
         ' restores into the 2D view.
         If strActBasemap.ToLower = "openstreetmap" Or tmp3D = True Then
             If tmp3D Then
-                myMapView.SetViewpointCenterAsync(PointCenter3D)
-                myMapView.SetViewpointScaleAsync(doubScale3D)
+                myMapView.SetViewpoint(New Viewpoint(DirectCast(PointCenter3D, MapPoint), doubScale3D))
             Else
-                myMapView.SetViewpointCenterAsync(PointCenter)
-                myMapView.SetViewpointScaleAsync(doubScale)
+                myMapView.SetViewpoint(New Viewpoint(DirectCast(PointCenter, MapPoint), doubScale))
             End If
         Else
             If bool3D Then
@@ -194,9 +192,7 @@ Partial Public Class Page_GMap
                     Member_Page_Gmap.MySceneView.SetViewpointCameraAsync(cameraTarget, span)
                 End If
             Else
-                ' Order matters: scale is set before centre here, the reverse of the branch above.
-                myMapView.SetViewpointScaleAsync(doubScale)
-                myMapView.SetViewpointCenterAsync(PointCenter)
+                myMapView.SetViewpoint(New Viewpoint(DirectCast(PointCenter, MapPoint), doubScale))
             End If
         End If
 
