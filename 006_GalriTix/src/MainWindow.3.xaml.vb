@@ -425,11 +425,12 @@ Partial Public Class MainWindow
                                 Do While Member_Page_Gmap.myMapView.Map.LoadStatus = Esri.ArcGISRuntime.LoadStatus.Loading
                                     System.Windows.Forms.Application.DoEvents()
                                 Loop
-                                Member_Page_Gmap.myMapView.SetViewpointGeometryAsync(lay.Extent, 200)
 
                                 'Set fixed Zoomfactor for bad-zooming legend during tracking -> Only if graphicslayer is a point, a line has a zeromeasurement for width/height (see below)
                                 If lay.Extent.Height = 0 Then
-                                    Member_Page_Gmap.myMapView.SetViewpointScaleAsync(5000)
+                                    Member_Page_Gmap.myMapView.SetViewpointAsync(New Viewpoint(lay.Extent.GetCenter(), 5000))
+                                Else
+                                    Member_Page_Gmap.myMapView.SetViewpointGeometryAsync(lay.Extent, 200)
                                 End If
                             End If
                         Else
