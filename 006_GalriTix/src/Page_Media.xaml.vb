@@ -185,7 +185,7 @@ Public Class Page_Media
                             For Each sFile In My.Computer.FileSystem.GetFiles(strFolder)
 
                                 'Dateien durchlaufen bis der jewaillige check durchgelassen wird
-                                If InStr(Split(sFile, "\")(Split(sFile, "\").Count - 1), lngPrimaryKey) Then
+                                If System.Text.RegularExpressions.Regex.IsMatch(Split(sFile, "\")(Split(sFile, "\").Count - 1), "(?<!\d)0*" & lngPrimaryKey & "(?!\d)") Then
                                     strExtension = Microsoft.VisualBasic.Right(sFile.ToString, Len(sFile.ToString) - InStrRev(sFile.ToString, ".") + 1)
 
                                     Select Case strFileName
