@@ -63,6 +63,7 @@ Public Class UC_TextboxNumbers
             For i As Integer = 0 To lstBrdToolTips.Count - 1
                 GrTextboxNumbers.Children.Remove(lstBrdToolTips(i))
             Next
+            lstBrdToolTips.Clear()
         End If
     End Sub
 

@@ -46,6 +46,7 @@ Public Class UC_TextboxPassword
             For c As Integer = 0 To lstBrdToolTips.Count - 1
                 GrTextboxPassword.Children.Remove(lstBrdToolTips(c))
             Next
+            lstBrdToolTips.Clear()
         End If
     End Sub
 

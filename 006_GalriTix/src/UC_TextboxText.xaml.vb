@@ -54,6 +54,7 @@ Public Class UC_TextboxText
             For c As Integer = 0 To lstBrdToolTips.Count - 1
                 GrTextboxText.Children.Remove(lstBrdToolTips(c))
             Next
+            lstBrdToolTips.Clear()
         End If
 
     End Sub
