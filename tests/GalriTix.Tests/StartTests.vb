@@ -62,4 +62,19 @@ Public Class StartTests
         DeleteCynerenParameter()
         Assert.Equal(2, CInt(D.Sql("SELECT COUNT(*) FROM tblGISKartenInfos")))
     End Sub
+
+    <Fact>
+    Public Sub Start_ohne_Auftragszeilen_des_Mandanten_laedt_weiter()
+        ' The own user's order map row lies under another client only: the start loads no orders and goes on.
+        Dim Anderer = D.Sql("INSERT INTO tblClient (Client, ClientDescription) VALUES (@p0, @p1); SELECT SCOPE_IDENTITY()", "Nord", "Nordstadt")
+        lngActClientID = CLng(D.Sql("INSERT INTO tblClient (Client, ClientDescription) VALUES (@p0, @p1); SELECT SCOPE_IDENTITY()", "Süd", "Südstadt"))
+        Dim KartInfoID = D.Sql("INSERT INTO tblGISKartenInfos (ClientID, ForeignKey, [User], [State], Title, Modul) VALUES (@p0, 1, @p1, 'private', @p2, @p2); SELECT SCOPE_IDENTITY()", Anderer, D.Benutzer, "Aufträge")
+        Try
+            DataTable_Aufträge = Nothing
+            Thread_FillStartParameter()
+            Assert.Null(DataTable_Aufträge)
+        Finally
+            D.Sql("DELETE FROM tblGISKartenInfos WHERE KartInfoID = @p0", KartInfoID)
+        End Try
+    End Sub
 End Class
