@@ -239,7 +239,7 @@ Partial Public Class UC_Map
                     btnSketchSave_Save.Visibility = Visibility.Collapsed
                 Case "Measure_Area"
                     sktCreationMode = Esri.ArcGISRuntime.UI.SketchCreationMode.Polygon
-                    Me.myMapView.SketchEditor.Style.LineSymbol = New SimpleFillSymbol(SimpleFillSymbolStyle.DiagonalCross, Drawing.Color.Red, New SimpleLineSymbol(SimpleLineSymbolStyle.DashDot, Drawing.Color.Red, 3))
+                    Me.myMapView.SketchEditor.Style.FillSymbol = New SimpleFillSymbol(SimpleFillSymbolStyle.DiagonalCross, Drawing.Color.Red, New SimpleLineSymbol(SimpleLineSymbolStyle.DashDot, Drawing.Color.Red, 3))
                     boolUseSlowMode = False
                     btnSketchSave_Save.Visibility = Visibility.Collapsed
                 Case "Cut_Line"
