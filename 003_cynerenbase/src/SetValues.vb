@@ -73,12 +73,9 @@ Public Class SetValues
     Public Shared Sub SetComboSource_Personaldaten(ByVal cbo As ComboBox, ByVal Tag As String, ByVal strDisplayMemberPath As String, ByVal strSelectedValuePath As String,
                                                    ByVal lngClientID As Long, Conn_SQL As SqlConnection, Optional strPersonengruppe As String = "Personal", Optional GueltigVon As DateTime = Nothing, Optional GueltigBis As DateTime = Nothing)
 
-        ' Omitted dates arrive as DateTime.MinValue and are replaced with the current time. The
-        ' check compares the text of MinValue, so it depends on the current culture's date format.
-        ' The two strings cover dd.MM.yyyy and dd.MM.yy; under any other format the date stays
-        ' 01.01.0001.
-        If GueltigVon.ToString = "01.01.0001 00:00:00" Or GueltigVon.ToString = "01.01.01 00:00:00" Then GueltigVon = Now
-        If GueltigBis.ToString = "01.01.0001 00:00:00" Or GueltigBis.ToString = "01.01.01 00:00:00" Then GueltigBis = Now
+        ' Omitted dates arrive as DateTime.MinValue and are replaced with the current time.
+        If GueltigVon = DateTime.MinValue Then GueltigVon = Now
+        If GueltigBis = DateTime.MinValue Then GueltigBis = Now
 
         ' Several groups can be passed in one string, separated by ','. For example
         ' "Personal','Extern" is split, each piece gets its quotes doubled, and the join gives IN
