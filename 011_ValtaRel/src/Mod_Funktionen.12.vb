@@ -73,7 +73,7 @@ Partial Module Mod_Funktionen
         End If
 
         'Prüfen, ob Preishistorie gefüllt wurde und die Preise aktualisieren
-        If dateDatumPreis.ToShortDateString <> "01.01.0001" Then
+        If dateDatumPreis.Date <> Date.MinValue Then
             'Werte für die SQL-Anweisung absichern
             Dim strIDSql As String = Replace(strIDValue, "'", "''")
             ' Commas become dots so German input such as "12,50" parses as 12.50 under the

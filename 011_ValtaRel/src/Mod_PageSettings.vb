@@ -1225,9 +1225,8 @@ Exit_Function:
                 Dim strPersNr As String = Mod_Funktionen.DicMainPages(Mod_Funktionen.lngActDBObjectID).GetPersNr
                 Dim lngKundennummer As Long = Mod_Funktionen.DicMainPages(Mod_Funktionen.lngActDBObjectID).GetKundennummer
 
-                ' This compares against the text form of Date.MinValue, which matches only under a
-                ' day.month.year culture such as de-DE.
-                If datDate.ToShortDateString = "01.01.0001" Then
+                ' A date left empty is Date.MinValue.
+                If datDate.Date = Date.MinValue Then
                     UC.boolError = True
                     UC.strError = "Um einen Auftrag anlegen zu können, muss zuerst ein Datum eingetragen werden."
                 End If
