@@ -429,7 +429,7 @@ Public Class ClsDynamicContextMenu
                     ' Orders without coordinates take X and Y from tblTeleGPS. Rows that are still
                     ' null after this are removed by the next statement, so the viewer gets no
                     ' Aufträge marker without coordinates.
-                    strSQLString = "UPDATE tblGISKartenInfos INNER JOIN (tblAuftragserinnerung LEFT JOIN tblTeleGPS ON tblAuftragserinnerung.TeleEinsatzID = tblTeleGPS.TeleGPSID) ON tblGISKartenInfos.ForeignKey = tblAuftragserinnerung.AuftragsErinnID SET tblGISKartenInfos.Breitengrad = [tblTeleGPS].[X], tblGISKartenInfos.Laengengrad = [tblTeleGPS].[Y]"
+                    strSQLString = "UPDATE tblGISKartenInfos SET Breitengrad = [tblTeleGPS].[X], Laengengrad = [tblTeleGPS].[Y] FROM tblGISKartenInfos INNER JOIN (tblAuftragserinnerung LEFT JOIN tblTeleGPS ON tblAuftragserinnerung.TeleEinsatzID = tblTeleGPS.TeleGPSID) ON tblGISKartenInfos.ForeignKey = tblAuftragserinnerung.AuftragsErinnID"
                     strSQLString = strSQLString & " WHERE (((tblGISKartenInfos.Breitengrad) Is Null) AND ((tblGISKartenInfos.Laengengrad) Is Null))"
                     Try
                         ExecuteSQLString(strSQLString, conn, 0, Nothing)
