@@ -90,8 +90,8 @@ Public Class MainPage_Auftragsmanager
             base.clsGEO.SetGPSFromMKAuftraege(SQLConn)
 
             ' Must run after FillLstStatus and before SetWeitergereicht and SetZurückgereicht.
-            ' Those two look up each order's status in DicAuftragsstatus, and a missing key
-            ' throws.
+            ' Those two look up each order's status in DicAuftragsstatus; a missing key leaves
+            ' the element without a colour.
             FillDDBStatus(SQLConn)
 
             ' These three open their own connections, and SQLConn is not passed to them.
@@ -972,11 +972,11 @@ Public Class MainPage_Auftragsmanager
                     While SQLReader.Read
                         Dim lngAuftragID As Long = SQLReader("AuftragsErinnID")
                         Dim strAuftrag As String = SQLReader("Auftrag")
-                        Dim strAuftragsstatus As String = SQLReader("Auftragsstatus")
+                        Dim strAuftragsstatus As String = If(IsDBNull(SQLReader("Auftragsstatus")), "", CStr(SQLReader("Auftragsstatus")))
                         Dim UC_Auftrag As New UC_ElementAssigned With {
                             .UC_Title = "Auftrag " & lngAuftragID,
                             .UC_SubTitle = strAuftrag,
-                            .UC_ElementBackground = DicAuftragsstatus(strAuftragsstatus),
+                            .UC_ElementBackground = If(DicAuftragsstatus.ContainsKey(strAuftragsstatus), DicAuftragsstatus(strAuftragsstatus), Nothing),
                             .Margin = New Thickness(0, 2.5, 0, 2.5),
                             .UC_SubTitleWrap = TextWrapping.NoWrap,
                             .UC_IsEditDDBVisibility = Visibility.Visible,
