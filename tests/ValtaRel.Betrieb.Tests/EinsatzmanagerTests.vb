@@ -31,6 +31,18 @@ Public Class EinsatzmanagerTests
         Assert.Equal({e2}, Defekt.Rows.Cast(Of DataRow).Select(Function(x) CLng(x("TeleEinsatzID"))).ToArray())
     End Sub
 
+    ''' <summary>A stretch over midnight of New Year's Eve counts like any other (it lies less than a year apart).</summary>
+    <Fact>
+    Public Sub Strecke_ueber_den_Jahreswechsel()
+        Dim e = Zeile("dbo.tblTeleEinsatz", "ClientID", NeuerMandant(), "Year", 2025, "Von", #12/31/2025 11:59:50 PM#, "Dauer", 0, "Distanz", 0, "Standzeit", 0)
+        Dim g = {#12/31/2025 11:59:50 PM#, #1/1/2026 12:00:10 AM#}.Select(Function(z) Zeile("dbo.tblTeleGPS", "TeleEinsatzID", e, "Zeitstempel", z)).ToArray()
+        Zeile("dbo.tblTeleEinsatzZeit", "TeleEinsatzID", e, "VonTeleGPSID", g(0), "BisTeleGPSID", g(1), "Distanz", 0.5, "Standzeit", 0)
+        Abfrage(Anweisung("MainPage_Einsatzmanager.xaml.vb", "DECLARE @transactionName"))
+        Dim r = Abfrage("SELECT Bis, Dauer FROM dbo.tblTeleEinsatz WHERE TeleEinsatzID = @e", "@e", e).Rows(0)
+        Assert.Equal(#1/1/2026 12:00:10 AM#, CDate(r("Bis")))
+        Assert.Equal(20.0, CDbl(r("Dauer")))
+    End Sub
+
     <Fact>
     Public Sub Einsatzstatus_in_die_Statustabelle()
         Dim e = Zeile("dbo.tblTeleEinsatz", "ClientID", NeuerMandant(), "Year", lngActYear)
