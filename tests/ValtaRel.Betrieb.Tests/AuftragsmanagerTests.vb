@@ -76,6 +76,22 @@ Public Class AuftragsmanagerTests
         Assert.Contains("Datensatz gespeichert", lstStatusInfos)
     End Sub
 
+    ''' <summary>"Speichern und Neu" that saves nothing (no save rights) keeps what was typed.</summary>
+    <Fact>
+    Public Sub Speichern_und_Neu_ohne_Speichern_behaelt_die_Eingabe()
+        NeuerMandant()
+        Auftrag(lngActClientID, "Rohrbruch")
+        Dim p As New MainPage_Auftragsmanager
+        Innen(p.UC_Auftragsbeschreibung).Text = "Rohrbruch Hauptstraße"
+        boolAdminMode = False
+        Try
+            Rufe(p, "btnSaveAndNext_Click", Nothing, New System.Windows.RoutedEventArgs)
+        Finally
+            boolAdminMode = True
+        End Try
+        Assert.Equal("Rohrbruch Hauptstraße", Innen(p.UC_Auftragsbeschreibung).Text)
+    End Sub
+
     <Fact>
     Public Sub Bebuchter_Auftrag_behaelt_Abrechnungsdaten()
         NeuerMandant()
