@@ -629,23 +629,24 @@ Public Class MainPage_Schadenmanager
     End Sub
 
     ''' <summary>
-    ''' Reads the first sensor record after the given point in the current mission, together with a
+    ''' Reads the first sensor record after the given point in the point's own mission, together with a
     ''' remark from the same mission. Values are filled only for entries whose item 11 is "Stramot".
     ''' </summary>
     Private Sub GetSensorik(ByVal strEinsatztyp As String, ByVal TeleGPSID As Long, ByVal SP As StackPanel, ByVal UC_Sensorik As UC_TeleSensordaten, ByVal UC_Beschreibung As UC_TeleSensordaten)
         Using SQLConn = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             Dim StrSQL As String
+            Dim lngPunktEinsatzID As Long = Telematik.GetTeleEinsatzIDFromTeleGPSID(TeleGPSID, SQLConn)
             'Grundsätzlich immer prüfen, ob Fehler existieren
             StrSQL =
             "Select TOP 1 tblTeleGPSGeraet.TeleGPSID, tblTeleKatalog.Kurzname, Bemerk.TeleBemerkung
             FROM ((tblTeleGPSGeraet LEFT JOIN (SELECT tblTeleGPSGeraet.TeleGPSID, tblTeleBemerkungen.TeleBemerkung 
             FROM ((tblTeleGPSGeraet INNER JOIN tblTeleSensorWert ON tblTeleGPSGeraet.TeleGPSGeraetID = tblTeleSensorWert.TeleGPSGeraetID) INNER JOIN tblTeleGPS ON tblTeleGPSGeraet.TeleGPSID = tblTeleGPS.TeleGPSID) INNER JOIN tblTeleBemerkungen ON tblTeleSensorWert.SensorWert = tblTeleBemerkungen.TeleBemerkID 
             WHERE (((tblTeleSensorWert.TeleSensorID)=159) AND ((tblTeleGPS.TeleEinsatzID)= @TeleEinsatzID)))  AS Bemerk ON tblTeleGPSGeraet.TeleGPSID = Bemerk.TeleGPSID) INNER JOIN tblTeleSensorWert ON tblTeleGPSGeraet.TeleGPSGeraetID = tblTeleSensorWert.TeleGPSGeraetID) INNER JOIN tblTeleKatalog ON tblTeleSensorWert.SensorWert = tblTeleKatalog.TeleKatalogID
-            WHERE (((tblTeleGPSGeraet.TeleGPSID)>@TeleGPSID) AND ((tblTeleSensorWert.TeleSensorID)=158) AND ((tblTeleKatalog.TeleKatalogGruppeID)=5))
+            WHERE (((tblTeleGPSGeraet.TeleGPSID)>@TeleGPSID) AND ((tblTeleSensorWert.TeleSensorID)=158) AND ((tblTeleKatalog.TeleKatalogGruppeID)=5) AND ((tblTeleGPSGeraet.TeleGPSID) IN (SELECT tblTeleGPS.TeleGPSID FROM tblTeleGPS WHERE tblTeleGPS.TeleEinsatzID=@TeleEinsatzID)))
             ORDER BY tblTeleGPSGeraet.TeleGPSID"
 
             Using SQLCommand As New SqlClient.SqlCommand(StrSQL, SQLConn)
-                SQLCommand.Parameters.AddWithValue("@TeleEinsatzID", MainPagePropertys.lngActID)
+                SQLCommand.Parameters.AddWithValue("@TeleEinsatzID", lngPunktEinsatzID)
                 SQLCommand.Parameters.AddWithValue("@TeleGPSID", TeleGPSID)
                 Using SQLDataReader = SQLCommand.ExecuteReader
 
@@ -655,7 +656,7 @@ Public Class MainPage_Schadenmanager
                             ' at least five "|" separated parts.
                             Dim ItemList = DicTeleInfo_Neu.Item(TeleGPSID)
                             If ItemList(11) = "Stramot" Then
-                                Dim listStramotSchaeden = Telematik.GetStramotSchaden(MainPagePropertys.lngActID, TeleGPSID, SQLConn)
+                                Dim listStramotSchaeden = Telematik.GetStramotSchaden(lngPunktEinsatzID, TeleGPSID, SQLConn)
                                 If Not IsNothing(listStramotSchaeden) Then
                                     If listStramotSchaeden.Count > 0 Then
                                         ItemList(8) = Split(listStramotSchaeden(0), "|")(2)
