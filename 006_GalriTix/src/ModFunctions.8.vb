@@ -178,7 +178,7 @@ Partial Friend Module ModFunctions
             FROM ((tblTeleGPSGeraet LEFT JOIN (SELECT tblTeleGPSGeraet.TeleGPSID, tblTeleBemerkungen.TeleBemerkung 
             FROM ((tblTeleGPSGeraet INNER JOIN tblTeleSensorWert ON tblTeleGPSGeraet.TeleGPSGeraetID = tblTeleSensorWert.TeleGPSGeraetID) INNER JOIN tblTeleGPS ON tblTeleGPSGeraet.TeleGPSID = tblTeleGPS.TeleGPSID) INNER JOIN tblTeleBemerkungen ON tblTeleSensorWert.SensorWert = tblTeleBemerkungen.TeleBemerkID 
             WHERE (((tblTeleSensorWert.TeleSensorID)=159) AND ((tblTeleGPS.TeleEinsatzID)= @TeleEinsatzID)))  AS Bemerk ON tblTeleGPSGeraet.TeleGPSID = Bemerk.TeleGPSID) INNER JOIN tblTeleSensorWert ON tblTeleGPSGeraet.TeleGPSGeraetID = tblTeleSensorWert.TeleGPSGeraetID) INNER JOIN tblTeleKatalog ON tblTeleSensorWert.SensorWert = tblTeleKatalog.TeleKatalogID
-            WHERE (((tblTeleGPSGeraet.TeleGPSID)>" & TeleGPSID & ") AND ((tblTeleSensorWert.TeleSensorID)=158) AND ((tblTeleKatalog.TeleKatalogGruppeID)=5))
+            WHERE (((tblTeleGPSGeraet.TeleGPSID)>" & TeleGPSID & ") AND ((tblTeleSensorWert.TeleSensorID)=158) AND ((tblTeleKatalog.TeleKatalogGruppeID)=5) AND ((tblTeleGPSGeraet.TeleGPSID) IN (SELECT tblTeleGPS.TeleGPSID FROM tblTeleGPS WHERE tblTeleGPS.TeleEinsatzID=@TeleEinsatzID)))
             ORDER BY tblTeleGPSGeraet.TeleGPSID"
             lstParams.Add(New SqlParameter("@TeleEinsatzID", strInfoCSV(strInfoCSV.Count - 2)))
 
