@@ -89,7 +89,7 @@ Partial Public Class MainPage_Aufmassübersicht
             btnNew_Click(Nothing, Nothing)
             Mod_Fields.SetFields(MainPagePropertys.strTableIDField, Me, "", MainPagePropertys.lngActID, "", True)
             MainPagePropertys.boolCopy = True
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green", 1, False)
+            ShowStatusInfo("Datensatz kopiert", "Green", 1, False)
         End If
 
     End Sub

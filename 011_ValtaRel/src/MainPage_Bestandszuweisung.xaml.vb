@@ -166,7 +166,7 @@ Partial Public Class MainPage_Bestandszuweisung
             'Set copy boolean
             MainPagePropertys.boolCopy = True
 
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green", 1, False)
+            ShowStatusInfo("Datensatz kopiert", "Green", 1, False)
         End If
     End Sub
 

@@ -71,7 +71,7 @@ Public Class MainPage_Fremdgeraete
             SetFields(MainPagePropertys.strTableIDField, Me, , MainPagePropertys.lngActID, , True)
             MainPagePropertys.boolCopy = True
 
-            ShowStatusInfo("Funktion nicht verfügbar!")
+            ShowStatusInfo("Datensatz kopiert")
 
         End If
 

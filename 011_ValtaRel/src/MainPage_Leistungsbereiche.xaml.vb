@@ -140,7 +140,7 @@ Public Class MainPage_Leistungsbereiche
         btnNew_Click(Nothing, Nothing)
         SetFields(MainPagePropertys.strTableIDField, Me, "", MainPagePropertys.lngActID, "", True)
         MainPagePropertys.boolCopy = True
-        ShowStatusInfo("Funktion nicht verfügbar!", "Green", 1, False)
+        ShowStatusInfo("Datensatz kopiert", "Green", 1, False)
     End Sub
 
     Private Sub btnNew_Click(sender As Object, e As RoutedEventArgs)

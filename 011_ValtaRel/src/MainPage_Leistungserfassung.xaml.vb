@@ -116,7 +116,7 @@ Public Class MainPage_Leistungserfassung
             btnNew_Click(Nothing, Nothing)
             SetFields(MainPagePropertys.strTableIDField, Me, "", MainPagePropertys.lngActID, "", True)
             MainPagePropertys.boolCopy = True
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green")
+            ShowStatusInfo("Datensatz kopiert", "Green")
         End If
     End Sub
 

@@ -143,7 +143,7 @@ Public Class MainPage_Orte
             btnNew_Click(Nothing, Nothing)
             SetFields(MainPagePropertys.strTableIDField, Me, "", MainPagePropertys.lngActID)
             MainPagePropertys.boolCopy = True
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green")
+            ShowStatusInfo("Datensatz kopiert", "Green")
 
         End If
     End Sub

@@ -72,7 +72,7 @@ Public Class MainPage_PWC
 
             MainPagePropertys.boolCopy = True
 
-            Mod_Funktionen.ShowStatusInfo("Funktion nicht verfügbar!", "Green", 1, False)
+            Mod_Funktionen.ShowStatusInfo("Datensatz kopiert", "Green", 1, False)
 
         End If
 

@@ -53,7 +53,7 @@ Partial Public Class MainPage_Prueftermine
 
             MainPagePropertys.boolCopy = True
 
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green", 1, False)
+            ShowStatusInfo("Datensatz kopiert", "Green", 1, False)
 
         End If
     End Sub

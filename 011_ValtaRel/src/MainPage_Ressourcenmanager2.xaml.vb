@@ -270,7 +270,7 @@ Public Class MainPage_Ressourcenmanager2
             ' Fügt Datensatz ein
             SetFields(MainPagePropertys.strTableIDField, Me, "", MainPagePropertys.lngActID, "", True)
             MainPagePropertys.boolCopy = True
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green", 1, False)
+            ShowStatusInfo("Datensatz kopiert", "Green", 1, False)
         End If
     End Sub
 

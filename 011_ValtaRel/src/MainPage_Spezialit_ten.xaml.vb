@@ -417,7 +417,7 @@ Public Class MainPage_Spezialitäten
 
             MainPagePropertys.boolCopy = True
 
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green")
+            ShowStatusInfo("Datensatz kopiert", "Green")
 
         End If
 

@@ -90,7 +90,7 @@ Public Class MainPage_Tourenzuweisung
             SetFields(MainPagePropertys.strTableIDField, Me, , MainPagePropertys.lngActID, , True)
 
             MainPagePropertys.boolCopy = True
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green")
+            ShowStatusInfo("Datensatz kopiert", "Green")
         End If
 
     End Sub

@@ -73,7 +73,7 @@ Public Class MainPage_Unfalldokumentation
             ' Copy muss auf 'True' gesetzt werden, da 'SaveData' die BooleanVariable benötigt
             MainPagePropertys.boolCopy = True
 
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green", 1, False)
+            ShowStatusInfo("Datensatz kopiert", "Green", 1, False)
 
         End If
     End Sub

@@ -122,7 +122,7 @@ Public Class MainPage_Vorlage
             'Neuen Satz kopieren!
             MainPagePropertys.boolCopy = True
 
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green", 1, False)
+            ShowStatusInfo("Datensatz kopiert", "Green", 1, False)
         End If
 
     End Sub
