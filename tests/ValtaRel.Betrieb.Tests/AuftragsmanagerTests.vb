@@ -76,6 +76,19 @@ Public Class AuftragsmanagerTests
         Assert.Contains("Datensatz gespeichert", lstStatusInfos)
     End Sub
 
+    ''' <summary>An order passed on to a higher department without a status is listed; the page still opens.</summary>
+    <Fact>
+    Public Sub Weitergereichter_Auftrag_ohne_Status()
+        Dim c = NeuerMandant()
+        Dim von = Zeile("dbo.tblAuftrGenehmAbteil", "AbteilName", "Bauhof", "ClientID", c)
+        Dim zu = Zeile("dbo.tblAuftrGenehmAbteil", "AbteilName", "Amt", "ClientID", c)
+        Zeile("dbo.tblPersonaldetails", "Pers Nr", "G" & c, "ClientID", c, "Year", lngActYear, "NTUser", strActUsername)
+        Zeile("dbo.tblAuftrBerechtigung", "PersNr", "G" & c, "AbteilID", von, "ClientID", c)
+        Zeile("dbo.tblAuftragserinnerung", "ClientID", c, "Auftrag", "Rohrbruch", "Erledigt", False, "GenehmStatus", 1, "VonAbteilID", von, "ZuAbteilID", zu)
+        Dim p As New MainPage_Auftragsmanager
+        Assert.Equal(1, p.SP_Weitergereicht.Children.Count)
+    End Sub
+
     ''' <summary>"Speichern und Neu" that saves nothing (no save rights) keeps what was typed.</summary>
     <Fact>
     Public Sub Speichern_und_Neu_ohne_Speichern_behaelt_die_Eingabe()
