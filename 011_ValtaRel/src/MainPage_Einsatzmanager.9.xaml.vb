@@ -282,11 +282,11 @@ Partial Public Class MainPage_Einsatzmanager
 
             Try
                 Try
-                    ' Errors from the procedure are ignored. The Finally block still clears the
+                    ' Errors from the procedure are shown. The Finally block still clears the
                     ' marker.
                     objInterop.run("docTelematikRechnung", False, True)
                 Catch ex As Exception
-
+                    MsgBox(ex.Message)
                 End Try
 
             Finally
