@@ -219,8 +219,9 @@ Public Class MainPage_Fremdgeraete
                 ShowStatusInfo("Selektierte Datensätze wurden nicht deaktiviert", "Red")
             End If
 
-            ' Entries are removed from the Merkliste whether or not the save succeeded. The list
+            ' Entries are removed from the Merkliste only when the save succeeded. The list
             ' is reloaded once per removed ID.
+            If lngRes <= 0 Then Exit Sub
             For i = 0 To lstIDs.Count - 1
                 If MainPagePropertys.lstMerkliste.Contains(lstIDs(i)) = True Then
                     MainPagePropertys.lstMerkliste.Remove(lstIDs(i))

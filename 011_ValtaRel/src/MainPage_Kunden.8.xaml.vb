@@ -32,7 +32,8 @@ Partial Public Class MainPage_Kunden
             End If
 
             ' Deactivated IDs are taken off the Merkliste, and the Merkliste view is reloaded
-            ' after each removal. This runs whether or not the save succeeded.
+            ' after each removal. This runs only when the save succeeded.
+            If strResult <= 0 Then Exit Sub
             For i = 0 To lngDeletedIds.Count - 1
                 If MainPagePropertys.lstMerkliste.Contains(lngDeletedIds.Item(i)) = True Then
                     MainPagePropertys.lstMerkliste.Remove(lngDeletedIds.Item(i))

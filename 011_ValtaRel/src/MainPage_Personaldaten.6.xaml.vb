@@ -194,7 +194,8 @@ Partial Public Class MainPage_Personaldaten
                 ShowStatusInfo("Selektierte Datensätze wurden nicht deaktiviert", "Red", 1, False)
             End If
 
-            ' Merkliste entries are removed whatever the save returned.
+            ' Merkliste entries are removed only when the save succeeded.
+            If lng <= 0 Then Exit Sub
             For i = 0 To lst.Count - 1
                 If MainPagePropertys.lstMerkliste.Contains(lst(i)) Then
                     MainPagePropertys.lstMerkliste.Remove(lst(i))

@@ -152,6 +152,7 @@ Partial Public Class MainPage_Sachbearbeiter
                 ShowStatusInfo("Selektierte Datensätze wurden nicht deaktiviert", "Red", 1, False)
             End If
             ' Selektierte Datensätze aus Flexi Merkliste entfernen
+            If lngID <= 0 Then Exit Sub
             For intListboxrow As Integer = 0 To lstCheckID.Count - 1
                 ' Deactivated records are removed from the Merkliste, and the list is reloaded
                 ' after each removal.
