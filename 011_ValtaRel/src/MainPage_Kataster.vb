@@ -890,9 +890,9 @@ Partial Public Class MainPage_Kataster
                         Case "breite"
                             txtBreitengrad.Text = strValue
                         Case "rechts"
-                            txtN.Text = strValue
-                        Case "hoch"
                             txtE.Text = strValue
+                        Case "hoch"
+                            txtN.Text = strValue
                         Case "gpsstring"
                             txtGPSString.Text = strValue
                         Case "createdate"
