@@ -38,7 +38,7 @@ Partial Public Class MainPage_Kunden
                     .CreateRow()
                     .SetRowValue("Kundennummer", Split(strAbhaengigkeiten(i), "|")(0))
                     .SetRowValue("KundeColumnName", Split(strAbhaengigkeiten(i), "|")(1))
-                    .SetRowValue("KundeValue", Split(strAbhaengigkeiten(i), "|")(2))
+                    .SetRowValue("KundeValue", Split(strAbhaengigkeiten(i), "|", 3)(2))
                     .AddRow(.DataRow)
                 Next
 
