@@ -99,7 +99,7 @@ Public Class MainPage_Kreditorenrechnungen
             btnNew_Click(Nothing, Nothing)
             SetFields(MainPagePropertys.strTableIDField, Me, "", MainPagePropertys.lngActID, "", True)
             MainPagePropertys.boolCopy = True
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green", 1, False)
+            ShowStatusInfo("Datensatz kopiert", "Green", 1, False)
         End If
     End Sub
 
