@@ -448,7 +448,7 @@ Public Class MainPage_Fremdgeraete
                     ' used, so anything after a further "|" in the value is dropped.
                     dtAbhaengigkeiten.SetRowValue("IDFremd", Split(lstAbhaengigkeiten.Item(i), "|")(0))
                     dtAbhaengigkeiten.SetRowValue("fremdgeraeteColumnName", Split(lstAbhaengigkeiten.Item(i), "|")(1))
-                    dtAbhaengigkeiten.SetRowValue("fremdgeraeteValue", Split(lstAbhaengigkeiten.Item(i), "|")(2))
+                    dtAbhaengigkeiten.SetRowValue("fremdgeraeteValue", Split(lstAbhaengigkeiten.Item(i), "|", 3)(2))
                     dtAbhaengigkeiten.AddRow(dtAbhaengigkeiten.DataRow)
                 Next
 
@@ -611,7 +611,7 @@ Public Class MainPage_Fremdgeraete
             dtValues.CreateRow()
             dtValues.SetRowValue("IDFremd", Split(lstColumn.Item(i), "|")(0))
             dtValues.SetRowValue("fremdgeraeteColumnName", Split(lstColumn.Item(i), "|")(1))
-            dtValues.SetRowValue("fremdgeraeteValue", Split(lstColumn.Item(i), "|")(2))
+            dtValues.SetRowValue("fremdgeraeteValue", Split(lstColumn.Item(i), "|", 3)(2))
             dtValues.AddRow(dtValues.DataRow)
         Next
 

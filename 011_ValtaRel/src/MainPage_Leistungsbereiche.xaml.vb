@@ -388,7 +388,7 @@ Public Class MainPage_Leistungsbereiche
                 procToExecute.CreateRow()
                 procToExecute.SetRowValue("LBID", Split(lstSaveValues.Item(i), "|")(0))
                 procToExecute.SetRowValue("leistungsbereicheColumnName", Split(lstSaveValues.Item(i), "|")(1))
-                procToExecute.SetRowValue("leistungsbereicheValue", Split(lstSaveValues.Item(i), "|")(2))
+                procToExecute.SetRowValue("leistungsbereicheValue", Split(lstSaveValues.Item(i), "|", 3)(2))
                 procToExecute.AddRow(procToExecute.DataRow)
             Next
 

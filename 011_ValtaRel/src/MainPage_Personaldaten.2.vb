@@ -30,7 +30,7 @@ Partial Public Class MainPage_Personaldaten
                 oSQLProc.CreateRow()
                 oSQLProc.SetRowValue("PersID", Split(lstSaveValues(i), "|")(0))
                 oSQLProc.SetRowValue("persColumnName", Split(lstSaveValues(i), "|")(1))
-                oSQLProc.SetRowValue("persValue", Split(lstSaveValues(i), "|")(2))
+                oSQLProc.SetRowValue("persValue", Split(lstSaveValues(i), "|", 3)(2))
                 oSQLProc.AddRow(oSQLProc.DataRow)
             Next
             Using conn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)

@@ -325,7 +325,7 @@ Partial Public Class MainPage_Sachbearbeiter
                 ' separate columns.
                 myProc.SetRowValue("bearbeiterid", Split(lstSaveValues(i), "|")(0))
                 myProc.SetRowValue("sachBearbColumnName", Split(lstSaveValues(i), "|")(1))
-                myProc.SetRowValue("sachBearbValue", Split(lstSaveValues(i), "|")(2))
+                myProc.SetRowValue("sachBearbValue", Split(lstSaveValues(i), "|", 3)(2))
                 myProc.AddRow(myProc.DataRow)
             Next
 
@@ -408,7 +408,7 @@ Partial Public Class MainPage_Sachbearbeiter
             myProc.CreateRow()
             If lngID <> 0 Then myProc.SetRowValue("bearbeiterId", Split(lstSaveValues(i), "|")(0))
             myProc.SetRowValue("sachBearbColumnName", strColumnName)
-            myProc.SetRowValue("sachBearbValue", Split(lstSaveValues(i), "|")(2))
+            myProc.SetRowValue("sachBearbValue", Split(lstSaveValues(i), "|", 3)(2))
             myProc.AddRow(myProc.DataRow)
         Next
         strSqlCmd = myProc.ProcName

@@ -150,7 +150,7 @@ Public Class SubPage_Kunden_Ansprechpartner
                 ' Each entry has the form "ID|column|value".
                 Proc.SetRowValue("AnsprechJD", Split(strToCheckList(i), "|")(0))
                 Proc.SetRowValue("KundenAnsprechColumnName", Split(strToCheckList(i), "|")(1))
-                Proc.SetRowValue("KundenAnsprechValue", Split(strToCheckList(i), "|")(2))
+                Proc.SetRowValue("KundenAnsprechValue", Split(strToCheckList(i), "|", 3)(2))
                 Proc.AddRow(Proc.DataRow)
             Next
 

@@ -149,7 +149,7 @@ Public Class SubPage_Lieferanten_Ansprechpartner
                 ' three columns in order.
                 objSQLProc.SetRowValue("AnsprechJD", Split(lstChanges(i), "|")(0))
                 objSQLProc.SetRowValue("lieferAnsprechColumnName", Split(lstChanges(i), "|")(1))
-                objSQLProc.SetRowValue("lieferAnsprechValue", Split(lstChanges(i), "|")(2))
+                objSQLProc.SetRowValue("lieferAnsprechValue", Split(lstChanges(i), "|", 3)(2))
                 objSQLProc.AddRow(objSQLProc.DataRow)
             Next
 
@@ -223,7 +223,7 @@ Public Class SubPage_Lieferanten_Ansprechpartner
                 objSQLProc.SetRowValue("AnsprechJD", Split(lstChanges(i), "|")(0))
             End If
             objSQLProc.SetRowValue("lieferAnsprechColumnName", Split(lstChanges(i), "|")(1))
-            objSQLProc.SetRowValue("lieferAnsprechValue", Split(lstChanges(i), "|")(2))
+            objSQLProc.SetRowValue("lieferAnsprechValue", Split(lstChanges(i), "|", 3)(2))
             objSQLProc.AddRow(objSQLProc.DataRow)
         Next
 
