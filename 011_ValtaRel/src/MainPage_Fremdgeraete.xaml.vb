@@ -565,6 +565,7 @@ Public Class MainPage_Fremdgeraete
 
             Catch ex As Exception
                 MsgBox(ex.Message)
+                boolNoError = False
             End Try
 
         End If

@@ -483,6 +483,7 @@ Public Class MainPage_Leistungsbereiche
             End Using
         Catch exp As Exception
             MsgBox(exp.Message)
+            boolReturn = False
 
         End Try
 

@@ -107,6 +107,7 @@ Partial Public Class MainPage_Personaldaten
             End Using
         Catch ex As Exception
             MsgBox(ex.Message)
+            boolOK = False
         End Try
         Return boolOK
     End Function

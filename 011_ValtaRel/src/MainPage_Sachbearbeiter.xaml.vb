@@ -368,6 +368,7 @@ Partial Public Class MainPage_Sachbearbeiter
             End Using
         Catch ex As Exception
             MsgBox(ex.Message)
+            Return False
         End Try
         Return True
     End Function

@@ -181,6 +181,7 @@ Public Class SubPage_Kunden_Ansprechpartner
             End Using
         Catch ex As Exception
             MsgBox(ex.Message)
+            boolReturn = False
         End Try
         Return boolReturn
     End Function

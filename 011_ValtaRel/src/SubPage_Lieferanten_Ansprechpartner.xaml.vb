@@ -180,6 +180,7 @@ Public Class SubPage_Lieferanten_Ansprechpartner
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            boolAns = False
         End Try
 
         Return boolAns
