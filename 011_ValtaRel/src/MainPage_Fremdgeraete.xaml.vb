@@ -538,18 +538,17 @@ Public Class MainPage_Fremdgeraete
                                         dtAbhaengigkeiten.SetRowValue("newValue", SQLreader("newValue"))
                                         dtAbhaengigkeiten.AddRow(dtAbhaengigkeiten.DataRow)
 
-                                        Using updateCmd As New SqlClient.SqlCommand(dtAbhaengigkeiten.ProcName, SQLConn)
-
-                                            updateCmd.CommandType = CommandType.StoredProcedure
-
-                                            Dim tvp As SqlParameter = updateCmd.Parameters.AddWithValue(dtAbhaengigkeiten.ProcParameterName, dtAbhaengigkeiten.DT)
-                                            tvp.SqlDbType = SqlDbType.Structured
-                                            tvp.TypeName = dtAbhaengigkeiten.TableTypeName
-
-                                            updateCmd.ExecuteNonQuery()
-                                        End Using
-
                                     End While
+                                    Using updateCmd As New SqlClient.SqlCommand(dtAbhaengigkeiten.ProcName, SQLConn)
+
+                                        updateCmd.CommandType = CommandType.StoredProcedure
+
+                                        Dim tvp As SqlParameter = updateCmd.Parameters.AddWithValue(dtAbhaengigkeiten.ProcParameterName, dtAbhaengigkeiten.DT)
+                                        tvp.SqlDbType = SqlDbType.Structured
+                                        tvp.TypeName = dtAbhaengigkeiten.TableTypeName
+
+                                        updateCmd.ExecuteNonQuery()
+                                    End Using
 
                                 End If
 

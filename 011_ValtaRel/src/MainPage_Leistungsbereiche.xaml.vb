@@ -459,17 +459,17 @@ Public Class MainPage_Leistungsbereiche
                                         procToExecute.SetRowValue("newValue", reader.Item("newValue"))
                                         procToExecute.AddRow(procToExecute.DataRow)
 
-                                        Using cmdUpdate As New SqlCommand(procToExecute.ProcName, SQLConn)
-                                            With cmdUpdate
-                                                .CommandType = CommandType.StoredProcedure
-                                                Dim p As SqlParameter = .Parameters.AddWithValue(procToExecute.ProcParameterName, procToExecute.DT)
-                                                p.SqlDbType = SqlDbType.Structured
-                                                p.TypeName = procToExecute.TableTypeName
-                                            End With
-
-                                            cmdUpdate.ExecuteNonQuery()
-                                        End Using
                                     End While
+                                    Using cmdUpdate As New SqlCommand(procToExecute.ProcName, SQLConn)
+                                        With cmdUpdate
+                                            .CommandType = CommandType.StoredProcedure
+                                            Dim p As SqlParameter = .Parameters.AddWithValue(procToExecute.ProcParameterName, procToExecute.DT)
+                                            p.SqlDbType = SqlDbType.Structured
+                                            p.TypeName = procToExecute.TableTypeName
+                                        End With
+
+                                        cmdUpdate.ExecuteNonQuery()
+                                    End Using
 
                                 End If
 

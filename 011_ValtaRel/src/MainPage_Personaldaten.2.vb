@@ -89,14 +89,14 @@ Partial Public Class MainPage_Personaldaten
                                             oSQLProc.SetRowValue("currentValue", CStr(!currentValue))
                                             oSQLProc.SetRowValue("newValue", CStr(!newValue))
                                             oSQLProc.AddRow(oSQLProc.DataRow)
-                                            Using command2 As SqlCommand = New SqlCommand(oSQLProc.ProcName, conn)
-                                                command2.CommandType = CommandType.StoredProcedure
-                                                Dim parameter2 As SqlParameter = command2.Parameters.AddWithValue(oSQLProc.ProcParameterName, oSQLProc.DT)
-                                                parameter2.SqlDbType = SqlDbType.Structured
-                                                parameter2.TypeName = oSQLProc.TableTypeName
-                                                command2.ExecuteNonQuery()
-                                            End Using
                                         End While
+                                        Using command2 As SqlCommand = New SqlCommand(oSQLProc.ProcName, conn)
+                                            command2.CommandType = CommandType.StoredProcedure
+                                            Dim parameter2 As SqlParameter = command2.Parameters.AddWithValue(oSQLProc.ProcParameterName, oSQLProc.DT)
+                                            parameter2.SqlDbType = SqlDbType.Structured
+                                            parameter2.TypeName = oSQLProc.TableTypeName
+                                            command2.ExecuteNonQuery()
+                                        End Using
                                     End If
                                 End If
                                 lngCounter = lngCounter + 1
