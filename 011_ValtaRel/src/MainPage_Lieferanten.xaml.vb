@@ -741,6 +741,7 @@ Public Class MainPage_Lieferanten
                                     ' returns 0.
                                     Dim dlgrueck = Await ShowMessageBox(CurrentWindow, "Frage", strMsgDetails, "Ja", "Nein", "", "", 0)
                                     If dlgrueck = False Then
+                                        SaveReader.Close()
                                         SQLTrans.Rollback()
                                         Return 0
                                     End If
@@ -899,6 +900,7 @@ Public Class MainPage_Lieferanten
                                     strMsgDetails = SaveReader("msgText")
                                     Dim dlgrueck = Await ShowMessageBox(CurrentWindow, "Frage", strMsgDetails, "Ja", "Nein", "", "", 0)
                                     If dlgrueck = False Then
+                                        SaveReader.Close()
                                         SQLTrans.Rollback()
                                         Return 0
                                     End If

@@ -501,6 +501,7 @@ Partial Public Class MainPage_Sachbearbeiter
                                     msgText = SQLDataReader.Item("msgText")
                                     Dim boolResult As Boolean = Await ShowMessageBox(CurrentWindow, "Frage", msgText, "Ja", "Nein", "", "", 0)
                                     If Not boolResult Then
+                                        SQLDataReader.Close()
                                         transaction.Rollback()
                                         Return 0
                                     End If

@@ -880,6 +880,7 @@ Cancel:
                                     ' The dialog is awaited while the reader and the transaction
                                     ' are still open. Answering No rolls back and returns 0.
                                     If Await ShowMessageBox(CurrentWindow, "Frage", strMsgText, "Ja", "Nein", "", "", 0) = False Then
+                                        SQLReader.Close()
                                         SQLTr.Rollback()
                                         Return 0
                                     End If
