@@ -59,6 +59,20 @@ Public Class KundenTests
     End Sub
 
     <Fact>
+    Public Sub Erste_Vorbereitung_behaelt_die_Namen()
+        Using conn = Verbinden(Db)
+            ' a client of its own, as FillAndUpdateAnrede runs once per client: a person with a title and no Name, and a
+            ' person whose first name ends in z and surname starts with h
+            lngActClientID = Mandant + 70
+            Dim Dr As Long = Wert("INSERT INTO tblKunden (ClientID, Anrede, Vorname, NachName) VALUES (@C, N'Dr.', N'Anna', N'Meier'); SELECT SCOPE_IDENTITY()", conn, "@C", lngActClientID)
+            Dim Heinz As Long = Wert("INSERT INTO tblKunden (ClientID, Name) VALUES (@C, N'Heinz Hoffmann'); SELECT SCOPE_IDENTITY()", conn, "@C", lngActClientID)
+            Seite(Of MainPage_Kunden)(conn)
+            Assert.Equal("Dr. Anna Meier", Convert.ToString(Wert("SELECT Name FROM tblKunden WHERE Kundennummer = @ID", conn, "@ID", Dr)))
+            Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM tblKunden WHERE Kundennummer = @ID AND Anrede = N'Firma / Verein / Sonstiges'", conn, "@ID", Heinz)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Ansprechpartner_anlegen_aendern_loeschen()
         Using conn = Verbinden(Db)
             Dim Kunde As Long = Wert("INSERT INTO tblKunden (ClientID, Name) VALUES (@C, N'Stadt Beispiel'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)

@@ -139,6 +139,23 @@ Public Class VerwaltungsseitenTests
     End Sub
 
     <Fact>
+    Public Sub Lohnzuschlaege_Stunden_zum_Vorjahr()
+        Using conn = Verbinden(Db)
+            Dim ID As Long = Wert("INSERT INTO [tblLohnzuschläge] (ClientID, [Year], Lohnzuschlag, Personengruppe) VALUES (@C, @J, N'Feiertag', N'Personal'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
+            ' booked on it: 100 hours in the year before, 150 this year (day reports, vw_Lohnzuschlagsbuchungen)
+            For Each b In {(Jahr - 1, 100), (Jahr, 150)}
+                Dim Blatt As Long = Wert("INSERT INTO [tbl Nachkalkulation] (ClientID, [Year], Datum) VALUES (@C, @J, @D); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", b.Item1, "@D", New Date(CInt(b.Item1), 3, 2))
+                Dim P As Long = Wert("INSERT INTO [tbl Nachk Personal] ([Blatt Nr], Name) VALUES (@B, N'1'); SELECT SCOPE_IDENTITY()", conn, "@B", Blatt)
+                Wert("INSERT INTO [tblNachkLohnzuschläge] (ID, Lohnzuschlag, InklUmgZuschläge) VALUES (@P, @L, @S)", conn, "@P", P, "@L", ID, "@S", b.Item2)
+            Next
+            Dim Maske = Seite(Of MainPage_Lohnzuschläge)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Aufruf(Maske, "SetBuchungen")
+            Assert.Equal("+50% zum Vorjahr", Maske.TeBloChaningPercent.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Orte()
         Using conn = Verbinden(Db)
             Dim ID As Long = Wert("INSERT INTO [tbl NK Abschnitte] (ClientID, Klasse, Zwischen, [NK-Abschnitt], Abschnitt) VALUES (@C, N'B', N'12', N'3', N'B 12  3'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
