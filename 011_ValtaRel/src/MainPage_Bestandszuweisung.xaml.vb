@@ -295,6 +295,7 @@ Partial Public Class MainPage_Bestandszuweisung
         strCheckBeforeSave = CheckBeforeSave(Me, False, True)
         If Len(strCheckBeforeSave) > 0 Then
             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheckBeforeSave, "Ok", "", "", "", 0)
+            MainPagePropertys.boolSaveAndNext = False
             Exit Function
         End If
 

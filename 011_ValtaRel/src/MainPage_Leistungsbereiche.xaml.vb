@@ -312,6 +312,7 @@ Public Class MainPage_Leistungsbereiche
         strCheckBeforeSave = CheckBeforeSave(Me, False, True)
         If Len(strCheckBeforeSave) > 0 Then
             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheckBeforeSave, "Ok", "", "", "", 0)
+            MainPagePropertys.boolSaveAndNext = False
             Exit Function
         End If
 

@@ -755,6 +755,7 @@ Public Class MainPage_Leistungserfassung
         strCheckBeforeSave = CheckBeforeSave(Me,, True)
         If Len(strCheckBeforeSave) > 0 Then
             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheckBeforeSave)
+            MainPagePropertys.boolSaveAndNext = False
             Exit Function
         End If
 

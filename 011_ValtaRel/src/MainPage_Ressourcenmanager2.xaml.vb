@@ -835,6 +835,7 @@ Public Class MainPage_Ressourcenmanager2
 
         If Len(strCheckBeforeSave) > 0 Then
             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheckBeforeSave, "Ok", "", "", "", 0)
+            MainPagePropertys.boolSaveAndNext = False
             Exit Function
         End If
 

@@ -361,6 +361,7 @@ Public Class MainPage_Strassenzuweisung
 
         If Len(strCheckBeforeSave) > 0 Then
             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheckBeforeSave, "Ok", "", "", "", 0)
+            MainPagePropertys.boolSaveAndNext = False
             Return
         End If
 
