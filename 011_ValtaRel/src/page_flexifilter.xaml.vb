@@ -923,7 +923,14 @@ Partial Public Class Page_FlexiFilter
                     End If
                 Next
                 If lstVerison.Count Then
-                    Dim strFilterLine As String = Search.CreateRowFilterV2(lstVerison)
+                    Dim strFilterLine As String
+                    Try
+                        strFilterLine = Search.CreateRowFilterV2(lstVerison)
+                    Catch ex As Exception
+                        ShowStatusInfo("Filter ungültig: " & ex.Message, "Red", 2, False)
+                        EnabledButtons(True)
+                        Exit Sub
+                    End Try
                     If Len(strFilterString) > 0 Then
                         strSQL = "UPDATE tblFlexiFilter SET SortString = '" & strFilterString & "'
                         WHERE FlexiFilterID = " & intSelectedFilterID & ""
