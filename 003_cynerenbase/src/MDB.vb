@@ -145,6 +145,7 @@ Public Class MDB
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            Throw
         End Try
     End Sub
     Public Shared Sub UpdateTable(Tablename As String, WHERE_TableField As String, WHERE_lngID As Long,
@@ -177,6 +178,7 @@ Public Class MDB
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            Throw
         End Try
     End Sub
     Public Shared Function GetMaxID(tbl As String, Col As String, MDBConn As OleDbConnection) As Long
@@ -259,8 +261,9 @@ Public Class MDB
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            Throw
         Finally
-            If Not wasAlreadyOpen Then MDBConn.Dispose()
+            If Not wasAlreadyOpen Then MDBConn.Close()
         End Try
     End Sub
     Public Shared Function GetSingleStringFromSQL(strSQL As String, MDBConn As OleDbConnection) As String
@@ -285,7 +288,9 @@ Public Class MDB
             strRet = ""
         Finally
             GetSingleStringFromSQL = strRet
-            If Not wasAlreadyOpen Then MDBConn.Dispose()
+            If Rs IsNot Nothing Then Rs.Close()
+            MDBCmd.Dispose()
+            If Not wasAlreadyOpen Then MDBConn.Close()
         End Try
     End Function
     Public Shared Function GetSingleIntFromSQL(strSQL As String, MDBConn As OleDbConnection) As Integer
@@ -317,8 +322,10 @@ Public Class MDB
             ret = 0
         Finally
             GetSingleIntFromSQL = ret
+            If rs IsNot Nothing Then rs.Close()
+            cmd.Dispose()
             If wasClosed Then
-                MDBConn.Dispose()
+                MDBConn.Close()
             End If
         End Try
     End Function
@@ -351,8 +358,10 @@ Public Class MDB
             ret = 0
         Finally
             GetSingleLongFromSQL = ret
+            If rs IsNot Nothing Then rs.Close()
+            cmd.Dispose()
             If wasClosed Then
-                MDBConn.Dispose()
+                MDBConn.Close()
             End If
         End Try
     End Function
@@ -385,8 +394,10 @@ Public Class MDB
             ret = Date.MinValue
         Finally
             GetSingleDateFromSQL = ret
+            If rs IsNot Nothing Then rs.Close()
+            cmd.Dispose()
             If wasClosed Then
-                MDBConn.Dispose()
+                MDBConn.Close()
             End If
         End Try
     End Function

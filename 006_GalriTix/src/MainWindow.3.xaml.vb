@@ -137,7 +137,7 @@ Partial Public Class MainWindow
                 rd_StartEnd.Close()
 
                 'Aktuell ältestes Datum
-                If dtmStartFirst.ToString = "01.01.0001 00:00:00" Then
+                If dtmStartFirst = Date.MinValue Then
                     dtmStartFirst = StartDate
                 ElseIf StartDate < dtmStartFirst Then
                     dtmStartFirst = StartDate
@@ -162,7 +162,7 @@ Partial Public Class MainWindow
                 rd_EndDate.Close()
 
                 'Aktuell jüngstes Datum
-                If dtmEndLast.ToString = "01.01.0001 00:00:00" Then
+                If dtmEndLast = Date.MinValue Then
                     dtmEndLast = EndDate
                 ElseIf EndDate > dtmEndLast Then
                     dtmEndLast = EndDate
@@ -425,11 +425,12 @@ Partial Public Class MainWindow
                                 Do While Member_Page_Gmap.myMapView.Map.LoadStatus = Esri.ArcGISRuntime.LoadStatus.Loading
                                     System.Windows.Forms.Application.DoEvents()
                                 Loop
-                                Member_Page_Gmap.myMapView.SetViewpointGeometryAsync(lay.Extent, 200)
 
                                 'Set fixed Zoomfactor for bad-zooming legend during tracking -> Only if graphicslayer is a point, a line has a zeromeasurement for width/height (see below)
                                 If lay.Extent.Height = 0 Then
-                                    Member_Page_Gmap.myMapView.SetViewpointScaleAsync(5000)
+                                    Member_Page_Gmap.myMapView.SetViewpointAsync(New Viewpoint(lay.Extent.GetCenter(), 5000))
+                                Else
+                                    Member_Page_Gmap.myMapView.SetViewpointGeometryAsync(lay.Extent, 200)
                                 End If
                             End If
                         Else

@@ -178,7 +178,7 @@ Partial Friend Module ModFunctions
             FROM ((tblTeleGPSGeraet LEFT JOIN (SELECT tblTeleGPSGeraet.TeleGPSID, tblTeleBemerkungen.TeleBemerkung 
             FROM ((tblTeleGPSGeraet INNER JOIN tblTeleSensorWert ON tblTeleGPSGeraet.TeleGPSGeraetID = tblTeleSensorWert.TeleGPSGeraetID) INNER JOIN tblTeleGPS ON tblTeleGPSGeraet.TeleGPSID = tblTeleGPS.TeleGPSID) INNER JOIN tblTeleBemerkungen ON tblTeleSensorWert.SensorWert = tblTeleBemerkungen.TeleBemerkID 
             WHERE (((tblTeleSensorWert.TeleSensorID)=159) AND ((tblTeleGPS.TeleEinsatzID)= @TeleEinsatzID)))  AS Bemerk ON tblTeleGPSGeraet.TeleGPSID = Bemerk.TeleGPSID) INNER JOIN tblTeleSensorWert ON tblTeleGPSGeraet.TeleGPSGeraetID = tblTeleSensorWert.TeleGPSGeraetID) INNER JOIN tblTeleKatalog ON tblTeleSensorWert.SensorWert = tblTeleKatalog.TeleKatalogID
-            WHERE (((tblTeleGPSGeraet.TeleGPSID)>" & TeleGPSID & ") AND ((tblTeleSensorWert.TeleSensorID)=158) AND ((tblTeleKatalog.TeleKatalogGruppeID)=5))
+            WHERE (((tblTeleGPSGeraet.TeleGPSID)>" & TeleGPSID & ") AND ((tblTeleSensorWert.TeleSensorID)=158) AND ((tblTeleKatalog.TeleKatalogGruppeID)=5) AND ((tblTeleGPSGeraet.TeleGPSID) IN (SELECT tblTeleGPS.TeleGPSID FROM tblTeleGPS WHERE tblTeleGPS.TeleEinsatzID=@TeleEinsatzID)))
             ORDER BY tblTeleGPSGeraet.TeleGPSID"
             lstParams.Add(New SqlParameter("@TeleEinsatzID", strInfoCSV(strInfoCSV.Count - 2)))
 
@@ -203,6 +203,7 @@ Partial Friend Module ModFunctions
 
         rd = comm.ExecuteReader()
 
+        Try
         Do While rd.Read
 
             If boolIsSchadpunkt = True Then
@@ -272,7 +273,9 @@ Partial Friend Module ModFunctions
             End If
         Loop
 
-        rd.Close()
+        Finally
+            rd.Close()
+        End Try
 
         j = 0
         ' j always equals i. Positions 0, 1, 2, 3, 6, 8 and 9 become blocks in that order, and
@@ -376,7 +379,7 @@ Partial Friend Module ModFunctions
             Dim tbHeaderSensorik As New TextBlock With {.Text = "Sensorik", .Foreground = Colors.Default_Black, .FontSize = 12,
                                                   .FontWeight = FontWeights.SemiBold}
 
-            SP_TeleInfo.Children.Add(tbHeaderSensorik)
+            If boolIsSchadpunkt = True Or lstInfoSensor.Count = 0 Then SP_TeleInfo.Children.Add(tbHeaderSensorik)
 
             Dim tbSensorik As New TextBlock With {.Text = strSensorik, .Foreground = Colors.Default_Black, .FontSize = 12}
             SP_TeleInfo.Children.Add(tbSensorik)

@@ -166,7 +166,7 @@ Partial Public Class MainPage_Bestandszuweisung
             'Set copy boolean
             MainPagePropertys.boolCopy = True
 
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green", 1, False)
+            ShowStatusInfo("Datensatz kopiert", "Green", 1, False)
         End If
     End Sub
 
@@ -295,6 +295,7 @@ Partial Public Class MainPage_Bestandszuweisung
         strCheckBeforeSave = CheckBeforeSave(Me, False, True)
         If Len(strCheckBeforeSave) > 0 Then
             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheckBeforeSave, "Ok", "", "", "", 0)
+            MainPagePropertys.boolSaveAndNext = False
             Exit Function
         End If
 

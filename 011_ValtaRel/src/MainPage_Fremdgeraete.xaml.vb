@@ -71,7 +71,7 @@ Public Class MainPage_Fremdgeraete
             SetFields(MainPagePropertys.strTableIDField, Me, , MainPagePropertys.lngActID, , True)
             MainPagePropertys.boolCopy = True
 
-            ShowStatusInfo("Funktion nicht verfügbar!")
+            ShowStatusInfo("Datensatz kopiert")
 
         End If
 
@@ -219,8 +219,9 @@ Public Class MainPage_Fremdgeraete
                 ShowStatusInfo("Selektierte Datensätze wurden nicht deaktiviert", "Red")
             End If
 
-            ' Entries are removed from the Merkliste whether or not the save succeeded. The list
+            ' Entries are removed from the Merkliste only when the save succeeded. The list
             ' is reloaded once per removed ID.
+            If lngRes <= 0 Then Exit Sub
             For i = 0 To lstIDs.Count - 1
                 If MainPagePropertys.lstMerkliste.Contains(lstIDs(i)) = True Then
                     MainPagePropertys.lstMerkliste.Remove(lstIDs(i))
@@ -447,7 +448,7 @@ Public Class MainPage_Fremdgeraete
                     ' used, so anything after a further "|" in the value is dropped.
                     dtAbhaengigkeiten.SetRowValue("IDFremd", Split(lstAbhaengigkeiten.Item(i), "|")(0))
                     dtAbhaengigkeiten.SetRowValue("fremdgeraeteColumnName", Split(lstAbhaengigkeiten.Item(i), "|")(1))
-                    dtAbhaengigkeiten.SetRowValue("fremdgeraeteValue", Split(lstAbhaengigkeiten.Item(i), "|")(2))
+                    dtAbhaengigkeiten.SetRowValue("fremdgeraeteValue", Split(lstAbhaengigkeiten.Item(i), "|", 3)(2))
                     dtAbhaengigkeiten.AddRow(dtAbhaengigkeiten.DataRow)
                 Next
 
@@ -537,18 +538,17 @@ Public Class MainPage_Fremdgeraete
                                         dtAbhaengigkeiten.SetRowValue("newValue", SQLreader("newValue"))
                                         dtAbhaengigkeiten.AddRow(dtAbhaengigkeiten.DataRow)
 
-                                        Using updateCmd As New SqlClient.SqlCommand(dtAbhaengigkeiten.ProcName, SQLConn)
-
-                                            updateCmd.CommandType = CommandType.StoredProcedure
-
-                                            Dim tvp As SqlParameter = updateCmd.Parameters.AddWithValue(dtAbhaengigkeiten.ProcParameterName, dtAbhaengigkeiten.DT)
-                                            tvp.SqlDbType = SqlDbType.Structured
-                                            tvp.TypeName = dtAbhaengigkeiten.TableTypeName
-
-                                            updateCmd.ExecuteNonQuery()
-                                        End Using
-
                                     End While
+                                    Using updateCmd As New SqlClient.SqlCommand(dtAbhaengigkeiten.ProcName, SQLConn)
+
+                                        updateCmd.CommandType = CommandType.StoredProcedure
+
+                                        Dim tvp As SqlParameter = updateCmd.Parameters.AddWithValue(dtAbhaengigkeiten.ProcParameterName, dtAbhaengigkeiten.DT)
+                                        tvp.SqlDbType = SqlDbType.Structured
+                                        tvp.TypeName = dtAbhaengigkeiten.TableTypeName
+
+                                        updateCmd.ExecuteNonQuery()
+                                    End Using
 
                                 End If
 
@@ -564,6 +564,7 @@ Public Class MainPage_Fremdgeraete
 
             Catch ex As Exception
                 MsgBox(ex.Message)
+                boolNoError = False
             End Try
 
         End If
@@ -610,7 +611,7 @@ Public Class MainPage_Fremdgeraete
             dtValues.CreateRow()
             dtValues.SetRowValue("IDFremd", Split(lstColumn.Item(i), "|")(0))
             dtValues.SetRowValue("fremdgeraeteColumnName", Split(lstColumn.Item(i), "|")(1))
-            dtValues.SetRowValue("fremdgeraeteValue", Split(lstColumn.Item(i), "|")(2))
+            dtValues.SetRowValue("fremdgeraeteValue", Split(lstColumn.Item(i), "|", 3)(2))
             dtValues.AddRow(dtValues.DataRow)
         Next
 

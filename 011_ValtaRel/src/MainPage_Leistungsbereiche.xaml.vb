@@ -140,7 +140,7 @@ Public Class MainPage_Leistungsbereiche
         btnNew_Click(Nothing, Nothing)
         SetFields(MainPagePropertys.strTableIDField, Me, "", MainPagePropertys.lngActID, "", True)
         MainPagePropertys.boolCopy = True
-        ShowStatusInfo("Funktion nicht verfügbar!", "Green", 1, False)
+        ShowStatusInfo("Datensatz kopiert", "Green", 1, False)
     End Sub
 
     Private Sub btnNew_Click(sender As Object, e As RoutedEventArgs)
@@ -312,6 +312,7 @@ Public Class MainPage_Leistungsbereiche
         strCheckBeforeSave = CheckBeforeSave(Me, False, True)
         If Len(strCheckBeforeSave) > 0 Then
             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheckBeforeSave, "Ok", "", "", "", 0)
+            MainPagePropertys.boolSaveAndNext = False
             Exit Function
         End If
 
@@ -388,7 +389,7 @@ Public Class MainPage_Leistungsbereiche
                 procToExecute.CreateRow()
                 procToExecute.SetRowValue("LBID", Split(lstSaveValues.Item(i), "|")(0))
                 procToExecute.SetRowValue("leistungsbereicheColumnName", Split(lstSaveValues.Item(i), "|")(1))
-                procToExecute.SetRowValue("leistungsbereicheValue", Split(lstSaveValues.Item(i), "|")(2))
+                procToExecute.SetRowValue("leistungsbereicheValue", Split(lstSaveValues.Item(i), "|", 3)(2))
                 procToExecute.AddRow(procToExecute.DataRow)
             Next
 
@@ -459,17 +460,17 @@ Public Class MainPage_Leistungsbereiche
                                         procToExecute.SetRowValue("newValue", reader.Item("newValue"))
                                         procToExecute.AddRow(procToExecute.DataRow)
 
-                                        Using cmdUpdate As New SqlCommand(procToExecute.ProcName, SQLConn)
-                                            With cmdUpdate
-                                                .CommandType = CommandType.StoredProcedure
-                                                Dim p As SqlParameter = .Parameters.AddWithValue(procToExecute.ProcParameterName, procToExecute.DT)
-                                                p.SqlDbType = SqlDbType.Structured
-                                                p.TypeName = procToExecute.TableTypeName
-                                            End With
-
-                                            cmdUpdate.ExecuteNonQuery()
-                                        End Using
                                     End While
+                                    Using cmdUpdate As New SqlCommand(procToExecute.ProcName, SQLConn)
+                                        With cmdUpdate
+                                            .CommandType = CommandType.StoredProcedure
+                                            Dim p As SqlParameter = .Parameters.AddWithValue(procToExecute.ProcParameterName, procToExecute.DT)
+                                            p.SqlDbType = SqlDbType.Structured
+                                            p.TypeName = procToExecute.TableTypeName
+                                        End With
+
+                                        cmdUpdate.ExecuteNonQuery()
+                                    End Using
 
                                 End If
 
@@ -483,6 +484,7 @@ Public Class MainPage_Leistungsbereiche
             End Using
         Catch exp As Exception
             MsgBox(exp.Message)
+            boolReturn = False
 
         End Try
 

@@ -654,7 +654,7 @@ Public Class MainPage_Lieferanten
                     SQLProc.CreateRow()
                     SQLProc.SetRowValue("LieferantJD", Split(lstAllValues(i), "|")(0))
                     SQLProc.SetRowValue("lieferColumnName", Split(lstAllValues(i), "|")(1))
-                    SQLProc.SetRowValue("lieferValue", Split(lstAllValues(i), "|")(2))
+                    SQLProc.SetRowValue("lieferValue", Split(lstAllValues(i), "|", 3)(2))
                     SQLProc.AddRow(SQLProc.DataRow)
                 Next
 
@@ -703,6 +703,7 @@ Public Class MainPage_Lieferanten
                 End Using 'SQLConn
             Catch ex As Exception
                 MsgBox(ex.Message)
+                boolReturn = False
             End Try
         End If
 
@@ -740,6 +741,7 @@ Public Class MainPage_Lieferanten
                                     ' returns 0.
                                     Dim dlgrueck = Await ShowMessageBox(CurrentWindow, "Frage", strMsgDetails, "Ja", "Nein", "", "", 0)
                                     If dlgrueck = False Then
+                                        SaveReader.Close()
                                         SQLTrans.Rollback()
                                         Return 0
                                     End If
@@ -898,6 +900,7 @@ Public Class MainPage_Lieferanten
                                     strMsgDetails = SaveReader("msgText")
                                     Dim dlgrueck = Await ShowMessageBox(CurrentWindow, "Frage", strMsgDetails, "Ja", "Nein", "", "", 0)
                                     If dlgrueck = False Then
+                                        SaveReader.Close()
                                         SQLTrans.Rollback()
                                         Return 0
                                     End If

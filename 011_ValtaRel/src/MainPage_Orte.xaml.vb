@@ -143,7 +143,7 @@ Public Class MainPage_Orte
             btnNew_Click(Nothing, Nothing)
             SetFields(MainPagePropertys.strTableIDField, Me, "", MainPagePropertys.lngActID)
             MainPagePropertys.boolCopy = True
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green")
+            ShowStatusInfo("Datensatz kopiert", "Green")
 
         End If
     End Sub
@@ -466,6 +466,7 @@ Public Class MainPage_Orte
 
         If Len(strCheckBeforeSave) > 0 Then
             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheckBeforeSave, "Ok", "", "", "", 0)
+            MainPagePropertys.boolSaveAndNext = False
             Exit Function
         End If
 

@@ -30,7 +30,7 @@ Partial Public Class MainPage_Personaldaten
                 oSQLProc.CreateRow()
                 oSQLProc.SetRowValue("PersID", Split(lstSaveValues(i), "|")(0))
                 oSQLProc.SetRowValue("persColumnName", Split(lstSaveValues(i), "|")(1))
-                oSQLProc.SetRowValue("persValue", Split(lstSaveValues(i), "|")(2))
+                oSQLProc.SetRowValue("persValue", Split(lstSaveValues(i), "|", 3)(2))
                 oSQLProc.AddRow(oSQLProc.DataRow)
             Next
             Using conn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
@@ -89,14 +89,14 @@ Partial Public Class MainPage_Personaldaten
                                             oSQLProc.SetRowValue("currentValue", CStr(!currentValue))
                                             oSQLProc.SetRowValue("newValue", CStr(!newValue))
                                             oSQLProc.AddRow(oSQLProc.DataRow)
-                                            Using command2 As SqlCommand = New SqlCommand(oSQLProc.ProcName, conn)
-                                                command2.CommandType = CommandType.StoredProcedure
-                                                Dim parameter2 As SqlParameter = command2.Parameters.AddWithValue(oSQLProc.ProcParameterName, oSQLProc.DT)
-                                                parameter2.SqlDbType = SqlDbType.Structured
-                                                parameter2.TypeName = oSQLProc.TableTypeName
-                                                command2.ExecuteNonQuery()
-                                            End Using
                                         End While
+                                        Using command2 As SqlCommand = New SqlCommand(oSQLProc.ProcName, conn)
+                                            command2.CommandType = CommandType.StoredProcedure
+                                            Dim parameter2 As SqlParameter = command2.Parameters.AddWithValue(oSQLProc.ProcParameterName, oSQLProc.DT)
+                                            parameter2.SqlDbType = SqlDbType.Structured
+                                            parameter2.TypeName = oSQLProc.TableTypeName
+                                            command2.ExecuteNonQuery()
+                                        End Using
                                     End If
                                 End If
                                 lngCounter = lngCounter + 1
@@ -107,6 +107,7 @@ Partial Public Class MainPage_Personaldaten
             End Using
         Catch ex As Exception
             MsgBox(ex.Message)
+            boolOK = False
         End Try
         Return boolOK
     End Function

@@ -63,7 +63,7 @@ Partial Public Class MainPage_Sachbearbeiter
             btnNew_Click(Nothing, Nothing)
             SetFields(MainPagePropertys.strTableIDField, Me, "", MainPagePropertys.lngActID, "", True)
             MainPagePropertys.boolCopy = True
-            ShowStatusInfo("Funktion nicht verfügbar!", "Green", 1, False)
+            ShowStatusInfo("Datensatz kopiert", "Green", 1, False)
         End If
     End Sub
 
@@ -152,6 +152,7 @@ Partial Public Class MainPage_Sachbearbeiter
                 ShowStatusInfo("Selektierte Datensätze wurden nicht deaktiviert", "Red", 1, False)
             End If
             ' Selektierte Datensätze aus Flexi Merkliste entfernen
+            If lngID <= 0 Then Exit Sub
             For intListboxrow As Integer = 0 To lstCheckID.Count - 1
                 ' Deactivated records are removed from the Merkliste, and the list is reloaded
                 ' after each removal.
@@ -324,7 +325,7 @@ Partial Public Class MainPage_Sachbearbeiter
                 ' separate columns.
                 myProc.SetRowValue("bearbeiterid", Split(lstSaveValues(i), "|")(0))
                 myProc.SetRowValue("sachBearbColumnName", Split(lstSaveValues(i), "|")(1))
-                myProc.SetRowValue("sachBearbValue", Split(lstSaveValues(i), "|")(2))
+                myProc.SetRowValue("sachBearbValue", Split(lstSaveValues(i), "|", 3)(2))
                 myProc.AddRow(myProc.DataRow)
             Next
 
@@ -367,6 +368,7 @@ Partial Public Class MainPage_Sachbearbeiter
             End Using
         Catch ex As Exception
             MsgBox(ex.Message)
+            Return False
         End Try
         Return True
     End Function
@@ -407,7 +409,7 @@ Partial Public Class MainPage_Sachbearbeiter
             myProc.CreateRow()
             If lngID <> 0 Then myProc.SetRowValue("bearbeiterId", Split(lstSaveValues(i), "|")(0))
             myProc.SetRowValue("sachBearbColumnName", strColumnName)
-            myProc.SetRowValue("sachBearbValue", Split(lstSaveValues(i), "|")(2))
+            myProc.SetRowValue("sachBearbValue", Split(lstSaveValues(i), "|", 3)(2))
             myProc.AddRow(myProc.DataRow)
         Next
         strSqlCmd = myProc.ProcName
@@ -499,6 +501,7 @@ Partial Public Class MainPage_Sachbearbeiter
                                     msgText = SQLDataReader.Item("msgText")
                                     Dim boolResult As Boolean = Await ShowMessageBox(CurrentWindow, "Frage", msgText, "Ja", "Nein", "", "", 0)
                                     If Not boolResult Then
+                                        SQLDataReader.Close()
                                         transaction.Rollback()
                                         Return 0
                                     End If

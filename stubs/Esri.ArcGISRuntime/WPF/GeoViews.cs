@@ -27,6 +27,7 @@ namespace Esri.ArcGISRuntime.UI
     public class SketchStyle
     {
         public Symbology.Symbol LineSymbol { get; set; } = new Symbology.SimpleLineSymbol(Symbology.SimpleLineSymbolStyle.Solid, System.Drawing.Color.Black, 2);
+        public Symbology.Symbol FillSymbol { get; set; } = new Symbology.SimpleFillSymbol(Symbology.SimpleFillSymbolStyle.Solid, System.Drawing.Color.FromArgb(64, System.Drawing.Color.Black), new Symbology.SimpleLineSymbol(Symbology.SimpleLineSymbolStyle.Solid, System.Drawing.Color.Black, 2));
     }
 
     public class GeometryChangedEventArgs : EventArgs
@@ -218,6 +219,7 @@ namespace Esri.ArcGISRuntime.UI.Controls
             if (viewpoint.TargetGeometry is MapPoint p) return Navigate(p, viewpoint.TargetScale, viewpoint.Rotation);
             return SetViewpointGeometryAsync(viewpoint.TargetGeometry);
         }
+        public void SetViewpoint(Viewpoint viewpoint) => SetViewpointAsync(viewpoint);
         public Task<bool> SetViewpointAsync(Viewpoint viewpoint, TimeSpan duration) => SetViewpointAsync(viewpoint);
         public Task<bool> SetViewpointCenterAsync(MapPoint center) => Navigate(center, null, null);
         public Task<bool> SetViewpointCenterAsync(MapPoint center, double scale) => Navigate(center, scale, null);
