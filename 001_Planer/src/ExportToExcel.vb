@@ -360,8 +360,10 @@ Module ExportToExcel
 
             ' The blanket width and height must come first, because the grundlagen columns are
             ' widened to 35 and autofitted afterwards.
-            Worksheet.Range("A1", ColumnName(Math.Max(216, Worksheet.Cells.SpecialCells(Microsoft.Office.Interop.Excel.XlCellType.xlCellTypeLastCell).Column)) & "250").ColumnWidth = 5
-            Worksheet.Range("A1", ColumnName(Math.Max(216, Worksheet.Cells.SpecialCells(Microsoft.Office.Interop.Excel.XlCellType.xlCellTypeLastCell).Column)) & "250").RowHeight = 20
+            With Worksheet.Range("A1", ColumnName(Math.Max(216, Worksheet.Cells.SpecialCells(Microsoft.Office.Interop.Excel.XlCellType.xlCellTypeLastCell).Column)) & "250")
+                .ColumnWidth = 5
+                .RowHeight = 20
+            End With
             Worksheet.Columns("A:" & posGLTopRight.Substring(0, 1)).columnwidth = 35
 
             ''Grundlagen Autofit
