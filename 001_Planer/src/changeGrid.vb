@@ -237,10 +237,8 @@ pass:
                             If intIDcount = -1 Then
                                 Continue For
                             End If
-                            arraytmpData.Add(arraytmpFehlzeitID(intIDcount))
-                        Else
-                            arraytmpData.Add(arraytmpFehlzeitID(intIDcount))
                         End If
+                        arraytmpData.Add(arraytmpFehlzeitID(intIDcount))
                     End If
 
 
