@@ -790,14 +790,10 @@ Public Class SafeUpload
     Private Sub WriteToLog(strText As String)
 
         Try
-            If strLogPath.Substring(strLogPath.Length - 14).Substring(0, 10) = Date.Now.Date Then
-
-
-                IO.File.AppendAllText(strLogPath, Environment.NewLine & strText)
-            Else
+            If Not strLogPath.Substring(strLogPath.Length - 14).Substring(0, 10) = Date.Now.Date Then
                 CreateLog()
-                IO.File.AppendAllText(strLogPath, Environment.NewLine & strText)
             End If
+            IO.File.AppendAllText(strLogPath, Environment.NewLine & strText)
         Catch ex As Exception
 
         End Try
