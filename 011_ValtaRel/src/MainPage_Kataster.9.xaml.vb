@@ -15,16 +15,17 @@ Partial Public Class MainPage_Kataster
     Private Async Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
 
         If UC_Map.boolUseSketchEditor Then
+            Dim geoSketch As Esri.ArcGISRuntime.Geometry.Multipart = TryCast(UC_Map.myMapView.SketchEditor.Geometry, Esri.ArcGISRuntime.Geometry.Multipart)
             If UC_Map.myMapView.SketchEditor.CreationMode = Esri.ArcGISRuntime.UI.SketchCreationMode.Polyline Then
                 ' Only the first part is checked. A line needs at least 2 points, so 1 or fewer
                 ' blocks the save.
-                If UC_Map.myMapView.SketchEditor.Geometry Is Nothing OrElse CType(UC_Map.myMapView.SketchEditor.Geometry, Esri.ArcGISRuntime.Geometry.Multipart).Parts.Count = 0 OrElse CType(UC_Map.myMapView.SketchEditor.Geometry, Esri.ArcGISRuntime.Geometry.Multipart).Parts(0).PointCount <= 1 Then
+                If geoSketch Is Nothing OrElse geoSketch.Parts.Count = 0 OrElse geoSketch.Parts(0).PointCount <= 1 Then
                     Await ShowMessageBox(CurrentWindow, "Speichern nicht möglich", "Sie haben zu wenig Punkte für eine Linie gezeichnet." & vbNewLine & "Sie müssen mindestens 2 Punkte zeichnen.", "Ok", "", "", "", 0)
                     Exit Sub
                 End If
             ElseIf UC_Map.myMapView.SketchEditor.CreationMode = Esri.ArcGISRuntime.UI.SketchCreationMode.Polygon Then
                 ' A polygon needs at least 3 points, so 2 or fewer blocks the save.
-                If UC_Map.myMapView.SketchEditor.Geometry Is Nothing OrElse CType(UC_Map.myMapView.SketchEditor.Geometry, Esri.ArcGISRuntime.Geometry.Multipart).Parts.Count = 0 OrElse CType(UC_Map.myMapView.SketchEditor.Geometry, Esri.ArcGISRuntime.Geometry.Multipart).Parts(0).PointCount <= 2 Then
+                If geoSketch Is Nothing OrElse geoSketch.Parts.Count = 0 OrElse geoSketch.Parts(0).PointCount <= 2 Then
                     Await ShowMessageBox(CurrentWindow, "Speichern nicht möglich", "Sie haben zu wenig Punkte für eine Fläche gezeichnet." & vbNewLine & "Sie müssen mindestens 3 Punkte zeichnen.", "Ok", "", "", "", 0)
                     Exit Sub
                 End If
