@@ -113,17 +113,21 @@ Partial Public Class MainPage_MainSettings
         End Using
 
         '*****************Meine IP-Adressen**************
+        ' SP_Netzwerk also holds the fixed controls of its .xaml; only the IP entries after them
+        ' are removed.
+        Dim intFirstIP As Integer = SP_Netzwerk.Children.IndexOf(TeBloNetworkPerformane) + 1
+        SP_Netzwerk.Children.RemoveRange(intFirstIP, SP_Netzwerk.Children.Count - intFirstIP)
         For Each ip As IPAddress In Dns.GetHostAddresses(Dns.GetHostName)
             ' Only IPv4 addresses are listed; IPv6 addresses are skipped.
             If ip.AddressFamily = Sockets.AddressFamily.InterNetwork Then
                 Dim textblock = New TextBlock With {.Text = ip.ToString, .FontSize = 11, .FontWeight = FontWeights.Normal, .Foreground = clsThememanager.Default_SlateGray, .Margin = New Thickness(5, 5, 0, 0)}
-                ' The panel is not cleared here, so each call adds its entries to what it already
-                ' holds.
+                ' The earlier entries are removed before the loop, so each call lists them anew.
                 SP_Netzwerk.Children.Add(textblock)
             End If
         Next
         TeBlo_Domäne.Text = Environment.UserDomainName
 
+        SP_Adapter.Children.Clear()
         For Each adapter As NetworkInformation.NetworkInterface In NetworkInformation.NetworkInterface.GetAllNetworkInterfaces
             ' Only adapters that are up are listed, and loopback adapters are left out.
             If adapter.OperationalStatus = OperationalStatus.Up And adapter.NetworkInterfaceType <> NetworkInterfaceType.Loopback Then
