@@ -28,7 +28,8 @@ Partial Public Class MainPage_MainSettings
                         ' The four scans run in parallel on the thread pool. WhenAll returns the
                         ' results in argument order, so index 0 to 3 are Daten, KE, Telematik and
                         ' Backup. If any scan throws, the Await rethrows, the inner Catch swallows
-                        ' it, and the rows stay empty.
+                        ' it, the inner Catch clears the rows, and the next time the grid is shown
+                        ' the scan runs again.
                         Dim allStats As List(Of String)() = Await Task.WhenAll(
                             Task.Run(Function() GetBackendStats()),
                             Task.Run(Function() GetBackendStats("KE")),
@@ -79,13 +80,18 @@ Partial Public Class MainPage_MainSettings
                         SP_Backendpfad_Folders.Children.Add(New TextBlock With {.Text = lstStats_Backup(2).Replace("Ordner: ", ""), .FontSize = 11, .Foreground = clsThememanager.Default_SlateGray, .Margin = New Thickness(5, 5, 0, 0)})
                         SP_Backendpfad_Size.Children.Add(New TextBlock With {.Text = lstStats_Backup(3).Replace("Gesamtgröße: ", ""), .FontSize = 11, .Foreground = clsThememanager.Default_SlateGray, .Margin = New Thickness(5, 5, 0, 0)})
                         SP_Backendpfad_MostFiles.Children.Add(New TextBlock With {.Text = lstStats_Backup(5).Replace("Ordner mit den meisten Dateien: ", "").Replace(strActBackendPath, ""), .FontSize = 11, .Foreground = clsThememanager.Default_SlateGray, .Margin = New Thickness(5, 5, 0, 0)})
+
+                        ' This is set only when the inner Try succeeded, so a failed scan is
+                        ' repeated.
+                        boolBackendStatsLoaded = True
                     Catch ex As Exception
-
+                        System.Diagnostics.Debug.WriteLine(ex.ToString())
+                        SP_Backendpfad_Path.Children.Clear()
+                        SP_Backendpfad_Files.Children.Clear()
+                        SP_Backendpfad_Folders.Children.Clear()
+                        SP_Backendpfad_Size.Children.Clear()
+                        SP_Backendpfad_MostFiles.Children.Clear()
                     End Try
-
-                    ' This is set whether or not the inner Try succeeded, so a failed scan is not
-                    ' repeated.
-                    boolBackendStatsLoaded = True
                 Finally
                     ' This runs on the UI thread, because the Async Sub resumes on the dispatcher
                     ' context after the Await.
