@@ -334,7 +334,7 @@ Partial Public Class MainPage_MainSettings
                         dblProzentFrei = Math.Round(dblProzentFrei)
                         Dim ucSingleSpace = New UC_ElementAssigned With {
                                         .UC_Title = "SQL-Speicherbelegung (Laufwerk " & strLW & ":\)",
-                                        .UC_SubTitle = "Gesamt: " & Functions.GetThousandsPoints(Convert.ToDouble(decGB), False) & " MB",
+                                        .UC_SubTitle = "Gesamt: " & Functions.GetThousandsPoints(Convert.ToDouble(decGB), False) & " GB",
                                         .UC_IsGaugeVisibility = Visibility.Visible,
                                         .UC_GaugeValue = Convert.ToDouble(100 - dblProzentFrei),
                                         .UC_IsBorderVisibility = Visibility.Collapsed,
