@@ -62,7 +62,8 @@ Partial Public Class MainPage_MainSettings
             Dim SPLegend As New StackPanel With {.Orientation = Orientation.Vertical, .Margin = New Thickness(5, 0, 0, 5), .Opacity = 0.5}
 
             ' The control stays disabled for the whole run, so another click cannot start a second
-            ' run in parallel. It is re-enabled only after the last step.
+            ' run in parallel. It is re-enabled after the last step or when a step fails.
+            Try
             UC_SQL_Performancetest.IsEnabled = False
             Dim PerfTester As New clsSqlPerfTester()
 
@@ -387,18 +388,18 @@ Partial Public Class MainPage_MainSettings
                 If WaitStatsTime < 0 Then WaitStatsTime = 0
 
                 ' Effizienz berechnen
-                Dim ParallelismRatio As Double = WaitStatsTime / WaitStatsTasks
+                Dim ParallelismRatio As Double = If(WaitStatsTime = 0, 0, WaitStatsTime / WaitStatsTasks)
 
                 ' ParallelismRatio is wait time per unit of WaitStatsTasks. For example, before
                 ' 120000 and after 150000 gives 30000; with 5000 tasks the ratio is 6, which lands
                 ' in band 2. The / operator is floating-point division, so a WaitStatsTasks of 0
                 ' gives Infinity instead of an exception when WaitStatsTime is above 0.
                 If ParallelismRatio <= 3 Then StezFill = colGreen : StezComputing = SetInfo(1, ParallelismRatio)
-                ' The limits here are decimals because the ratio is a Double, unlike the
-                ' whole-number bands above.
-                If ParallelismRatio >= 3.01 AndAlso
+                ' The ratio is a Double, so each band here starts right above the previous
+                ' band's limit, unlike the whole-number bands above.
+                If ParallelismRatio > 3 AndAlso
                    ParallelismRatio <= 8 Then StezFill = colGreenD : StezComputing = SetInfo(2, ParallelismRatio)
-                If ParallelismRatio >= 8.01 AndAlso
+                If ParallelismRatio > 8 AndAlso
                    ParallelismRatio <= 15 Then StezFill = colYellowD : StezComputing = SetInfo(3, ParallelismRatio)
                 If ParallelismRatio > 15 Then StezFill = colRed : StezComputing = SetInfo(4, ParallelismRatio)
 
@@ -467,6 +468,12 @@ Partial Public Class MainPage_MainSettings
             UC_SQL_Performancetest.IsEnabled = True
             UC_SQL_Performancetest.UC_Title = "Performancetest"
             UC_SQL_Performancetest.UC_SubTitle = ""
+
+            Catch ex As Exception
+                UC_SQL_Performancetest.IsEnabled = True
+                UC_SQL_Performancetest.UC_Title = "Performancetest"
+                UC_SQL_Performancetest.UC_SubTitle = ex.Message
+            End Try
 
         End Using
 
