@@ -126,6 +126,7 @@ Public Class MainPage_Material
         MainPagePropertys.boolSaveAndNext = True
         Await SaveWithoutLockScreen()
         If Len(strCheckBeforeSave) = 0 Then
+            MainPagePropertys.boolNew = True
             SetFields_ToNew(Me, False, Nothing, MTC, MainPagePropertys.DGFlexi)
             ShowPageSaveButton(True, Me, False, btnAbort, btnSave, btnNew, btnSaveAndNext, Me.UC_Flexi, 0)
         End If
@@ -135,6 +136,7 @@ Public Class MainPage_Material
         strCheckBeforeSave = CheckBeforeSave(Me, False, True)
         If Len(strCheckBeforeSave) > 0 Then
             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheckBeforeSave, "Ok", "", "", "", 0)
+            MainPagePropertys.boolSaveAndNext = False
         Else
             ' Price history is checked before SaveData and before lstCheckChanges is cleared
             ' below, so it still sees which fields this edit changed; the same connection serves
@@ -263,7 +265,7 @@ Public Class MainPage_Material
         SP_Materiallager.Children.Clear()
 
         'Anzeigen der Lagerorte, wo dieses Material zugewiesen ist. Mit Anzeige des gesamt. Restbestandes
-        Dim strMaterial As String = Nz(MainPagePropertys.DGFlexi.SelectedItem("Material"), "")
+        Dim strMaterial As String = If(IsNothing(MainPagePropertys.DGFlexi.SelectedItem), "", Nz(MainPagePropertys.DGFlexi.SelectedItem("Material"), ""))
         Dim strSQL As String = "SELECT IIf(Len([tblLagerart].[Lagerart])>19,Left([tblLagerart].[Lagerart],19)+'...',[tblLagerart].[Lagerart]) AS LAGER, tblLagerMaterial.Material, tblLagerMaterial.LagerMatPuffer AS PUFFER, tblLagerMaterial.LagerID, tblLagerart.Farbe, vw_LagerMaterialJahressummen.Restmeng, vw_LagerMaterialJahressummen.Einheit
         FROM vw_LagerMaterialJahressummen INNER JOIN (tblLagerMaterial INNER JOIN tblLagerart ON (tblLagerart.ClientID = tblLagerMaterial.ClientID) AND (tblLagerMaterial.LagerID = tblLagerart.LagerArtID)) ON (tblLagerMaterial.ClientID = vw_LagerMaterialJahressummen.ClientID) AND (vw_LagerMaterialJahressummen.LagerMatID = tblLagerMaterial.LagerMatID)
         WHERE (((tblLagerMaterial.Material)=@Material) AND ((vw_LagerMaterialJahressummen.Year)=" & lngActYear & ") AND ((tblLagerart.ClientID)=" & lngActClientID & "))"
@@ -349,7 +351,7 @@ Public Class MainPage_Material
                         ElseIf decMenge = 0 Then
                             '0
                             iresultOrange = clsThememanager.Default_SlateGray
-                            strRestmengEinheit = "+" & strRestmengEinheit & "+ "
+                            strRestmengEinheit = decMenge & " " & strEinheit
                         Else
                             iresultOrange = clsThememanager.Default_Red
                         End If

@@ -61,6 +61,11 @@ Public Class MaterialRechnungenTests
             Aufruf(Zugaenge, "BtnSaveChanges_Click", Nothing, Nothing)
             Aufruf(Maske, "SetMateriallager")
             Assert.Equal("15 kg", CType(Maske.SP_Materiallager.Children(0), UC_ElementAssigned).UC_SubTitleRight)
+
+            ' a movement of 0 on the Zu/Abgänge tab: the plain amount and unit
+            Wert("INSERT INTO tblLager (ClientID, LagerArtID, Material, Datum, Menge) VALUES (@C, @L, N'Streusalz', DATEFROMPARTS(@J, 1, 25), 0)", conn, "@C", Mandant, "@L", LagerID, "@J", Jahr)
+            Aufruf(Maske, "SetMaterialZugänge")
+            Assert.Contains("0 kg", Maske.SP_MaterialZugänge.Children.OfType(Of UC_ElementAssigned).Select(Function(z) z.UC_SubTitle))
         End Using
     End Sub
 
