@@ -34,10 +34,10 @@ Partial Class MainPage_Personaldaten
                     ' Turns a stored 0 in any of these four columns into NULL, so after this step
                     ' none of them holds 0.
                     strSQL = "UPDATE [dbo].[tblPersonaldetails]
-                    SET [tblPersonaldetails].[PZEVerarbeitung] = NULL
-                    ,[tblPersonaldetails].[KommtPuffer] = NULL
-                    ,[tblPersonaldetails].[GehtPuffer] = NULL
-                    ,[tblPersonaldetails].[LohnVerarbeitung] = NULL
+                    SET [tblPersonaldetails].[PZEVerarbeitung] = NULLIF([tblPersonaldetails].[PZEVerarbeitung], 0)
+                    ,[tblPersonaldetails].[KommtPuffer] = NULLIF([tblPersonaldetails].[KommtPuffer], 0)
+                    ,[tblPersonaldetails].[GehtPuffer] = NULLIF([tblPersonaldetails].[GehtPuffer], 0)
+                    ,[tblPersonaldetails].[LohnVerarbeitung] = NULLIF([tblPersonaldetails].[LohnVerarbeitung], 0)
                     FROM [dbo].[tblPersonaldetails]
                     WHERE [tblPersonaldetails].[PZEVerarbeitung] = 0 OR [tblPersonaldetails].[KommtPuffer] = 0 OR [tblPersonaldetails].[GehtPuffer] = 0 OR [tblPersonaldetails].[LohnVerarbeitung] = 0"
                     ExecuteSQLString(strSQL, DP4Connection, 0, Nothing)
