@@ -22,10 +22,10 @@ Partial Public Class MainPage_Prueftermine
         Else
             Dim found As Boolean = True
 
-            ' Found stays True only if every selected row's current Prüfstatus equals DDB.Tag. In
+            ' Found stays True only if every selected row's current Prüfstatus equals StatusID. In
             ' that case nothing changes and the method leaves.
             For i As Integer = 0 To MainPagePropertys.DGFlexi.SelectedItems.Count - 1 Step 1
-                If DDB.Tag <> GetPrüfstatus(CLng(MainPagePropertys.DGFlexi.SelectedItems(i).row.itemarray(0))) Then found = False
+                If StatusID <> GetPrüfstatus(CLng(MainPagePropertys.DGFlexi.SelectedItems(i).row.itemarray(0))) Then found = False
             Next
 
             If found Then Exit Sub
