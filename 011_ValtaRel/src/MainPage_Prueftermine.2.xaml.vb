@@ -265,6 +265,7 @@ Partial Public Class MainPage_Prueftermine
             Dim strPrüftermin1 As String = FormatDateToSQLDate(tmpList(1))
 
             SetLoadingMainWindowMini(True, "Daten werden geladen...", 30, True)
+            Try
 
 
             ' With more than one row selected, the ID, plate, current date and inspection ID
@@ -362,7 +363,9 @@ Partial Public Class MainPage_Prueftermine
                 End Using
             End If
 
-            SetLoadingMainWindowMini(False, "Daten werden geladen...", 30, True)
+            Finally
+                SetLoadingMainWindowMini(False, "Daten werden geladen...", 30, True)
+            End Try
             Return lstRet
         End If
     End Function
