@@ -22,6 +22,7 @@ Partial Public Class MainPage_Prueftermine
         'SQL Vorhandene Prüfjahre
         strSQL = "SELECT PrüfJahr
         FROM vw_Prüftermine
+        WHERE ClientID=@ClientID AND FZGelöscht=@IsDeleted
         GROUP BY PrüfJahr
         HAVING (NOT (PrüfJahr IS NULL))
         ORDER BY PrüfJahr"
