@@ -58,8 +58,8 @@ Partial Public Class MainPage_Prueftermine
             strSQL = "SELECT Kennzeichen,Fahrzeugbeschreibung,Fahrgestellnummer,Hersteller,FUGID FROM vw_FahrzeugundGeräte " &
                      "WHERE Kennzeichen=@Kennzeichen AND ClientID=@ClientID AND Year=@Year"
             Using cmdKFZ As New SqlCommand(strSQL, cnn)
-                ' With no plate selected, an empty string is sent, which leaves the tooltip
-                ' unchanged unless a row has an empty plate.
+                ' With no plate selected, an empty string is sent, which clears the tooltip
+                ' unless a row has an empty plate.
                 cmdKFZ.Parameters.Add("@Kennzeichen", SqlDbType.NVarChar).Value = If(CStr(UC_Kennzeichen.Content.children(0).selectedValue), "")
                 cmdKFZ.Parameters.Add("@Year", SqlDbType.Int).Value = lngActYear
                 cmdKFZ.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
@@ -75,7 +75,7 @@ Partial Public Class MainPage_Prueftermine
                     Loop
                 End Using
             End Using
-            ' When nothing matches, the existing tooltip is kept rather than cleared, so it can
+            ' When nothing matches, the existing tooltip is cleared so it cannot
             ' still show an earlier vehicle.
             If StrList.Count > 0 Then
                 Dim spTT As New StackPanel
@@ -92,6 +92,8 @@ Partial Public Class MainPage_Prueftermine
                     spTT.Children.Add(tb)
                 Next
                 SP_KFZ.ToolTip = spTT
+            Else
+                SP_KFZ.ToolTip = Nothing
             End If
         End Using
     End Sub
