@@ -82,6 +82,7 @@ Partial Public Class MainPage_Prueftermine
                     Dim expCurMonthExpander As Expander
                     Dim uc_CurMonthTitle As TextBlock
                     Dim intTerminzaehler As Long
+                    Dim boolCurMonthWarnung As Boolean
                     ' The loop relies on rows arriving sorted by PrüfMon, so each month's rows
                     ' come together. A month key not yet seen means the previous month is
                     ' complete.
@@ -117,6 +118,7 @@ Partial Public Class MainPage_Prueftermine
 
                                 Else
                                     uc_CurMonthTitle.Text = uc_CurMonthTitle.Text & " (" & intTerminzaehler & ")"
+                                    expCurMonthExpander.Header = SetExpHeader(uc_CurMonthTitle.Text, boolCurMonthWarnung)
                                 End If
                                 ' The counter and the overdue marker start fresh for the new
                                 ' month.
@@ -164,6 +166,7 @@ Partial Public Class MainPage_Prueftermine
                             End Try
 
                             exp_Mon.Header = SetExpHeader(uc_CurMonthTitle.Text, boolTemp)
+                            boolCurMonthWarnung = boolTemp
 
                             strSBar = strSBar & strMon
                             Dim spElements As New StackPanel With {
