@@ -227,7 +227,7 @@ Partial Public Class MainPage_Prueftermine
 										brdKM.Visibility = Visibility.Visible
 										intValuNotOKCount += 1
 									Else
-										brdKM.Visibility = Visibility.Hidden
+										brdKM.Visibility = Visibility.Collapsed
 									End If
 
 								Else
@@ -378,7 +378,7 @@ Partial Public Class MainPage_Prueftermine
 										intValuNotOKCount_Std += 1
 										brdStd.Visibility = Visibility.Visible
 									Else
-										brdStd.Visibility = Visibility.Hidden
+										brdStd.Visibility = Visibility.Collapsed
 									End If
 
 								Else
