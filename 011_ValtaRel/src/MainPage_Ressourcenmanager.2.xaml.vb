@@ -35,15 +35,17 @@ Partial Public Class MainPage_Ressourcenmanager
         ' starts read-only.
         ClearFields()
         Dim sqlCon As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
+        Dim sqlReader As SqlDataReader = Nothing
+        Try
         ' ArtikelCombo has the form "Artikel (Einheit | EPreis €)". Article rows are selected
         ' by this text, so the resource combo's values must use the same format.
         strSQL = "SELECT Kennzeichen, Zweck, Rückgabe, Menge, EPreis, SollZurück, FreieLagerID, Empfänger, Datum, ClientID, Herausgeber, Year, Material, geplRückgabeTermin, VerwHausID, VerwKostenstID, [User], Timestamp, Auftrag, isChecked, LagerArtID, RechnID, AuftragserinnID, Artikel, Einheit, CONCAT(Artikel,' (',Einheit,' | ',EPreis,' €)') as ArtikelCombo, geplRückgabeDatum"
         strSQL = strSQL & " FROM dbo.tblfreieLagerausgabe WHERE FreieLagerID = @FreieLagerID"
         Dim sqlCmd As New SqlCommand(strSQL, sqlCon)
         sqlCmd.Parameters.AddWithValue("@FreieLagerID", strFreieLagerID)
-        Dim sqlReader As SqlDataReader = sqlCmd.ExecuteReader()
-        ' Expects a row for strFreieLagerID. Only the first row is used.
-        sqlReader.Read()
+        sqlReader = sqlCmd.ExecuteReader()
+        ' Without a row for strFreieLagerID the cleared fields stay. Only the first row is used.
+        If Not sqlReader.Read() Then Exit Sub
 
         ' While this flag is True, SomethingChanged treats changes as loading rather than
         ' editing, so the grid stays enabled and Save/Abort stay hidden.
@@ -111,8 +113,11 @@ Partial Public Class MainPage_Ressourcenmanager
             Me.tb_EPreis.IsEnabled = False
         End If
 
-        sqlCon.Close()
-        sqlCon.Dispose()
+        Finally
+            If sqlReader IsNot Nothing Then sqlReader.Close()
+            sqlCon.Close()
+            sqlCon.Dispose()
+        End Try
     End Sub
     Private Sub SetType()
         Select Case strType

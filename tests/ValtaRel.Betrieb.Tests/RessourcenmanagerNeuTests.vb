@@ -1,7 +1,7 @@
 ' Ressourcenmanager (1) laid out from its own MainPage_Ressourcenmanager.xaml, its buttons and search box run by the
 ' handlers that XAML names: Neu opens the new-booking page, whose last step (Weiter on its Ressource tab) hands the
 ' booking to the page, and Speichern puts it into tblfreieLagerausgabe, so that the grid (source 1) shows it (with its order's cost unit and centre); a booking
-' selected in the grid fills the page, a billed one locked; an article picked from the list is booked at its listed price.
+' selected in the grid fills the page, a billed one locked; an article picked from the list is booked at its listed price; a booking deleted meanwhile leaves the fields empty.
 Imports System.IO
 Imports System.Windows
 Imports System.Windows.Controls
@@ -84,5 +84,20 @@ Public Class RessourcenmanagerNeuTests
         Innen(p.tb_Menge).Text = "2"
         Ausloesen(p, "MainPage_Ressourcenmanager.xaml", "btnSave", "Click")
         Assert.Equal(3.45D, CDec(Wert("SELECT EPreis FROM dbo.tblfreieLagerausgabe WHERE ClientID = @c AND Artikel = N'Arbeitshandschuhe' AND FreieLagerID <> @id", "@c", c, "@id", artikel)))
+    End Sub
+
+    <Fact>
+    Public Sub Geloeschte_Buchung_laesst_die_Felder_leer()
+        Dim c = NeuerMandant()
+        Mod_Ressourcenmanager_Funktionen.intYear = CInt(lngActYear)
+        Dim p As New MainPage_Ressourcenmanager
+        XamlStandIn.Load(p, "MainPage_Ressourcenmanager.xaml")
+        Rufe(p, "Grid_Page_Initialized", p, EventArgs.Empty)
+        ' the booking to be shown was deleted meanwhile, so its ID matches no row
+        Dim weg = Zeile("dbo.tblfreieLagerausgabe", "ClientID", c, "Year", lngActYear, "Datum", #3/1/2026#, "Material", "Sand", "Menge", 1.0, "Herausgeber", "0815")
+        Wert("DELETE FROM dbo.tblfreieLagerausgabe WHERE FreieLagerID = @id", "@id", weg)
+        strFreieLagerID = CStr(weg)
+        Rufe(p, "FillFields")
+        Assert.Equal("", Innen(p.tb_Menge).Text)
     End Sub
 End Class
