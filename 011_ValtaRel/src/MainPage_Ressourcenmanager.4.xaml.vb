@@ -35,6 +35,8 @@ Partial Public Class MainPage_Ressourcenmanager
                 tb_Einheit.Content.children(0).Text = SQL.GetSingleStringFromSQL(strSQL, objSQLConnection)
                 If tb_Einheit.Content.children(0).Text = "" Or tb_Menge.Content.children(0).Text = "0" Then
                     Await ShowMessageBox(CurrentWindow, "Hinweis", "Das Material kann nicht gebucht werden, da keine Einheit angegeben wurde." & vbCrLf & "Tragen Sie die Einheit bitte in den Materialstammdaten ein und versuchen es dann erneut.")
+                    objSQLConnection.Close()
+                    objSQLConnection.Dispose()
                     Exit Sub
                 End If
             Case "A"
@@ -56,7 +58,7 @@ Partial Public Class MainPage_Ressourcenmanager
                     strSQL = "SELECT Preis FROM dbo.tblFahrzeugeundGeräte WHERE Kennzeichen = '" & Replace(Convert.ToString(cb_Ressource.Content.children(0).SelectedValue), "'", "''") & "' AND ClientID = " & lngActClientID & " AND Year = " & intYear & ""
                 End If
                 tb_EPreis.Content.children(0).Text = SQL.GetSingleStringFromSQL(strSQL, objSQLConnection)
-                If tb_EPreis.Content.children(0).Text = "" Or tb_Einheit.Content.children(0).Text = "0" Then
+                If tb_EPreis.Content.children(0).Text = "" OrElse CDec(tb_EPreis.Content.children(0).Text) = 0 Then
                     Await ShowMessageBox(CurrentWindow, "Hinweis", "Das Fahrzeug kann nicht gebucht werden, da kein Preis angegeben wurde." & vbCrLf & "Tragen Sie den Preis bitte in den Fahrzeugstammdaten nach und versuchen es dann erneut.")
                 End If
         End Select
