@@ -8,9 +8,13 @@ Partial Public Class MainPage_Ressourcenmanager
     Inherits System.Windows.Controls.Page
 
     Private Async Sub CheckMaterialLager()
-        ' Quotes in the material are doubled for the SQL literal. Only a count above one warns and
-        ' clears the selection; zero or one passes silently.
-        If SQL.GetSingleIntFromSQL("SELECT COUNT(LagerMatID) FROM dbo.tblLagerMaterial WHERE Material= '" & Replace(CStr(cb_Ressource.Content.children(0).SelectedValue), "'", "''") & "' AND ClientID = " & lngActClientID & "", SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, False, True, Nothing, -1), 0) > 1 Then
+        ' Quotes in the material are doubled for the SQL literal. Only a count of zero warns and
+        ' clears the selection; one or more passes silently.
+        Dim lngLagerCount As Long
+        Using conLager As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, False, True, Nothing, -1)
+            lngLagerCount = SQL.GetSingleIntFromSQL("SELECT COUNT(LagerMatID) FROM dbo.tblLagerMaterial WHERE Material= '" & Replace(CStr(cb_Ressource.Content.children(0).SelectedValue), "'", "''") & "' AND ClientID = " & lngActClientID & "", conLager, 0)
+        End Using
+        If lngLagerCount = 0 Then
             Await ShowMessageBox(CurrentWindow, "Hinweis", "Es kann nur Material gebucht werden, dass auch einem Lager zugeordnet wurde!", "Ok", "", "", "", 0)
             cb_Ressource.Content.children(0).SelectedValue = Nothing
         End If
@@ -46,6 +50,7 @@ Partial Public Class MainPage_Ressourcenmanager
         End If
 
         boolNeedAlert = False
+        Dim exLookup As Exception = Nothing
         Try
             tb_EPreis.Content.children(0).Text = ""
             strArbeit = cb_Ressource.Content.children(0).Text.ToString & "|" & Convert.ToDouble(tb_Menge.Content.children(0).Text) & "|" & lngBuchPK & "|Freie_Lagerausgabe|" & dblEVKSpecial & "|" & Now.Date & "|" & False & ""
@@ -53,14 +58,19 @@ Partial Public Class MainPage_Ressourcenmanager
             Run = ac.Run("interop_getMatEPreis_Neu", strArbeit)
             tb_EPreis.Content.children(0).Text = Run.ToString
         Catch ex As Exception
+            exLookup = ex
         Finally
             ' This runs after every lookup, even a failed one, so later calls always run with
             ' boolOnlyInfo set.
             boolOnlyInfo = True
-            If tb_EPreis.Content.children(0).Text = "" Then
+            If exLookup Is Nothing AndAlso tb_EPreis.Content.children(0).Text = "" Then
                 boolNeedAlert = True
             End If
         End Try
+
+        If exLookup IsNot Nothing Then
+            Await ShowMessageBox(CurrentWindow, "Fehler", exLookup.Message, "Ok", "", "", "", 0)
+        End If
 
         If boolNeedAlert Then
             Await ShowMessageBox(CurrentWindow, "Hinweis", "Das Material kann nicht gebucht werden, da kein Preis angegeben wurde." & vbNewLine & "Tragen Sie den Preis bitte in den Materialstammdaten ein und versuchen es dann erneut.", "Ok", "", "", "", 0)
