@@ -79,6 +79,7 @@ Partial Public Class MainPage_Ressourcenmanager
 
             Catch ex As Exception
                 MsgBox("Fehler beim Öffnen der Kostenaufstellung. " & ex.Message)
+                Exit Sub
 
             End Try
 
@@ -115,10 +116,11 @@ Partial Public Class MainPage_Ressourcenmanager
         Next
 
         Try
-            ' Passes the comma-separated IDs to the external procedure. Errors are ignored, and
+            ' Passes the comma-separated IDs to the external procedure. Errors are reported, and
             ' the Finally block reloads the table either way.
             objAccess.Run("docRechnungWarenausgabe", strAZnrtemp)
         Catch ex As Exception
+            MsgBox("Fehler beim Weiterleiten der Daten an DINOB. " & ex.Message)
         Finally
             FillTempTable()
             UC_Flexi.ReloadTable()
