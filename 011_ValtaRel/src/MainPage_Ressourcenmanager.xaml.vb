@@ -139,7 +139,14 @@ Partial Public Class MainPage_Ressourcenmanager
         ' A missing ID is sent as DBNull; "= NULL" matches no row, so the read below fails and the
         ' type falls back to "M".
         sqlCommand.Parameters.AddWithValue("@FreieLagerID", If(strFreieLagerID, DBNull.Value))
-        Dim myReader As SqlClient.SqlDataReader = sqlCommand.ExecuteReader()
+        Dim myReader As SqlClient.SqlDataReader = Nothing
+        Try
+            myReader = sqlCommand.ExecuteReader()
+        Catch
+            sqlConnection.Close()
+            sqlConnection.Dispose()
+            Throw
+        End Try
         Try
             myReader.Read()
             ' With no matching row, Read returns False and GetValue throws, so the Catch sets the
