@@ -134,6 +134,7 @@ Public Class MainPage_Schadenmanager
     Private Sub DDB_Click(sender As Object, e As RoutedEventArgs)
         SetStatistik(True)
         For Each MenuItem As MenuItem In UC_Flexi.DDB_Flexi.Items
+            RemoveHandler MenuItem.Click, AddressOf DDB_Click
             AddHandler MenuItem.Click, AddressOf DDB_Click
         Next
     End Sub
@@ -772,6 +773,11 @@ Public Class MainPage_Schadenmanager
         UC_Flexi.SetFocusonID(TeleGPS, 0, "", True)
         UC_Map.ShowGeodatenWithFlexi(MainPagePropertys.strTableIDField, MainPagePropertys.DGFlexi, "Karteninfo_")
         MainPagePropertys.boolDontAllowSelectionChange = False
+        If IsNothing(MainPagePropertys.DGFlexi.SelectedItem) = False Then
+            lngActTeleGPSID = MainPagePropertys.DGFlexi.SelectedItem("TeleGPSID")
+            MainPagePropertys.lngActID = MainPagePropertys.DGFlexi.SelectedItem("TeleEinsatzID")
+        End If
+        SetPagePrecedureTimer(TimerSetData)
     End Sub
 
     ''' <summary>
@@ -913,7 +919,7 @@ Public Class MainPage_Schadenmanager
     Public Function GetSchadensbeschreibung(TeleGPSID As Long) As String
         Dim strBez = ""
         Try
-            Dim strSQL_Schadensbeschreibung = "SELECT Gruppe0 + ' - ' + Gruppe1 + ' - ' + Gruppe2 + ' - ' + Gruppe3 + ' - ' + Gruppe4 + ' - ' + Gruppe5 AS Schaden 
+            Dim strSQL_Schadensbeschreibung = "SELECT ISNULL(Gruppe0, '') + ' - ' + ISNULL(Gruppe1, '') + ' - ' + ISNULL(Gruppe2, '') + ' - ' + ISNULL(Gruppe3, '') + ' - ' + ISNULL(Gruppe4, '') + ' - ' + ISNULL(Gruppe5, '') AS Schaden 
             FROM vw_TeleSchaeden
             WHERE TeleGPSID=@TeleGPSID"
             Using SQLConn = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
