@@ -387,7 +387,9 @@ Public Class MainPage_Strassenzuweisung
             End If
 
             If boolDublette Then
-                Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", "Das Speichern würde zu einem doppelten Datensatz führen." & vbCrLf & "Vorgang wird abgebrochen.", "Ok", "", "", "", 0)
+                strCheckBeforeSave = "Das Speichern würde zu einem doppelten Datensatz führen." & vbCrLf & "Vorgang wird abgebrochen."
+                MainPagePropertys.boolSaveAndNext = False
+                Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", strCheckBeforeSave, "Ok", "", "", "", 0)
                 Return
             End If
 
