@@ -20,6 +20,7 @@ Public Class MainPage_Unfalldokumentation
     Dim TimerSetData As New System.Windows.Threading.DispatcherTimer With {.Tag = "Start"}
 
     Dim strCheckBeforeSave As String = ""
+    Dim boolSaveSucceeded As Boolean = False
     Private Sub Page_Initialized(sender As Object, e As EventArgs)
 
         ' Startparameter auslesen und den Suchstring übergeben, welcher die Suchkriterien enthält
@@ -129,9 +130,9 @@ Public Class MainPage_Unfalldokumentation
         SetFields_LockVisibility(Visibility.Collapsed, Me)
 
     End Sub
-    Private Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
+    Private Async Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
 
-        SaveWithoutLockScreen()
+        Await SaveWithoutLockScreen()
 
     End Sub
     Private Async Sub btnSaveAndNext_Click(sender As Object, e As RoutedEventArgs)
@@ -141,7 +142,7 @@ Public Class MainPage_Unfalldokumentation
         Await SaveWithoutLockScreen()
 
         ' Nur wenn das Speichern geklappt hat, einen neuen Datensatz anlegen
-        If Len(strCheckBeforeSave) = 0 Then
+        If Len(strCheckBeforeSave) = 0 AndAlso boolSaveSucceeded Then
             SetFields_ToNew(Me, False, Nothing, MTC, MainPagePropertys.DGFlexi)
             ShowPageSaveButton(True, Me, False, btnAbort, btnSave, btnNew, btnSaveAndNext, UC_Flexi, 0)
         End If
@@ -189,6 +190,14 @@ Public Class MainPage_Unfalldokumentation
         ' reset.
         SQLConn.Close()
         SQLConn.Dispose()
+
+        ' Bei fehlgeschlagenem Speichern bleiben die Änderungen und Buttons erhalten
+        boolSaveSucceeded = lngSavedID > 0
+        If Not boolSaveSucceeded Then
+            ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
+            MainPagePropertys.boolSaveAndNext = False
+            Exit Function
+        End If
 
         ' Bei 'Speichern und Neu' die gesperrten Felder merken
         If MainPagePropertys.boolSaveAndNext Then
