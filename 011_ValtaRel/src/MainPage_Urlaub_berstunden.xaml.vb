@@ -1158,8 +1158,12 @@ Partial Public Class MainPage_UrlaubÜberstunden
     ''' caller continues before the data arrives.
     ''' </summary>
     Private Async Sub LoadStatistik()
-        Dim dt = Await GetSaldoMonatsstandAsync(MainPagePropertys.lngActID)
-        SetStatistikFromTable(dt)
+        ' The result is shown only while the same person is selected and no newer month load
+        ' has started in the meantime.
+        Dim LoadVersion As Integer = _monthDetailsLoadVersion
+        Dim PersID As Long = MainPagePropertys.lngActID
+        Dim dt = Await GetSaldoMonatsstandAsync(PersID)
+        If LoadVersion = _monthDetailsLoadVersion AndAlso PersID = MainPagePropertys.lngActID Then SetStatistikFromTable(dt)
     End Sub
 
     Private Async Function LoadMonthDetails(loadVersion As Integer) As Task
