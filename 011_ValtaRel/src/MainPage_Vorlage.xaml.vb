@@ -370,6 +370,7 @@ Public Class MainPage_Vorlage
         ' lock fields in lstCheckChanges.
         MainPagePropertys.boolSaveAndNext = True
         Dim lngReturn As Long = Await SaveWithoutLockScreen()
+        MainPagePropertys.boolSaveAndNext = False
 
         ' strCheckBeforeSave is still set from the save attempt. When the required-field check
         ' failed, leave now so the user's input stays in place instead of being cleared for the
