@@ -41,7 +41,7 @@ Partial Class MainPage_MainSettings
     ''' <returns>Download-Geschwindigkeit in Mbit/s</returns>
     Public Async Function TestNetworkSpeedAsync(ByVal url As String) As Task(Of Double)
         Try
-            Dim client As New HttpClient()
+            Using client As New HttpClient()
             ' Chunk-Größe, abgestimmt etwa auf 1 MB
             Dim chunkSize As Integer = 1048576
             Dim buffer As Byte()
@@ -71,6 +71,7 @@ Partial Class MainPage_MainSettings
                     Dim speedMbps As Double = totalBytesRead / elapsedSeconds * 8.0 / (1024 * 1024)
                     Return speedMbps
                 End Using
+            End Using
             End Using
         Catch ex As Exception
             ' Any failure yields 0.0, and the message goes only to the console.
