@@ -106,7 +106,7 @@ Partial Public Class MainWindow
                                 DSS.AnimateShow = False
                                 DSS.EnablePasswordPreview = False
                                 DSS.ShouldHideUsername = True
-                                DSS.NegativeButtonVisibility = CType(255, Visibility)
+                                DSS.NegativeButtonVisibility = Visibility.Visible
                                 DSS.PasswordWatermark = "Passwort"
 
                                 Dim boolBreak As Boolean = False
@@ -286,6 +286,8 @@ Partial Public Class MainWindow
                     CreateMainMenu() 'Erstmal Hauptmenü erstellen
                 Catch ex As Exception
                     MsgBox(ex.Message)
+                    CloseApplication()
+                    Exit Sub
                 End Try
 
             End If
