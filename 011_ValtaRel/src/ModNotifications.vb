@@ -81,7 +81,7 @@ Module ModNotifications
                         Dim dict As New Dictionary(Of String, String) From {
                                 {"Title", "'" & Replace(Title, "'", "''") & "'"},
                                 {"SubTitle", "'" & Replace(Subtitle, "'", "''") & "'"},
-                                {"Timestamp", "'" & Now & "'"},
+                                {"Timestamp", "'" & Now.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "'"},
                                 {"ImageSource", "'" & Replace(Imagesource, "'", "''") & "'"},
                                 {"DynamicFunction", "'" & Replace(DynamicFunction, "'", "''") & "'"},
                                 {"ClientID", lngActClientID},
@@ -398,9 +398,9 @@ Module ModNotifications
             End Using
         End Using
 
-        ' An ActionID alone runs nothing. Without a DynamicFunction text, the handler returns here
-        ' before ActionID is looked at.
-        If Len(DynamicFunctionCall) = 0 Then Exit Sub
+        ' The handler returns here only when there is neither a DynamicFunction text nor a
+        ' positive ActionID.
+        If Len(DynamicFunctionCall) = 0 AndAlso ActionID <= 0 Then Exit Sub
 
         Dim ClsInstance As New ClsDynamicFunctions()
         Dim MyType As Type = ClsInstance.GetType
