@@ -78,9 +78,10 @@ Module Mod_Authorization
                 ' A missing customer name is sent as an empty string, never as Nothing.
                 tmpSQLiteCommand.Parameters.AddWithValue("@Kunde", If(strActKunde, ""))
                 tmpSQLiteCommand.Parameters.AddWithValue("@ClientID", lngActClientID)
-                ' Substring match, e.g. "Wasser" also matches "Kataster-Wasser". A % or _ in the
-                ' name itself acts as a wildcard.
-                tmpSQLiteCommand.Parameters.AddWithValue("@Katastername", "%" & strKatastername & "%")
+                ' The name must be the whole first argument of the stored call, e.g. "Kataster-Baum"
+                ' matches "OpenPage(Kataster-Baum, ...)" but not "OpenPage(Kataster-Baumschule, ...)".
+                ' A % or _ in the name itself acts as a wildcard.
+                tmpSQLiteCommand.Parameters.AddWithValue("@Katastername", "%(" & strKatastername & ",%")
                 Using tmpSQLiteReader As SQLiteDataReader = tmpSQLiteCommand.ExecuteReader
                     If tmpSQLiteReader.HasRows = True Then
                         Check_Kataster = True
