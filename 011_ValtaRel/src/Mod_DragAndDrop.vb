@@ -48,7 +48,7 @@ Module Mod_DragAndDrop
         Dim startPos As Point = e.GetPosition(ObjectPage)
         Dim itemTDragged = e.Data.GetData("ReOrderData")
         ' Only reordering within the same panel is handled.
-        If itemTDragged.Parent Is sender Then
+        If itemTDragged IsNot Nothing AndAlso itemTDragged.Parent Is sender Then
             Dim oldIndex As Integer = sender.Children.IndexOf(itemTDragged)
             Dim curIndex As Object = Nothing
             ' Start far away so that the first real candidate is always closer.
@@ -277,6 +277,7 @@ Module Mod_DragAndDrop
 
         If IsNothing(curIndex) Then
             Try
+                If Not oldIndex = -1 Then sender.Children.RemoveAt(oldIndex)
                 sender.children.remove(hitSep)
             Catch ex As Exception
             End Try
@@ -320,6 +321,7 @@ Module Mod_DragAndDrop
             End If
         End If
         ' Every separator is tracked so Panel_ReOrderMouseMove can collapse it.
+        lstSep.RemoveAll(Function(s) s.Parent Is Nothing OrElse s Is hitSep)
         lstSep.Add(hitSep)
     End Sub
     Private Function Panel_DragOverVerticalStackPanel(sender As Object, e As DragEventArgs, ObjectPage As Page) As Boolean
