@@ -1,6 +1,7 @@
 Imports System.ComponentModel
 Imports System.Net.WebRequestMethods
 Imports System.Security.Cryptography
+Imports System.Text.RegularExpressions
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Controls.Primitives
@@ -333,7 +334,12 @@ Module Mod_Fields
         'V2-1884
         Dim openFrom As Integer = strBaseQuery.IndexOf("select", StringComparison.OrdinalIgnoreCase)
         If openFrom >= 0 Then
-            strBaseQuery = strBaseQuery.Insert(openFrom + 6, " TOP 1")
+            Dim insertAt As Integer = openFrom + 6
+            Dim modMatch As Match = Regex.Match(CStr(strBaseQuery).Substring(insertAt), "^\s+(distinct|all)\b", RegexOptions.IgnoreCase)
+            If modMatch.Success Then insertAt += modMatch.Length
+            If Not Regex.IsMatch(CStr(strBaseQuery).Substring(insertAt), "^\s+top\b", RegexOptions.IgnoreCase) Then
+                strBaseQuery = strBaseQuery.Insert(insertAt, " TOP 1")
+            End If
         End If
 
 
@@ -359,22 +365,22 @@ Module Mod_Fields
                     ' A non-numeric id is quoted with single quotes doubled. A numeric id is
                     ' inserted as it is.
                     If Not IsNumeric(DGFlexi.SelectedItem(IDField)) Then
-                        strWhere = "WHERE " & arrFullQuery(1) & " AND " & IDField & "='" & Replace(Convert.ToString(DGFlexi.SelectedItem(IDField)), "'", "''") & "'"
+                        strWhere = "WHERE (" & arrFullQuery(1) & ") AND " & IDField & "='" & Replace(Convert.ToString(DGFlexi.SelectedItem(IDField)), "'", "''") & "'"
                     Else
                         If Len(strWhereFromTableName) = 0 Then
-                            strWhere = "WHERE " & arrFullQuery(1) & " AND " & IDField & "=" & DGFlexi.SelectedItem(IDField) & ""
+                            strWhere = "WHERE (" & arrFullQuery(1) & ") AND " & IDField & "=" & DGFlexi.SelectedItem(IDField) & ""
                         Else
                             ' Qualifies the id as [table].[column] for queries where the bare
                             ' column name could be ambiguous.
                             Dim IDFieldWhere As String = "[" & strWhereFromTableName & "].[" & IDField & "]"
-                            strWhere = "WHERE " & arrFullQuery(1) & " AND " & IDFieldWhere & "=" & DGFlexi.SelectedItem(IDField) & ""
+                            strWhere = "WHERE (" & arrFullQuery(1) & ") AND " & IDFieldWhere & "=" & DGFlexi.SelectedItem(IDField) & ""
                         End If
                     End If
 
                     strSource = strBaseQuery & " " & strWhere
                 Else
 
-                    Dim strWhere As String = "WHERE " & arrFullQuery(1) & " AND " & IDField & "=" & ID & ""
+                    Dim strWhere As String = "WHERE (" & arrFullQuery(1) & ") AND " & IDField & "=" & ID & ""
                     strSource = strBaseQuery & " " & strWhere
 
                 End If
