@@ -261,10 +261,10 @@ Partial Module Mod_Funktionen
         Dim ca_ForegroundEaseOut As New CircleEase
         ca_ForegroundEaseOut.EasingMode = EasingMode.EaseOut
         ca_Foreground.EasingFunction = ca_ForegroundEaseOut
+        AddHandler ca_Foreground.Completed, Sub(s, ev) Txtbl.Text = OldText
         dccf.BeginAnimation(SolidColorBrush.ColorProperty, ca_Foreground)
         Txtbl.Foreground = dccf
 
-        Txtbl.Text = OldText
     End Sub
 
     Public Sub NotchPageOut(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
@@ -343,7 +343,7 @@ Partial Module Mod_Funktionen
                                 ' An empty server is replaced with a fixed placeholder, so the
                                 ' attribute is never empty. The global is overwritten as well.
                                 If Len(strActProxyServer & Nothing) = 0 Then
-                                    strActProxyServer = "http: //0.0.0.0:0"
+                                    strActProxyServer = "http://0.0.0.0:0"
                                 End If
                                 ChildNode_ProxyServer.Attributes(0).value = strActProxyServer
                             End If
@@ -425,11 +425,11 @@ Partial Module Mod_Funktionen
          New System.Text.RegularExpressions.MatchEvaluator(Function(match As System.Text.RegularExpressions.Match)
                                                                Select Case match.Groups("func").Value
                                                                    Case "Sin"
-                                                                       Return Math.Sin(Integer.Parse(match.Groups("arg").Value)).ToString()
+                                                                       Return Math.Sin(Double.Parse(match.Groups("arg").Value, System.Globalization.CultureInfo.InvariantCulture)).ToString(System.Globalization.CultureInfo.InvariantCulture)
                                                                    Case "Cos"
-                                                                       Return Math.Cos(Integer.Parse(match.Groups("arg").Value)).ToString()
+                                                                       Return Math.Cos(Double.Parse(match.Groups("arg").Value, System.Globalization.CultureInfo.InvariantCulture)).ToString(System.Globalization.CultureInfo.InvariantCulture)
                                                                    Case Else
-                                                                       Return Math.Tan(Integer.Parse(match.Groups("arg").Value)).ToString()
+                                                                       Return Math.Tan(Double.Parse(match.Groups("arg").Value, System.Globalization.CultureInfo.InvariantCulture)).ToString(System.Globalization.CultureInfo.InvariantCulture)
                                                                End Select
                                                            End Function))
 
