@@ -159,10 +159,10 @@ Partial Module Mod_Funktionen
             If mtiSelected.Header.GetType.Name = "StackPanel" Then
                 'Aktuellen TabHeader in Blau
                 Dim sp As StackPanel = CType(mtiSelected.Header, StackPanel)
-                If sp.Children(0).GetType.Name = "TextBlock" Then
+                If sp.Children.Count > 0 AndAlso sp.Children(0).GetType.Name = "TextBlock" Then
                     CObj(sp.Children(0)).foreground = clsThemeManager.Default_Blue
                 End If
-                If sp.Children(1).GetType.Name = "TextBlock" Then
+                If sp.Children.Count > 1 AndAlso sp.Children(1).GetType.Name = "TextBlock" Then
                     CObj(sp.Children(1)).foreground = clsThemeManager.Default_Blue
                 End If
             End If
