@@ -323,7 +323,7 @@ Partial Module Mod_Funktionen
         For i = 0 To MainWindow_Global.TabControl_Main.Items.Count - 1
             ' Tabs are matched by header text, so a tab whose header is not a string with exactly
             ' this text is closed.
-            If MainWindow_Global.TabControl_Main.Items(i).header <> "_Startmenü" Then
+            If Not "_Startmenü".Equals(MainWindow_Global.TabControl_Main.Items(i).header) Then
                 Dim MT As MetroTabItem = MainWindow_Global.TabControl_Main.Items(i)
                 l_MetroTabitem_Close.Add(MT)
             End If
@@ -450,8 +450,8 @@ Partial Module Mod_Funktionen
     ''' name match.
     ''' </summary>
     Public Function GetDGIndexByColumnName(DG As DataGrid, ColumnName As String) As Integer
-        If IsNothing(DG) Then Return Nothing
-        If IsNothing(DG.ItemsSource) Then Return Nothing
+        If IsNothing(DG) Then Return -1
+        If IsNothing(DG.ItemsSource) Then Return -1
         ' ItemsSource must be a DataView here, otherwise this conversion fails.
         Dim DatView As DataView = DG.ItemsSource
         Dim DatTable As DataTable = DatView.Table
@@ -460,5 +460,6 @@ Partial Module Mod_Funktionen
                 Return i
             End If
         Next
+        Return -1
     End Function
 End Module
