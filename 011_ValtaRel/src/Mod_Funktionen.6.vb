@@ -121,16 +121,16 @@ Partial Module Mod_Funktionen
 
     Public Function GetIsUserOnline(Username As String) As Boolean
         Using myCon As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
-            Dim strSQL As String = "SELECT eingelogged, ausgelogged FROM tblLogUser
-            WHERE [User]=@User"
+            Dim strSQL As String = "SELECT TOP 1 eingelogged, ausgelogged FROM tblLogUser
+            WHERE [User]=@User ORDER BY eingelogged DESC"
 
             Using myCmd As New SqlCommand(strSQL, myCon)
                 myCmd.Parameters.AddWithValue("@User", If(Username, ""))
 
                 Using myReader As SqlDataReader = myCmd.ExecuteReader()
-                    ' Any row for the user counts as online, and the login and logout columns are
-                    ' not read. A null Username is searched as an empty string.
-                    If myReader.HasRows = True Then
+                    ' The user counts as online when the latest login row has no logout. A null
+                    ' Username is searched as an empty string.
+                    If myReader.Read() AndAlso IsDBNull(myReader("ausgelogged")) Then
                         Return True
                     Else
                         Return False
@@ -437,11 +437,14 @@ Partial Module Mod_Funktionen
         Using myCon As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             cyneren.base.SQL.InsertInto("tblAuftragsErinnerung", dicFieldValues, myCon)
 
-            ' The new ID is taken as the highest AuftragsErinnID in the table.
+            ' The new ID is taken as the highest AuftragsErinnID among this user's rows with the
+            ' timestamp just inserted.
             strSQL = "Select MAX(AuftragsErinnID) As AuftragsErinnID
-            FROM tblAuftragserinnerung"
+            FROM tblAuftragserinnerung
+            WHERE [User]=@User AND [Timestamp]=" & dicFieldValues("Timestamp")
 
             Using myCMD As New SqlCommand(strSQL, myCon)
+                myCMD.Parameters.AddWithValue("@User", If(strActUsername, ""))
                 Using myReader As SqlDataReader = myCMD.ExecuteReader
                     While myReader.Read
                         lngAuftragsID = CLng(myReader("AuftragsErinnID"))
@@ -551,9 +554,10 @@ Partial Module Mod_Funktionen
     Public Sub SaveIni(BackendPath As String, Server As String, Database As String)
         Dim strIniPath As String = cyneren.base.Functions.GetIniPath(System.AppDomain.CurrentDomain.BaseDirectory)
         Dim tmp_filename1 As String = strIniPath & "_tmp"
-        ' Every line is appended to "<ini>_tmp", which then replaces the original. The temp file
-        ' must not exist beforehand, or its old content stays in front. Keys that are absent from
+        ' Every line is appended to "<ini>_tmp", which then replaces the original. A temp file
+        ' left from an earlier run is removed first. Keys that are absent from
         ' the file are never added.
+        IO.File.Delete(tmp_filename1)
         Dim fileEntries As IEnumerable(Of String) = IO.File.ReadLines(strIniPath)
         Dim Zeile As String
         For Each fileName As String In fileEntries
