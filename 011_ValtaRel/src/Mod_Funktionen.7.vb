@@ -137,12 +137,10 @@ Partial Module Mod_Funktionen
         ' Len treats a Nothing caption as 0, so a missing or NULL caption returns the message
         ' unchanged.
         If Len(Descr) > 0 Then
-            ' The order matters: bracketed and quoted forms are replaced before the bare name.
-            ' Done the other way round, "[Strasse]" would end up as "['Straße']". The comparison
+            ' Bracketed, quoted and bare forms are replaced in one pass, so inserted captions are
+            ' not scanned again and the bare name only counts as a whole word. The comparison
             ' is case-sensitive, so "strasse" is left alone.
-            strOutMessage = Replace(strOutMessage, "[" & Col & "]", "'" & Descr & "'", , , vbBinaryCompare)
-            strOutMessage = Replace(strOutMessage, "'" & Col & "'", "'" & Descr & "'", , , vbBinaryCompare)
-            strOutMessage = Replace(strOutMessage, Col, "'" & Descr & "'", , , vbBinaryCompare)
+            strOutMessage = Regex.Replace(strOutMessage, "\[" & Regex.Escape(Col) & "\]|'" & Regex.Escape(Col) & "'|(?<!\w)" & Regex.Escape(Col) & "(?!\w)", Function(m As Match) "'" & Descr & "'")
 
         End If
 
@@ -196,8 +194,11 @@ Partial Module Mod_Funktionen
                     If RefreshComboboxen = True Then
                         ' The flag is raised only for the duration of the combo refill.
                         DicMainPages(lngActDBObjectID).MainPagePropertys.boolAllowChanges = True
-                        DicMainPages(lngActDBObjectID).SetComboboxen(SQLConn)
-                        DicMainPages(lngActDBObjectID).MainPagePropertys.boolAllowChanges = False
+                        Try
+                            DicMainPages(lngActDBObjectID).SetComboboxen(SQLConn)
+                        Finally
+                            DicMainPages(lngActDBObjectID).MainPagePropertys.boolAllowChanges = False
+                        End Try
                     End If
                 Catch ex As Exception
 
