@@ -120,10 +120,10 @@ Partial Module Mod_Funktionen
                     For Each xi In x.ChildNodes
                         ' Only the first attribute of each child node is checked, so the attribute
                         ' order in the config matters.
-                        If xi.Attributes(0).name.tolower = "enabled" Then boolUseProxy = xi.Attributes(0).value
+                        If xi.Attributes IsNot Nothing AndAlso xi.Attributes.Count > 0 AndAlso xi.Attributes(0).name.tolower = "enabled" Then boolUseProxy = xi.Attributes(0).value
                         For Each xii In xi.childnodes
                             'Search name property
-                            If xii.Attributes(0).name.tolower = "proxyaddress" Then
+                            If xii.Attributes IsNot Nothing AndAlso xii.Attributes.Count > 0 AndAlso xii.Attributes(0).name.tolower = "proxyaddress" Then
                                 strActProxyServer = xii.Attributes(0).value
                             End If
                         Next
