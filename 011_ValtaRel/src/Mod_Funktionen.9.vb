@@ -113,9 +113,9 @@ Partial Module Mod_Funktionen
                 Else
                     strActOpenArgs = ""
                 End If
-                ' The argument text and the parentheses are stripped and the rest trimmed, so
+                ' Everything from the first "(" on is dropped and the rest trimmed, so
                 ' "OpenForm(Kunden)" becomes "OpenForm".
-                strFunction = Trim(Replace(Replace(Replace(strFunction, arguments, ""), "(", ""), ")", ""))
+                strFunction = Trim(Left(strFunction, InStr(strFunction, "(") - 1))
             End If
 
 
