@@ -144,7 +144,7 @@ Partial Module Mod_Funktionen
     Public DicLockObjects As New Dictionary(Of Long, List(Of Object))
     Public intMTILastSelectedIndex As Integer = -1
 
-    Private Declare Function SetProcessWorkingSetSize Lib "kernel32.dll" (ByVal process As IntPtr, ByVal minimumWorkingSetSize As Int32, ByVal maximumWorkingSetSize As Int32) As Int32
+    Private Declare Function SetProcessWorkingSetSize Lib "kernel32.dll" (ByVal process As IntPtr, ByVal minimumWorkingSetSize As IntPtr, ByVal maximumWorkingSetSize As IntPtr) As Int32
 
     ''' <summary>
     ''' Collects first and then waits for finalizers. Objects released only by those finalizers are
@@ -158,7 +158,7 @@ Partial Module Mod_Funktionen
             ' Passing -1 for both sizes asks Windows to remove as many pages as possible from the
             ' working set. The pages fault back in when touched, so this lowers the reported
             ' memory, not the memory in use.
-            SetProcessWorkingSetSize(Process.GetCurrentProcess().Handle, -1, -1)
+            SetProcessWorkingSetSize(Process.GetCurrentProcess().Handle, New IntPtr(-1), New IntPtr(-1))
 
         End If
     End Sub
@@ -172,7 +172,6 @@ Partial Module Mod_Funktionen
                 MainWindow_Global.BadgeUser.BadgeBackground = clsThememanager.Default_Red
                 MainWindow_Global.BadgeUser.Visibility = Visibility.Visible
                 MainWindow_Global.BadgeUser.IsHitTestVisible = True
-                MainWindow_Global.BadgeUser.Visibility = Visibility.Hidden
             Else
                 MainWindow_Global.BadgeUser.Badge = "ü"
                 MainWindow_Global.BadgeUser.BadgeFontFamily = New FontFamily("Wingdings")
@@ -184,13 +183,13 @@ Partial Module Mod_Funktionen
 
             End If
         Catch ex As Exception
-            ' Any failure of the lookup shows the same badge as a match.
+            ' Any failure of the lookup hides the badge.
             MainWindow_Global.BadgeUser.Badge = "ü"
             MainWindow_Global.BadgeUser.BadgeFontFamily = New FontFamily("Wingdings")
             MainWindow_Global.BadgeUser.BadgeFontWeight = FontWeights.Normal
             MainWindow_Global.BadgeUser.ToolTip = "  Der Dinob-User stimmt mit Ihrem NT-User überein!  "
             MainWindow_Global.BadgeUser.BadgeBackground = clsThememanager.Default_Green
-            MainWindow_Global.BadgeUser.Visibility = Visibility.Visible
+            MainWindow_Global.BadgeUser.Visibility = Visibility.Hidden
             MainWindow_Global.BadgeUser.IsHitTestVisible = False
         End Try
     End Sub
@@ -428,7 +427,7 @@ Partial Module Mod_Funktionen
         Dim boolNoColor As Boolean
         Dim strColor As String
         Dim strFieldValue As String
-        Dim RandomColor As Random
+        Dim RandomColor As New Random
         Dim intRandomIndex As Integer
         Dim strNewColor As String
         Dim lngTries As Long
@@ -458,7 +457,6 @@ Partial Module Mod_Funktionen
                     System.Drawing.ColorTranslator.FromHtml(strColor)
                     If boolNoColor = True Then
                         strFieldValue = CStr(Functions.Nz(SQLReader.GetValue(1), ""))
-                        RandomColor = New Random
                         intRandomIndex = RandomColor.Next(0, lstColors.Count)
                         strNewColor = lstColors(intRandomIndex)
                         If DicUsedColors.ContainsKey(strNewColor) Then
