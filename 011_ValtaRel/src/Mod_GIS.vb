@@ -333,17 +333,16 @@ Module Mod_GIS
 
                                     If Not IsNothing(GeoType) Then
                                         Dim ObjGeoType As clsGeoType = Mod_GIS.ReadGeoType(GeoType)
-                                        ' A geography that ReadGeoType cannot convert ends the
-                                        ' whole method, not just this row. Remaining rows and
-                                        ' selected items are not saved, while POIs already
-                                        ' inserted stay in the table.
-                                        If IsNothing(ObjGeoType) Then Exit Sub
+                                        ' A geography that ReadGeoType cannot convert skips
+                                        ' only this row.
+                                        If Not IsNothing(ObjGeoType) Then
                                         Dim bytPOIArt As Byte = ObjGeoType.Markerart
                                         Dim dblLatitude As String = ObjGeoType.Y
                                         Dim dblLongitude As String = ObjGeoType.X
                                         Dim strPOIGeostring As String = ObjGeoType.Geostring
 
                                         SaveOwnPOI(strTitle, strTiptext, strDescription, strColor, strPOIGeostring, dblLatitude, dblLongitude, bytMarkerSize, bytPOIArt, Conn_SQL)
+                                        End If
                                     End If
                                 End While
                             End Using
