@@ -82,14 +82,14 @@ Module Mod_LockScreen
         If IsNothing(DicLockObjects) Then
             If ActBorderLock.Visibility = Visibility.Collapsed Then
                 SetEffectsAndVisibility(True, False)
-            Else
+            ElseIf lstSubPages.Count = 0 Then
                 SetEffectsAndVisibility(False, True)
             End If
         Else
             If IsNothing(ModulName) Then
                 If ActBorderLock.Visibility = Visibility.Collapsed Then
                     SetEffectsAndVisibility(True, False)
-                Else
+                ElseIf lstSubPages.Count = 0 Then
                     SetEffectsAndVisibility(False, True)
                 End If
             Else
@@ -100,15 +100,15 @@ Module Mod_LockScreen
 
                     If brd.Visibility = Visibility.Collapsed Then
                         SetEffectsAndVisibility(True, False)
-                    Else
+                    ElseIf lstSubPages.Count = 0 Then
                         SetEffectsAndVisibility(False, True)
                     End If
                 Else
                     If ActBorderLock.Visibility = Visibility.Collapsed Then
                         SetEffectsAndVisibility(True, False)
                     Else
-                        ' In this branch the overlay is hidden only after the last subpage has
-                        ' closed. The other branches toggle it regardless of the stack.
+                        ' As in the other branches, the overlay is hidden only after the last
+                        ' subpage has closed.
                         If lstSubPages.Count = 0 Then
                             SetEffectsAndVisibility(False, True)
                         End If
@@ -235,6 +235,8 @@ Module Mod_LockScreen
 
                 ' The current opacities are read before being zeroed, because they become the
                 ' fade-in targets.
+                ActBorderLock.BeginAnimation(UIElement.OpacityProperty, Nothing)
+                ActBorderSmallCenter.BeginAnimation(UIElement.OpacityProperty, Nothing)
                 Dim lockBorderOpacity As Double = ActBorderLock.Opacity
                 Dim lockContentOpacity As Double = ActBorderSmallCenter.Opacity
                 If lockContentOpacity > 0 Then lockScreenContentTargetOpacity = lockContentOpacity
