@@ -14,7 +14,7 @@ Module Mod_PWC
     ''' </summary>
     Private Function RobocopyTransfer(sourcePath As String, destinationPath As String, options As String) As Boolean
         ' options werden als String geliefert
-        Dim arguments As String = $"""{sourcePath}"" ""{destinationPath}"" {options}"
+        Dim arguments As String = $"""{If(sourcePath.EndsWith("\"), sourcePath & "\", sourcePath)}"" ""{If(destinationPath.EndsWith("\"), destinationPath & "\", destinationPath)}"" {options}"
 
         Using proc As Process = Process.Start(New ProcessStartInfo() With {.FileName = "robocopy.exe",
                                                                              .Arguments = arguments,
@@ -118,6 +118,7 @@ Module Mod_PWC
                 Continue For
             End If
 
+            Dim boolUngueltig As Boolean = False
             For i As Integer = 0 To UBound(arrSplit)
 
                 Select Case i
@@ -130,7 +131,7 @@ Module Mod_PWC
                         Dim strDatumMonat As String = Mid(strTest, 5, 2)
                         Dim strDatumTag As String = Right(strTest, 2)
 
-                        dtDatum = Date.ParseExact($"{strDatumTag}.{strDatumMonat}.{strDatumJahr}", "dd.MM.yyyy", CultureInfo.InvariantCulture)
+                        If Not Date.TryParseExact($"{strDatumTag}.{strDatumMonat}.{strDatumJahr}", "dd.MM.yyyy", CultureInfo.InvariantCulture, DateTimeStyles.None, dtDatum) Then boolUngueltig = True
 
                     Case 1
                         '2.)
@@ -142,7 +143,7 @@ Module Mod_PWC
                         ' exactly two digits for ParseExact.
                         Dim strUhrzeitSek As String = Mid(arrSplit(i), 5)
 
-                        dtUhrzeitVon = Date.ParseExact($"{strUhrzeitStd}:{strUhrzeitMin}:{strUhrzeitSek}", "HH:mm:ss", CultureInfo.InvariantCulture)
+                        If Not Date.TryParseExact($"{strUhrzeitStd}:{strUhrzeitMin}:{strUhrzeitSek}", "HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, dtUhrzeitVon) Then boolUngueltig = True
 
                     Case 2
                         ' 3.)
@@ -163,6 +164,10 @@ Module Mod_PWC
                 End Select
 
             Next i
+
+            If boolUngueltig Then
+                Continue For
+            End If
 
             ' Werte in DB speichern...
             Dim lngOrtNr As Long
