@@ -294,6 +294,7 @@ Module Mod_PageSettings
 
             If Not IsNothing(ClosePageButton) Then
                 If MainPagePropertys.lngDBObjectID = 81 Then
+                    RemoveHandler ClosePageButton.Click, AddressOf Mod_Funktionen.RemoveTabItem
                     AddHandler ClosePageButton.Click, AddressOf Mod_Funktionen.RemoveTabItem
                 Else
                     ClosePageButton.Visibility = Visibility.Collapsed
@@ -311,16 +312,20 @@ Module Mod_PageSettings
         Else
 
             If Not IsNothing(ClosePageButton) Then
+                RemoveHandler ClosePageButton.Click, AddressOf Mod_Funktionen.RemoveTabItem
                 AddHandler ClosePageButton.Click, AddressOf Mod_Funktionen.RemoveTabItem
             End If
             If Not IsNothing(NotchPageInButton) Then
+                RemoveHandler NotchPageInButton.Click, AddressOf NotchPageInOut
                 AddHandler NotchPageInButton.Click, AddressOf NotchPageInOut
             End If
             If Not IsNothing(NotchPageOutButton) Then
+                RemoveHandler NotchPageOutButton.Click, AddressOf NotchPageInOut
                 AddHandler NotchPageOutButton.Click, AddressOf NotchPageInOut
             End If
             If Not IsNothing(FavoriteButton) Then
                 SetFavoriteStar(FavoriteButton, GetActMenuID("", Mod_Funktionen.lngActDBObjectID))
+                RemoveHandler FavoriteButton.Click, AddressOf FavContextClick
                 AddHandler FavoriteButton.Click, AddressOf FavContextClick
             End If
         End If
@@ -396,7 +401,7 @@ Module Mod_PageSettings
                             '#### Verlauf an UserWork weiterleiten
                             Try
                                 If cyneren.base.Functions.GetFieldValue("", Mod_Funktionen.lngActDBObjectID, Mod_Funktionen.lngActClientID, Mod_Funktionen.lngActUserID, "", "ValtaRel_Verlauf", "", "", Conn_SQL).Count > 0 Then
-                                    cyneren.base.Functions.UpdateFieldValue(0, "", Mod_Funktionen.lngActDBObjectID, Mod_Funktionen.lngActClientID, Mod_Funktionen.lngActUserID, "", "ValtaRel_Verlauf", "", "", "secondFieldValue", Now, False, Conn_SQL)
+                                    cyneren.base.Functions.UpdateFieldValue(0, "", Mod_Funktionen.lngActDBObjectID, Mod_Funktionen.lngActClientID, Mod_Funktionen.lngActUserID, "", "ValtaRel_Verlauf", "", "", "secondFieldValue", Now.ToString("dd.MM.yyyy HH:mm:ss", System.Globalization.CultureInfo.GetCultureInfo("de-DE")), False, Conn_SQL)
                                 Else
                                     cyneren.base.Functions.SetFieldValue(Now.ToString("dd.MM.yyyy HH:mm:ss", System.Globalization.CultureInfo.GetCultureInfo("de-DE")), Mod_Funktionen.lngActDBObjectID, Mod_Funktionen.lngActClientID, Mod_Funktionen.lngActUserID, "", "ValtaRel_Verlauf", "", "", Conn_SQL)
                                 End If
@@ -598,12 +603,16 @@ Exit_Function:
                     If ctrl.name = "GrSplit_Horizontal" Then
                         Dim Split_Horizontal As GridSplitter = ctrl
 
+                        RemoveHandler Split_Horizontal.PreviewMouseUp, AddressOf GridSplitterChange_PreviewMouseUp
+                        RemoveHandler Split_Horizontal.MouseDoubleClick, AddressOf GridSplitterReset_MouseDoubleClick
                         AddHandler Split_Horizontal.PreviewMouseUp, AddressOf GridSplitterChange_PreviewMouseUp
                         AddHandler Split_Horizontal.MouseDoubleClick, AddressOf GridSplitterReset_MouseDoubleClick
                     End If
                     If ctrl.name = "GrSplit_Vertical" Then
                         Dim Split_Vertical As GridSplitter = ctrl
 
+                        RemoveHandler Split_Vertical.PreviewMouseUp, AddressOf GridSplitterChange_PreviewMouseUp
+                        RemoveHandler Split_Vertical.MouseDoubleClick, AddressOf GridSplitterReset_MouseDoubleClick
                         AddHandler Split_Vertical.PreviewMouseUp, AddressOf GridSplitterChange_PreviewMouseUp
                         AddHandler Split_Vertical.MouseDoubleClick, AddressOf GridSplitterReset_MouseDoubleClick
                     End If
@@ -1156,7 +1165,7 @@ Exit_Function:
                 strSQL = "SELECT * 
                 FROM tblErsatzteilGruppe INNER JOIN tblErsatzteilDetails ON tblErsatzteilGruppe.ErsatzGrID = tblErsatzteilDetails.ErsatzGrID 
                 WHERE (((tblErsatzteilGruppe.Ressource)='Personal'))"
-                UC.strEditTable = "tblErsatzteilGruppe"
+                UC.strEditTable = "tblErsatzteilDetails"
                 UC.strTitle = "Kategorien verwalten"
                 UC.strQuery = strSQL
                 UC.strlst = New List(Of String) From {
@@ -1246,10 +1255,12 @@ Exit_Function:
                 Dim lngCount As Long
                 ' Makes sure both "Ressourcenmanager|Intern|Extern" entries exist for the client
                 ' before strSQL2 reads them as combo items.
-                lngCount = cyneren.base.Functions.GetFieldValue("1", "Extern", Mod_Funktionen.lngActClientID, "", "", "Ressourcenmanager|Intern|Extern", "", "", cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 5, False)).Count
-                If lngCount = 0 Then cyneren.base.Functions.SetFieldValue("1", "Extern", Mod_Funktionen.lngActClientID, "", "", "Ressourcenmanager|Intern|Extern", "", "", cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 5, False))
-                lngCount = cyneren.base.Functions.GetFieldValue("2", "Intern", Mod_Funktionen.lngActClientID, "", "", "Ressourcenmanager|Intern|Extern", "", "", cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 5, False)).Count
-                If lngCount = 0 Then cyneren.base.Functions.SetFieldValue("2", "Intern", Mod_Funktionen.lngActClientID, "", "", "Ressourcenmanager|Intern|Extern", "", "", cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 5, False))
+                Using Conn_Sql As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 5, False)
+                    lngCount = cyneren.base.Functions.GetFieldValue("1", "Extern", Mod_Funktionen.lngActClientID, "", "", "Ressourcenmanager|Intern|Extern", "", "", Conn_Sql).Count
+                    If lngCount = 0 Then cyneren.base.Functions.SetFieldValue("1", "Extern", Mod_Funktionen.lngActClientID, "", "", "Ressourcenmanager|Intern|Extern", "", "", Conn_Sql)
+                    lngCount = cyneren.base.Functions.GetFieldValue("2", "Intern", Mod_Funktionen.lngActClientID, "", "", "Ressourcenmanager|Intern|Extern", "", "", Conn_Sql).Count
+                    If lngCount = 0 Then cyneren.base.Functions.SetFieldValue("2", "Intern", Mod_Funktionen.lngActClientID, "", "", "Ressourcenmanager|Intern|Extern", "", "", Conn_Sql)
+                End Using
                 Dim strSQL2 As String = "SELECT tblFieldValue.FieldValue, tblFieldValue.secondFieldValue
                     FROM tblFieldValue
                     WHERE (((tblFieldValue.[Group])='Ressourcenmanager|Intern|Extern') AND ((tblFieldValue.ClientID)=" & Mod_Funktionen.lngActClientID & "))"
@@ -1273,12 +1284,15 @@ Exit_Function:
                 UC.SetValues("ClientID", Mod_Funktionen.lngActClientID, "Zahl", 0, "ClientID", 1, "", "", "", "", 1)
 
             Case "dynamic_fehlzeiten"
-                strSQL = "SELECT Fehlzeiten, Kurzbez, HexFarbe as Farbe, ClientID, FehlzeitenID
+                strSQL = "SELECT Fehlzeiten, Kurzbez, HexFarbe, ClientID, FehlzeitenID
                 FROM tblFehlzeiten
                 WHERE ClientID=" & Mod_Funktionen.lngActClientID & "
                 ORDER BY Fehlzeiten"
 
-                Dim lng_Neu_FehlzeitenID As Long = cyneren.base.SQL.GetSingleLongFromSQL("SELECT FehlzeitenID FROM tblFehlzeiten WHERE FehlzeitenID = (SELECT MAX(FehlzeitenID) FROM tblFehlzeiten)", cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword))
+                Dim lng_Neu_FehlzeitenID As Long
+                Using Conn_Sql As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword)
+                    lng_Neu_FehlzeitenID = cyneren.base.SQL.GetSingleLongFromSQL("SELECT FehlzeitenID FROM tblFehlzeiten WHERE FehlzeitenID = (SELECT MAX(FehlzeitenID) FROM tblFehlzeiten)", Conn_Sql)
+                End Using
 
                 UC.strEditTable = "tblFehlzeiten"
                 UC.strTitle = "Fehlzeiten verwalten"
