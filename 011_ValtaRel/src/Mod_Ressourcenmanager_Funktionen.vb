@@ -50,7 +50,7 @@ Module Mod_Ressourcenmanager_Funktionen
 				' Prio 3 mdb
 			ElseIf System.IO.File.Exists(strPfade + "dinob_Fe.mdb") Then
 				' nur wenn Entwicklungsrechner für debug
-				If listUserEntwickler.Contains(strActUsername) Then
+				If Array.Exists(listUserEntwickler.Split(","c), Function(s) s.Trim() = strActUsername) Then
 					objAccApp = Marshal.BindToMoniker(strPfade + "dinob_Fe.mdb")
 					Return objAccApp
 				End If
@@ -64,6 +64,7 @@ Module Mod_Ressourcenmanager_Funktionen
 				End If
 			End If
 		Catch ex As Exception
+			System.Windows.MessageBox.Show("Fehler beim Zugriff auf Dinob (GetAccessObject) " & ex.Message, "Hinweis", MessageBoxButton.OK, MessageBoxImage.Error)
 		End Try
 		Return objAccApp
 	End Function
