@@ -63,8 +63,7 @@ Module Mod_Save
                             Case GetType(UC_DatePicker)
                                 Dim dtpPicker As DatePicker = CType(ParentStackPanel.Children(1), UC_DatePicker).Content.children(0)
                                 ' SelectedDate.Value throws when no date is picked. The catch
-                                ' below then stops reading the remaining fields, but the save
-                                ' still goes on with what was collected.
+                                ' below then stops reading the fields and nothing is saved.
                                 value = dtpPicker.SelectedDate.Value
                             Case GetType(UC_Combobox)
                                 Dim cbo = DirectCast(ParentStackPanel.Children(1), UC_Combobox)
@@ -126,14 +125,15 @@ Module Mod_Save
                                     dicValues.Add(ClsBu.ColumnName, "'" & Replace(value, "'", "''") & "'")
                             End Select
                             ' Dictionary.Add throws on a repeated column name. Two fields bound to
-                            ' the same column end the loop through the catch below, and the fields
-                            ' collected before that are still saved.
+                            ' the same column end the loop through the catch below, and nothing
+                            ' is saved.
                             dicBUcolumns.Add(ClsBu.ColumnName, BUColumnID)
                         End If
                     End If
                 Next
             Catch ex As Exception
                 MsgBox(ex.Message)
+                Return 0
             End Try
             ' An update with no collected values does nothing and returns 0, the same result as a
             ' failed save.
@@ -168,6 +168,7 @@ Module Mod_Save
                         "LastClientID|" & lngActClientID & vbNullString,
                         "Timestamp|" & Now & vbNullString}
                 For i = 0 To lstAddValues.Count - 1
+                    If dicValues.ContainsKey(Split(lstAddValues(i), "|")(0)) Then Continue For
                     strColumnname = "SELECT COLUMN_NAME, DATA_TYPE
                     FROM INFORMATION_SCHEMA.COLUMNS
                     WHERE [TABLE_NAME] = @TableName AND [COLUMN_NAME] = @ColumnName"
@@ -187,8 +188,8 @@ Module Mod_Save
                                         dicValues.Add(Split(lstAddValues(i), "|")(0), "'" & Split(lstAddValues(i), "|")(1) & "'")
                                     End If
                                 Else
-                                    ' A form field whose column also appears in this list makes
-                                    ' Add throw, and SaveData then returns 0.
+                                    ' A form field whose column also appears in this list keeps
+                                    ' the form value.
                                     dicValues.Add(Split(lstAddValues(i), "|")(0), Split(lstAddValues(i), "|")(1))
                                 End If
                             End While
@@ -221,6 +222,7 @@ Module Mod_Save
             Return lngNewID
         Catch ex As Exception
             ' Any exception returns 0, the same value as nothing saved.
+            MsgBox(ex.Message)
             Return 0
         Finally
             If lngNewID > 0 And boolRefreshDataGrid Then
