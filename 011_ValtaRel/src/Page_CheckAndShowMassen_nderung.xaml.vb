@@ -9,6 +9,7 @@ Imports System.Windows.Input
 Public Class Page_CheckAndShowMassenänderung
 
     Dim lngActID As Long 'specify which DB-Object should be worked with
+    Private blnLoadFailed As Boolean = False
     ''' <summary>
     ''' The list is of String, so the 0 and 1 added below are stored as "0" and "1".
     ''' </summary>
@@ -28,6 +29,7 @@ Public Class Page_CheckAndShowMassenänderung
 
             ' Cleared first so a second load does not duplicate the entries.
             SP_Elements.Children.Clear()
+            blnLoadFailed = False
 
             'checkchanges
             Dim lstCheckChanges As List(Of Object) = DicMainPages.Item(lngActDBObjectID).MainPagePropertys.lstCheckChanges
@@ -41,8 +43,8 @@ Public Class Page_CheckAndShowMassenänderung
             'only elements which potentially is changed
             For i = 0 To lstCheckChanges.Count - 1
                 ' Only change controls whose third ancestor is a StackPanel are listed, and other
-                ' entries are skipped silently. A missing parent throws, and the empty catch then
-                ' leaves the list half built.
+                ' entries are skipped silently. A missing parent throws, and the catch then
+                ' blocks confirming the half-built list.
                 If lstCheckChanges(i).parent.parent.parent.GetType.Name = "StackPanel" Then
                     Dim spElement As StackPanel = lstCheckChanges(i).parent.parent.parent
 
@@ -64,7 +66,8 @@ Public Class Page_CheckAndShowMassenänderung
                 End If
             Next
         Catch ex As Exception
-
+            blnLoadFailed = True
+            MessageBox.Show("Die Änderungen konnten nicht vollständig angezeigt werden: " & ex.Message)
         End Try
     End Sub
 
@@ -85,6 +88,7 @@ Public Class Page_CheckAndShowMassenänderung
     End Sub
 
     Private Async Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
+        If blnLoadFailed Then Return
 
         ' The choice is appended before the window closes, so a listener sees it before the page
         ' goes away.
