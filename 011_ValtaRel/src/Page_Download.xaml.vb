@@ -40,7 +40,7 @@ Public Class Page_Download
         TeBloDownloadText.Text = "Die erforderlichen Dateien werden heruntergeladen." & vbNewLine & "Bitte haben Sie einen Moment Geduld."
         PB_Loading.Value = e.ProgressPercentage
         TeBloProgressStatus.Text = e.ProgressPercentage & " %"
-        TeBloProgressStatus2.Text = (e.BytesReceived / 1000).ToString("N0") & " / " & (e.TotalBytesToReceive / 1000).ToString("N0") & " MB"
+        TeBloProgressStatus2.Text = (e.BytesReceived / 1000000).ToString("N1") & " / " & (e.TotalBytesToReceive / 1000000).ToString("N1") & " MB"
 
     End Sub
 
@@ -143,7 +143,7 @@ Public Class Page_Download
 
         End If
 
-        If PB_Loading.Value = 0 Then
+        If Not IsNothing(e.Error) Then
 
             If intVersuche >= 3 Then
 
@@ -194,7 +194,7 @@ Public Class Page_Download
                 ZipFile.ExtractToDirectory(strActDownloadDestFile, strActDownloadDestPath)
                 System.Threading.Thread.Sleep(1000)
             Catch ex As Exception
-                'nix
+                MsgBox(ex.Message)
             End Try
 
             File.Delete(strActDownloadDestFile)
