@@ -99,7 +99,7 @@ Public Class Page_EditBestandszuweisung
                             Dim ListTag As New List(Of String)
                             ListTag.Add(Reader("BauwID"))
                             ListTag.Add(Reader("Bauwerk"))
-                            ListTag.Add(Reader("Einheit"))
+                            ListTag.Add(Einheit)
 
                             MI_Edit.Tag = ListTag
                             MI_LED.Tag = ListTag
