@@ -127,6 +127,7 @@ Public Class Page_EditKolonne
                         If ObjDR.HasRows = False Then
 
                             SQL.ExecuteSQLString("DELETE FROM tblPersonalkolonne WHERE KolID=" & CLng(sender.tag(0)), ObjConnection)
+                            boolChangeData = True
 
                         Else
 
@@ -352,8 +353,8 @@ Public Class Page_EditKolonne
 
                 MATC.SelectedIndex = 0
 
-                ' Tells Abort to refresh the page data when the page closes; a delete does not set
-                ' this flag.
+                ' Tells Abort to refresh the page data when the page closes; a delete sets this
+                ' flag as well.
                 boolChangeData = True
 
             End If
