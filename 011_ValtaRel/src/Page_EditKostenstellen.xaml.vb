@@ -15,6 +15,8 @@ Public Class Page_EditKostenstellen
     ''' Set after a successful save so that closing the page refreshes the surrounding page data.
     ''' </summary>
     Dim boolChangeData As Boolean = False
+    Dim boolLoading As Boolean = False
+    Dim boolReloadPending As Boolean = False
     Private Sub Page_Initialized(sender As Object, e As EventArgs)
         MATC.SelectedIndex = 0
 
@@ -33,15 +35,21 @@ Public Class Page_EditKostenstellen
         AddHandler TxtSearch.TextChanged, AddressOf TxtSearch_TextChanged
     End Sub
     Private Sub LoadElements()
+        If boolLoading Then
+            boolReloadPending = True
+            Exit Sub
+        End If
+        boolLoading = True
         SP_Elements.Children.Clear()
         ' Clearing the box raises TextChanged, which schedules an immediate Search, so the
         ' reloaded list starts unfiltered.
         UC_Search.Content.children(0).text = ""
 
         strSQL = "SELECT * FROM tblVerwKostenstelle
-        WHERE ClientID=@ClientID AND [Year]=@Year
+        WHERE ClientID=@ClientID AND [Year]=@Year AND ISNULL(IsDeleted, 0) = 0
         ORDER BY VerwKostenstBeschreib"
 
+        Try
         Using sqlConn = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, True, True, Nothing, -1)
             Using sqlComm As New SqlCommand(strSQL, sqlConn)
                 sqlComm.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
@@ -96,6 +104,16 @@ Public Class Page_EditKostenstellen
                 End Using
             End Using
         End Using
+        Finally
+            boolLoading = False
+        End Try
+
+        If boolReloadPending Then
+            boolReloadPending = False
+            Dispatcher.InvokeAsync(Sub()
+                                       LoadElements()
+                                   End Sub)
+        End If
 
         If SP_Elements.Children.Count = 0 Then
             UC_NoData.Visibility = Visibility.Visible
