@@ -98,12 +98,13 @@ Public Class Page_EditNTUser
     End Sub
 
     Private Function CheckDublette()
-        Dim strSQL As String = "SELECT tblBetriebszweige.NameVorname
-        FROM tblBetriebszweige
-        WHERE (((tblBetriebszweige.ClientID)=@ClientID) AND ((tblBetriebszweige.NameVorname)=@Betriebszweig))"
+        Dim strSQL As String = "SELECT tblUser.NTUser
+        FROM dbo.tblUser INNER JOIN dbo.tblUserClientAccess ON tblUserClientAccess.UserID = tblUser.UserID
+        WHERE tblUserClientAccess.ClientID = @ClientID AND tblUser.isDeleted = 0 AND tblUser.NTUser = @Betriebszweig AND tblUser.UserID <> @UserID"
         Using SQLConn = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             Using SQLComm As New SqlCommand(strSQL, SQLConn)
                 SQLComm.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
+                SQLComm.Parameters.Add("@UserID", SqlDbType.Int).Value = If(ByteStatus = 2, CInt(UC_ID.Content.children(0).text), 0)
                 SQLComm.Parameters.AddWithValue("@Betriebszweig", UC_NTUser.Content.children(0).text)
                 Using SQLReader As SqlDataReader = SQLComm.ExecuteReader
                     If SQLReader.HasRows Then
@@ -199,7 +200,7 @@ Public Class Page_EditNTUser
         If AnswerMessagebox = False Then Exit Sub
 
         Using SQLConn = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
-            ExecuteSQLString("DELETE FROM tblBetriebszweige WHERE ClientID=" & lngActClientID & " AND BetriebsID=" & sender.tag(0) & "", SQLConn, 0, Nothing)
+            ExecuteSQLString("DELETE FROM tblUserClientAccess WHERE ClientID=" & lngActClientID & " AND UserID=" & CLng(sender.tag(0)) & "", SQLConn, 0, Nothing)
         End Using
 
         LoadElements()
@@ -246,9 +247,9 @@ Public Class Page_EditNTUser
                     'Update
                     Dim Values As New Dictionary(Of String, String)
 
-                    Values.Add("NameVorname", "'" & Replace(CStr(UC_NTUser.Content.children(0).text), "'", "''") & "'")
+                    Values.Add("NTUser", "'" & Replace(CStr(UC_NTUser.Content.children(0).text), "'", "''") & "'")
 
-                    UpdateTable("tblBetriebszweige", "BetriebsID", UC_ID.Content.children(0).text, "", Values, SQLConn)
+                    UpdateTable("tblUser", "UserID", UC_ID.Content.children(0).text, "", Values, SQLConn)
 
             End Select
         End Using
