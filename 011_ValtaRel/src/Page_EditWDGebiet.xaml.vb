@@ -126,8 +126,7 @@ Public Class Page_EditWDGebiet
             Exit Sub
         End If
 
-        ' This runs for both create and edit, so saving an edit with an unchanged name is rejected
-        ' as well.
+        ' This runs for both create and edit; when editing, the entry itself is not counted.
         If CheckDublette() Then
             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", "Diese Kategorie existiert bereits.", "Ok", "", "", "", 0)
             Exit Sub
@@ -170,17 +169,18 @@ Public Class Page_EditWDGebiet
     End Sub
 
     ''' <summary>
-    ''' Returns True if this client already has an entry with exactly this name.
+    ''' Returns True if this client already has another entry with exactly this name.
     ''' </summary>
     Private Function CheckDublette()
 
         Dim strSQL As String = "SELECT tblVerwFachbereiche.VerwFachberBeschreib
         FROM tblVerwFachbereiche
-        WHERE (((tblVerwFachbereiche.VerwFachberBeschreib)=@WDGebiet) AND ((tblVerwFachbereiche.ClientID)=@ClientID))"
+        WHERE (((tblVerwFachbereiche.VerwFachberBeschreib)=@WDGebiet) AND ((tblVerwFachbereiche.ClientID)=@ClientID) AND (@EditID IS NULL OR tblVerwFachbereiche.VerwFachberID<>@EditID))"
         Using connSQL As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             Using cmd As New SqlCommand(strSQL, connSQL)
                 cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = Mod_Funktionen.lngActClientID
                 cmd.Parameters.AddWithValue("@WDGebiet", UC_WDGebiet.Content.children(0).text)
+                cmd.Parameters.Add("@EditID", SqlDbType.BigInt).Value = If(ByteStatus = 2, CObj(CLng(UC_ID.Content.children(0).text)), DBNull.Value)
                 Using readData As SqlDataReader = cmd.ExecuteReader()
 
                     If readData.HasRows Then
