@@ -86,9 +86,10 @@ Partial Public Class UC_Flexi
             End If
             Return
         Catch ex As Exception
+            Throw
         Finally
-            ' Any failure ends the whole sequence silently. Batches already sent stay in the
-            ' table, and the connection is still disposed.
+            ' Any failure ends the whole sequence and is passed on to the caller. Batches already
+            ' sent stay in the table, and the connection is still disposed.
             If dbc IsNot Nothing Then
                 dbc.Dispose()
             End If
