@@ -132,11 +132,10 @@ Partial Public Class MainPage_Kataster
             datNextControl = Nothing
 
             If Not IsNothing(strKontrollart) Then
-                ' A Kontrollart found anywhere in this list, including as part of a word, ends the
+                ' A Kontrollart that equals one of the bracketed words in this list ends the
                 ' check. The result is now, with the current time of day, while the other paths
-                ' cut the time off. An empty string also matches, because InStr returns the start
-                ' position for it.
-                If InStr(1, "[erledigt][behoben][gefällt][beseitigt]", strKontrollart) > 0 Then
+                ' cut the time off.
+                If InStr(1, "[erledigt][behoben][gefällt][beseitigt]", "[" & strKontrollart & "]") > 0 Then
                     datNextControl = datActControl
                     Return datNextControl
                 End If
@@ -192,6 +191,7 @@ Partial Public Class MainPage_Kataster
                         ' result is then today without a time.
                         If InStr(1, sqlFilterSyntax, "|") > 0 Then
                             Call MsgBox("Es gibt Filter, die noch nicht korrekt gespeichert wurden!" & vbNewLine & "Bitte speichern Sie alle Filter noch einmal ab!")
+                            sqlReader.Close()
                             Return CDate(datActControl.ToShortDateString)
                         End If
 
@@ -288,9 +288,11 @@ Partial Public Class MainPage_Kataster
             Dim sqlFilterOBCommand As New SqlCommand(sqlString, Conn_SQL)
             sqlReader = sqlFilterOBCommand.ExecuteReader
             While sqlReader.Read
-                ' A NULL NextVisitDate makes CDate throw, so the catch returns today. If the
-                ' object row is missing, the date stays at Date's default value.
-                datNextControl = CDate(sqlReader.GetValue(0))
+                ' If NextVisitDate is NULL or the object row is missing, the date stays at Date's
+                ' default value.
+                If Not IsDBNull(sqlReader.GetValue(0)) Then
+                    datNextControl = CDate(sqlReader.GetValue(0))
+                End If
             End While
             sqlReader.Close()
 
@@ -444,6 +446,9 @@ Partial Public Class MainPage_Kataster
 
         Catch ex As Exception
 
+            If Not IsNothing(sqlReader) AndAlso Not sqlReader.IsClosed Then
+                sqlReader.Close()
+            End If
             Call MsgBox("Die automatische Ermittlung des nächsten Kontrolldatums ist fehlgeschlagen." & vbNewLine & "Dennoch können Sie normal weiterarbeiten.")
             ' Any failure, including a missing header control or a bad cast, yields today so that
             ' editing can go on.
