@@ -2,6 +2,7 @@ Public Class Page_LoggedUser
 #Region "Auto-Updater"
 	Dim TxtSearch As TextBox
 	Dim TimerSearchFlexiFields As New System.Windows.Threading.DispatcherTimer
+	Dim lngLoadGeneration As Long = 0
 
 #End Region
 #Region "Konstrukte"
@@ -137,6 +138,7 @@ Public Class Page_LoggedUser
                 End Using
             End Using
             LoadElements()
+            Search()
             ShowStatusInfo("Benutzer wurde entfernt", "Green", 1)
         End If
 
@@ -144,6 +146,8 @@ Public Class Page_LoggedUser
 	Private Async Sub LoadElements()
 
 		' Clears the list first so repeated loads, such as after a delete, do not duplicate rows.
+		lngLoadGeneration += 1
+		Dim lngMyGeneration As Long = lngLoadGeneration
 		SP_Elements.Children.Clear()
 
 		' FullName adds a space only when both name parts are non-empty, and turns an empty result
@@ -214,6 +218,7 @@ Public Class Page_LoggedUser
                         ' still open. Other handlers, such as the search timer, may run during the
                         ' loop.
                         Forms.Application.DoEvents()
+                        If lngMyGeneration <> lngLoadGeneration Then Exit While
                     End While
                 End Using
             End Using
