@@ -450,7 +450,7 @@ Public Class Page_Login
                 {"NTUser", "'" & Replace(strNTUser, "'", "''") & "'"},
                 {"LastYear", lngActYear},
                 {"HideStartup", 0},
-                {"LastClientID", lngActClientID},
+                {"LastClientID", lngClientID},
                 {"isDeleted", 0},
                 {"createFrom", 1}
             }
@@ -461,7 +461,7 @@ Public Class Page_Login
             WHERE NTUser=@NTUser AND LastClientID=@ClientID"
 
             Using SQLComm2 As New SqlClient.SqlCommand(strSQL, razidb)
-                SQLComm2.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
+                SQLComm2.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngClientID
                 SQLComm2.Parameters.AddWithValue("@NTUser", strNTUser)
                 Using reader As SqlClient.SqlDataReader = SQLComm2.ExecuteReader
                     While (reader.Read())
@@ -473,7 +473,7 @@ Public Class Page_Login
             If lngUserID > 0 Then
                 Dim NewUserClientAccess = New Dictionary(Of String, String) From {
             {"UserID", lngUserID},
-            {"ClientID", lngActClientID}
+            {"ClientID", lngClientID}
                     }
                 cyneren.base.SQL.InsertInto("tblUserClientAccess", NewUserClientAccess, razidb)
 
@@ -767,6 +767,7 @@ Public Class Page_Login
             Next
 
             If RecoverDatabase(sender.tag, OFD.FileName) Then
+                strChoosenDB = sender.tag
                 SetDatabaseAfterRecover()
                 LoadElements()
                 Me.Cursor = Cursors.Arrow
@@ -956,7 +957,7 @@ Public Class Page_Login
             End Using 'dispose cmd
 
             'Add Userzugang zu allen Mandanten
-            Using cmdC As New SqlClient.SqlCommand("SELECT tblClient.ClientID FROM dbo.tblClient LEFT OUTER JOIN (SELECT ClientID FROM dbo.tblUserClientAccess WHERE UserID = @UserID) AS PrepClientID ON dbo.tblClient.ClientID = PrepClientID.ClientID WHERE dbo.tblClient.Level = 1", razidb)
+            Using cmdC As New SqlClient.SqlCommand("SELECT tblClient.ClientID FROM dbo.tblClient LEFT OUTER JOIN (SELECT ClientID FROM dbo.tblUserClientAccess WHERE UserID = @UserID) AS PrepClientID ON dbo.tblClient.ClientID = PrepClientID.ClientID WHERE dbo.tblClient.Level = 1 AND PrepClientID.ClientID IS NULL", razidb)
                 cmdC.Parameters.AddWithValue("@UserID", UserID)
                 Using readerC As SqlClient.SqlDataReader = cmdC.ExecuteReader
                     While readerC.Read()
@@ -1017,7 +1018,7 @@ Public Class Page_Login
 
     Private Sub MI_DBChangeName_Click(sender As Object, e As RoutedEventArgs)
 
-        If strActDatabase = sender.tag AndAlso MsgBox("Umbenennen nicht möglich!", MsgBoxStyle.YesNo) = MsgBoxResult.No Then Exit Sub
+        If strActDatabase = sender.tag Then MsgBox("Umbenennen nicht möglich!") : Exit Sub
 
         'Datenbank-Namen ändern
         Me.Visibility = Visibility.Collapsed
