@@ -41,7 +41,7 @@ Partial Public Class MainPage_MainSettings
 
 #Region "Entwicklerversion"
     Private Sub LoadCynerenUserVersions()
-        Dim lngLastClientVersion As Long
+        Dim verLastClientVersion As Version = Nothing
         ' Clearing first keeps a repeated load from adding every version a second time.
         SP_CynerenUserVersions.Children.Clear()
         ' The query lists each client version once, with the names of the users on it joined by
@@ -78,9 +78,11 @@ ORDER BY
                         ' Because of the descending sort, the first row is the newest version and
                         ' becomes the reference. Any later row below it gets the yellow warning
                         ' icon, so users on older clients stand out.
-                        If lngLastClientVersion = 0 Then
-                            lngLastClientVersion = strClientVersion
-                        ElseIf lngLastClientVersion > CLng(strClientVersion) Then
+                        Dim verClientVersion As Version = Nothing
+                        Version.TryParse(strClientVersion.Replace(")", ""), verClientVersion)
+                        If verLastClientVersion Is Nothing Then
+                            verLastClientVersion = verClientVersion
+                        ElseIf verClientVersion IsNot Nothing AndAlso verLastClientVersion > verClientVersion Then
                             CynerenVersionBorderSource = "/ValtaRel;component/Medien/Icons/warning_yellow_24px.png"
                         End If
                         Dim uc_VersionUser As New UC_ElementAssigned With {
@@ -277,7 +279,7 @@ ORDER BY
 
         Try
             For i As Integer = 0 To 10
-                Dim Send = New Ping()
+                Using Send As New Ping()
                 Dim result As PingReply = Send.Send(strTarget)
 
                 If result.Status = IPStatus.Success Then
@@ -285,7 +287,9 @@ ORDER BY
                 Else
                     MessageBox.Show("Ping failed: " & result.Status.ToString())
                     dblTotalLatency = 0.0
+                    Exit For
                 End If
+                End Using
             Next
 
         Catch ex As Exception
@@ -293,11 +297,11 @@ ORDER BY
             MessageBox.Show("Error: " & ex.Message)
             dblTotalLatency = 0.0
         End Try
-        dblTotalLatency /= 10
+        dblTotalLatency /= 11
         ' This plain text is replaced by the labelled text of whichever band matches below.
         TeBloNetworkPerformane.UC_Title = dblTotalLatency.ToString("F2") & " Millisekunden"
         ' Below 10 ms (10 included) shows green "Schnell", between 10 and 100 ms yellow "Normal",
-        ' above 100 ms red "Langsam". For example, 42.5 shows "Normal (42.50 MS)", formatted in
+        ' 100 ms and above red "Langsam". For example, 42.5 shows "Normal (42.50 MS)", formatted in
         ' the current culture.
         If dblTotalLatency <= 10 Then
             TeBloNetworkPerformane.UC_ImageSource = "/ValtaRel;component/Medien/Icons/check_green_24px.png"
@@ -305,7 +309,7 @@ ORDER BY
         ElseIf dblTotalLatency > 10 And dblTotalLatency < 100 Then
             TeBloNetworkPerformane.UC_ImageSource = "/ValtaRel;component/Medien/Icons/warning_yellow_24px.png"
             TeBloNetworkPerformane.UC_Title = "Normal (" & dblTotalLatency.ToString("F2") & " MS)"
-        ElseIf dblTotalLatency > 100 Then
+        ElseIf dblTotalLatency >= 100 Then
             TeBloNetworkPerformane.UC_ImageSource = "/ValtaRel;component/Medien/Icons/warning_red_24px.png"
             TeBloNetworkPerformane.UC_Title = "Langsam (" & dblTotalLatency.ToString("F2") & " MS)"
         End If
