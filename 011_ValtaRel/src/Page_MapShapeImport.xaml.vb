@@ -105,8 +105,15 @@ Public Class Page_ShapeImport
         End Try
 
 
-        ReadShapefile()
-        ExportTOSQL()
+        Try
+            ReadShapefile()
+            ExportTOSQL()
+        Catch ex As Exception
+            Cursor = Cursors.Arrow
+            MsgBox(ex.Message)
+            brdLoading.Visibility = Windows.Visibility.Collapsed
+            Exit Sub
+        End Try
         LV_Datafields.Items.Clear()
         For lngcount As Integer = 0 To dtImportColumns.Rows.Count - 1
             LV_Datafields.Items.Add(dtImportColumns.Rows(lngcount).ItemArray(0))
@@ -546,8 +553,8 @@ Public Class Page_ShapeImport
             boolerror = False
             ' Staging in a temp table first lets the final INSERT name its columns, so only this
             ' table has to match the DataTable's column order.
-            Dim strSQLCreation As String = "IF OBJECT_ID ('tblKartenInfosTEMP') IS NOT NULL
-            DROP TABLE tblKartenInfosTEMP CREATE TABLE [dbo].[tblKartenInfosTEMP](
+            Dim strSQLCreation As String = "IF OBJECT_ID ('tempdb..#tblKartenInfosTEMP') IS NOT NULL
+            DROP TABLE #tblKartenInfosTEMP CREATE TABLE [#tblKartenInfosTEMP](
 	        [Markerinfos] [NVARCHAR](3000) NULL,
 	        [MarkerColor] [NVARCHAR](20) NOT NULL,
 	        [GPSString] [NVARCHAR](MAX) NULL,
@@ -572,14 +579,14 @@ Public Class Page_ShapeImport
 
                 'Insert dt with bulkcopy
                 Using bulkCopy = New SqlBulkCopy(cn)
-                    bulkCopy.DestinationTableName = "tblKartenInfosTEMP"
+                    bulkCopy.DestinationTableName = "#tblKartenInfosTEMP"
                     bulkCopy.BulkCopyTimeout = 9999
                     bulkCopy.WriteToServer(dt)
                 End Using
                 ' Copies by column name and drops the staging table in the same batch.
                 strSQLCreation = "INSERT INTO dbo.tblGISKartenInfos(State, Markerinfos, MarkerColor, GPSString, ForeignKey, ClientID, Breitengrad, MarkerSize, TipText, [User], Laengengrad, MarkerArt, Timestamp, Title, Modul, opacity)
-                SELECT State, Markerinfos, MarkerColor, GPSString, ForeignKey, ClientID, Breitengrad, MarkerSize, TipText, [User], Laengengrad, MarkerArt, Timestamp, Title, Modul, opacity FROM tblKartenInfosTEMP
-                DROP TABLE tblKartenInfosTEMP"
+                SELECT State, Markerinfos, MarkerColor, GPSString, ForeignKey, ClientID, Breitengrad, MarkerSize, TipText, [User], Laengengrad, MarkerArt, Timestamp, Title, Modul, opacity FROM #tblKartenInfosTEMP
+                DROP TABLE #tblKartenInfosTEMP"
 
                 Using command As New SqlCommand(strSQLCreation, cn)
 
