@@ -115,8 +115,10 @@ Partial Public Class Page_MapWMS
             End If
 
 
+            Dim strOldWMSTitle As String = strWMSTitle
+            If Not IsNothing(WMSSender) AndAlso Len(WMSSender.tag & Nothing) > 0 Then strOldWMSTitle = Split(WMSSender.tag, "|")(0)
             Call ExecuteSQLString("DELETE FROM tblFieldValue
-            WHERE (ClientID = " & lngActClientID & ") AND ([Group] = N'WMS-Server') AND (secondFieldValue = N'" & Replace(strWMSTitle, "'", "''") & "')", conSystem, )
+            WHERE (ClientID = " & lngActClientID & ") AND ([Group] = N'WMS-Server') AND (secondFieldValue = N'" & Replace(strOldWMSTitle, "'", "''") & "')", conSystem, )
 
             Dim insertValuesDetail As New Dictionary(Of String, String)
             insertValuesDetail.Add("FieldValue", "'" & Replace(strWMSUrl, "'", "''") & "'")
@@ -141,7 +143,7 @@ nix:
 
         Using conSystem As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
             Call ExecuteSQLString("DELETE FROM tblFieldValue
-            WHERE tblFieldValue.ClientID = " & lngActClientID & " AND tblFieldValue.secondFieldValue ='" & Replace(UC_Title.Content.children(0).text, "'", "''") & "' AND tblFieldValue.[Group] ='WMS-Server'", conSystem)
+            WHERE tblFieldValue.ClientID = " & lngActClientID & " AND tblFieldValue.secondFieldValue ='" & Replace(Split(WMSSender.tag, "|")(0), "'", "''") & "' AND tblFieldValue.[Group] ='WMS-Server'", conSystem)
 
         End Using
         Dim myUC_Map As UC_Map
