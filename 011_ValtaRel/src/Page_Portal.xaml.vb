@@ -474,6 +474,9 @@ Public Class Page_Portal
         Mod_Funktionen.OpenHelpcenter()
     End Sub
 
+    Private intFavLoadVersion As Integer
+    Private ReadOnly dictFlyInOriginalTransform As New Dictionary(Of UIElement, Transform)
+
     ''' <summary>
     ''' As an Async Sub it returns to its caller at the first Await. Page_Initialized and
     ''' RefreshData carry on before the favourites are loaded, and the title count is set only after
@@ -481,6 +484,8 @@ Public Class Page_Portal
     ''' can be changed inside the loop.
     ''' </summary>
     Public Async Sub LoadElements_Favoriten()
+        intFavLoadVersion += 1
+        Dim intLoadVersion As Integer = intFavLoadVersion
         SP_Elements_Favoriten.Children.Clear()
         brdNoFavoriten.Visibility = Windows.Visibility.Hidden
         'Listen-Elemente vorbereiten und zu Liste hinzufügen
@@ -493,8 +498,10 @@ Public Class Page_Portal
             Using conCMDResult As SqlCommand = New SqlCommand(Mod_Ressourcenmanager_Funktionen.strSQL, conSQL)
                 conCMDResult.Parameters.AddWithValue("@UserID", Mod_Funktionen.lngActUserID)
                 Using conRD As SqlDataReader = Await conCMDResult.ExecuteReaderAsync()
+                    If intLoadVersion <> intFavLoadVersion Then Exit Sub
                     If (conRD.HasRows) Then
                         Do While Await conRD.ReadAsync()
+                            If intLoadVersion <> intFavLoadVersion Then Exit Sub
                             Dim LabelText As String = ""
                             Dim strSubtite As String = ""
 
@@ -576,6 +583,7 @@ Public Class Page_Portal
         End Using
 
 
+        If intLoadVersion <> intFavLoadVersion Then Exit Sub
         TeBloTitle_Favoriten.Text = "Favoriten" & " (" & SP_Elements_Favoriten.Children.Count & ")"
         AnimateWidgetFlyIn(GRD_FavoritenContent, 0)
     End Sub
@@ -719,7 +727,11 @@ Public Class Page_Portal
         ' ---------------------------------
 
         ' Alte TranformGroup (des Framework-Element)
-        Dim OldTransformation = Widget.RenderTransform
+        Dim OldTransformation As Transform = Nothing
+        If Not dictFlyInOriginalTransform.TryGetValue(Widget, OldTransformation) Then
+            OldTransformation = Widget.RenderTransform
+            dictFlyInOriginalTransform(Widget) = OldTransformation
+        End If
 
         ' ScaleTransform updown 0.97, 0.97, 1, 1
         Dim ScaleTransform = New ScaleTransform With {
@@ -801,6 +813,7 @@ Public Class Page_Portal
                                                      ScaleTransform.BeginAnimation(ScaleTransform.ScaleYProperty, Nothing)
 
                                                      ' 2. Ein FrameworkElement zurücksetzen
+                                                     If Widget.RenderTransform Is NewTransformation Then dictFlyInOriginalTransform.Remove(Widget)
                                                      Widget.RenderTransform = OldTransformation
                                                      If AsFrameworkElement IsNot Nothing Then
                                                          AsFrameworkElement.RenderTransformOrigin = OldRenderTransformOrigin
