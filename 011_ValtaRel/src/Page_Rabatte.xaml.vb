@@ -63,9 +63,10 @@ Public Class Page_Rabatte
                         End Select
                         strSQL = "SELECT tblRabattZuschlag.VisibleInRechnung, tblRabattZuschlag.RabZuschlProz
                         FROM tblRabattZuschlag INNER JOIN tblRabattRessourcen ON tblRabattZuschlag.RabResID = tblRabattRessourcen.RabResID
-                        WHERE (((tblRabattZuschlag.RabKategoriePK)=@RabKategoriePK) AND ((tblRabattRessourcen.RabRessource)=@RabRessource))"
+                        WHERE (((tblRabattZuschlag.RabKategoriePK)=@RabKategoriePK) AND ((tblRabattZuschlag.RabKategorie)=@RabKategorie) AND ((tblRabattRessourcen.RabRessource)=@RabRessource))"
                         Using MyCommand As New SqlCommand(strSQL, conn)
                             MyCommand.Parameters.AddWithValue("@RabKategoriePK", lngID)
+                            MyCommand.Parameters.AddWithValue("@RabKategorie", If(strRabRessourceArt, ""))
                             MyCommand.Parameters.AddWithValue("@RabRessource", dr2("RabRessource"))
                             Using dr As SqlDataReader = MyCommand.ExecuteReader()
                                 ' If several rows match, the last one read wins.
@@ -100,7 +101,7 @@ Public Class Page_Rabatte
                 ' invoice flag as checked.
                 If ElementUC.UC_Rabatt <> 0 Then
                     Dim dic As New Dictionary(Of String, String)
-                    dic.Add("RabZuschlProz", ElementUC.UC_Rabatt)
+                    dic.Add("RabZuschlProz", ElementUC.UC_Rabatt.ToString(System.Globalization.CultureInfo.InvariantCulture))
                     ' This value is quoted with its single quotes doubled, for example a'b becomes
                     ' 'a''b'.
                     dic.Add("RabKategorie", "'" & Replace(strRabRessourceArt, "'", "''") & "'")
