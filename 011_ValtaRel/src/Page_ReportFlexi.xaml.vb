@@ -484,9 +484,11 @@ Public Class Page_ReportFlexi
             Using Cmd As New SQLiteCommand(strSQL, Conn_SQLite)
                 Cmd.Parameters.AddWithValue("@DBReportID", ReportID)
                 Using Dt_Report As SQLiteDataReader = Cmd.ExecuteReader()
-                    If Dt_Report.Read() Then
+                    If Dt_Report.Read() AndAlso Len(Dt_Report("PreviewPicture") & "") > 0 Then
                         ' PreviewPicture is read as a URI string to the image.
                         ReportDetails_Image.Source = New BitmapImage(New Uri(Dt_Report("PreviewPicture")))
+                    Else
+                        ReportDetails_Image.Source = Nothing
                     End If
                 End Using
             End Using
@@ -695,6 +697,14 @@ Public Class Page_ReportFlexi
                     Cmd.ExecuteNonQuery()
                 End Using
             End Using
+
+            RefreshFavorites()
+            For Each UC As UC_ElementAssigned In SP_Categories.Children
+                If UC.UC_IsLeftHinweisBorderVisibility = Visibility.Visible Then
+                    CreateReportsMenu(UC.Tag(0))
+                    Exit For
+                End If
+            Next
         End If
     End Sub
     ''' <summary>
@@ -831,7 +841,7 @@ Public Class Page_ReportFlexi
 
         If IsNothing(TxtSearch_Reports) = False Then
             For Each Uc As UC_ElementAssigned In SP_Reports.Children
-                If InStr(Uc.UC_Title.ToLower, TxtSearch_Reports.Text.ToLower) > 0 Or InStr(Uc.UC_SubTitle.ToLower, TxtSearch_Reports.Text.ToLower) > 0 Then
+                If InStr(Uc.UC_Title.ToLower, TxtSearch_Reports.Text.ToLower) > 0 Or InStr((Uc.UC_SubTitle & "").ToLower, TxtSearch_Reports.Text.ToLower) > 0 Then
                     Uc.Visibility = Visibility.Visible
                 Else
                     Uc.Visibility = Visibility.Collapsed
