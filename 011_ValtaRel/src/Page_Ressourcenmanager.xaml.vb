@@ -173,17 +173,18 @@ Partial Public Class MainPage_Ressourcenmanager
     Public Sub PrepareExportTable()
 
         ' "ShowAll" removes the blocked filter from the module's where clause. Any other value
-        ' appends it to the current string again on every call.
+        ' makes sure it is contained exactly once.
         If strShowAbgerechnet = "ShowAll" Then
             strSQLWhere_Flexi = Replace(Mod_Ressourcenmanager_Funktionen.strSQLWhere_Flexi, " AND (blockedFlag LIKE '%gebl%')", "")
         Else
-            strSQLWhere_Flexi += " AND (blockedFlag LIKE '%gebl%')"
+            strSQLWhere_Flexi = Replace(strSQLWhere_Flexi, " AND (blockedFlag LIKE '%gebl%')", "") & " AND (blockedFlag LIKE '%gebl%')"
         End If
 
         ' The total is calculated in SQL, e.g. EPreis 2.50 * Menge 4 = Gesamtpreis 10.00. The data
         ' comes from tmptblFreieLagerausgabe, so FillTempTable must have run first.
         strSQL = "SELECT strMonthName, Datdate, Herausgeber, Empfänger, Ressource, Menge, Einheit, EPreis, (EPreis * Menge) AS Gesamtpreis, SollZurück, RückgabeAm"
         strSQL += " FROM dbo.tmptblFreieLagerausgabe"
+        strSQL += " WHERE 1=1" & strSQLWhere_Flexi
 
         ' Execute the SQL command
         Dim SQLCon As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
