@@ -117,6 +117,7 @@ Public Class Page_SearchResults
                             SP_Menus.Children.Add(elementAssigned)
 
                         Loop
+                        If SP_Menus.Children.Count = 0 Then UC_NoData.Visibility = Visibility.Visible
                     Else
                         UC_NoData.Visibility = Visibility.Visible
 
@@ -176,6 +177,7 @@ Public Class Page_SearchResults
         ' Return searches at once and cancels any pending delayed search.
         If e.Key.ToString = "Return" Then
             TimerSearchResults.Stop()
+            TimerSearchResults.Tag = sender
             ReloadPage(TimerSearchResults, Nothing)
         End If
     End Sub
