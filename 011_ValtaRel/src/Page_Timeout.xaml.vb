@@ -16,6 +16,7 @@ Public Class Page_Timeout
     End Sub
 
     Private ReadOnly TimerTimeout_LastSeconds As New System.Windows.Threading.DispatcherTimer
+    Private blnTickHandlerAdded As Boolean = False
 
     ''' <summary>
     ''' Ticks once per second and exits with code 1 once the counter reaches zero.
@@ -35,7 +36,10 @@ Public Class Page_Timeout
             Gauge.To = 60
             Gauge.Value = 60
             TimerTimeout_LastSeconds.Interval = New TimeSpan(0, 0, 1)
-            AddHandler TimerTimeout_LastSeconds.Tick, AddressOf CheckTimeout
+            If Not blnTickHandlerAdded Then
+                AddHandler TimerTimeout_LastSeconds.Tick, AddressOf CheckTimeout
+                blnTickHandlerAdded = True
+            End If
             TimerTimeout_LastSeconds.Start()
         End If
     End Sub
