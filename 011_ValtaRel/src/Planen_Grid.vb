@@ -61,6 +61,10 @@ Public Class Planer_CalenderGridCell
 
     ' @  : Wenn wir 'ne TextBlock als Inhalt bekommen, fügen wir einen Handler hinzu.
     Protected Overrides Sub OnContentChanged(ByVal oldContent As Object, ByVal newContent As Object)
+        MyBase.OnContentChanged(oldContent, newContent)
+        If TypeOf oldContent Is TextBlock Then
+            DependencyPropertyDescriptor.FromProperty(TextBlock.TextProperty, GetType(TextBlock)).RemoveValueChanged(oldContent, AddressOf TextUpdated)
+        End If
         If Not IsNothing(newContent) Then
             ' The type name must be exactly "TextBlock", so subclasses get no handler.
             If newContent.GetType.Name = "TextBlock" Then
