@@ -1,5 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.Data.SQLite
+Imports System.Text.RegularExpressions
 Imports System.Windows.Threading
 
 Class SubPage_AdminResetFlexiColumns
@@ -66,9 +67,9 @@ Class SubPage_AdminResetFlexiColumns
                             If Len(strView) > 0 Then
 
                                 ' A land-register source stays only if the current client ID
-                                ' appears as text in its view name, e.g. client 7 keeps
-                                ' "vwKataster7" and skips "vwKataster8".
-                                If InStrRev(strView, lngActClientID) = 0 Then
+                                ' appears as a whole number in its view name, e.g. client 7 keeps
+                                ' "vwKataster7" and skips "vwKataster8" and "vwKataster17".
+                                If Not Regex.IsMatch(strView, "(?<!\d)" & lngActClientID & "(?!\d)") Then
                                     Continue Do
                                 End If
 
