@@ -19,15 +19,21 @@ Public Class SubPage_Arbeitszeiten_Settings
     End Sub
 
     Private Sub Abort(sender As Object, e As RoutedEventArgs)
-        If boolRefreshMainObject = True Then
-            SetLoading(True)
-            ' Runs only if a tab set boolRefreshMainObject; an exception here leaves the overlay
-            ' visible and the lock screen on.
-            DicMainPages(lngActDBObjectID).getUC_Planer.RefreshGrid()
-            SetLoading(False)
-        End If
-        ' Released whether or not a refresh ran.
-        SwitchLockScreen(strActModul, NavigationService.Source.ToString, False)
+        Try
+            If boolRefreshMainObject = True Then
+                SetLoading(True)
+                ' Runs only if a tab set boolRefreshMainObject; the overlay and the lock screen
+                ' are released even if this throws.
+                Try
+                    DicMainPages(lngActDBObjectID).getUC_Planer.RefreshGrid()
+                Finally
+                    SetLoading(False)
+                End Try
+            End If
+        Finally
+            ' Released whether or not a refresh ran.
+            SwitchLockScreen(strActModul, NavigationService.Source.ToString, False)
+        End Try
     End Sub
 
     Private Sub MTC_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
