@@ -178,7 +178,7 @@ Public Class SubPage_Arbeitszeiten_Zeitmodelle
                         lstDataForElement.Add(sqlDR("UhrzeitBis"))
                         lstDataForElement.Add(sqlDR("Pause"))
                         lstDataForElement.Add(sqlDR("NettoStd"))
-                        lstDataForElement.Add(sqlDR("HexFarbe"))
+                        lstDataForElement.Add(If(Not IsDBNull(sqlDR("HexFarbe")), sqlDR("HexFarbe"), "#8e8e93"))
 
                         item_EnableDisable.Tag = lstDataForElement
                         item_Edit.Tag = lstDataForElement
@@ -449,7 +449,7 @@ Public Class SubPage_Arbeitszeiten_Zeitmodelle
     ''' <summary>
     ''' Returns True when no daily report uses the model, so it may be deleted and its times
     ''' changed. Returns False when a report references it. If the query throws, the message is
-    ''' shown and the result stays True.
+    ''' shown and the result is False.
     ''' </summary>
     Private Function CheckArbeitszeit(TypID As Long) As Boolean
         CheckArbeitszeit = True
@@ -478,6 +478,7 @@ Public Class SubPage_Arbeitszeiten_Zeitmodelle
                 End Using
             End Using
         Catch ex As Exception
+            CheckArbeitszeit = False
             MsgBox(ex.Message)
         End Try
     End Function
