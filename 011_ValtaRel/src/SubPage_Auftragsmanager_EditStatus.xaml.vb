@@ -46,7 +46,7 @@ Public Class SubPage_Auftragsmanager_EditStatus
                         Try
                             Dim lngFieldValueID As Long = CLng(SQLReader.Item("FieldValueID"))
                             Dim lngFieldIdentity As Long = CLng(SQLReader.Item("FieldIdentity"))
-                            Dim strColor As String = SQLReader.Item("secondFieldValue")
+                            Dim strColor As String = If(IsDBNull(SQLReader.Item("secondFieldValue")), "#8e8e93", CStr(SQLReader.Item("secondFieldValue")))
                             Dim strStatus As String = SQLReader.Item("FieldValue")
                             Dim boolDeleted As Boolean = CBool(SQLReader.Item("isDeleted"))
 
@@ -104,16 +104,18 @@ Public Class SubPage_Auftragsmanager_EditStatus
         ' In VB, CInt(True) is -1, so this is -1 for an inactive status and 0 for an active one.
         Dim boolDelete As Integer = CInt(UC_isDeleted.Content.children(0).ison)
 
-        ' A duplicate means the same client, the same name and the same active flag. The same name
-        ' with the other flag is not counted.
+        ' A duplicate means another row of this group with the same client, the same name and the
+        ' same active flag. The same name with the other flag is not counted.
         Dim SQLString As String = "SELECT FieldValue
         FROM tblFieldValue
-        WHERE ClientID=@ClientID AND FieldValue=@FieldValue AND isDeleted=@isDeleted"
+        WHERE ClientID=@ClientID AND [Group]=@Group AND FieldValue=@FieldValue AND isDeleted=@isDeleted AND (@FieldValueID IS NULL OR FieldValueID<>@FieldValueID)"
         Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
             Using SQLCmd As New SqlCommand(SQLString, SQLConn)
                 SQLCmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 SQLCmd.Parameters.AddWithValue("@FieldValue", UC_Status.Content.children(0).text)
                 SQLCmd.Parameters.AddWithValue("@isDeleted", boolDelete)
+                SQLCmd.Parameters.AddWithValue("@Group", "Auftragsstatus")
+                SQLCmd.Parameters.Add("@FieldValueID", SqlDbType.BigInt).Value = If(ByteStatus = 2, CObj(CLng(UC_ID.Content.children(0).text)), DBNull.Value)
                 Using SQLReader As SqlDataReader = SQLCmd.ExecuteReader
                     If SQLReader.HasRows = True Then
                         Return True
@@ -136,13 +138,13 @@ Public Class SubPage_Auftragsmanager_EditStatus
                 Using SQLReader As SqlDataReader = SQLCmd.ExecuteReader
                     If SQLReader.Read = True Then
                         ' The next identity is the group's highest plus one, e.g. highest 7 gives
-                        ' 8. Any failure in the query leaves the result at 0.
-                        lngMaxFieldIdentity = SQLReader.Item("MaxvonFieldIdentity") + 1
+                        ' 8. An empty group gives 1.
+                        lngMaxFieldIdentity = If(IsDBNull(SQLReader.Item("MaxvonFieldIdentity")), 0L, CLng(SQLReader.Item("MaxvonFieldIdentity"))) + 1
                     End If
                 End Using
             End Using
         Catch ex As Exception
-
+            Throw
         End Try
         Return lngMaxFieldIdentity
     End Function
@@ -270,9 +272,9 @@ Public Class SubPage_Auftragsmanager_EditStatus
     Private Async Sub MI_Delete_Click(sender As Object, e As RoutedEventArgs)
         If Await ShowMessageBox(CurrentWindow, "Status deaktivieren", "Möchten Sie den Status " & sender.tag(1) & " wirklich deaktivieren?", "Ja", "Nein") Then
             Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
-                ' Removes the row itself, then reloads the list so the entry and the count
-                ' disappear.
-                cyneren.base.SQL.ExecuteSQLString("DELETE FROM tblFieldValue WHERE FieldValueID=" & CLng(sender.tag(0)) & "", SQLConn, , Nothing)
+                ' Flags the row as inactive, then reloads the list so the entry shows as
+                ' deactivated.
+                cyneren.base.SQL.ExecuteSQLString("UPDATE tblFieldValue SET isDeleted=" & CStr(CInt(True)) & " WHERE FieldValueID=" & CLng(sender.tag(0)) & "", SQLConn, , Nothing)
             End Using
             LoadElements()
         End If
