@@ -99,7 +99,6 @@ Public Class SubPage_Benutzerverwaltung_Benutzer
 
     Private Sub btnSave_Click(sender As Object, e As RoutedEventArgs)
         Call SaveData()
-        Call LoadElements()
     End Sub
     Private Sub btnNew_Click(sender As Object, e As RoutedEventArgs)
         ByteStatus = 1
@@ -320,13 +319,13 @@ Public Class SubPage_Benutzerverwaltung_Benutzer
             End Using
         End Using
 
-        If SP_Berechtigungen.Children.Count = 0 Then
+        If SP_Elements.Children.Count = 0 Then
             UC_NoData.Visibility = Visibility.Visible
         Else
             UC_NoData.Visibility = Visibility.Collapsed
         End If
 
-        TeBloAnzahl.Text = "Anzahl: " & SP_Berechtigungen.Children.Count
+        TeBloAnzahl.Text = "Anzahl: " & SP_Elements.Children.Count
     End Sub
 
     Private Async Sub SaveData()
