@@ -34,7 +34,6 @@ Public Class SubPage_Benutzerverwaltung_BenutzerDeaktiviert
 
     Private Sub btnSave_Click(sender As Object, e As RoutedEventArgs)
         SaveData()
-        LoadElements()
     End Sub
 
     Private Sub Abort(sender As Object, e As RoutedEventArgs)
@@ -276,7 +275,7 @@ Public Class SubPage_Benutzerverwaltung_BenutzerDeaktiviert
 
 #Region "Data Handler"
     Private Async Sub SaveData()
-        If IsNothing(UC_NTUser.Content.children(0).Text) Then
+        If Len(UC_NTUser.Content.children(0).Text & "") = 0 Then
             Await ShowMessageBox(CurrentWindow, "Speichern nicht möglich", "Es wurden nicht alle Pflichtfelder ausgefüllt.", "Ok", "", "", "", 0)
             Exit Sub
         End If
