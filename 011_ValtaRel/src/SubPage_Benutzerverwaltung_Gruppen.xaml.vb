@@ -44,10 +44,8 @@ Public Class SubPage_Benutzerverwaltung_Gruppen
     '###################################################################################################
     '###################################################################################################
     Private Sub btnSave_Click(sender As Object, e As RoutedEventArgs)
-        ' SaveData is an Async Sub and returns here at its first Await, for example while a
-        ' message box is open, so this reload does not wait for the user.
+        ' SaveData reloads the group list itself once the insert or update has run.
         SaveData()
-        LoadElements()
     End Sub
 #End Region
 #Region "Page-Functions"
@@ -392,14 +390,14 @@ Public Class SubPage_Benutzerverwaltung_Gruppen
             End Using
         End Using
 
-        ' UC_NoData and TeBloAnzahl sit on the Gruppen tab, so after this call they reflect the
-        ' permission list rather than the group list.
-        If Me.SP_Berechtigungen.Children.Count = 0 Then
+        ' UC_NoData and TeBloAnzahl sit on the Gruppen tab, so they are refreshed from the
+        ' group list.
+        If Me.SP_Elements.Children.Count = 0 Then
             Me.UC_NoData.Visibility = Visibility.Visible
         Else
             Me.UC_NoData.Visibility = Visibility.Collapsed
         End If
-        Me.TeBloAnzahl.Text = "Anzahl: " & Me.SP_Berechtigungen.Children.Count
+        Me.TeBloAnzahl.Text = "Anzahl: " & Me.SP_Elements.Children.Count
     End Sub
     '###################################################################################################
 #End Region
