@@ -226,7 +226,7 @@ Public Class SubPage_EditKlasse
                     Dim UpdatedData As New Dictionary(Of String, String)
                     UpdatedData.Add("Klasse", "'" & Replace(UC_Klasse.Content.children(0).text, "'", "''") & "'")
                     UpdatedData.Add("Kunde", "'" & Replace(UC_Kunde.Content.children(0).text, "'", "''") & "'")
-                    UpdatedData.Add("Haushalt", "'" & Replace(UC_Haushalt.Content.children(0).text, "'", "''") & "'")
+                    UpdatedData.Add("Haushalt", "'" & Replace(Replace(UC_Haushalt.Content.children(0).text, "'", "''"), ",", ".") & "'")
                     UpdatedData.Add("HausNr", "'" & Replace(UC_Nummer.Content.children(0).text, "'", "''") & "'")
                     SQL.UpdateTable("Klasse", "KlasseID", UC_ID.Content.children(0).text, "", UpdatedData, SQLConnection)
             End Select
