@@ -227,8 +227,12 @@ Public Class SubPage_EditKraftstoffe
 
                         'Datensatz ergänzen
                         Dim strSQL As String = "SELECT Max(tblKraftstoffe.KraftstoffID) AS MaxvonKraftstoffID
-                    FROM tblKraftstoffe"
+                    FROM tblKraftstoffe
+                    WHERE Kraftstoff=@Kraftstoff AND ClientID=@ClientID AND Year=@Year"
                         Using Cmd As New SqlCommand(strSQL, Con)
+                            Cmd.Parameters.AddWithValue("@Kraftstoff", CStr(UC_Kraftstoff.Content.children(0).text))
+                            Cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
+                            Cmd.Parameters.Add("@Year", SqlDbType.Int).Value = lngActYear
                             Using Reader As SqlDataReader = Cmd.ExecuteReader
                                 While Reader.Read
                                     Dim lngNewID As Long = Reader("MaxvonKraftstoffID")
