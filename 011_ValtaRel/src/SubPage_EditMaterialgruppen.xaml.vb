@@ -128,7 +128,7 @@ Public Class SubPage_EditMaterialgruppen
         Mod_Fields.SetFields_ResetSubPage(Ansicht_AnlegenEditieren)
     End Sub
     Private Sub Abort(sender As Object, e As RoutedEventArgs)
-        ' The host page is refreshed only after at least one save.
+        ' The host page is refreshed only after at least one save or delete.
         If boolChangeData Then
             Mod_Funktionen.RefreshPageData(True, True, False)
         End If
@@ -197,6 +197,7 @@ Public Class SubPage_EditMaterialgruppen
             End Using
 
             LoadElements()
+            boolChangeData = True
         End If
     End Sub
 
