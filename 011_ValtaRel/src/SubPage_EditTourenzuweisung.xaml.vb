@@ -168,7 +168,7 @@ Public Class SubPage_EditTourenzuweisung
                 ' Case-insensitive substring match on title or remark. The title holds the number,
                 ' so "12" finds "Nord (12)".
                 If InStr(UC_Element.UC_Title.ToLower, TxtSearch.Text.ToLower) > 0 Or
-                    InStr(UC_Element.UC_SubTitle.ToLower, TxtSearch.Text.ToLower) > 0 Then
+                    InStr((UC_Element.UC_SubTitle & "").ToLower, TxtSearch.Text.ToLower) > 0 Then
 
                     UC_Element.Visibility = Visibility.Visible
                 Else
