@@ -13,6 +13,7 @@ Public Class SubPage_Einsatzmanager_TeleBemerkung
     Private lngTeleEinsatzID As Long
     Private lngSourceID As Long
     Private UCFlexi As UC_Flexi
+    Private blnLoadFailed As Boolean
 
     Private Sub Page_Initialized(sender As Object, e As EventArgs)
         lngTeleEinsatzID = DicMainPages(lngActDBObjectID).MainPagePropertys.lngActID
@@ -51,15 +52,17 @@ Public Class SubPage_Einsatzmanager_TeleBemerkung
                     sqlcmd.Parameters.AddWithValue("@EinsatzID", lngTeleEinsatzID)
                     Using dr As SqlDataReader = sqlcmd.ExecuteReader
                         If dr.Read Then
-                            ' Any exception here, such as a failed connection or a DBNull value in
-                            ' CStr, is caught and leaves the text empty.
-                            strBemerko = CStr(dr("TeleEinsatzBemerkungen"))
+                            ' A DBNull value leaves the text empty; other exceptions block saving.
+                            If Not IsDBNull(dr("TeleEinsatzBemerkungen")) Then
+                                strBemerko = CStr(dr("TeleEinsatzBemerkungen"))
+                            End If
                         End If
                     End Using
                 End Using
             End Using
         Catch ex As Exception
-
+            blnLoadFailed = True
+            MsgBox(ex.Message)
         End Try
         ' This runs after the Try, so the box is always overwritten, with empty text when nothing
         ' was read.
@@ -67,15 +70,13 @@ Public Class SubPage_Einsatzmanager_TeleBemerkung
     End Sub
 
     Private Sub btnSave_Click(sender As Object, e As RoutedEventArgs)
+        ' SaveData is an Async Sub and calls Abort itself once the user has answered.
         SaveData()
-        ' SaveData is an Async Sub and returns at its first Await, so Abort runs while the
-        ' confirmation prompt is still open.
-        Abort(sender)
 
     End Sub
 
     ''' <summary>
-    ''' e is optional so btnSave_Click can call this directly as well as through Click.
+    ''' e is optional so SaveData can call this directly as well as through Click.
     ''' </summary>
     Private Sub Abort(sender As Object, Optional e As RoutedEventArgs = Nothing)
         SwitchLockScreen(strActModul,
@@ -84,10 +85,16 @@ Public Class SubPage_Einsatzmanager_TeleBemerkung
     End Sub
 
     Private Async Sub SaveData()
+        If blnLoadFailed Then
+            MsgBox("Die Bemerkung konnte nicht geladen werden.")
+            Abort(Nothing)
+            Return
+        End If
         If Not Await ShowMessageBox(CurrentWindow,
                                      "Bemerkung speichern",
                                      "Soll diese Bemerkung nun gespeichert werden?",
                                      "Ja", "Nein", "", "", 0) Then
+            Abort(Nothing)
             Return
         End If
         Using sqlConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer,
@@ -157,6 +164,7 @@ Public Class SubPage_Einsatzmanager_TeleBemerkung
                                      "Keine Bemerkung",
                                      "Es wurde keine Bemerkung angegeben.",
                                      "Ok", "", "", "", 0)
+                    Abort(Nothing)
                     Return
                 Else
                     sqlStr = sqlStr & "
@@ -188,6 +196,7 @@ Public Class SubPage_Einsatzmanager_TeleBemerkung
         End Using
 
         UCFlexi.BuildGrid(strActModul, lngSourceID, lngActDBObjectID, True, lngTeleEinsatzID, -1L, 0L, True)
+        Abort(Nothing)
     End Sub
 
 
