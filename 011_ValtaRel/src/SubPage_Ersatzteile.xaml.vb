@@ -306,9 +306,9 @@ Public Class SubPage_Ersatzteile
 
         End Using
 
-        ' Replaces the count part of the header, keeping the name before the first " (". For
+        ' Replaces the count part of the header, keeping the name before the last " (". For
         ' example, "Filter (0)" with 3 matches becomes "Filter (3)".
-        TVI_Übergeordnet.Header = Trim(Split(TVI_Übergeordnet.Header, " (")(0)) & " (" & c & ")"
+        TVI_Übergeordnet.Header = Trim(Left(TVI_Übergeordnet.Header, InStrRev(TVI_Übergeordnet.Header, " (") - 1)) & " (" & c & ")"
 
     End Sub
     Private Sub TVI_Expanded(sender As Object, e As MouseButtonEventArgs)
@@ -350,7 +350,7 @@ Public Class SubPage_Ersatzteile
 
                     UC_ID_Gruppen.Content.children(0).text = ID
                     ' The group name is read back from the header without its " (n)" suffix.
-                    UC_Ersatzteilgruppe.Content.children(0).text = Trim(Split(TVI.Header, " (")(0))
+                    UC_Ersatzteilgruppe.Content.children(0).text = Trim(Left(TVI.Header, InStrRev(TVI.Header, " (") - 1))
 
                     TC_Edit.SelectedIndex = 1
 
@@ -829,6 +829,13 @@ Public Class SubPage_Ersatzteile
 
         ' Delete acts on the selected item's ID from ActSelectedTVI. A Tag without an ID part ends
         ' the call silently.
+        If TypeOf sender Is MenuItem Then
+            Dim CM As ContextMenu = TryCast(CType(sender, MenuItem).Parent, ContextMenu)
+            If CM IsNot Nothing AndAlso TypeOf CM.PlacementTarget Is TreeViewItem Then
+                CType(CM.PlacementTarget, TreeViewItem).IsSelected = True
+            End If
+        End If
+
         If IsNothing(TV_Main.SelectedValue) Then Exit Sub
 
         'Befüllung der Modale-Dialog-Security-Frage
