@@ -247,10 +247,10 @@ Public Class SubPage_ExportERechnung
                                 For Each chrInvalid As Char In System.IO.Path.GetInvalidFileNameChars()
                                     strKunde = strKunde.Replace(chrInvalid, "_"c)
                                 Next
-                                ' Only ":" and "." in the current date and time are replaced. A
+                                ' Only ":", "." and "/" in the current date and time are replaced. A
                                 ' text like "DD.MM.YYYY hh:mm:ss" becomes "DD_MM_YYYY hh_mm_ss",
                                 ' and the space stays.
-                                Dim strFile As String = SelectedDirectory & "\ERechnung_" & strKunde & "_" & Replace(Replace(Now(), ":", "_"), ".", "_")
+                                Dim strFile As String = SelectedDirectory & "\ERechnung_" & strKunde & "_" & Replace(Replace(Replace(Now(), ":", "_"), ".", "_"), "/", "_")
                                 Dim strFileOut As String = strFile & ".xml"
                                 Dim intI As Integer = 1
                                 ' Exports for the same customer within the same second would
