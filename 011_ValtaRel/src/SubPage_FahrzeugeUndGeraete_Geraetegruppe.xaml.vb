@@ -141,10 +141,16 @@ Partial Public Class SubPage_FahrzeugeUndGeraete_Geraetegruppe
         Dim strSQLLookup As String
 
         strSQLLookup = "SELECT * FROM tblGerätegruppe WHERE Gerätegruppe=@Gerätegruppe AND ClientID=@ClientID"
+        If ByteStatus = 2 Then
+            strSQLLookup &= " AND GeräteGrID<>@GeräteGrID"
+        End If
         Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQLComm As New SqlCommand(strSQLLookup, SQLConn)
                 SQLComm.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 SQLComm.Parameters.AddWithValue("@Gerätegruppe", UC_Gerätegruppe.Content.children(0).text)
+                If ByteStatus = 2 Then
+                    SQLComm.Parameters.AddWithValue("@GeräteGrID", CLng(UC_ID.Content.children(0).text))
+                End If
                 Using SQLReader = SQLComm.ExecuteReader
                     If SQLReader.HasRows Then
                         Return True
@@ -304,8 +310,10 @@ Partial Public Class SubPage_FahrzeugeUndGeraete_Geraetegruppe
                     }
                     SQL.InsertInto("tblGerätegruppe", KeyValuesGr, conn)
                     'Nach Insert LastID auslesen
-                    Dim SQLLastID As String = "SELECT Max(GeräteGrID) AS Max FROM tblGerätegruppe"
+                    Dim SQLLastID As String = "SELECT Max(GeräteGrID) AS Max FROM tblGerätegruppe WHERE ClientID=@ClientID AND Gerätegruppe=@Gerätegruppe"
                     Using SQLcommID As New SqlCommand(SQLLastID, conn)
+                        SQLcommID.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
+                        SQLcommID.Parameters.AddWithValue("@Gerätegruppe", GeräteGruppenValue)
                         Dim ReaderLastID As Object = SQLcommID.ExecuteScalar
 
                         KeyValuesGr = New Dictionary(Of String, String) From {
