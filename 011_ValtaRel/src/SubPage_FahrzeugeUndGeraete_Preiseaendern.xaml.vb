@@ -141,10 +141,10 @@ Public Class SubPage_FahrzeugeUndGeraete_Aendern
         Dim txtProzente As Decimal = UC_txtProzente.Content.children(0).text
         Dim decExtern As Decimal = UC_Extern.Content.children(0).text
 
-        Dim decSumPreis As Decimal = decPreis + decPreis * (txtProzente / 100)
+        Dim decSumPreis As Decimal = Math.Round(decPreis + (decPreis * txtProzente) / 100, 2, MidpointRounding.AwayFromZero)
 
-        ' The sum is not rounded here, so a rounded external price can differ from it by more than
-        ' 0.0001 and still open the dialog; 100,00 € at 15 % gives 115,00 and passes.
+        ' The sum is rounded to cents the same way as the calculate button, so a price calculated
+        ' there passes; 100,00 € at 15 % gives 115,00 and passes.
         If Math.Abs(decSumPreis - decExtern) > 0.0001 Then  ' Beispieltoleranz
             Dim decProzente = decPreis * (txtProzente / 100)
             Dim decSumProzente = decPreis + txtProzente
