@@ -95,10 +95,12 @@ Public Class SubPage_Fremdgeraete_Neu
         SQLConn.Close()
         SQLConn.Dispose()
 
-        DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
-        ' Once saved, the record is no longer new, so showing the page again opens the summary
-        ' instead of empty fields.
-        DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+        If lngNewID > 0 Then
+            DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
+            ' Once saved, the record is no longer new, so showing the page again opens the summary
+            ' instead of empty fields.
+            DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+        End If
 
         ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0L)
 
