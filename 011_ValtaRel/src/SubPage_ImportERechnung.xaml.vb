@@ -456,6 +456,7 @@ Public Class SubPage_ImportERechnung
                                     End If
                                 Case "warning"
                                     strMsgText = objReader("msgText")
+                                    strErrtext = strMsgText
                                     ' A warning rolls back at once. Return still disposes the
                                     ' reader and connection through the Using blocks.
                                     sqltrx.Rollback()
@@ -1051,7 +1052,7 @@ Möchten Sie den Vorgang fortsetzen?",
             ' BT-2 is the EN 16931 invoice issue date. Its first four characters are taken as the
             ' year, so this assumes a year-first format such as YYYY-MM-DD. The notice is shown
             ' once per file whose year differs.
-            If strRechnungsdatum.Length >= 4 Then
+            If Len(strRechnungsdatum) >= 4 Then
                 Dim Year = CInt(strRechnungsdatum.Substring(0, 4))
                 If Year <> Now.Year Then
                     Await ShowMessageBox(CurrentWindow, "Hinweis", "Nicht alle Rechnungen stammen aus dem aktuellen Rechnungsjahr.",
