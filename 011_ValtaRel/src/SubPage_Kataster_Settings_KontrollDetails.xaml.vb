@@ -54,8 +54,8 @@ Public Class SubPage_Kataster_Settings_KontrollDetails
                 End If
 
                 LoadUserSettings()
-            Catch
-
+            Catch ex As Exception
+                MessageBox.Show(ex.Message)
             End Try
         End If
     End Sub
@@ -147,6 +147,7 @@ Public Class SubPage_Kataster_Settings_KontrollDetails
 
             Dim cnn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False, True, Nothing, -1)
             cnn.Open()
+        Try
 
         ' Every loaded row is written, including rows the search has collapsed. Filtering only
         ' hides rows.
@@ -168,7 +169,9 @@ Public Class SubPage_Kataster_Settings_KontrollDetails
 
         Next
 
+        Finally
         cnn.Close()
+        End Try
 
             Call SwitchLockScreen(strActModul, Me.NavigationService.Source.ToString, False)
 
