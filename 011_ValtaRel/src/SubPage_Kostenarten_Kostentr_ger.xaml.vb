@@ -196,7 +196,7 @@ Class SubPage_Kostenarten_Kostenträger
     End Sub
 
     Private Async Sub SaveData()
-        If IsNothing(UC_Kostenträger.Content.children(0).Text) Then
+        If String.IsNullOrEmpty(UC_Kostenträger.Content.children(0).Text) Then
             Await ShowMessageBox(CurrentWindow, "Speichern nicht möglich", "Es wurden nicht alle Pflichtfelder ausgefüllt.", "Ok", "", "", "", 0)
         ElseIf UC_Timeout.Content.children(0).value <> 0 AndAlso UC_Timeout.Content.children(0).value < 120 Then
             Await ShowMessageBox(CurrentWindow, "Speichern nicht möglich", "Der Timeout muss mindestens 120 Sekunden betragen.", "Ok", "", "", "", 0)
@@ -271,17 +271,18 @@ Class SubPage_Kostenarten_Kostenträger
         Using SQLConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             Dim strSQL As String = "SELECT *
             FROM tblKostenträger
-            WHERE ClientID=@ClientID AND [Year]=@Year
+            WHERE ClientID=@ClientID AND [Year]=@Year AND KtrID=@KtrID
             ORDER BY Kostenträger"
             Using SQLCmd As New SqlClient.SqlCommand(strSQL, SQLConn)
                 SQLCmd.Parameters.Add("@Year", SqlDbType.Int).Value = lngActYear
                 SQLCmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
+                SQLCmd.Parameters.AddWithValue("@KtrID", DirectCast(DirectCast(sender, FrameworkElement).Tag, List(Of String))(0))
                 Using SQLRead As SqlClient.SqlDataReader = SQLCmd.ExecuteReader
                     While SQLRead.Read()
                         UC_ID.Content.children(0).text = SQLRead.Item("KtrID")
                         UC_Kostenträger.Content.children(0).text = SQLRead.Item("Kostenträger")
                         UC_Kostenträgerdetails.Content.children(0).text = Nz(SQLRead.Item("Kostenträgerdetail"), "")
-                        UC_Budget.Content.children(0).text = SQLRead.Item("Budget")
+                        UC_Budget.Content.children(0).text = Nz(SQLRead.Item("Budget"), "")
                     End While
                 End Using
             End Using
