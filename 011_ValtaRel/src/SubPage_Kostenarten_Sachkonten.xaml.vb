@@ -20,6 +20,7 @@ Public Class SubPage_Kostenarten_Sachkonten
     Private TimerSetData As New System.Windows.Threading.DispatcherTimer With {.Tag = "Start"}
 
     Dim boolRefresh As Boolean
+    Private boolLoading As Boolean
     ''' <summary>
     ''' Field initializers run before New, so DicSubPages must already hold an entry for
     ''' lngActDBObjectID when this page is constructed.
@@ -75,10 +76,13 @@ Public Class SubPage_Kostenarten_Sachkonten
     ''' ElementAssigned für Daten aufbauen
     ''' </summary>
     Private Sub LoadElements()
+        If boolLoading Then Exit Sub
         If boolRefresh Then
             ' Reset before loading so later visibility changes do not reload unless a save or
             ' delete sets the flag again.
             boolRefresh = False 'Reset
+            boolLoading = True
+            Try
             Me.SP_Elements.Children.Clear()
 
             'Daten laden
@@ -176,6 +180,10 @@ Public Class SubPage_Kostenarten_Sachkonten
 
             ' The count covers all loaded entries, regardless of a later search filter.
             TeBloAnzahl.Text = "Anzahl: " & SP_Elements.Children.Count
+            Finally
+                boolLoading = False
+            End Try
+            If boolRefresh Then LoadElements()
         End If
     End Sub
 
@@ -201,7 +209,7 @@ Public Class SubPage_Kostenarten_Sachkonten
     End Sub
 
     Private Async Sub SaveData()
-        If IsNothing(UC_Code.Content.children(0).Text) = True Then '1=Code, Rest egal
+        If String.IsNullOrEmpty(UC_Code.Content.children(0).Text) = True Then '1=Code, Rest egal
             Await ShowMessageBox(CurrentWindow, "Speichern nicht möglich", "Es wurden nicht alle Pflichtfelder ausgefüllt.", "Ok", "")
         Else
             Select Case ByteStatus
