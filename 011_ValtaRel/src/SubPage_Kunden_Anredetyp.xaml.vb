@@ -249,7 +249,7 @@ Public Class SubPage_Kunden_Anredetyp
             For Each UC As UC_ElementAssigned In SP_Elements.Children
                 ' The match is a case-insensitive substring on title or subtitle. The title
                 ' contains the gender tag, so "w" also finds every "(W)" entry.
-                If InStr(UC.UC_Title.ToLower, TxtSearch.Text.ToLower) > 0 Or InStr(UC.UC_SubTitle.ToLower, TxtSearch.Text.ToLower) > 0 Then
+                If InStr(UC.UC_Title.ToLower, TxtSearch.Text.ToLower) > 0 Or InStr((UC.UC_SubTitle & "").ToLower, TxtSearch.Text.ToLower) > 0 Then
                     UC.Visibility = Visibility.Visible
                 Else
                     UC.Visibility = Visibility.Collapsed
@@ -295,10 +295,12 @@ Public Class SubPage_Kunden_Anredetyp
                 Exit Sub
             Else
 
-                ' Only "W" or an empty string is ever stored. A checked RB_M saves as "".
+                ' Only "M", "W" or an empty string is ever stored. No checked button saves as "".
                 Dim strGendertag As String = ""
                 If RB_W.IsChecked = True Then
                     strGendertag = "W"
+                ElseIf RB_M.IsChecked = True Then
+                    strGendertag = "M"
                 End If
 
                 Using SQLConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
