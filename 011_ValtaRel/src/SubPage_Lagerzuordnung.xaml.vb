@@ -45,8 +45,8 @@ Public Class SubPage_Lagerzuordnung
 
 
                 LoadZuordnung()
-            Catch
-
+            Catch ex As Exception
+                MessageBox.Show(ex.Message)
             End Try
 
         End If
