@@ -283,8 +283,8 @@ Public Class SubPage_Leistungsbereiche_Besonderheiten
     ''' </summary>
     Private Function GetNextFehlzeitenID(SQLConn As SqlConnection) As Long
         Dim intTryCount = 0
+        Dim lngFehlzeitenID As Long = GetNextMaxIDFromTable("tblFehlzeiten", "FehlzeitenID", SQLConn)
         Do
-            Dim lngFehlzeitenID As Long = GetNextMaxIDFromTable("tblFehlzeiten", "FehlzeitenID", SQLConn)
             If Not lstAusnahmen.Contains(lngFehlzeitenID) Then
                 'Wenn Datensatz noch nicht vorhanden, dann verzweigen
                 Dim strSQL As String = "SELECT * FROM tblBesonderheiten WHERE BesonderheitenID=@ID and ClientID=@ClientID"
@@ -302,6 +302,7 @@ Public Class SubPage_Leistungsbereiche_Besonderheiten
                     End Using
                 End Using
             End If
+            lngFehlzeitenID += 1
             intTryCount += 1
         Loop Until intTryCount > 100
 
@@ -478,7 +479,7 @@ Public Class SubPage_Leistungsbereiche_Besonderheiten
             For Each ObjBox As UC_ElementAssigned In SP_Elements.Children
                 ' The match is a case-insensitive substring on title or subtitle. InStr with an
                 ' empty search string returns 1, so an empty box shows every entry.
-                If InStr(ObjBox.UC_Title.ToLower, TxtSearch.Text.ToLower) > 0 Or InStr(ObjBox.UC_SubTitle.ToLower, TxtSearch.Text.ToLower) > 0 Then
+                If InStr((ObjBox.UC_Title & "").ToLower, TxtSearch.Text.ToLower) > 0 Or InStr(ObjBox.UC_SubTitle.ToLower, TxtSearch.Text.ToLower) > 0 Then
                     ObjBox.Visibility = Visibility.Visible
                 Else
                     ObjBox.Visibility = Visibility.Collapsed
