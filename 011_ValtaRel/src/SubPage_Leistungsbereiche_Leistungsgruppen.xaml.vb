@@ -105,6 +105,7 @@ Public Class SubPage_Leistungsbereiche_Leistungsgruppen
                                     NewMI_Delete.Tag = NewTag
 
                                     .Tag = NewTag
+                                    NewElement.Tag = NewTag
 
                                     AddHandler NewMI_Edit.Click, AddressOf MI_Edit_Click
                                     AddHandler NewMI_Delete.Click, AddressOf MI_Delete_Click
@@ -208,7 +209,7 @@ Public Class SubPage_Leistungsbereiche_Leistungsgruppen
             Using cmd As New SqlClient.SqlCommand(strSQL, con)
                 cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 cmd.Parameters.AddWithValue("@Grobeinteilung", UC_Produktbereich.Content.children(0).text)
-                cmd.Parameters.AddWithValue("@Budget", UC_Budget.Content.children(0).text)
+                cmd.Parameters.AddWithValue("@Budget", GetBudgetSqlValue())
                 Using dr As SqlClient.SqlDataReader = cmd.ExecuteReader
                     If dr.HasRows Then
                         Return True
