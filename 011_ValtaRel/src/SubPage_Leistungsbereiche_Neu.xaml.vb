@@ -94,13 +94,13 @@ Public Class SubPage_Leistungsbereiche_Neu
         Dim Checkreturn = SaveData(strTablename, strTableIDField, DicMainPages(lngActDBObjectID).MainPagePropertys.lngactid, DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew, DicMainPages(lngActDBObjectID).MainPagePropertys.boolCopy, DicMainPages(lngActDBObjectID).MainPagePropertys.lngAreaID, DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, SQLConn, True)
         SQLConn.Close()
         SQLConn.Dispose()
-        DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
-        ' After saving, the page no longer counts as new. On the next visibility change it opens
-        ' on the save tab without the required-fields tab.
-        DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
-        ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
         ' Only a positive return value counts as saved; zero or less shows the red message.
         If Checkreturn > 0 Then
+            DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
+            ' After saving, the page no longer counts as new. On the next visibility change it opens
+            ' on the save tab without the required-fields tab.
+            DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+            ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
             ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)
         Else
             ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
