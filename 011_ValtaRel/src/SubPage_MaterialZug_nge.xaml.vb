@@ -40,9 +40,11 @@ Public Class SubPage_MaterialZugänge
         SQLConn.Close()
         SQLConn.Dispose()
 
-        ' The change list and the new flag are reset whether or not the save succeeded.
-        DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
-        DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+        ' The change list and the new flag are reset only when the save succeeded.
+        If lngTB_ID > 0 Then
+            DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
+            DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+        End If
 
 
         ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
