@@ -125,10 +125,12 @@ Partial Public Class SubPage_Material_Neu
         strSQLConn.Dispose()
 
         'reset Changes
-        DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
-        ' After saving, the next time the page becomes visible it takes the summary branch instead
-        ' of resetting the fields.
-        DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+        If akID > 0 Then
+            DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
+            ' After saving, the next time the page becomes visible it takes the summary branch instead
+            ' of resetting the fields.
+            DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+        End If
 
         ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
 
