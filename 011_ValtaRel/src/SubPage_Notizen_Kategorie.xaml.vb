@@ -122,7 +122,7 @@ Public Class SubPage_Notizen_Kategorie
     End Sub
 
     Private Sub Abort(sender As Object, e As RoutedEventArgs)
-        ' The calling page is refreshed only if a save took place during this visit.
+        ' The calling page is refreshed only if a save or delete took place during this visit.
         If boolChangeData = True Then
             Call RefreshPageData(True, True, False)
         End If
@@ -220,6 +220,7 @@ Public Class SubPage_Notizen_Kategorie
             End Using
         End Using
         Call LoadElements()
+        boolChangeData = True
         Exit Sub
     End Sub
 
