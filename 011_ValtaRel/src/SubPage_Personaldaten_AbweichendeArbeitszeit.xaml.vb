@@ -194,6 +194,7 @@ Public Class SubPage_Personaldaten_AbweichendeArbeitszeit
                 ExecuteSQLString("DELETE FROM tblArbeitszeit WHERE ID=" & CLng(sender.tag(0)) & "", SQLConn)
             End Using
             LoadElements()
+            boolChangeData = True
         End If
     End Sub
 
