@@ -72,8 +72,8 @@ Public Class SubPage_Personaldaten_PZE
             Dim bolSPListView As Boolean = Await ShowMessageBox(CurrentWindow, "Preise ändern", "Möchten Sie wirklich die Preise für die selektierten Datensätze ändern?", "Ja", "Nein", "", "", MessageBoxImage.None)
             ' Answering "Nein" leaves the overlay open with the entered values kept.
             If bolSPListView = True Then
-                DicMainPages(lngActDBObjectID).Nachrechnen(UC_Preis.Content.children(0).text, UC_Extern.Content.children(0).text)
                 SetLoadingMainWindowMini(True, "Preise werden geändert...", 30, True)
+                DicMainPages(lngActDBObjectID).Nachrechnen(UC_Preis.Content.children(0).text, UC_Extern.Content.children(0).text)
                 SetLoadingMainWindowMini(False, "Daten werden geladen...", 30, True)
                 SwitchLockScreen(strActModul, NavigationService.Source.ToString, False)
             End If
