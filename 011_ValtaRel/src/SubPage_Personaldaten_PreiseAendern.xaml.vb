@@ -71,11 +71,11 @@ Public Class SubPage_Personaldaten_PreiseAendern
             Exit Sub
         End If
 
+        SetLoadingMainWindowMini(True, "Preise werden geändert...", 30, True)
+
         ' Both prices are passed as the entered text, and the main page applies them to the
         ' records selected there.
         DicMainPages(lngActDBObjectID).Nachrechnen(UC_Preis.Content.children(0).text, UC_Extern.Content.children(0).text)
-
-        SetLoadingMainWindowMini(True, "Preise werden geändert...", 30, True)
 
         SetLoadingMainWindowMini(False, "Daten werden geladen...", 30, True)
         ' The lock screen closes the same way as on abort, once the recalculation call has
