@@ -148,9 +148,13 @@ Public Class SubPage_Personaldaten_Wegegeldtypen
 
     Private Function ToSqlNumber(strValue As String) As String
         Dim styles As NumberStyles = NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint Or NumberStyles.AllowExponent
-        ' The value must use '.' as the decimal separator; "1,5" or empty text throws
+        ' The value may use '.' or the current culture's decimal separator; empty text throws
         ' FormatException. The result goes into SQL unquoted, and "0.30" stays "0.30".
-        Return Decimal.Parse(strValue, styles, CultureInfo.InvariantCulture).ToString(CultureInfo.InvariantCulture)
+        Dim decValue As Decimal
+        If Not Decimal.TryParse(strValue, styles, CultureInfo.InvariantCulture, decValue) Then
+            decValue = Decimal.Parse(strValue, styles, CultureInfo.CurrentCulture)
+        End If
+        Return decValue.ToString(CultureInfo.InvariantCulture)
     End Function
 #End Region
 
