@@ -255,7 +255,7 @@ Public Class SubPage_Personalplanung_Settings
         ' Clearing the search text fires TextChanged, and the zero-interval timer then makes every
         ' rebuilt entry visible.
         UC_Search.Content.children(0).text = ""
-        strSQL = "SELECT * FROM tblFehlzeiten WHERE ClientID=@ClientID"
+        strSQL = "SELECT * FROM tblArbeitszeitTyp WHERE ClientID=@ClientID"
 
         Using sqlcon = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, True, True, Nothing, -1)
             Using sqlcmd As New SqlCommand(strSQL, sqlcon)
@@ -264,7 +264,7 @@ Public Class SubPage_Personalplanung_Settings
                     Do While sqlDR.Read
                         ' Rows with no colour get the grey fallback #8e8e93.
                         Dim colorBrush As SolidColorBrush = New BrushConverter().ConvertFromString(If(sqlDR("HexFarbe") Is Nothing OrElse IsDBNull(sqlDR("HexFarbe")), "#8e8e93", sqlDR("HexFarbe")))
-                        Dim uc_Element As New UC_ElementAssigned With {.UC_Title = sqlDR("Fehlzeiten"), .UC_SubTitle = sqlDR("Kurzbez"), .Margin = New Thickness(5, 2.5, 5, 2.5), .UC_IsEditDDBVisibility = Visibility.Visible, .UC_DDBEditText = "Bearbeiten", .UC_ShowMouseOverEffect = True, .UC_ElementBackground = colorBrush}
+                        Dim uc_Element As New UC_ElementAssigned With {.UC_Title = sqlDR("Typ").ToString, .UC_SubTitle = sqlDR("NettoStd").ToString & " Std.", .Margin = New Thickness(5, 2.5, 5, 2.5), .UC_IsEditDDBVisibility = Visibility.Visible, .UC_DDBEditText = "Bearbeiten", .UC_ShowMouseOverEffect = True, .UC_ElementBackground = colorBrush}
                         With CType(uc_Element.ObjDDB, ItemsControl)
                             Dim miEdit As New MenuItem With {.Header = "Editieren", .Template = Me.FindResource("Template_DDBMenuItem_Edit")}
                             .Items.Add(miEdit)
