@@ -111,7 +111,7 @@ Public Class SubPage_Prueftermine_Pruefarten
 
     ''' <summary>
     ''' Returns True when a matching row exists for the current client. Status 1 checks the name
-    ''' only. Status 2 counts a row only when both name and interval match. Any other status returns
+    ''' only. Status 2 checks the name against all rows except the one being edited. Any other status returns
     ''' False.
     ''' </summary>
     Private Function CheckDublette(Status As Byte)
@@ -132,12 +132,12 @@ Public Class SubPage_Prueftermine_Pruefarten
 
             Case 2 ' Editieren
                 Dim strSQL As String = "SELECT PrüfID, alle FROM tblPrüfarten
-		        WHERE Prüfart=@Prüfart AND ClientID=@ClientID AND alle=@Intervall"
+		        WHERE Prüfart=@Prüfart AND ClientID=@ClientID AND PrüfID<>@PrüfID"
                 Using conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                     Using Cmd As New SqlCommand(strSQL, conn)
                         Cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                         Cmd.Parameters.AddWithValue("@Prüfart", UC_Prüfart.Content.children(0).text)
-                        Cmd.Parameters.AddWithValue("@Intervall", UC_Intervall.Content.children(0).value)
+                        Cmd.Parameters.AddWithValue("@PrüfID", CLng(UC_ID.Content.children(0).text))
                         Using Rea As SqlDataReader = Cmd.ExecuteReader()
                             If Rea.HasRows Then YesNo = True
                         End Using
