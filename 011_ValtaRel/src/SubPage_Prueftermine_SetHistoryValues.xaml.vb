@@ -102,6 +102,7 @@ Partial Public Class SubPage_Prueftermine_SetHistoryValues
         ' 15.03.2025 needs no confirmation.
         If strMonthOn_Date <> strMonthFromSelectedDate Then
             CB_NewErledigungsdate.Visibility = Visibility.Visible
+            CB_NewErledigungsdate.IsChecked = False
             btnSave.IsEnabled = False
 
             ' The stored value is read as MMYY, with the year taken as 20YY. For example, "0324"
