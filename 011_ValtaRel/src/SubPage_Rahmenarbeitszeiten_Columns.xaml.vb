@@ -30,7 +30,7 @@ Public Class SubPage_Rahmenarbeitszeiten_Columns
     Private Sub Page_Loaded(sender As Object, e As RoutedEventArgs)
 
         ' Unloaded releases the search helper, so it is built again each time the page is shown.
-        clsSearch = New clsSearch_UCElementsAssigned(UC_Search.Content.children(0), SP_Columns)
+        If IsNothing(clsSearch) Then clsSearch = New clsSearch_UCElementsAssigned(UC_Search.Content.children(0), SP_Columns)
 
 
     End Sub
