@@ -116,7 +116,7 @@ Public Class SubPage_Rahmenarbeitszeiten_Zeitmodelle
                         End If
 
                         Dim cls As New BrushConverter
-                        Dim ElementColor As System.Windows.Media.SolidColorBrush = cls.ConvertFromString(If(reader("HexFarbe") IsNot Nothing, reader("HexFarbe"), "#8e8e93"))
+                        Dim ElementColor As System.Windows.Media.SolidColorBrush = cls.ConvertFromString(If(Not IsDBNull(reader("HexFarbe")), reader("HexFarbe"), "#8e8e93"))
 
                         Dim uc As UC_ElementAssigned = New UC_ElementAssigned With {.UC_Title = reader("Typ"), .UC_SubTitle = strTitle2, .Margin = New Thickness(5, 2.5, 5, 2.5), .UC_IsEditDDBVisibility = Visibility.Visible, .UC_ShowMouseOverEffect = True, .UC_ElementBackground = ElementColor, .UC_IsCheckBoxVisibility = Visibility.Visible}
 
@@ -147,7 +147,7 @@ Public Class SubPage_Rahmenarbeitszeiten_Zeitmodelle
                         lsttags.Add(reader("UhrzeitBis"))
                         lsttags.Add(Nz(reader("Pause"), 0))
                         lsttags.Add(Nz(reader("NettoStd"), 0))
-                        lsttags.Add(reader("HexFarbe"))
+                        lsttags.Add(If(Not IsDBNull(reader("HexFarbe")), reader("HexFarbe"), "#8e8e93"))
 
                         a.Tag = lsttags
                         d.Tag = lsttags
