@@ -169,6 +169,8 @@ Public Class SubPage_Rahmenarbeitszeiten_Zeitverschiebung
                     Dim dicParameterList As New Dictionary(Of String, String)
                     dicParameterList.Add("BeginnDatum", "'" & cyneren.base.Functions.FormatDateToSQLDate(CDate(Me.UC_Von.Content.children(0).SelectedDate)) & "'")
                     dicParameterList.Add("EndeDatum", "'" & cyneren.base.Functions.FormatDateToSQLDate(CDate(Me.UC_Bis.Content.children(0).SelectedDate)) & "'")
+                    dicParameterList.Add("VonDatum", "LEFT('" & Replace(datVonString, "'", "''") & "',5)")
+                    dicParameterList.Add("BisDatum", "LEFT('" & Replace(datBisString, "'", "''") & "',5)")
                     ' The shift is converted to text in the current culture, which may use a
                     ' comma. SQL needs a dot, so 1,5 is written as 1.5.
                     dicParameterList.Add("Verschiebung", Replace(dblHours, ",", "."))
