@@ -69,32 +69,40 @@ Public Class SubPage_Ressourcenmanager_Neu
                 cbKostenträger.DisplayMemberPath = "Beschreibung"
                 cbKostenträger.SelectedValuePath = "VerwHauhsID"
                 cbKostenträger.Tag = "Beschreibung|Text"
+                RemoveHandler cbKostenträger.LostFocus, AddressOf Cb_LostFocus
                 AddHandler cbKostenträger.LostFocus, AddressOf Cb_LostFocus
 
                 Dim cbKostenstelle As ComboBox = cb_Kostenstelle.Content.children(0)
                 cbKostenstelle.DisplayMemberPath = "Beschreibung"
                 cbKostenstelle.SelectedValuePath = "VerwKostenstID"
                 cbKostenstelle.Tag = "Beschreibung|Text"
+                RemoveHandler cbKostenstelle.LostFocus, AddressOf Cb_LostFocus
                 AddHandler cbKostenstelle.LostFocus, AddressOf Cb_LostFocus
                 Dim cbAuftrag As ComboBox = cb_Auftrag.Content.children(0)
                 cbAuftrag.DisplayMemberPath = "Beschreibung"
                 cbAuftrag.SelectedValuePath = "AuftragsErinnID"
                 cbAuftrag.Tag = "Beschreibung|Text"
+                RemoveHandler cbAuftrag.LostFocus, AddressOf Cb_LostFocus
                 AddHandler cbAuftrag.LostFocus, AddressOf Cb_LostFocus
+                RemoveHandler cbAuftrag.SelectionChanged, AddressOf Cb_Auftrag_SelectionChanged
                 AddHandler cbAuftrag.SelectionChanged, AddressOf Cb_Auftrag_SelectionChanged
 
                 Dim cbHerausgeber As ComboBox = cb_Herausgeber.Content.children(0)
                 cbHerausgeber.DisplayMemberPath = "Name"
                 cbHerausgeber.SelectedValuePath = "[Pers Nr]"
                 cbHerausgeber.Tag = "Name|Text"
+                RemoveHandler cbHerausgeber.LostFocus, AddressOf Cb_LostFocus
                 AddHandler cbHerausgeber.LostFocus, AddressOf Cb_LostFocus
+                RemoveHandler cbHerausgeber.SelectionChanged, AddressOf SelectionChange
                 AddHandler cbHerausgeber.SelectionChanged, AddressOf SelectionChange
 
                 Dim cbEmpfänger As ComboBox = cb_Empfänger.Content.children(0)
                 cbEmpfänger.DisplayMemberPath = "Name"
                 cbEmpfänger.SelectedValuePath = "Kundennummer"
                 cbEmpfänger.Tag = "Name|Text"
+                RemoveHandler cbEmpfänger.LostFocus, AddressOf Cb_LostFocus
                 AddHandler cbEmpfänger.LostFocus, AddressOf Cb_LostFocus
+                RemoveHandler cbEmpfänger.SelectionChanged, AddressOf SelectionChange
                 AddHandler cbEmpfänger.SelectionChanged, AddressOf SelectionChange
 
 
@@ -134,7 +142,7 @@ Public Class SubPage_Ressourcenmanager_Neu
                     TeBloTitle.Text = "Neuer Datensatz"
                     MTI_Ressource.Visibility = Visibility.Visible
                     MTI_Vergabe.Visibility = Visibility.Visible
-                    vorhanden.Visibility = Visibility.Visible
+                    If boolSpecialNewAuftrag = False Then vorhanden.Visibility = Visibility.Visible
                     StepBackAufträge.Visibility = Visibility.Visible
                     btnWeiter.Visibility = Visibility.Visible
                     btnWeiter_Auftraege.Visibility = Visibility.Visible
@@ -391,7 +399,7 @@ Public Class SubPage_Ressourcenmanager_Neu
         strNEWHerausgeberID = cb_Herausgeber.Content.children(0).SelectedValue
         ' In special new-order mode the Vergabe tab is bypassed.
         If boolSpecialNewAuftrag = True Then
-            MTC.SelectedIndex = 3
+            MTC.SelectedIndex = 2
         Else
             MTC.SelectedIndex += 1
         End If

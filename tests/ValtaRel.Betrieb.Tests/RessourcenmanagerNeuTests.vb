@@ -87,6 +87,22 @@ Public Class RessourcenmanagerNeuTests
     End Sub
 
     <Fact>
+    Public Sub Neuer_Auftrag_Weiter_fuehrt_auf_den_Auftrag_Reiter()
+        ' opened for a new order (Page_Ressourcenmanager): Weiter on Grunddaten skips Vergabe and opens Auftrag (2)
+        Dim s As New SubPage_Ressourcenmanager_Neu
+        Innen(s.UC_Date).SelectedDate = #3/5/2026#
+        Innen(s.cb_Empfänger).Items.Add("12") : Innen(s.cb_Empfänger).SelectedIndex = 0
+        Innen(s.cb_Herausgeber).Items.Add("0815") : Innen(s.cb_Herausgeber).SelectedIndex = 0
+        boolSpecialNewAuftrag = True
+        Try
+            Ausloesen(s, "SubPage_Ressourcenmanager_Neu.xaml", "btnWeiter", "Click")
+        Finally
+            boolSpecialNewAuftrag = False
+        End Try
+        Assert.Equal(2, CInt(s.MTC.SelectedIndex))
+    End Sub
+
+    <Fact>
     Public Sub Geloeschte_Buchung_laesst_die_Felder_leer()
         Dim c = NeuerMandant()
         Mod_Ressourcenmanager_Funktionen.intYear = CInt(lngActYear)
