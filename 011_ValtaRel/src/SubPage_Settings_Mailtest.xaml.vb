@@ -293,6 +293,22 @@ Public Class SubPage_Settings_Mailtest
         Dim pw As String = cry.DecryptData(sender.tag(5))
         UC_Passwort.Content.children(0).Password = pw
 
+        '--> Kategorien des Absenders anhaken
+        Dim lstKategorien As New List(Of Long)
+        Using cn As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True)
+            Using cmdKat As New SqlClient.SqlCommand("SELECT MailKategorieID FROM tblMailZuordnung WHERE MailAbsenderID=@MailAbsenderID", cn)
+                cmdKat.Parameters.AddWithValue("@MailAbsenderID", CLng(sender.tag(0)))
+                Using readerKat As SqlClient.SqlDataReader = cmdKat.ExecuteReader
+                    Do While readerKat.Read
+                        lstKategorien.Add(CLng(readerKat("MailKategorieID")))
+                    Loop
+                End Using
+            End Using
+        End Using
+        For Each CK As CheckBox In WP_Kategorien.Children
+            CK.IsChecked = lstKategorien.Contains(CLng(CK.Tag))
+        Next
+
     End Sub
 
     Private Sub TxtSearch_TextChanged(sender As Object, e As TextChangedEventArgs)
@@ -397,10 +413,15 @@ Public Class SubPage_Settings_Mailtest
 
                     '--> NewID ermitteln
                     strSQL = "SELECT Max(MailAbsenderID) AS NewID
-                    FROM tblMailAbsender"
+                    FROM tblMailAbsender
+                    WHERE ClientID=@ClientID AND UserID=@UserID AND MailAbsenderAdresse=@Adresse AND MailBezeichnung=@Bezeichnung"
 
                     '--> Neue AbsenderID ermitteln
                     Using cmd As New SqlClient.SqlCommand(strSQL, cn)
+                        cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
+                        cmd.Parameters.AddWithValue("@UserID", lngActUserID)
+                        cmd.Parameters.AddWithValue("@Adresse", Mail)
+                        cmd.Parameters.AddWithValue("@Bezeichnung", MailBezeichnung)
                         ' iNewID becomes the key for the category assignments inserted below.
                         Using readerNewID As SqlClient.SqlDataReader = cmd.ExecuteReader
                             Do While readerNewID.Read
