@@ -142,7 +142,7 @@ Public Class SubPage_Settings_Mandanteninfos
                 End Using
             End Using
         Catch ex As Exception
-            MsgBox(ex.Message)
+            strErrorMessage &= ex.Message
         End Try
 
 
@@ -328,10 +328,10 @@ Public Class SubPage_Settings_Mandanteninfos
                                          tmpMsg, "Ok", "", "", "", 0)
         Else
             ' Every value is saved as valid over the whole range, so a save replaces the value
-            ' instead of adding a dated one. CDate uses the current culture, and these literals
-            ' need one that reads day first.
-            Dim dtValidFrom = CDate("01.01.1900")
-            Dim dtValidTo = CDate("31.12.9999")
+            ' instead of adding a dated one. The dates are built from their parts, so they do not
+            ' depend on the current culture.
+            Dim dtValidFrom = New Date(1900, 1, 1)
+            Dim dtValidTo = New Date(9999, 12, 31)
             Using SQLConn As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
                 For Each tmpUC As Object In FindLogicalChildren(Of UserControl)(Me)
                     ' Only user controls whose type name is in lstUC are written. Each one's Tag
