@@ -197,10 +197,10 @@ Public Class SubPage_Spezialitäten
             End Using
         End Using
 
-        ' Keeps the group name as the text before the first " (" and appends the number of entries
+        ' Keeps the group name as the text before the last " (" and appends the number of entries
         ' that passed the search filter. For example, "Ausweis (0)" with 3 matching entries
         ' becomes "Ausweis (3)". Groups with no matches stay in the tree and show "(0)".
-        TVI_Übergeordnet.Header = Trim(Split(TVI_Übergeordnet.Header, " (")(0)) & " (" & Sum & ")"
+        TVI_Übergeordnet.Header = Trim(CStr(TVI_Übergeordnet.Header).Substring(0, CStr(TVI_Übergeordnet.Header).LastIndexOf(" (", StringComparison.Ordinal))) & " (" & Sum & ")"
 
     End Sub
 
@@ -239,7 +239,7 @@ Public Class SubPage_Spezialitäten
                     UC_ID_Gruppen.Content.children(0).text = ID
                     ' Strips the " (n)" count suffix from the header to get the bare group name
                     ' for editing.
-                    UC_Ersatzteilgruppe.Content.children(0).text = Trim(Split(SelectedTVI.Header, " (")(0))
+                    UC_Ersatzteilgruppe.Content.children(0).text = Trim(CStr(SelectedTVI.Header).Substring(0, CStr(SelectedTVI.Header).LastIndexOf(" (", StringComparison.Ordinal)))
 
                     TC_Edit.SelectedIndex = 1
 
@@ -484,7 +484,7 @@ Public Class SubPage_Spezialitäten
                                 .Add("Kennzeichen", "''")
                                 .Add("Langtext", "'" & Replace(UC_Beschreibung.Content.children(0).text, "'", "''") & "'")
                                 .Add("ArtNr", "'" & Replace(Functions.Nz(UC_Artikelnummer.Content.children(0).text, Nothing), "'", "''") & "'")
-                                .Add("Intervall", "'" & Functions.Nz(Replace(UC_Intervall.Content.children(0).text, ".", ","), Nothing) & "'")
+                                .Add("Intervall", "'" & Functions.Nz(Replace(UC_Intervall.Content.children(0).text, ",", "."), Nothing) & "'")
                             End With
 
                             SQL.InsertInto("tblErsatzteilDetails", Dict, sqlConn)
@@ -673,7 +673,7 @@ Public Class SubPage_Spezialitäten
         Dim childCount As Integer = 0
 
         For Each childItem In treeViewItem.Items
-            If TypeOf childItem Is TreeViewItem Then
+            If TypeOf childItem Is TreeViewItem AndAlso Not IsNothing(childItem.tag) Then
                 childCount += 1
                 childCount += CountChildItems(childItem)
             End If
@@ -683,6 +683,11 @@ Public Class SubPage_Spezialitäten
     End Function
 
     Private Async Sub btnDelete_Click(sender As Object, e As RoutedEventArgs)
+
+        If TypeOf sender Is MenuItem AndAlso TypeOf CType(sender, MenuItem).Parent Is ContextMenu Then
+            Dim TVI_Target As TreeViewItem = TryCast(CType(CType(sender, MenuItem).Parent, ContextMenu).PlacementTarget, TreeViewItem)
+            If TVI_Target IsNot Nothing Then TVI_Target.IsSelected = True
+        End If
 
         ' Nothing is deleted unless a tree item is selected.
         If IsNothing(TV_Main.SelectedValue) Then Exit Sub
@@ -769,6 +774,7 @@ Public Class SubPage_Spezialitäten
             LoadTreeView()
 
             ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)
+            boolChangeData = True
 
         End If
 
