@@ -88,10 +88,12 @@ Public Class SubPage_Unfaelle_Neu
    ShowLoading_Page(True, brdLoading)
             Dim lngNewObjectID As Long = Mod_Save.SaveData(strTablename, strTableIDField, DicMainPages(lngActDBObjectID).MainPagePropertys.lngactid, DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew, DicMainPages(lngActDBObjectID).MainPagePropertys.boolCopy, DicMainPages(lngActDBObjectID).MainPagePropertys.lngAreaID, DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, SQLConnection, True)
 
+            If lngNewObjectID > 0 Then
             DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear
             ' Leaving new mode means the next time the page becomes visible it opens on the save
             ' tab.
             DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+            End If
 
         ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
             ' SaveData returns the record ID; any value above zero counts as saved.
