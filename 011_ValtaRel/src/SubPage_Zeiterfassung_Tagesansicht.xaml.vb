@@ -82,7 +82,7 @@ Public Class SubPage_Zeiterfassung_Tagesansicht
                 Dim ObjectValue = UC_PlanerGrid.DGMain.View.GetPropertyAccessProvider.GetValue(CellInfo.RowData, CType(CellInfo.Column, GridColumnBase).MappingName)
                 ' Planner date columns are mapped by a ddMMyyyy name. This value is replaced below
                 ' by the booking's own date.
-                dtAct = Date.ParseExact(CType(CellInfo.Column, GridColumnBase).MappingName, "ddMMyyyy", System.Globalization.CultureInfo.InvariantCulture)
+                If Not Date.TryParseExact(CType(CellInfo.Column, GridColumnBase).MappingName, "ddMMyyyy", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, dtAct) Then Continue For
 
                 ' An empty planner cell has no booking, so loading stops here.
                 If Len(ObjectValue.ToString) = 0 Then
@@ -100,6 +100,10 @@ Public Class SubPage_Zeiterfassung_Tagesansicht
         Next
 
         ' If no data cell was selected, lngAPID is still 0 here.
+        If Not UC_PlanerGrid.DicBuchungen.ContainsKey(lngAPID) Then
+            MsgBox("Fehler")
+            Exit Sub
+        End If
         Dim lstAPP As List(Of String) = UC_PlanerGrid.DicBuchungen(lngAPID)
 
         Using SQLconn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
@@ -137,7 +141,7 @@ Public Class SubPage_Zeiterfassung_Tagesansicht
             LEFT JOIN dbo.tblFehlzeiten ON tblFehlzeiten.ClientID = [tbl Leistungsbereiche].ClientID AND dbo.tblFehlzeiten.FehlzeitenID = [tbl Leistungsbereiche].Besonderheiten
             LEFT JOIN
             (SELECT CAST(tblPZEKorrektur.NewDateTime AS DATE) AS PZEKorrekturDatum, tblPersonaldetails.[Pers Nr], tblPersonaldetails.ClientID, tblPZEKorrektur.OldKennung, tblPZEKorrektur.OldDateTime, tblPZEKorrektur.NewDateTime
-            ,CONCAT('Korrigiert von ', tblPZEKorrektur.ChangeUser, ' am ', FORMAT(tblPZEKorrektur.ChangeTime,'dd.MM.yyyy hh:mm:ss'), ' von urspünglich ', FORMAT(tblPZEKorrektur.OldDateTime,'dd.MM.yyyy hh:mm:ss'), ' zu neu ', FORMAT(tblPZEKorrektur.NewDateTime,'dd.MM.yyyy hh:mm:ss'),'!') AS KorrekturLog
+            ,CONCAT('Korrigiert von ', tblPZEKorrektur.ChangeUser, ' am ', FORMAT(tblPZEKorrektur.ChangeTime,'dd.MM.yyyy HH:mm:ss'), ' von urspünglich ', FORMAT(tblPZEKorrektur.OldDateTime,'dd.MM.yyyy HH:mm:ss'), ' zu neu ', FORMAT(tblPZEKorrektur.NewDateTime,'dd.MM.yyyy HH:mm:ss'),'!') AS KorrekturLog
             FROM dbo.tblPZEKorrektur
             INNER JOIN dbo.tblPersonaldetails ON tblPersonaldetails.Transponder = tblPZEKorrektur.Transponder AND tblPersonaldetails.Year = YEAR(tblPZEKorrektur.NewDateTime)) AS PZE_Korrektur 
             ON PZE_Korrektur.ClientID = [tbl Nachkalkulation].ClientID 
@@ -202,6 +206,7 @@ Public Class SubPage_Zeiterfassung_Tagesansicht
                             ' This overwrites the Korrektur item's Tag with each further row's ID,
                             ' so the menu opens the employee's last row of the day.
                             CType(UC_APElem.ObjDDB.Items.Item(UC_APElem.ObjDDB.Items.Count - 1), MenuItem).Tag = SQLSelectreader.Item("ID")
+                            UC_APElem.Tag = SQLSelectreader.Item("ID")
 
 
 
@@ -222,7 +227,7 @@ Public Class SubPage_Zeiterfassung_Tagesansicht
                                 UCBrush = clsThememanager.BorderLine_GrayLight
                             End If
 
-                            UC_APElem = New UC_ElementAssigned With {.UC_Title = SQLSelectreader.Item("VorNachname"), .UC_SubTitle = strTitle, .UC_SubTitle2 = strZeitfehlerkorrektur, .Margin = New Thickness(2.5), .UC_ElementBackground = UCBrush, .UC_IsEditDDBVisibility = Visibility.Visible, .UC_ShowMouseOverEffect = True}
+                            UC_APElem = New UC_ElementAssigned With {.UC_Title = SQLSelectreader.Item("VorNachname"), .UC_SubTitle = strTitle, .UC_SubTitle2 = strZeitfehlerkorrektur, .Margin = New Thickness(2.5), .UC_ElementBackground = UCBrush, .UC_IsEditDDBVisibility = Visibility.Visible, .UC_ShowMouseOverEffect = True, .Tag = SQLSelectreader.Item("ID")}
                             With UC_APElem.ObjDDB
 
                                 .Items.Add(New MenuItem With {.Header = "Korrektur", .Template = CType(FindResource("Template_DDBMenuItem"), ControlTemplate), .Tag = SQLSelectreader.Item("ID")})
