@@ -182,6 +182,8 @@ Public Class SubPage_Arbeitszeiten_Zeitverschiebung
                         Columns_Values.Add("BeginnDatum", "'" & FormatDateToSQLDate(Me.UC_Von.Content.children(0).SelectedDate) & "'")
                         Columns_Values.Add("EndeDatum", "'" & FormatDateToSQLDate(Me.UC_Bis.Content.children(0).SelectedDate) & "'")
                         Columns_Values.Add("Verschiebung", Replace(dblVerschiebung, ",", "."))
+                        Columns_Values.Add("VonDatum", "LEFT('" & Replace(strVon, "'", "''") & "',5)")
+                        Columns_Values.Add("BisDatum", "LEFT('" & Replace(strBis, "'", "''") & "',5)")
                         Columns_Values.Add("ClientID", lngActClientID)
                         Columns_Values.Add("Year", lngActYear)
 
