@@ -70,6 +70,9 @@ Public Class SubPage_Kataster_Verlauf
         Dim intRowCount As Integer
         Dim lngActKatalog As Long
         Dim datLastRun As Date
+        Dim objLastKontrollArt As Object = 0
+        Dim objLastKontrolleur As Object = ""
+        Dim strLastKontrollart As String = ""
         Try
             With SP_Verlauf
                 ' The panel is cleared first so that repeated loads do not stack duplicate groups.
@@ -118,9 +121,9 @@ Public Class SubPage_Kataster_Verlauf
 
                                 Dim GrpStack As New StackPanel With {.Orientation = Orientation.Vertical}
 
-                                Dim strKontrollart As String = cyneren.base.Kataster.GetKontrollart(strKatasterShortName, lngActClientID, Nz(MyReader.GetValue(6), 0), MyConnection)
+                                Dim strKontrollart As String = cyneren.base.Kataster.GetKontrollart(strKatasterShortName, lngActClientID, objLastKontrollArt, MyConnection)
 
-                                Dim InfoKontrolle As New TextBlock With {.Text = "Kontrolleur: " & MyReader.GetValue(7) & " | " & "Kontrollart: " & strKontrollart,
+                                Dim InfoKontrolle As New TextBlock With {.Text = "Kontrolleur: " & objLastKontrolleur & " | " & "Kontrollart: " & strKontrollart,
                                      .FontSize = 11,
                                      .Foreground = clsThememanager.Default_SlateGray,
                                      .Margin = New Thickness(15, 0, 5, 5)}
@@ -135,7 +138,7 @@ Public Class SubPage_Kataster_Verlauf
                                 SP_Verlauf.Children.Add(BrGen)
 
                                 TbColl.Clear()
-                                TbColl.Add(CreateDetailObject(MyReader.GetValue(3), MyReader.GetValue(4)))
+                                TbColl.Add(CreateDetailObject(Nz(MyReader.GetValue(3), "?"), MyReader.GetValue(4)))
                             Else
                                 ' A detail with no matching field label is shown under "?".
                                 TbColl.Add(CreateDetailObject(Nz(MyReader.GetValue(3), "?"), MyReader.GetValue(4)))
@@ -145,9 +148,14 @@ Public Class SubPage_Kataster_Verlauf
                             ' flushed group's header uses them, for example "Generation 3 (date)".
                             lngActKatalog = MyReader.GetValue(2)
                             datLastRun = MyReader.GetValue(5)
+                            objLastKontrollArt = Nz(MyReader.GetValue(6), 0)
+                            objLastKontrolleur = MyReader.GetValue(7)
                             intRowCount += 1
 
                         Loop
+                        If intRowCount > 0 Then
+                            strLastKontrollart = cyneren.base.Kataster.GetKontrollart(strKatasterShortName, lngActClientID, objLastKontrollArt, MyConnection)
+                        End If
                     End Using
                 End Using
             End Using
@@ -168,6 +176,11 @@ Public Class SubPage_Kataster_Verlauf
                     .Style = FindResource("StatusGroupExpander")
                 End With
                 Dim GrpStack As New StackPanel With {.Orientation = Orientation.Vertical}
+                Dim InfoKontrolle As New TextBlock With {.Text = "Kontrolleur: " & objLastKontrolleur & " | " & "Kontrollart: " & strLastKontrollart,
+                     .FontSize = 11,
+                     .Foreground = clsThememanager.Default_SlateGray,
+                     .Margin = New Thickness(15, 0, 5, 5)}
+                GrpStack.Children.Add(InfoKontrolle)
                 For l = 0 To TbColl.Count - 1
                     GrpStack.Children.Add(TbColl.Item(l))
                 Next
