@@ -268,9 +268,9 @@ Public Class UC_Aufträge
     ''' </summary>
     Public Async Sub SearchAuftraege(Modulname As String, lngID As Long, dg As DataGrid, VisibilityChangeStatus As Visibility, VisibilityOpenElement As Visibility, Optional TabControl As MetroAnimatedTabControl = Nothing, Optional RefreshWhenShowAll As Boolean = False, Optional ClearSP As Boolean = True)
         ' When "show all" is checked and everything is already loaded, later calls (such as a new
-        ' selection) leave the full list untouched. Callers that need a reload must reset
-        ' HasLoadAll first.
-        If CB_ShowAllAufträge.IsChecked = True And HasLoadAll = True Then Exit Sub
+        ' selection) leave the full list untouched. Callers that need a reload must pass
+        ' RefreshWhenShowAll or reset HasLoadAll first.
+        If CB_ShowAllAufträge.IsChecked = True And HasLoadAll = True And RefreshWhenShowAll = False Then Exit Sub
         ' These values are stored so the status menu and the checkbox can rerun the search with
         ' the same context.
         Saved_Modul = Modulname
@@ -337,7 +337,7 @@ Public Class UC_Aufträge
                                 ' ErstelltName, 15 KatObjGen. KatObjGen "M|42|3" gives "Generation
                                 ' 3", and the value needs at least three "|" fields.
                                 Title = reader1.GetValue(5) & " | " & reader1.GetValue(3) & " | " & "Generation " & Split(reader1.GetValue(15), "|")(2)    '' Datum | Erstelltvon | Generation
-                                CreateAuftragsBorder(reader1.GetValue(0), reader1.GetValue(1), reader1.GetValue(4), Nz(reader1.GetValue(6)), Title, VisibilityChangeStatus)
+                                CreateAuftragsBorder(reader1.GetValue(0), reader1.GetValue(1), Nz(reader1.GetValue(4)), Nz(reader1.GetValue(6)), Title, VisibilityChangeStatus)
                                 ' The loop stops once 100 elements are in the panel. This counts
                                 ' all children, including any kept when ClearSP is False.
                                 If SP_Auftraege.Children.Count > 99 Then Exit While
@@ -441,7 +441,8 @@ Public Class UC_Aufträge
                                     End Using
                                 End Using
 
-                            Catch
+                            Catch ex As Exception
+                                MsgBox(ex.Message)
                             End Try
 
                     End Select
