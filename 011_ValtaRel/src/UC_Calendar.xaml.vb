@@ -16,6 +16,9 @@ Public Class UC_Calendar
     ''' </summary>
     Private ReadOnly DicFiredays As New Dictionary(Of Date, String)
     Private ReadOnly _dateBorders As New Dictionary(Of Date, Border) ' Für schnellen Zugriff
+    ' Range of KWYear values that LoadFireDays reads.
+    Private _fireDaysFromYear As Integer
+    Private _fireDaysToYear As Integer
     ''' <summary>
     ''' Holds each tile's opacity before hovering, so MouseLeave can restore the greyed or full
     ''' value.
@@ -29,8 +32,10 @@ Public Class UC_Calendar
     ''' </summary>
     Private Sub UserControl_Initialized(sender As Object, e As EventArgs)
 
-        ' Holidays load only here, once, for lngActYear at that moment; BuildCalender does not
-        ' reload them when called with another year.
+        ' Holidays load here first for lngActYear at that moment; BuildCalender reloads them for
+        ' the years it shows.
+        _fireDaysFromYear = CInt(lngActYear)
+        _fireDaysToYear = _fireDaysFromYear
         LoadFireDays()
 
     End Sub
@@ -42,8 +47,9 @@ Public Class UC_Calendar
         Using con = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             ' GROUP BY folds duplicate date/holiday pairs into one row, but several different
             ' names on one date still come back as separate rows.
-            Using cmd = New SqlCommand("SELECT [Date], Feiertag FROM tblKalenderdetails WHERE KWYear = @KWYear GROUP BY [Date], Feiertag HAVING Feiertag IS NOT NULL", con)
-                cmd.Parameters.AddWithValue("@KWYear", lngActYear)
+            Using cmd = New SqlCommand("SELECT [Date], Feiertag FROM tblKalenderdetails WHERE KWYear BETWEEN @FromYear AND @ToYear GROUP BY [Date], Feiertag HAVING Feiertag IS NOT NULL", con)
+                cmd.Parameters.AddWithValue("@FromYear", _fireDaysFromYear)
+                cmd.Parameters.AddWithValue("@ToYear", _fireDaysToYear)
                 Using reader = cmd.ExecuteReader()
                     While reader.Read()
                         ' Prüfe, ob beide Werte vorhanden sind
@@ -92,6 +98,11 @@ Public Class UC_Calendar
         Dim firstVisibleDay As Date = firstDayOfMonth.AddDays(-(GetMondayBasedDayIndex(firstDayOfMonth.DayOfWeek) - 1))
         ' Der letzte angezeigte Tag soll der Sonntag sein (letzter Tag, wenn man den letzten Monatstag als Sonntag rechnet)
         Dim lastVisibleDay As Date = lastDayOfMonth.AddDays(7 - GetMondayBasedDayIndex(lastDayOfMonth.DayOfWeek))
+
+        ' Feiertage für alle angezeigten Jahre laden
+        _fireDaysFromYear = firstVisibleDay.Year
+        _fireDaysToYear = lastVisibleDay.Year
+        LoadFireDays()
 
         ' Anzahl der Tage (inklusive), die im Kalender angezeigt werden sollen
         Dim totalDays As Integer = CInt((lastVisibleDay - firstVisibleDay).TotalDays) + 1
