@@ -245,6 +245,8 @@ Public Class UC_Combobox
 
     Private Sub ComboBox_LostKeyboardFocus(sender As Object, e As KeyboardFocusChangedEventArgs)
         Dim con As Object = e.OldFocus
+        ' Hints from an earlier focus loss are removed, so they no longer hold up LostFocus.
+        ResetToolTipError(GrCombobox, lstBrdToolTips)
         If FindSonderzeichen(con) = True Then
             If con.GetType.Name = "TextBox" Then con.Focus()
             sender.background = clsThememanager.Default_Red_Light1
@@ -304,15 +306,16 @@ Public Class UC_Combobox
             ' Any failure here, such as a Nothing text reaching Regex.Replace, leaves the result
             ' False.
             Try
-                ' Only the last non-word character counts, since \w strips letters, digits and
-                ' underscores. For example, "A#-B" leaves "#-", so "-" is checked and passes,
-                ' while "A-B#" leaves "#" and is flagged.
-                Dim strLetter As String = Right(Regex.Replace(ctl.text, "\w", ""), 1)
-                If Len(Trim(strLetter)) > 0 Then
-                    If Not strSplitType.Contains(Trim(strLetter)) Then
-                        Return True
+                ' Every non-word character is checked, since \w strips letters, digits and
+                ' underscores. For example, "A#-B" leaves "#-", and "#" is flagged.
+                For Each chLetter As Char In Regex.Replace(ctl.text, "\w", "")
+                    Dim strLetter As String = Trim(chLetter)
+                    If Len(strLetter) > 0 Then
+                        If Not strSplitType.Contains(strLetter) Then
+                            Return True
+                        End If
                     End If
-                End If
+                Next
             Catch
             End Try
         End If
