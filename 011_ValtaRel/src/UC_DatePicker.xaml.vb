@@ -83,12 +83,13 @@ Public Class UC_DatePicker
     Private Sub DatePicker_DateValidationError(sender As Object, e As DatePickerDateValidationErrorEventArgs)
 
         ' Non-numeric text is emptied; purely numeric text is kept.
-        If Not IsNumeric(sender.text) Then
+        Dim blnKeinDatum As Boolean = Not IsNumeric(sender.text)
+        If blnKeinDatum Then
             sender.text = ""
         End If
 
 
-        If sender.text = "Kein Datum" Then
+        If blnKeinDatum Then
             brdToolTip = CreateNewToolTipBorder()
             Dim lblToolTip As Label = CreateNewToolTipLabel("falsches Datumsformat!")
             brdToolTip.Child = lblToolTip
