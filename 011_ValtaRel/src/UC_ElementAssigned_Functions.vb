@@ -113,10 +113,12 @@ Public Class UC_ElementAssigned_Functions
             Next
 
         Catch ex As Exception
+            SP.Children.Clear()
+            MessageBox.Show(ex.Message)
         End Try
 
-        ' Also reached after any exception, so the notice appears only when not a single row was
-        ' added.
+        ' Also reached after any exception, which removes the rows already added, so the notice
+        ' appears whenever no row remains.
         If SP.Children.Count = 0 Then
 
             SP.VerticalAlignment = VerticalAlignment.Center
