@@ -74,11 +74,11 @@ Public Class UC_ElementNotAssigned
             Return UC_Background_Value
         End Get
         Set(value As SolidColorBrush)
-            If IsNothing(value) = False AndAlso value.ToString <> UC_Background_Value.ToString Then
+            If IsNothing(value) = False AndAlso (value.ToString <> UC_Background_Value.ToString OrElse value.Opacity <> UC_Background_Value.Opacity) Then
 
-                ' This stores a new brush parsed from the text of the given one, so later changes
+                ' This stores a copy of the given brush, so later changes
                 ' to the caller's brush do not reach this card.
-                UC_Background_Value = New BrushConverter().ConvertFromString(value.ToString)
+                UC_Background_Value = value.Clone()
                 NotifyPropertyChanged("UC_Background")
             End If
         End Set
