@@ -161,7 +161,7 @@ Public Class UC_FahrzeugeUndGeraete_Reparaturen
         Set(value As Visibility)
             If value <> UC_IsEditDDBVisibility_Value Then
                 UC_IsEditDDBVisibility_Value = value
-                NotifyPropertyChanged("UC_IsEditDBVisibility")
+                NotifyPropertyChanged("UC_IsEditDDBVisibility")
             End If
         End Set
     End Property
