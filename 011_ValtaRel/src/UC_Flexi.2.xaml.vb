@@ -104,7 +104,7 @@ Partial Public Class UC_Flexi
             If InStr(arrOriginalSource(2).ToLower, "isdeleted") > 0 Then
                 strIsDeletedCaption = "isdeleted"
             End If
-            If Len(strIsDeletedCaption) = 0 AndAlso InStr(arrOriginalSource(2).ToLower, "löschen") > 0 Then
+            If strIsDeletedCaption = "-1" AndAlso InStr(arrOriginalSource(2).ToLower, "löschen") > 0 Then
                 strIsDeletedCaption = "löschen"
             End If
             If InStr(arrOriginalSource(2).ToLower, strIsDeletedCaption) > 0 Then
@@ -141,7 +141,7 @@ Partial Public Class UC_Flexi
             If InStr(strOriginalSource.ToLower, "where") > 0 Then
                 strWherePart = " WHERE " & arrOriginalSource(2)
             ElseIf InStr(strOriginalSource.ToLower, "order by") > 0 Then
-                strOrderByPart = " ORDER BY " & arrOriginalSource(3)
+                strOrderByPart = " ORDER BY " & arrOriginalSource(UBound(arrOriginalSource))
             End If
         End If
 
@@ -168,7 +168,7 @@ Partial Public Class UC_Flexi
                     If Replace(Replace(lstClsColSettings(i).ColumnName, "[", ""), "]", "") = "Farbe" And Modul = "Zeiterfassung" Then
                         ' This computed colour is not aggregated, so the same expression must also
                         ' go into GROUP BY.
-                        strFelder &= " IIf(Len([G])>0 And Len([K])>0,'#1CB07E','#E42E49') AS Farbe "
+                        strFelder &= " IIf(Len([G])>0 And Len([K])>0,'#1CB07E','#E42E49') AS Farbe,"
                         strGroupBy &= "IIf(Len([G])>0 And Len([K])>0,'#1CB07E','#E42E49'),"
                     Else
                         strFelder = strFelder & "[" & Replace(Replace(lstClsColSettings(i).ColumnName, "[", ""), "]", "") & "],"
@@ -181,7 +181,7 @@ Partial Public Class UC_Flexi
             ' Each field and group entry is added with a trailing comma, and Left drops the last
             ' character.
             strSQL_Befehl = "Select " & Left(strFelder, Len(strFelder) - 1)
-            strGroupBy = "GROUP BY " & Left(strGroupBy, Len(strGroupBy) - 1)
+            If Len(strGroupBy) > 0 Then strGroupBy = "GROUP BY " & Left(strGroupBy, Len(strGroupBy) - 1)
         End If
         If Len(strSQL_Befehl) = 0 Then
             GetFlexiSQLString = ""
