@@ -26,12 +26,13 @@ Partial Public Class UC_Flexi
         ' Nothing to build until CreateContextMenu has assigned the menu.
         If IsNothing(FlexiContextMenu) = True Then Exit Sub
 
-        ' An empty grid clears every entry, including the ones loaded by CreateContextMenu. They
-        ' come back only when that method runs again.
+        ' An empty grid shows no menu. The entries loaded by CreateContextMenu are kept and the
+        ' menu is attached again once rows are present.
         If DGMain.Items.Count = 0 Then
-            FlexiContextMenu.Items.Clear()
+            DGMain.ContextMenu = Nothing
             Exit Sub
         End If
+        DGMain.ContextMenu = FlexiContextMenu
 
         ' GetColName:
         Dim CellCaption As TextBlock
@@ -51,7 +52,8 @@ Partial Public Class UC_Flexi
                 End Try
             Case "TextBlock"
                 CellCaption = CType(e.OriginalSource, TextBlock)
-                FlexiCell = CType(CellCaption.Parent, DataGridCell)
+                FlexiCell = TryCast(CellCaption.Parent, DataGridCell)
+                If FlexiCell Is Nothing Then Exit Sub
             Case Else
                 Try
                     CellCaption = CType(CType(e.OriginalSource, DataGridCell).Content, TextBlock)
@@ -331,7 +333,7 @@ Partial Public Class UC_Flexi
 
         If _ownFilterRowsCache IsNot Nothing Then Return _ownFilterRowsCache
 
-        _ownFilterRowsCache = New List(Of Tuple(Of String, String))
+        Dim ownFilterRows As New List(Of Tuple(Of String, String))
 
         ' Grouping on all three selected columns removes duplicate rows.
         Dim ssql As String = "SELECT Filtername, FilterComplete, SortString FROM tblFlexiFilter
@@ -355,7 +357,7 @@ Partial Public Class UC_Flexi
                     Do While Reader.Read
                         ' Convert.ToString turns DBNull into an empty string. A filter without a
                         ' sort therefore yields "filter|".
-                        _ownFilterRowsCache.Add(
+                        ownFilterRows.Add(
                             Tuple.Create(Convert.ToString(Reader.GetValue(0)),
                                          Convert.ToString(Reader.GetValue(1)) & "|" & Convert.ToString(Reader.GetValue(2))))
                     Loop
@@ -363,6 +365,7 @@ Partial Public Class UC_Flexi
             End Using
         End Using
 
+        _ownFilterRowsCache = ownFilterRows
         Return _ownFilterRowsCache
     End Function
 
