@@ -16,8 +16,8 @@ Partial Public Class UC_Flexi
 
     ''' <summary>
     ''' Builds a DataView RowFilter from the search boxes. Each box's Tag is "column|type|junctor",
-    ''' and boxes with empty text are skipped. Any exception stops the build, and the text built up
-    ''' to that point is returned.
+    ''' and boxes with empty text are skipped. Any exception stops the build, and an empty filter
+    ''' is returned.
     ''' </summary>
     Function CreateRowFilterV3(lstTBSearch As List(Of Object)) As String
 
@@ -241,7 +241,7 @@ Partial Public Class UC_Flexi
             Next u
 
         Catch ex As Exception
-
+            z = ""
         End Try
 
         CreateRowFilterV3 = z
