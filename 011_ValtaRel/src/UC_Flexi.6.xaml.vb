@@ -346,6 +346,7 @@ Partial Public Class UC_Flexi
         ' boolReloading stays True for the whole reload, including the layout and source changes,
         ' and is reset at the end.
         boolReloading = True
+        Try
         Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             Dim strSQL As String = GetFlexiTableSource(lngActSourceID, boolShowAllYears)
 
@@ -374,7 +375,9 @@ Partial Public Class UC_Flexi
 
         SetFocusonID(strFlexiID)
 
+        Finally
         boolReloading = False
+        End Try
     End Sub
 
 
