@@ -249,7 +249,7 @@ Partial Public Class UC_Flexi
                     End Using
                 End Using
             Catch ex As Exception
-
+                Exit Sub
             End Try
         Else
             DTRefreshtable = DTSource
