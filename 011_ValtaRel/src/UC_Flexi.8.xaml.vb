@@ -507,6 +507,7 @@ Partial Public Class UC_Flexi
                 _lastDatagridStyleStatus = FlexiStatus
             End If
             Dim boolShowDSB As Boolean = True
+            DT = Nothing
 
             If Len(strSource & "") > 0 Then
                 'GenerationenkatasterSpezial
@@ -541,6 +542,7 @@ Partial Public Class UC_Flexi
 
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            DT = Nothing
                         End Try
 
 
