@@ -166,6 +166,7 @@ Partial Public Class UC_Flexi
             ' The Tag holds "RowFilter|Sort", for example "[Status] = 1|[Name] ASC".
             Dim strarrSplitted() As String = Split(sender.tag, "|")
             Dim dwSortView As DataView = Nothing
+            Dim boolFilterFailed As Boolean = False
             Try
                 dwSortView = New DataView With {.Table = Me.DT, .Sort = strarrSplitted(1), .RowFilter = strarrSplitted(0)}
                 Me.strOwnRowFilter = dwSortView.RowFilter
@@ -173,7 +174,12 @@ Partial Public Class UC_Flexi
                 Me.DGMain.ItemsSource = dwSortView
                 Me.SetFilteredView(dwSortView, False)
             Catch
+                boolFilterFailed = True
             End Try
+            If boolFilterFailed Then
+                Await ShowMessageBox(CurrentWindow, "Plausibilitätskonflikt", "Der eigene Filter konnte nicht angewendet werden!", "Ok", "", "", "", 0)
+                Exit Sub
+            End If
 
             ' Reselect the record that was selected before the filter, if it is still visible.
             Me.SetFocusonID(strActID, 0, "", True)
