@@ -134,11 +134,11 @@ Partial Public Class UC_Flexi
                 For idx As Integer = 0 To lstSearchFields.Count - 1
                     If Split(lstSearchFields(idx).Tag, "|")(0) = Split(sender.tag, "|")(0) Then
                         ' DayOfWeek counts Sunday as 0, so this is the offset back to Monday. For
-                        ' example, a Wednesday gives 3 - 1 = 2, and Monday is two days earlier.
-                        Dim intWeekDay As Integer = DateTime.Today.AddDays(7).DayOfWeek - 1
+                        ' example, a Wednesday gives (3 + 6) Mod 7 = 2, and Monday is two days earlier.
+                        Dim intWeekDay As Integer = (DateTime.Today.AddDays(7).DayOfWeek + 6) Mod 7
                         Dim dateMon As DateTime = DateTime.Today.AddDays(7).AddDays(0 - intWeekDay)
 
-                        lstSearchFields(idx).text = ">" & DateAdd("d", 0, dateMon) & " AND <=" & DateAdd("d", 6, dateMon)
+                        lstSearchFields(idx).text = ">=" & DateAdd("d", 0, dateMon) & " AND <=" & DateAdd("d", 6, dateMon)
 
                         Exit Sub
                     End If
@@ -146,10 +146,10 @@ Partial Public Class UC_Flexi
             Case "Diese Woche..."
                 For idx As Integer = 0 To lstSearchFields.Count - 1
                     If Split(lstSearchFields(idx).Tag, "|")(0) = Split(sender.tag, "|")(0) Then
-                        Dim intWeekDay As Integer = DateTime.Today.DayOfWeek - 1
+                        Dim intWeekDay As Integer = (DateTime.Today.DayOfWeek + 6) Mod 7
                         Dim dateThisMon As DateTime = DateTime.Today.AddDays(0 - intWeekDay)
 
-                        lstSearchFields(idx).text = ">" & dateThisMon & " AND <=" & DateAdd("d", 6, dateThisMon)
+                        lstSearchFields(idx).text = ">=" & dateThisMon & " AND <=" & DateAdd("d", 6, dateThisMon)
 
                         Exit Sub
                     End If
@@ -157,10 +157,10 @@ Partial Public Class UC_Flexi
             Case "Letzte Woche..."
                 For idx As Integer = 0 To lstSearchFields.Count - 1
                     If Split(lstSearchFields(idx).Tag, "|")(0) = Split(sender.tag, "|")(0) Then
-                        Dim intWeekDay As Integer = DateTime.Today.AddDays(-7).DayOfWeek - 1
+                        Dim intWeekDay As Integer = (DateTime.Today.AddDays(-7).DayOfWeek + 6) Mod 7
                         Dim dateLastMon As DateTime = DateTime.Today.AddDays(-7).AddDays(0 - intWeekDay)
 
-                        lstSearchFields(idx).text = ">" & DateAdd("d", 0, dateLastMon) & " AND <=" & DateAdd("d", 6, dateLastMon)
+                        lstSearchFields(idx).text = ">=" & DateAdd("d", 0, dateLastMon) & " AND <=" & DateAdd("d", 6, dateLastMon)
 
                         Exit Sub
                     End If
