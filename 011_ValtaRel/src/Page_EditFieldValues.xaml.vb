@@ -155,7 +155,7 @@ Public Class Page_EditFieldValues
 
                     Dim strSQL As String = "SELECT *
                     FROM tblVerwKostenstelle
-                    WHERE ClientID=" & lngActClientID & " AND [Year]=" & lngActYear & "
+                    WHERE ClientID=" & lngActClientID & " AND [Year]=" & lngActYear & " AND IsDeleted=0
                     ORDER BY VerwKostenstBeschreib"
                     MATC.SelectedIndex = 0
                     Dim lstHeader As New List(Of String) From {"VerwKostenstBeschreib|VerwKostenstBeschreib|300", "VerwKostenstCode|VerwKostenstCode|300", "Budget|Budget|100"}
