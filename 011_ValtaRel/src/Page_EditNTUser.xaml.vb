@@ -237,11 +237,13 @@ Public Class Page_EditNTUser
             Select Case ByteStatus
                 Case 1
                     'Insert
-                    Dim Values As New Dictionary(Of String, String)
-
-                    Values.Add("NameVorname", "'" & Replace(CStr(UC_NTUser.Content.children(0).text), "'", "''") & "'")
-                    Values.Add("ClientID", lngActClientID)
-                    InsertInto("tblBetriebszweige", Values, SQLConn)
+                    Using SQLComm As New SqlCommand("INSERT INTO tblUser (NTUser, LastClientID, LastYear, isDeleted) VALUES (@NTUser, @ClientID, @Year, 0);
+                    INSERT INTO tblUserClientAccess (UserID, ClientID) VALUES (SCOPE_IDENTITY(), @ClientID)", SQLConn)
+                        SQLComm.Parameters.AddWithValue("@NTUser", CStr(UC_NTUser.Content.children(0).text))
+                        SQLComm.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
+                        SQLComm.Parameters.Add("@Year", SqlDbType.Int).Value = lngActYear
+                        SQLComm.ExecuteNonQuery()
+                    End Using
 
                 Case 2
                     'Update
