@@ -150,13 +150,13 @@ nix:
         myUC_Map = DicMainPages(lngActDBObjectID).getUC_Map
 
         For i As Integer = 0 To myUC_Map.lstCheckedOwnWMS.Count - 1
-            If Split(myUC_Map.lstCheckedOwnWMS.Item(i).Tag, "|")(0) = UC_Title.Content.children(0).text Then
+            If Split(myUC_Map.lstCheckedOwnWMS.Item(i).Tag, "|")(0) = Split(WMSSender.tag, "|")(0) Then
                 myUC_Map.lstCheckedOwnWMS.RemoveAt(i)
                 Exit For
             End If
         Next
         For i As Integer = 0 To myUC_Map.myMapView.Map.OperationalLayers.Count - 1
-            If CType(myUC_Map.myMapView.Map.OperationalLayers.Item(i), WmsLayer).Source.AbsoluteUri = UC_URL.Content.children(0).text Then
+            If CType(myUC_Map.myMapView.Map.OperationalLayers.Item(i), WmsLayer).Source.AbsoluteUri = Split(WMSSender.tag, "|")(1) Then
                 myUC_Map.myMapView.Map.OperationalLayers.Remove(myUC_Map.myMapView.Map.OperationalLayers.Item(i))
                 Exit For
             End If
