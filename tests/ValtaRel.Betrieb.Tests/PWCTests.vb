@@ -90,6 +90,20 @@ Public Class PWCTests
     End Sub
 
     <Fact>
+    Public Sub Datei_mit_unlesbarem_Datum_wird_uebergangen_und_die_Sperre_geloest()
+        Dim c = NeuerMandant()
+        Zeile("dbo.tblFieldValue", "Group", "ValtaRel_PWCDownloadPath", "ClientID", c, "FieldValue", Path.Combine(Ordner, "Download"))
+        File.WriteAllText(Path.Combine(Ordner, "Download", $"{Tag:yyyy}-xx-01_055755_B{c}05_815_1200_1.pwc"), "")
+        Using Folge As New Dispatcherfolge
+            Mod_PWC.ReadPWCData(False)
+            Folge.Abarbeiten()
+        End Using
+
+        Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM dbo.tblFieldValue WHERE [Group] = 'ReadPWCData' AND ClientID = @c", "@c", c)))
+        Assert.Single(Directory.GetFiles(Path.Combine(strActBackendPath, "PWC"), "*.pwc"))
+    End Sub
+
+    <Fact>
     Public Sub Liegengebliebene_Entwuerfe_werden_geloescht_und_Unbekannte_gemeldet()
         Dim c = NeuerMandant()
         Dim alt = Zeile("dbo.tblKalkulation", "ClientID", c, "KalkArtID", 99, "InternBemerk", "PWC_" & lngActUserID)
