@@ -90,6 +90,18 @@ Public Class MaterialRechnungenTests
     End Function
 
     <Fact>
+    Public Sub Neues_Material_mit_eigenem_Jahresfeld_wird_gespeichert()
+        ' the form's own Year field: its value is saved, not dropped with the whole record
+        Using conn = Verbinden(Db)
+            Dim ID As Long = SaveData("tblMaterial", "TBID", 0, True, False, 12, New List(Of Object) From {Textfeld(7001, "Material", "Splitt"), Textfeld(7004, "Year", CStr(Jahr - 1))},
+                                      "Material", 9, 21, False, False, conn, True)
+            Assert.NotEqual(0L, ID)
+            Assert.Equal({"Splitt", CStr(Jahr - 1), CStr(Mandant)}, {CStr(Wert("SELECT Material FROM tblMaterial WHERE TBID = @ID", conn, "@ID", ID)),
+                CStr(Wert("SELECT [Year] FROM tblMaterial WHERE TBID = @ID", conn, "@ID", ID)), CStr(Wert("SELECT ClientID FROM tblMaterial WHERE TBID = @ID", conn, "@ID", ID))})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Kreditorenrechnung_speichern_und_loeschen()
         Using conn = Verbinden(Db)
             Dim Lieferant As Long = Wert("INSERT INTO tblLieferanten (ClientID, NameVorname) VALUES (@C, N'Holz GmbH'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
