@@ -102,6 +102,17 @@ Public Class MaterialRechnungenTests
     End Sub
 
     <Fact>
+    Public Sub Aenderung_mit_geleertem_Datum_speichert_nichts_halb()
+        ' a changed text and an emptied date: the save is refused as a whole, not half written and reported as done
+        Using conn = Verbinden(Db)
+            Dim ID As Long = SaveData("tblRechnungen", "RechnID", 0, True, False, 5, New List(Of Object) From {Textfeld(8001, "Artikel", "Bretter")}, "Kreditorenrechnungen", 34, 104, False, False, conn, True)
+            Dim Felder As New List(Of Object) From {Textfeld(8001, "Artikel", "Balken"), Feld(8004, "Datum", New UC_DatePicker, New DatePicker, "8")}
+            Assert.Equal(0L, SaveData("tblRechnungen", "RechnID", ID, False, False, 5, Felder, "Kreditorenrechnungen", 34, 104, False, False, conn, True))
+            Assert.Equal("Bretter", CStr(Wert("SELECT Artikel FROM tblRechnungen WHERE RechnID = @ID", conn, "@ID", ID)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Kreditorenrechnung_speichern_und_loeschen()
         Using conn = Verbinden(Db)
             Dim Lieferant As Long = Wert("INSERT INTO tblLieferanten (ClientID, NameVorname) VALUES (@C, N'Holz GmbH'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
