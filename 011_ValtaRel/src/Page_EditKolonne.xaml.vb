@@ -151,14 +151,14 @@ Public Class Page_EditKolonne
     End Sub
 
     ''' <summary>
-    ''' The name is matched within the current client, including the row being edited, so saving an
-    ''' edit with an unchanged name counts as a duplicate.
+    ''' The name is matched within the current client; when editing, the row being edited is not
+    ''' counted.
     ''' </summary>
     Private Function CheckDublette()
 
         Dim strSQL As String = "SELECT tblPersonalKolonne.Kolonne
         FROM tblPersonalKolonne
-        WHERE (((tblPersonalKolonne.Kolonne)=@Kolonne) AND ((tblPersonalKolonne.ClientID)=@ClientID))"
+        WHERE (((tblPersonalKolonne.Kolonne)=@Kolonne) AND ((tblPersonalKolonne.ClientID)=@ClientID) AND tblPersonalKolonne.KolID<>@KolID)"
 
         Using ObjConnection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, , True, True)
 
@@ -166,6 +166,7 @@ Public Class Page_EditKolonne
 
                 ObjCommand.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 ObjCommand.Parameters.AddWithValue("@Kolonne", UC_Kolonne.Content.children(0).text)
+                ObjCommand.Parameters.Add("@KolID", SqlDbType.Int).Value = If(ByteStatus = 2, CInt(UC_ID.Content.children(0).text), 0)
 
                 Using ObjDR As SqlDataReader = ObjCommand.ExecuteReader
 
