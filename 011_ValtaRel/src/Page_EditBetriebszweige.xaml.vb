@@ -114,17 +114,19 @@ Public Class Page_EditBetriebszweige
         SaveData()
     End Sub
     ''' <summary>
-    ''' Exact name match within the current client. Returns True as soon as any row exists.
+    ''' Exact name match within the current client, the branch being edited not counted. Returns
+    ''' True as soon as any row exists.
     ''' </summary>
     Private Function CheckDublette()
         Dim strSQL As String = "SELECT tblBetriebszweige.NameVorname
         FROM tblBetriebszweige
-        WHERE (((tblBetriebszweige.ClientID)=@ClientID) AND ((tblBetriebszweige.NameVorname)=@Betriebszweig))"
+        WHERE (((tblBetriebszweige.ClientID)=@ClientID) AND ((tblBetriebszweige.NameVorname)=@Betriebszweig) AND tblBetriebszweige.BetriebsID<>@BetriebsID)"
 
         Using SQLConnection As SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             Using SQLCommand As New SqlClient.SqlCommand(strSQL, SQLConnection)
                 SQLCommand.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 SQLCommand.Parameters.AddWithValue("@Betriebszweig", UC_Betriebszweig.Content.Children(0).Text)
+                SQLCommand.Parameters.Add("@BetriebsID", SqlDbType.Int).Value = If(ByteStatus = 2, CInt(UC_ID.Content.children(0).text), 0)
 
                 Using SQLDataReader As SqlClient.SqlDataReader = SQLCommand.ExecuteReader()
                     If SQLDataReader.HasRows Then

@@ -121,12 +121,13 @@ Private boolChangeData As Boolean = False
     Private Function CheckDublette()
         Dim strSQL As String = "SELECT Einheit
         FROM tblEinheiten
-        WHERE (((tblEinheiten.Einheit)=@Einheit) AND ((tblEinheiten.ClientID)=@ClientID))"
+        WHERE (((tblEinheiten.Einheit)=@Einheit) AND ((tblEinheiten.ClientID)=@ClientID) AND tblEinheiten.EinhID<>@EinhID)"
 
         Using Conn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             Using SQLCMD As New SqlCommand(strSQL, Conn)
                 SQLCMD.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 SQLCMD.Parameters.AddWithValue("@Einheit", UC_Einheit.Content.children(0).text)
+                SQLCMD.Parameters.Add("@EinhID", SqlDbType.Int).Value = If(ByteStatus = 2, CInt(UC_ID.Content.children(0).text), 0)
 
                 Using reader As SqlDataReader = SQLCMD.ExecuteReader
                     If reader.HasRows Then
