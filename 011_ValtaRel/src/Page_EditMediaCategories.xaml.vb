@@ -86,7 +86,7 @@ Public Class Page_EditMediaCategories
     Private Function CheckDublette()
         Dim strSQL = "SELECT tblDragAndDropDocCategory.DocCatName
         FROM tblDragAndDropDocCategory
-        WHERE (((tblDragAndDropDocCategory.DBObjectMenuID)=@MenuID) AND ((tblDragAndDropDocCategory.ClientID)=@ClientID))
+        WHERE (((tblDragAndDropDocCategory.DBObjectMenuID)=@MenuID) AND ((tblDragAndDropDocCategory.ClientID)=@ClientID) AND tblDragAndDropDocCategory.DocCatID<>@DocCatID)
         GROUP BY tblDragAndDropDocCategory.DocCatName
         HAVING (((tblDragAndDropDocCategory.DocCatName)=@Kategorie))"
         Using mycn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
@@ -94,6 +94,7 @@ Public Class Page_EditMediaCategories
                 mycmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 mycmd.Parameters.AddWithValue("@MenuID", GetActMenuID(strActModul))
                 mycmd.Parameters.AddWithValue("@Kategorie", UC_Kategorie.Content.children(0).text)
+                mycmd.Parameters.Add("@DocCatID", SqlDbType.Int).Value = If(ByteStatus = 2, CInt(UC_ID.Content.children(0).text), 0)
 
                 Using myconnectedReader = mycmd.ExecuteReader
                     ' Wenn es mindestens eine Datenzeile gibt ...

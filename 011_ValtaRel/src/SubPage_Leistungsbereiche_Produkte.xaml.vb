@@ -100,13 +100,13 @@ Public Class SubPage_Leistungsbereiche_Produkte
     End Sub
     ''' <summary>
     ''' A duplicate means the same client, product text and budget in any year, because Year is not
-    ''' filtered. The same name with a different budget passes.
+    ''' filtered. The same name with a different budget passes; the product being edited is not counted.
     ''' </summary>
     Private Function CheckDublette()
 
         Dim strSQL As String = "SELECT Produkt
         FROM [tbl Leistungsgruppen]
-        WHERE ClientID=@ClientID AND Produkt=@Produkt AND Budget=@Budget"
+        WHERE ClientID=@ClientID AND Produkt=@Produkt AND Budget=@Budget AND ProdID<>@ProdID"
 
 
         Using SQLcon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
@@ -114,6 +114,7 @@ Public Class SubPage_Leistungsbereiche_Produkte
                 SQLcmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 SQLcmd.Parameters.AddWithValue("@Produkt", UC_Produktbeschreibung.Content.children(0).text)
                 SQLcmd.Parameters.AddWithValue("@Budget", UC_Budget.Content.children(0).text)
+                SQLcmd.Parameters.Add("@ProdID", SqlDbType.Int).Value = If(ByteStatus = 2, CInt(UC_ID.Content.children(0).text), 0)
 
                 Using SQLdr As SqlDataReader = SQLcmd.ExecuteReader
                     If SQLdr.HasRows = True Then
