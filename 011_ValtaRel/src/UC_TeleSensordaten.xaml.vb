@@ -75,7 +75,7 @@ Public Class UC_TeleSensordaten
         Set(ByVal value As Visibility)
             If value <> UC_IsEditDDBVisibility_Value Then
                 UC_IsEditDDBVisibility_Value = value
-                NotifyPropertyChanged("UC_IsEditDBVisibility")
+                NotifyPropertyChanged("UC_IsEditDDBVisibility")
             End If
         End Set
     End Property
