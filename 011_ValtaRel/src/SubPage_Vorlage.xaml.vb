@@ -36,10 +36,12 @@ Public Class SubPage_Vorlage
             ' counts as saved.
             Dim intReturnValue As Int64 = SaveData(strTablename, strTableIDField, DicMainPages(lngActDBObjectID).MainPagePropertys.lngactid, DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew, DicMainPages(lngActDBObjectID).MainPagePropertys.boolCopy, DicMainPages(lngActDBObjectID).MainPagePropertys.lngAreaID, DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, mySQLConnection, True)
 
-            ' Runs whatever SaveData returned, so the tracked changes are cleared and the record
-            ' counts as not new either way.
-            DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
-            DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+            ' Only after a save are the tracked changes cleared and the record counted as not new;
+            ' otherwise they stay for another try.
+            If intReturnValue > 0 Then
+                DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
+                DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+            End If
             ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
 
             If intReturnValue > 0 Then
