@@ -99,8 +99,10 @@ Partial Public Class SubPage_Strassenzuweisung_Neu
             Using SQLConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
                 lngNewID = SaveData(strTablename, strTableIDField, .lngactid, .boolnew, .boolCopy, .lngAreaID, .lstCheckChanges, strActModul, lngActSourceID, lngDBObjectID, False, True, SQLConn, True)
             End Using
-            .lstCheckChanges.Clear()
-            .boolnew = False
+            If lngNewID > 0 Then
+                .lstCheckChanges.Clear()
+                .boolnew = False
+            End If
         End With
         ShowPageSaveButton(False, DicMainPages(lngDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0L)
         If lngNewID > 0 Then
