@@ -38,10 +38,12 @@ Public Class SubPage_FahrzeugeUndGeraete_Preisermittlung
         Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             'Funktion aufrufen welche Speichert 
             Dim lngID As Long = SaveData(strTablename, strTableIDField, DicMainPages(lngActDBObjectID).MainPagePropertys.lngactid, DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew, DicMainPages(lngActDBObjectID).MainPagePropertys.boolCopy, DicMainPages(lngActDBObjectID).MainPagePropertys.lngAreaID, DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, SQLConn, True)
-            'Changes List Leeren
-            DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
-            'New Remove
-            DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+            If lngID > 0 Then
+                'Changes List Leeren
+                DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
+                'New Remove
+                DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+            End If
 
             'Save Button Aus 
             Mod_Fields.ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
