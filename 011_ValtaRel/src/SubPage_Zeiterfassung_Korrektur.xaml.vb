@@ -142,7 +142,7 @@ Public Class SubPage_Zeiterfassung_Korrektur
 	        INNER JOIN  dbo.[tbl Leistungsbereiche] ON [tbl Leistungsbereiche].Year = [tbl Nachkalkulation].Year AND [tbl Leistungsbereiche].ProbNr = [tbl Nachkalkulation].ProbNr AND [tbl Leistungsbereiche].ClientID = [tbl Nachkalkulation].ClientID
 	        LEFT JOIN dbo.tblFehlzeiten ON tblFehlzeiten.ClientID = [tbl Leistungsbereiche].ClientID AND dbo.tblFehlzeiten.FehlzeitenID = [tbl Leistungsbereiche].Besonderheiten
 	        LEFT JOIN (SELECT CAST(tblPZEKorrektur.NewDateTime AS DATE) AS PZEKorrekturDatum, tblPersonaldetails.[Pers Nr], tblPersonaldetails.ClientID, tblPZEKorrektur.OldKennung, tblPZEKorrektur.OldDateTime, tblPZEKorrektur.NewDateTime
-			,CONCAT('Korrigiert von ', tblPZEKorrektur.ChangeUser, ' am ', FORMAT(tblPZEKorrektur.ChangeTime,'dd.MM.yyyy hh:mm:ss'), ' von urspünglich ', FORMAT(tblPZEKorrektur.OldDateTime,'dd.MM.yyyy hh:mm:ss'), ' zu neu ', FORMAT(tblPZEKorrektur.NewDateTime,'dd.MM.yyyy hh:mm:ss'),'!') AS KorrekturLog
+			,CONCAT('Korrigiert von ', tblPZEKorrektur.ChangeUser, ' am ', FORMAT(tblPZEKorrektur.ChangeTime,'dd.MM.yyyy HH:mm:ss'), ' von urspünglich ', FORMAT(tblPZEKorrektur.OldDateTime,'dd.MM.yyyy HH:mm:ss'), ' zu neu ', FORMAT(tblPZEKorrektur.NewDateTime,'dd.MM.yyyy HH:mm:ss'),'!') AS KorrekturLog
 			FROM dbo.tblPZEKorrektur INNER JOIN dbo.tblPersonaldetails ON tblPersonaldetails.Transponder = tblPZEKorrektur.Transponder AND tblPersonaldetails.Year = YEAR(tblPZEKorrektur.NewDateTime)) AS PZE_Korrektur 
 			ON PZE_Korrektur.ClientID = [tbl Nachkalkulation].ClientID 
 			AND [tbl Nachk Personal].Name = PZE_Korrektur.[Pers Nr] 
