@@ -202,7 +202,7 @@ Public Class SubPage_Settings_Mandanteninfos
                 End Using
             End Using
         Catch ex As Exception
-            MsgBox(ex.Message)
+            strErrorMessage &= ex.Message
         End Try
     End Sub
 
@@ -255,7 +255,7 @@ Public Class SubPage_Settings_Mandanteninfos
                 End Using
             End Using
         Catch ex As Exception
-            MsgBox(ex.Message)
+            strErrorMessage &= ex.Message
         End Try
     End Sub
 
@@ -293,7 +293,7 @@ Public Class SubPage_Settings_Mandanteninfos
                 SQLCmd.ExecuteNonQuery()
             End Using
         Catch ex As Exception
-            MsgBox(ex.Message)
+            strErrorMessage &= ex.Message
         End Try
     End Sub
 
