@@ -12,6 +12,7 @@ Class SubPage_Kostenarten_Kostenträger
     Dim TimerSearchFlexiFields As New System.Windows.Threading.DispatcherTimer
     Dim TimerSetData As New System.Windows.Threading.DispatcherTimer With {.Tag = "Start"}
     Dim boolRefresh As Boolean
+    Private boolLoading As Boolean
     ''' <summary>
     ''' Field initializers run when the page is constructed, so DicSubPages must already contain
     ''' lngActDBObjectID by then or construction fails.
@@ -58,11 +59,14 @@ Class SubPage_Kostenarten_Kostenträger
     ''' </summary>
     Private Sub LoadElements()
         'Kostenträger aus sql ziehen
+        If boolLoading Then Exit Sub
         If boolRefresh = False Then
             Exit Sub
         Else
             boolRefresh = False
         End If
+        boolLoading = True
+        Try
         SP_Elements.Children.Clear()
         'sql-string
         Dim strSQL As String = "SELECT *
@@ -148,6 +152,10 @@ Class SubPage_Kostenarten_Kostenträger
         End If
         'refresh anzahl
         TeBloAnzahl.Text = "Anzahl: " & SP_Elements.Children.Count
+        Finally
+            boolLoading = False
+        End Try
+        If boolRefresh Then LoadElements()
     End Sub
 #End Region
 
