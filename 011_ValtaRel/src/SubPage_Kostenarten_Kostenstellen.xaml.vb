@@ -16,6 +16,7 @@ Public Class SubPage_Kostenarten_Kostenstellen
     Private TimerSearchFlexiFields As New DispatcherTimer
     Private TimerSetData As New DispatcherTimer With {.Tag = "Start"}
     Private boolRefresh As Boolean
+    Private boolLoading As Boolean
 
     Dim MTI_Kostenstellen As MetroTabItem = DicSubPages.Item(Mod_Funktionen.lngActDBObjectID).getMTI_Kostenstellen
     Dim MTI_Kostentraeger As MetroTabItem = DicSubPages.Item(Mod_Funktionen.lngActDBObjectID).getMTI_Kostentraeger
@@ -53,8 +54,11 @@ Public Class SubPage_Kostenarten_Kostenstellen
     End Sub
 
     Private Sub LoadElements()
+        If boolLoading Then Exit Sub
         If boolRefresh = True Then
             boolRefresh = False
+            boolLoading = True
+            Try
 
             SP_Elements.Children.Clear()
 
@@ -147,6 +151,10 @@ Public Class SubPage_Kostenarten_Kostenstellen
             End If
 
             TeBloAnzahl.Text = "Anzahl: " & SP_Elements.Children.Count
+            Finally
+                boolLoading = False
+            End Try
+            If boolRefresh Then LoadElements()
 
         End If
     End Sub
