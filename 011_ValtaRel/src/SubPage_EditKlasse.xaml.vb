@@ -217,7 +217,7 @@ Public Class SubPage_EditKlasse
                     Dim NewData As New Dictionary(Of String, String)
                     NewData.Add("Klasse", "'" & Replace(UC_Klasse.Content.children(0).text, "'", "''") & "'")
                     NewData.Add("Kunde", "'" & Replace(UC_Kunde.Content.children(0).text, "'", "''") & "'")
-                    NewData.Add("Haushalt", "'" & Replace(Nz(UC_Haushalt.Content.children(0).text, 0), "'", "''") & "'")
+                    NewData.Add("Haushalt", "'" & Replace(Replace(Nz(UC_Haushalt.Content.children(0).text, 0), "'", "''"), ",", ".") & "'")
                     NewData.Add("HausNr", "'" & Replace(UC_Nummer.Content.children(0).text, "'", "''") & "'")
                     NewData.Add("ClientID", lngActClientID)
                     NewData.Add("Year", lngActYear)
