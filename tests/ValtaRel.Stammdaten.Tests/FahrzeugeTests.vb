@@ -47,6 +47,14 @@ Public Class FahrzeugeTests
             Maske.UC_Flexi.BuildGrid(strActModul, 5, 18, True, OhnePreis)
             Dim Preise As New SubPage_FahrzeugeUndGeraete_Aendern
             Assert.Equal("Intern: 0,00€ | Differenz: 0% | Extern: 0,00€", CType(CType(Preise.SP_Elements.Children.Single(), UC_ElementAssigned).GrObjects.Children(0), TextBlock).Text)
+            ' new prices with the external one from the page's calculate button (10,01 € + 15 % = 11,5115, shown as 11,51): no inconsistency dialog
+            Eingabe(Preise.UC_Preis).Text = "10,01"
+            Eingabe(Preise.UC_txtProzente).Text = "15"
+            Aufruf(Preise, "btnCalcExtern_Click", Nothing, Nothing)
+            Assert.Equal("11,51", Eingabe(Preise.UC_Extern).Text)
+            Meldungen.Clear()
+            Assert.True(Aufruf(Preise, "CheckKalkulation"))
+            Assert.Empty(Meldungen)
             Maske.btnNew_Click(Nothing, Nothing)
             Eingabe(Maske.UC_Fahrzeugbeschreibung).Text = "Anhänger"
             Meldungen.Clear()
