@@ -367,10 +367,9 @@ Public Class MainPage_Spezialitäten
 
                                 Zähler += 1
 
-                                ' SP holds date headings and entries together, so the count
-                                ' assumes one heading per entry. For example, two entries on
-                                ' different dates give 4 children, and (4 + 1) \ 2 = 2.
-                                Dim termineInMonth = (SP.Children.Count + 1) \ 2
+                                ' SP holds date headings and entries together, so only the
+                                ' entries are counted.
+                                Dim termineInMonth = SP.Children.OfType(Of UC_ElementAssigned)().Count()
 
                                 Expander.Header = String.Format("{0} ({1})", MonthName(objTermin.Month), termineInMonth)
 
