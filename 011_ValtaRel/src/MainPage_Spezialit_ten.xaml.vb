@@ -494,6 +494,8 @@ Public Class MainPage_Spezialitäten
 
     Private Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
 
+        MainPagePropertys.boolSaveAndNext = False
+
         SaveWithoutLockScreen()
 
     End Sub
