@@ -413,10 +413,11 @@ Module ModNotifications
         Else
             ' Splits "Name(arg)" into a method name and a single string argument. Example:
             ' "OpenSettings(Dienste)" gives Parameter "Dienste" and the call "OpenSettings".
-            ' Everything after the first "(" is taken, and every ")" is removed.
+            ' Everything after the first "(" is taken, and every ")" is removed. The call is the
+            ' text before the first "(".
             If InStr(DynamicFunctionCall, "(") > 0 Then
                 Parameter = Replace(Right(DynamicFunctionCall, Len(DynamicFunctionCall) - InStr(DynamicFunctionCall, "(")), ")", "")
-                DynamicFunctionCall = Trim(Replace(Replace(Replace(DynamicFunctionCall, Parameter, ""), "(", ""), ")", ""))
+                DynamicFunctionCall = Trim(Left(DynamicFunctionCall, InStr(DynamicFunctionCall, "(") - 1))
             End If
 
             ' Looks up a public method of ClsDynamicFunctions by exact, case-sensitive name. If no
