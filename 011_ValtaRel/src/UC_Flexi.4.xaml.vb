@@ -191,11 +191,10 @@ Partial Public Class UC_Flexi
         End If
 
         If InStr(FunktionName, "(") > 0 Then
-            ' "OpenReport(Kunden)" gives strFilter "Kunden" and then FunktionName "OpenReport".
-            ' The Replace also removes the argument text wherever it appears in the name, so the
-            ' argument must not occur inside the method name.
+            ' "OpenReport(Kunden)" gives strFilter "Kunden" and then FunktionName "OpenReport",
+            ' the text before the first "(".
             strFilter = Replace(Right(FunktionName, Len(FunktionName) - InStr(FunktionName, "(")), ")", "")
-            FunktionName = Trim(Replace(Replace(Replace(FunktionName, strFilter, ""), "(", ""), ")", ""))
+            FunktionName = Trim(Left(FunktionName, InStr(FunktionName, "(") - 1))
         End If
         ' Only a public method of ClsDynamicContextMenu can match. An unknown name does nothing,
         ' and an overloaded name makes GetMethod throw an ambiguity error.
