@@ -70,7 +70,7 @@ Partial Public Class clsDynamicAdminFunctions
             ' Splits a stored entry such as "Foo(abc)" into the method name "Foo" and the
             ' parameter text "abc"; an entry without "(" keeps its full text as the method name.
             strParameter = Replace(Right(strFunction, Len(strFunction) - InStr(strFunction, "(")), ")", "")
-            strFunction = Trim(Replace(Replace(Replace(strFunction, strParameter, ""), "(", ""), ")", ""))
+            strFunction = Trim(Left(strFunction, InStr(strFunction, "(") - 1))
         End If
 
         Dim method As System.Reflection.MethodInfo = t.GetMethod(strFunction)
