@@ -334,12 +334,12 @@ Partial Module Mod_Funktionen
                     For Each secondlevelnode In eachElement.ChildNodes
                         ' Only the first attribute of each node is checked, e.g. enabled="true" on
                         ' defaultProxy.
-                        If secondlevelnode.Attributes(0).name.tolower = "enabled" Then
+                        If secondlevelnode.Attributes IsNot Nothing AndAlso secondlevelnode.Attributes.Count > 0 AndAlso secondlevelnode.Attributes(0).name.tolower = "enabled" Then
                             secondlevelnode.Attributes(0).value = boolUseProxy.ToString.ToLower
                         End If
 
                         For Each ChildNode_ProxyServer In secondlevelnode.childnodes
-                            If ChildNode_ProxyServer.Attributes(0).name.tolower = "proxyaddress" Then
+                            If ChildNode_ProxyServer.Attributes IsNot Nothing AndAlso ChildNode_ProxyServer.Attributes.Count > 0 AndAlso ChildNode_ProxyServer.Attributes(0).name.tolower = "proxyaddress" Then
                                 ' An empty server is replaced with a fixed placeholder, so the
                                 ' attribute is never empty. The global is overwritten as well.
                                 If Len(strActProxyServer & Nothing) = 0 Then
