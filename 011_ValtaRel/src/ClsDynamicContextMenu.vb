@@ -524,13 +524,13 @@ Public Class ClsDynamicContextMenu
             End If
 
             ' Values are passed as ready-made SQL literals. Text is quoted, ClientID is not, and
-            ' Timestamp uses the current culture's string form of Now.
+            ' Timestamp uses the culture-independent SQL form of Now.
             Dim dicParameters As New Dictionary(Of String, String) From {
                 {"Parameter", "'" & strActGalriTixParameter & "'"},
                 {"Values", "'" & Replace(strFeaturesToChange, "'", "''") & "'"},
                 {"User", "'" & strUserSQL & "'"},
                 {"ClientID", lngActClientID},
-                {"Timestamp", "'" & Now & "'"}
+                {"Timestamp", "'" & FormatDateToSQLDateTime(Now) & "'"}
             }
 
             Using connParameter As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
