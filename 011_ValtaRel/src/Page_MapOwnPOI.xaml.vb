@@ -797,7 +797,7 @@ Public Class Page_MapOwnPOI
                             {"User", "'" & Replace(strActUsername, "'", "''") & "'"},
                             {"TimeStamp", "'" & FormatDateToSQLDateTime(Now) & "'"},
                             {"ClientID", lngActClientID},
-                            {"MerkDatum", "'" & Now & "'"},
+                            {"MerkDatum", "'" & FormatDateToSQLDateTime(Now) & "'"},
                             {"Kategorie", lngKategorieID},
                             {"X", lngAuftragsErinnerungsX},
                             {"Y", lngAuftragsErinnerungsY},
