@@ -98,7 +98,7 @@ Partial Public Class MainWindow
                 ' would shift the indexes and skip items.
                 For i = 0 To MainWindow_Global.TabControl_Main.Items.Count - 1
                     ' Only the tab headed "_Startmenü" stays open.
-                    If MainWindow_Global.TabControl_Main.Items(i).header <> "_Startmenü" Then
+                    If Not "_Startmenü".Equals(MainWindow_Global.TabControl_Main.Items(i).header) Then
                         Dim ThisTabItem As MetroTabItem = MainWindow_Global.TabControl_Main.Items(i)
                         lstTabItem.Add(ThisTabItem)
                     End If
@@ -111,7 +111,7 @@ Partial Public Class MainWindow
         Else
             Dim lstTabItem As New List(Of MetroTabItem)
             For i = 0 To MainWindow_Global.TabControl_Main.Items.Count - 1
-                If MainWindow_Global.TabControl_Main.Items(i).header <> "_Startmenü" Then
+                If Not "_Startmenü".Equals(MainWindow_Global.TabControl_Main.Items(i).header) Then
                     Dim ThisTabItem As MetroTabItem = MainWindow_Global.TabControl_Main.Items(i)
                     lstTabItem.Add(ThisTabItem)
                 End If

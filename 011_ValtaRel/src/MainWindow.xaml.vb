@@ -74,7 +74,7 @@ Partial Public Class MainWindow
     Private Sub RemoveStartmenü()
         For Each Item As Object In TabControl_Main.Items
             ' header is resolved late-bound, because Item is typed as Object.
-            If Item.header = "_Startmenü" Then
+            If "_Startmenü".Equals(Item.header) Then
 
 
                 ' Exit Sub is required because removing an item while For Each is running would

@@ -432,7 +432,7 @@ Es werden alle noch geöffneten Seiten geschlossen.", "Ja", "Nein")
             ' Tabs are collected first and removed afterwards, because removing inside the index
             ' loop would shift later tabs and skip some. Only the tab headed "_Startmenü" is kept.
             For i As Integer = 0 To MainWindow_Global.TabControl_Main.Items.Count - 1
-                If MainWindow_Global.TabControl_Main.Items.Item(i).header <> "_Startmenü" Then
+                If Not "_Startmenü".Equals(MainWindow_Global.TabControl_Main.Items.Item(i).header) Then
                     Dim itm As MetroTabItem = MainWindow_Global.TabControl_Main.Items.Item(i)
                     RedundantTabs.Add(itm)
                 End If
