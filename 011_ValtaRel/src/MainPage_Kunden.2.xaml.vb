@@ -250,7 +250,7 @@ Partial Public Class MainPage_Kunden
 			' that btnNew_Click does nothing while btnNew is collapsed.
 			SetFields(MainPagePropertys.strTableIDField, Me, "", MainPagePropertys.lngActID, "", True)
 			MainPagePropertys.boolCopy = True
-			ShowStatusInfo("Funktion nicht verfügbar!", "Green", 1, False)
+			ShowStatusInfo("Datensatz kopiert", "Green", 1, False)
 		End If
 	End Sub
 
