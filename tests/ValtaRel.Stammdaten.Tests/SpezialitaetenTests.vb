@@ -22,4 +22,19 @@ Public Class SpezialitaetenTests
             Assert.Equal({"Ersthelfer", "Auffrischung", "Muster, Max"}, {"Themenart", "Thema", "Name"}.Select(Function(n) CStr(r(n))))
         End Using
     End Sub
+
+    ''' <summary>The month of the tab Termine counts its entries, not its date headings: three due on one day.</summary>
+    <Fact>
+    Public Sub Termine_eines_Tages_im_Monat_gezaehlt()
+        Using conn = Verbinden(Db)
+            Wert("INSERT INTO tblErsatzteilGruppe (ClientID, Ressource, Ersatzteilgruppe) VALUES (@C, N'Personal', N'Untersuchung')", conn, "@C", Mandant)
+            Dim D As Long = Wert("INSERT INTO tblErsatzteilDetails (ErsatzGrID, Langtext, Intervall) SELECT MAX(ErsatzGrID), N'Sehtest', N'1' FROM tblErsatzteilGruppe; SELECT SCOPE_IDENTITY()", conn)
+            Wert("INSERT INTO tblFahrzeugeErsatzteile (ClientID, Kennzeichen, FzErsatzDetail, Datum) VALUES (@C, N'T1', @D, '20250512'), (@C, N'T2', @D, '20250512'), (@C, N'T3', @D, '20250512')", conn, "@C", Mandant, "@D", D)
+            ' the month groups' style, from the program's resources
+            Application.Current.Resources("StatusGroupExpander") = New Style
+            Dim Maske = Seite(Of MainPage_Spezialitäten)(conn)
+            Dim Mai = Maske.SP_Termine.Children.OfType(Of Expander)().Single(Function(x) CStr(x.Header).StartsWith(MonthName(5)))
+            Assert.Equal(MonthName(5) & " (3)", CStr(Mai.Header))
+        End Using
+    End Sub
 End Class
