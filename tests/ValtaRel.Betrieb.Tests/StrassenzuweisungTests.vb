@@ -37,6 +37,23 @@ Public Class StrassenzuweisungTests
         Assert.Empty(lstMessages)
     End Sub
 
+    ''' <summary>"Speichern und Neu" on a section that already exists: the duplicate is refused and the input stays.</summary>
+    <Fact>
+    Public Sub Speichern_und_Neu_mit_Dublette_behaelt_die_Eingabe()
+        Dim c = NeuerMandant()
+        Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "Abschnitt", "A12", "Klasse", "K", "Zwischen", "A-Dorf", "NK-Abschnitt", "Hauptstraße")
+        Dim p As New MainPage_Strassenzuweisung
+        p.btnNew_Click(Nothing, Nothing)
+        Innen(p.UC_Klasse).SelectedValue = "K"
+        Innen(p.UC_Zwischen).Text = "A-Dorf"
+        Innen(p.UC_NKAbschnitt).Text = "Hauptstraße"
+        Innen(p.UC_Puffermeter).Text = "15"
+        Rufe(p, "btnSaveAndNext_Click", Nothing, Nothing)
+        Assert.Single(lstMessages, Function(m) m.Contains("doppelten Datensatz"))
+        Assert.Equal({"A-Dorf", "Hauptstraße"}, {Innen(p.UC_Zwischen).Text, Innen(p.UC_NKAbschnitt).Text})
+        Assert.Equal(1, CInt(Wert("SELECT COUNT(*) FROM dbo.[tbl NK Abschnitte] WHERE ClientID = @c AND Zwischen = N'A-Dorf'", "@c", c)))
+    End Sub
+
     <Fact>
     Public Sub Neuer_Strassen_POI_ueber_die_Pflichtangaben()
         NeuerMandant()
