@@ -31,7 +31,7 @@ Partial Public Class MainPage_MainSettings
     ''' </summary>
     Private Async Sub MI_ChangeBackendPath_Click(sender As Object, e As RoutedEventArgs)
         If Not boolAdminMode Then
-            Dim mySettings = New LoginDialogSettings With {.AffirmativeButtonText = "Weiter", .NegativeButtonText = "Abbrechen", .AnimateHide = False, .AnimateShow = False, .EnablePasswordPreview = False, .ShouldHideUsername = True, .NegativeButtonVisibility = CType(255, Visibility), .PasswordWatermark = "Passwort"}
+            Dim mySettings = New LoginDialogSettings With {.AffirmativeButtonText = "Weiter", .NegativeButtonText = "Abbrechen", .AnimateHide = False, .AnimateShow = False, .EnablePasswordPreview = False, .ShouldHideUsername = True, .NegativeButtonVisibility = Visibility.Visible, .PasswordWatermark = "Passwort"}
             Dim bo As Boolean = False
             ' Repeats until the password matches. Cancelling returns Nothing and leaves without
             ' changing anything.

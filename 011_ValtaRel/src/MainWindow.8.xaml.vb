@@ -49,7 +49,7 @@ Partial Public Class MainWindow
                     .AnimateShow = False,
                     .EnablePasswordPreview = False,
                     .ShouldHideUsername = True,
-                    .NegativeButtonVisibility = CType(255, Visibility),
+                    .NegativeButtonVisibility = Visibility.Visible,
                     .PasswordWatermark = "Passwort"
                 }
                 Dim Result As LoginDialogData
@@ -155,7 +155,7 @@ Partial Public Class MainWindow
             .AnimateShow = False,
             .EnablePasswordPreview = False,
             .ShouldHideUsername = True,
-            .NegativeButtonVisibility = CType(255, Visibility),
+            .NegativeButtonVisibility = Visibility.Visible,
             .PasswordWatermark = "Passwort"
         }
         Dim Result As LoginDialogData

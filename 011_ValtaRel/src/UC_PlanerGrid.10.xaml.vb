@@ -77,7 +77,7 @@ Partial Public Class UC_PlanerGrid
                 .AnimateHide = False,
                 .AnimateShow = False,
                 .DefaultText = Now.Date.ToShortDateString(),
-                .NegativeButtonVisibility = CType(255, Visibility)
+                .NegativeButtonVisibility = Visibility.Visible
             }
 
             Dim result As String = Await DialogManager.ShowInputAsync(MainWindow_Global, "Tag wählen",

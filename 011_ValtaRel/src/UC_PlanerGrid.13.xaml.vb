@@ -25,7 +25,7 @@ Partial Public Class UC_PlanerGrid
             .NegativeButtonText = "Abbrechen",
             .AnimateHide = False, .AnimateShow = False,
             .DefaultText = "31.12." & lngYear,
-            .NegativeButtonVisibility = CType(255, Visibility)}
+            .NegativeButtonVisibility = Visibility.Visible}
 
         Dim AbrechungsDatum As String
 

@@ -218,7 +218,7 @@ Public Class UC_Preishistorie
                   .AnimateHide = False,
                   .AnimateShow = False,
                   .DefaultText = dblZuschlag,
-                  .NegativeButtonVisibility = CType(255, Visibility)
+                  .NegativeButtonVisibility = Visibility.Visible
               }
         NewInputVal = Await DialogManager.ShowInputAsync(MainWindow_Global, "Preis anpassen", "Bitte tragen Sie hier den neuen €-Preis ein.", settings:=controller)
 
@@ -245,7 +245,7 @@ Public Class UC_Preishistorie
                   .AnimateHide = False,
                   .AnimateShow = False,
                   .DefaultText = utcNow,
-                  .NegativeButtonVisibility = CType(255, Visibility)
+                  .NegativeButtonVisibility = Visibility.Visible
               }
         NewInputVal = Await DialogManager.ShowInputAsync(MainWindow_Global, "Gültigkeit anpassen", "Bitte tragen Sie hier die neue Gültigkeit ein.", settings:=controller)
 
@@ -267,7 +267,7 @@ Public Class UC_Preishistorie
                  .AnimateHide = False,
                  .AnimateShow = False,
                  .DefaultText = dblActPreis,
-                 .NegativeButtonVisibility = CType(255, Visibility)
+                 .NegativeButtonVisibility = Visibility.Visible
         }
         ' Strips the space appended in CheckDDB, so the title reads e.g. "(Intern)".
         NewInputVal = Await DialogManager.ShowInputAsync(MainWindow_Global, "Neuen Preis hinzufügen (" _
@@ -290,7 +290,7 @@ Public Class UC_Preishistorie
                   .AnimateHide = False,
                   .AnimateShow = False,
                   .DefaultText = utcNow,
-                  .NegativeButtonVisibility = CType(255, Visibility)
+                  .NegativeButtonVisibility = Visibility.Visible
               }
         NewInputVal = Await DialogManager.ShowInputAsync(MainWindow_Global, "Gültigkeit setzen", "Bitte tragen Sie hier ein, ab wann der neue Preis Gültigkeit sein soll.", settings:=controller)
         If NewInputVal = Nothing Then Exit Sub

@@ -27,7 +27,7 @@ Partial Public Class clsDynamicAdminFunctions
         Dim Nutzername = Await DialogManager.ShowInputAsync(Mod_Funktionen.MainWindow_Global, "Personalstammdaten in tblUser übertragen", "Tragen Sie die PersNr der Person ein, die in die tblUser übertagen werden soll." + vbNewLine +
                                                                     "Tragen Sie eine 0 ein, wenn alle Personen übertragen werden sollen.",
                                                                     New LoginDialogSettings With {.AffirmativeButtonText = "Übertragen", .NegativeButtonText = "Abbrechen",
-                                                                    .AnimateHide = False, .AnimateShow = False, .DefaultText = 0, .NegativeButtonVisibility = CType(255, Visibility)})
+                                                                    .AnimateHide = False, .AnimateShow = False, .DefaultText = 0, .NegativeButtonVisibility = Visibility.Visible})
 
         ' In VB, comparing a string to Nothing is also true for "", so an empty input aborts just
         ' like Cancel.

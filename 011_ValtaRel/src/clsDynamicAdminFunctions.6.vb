@@ -203,7 +203,7 @@ Partial Public Class clsDynamicAdminFunctions
                 strPWCDownloadPath = lstParameter(0)
             End If
 
-            Dim settings As New LoginDialogSettings With {.AffirmativeButtonText = "Speichern", .NegativeButtonText = "Abbrechen", .AnimateHide = False, .AnimateShow = False, .DefaultText = strPWCDownloadPath, .NegativeButtonVisibility = CType(255, Visibility)}
+            Dim settings As New LoginDialogSettings With {.AffirmativeButtonText = "Speichern", .NegativeButtonText = "Abbrechen", .AnimateHide = False, .AnimateShow = False, .DefaultText = strPWCDownloadPath, .NegativeButtonVisibility = Visibility.Visible}
             Dim strpfad As String = Await MahApps.Metro.Controls.Dialogs.DialogManager.ShowInputAsync(Mod_Funktionen.MainWindow_Global, "PWC-Downloadpfad hinterlegen", "Tragen Sie hier den PWC-Downloadpfad ein, von dem die Daten in das Backend kopiert werden sollen.", settings)
 
             ' ShowInputAsync returns Nothing on cancel. In VB, = Nothing is true for both Nothing
