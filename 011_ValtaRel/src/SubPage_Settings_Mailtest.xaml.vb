@@ -508,7 +508,7 @@ Public Class SubPage_Settings_Mailtest
         .AnimateHide = False,
         .AnimateShow = False,
         .DefaultText = Me.TestEmpfaenger,
-        .NegativeButtonVisibility = CType(255, Visibility)}
+        .NegativeButtonVisibility = Visibility.Visible}
 
         Dim EM = Await MahApps.Metro.Controls.Dialogs.DialogManager.ShowInputAsync(MainWindow_Global, "Empfänger eintragen", "Tragen Sie hier die Mailadresse ein, an die ihre Testmail versendet werden soll.", dialogset)
 

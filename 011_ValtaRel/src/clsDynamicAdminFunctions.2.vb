@@ -28,7 +28,7 @@ Partial Public Class clsDynamicAdminFunctions
                                                                           .AnimateHide = False,
                                                                           .AnimateShow = False,
                                                                           .DefaultText = "",
-                                                                          .NegativeButtonVisibility = CType(255, System.Windows.Visibility)}
+                                                                          .NegativeButtonVisibility = System.Windows.Visibility.Visible}
 
         Dim Invalid As String = Await DialogManager.ShowInputAsync(Mod_Funktionen.MainWindow_Global, "Personalnummer eintragen", "Tragen Sie die Personalnummer ein, welche Sie nachrechnen lassen möchten." & vbNewLine &
                                                                    "Sie können das Feld leer lassen, wenn alle Personen nachgerechnet werden sollen.", dateSettings)
@@ -50,7 +50,7 @@ Partial Public Class clsDynamicAdminFunctions
                                                                           .AnimateHide = False,
                                                                           .AnimateShow = False,
                                                                           .DefaultText = "01.01." & lngActYear,
-                                                                          .NegativeButtonVisibility = CType(255, System.Windows.Visibility)}
+                                                                          .NegativeButtonVisibility = System.Windows.Visibility.Visible}
 
 
         wert = Await DialogManager.ShowInputAsync(Mod_Funktionen.MainWindow_Global, "Von-Datum", "Tragen Sie das Datum ein, ab dem nachgerechnet werden soll.", dateSettings)
@@ -79,7 +79,7 @@ Partial Public Class clsDynamicAdminFunctions
                                                                           .AnimateHide = False,
                                                                           .AnimateShow = False,
                                                                           .DefaultText = "31.12." & lngActYear,
-                                                                          .NegativeButtonVisibility = CType(255, System.Windows.Visibility)}
+                                                                          .NegativeButtonVisibility = System.Windows.Visibility.Visible}
 
 
         wert = Await DialogManager.ShowInputAsync(Mod_Funktionen.MainWindow_Global, "Bis-Datum", "Tragen Sie das Datum ein, bis wann nachgerechnet werden soll.", dateSettings)
@@ -105,7 +105,7 @@ Partial Public Class clsDynamicAdminFunctions
                                                                           .AnimateHide = False,
                                                                           .AnimateShow = False,
                                                                           .DefaultText = lngActClientID,
-                                                                          .NegativeButtonVisibility = CType(255, System.Windows.Visibility)}
+                                                                          .NegativeButtonVisibility = System.Windows.Visibility.Visible}
 
         Dim kz As String = Await DialogManager.ShowInputAsync(Mod_Funktionen.MainWindow_Global, "Kennzeichen eintragen", "Tragen Sie das Kennzeichen des Fahrzeugs ein, welches Sie nachrechnen lassen möchten." & vbNewLine &
                                                                    "Sie können das Feld leer lassen, wenn alle Fahrzeuge nachgerechnet werden sollen.", dateSettings)
