@@ -148,7 +148,7 @@ Module Mod_Save
                                 WHERE [" & TableIDField & "] = " & ActID & ""
                                 Dim OldValue As String = GetSingleStringFromSQL(strSQL, Conn_SQL, 0)
                                 Dim ColumnID As Long = dicBUcolumns.Values(i)
-                                Dim InsertHistoryDic = New Dictionary(Of String, String) From {{"ColumnID", ColumnID}, {"DS_PKID", ActID}, {"OldValue", "'" & Replace(OldValue, "'", "''") & "'"}, {"UserID", lngActUserID}, {"Timestamp", "'" & Now & "'"}}
+                                Dim InsertHistoryDic = New Dictionary(Of String, String) From {{"ColumnID", ColumnID}, {"DS_PKID", ActID}, {"OldValue", "'" & Replace(OldValue, "'", "''") & "'"}, {"UserID", lngActUserID}, {"Timestamp", "'" & FormatDateToSQLDateTime(Now) & "'"}}
                                 InsertInto("tblUpdateHistory", InsertHistoryDic, Conn_SQL)
                             Next
                         End If
