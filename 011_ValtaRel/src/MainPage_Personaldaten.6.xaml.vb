@@ -12,7 +12,7 @@ Partial Public Class MainPage_Personaldaten
     ''' <summary>
     ''' Async Sub with no Await, so every query below runs on the UI thread. Series are cleared
     ''' first so that a failed load leaves an empty chart instead of the previous data. Any
-    ''' exception ends the method silently.
+    ''' exception ends the method and is shown in the status info.
     ''' </summary>
     Async Sub SetAltersentwicklung()
         Chart.Series.Clear()
@@ -129,6 +129,7 @@ Partial Public Class MainPage_Personaldaten
             End Using
 
         Catch ex As Exception
+            ShowStatusInfo("Altersentwicklung konnte nicht geladen werden: " & ex.Message, "Red", 1, False)
         End Try
     End Sub
 
