@@ -281,6 +281,7 @@ Partial Public Class MainPage_Prueftermine
 
                         Else
                             uc_CurMonthTitle.Text = uc_CurMonthTitle.Text & " (" & intTerminzaehler & ")"
+                            expCurMonthExpander.Header = SetExpHeader(uc_CurMonthTitle.Text, boolCurMonthWarnung)
                         End If
                         strLastMon = ""
                     End If
