@@ -167,6 +167,7 @@ Public Class MainPage_Spezialitäten
 
         strSQL = "SELECT PrüfJahr
         FROM vw_Prüftermine
+        WHERE ClientID=@ClientID AND FZGelöscht=@IsDeleted
         GROUP BY PrüfJahr
         HAVING (NOT (PrüfJahr IS NULL))
         ORDER BY PrüfJahr"
