@@ -573,7 +573,7 @@ Public Class SubPage_Ersatzteile
     End Sub
 
     ''' <summary>
-    ''' If anything was saved, the page data is refreshed before the lock screen is released.
+    ''' If anything was saved or deleted, the page data is refreshed before the lock screen is released.
     ''' </summary>
     Private Sub Abort(sender As Object, e As RoutedEventArgs)
 
@@ -950,6 +950,7 @@ Public Class SubPage_Ersatzteile
                 LoadTreeView()
 
                 ShowStatusInfo("Datensatz gelöscht", "Green", 1, False)
+                boolChangeData = True
 
             Case False
 
