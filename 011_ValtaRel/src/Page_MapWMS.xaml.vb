@@ -115,8 +115,10 @@ Partial Public Class Page_MapWMS
             End If
 
 
+            Dim strOldWMSTitle As String = strWMSTitle
+            If Not IsNothing(WMSSender) AndAlso Len(WMSSender.tag & Nothing) > 0 Then strOldWMSTitle = Split(WMSSender.tag, "|")(0)
             Call ExecuteSQLString("DELETE FROM tblFieldValue
-            WHERE (ClientID = " & lngActClientID & ") AND ([Group] = N'WMS-Server') AND (secondFieldValue = N'" & Replace(strWMSTitle, "'", "''") & "')", conSystem, )
+            WHERE (ClientID = " & lngActClientID & ") AND ([Group] = N'WMS-Server') AND (secondFieldValue = N'" & Replace(strOldWMSTitle, "'", "''") & "')", conSystem, )
 
             Dim insertValuesDetail As New Dictionary(Of String, String)
             insertValuesDetail.Add("FieldValue", "'" & Replace(strWMSUrl, "'", "''") & "'")
@@ -141,20 +143,20 @@ nix:
 
         Using conSystem As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
             Call ExecuteSQLString("DELETE FROM tblFieldValue
-            WHERE tblFieldValue.ClientID = " & lngActClientID & " AND tblFieldValue.secondFieldValue ='" & Replace(UC_Title.Content.children(0).text, "'", "''") & "' AND tblFieldValue.[Group] ='WMS-Server'", conSystem)
+            WHERE tblFieldValue.ClientID = " & lngActClientID & " AND tblFieldValue.secondFieldValue ='" & Replace(Split(WMSSender.tag, "|")(0), "'", "''") & "' AND tblFieldValue.[Group] ='WMS-Server'", conSystem)
 
         End Using
         Dim myUC_Map As UC_Map
         myUC_Map = DicMainPages(lngActDBObjectID).getUC_Map
 
         For i As Integer = 0 To myUC_Map.lstCheckedOwnWMS.Count - 1
-            If Split(myUC_Map.lstCheckedOwnWMS.Item(i).Tag, "|")(0) = UC_Title.Content.children(0).text Then
+            If Split(myUC_Map.lstCheckedOwnWMS.Item(i).Tag, "|")(0) = Split(WMSSender.tag, "|")(0) Then
                 myUC_Map.lstCheckedOwnWMS.RemoveAt(i)
                 Exit For
             End If
         Next
         For i As Integer = 0 To myUC_Map.myMapView.Map.OperationalLayers.Count - 1
-            If CType(myUC_Map.myMapView.Map.OperationalLayers.Item(i), WmsLayer).Source.AbsoluteUri = UC_URL.Content.children(0).text Then
+            If CType(myUC_Map.myMapView.Map.OperationalLayers.Item(i), WmsLayer).Source.AbsoluteUri = Split(WMSSender.tag, "|")(1) Then
                 myUC_Map.myMapView.Map.OperationalLayers.Remove(myUC_Map.myMapView.Map.OperationalLayers.Item(i))
                 Exit For
             End If

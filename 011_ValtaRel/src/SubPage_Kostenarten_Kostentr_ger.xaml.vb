@@ -12,6 +12,7 @@ Class SubPage_Kostenarten_Kostenträger
     Dim TimerSearchFlexiFields As New System.Windows.Threading.DispatcherTimer
     Dim TimerSetData As New System.Windows.Threading.DispatcherTimer With {.Tag = "Start"}
     Dim boolRefresh As Boolean
+    Private boolLoading As Boolean
     ''' <summary>
     ''' Field initializers run when the page is constructed, so DicSubPages must already contain
     ''' lngActDBObjectID by then or construction fails.
@@ -58,11 +59,14 @@ Class SubPage_Kostenarten_Kostenträger
     ''' </summary>
     Private Sub LoadElements()
         'Kostenträger aus sql ziehen
+        If boolLoading Then Exit Sub
         If boolRefresh = False Then
             Exit Sub
         Else
             boolRefresh = False
         End If
+        boolLoading = True
+        Try
         SP_Elements.Children.Clear()
         'sql-string
         Dim strSQL As String = "SELECT *
@@ -148,6 +152,10 @@ Class SubPage_Kostenarten_Kostenträger
         End If
         'refresh anzahl
         TeBloAnzahl.Text = "Anzahl: " & SP_Elements.Children.Count
+        Finally
+            boolLoading = False
+        End Try
+        If boolRefresh Then LoadElements()
     End Sub
 #End Region
 
@@ -196,7 +204,7 @@ Class SubPage_Kostenarten_Kostenträger
     End Sub
 
     Private Async Sub SaveData()
-        If IsNothing(UC_Kostenträger.Content.children(0).Text) Then
+        If String.IsNullOrEmpty(UC_Kostenträger.Content.children(0).Text) Then
             Await ShowMessageBox(CurrentWindow, "Speichern nicht möglich", "Es wurden nicht alle Pflichtfelder ausgefüllt.", "Ok", "", "", "", 0)
         ElseIf UC_Timeout.Content.children(0).value <> 0 AndAlso UC_Timeout.Content.children(0).value < 120 Then
             Await ShowMessageBox(CurrentWindow, "Speichern nicht möglich", "Der Timeout muss mindestens 120 Sekunden betragen.", "Ok", "", "", "", 0)
@@ -271,17 +279,18 @@ Class SubPage_Kostenarten_Kostenträger
         Using SQLConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             Dim strSQL As String = "SELECT *
             FROM tblKostenträger
-            WHERE ClientID=@ClientID AND [Year]=@Year
+            WHERE ClientID=@ClientID AND [Year]=@Year AND KtrID=@KtrID
             ORDER BY Kostenträger"
             Using SQLCmd As New SqlClient.SqlCommand(strSQL, SQLConn)
                 SQLCmd.Parameters.Add("@Year", SqlDbType.Int).Value = lngActYear
                 SQLCmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
+                SQLCmd.Parameters.AddWithValue("@KtrID", DirectCast(DirectCast(sender, FrameworkElement).Tag, List(Of String))(0))
                 Using SQLRead As SqlClient.SqlDataReader = SQLCmd.ExecuteReader
                     While SQLRead.Read()
                         UC_ID.Content.children(0).text = SQLRead.Item("KtrID")
                         UC_Kostenträger.Content.children(0).text = SQLRead.Item("Kostenträger")
                         UC_Kostenträgerdetails.Content.children(0).text = Nz(SQLRead.Item("Kostenträgerdetail"), "")
-                        UC_Budget.Content.children(0).text = SQLRead.Item("Budget")
+                        UC_Budget.Content.children(0).text = Nz(SQLRead.Item("Budget"), "")
                     End While
                 End Using
             End Using

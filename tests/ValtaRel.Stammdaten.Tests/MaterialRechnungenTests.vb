@@ -61,6 +61,11 @@ Public Class MaterialRechnungenTests
             Aufruf(Zugaenge, "BtnSaveChanges_Click", Nothing, Nothing)
             Aufruf(Maske, "SetMateriallager")
             Assert.Equal("15 kg", CType(Maske.SP_Materiallager.Children(0), UC_ElementAssigned).UC_SubTitleRight)
+
+            ' a movement of 0 on the Zu/Abgänge tab: the plain amount and unit
+            Wert("INSERT INTO tblLager (ClientID, LagerArtID, Material, Datum, Menge) VALUES (@C, @L, N'Streusalz', DATEFROMPARTS(@J, 1, 25), 0)", conn, "@C", Mandant, "@L", LagerID, "@J", Jahr)
+            Aufruf(Maske, "SetMaterialZugänge")
+            Assert.Contains("0 kg", Maske.SP_MaterialZugänge.Children.OfType(Of UC_ElementAssigned).Select(Function(z) z.UC_SubTitle))
         End Using
     End Sub
 
@@ -83,6 +88,29 @@ Public Class MaterialRechnungenTests
             Return UC
         End Using
     End Function
+
+    <Fact>
+    Public Sub Neues_Material_mit_eigenem_Jahresfeld_wird_gespeichert()
+        ' the form's own Year field: its value is saved, not dropped with the whole record
+        Using conn = Verbinden(Db)
+            Dim ID As Long = SaveData("tblMaterial", "TBID", 0, True, False, 12, New List(Of Object) From {Textfeld(7001, "Material", "Splitt"), Textfeld(7004, "Year", CStr(Jahr - 1))},
+                                      "Material", 9, 21, False, False, conn, True)
+            Assert.NotEqual(0L, ID)
+            Assert.Equal({"Splitt", CStr(Jahr - 1), CStr(Mandant)}, {CStr(Wert("SELECT Material FROM tblMaterial WHERE TBID = @ID", conn, "@ID", ID)),
+                CStr(Wert("SELECT [Year] FROM tblMaterial WHERE TBID = @ID", conn, "@ID", ID)), CStr(Wert("SELECT ClientID FROM tblMaterial WHERE TBID = @ID", conn, "@ID", ID))})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Aenderung_mit_geleertem_Datum_speichert_nichts_halb()
+        ' a changed text and an emptied date: the save is refused as a whole, not half written and reported as done
+        Using conn = Verbinden(Db)
+            Dim ID As Long = SaveData("tblRechnungen", "RechnID", 0, True, False, 5, New List(Of Object) From {Textfeld(8001, "Artikel", "Bretter")}, "Kreditorenrechnungen", 34, 104, False, False, conn, True)
+            Dim Felder As New List(Of Object) From {Textfeld(8001, "Artikel", "Balken"), Feld(8004, "Datum", New UC_DatePicker, New DatePicker, "8")}
+            Assert.Equal(0L, SaveData("tblRechnungen", "RechnID", ID, False, False, 5, Felder, "Kreditorenrechnungen", 34, 104, False, False, conn, True))
+            Assert.Equal("Bretter", CStr(Wert("SELECT Artikel FROM tblRechnungen WHERE RechnID = @ID", conn, "@ID", ID)))
+        End Using
+    End Sub
 
     <Fact>
     Public Sub Kreditorenrechnung_speichern_und_loeschen()
