@@ -168,6 +168,7 @@ Module Mod_Save
                         "LastClientID|" & lngActClientID & vbNullString,
                         "Timestamp|" & Now & vbNullString}
                 For i = 0 To lstAddValues.Count - 1
+                    ' A form field whose column also appears in this list keeps the form value.
                     If dicValues.ContainsKey(Split(lstAddValues(i), "|")(0)) Then Continue For
                     strColumnname = "SELECT COLUMN_NAME, DATA_TYPE
                     FROM INFORMATION_SCHEMA.COLUMNS
@@ -188,8 +189,6 @@ Module Mod_Save
                                         dicValues.Add(Split(lstAddValues(i), "|")(0), "'" & Split(lstAddValues(i), "|")(1) & "'")
                                     End If
                                 Else
-                                    ' A form field whose column also appears in this list keeps
-                                    ' the form value.
                                     dicValues.Add(Split(lstAddValues(i), "|")(0), Split(lstAddValues(i), "|")(1))
                                 End If
                             End While
