@@ -143,7 +143,6 @@ Public Class UC_FlexiMini
         Else
             DGMain.HeadersVisibility = DataGridHeadersVisibility.Column
         End If
-        Dim TotalOrderNet As Long
         Dim RowGrid As Integer = 0
         Try
             ''FillClass(ProzessklasseID) Diese Function füllt die Information in clsFlexiSettings (Class)
@@ -263,7 +262,7 @@ Public Class UC_FlexiMini
         If IsNothing(MTI) = False Then
             ' Everything from the first "(" onwards is cut from the title before the new count is
             ' appended, so repeated builds do not stack suffixes.
-            MTI.Header.uc_title = Trim(Split(MTI.Header.uc_title, "(")(0)) & " (" & cyneren.base.Functions.GetThousandsPoints(TotalOrderNet, False) & ")"
+            MTI.Header.uc_title = Trim(Split(MTI.Header.uc_title, "(")(0)) & " (" & cyneren.base.Functions.GetThousandsPoints(lngMainCounter, False) & ")"
         End If
 
         ' lngMainCounter is reset in Clear and only set after a successful load, so a failed load
@@ -537,9 +536,9 @@ Public Class UC_FlexiMini
         End If
 
 
-        ' The current sort is taken over from the shown view. This needs ItemsSource to be a
-        ' DataView, and every path that sets it here assigns one.
-        Dim newView As New DataView() With {.Table = DT, .Sort = DirectCast(DGMain.ItemsSource, DataView).Sort}
+        ' The current sort is taken over from the shown view. If ItemsSource is not a DataView,
+        ' no sort is taken over.
+        Dim newView As New DataView() With {.Table = DT, .Sort = If(TypeOf DGMain.ItemsSource Is DataView, DirectCast(DGMain.ItemsSource, DataView).Sort, "")}
 
         Dim strFilter As String
         Try
@@ -632,7 +631,7 @@ Public Class UC_FlexiMini
                             ' The average divides by the rows currently shown, ignores the unit
                             ' and appends the ChrW(&H2300) marker. For example, a sum of 10 over 4
                             ' shown rows gives "2.5".
-                            TargetValue = Math.Round(Value / DGMain.Items.Count, 2, MidpointRounding.AwayFromZero) & " " & ChrW(&H2300)
+                            TargetValue = If(DGMain.Items.Count > 0, Math.Round(Value / DGMain.Items.Count, 2, MidpointRounding.AwayFromZero), 0) & " " & ChrW(&H2300)
                         Case Else
                             TargetValue = Math.Round(Value, 2, MidpointRounding.AwayFromZero) & " " & Unit
 
