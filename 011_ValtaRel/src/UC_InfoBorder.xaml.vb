@@ -99,7 +99,9 @@ Partial Public Class UC_InfoBorder
         myAnimation.Duration = New Duration(TimeSpan.FromSeconds(0.15))
         myAnimation.AutoReverse = False
         myAnimation.From = UC_MouseOverColor
-        myAnimation.To = UC_ColorShema_Value.Color
+        Dim leaveColor As Color = UC_ColorShema_Value.Color
+        leaveColor.A = CByte(leaveColor.A * UC_ColorShema_Value.Opacity)
+        myAnimation.To = leaveColor
 
         ' Animate a property on a brush.
         AniBrush2.BeginAnimation(SolidColorBrush.ColorProperty, myAnimation)
