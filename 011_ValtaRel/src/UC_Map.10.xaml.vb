@@ -91,7 +91,7 @@ Partial Public Class UC_Map
                 Dim tolerance = 100.0
                 Dim results = Await myMapView.IdentifyGraphicsOverlaysAsync(screenPoint, tolerance, False, 10)
 
-                Dim totalGraphicCount As Integer
+                Dim totalGraphicCount As Integer = 0
                 ' This counts overlays that have at least one hit near the point, not single
                 ' graphics.
                 For Each result As Esri.ArcGISRuntime.Data.IdentifyGraphicsOverlayResult In results
@@ -108,8 +108,7 @@ Partial Public Class UC_Map
                     ' When overlays overlap, the search runs from the highest index down. Only the
                     ' graphic whose overlay index matches the first hit found stays visible.
                     For result1 As Integer = myMapView.GraphicsOverlays.Count - 1 To 0 Step -1
-                        If result1 >= results.Count Then Continue For
-                        Dim overlayResult = results(result1)
+                        Dim overlayResult = results.FirstOrDefault(Function(r) r IsNot Nothing AndAlso r.GraphicsOverlay Is myMapView.GraphicsOverlays(result1))
                         If overlayResult Is Nothing OrElse overlayResult.Graphics Is Nothing Then Continue For
                         If overlayResult.Graphics.Count > 0 Then
                             maxGraphicCountOverlayIndex = result1
@@ -230,6 +229,10 @@ Partial Public Class UC_Map
             ' A value of -1 stops the result flyout from showing.
             selection = -1
         Finally
+            If boolDontMakeView Then
+                DicMainPages(lngActDBObjectID).MainPagePropertys.boolDontAllowSelectionChange = False
+                boolDontMakeView = False
+            End If
             If Not boolUseSketchEditor AndAlso myMapView.SketchEditor.IsEnabled Then
                 myMapView.SketchEditor.Stop()
                 If myMapView.SketchEditor.CancelCommand IsNot Nothing AndAlso myMapView.SketchEditor.CancelCommand.CanExecute(Nothing) Then
