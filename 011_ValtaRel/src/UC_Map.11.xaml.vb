@@ -51,7 +51,7 @@ Partial Public Class UC_Map
 
         Await Me.myMapView.SetViewpointGeometryAsync(envlope3, 25)
 
-        Me.myMapView.SetViewpointScaleAsync(Scale)
+        Await Me.myMapView.SetViewpointScaleAsync(Scale)
 
         Me.SetGrenze = False
 
@@ -172,7 +172,8 @@ Partial Public Class UC_Map
 
                         ' A cut line takes only two points. A third point shows the notice and
                         ' discards the whole sketch.
-                        If Me.strCreationMode = "Cut_Line" AndAlso (CType(Me.myMapView.SketchEditor.Geometry, Multipart)).Parts(0).PointCount > 2 Then
+                        Dim SketchPunkte As IReadOnlyList(Of MapPoint) = If(TypeOf Me.myMapView.SketchEditor.Geometry Is Multipoint, CType(Me.myMapView.SketchEditor.Geometry, Multipoint).Points, CType(Me.myMapView.SketchEditor.Geometry, Multipart).Parts(0).Points)
+                        If Me.strCreationMode = "Cut_Line" AndAlso SketchPunkte.Count > 2 Then
 
                             Await ShowMessageBox(CurrentWindow, "Hinweis", "Es können während dem Schneiden nur 2 Punkte gewählt werden.", "Ok", "", "", "", 0)
 
@@ -181,9 +182,9 @@ Partial Public Class UC_Map
 
                         Else
 
-                            For P As Integer = 0 To (CType(Me.myMapView.SketchEditor.Geometry, Multipart)).Parts(0).PointCount - 1
+                            For P As Integer = 0 To SketchPunkte.Count - 1
 
-                                Dim Pkt_1 = GeometryEngine.Project(CType(Me.myMapView.SketchEditor.Geometry, Multipart).Parts(0).Points(P), SpatialReferences.Wgs84)
+                                Dim Pkt_1 = GeometryEngine.Project(SketchPunkte(P), SpatialReferences.Wgs84)
                                 S_String &= Replace(CType(Pkt_1, MapPoint).X, ",", ".") & "," & Replace(CType(Pkt_1, MapPoint).Y, ",", ".") & " "
 
                             Next
