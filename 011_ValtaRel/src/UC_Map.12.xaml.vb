@@ -159,8 +159,9 @@ Partial Public Class UC_Map
                             Try
                                 ' Each dictionary entry is "|"-separated: index 0 is Laenge, 1 is
                                 ' Breite, 4 is the GPS string and 5 is the marker type.
-                                Dim strValues() As String = DicKatasterGeoDaten(lngFlexiColumn).Split("|"c)
+                                Dim strValues() As String = Nothing
                                 If DicKatasterGeoDaten.ContainsKey(lngFlexiColumn) Then
+                                    strValues = DicKatasterGeoDaten(lngFlexiColumn).Split("|"c)
                                     strLaenge = strValues(0)
                                     strBreite = strValues(1)
                                     strGPSString = strValues(4)
@@ -170,6 +171,10 @@ Partial Public Class UC_Map
                                         strGPSString = ""
                                     End If
                                     bytPictureID = CType(strValues(5), Byte)
+                                Else
+                                    strLaenge = ""
+                                    strBreite = ""
+                                    strGPSString = ""
                                 End If
                                 boolDetails = True
                                 ' With no point coordinates but a GPS string, the object is drawn
@@ -374,9 +379,13 @@ Partial Public Class UC_Map
                                 If lngActEinsatzID <> lngLastEinsatzID Then
                                     MainPage.AddMultiEinsatz(lngLastEinsatzID)
                                     GraphicsOverlay.Id = OverlayID & lngLastEinsatzID
-                                    ' Finished operation overlays are added here to the 2D map
-                                    ' view.
-                                    myMapView.GraphicsOverlays.Add(GraphicsOverlay)
+                                    ' Finished operation overlays are added here to the view
+                                    ' that is active.
+                                    If bool3D Then
+                                        MySceneView.GraphicsOverlays.Add(GraphicsOverlay)
+                                    Else
+                                        myMapView.GraphicsOverlays.Add(GraphicsOverlay)
+                                    End If
                                     GraphicsOverlay = New GraphicsOverlay       'Zunächst neues Overlay machen sobald eine neue Einsatz-ID rein kommt
                                 End If
                                 CreateMarker(MarkerID, strLaenge, strBreite, strGPSString, Nothing, bytPictureID, ColorEP.ToString, bytColor, False, GraphicsOverlay, boolDetails, False, "", lngJahr, "", 1)
@@ -428,6 +437,7 @@ Partial Public Class UC_Map
                                     Using MyReader = MyCommand.ExecuteReader
                                         While MyReader.Read
                                             Dim boolOK As Boolean = False
+                                            objGeography = Nothing
                                             Dim SchadenID As Long = MyReader("TeleGPSID")
                                             Dim strY As String = Nz(MyReader("Y"), 0)
                                             Dim strX As String = Nz(MyReader("X"), 0)
@@ -510,6 +520,7 @@ Partial Public Class UC_Map
                                     While myread.Read
                                         Dim ID As Long = myread.GetValue(2)
                                         Dim boolSet As Boolean = False
+                                        objGeography = Nothing
                                         strObjektArt = "red"
                                         ' The columns are read by position (0 X, 1 Y, 2
                                         ' AuftragsErinnID, 3 Status, 4 Geography), so the SELECT
@@ -646,8 +657,11 @@ Partial Public Class UC_Map
                         Using myCon = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
                             WriteInFlexiFilterIDUser("TelePOIID", DG, myCon, True)
                             strSQL = "SELECT tblTelePOI.TelePOIID, tblTelePOI.POIName, tblTelePOI.POITypID, tblTelePOI.POIGeography, tblTelePOI.POIGeographyArea
-                            FROM tblTelePOI INNER JOIN tmptblFlexiFilterIDUser ON tblTelePOI.TelePOIID = tmptblFlexiFilterIDUser.FlexiFilterPK"
+                            FROM tblTelePOI INNER JOIN tmptblFlexiFilterIDUser ON tblTelePOI.TelePOIID = tmptblFlexiFilterIDUser.FlexiFilterPK
+                            WHERE (tmptblFlexiFilterIDUser.UserID = @UserID AND tmptblFlexiFilterIDUser.FlexiFilterModul = @Modulname)"
                             Using mycom As New SqlCommand(strSQL, myCon)
+                                mycom.Parameters.AddWithValue("@UserID", lngActUserID)
+                                mycom.Parameters.AddWithValue("@Modulname", strActModul)
                                 Using myread As SqlDataReader = mycom.ExecuteReader
                                     While myread.Read
                                         strObjektArt = "red"
