@@ -250,6 +250,7 @@ Partial Public Class UC_Map
             End If
         Catch ex As Exception
             ' Any error not caught inside a branch is shown here.
+            SetUCMap_Loading(False)
             MsgBox(ex.Message)
         End Try
 
