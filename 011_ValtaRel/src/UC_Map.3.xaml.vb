@@ -1,4 +1,5 @@
 Imports System.Drawing
+Imports System.Globalization
 Imports Esri.ArcGISRuntime.Geometry
 Imports Esri.ArcGISRuntime.Symbology
 Imports Esri.ArcGISRuntime.UI
@@ -107,9 +108,9 @@ Partial Public Class UC_Map
                     ' MarkerArt is a Byte, so this string case label is converted to a number
                     ' before comparison.
                     Case "10"
-                        ' The strings are converted to Double using the current culture; swapping
-                        ' "." for "," makes "7.5" read as 7,5 under a decimal-comma culture.
-                        Dim myPoint As New MapPoint(Replace(X, ".", ","), Replace(Y, ".", ","), SpatialReferences.Wgs84)
+                        ' The strings are read with a dot as decimal separator, whatever the current
+                        ' culture; a comma is read as a dot, so "7.5" and "7,5" both give 7.5.
+                        Dim myPoint As New MapPoint(Double.Parse(Replace(X, ",", "."), CultureInfo.InvariantCulture), Double.Parse(Replace(Y, ",", "."), CultureInfo.InvariantCulture), SpatialReferences.Wgs84)
                         ' A zero X or Y is treated as missing, and nothing is drawn.
                         If myPoint.X = 0 Or myPoint.Y = 0 Then Exit Sub
 
@@ -121,7 +122,7 @@ Partial Public Class UC_Map
                         myListOfGraphics.Add(myGraphic)
 
                     Case "1"
-                        Dim myPoint As New MapPoint(Replace(X, ".", ","), Replace(Y, ".", ","), SpatialReferences.Wgs84)
+                        Dim myPoint As New MapPoint(Double.Parse(Replace(X, ",", "."), CultureInfo.InvariantCulture), Double.Parse(Replace(Y, ",", "."), CultureInfo.InvariantCulture), SpatialReferences.Wgs84)
                         If myPoint.X = 0 Or myPoint.Y = 0 Then Exit Sub
 
                         Dim mySymbol As New SimpleMarkerSymbol(SimpleMarkerSymbolStyle.Circle, GetDrawingColor(MarkerColor), MarkerSize)
