@@ -71,7 +71,6 @@ Partial Public Class UC_Map
                             spIcon = New StackPanel With {.Orientation = Orientation.Horizontal}
                             chkOwnPOI = New CheckBox With {.Tag = SQLReader.GetValue(2), .Margin = New Thickness(0, 0, 5, 0), .VerticalAlignment = VerticalAlignment.Center}
                             AddHandler chkOwnPOI.Click, AddressOf chkOwnPOI_Click
-                            AddHandler MI_OwnPOI.Click, AddressOf chkOwnPOI_Click
 
                             Dim spIconMap As StackPanel, chkOwnPOI_Map As CheckBox
                             If bolMap = True Then
@@ -93,7 +92,7 @@ Partial Public Class UC_Map
                             ' Column 0 is Max(MarkerColor) across the group, so mixed colours
                             ' resolve to the greatest string, for example "#FF0000" over
                             ' "#00FF00". An empty value falls back to grey.
-                            Dim strColor As String = CStr(SQLReader.GetValue(0))
+                            Dim strColor As String = If(SQLReader.IsDBNull(0), "", CStr(SQLReader.GetValue(0)))
                             If Len(strColor) = 0 Then strColor = "#808080"
 
                             Dim brdAssetMarker As New Border, brdAssetMarker_Map As New Border
@@ -398,7 +397,7 @@ Partial Public Class UC_Map
 
                 Using SQLReader As SqlDataReader = SQLComm.ExecuteReader
                     While SQLReader.Read
-                        Dim strGeo As String = CStr(SQLReader.Item(clsInfos.strTableField_Geostring))
+                        Dim strGeo As String = SQLReader.Item(clsInfos.strTableField_Geostring).ToString()
 
                         If GeoStringIntersectsRect(strGeo, env.XMin, env.XMax, env.YMin, env.YMax) Then
                             If lstIDs.Contains(CLng(SQLReader.Item(clsInfos.strMainIDField))) = False Then
