@@ -71,10 +71,13 @@ Partial Public Class UC_Map
 
                     Dim extent As Envelope = overlay.Extent
                     Dim center As MapPoint = extent.GetCenter()
+                    If center.SpatialReference IsNot Nothing AndAlso Not center.SpatialReference.IsGeographic Then
+                        center = CType(GeometryEngine.Project(center, SpatialReferences.Wgs84), MapPoint)
+                    End If
                     Dim projectedExtent As Envelope = extent
                     ' Width and height in degrees would be far too small for the distance rules
                     ' below. Projecting to Web Mercator gives them in metres-scale units. Only the
-                    ' size uses the projected extent; the camera still uses the original center.
+                    ' size uses the projected extent; the camera uses the center in latitude and longitude.
                     If extent.SpatialReference IsNot Nothing AndAlso extent.SpatialReference.IsGeographic Then
                         projectedExtent = CType(GeometryEngine.Project(extent, SpatialReferences.WebMercator), Envelope)
                     End If
