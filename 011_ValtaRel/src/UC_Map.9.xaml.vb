@@ -136,6 +136,7 @@ Partial Public Class UC_Map
 
 #Region "OwnPOI"
     Public Async Sub chkOwnPOI_Click(sender As Object, e As RoutedEventArgs)
+        Dim strFehler As String = ""
         Try
             Dim MainPage As UC_Map = DicMainPages.Item(lngActDBObjectID).getUC_Map
             Dim chk As System.Windows.Controls.CheckBox = sender
@@ -153,7 +154,11 @@ Partial Public Class UC_Map
             End If
 
         Catch ex As Exception
+            strFehler = ex.Message
         End Try
+        If Len(strFehler) > 0 Then
+            Dim TMessageBox = Await ShowMessageBox(CurrentWindow, "Eigene POIs", "Eigene POIs konnten nicht geladen oder angezeigt werden: " & strFehler, "Ok", "", "", "", 0)
+        End If
 
     End Sub
 
