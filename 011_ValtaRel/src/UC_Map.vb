@@ -98,7 +98,7 @@ Partial Public Class UC_Map : Inherits UserControl : Implements INotifyPropertyC
                         ShrinkPic(saveFileDialog.FileName, 95)
                         ShowStatusInfo("Kartenausschnitt gespeichert", "Green", 1, False)
 
-                        Exit Function
+                        Return True
                     Else
                         Dim img = Await myMapView.ExportImageAsync()
                         Dim wbmsource As ImageSource = Await img.ToImageSourceAsync()
@@ -127,7 +127,7 @@ Partial Public Class UC_Map : Inherits UserControl : Implements INotifyPropertyC
                         ShrinkPic(saveFileDialog.FileName, 95)
                         ShowStatusInfo("Kartenausschnitt gespeichert", "Green", 1, False)
 
-                        Exit Function
+                        Return True
 
                     End If
 
@@ -150,12 +150,13 @@ Partial Public Class UC_Map : Inherits UserControl : Implements INotifyPropertyC
                     ' temporary file stays.
                     System.IO.File.Delete(strKartenname)
 
+                    Return True
+
 
             End Select
 
         Catch ex As Exception
-            ' Every failure ends here. The caller gets False, as on every other path, since none
-            ' assigns a result.
+            ' Every failure ends here. The caller gets False, as on a cancelled save.
             MessageBox.Show(ex.ToString, "Error")
         End Try
 
