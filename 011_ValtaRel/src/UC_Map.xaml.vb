@@ -213,7 +213,7 @@ Partial Public Class UC_Map
                         Create2DMap(New Esri.ArcGISRuntime.Mapping.Map(BasemapStyle.OSMStandard), True)
 
                     Case "hybrid"
-                        Create2DMap(New Esri.ArcGISRuntime.Mapping.Map(BasemapStyle.ArcGISImageryStandard), True)
+                        Create2DMap(New Esri.ArcGISRuntime.Mapping.Map(BasemapStyle.ArcGISImagery), True)
 
                     Case "darkgray"
                         Create2DMap(New Esri.ArcGISRuntime.Mapping.Map(BasemapStyle.ArcGISDarkGray), True)
