@@ -61,9 +61,8 @@ Partial Public Class UC_PlanerGrid
         End If
 
         ' Column mapping names hold the column date as ddMMyyyy, e.g. "31122024" is 31 December
-        ' 2024. The first and last selected cells give the range.
+        ' 2024. The first selected cell gives the start, the entered date the end.
         Dim strDateFrom As String = DateTime.ParseExact(DirectCast(Me.DGMain.GetSelectedCells.Item(0).Column, GridColumnBase).MappingName, "ddMMyyyy", Nothing)
-        Dim strDateTo As String = DateTime.ParseExact(DirectCast(Me.DGMain.GetSelectedCells.Item(Me.DGMain.GetSelectedCells.Count - 1).Column, GridColumnBase).MappingName, "ddMMyyyy", Nothing)
 
         Dim lngRowIndex As Integer
 
@@ -74,10 +73,13 @@ Partial Public Class UC_PlanerGrid
 
         For i As Integer = 0 To Me.DGMain.GetSelectedCells.Count - 1
             Dim cellInfo = Me.DGMain.GetSelectedCells.Item(i)
-            Dim strSerial As String = CStr(DirectCast(cellInfo.RowData, DataRowView).Row.ItemArray(0))
-            Dim strColumnDate As Date = DateTime.ParseExact(DirectCast(cellInfo.Column, GridColumnBase).MappingName, "ddMMyyyy", CultureInfo.InvariantCulture)
-
             If Not cellInfo.IsDataRowCell Then
+                Continue For
+            End If
+
+            Dim strSerial As String = CStr(DirectCast(cellInfo.RowData, DataRowView).Row.ItemArray(0))
+            Dim strColumnDate As Date
+            If Not DateTime.TryParseExact(DirectCast(cellInfo.Column, GridColumnBase).MappingName, "ddMMyyyy", CultureInfo.InvariantCulture, DateTimeStyles.None, strColumnDate) Then
                 Continue For
             End If
 
@@ -91,7 +93,7 @@ Partial Public Class UC_PlanerGrid
 
             Dim lngBuchungIndex As Long
             Dim lstBuchung As List(Of String)
-            Dim lngFehlzeitID As Long
+            Dim lngFehlzeitID As Long = 0
 
             'Prüfen ob Buchung, wenn ja ID raussuchen
             If Split(Text, "|").Length > 1 Then
@@ -103,8 +105,8 @@ Partial Public Class UC_PlanerGrid
                 End If
             End If
 
-            ' A Dim without an initializer keeps its value across loop iterations. A value of 0
-            ' stops the whole loop, and cells already booked stay saved.
+            ' A cell without a booking leaves the ID at 0. A value of 0 stops the whole loop, and
+            ' cells already booked stay saved.
             If lngFehlzeitID = Nothing Then
                 MsgBox("Fehler")
                 Exit Sub
@@ -121,7 +123,7 @@ Partial Public Class UC_PlanerGrid
                         @PARlngFehlzeitID = " & lngFehlzeitID & ",
                         @PARstrUsername = '" & Replace(strActUsername, "'", "''") & "',
                         @PARdateVon = '" & Functions.FormatDateToSQLDate(CDate(strDateFrom)) & "',
-                        @PARdateBis = '" & Functions.FormatDateToSQLDate(CDate(strDateTo)) & "',
+                        @PARdateBis = '" & Functions.FormatDateToSQLDate(CDate(AbrechungsDatum)) & "',
                         @PARintFlagKrankheit = 0", SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False, True, Nothing, -1), 0)
 
                 Case 101
