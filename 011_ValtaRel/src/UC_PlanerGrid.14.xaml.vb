@@ -92,6 +92,11 @@ Partial Public Class UC_PlanerGrid
                             ' Object 101 blocks deletion and leaves the method at the first data
                             ' cell.
                             Await ShowMessageBox(CurrentWindow, "Löschen nicht möglich", "Das Löschen ist hier nicht möglich", "Ok", "", "", "", 0)
+                            Me.Planer_DT_Grid.DefaultView.Sort = strActSort
+                            Me.Planer_DT_Grid.DefaultView.RowFilter = strActFilter
+                            Me.DGMain_ScrollView.ScrollToHorizontalOffset(mydgMain_HorizontalOffset)
+                            Me.DGMain_ScrollView.ScrollToVerticalOffset(mydgMain_VerticalOffset)
+                            Me.SetLoading(False, "")
                             Exit Sub
                         Case 120
                         Case 121
@@ -222,8 +227,8 @@ Partial Public Class UC_PlanerGrid
                                     ' ignored, so the deletion result still stands.
                                     Try
                                         Dim mystrComboboxContent As String =
-                                        Split(Me.Planer_DT_Grid.Columns(myColIndex + (DicSpalten.Count - Me.lstFixColumns.Count)).ColumnName, "|")(0) & "_" & Me.Planer_DT_Grid.Rows(myRowIndex).Item(0)
-                                        Me.SetBirthdayOrJubileeAfterBooking(mystrComboboxContent, myRowIndex, myColIndex, False)
+                                        Split(Me.Planer_DT_Grid.Columns(myColIndex + (DicSpalten.Count - Me.lstFixColumns.Count)).ColumnName, "|")(0) & "_" & Me.Planer_DT_Grid.Rows(myRowIndex - 3).Item(0)
+                                        Me.SetBirthdayOrJubileeAfterBooking(mystrComboboxContent, myRowIndex - 3, myColIndex + (DicSpalten.Count - Me.lstFixColumns.Count), False)
 
                                     Catch
                                     End Try
