@@ -60,8 +60,18 @@ Partial Public Class UC_PlanerGrid
 
                 Select Case lngActDBObjectID
                     Case 77
-                    Case 101
-                    Case 120
+                        ' Tag holds the absence ID, booked for this day as BuchungFortschreiben books
+                        ' it. The procedure returns no rows, so the grid is reloaded after the loop.
+                        Using cmd As New SqlCommand("EXECUTE [dbo].[Planer_PP_Buchen] @PARstrPersNr = @PARstrPersNr, @PARlngClientID = @PARlngClientID,
+                        @PARlngFehlzeitID = @PARlngFehlzeitID, @PARstrUsername = @PARstrUsername, @PARdateVon = @PARdateVon, @PARdateBis = @PARdateBis", l_objSQLConnection)
+                            cmd.Parameters.AddWithValue("@PARstrPersNr", strperid)
+                            cmd.Parameters.AddWithValue("@PARlngClientID", lngActClientID)
+                            cmd.Parameters.AddWithValue("@PARlngFehlzeitID", lngtypid)
+                            cmd.Parameters.AddWithValue("@PARstrUsername", strActUsername)
+                            cmd.Parameters.AddWithValue("@PARdateVon", datdate)
+                            cmd.Parameters.AddWithValue("@PARdateBis", datdate)
+                            cmd.ExecuteNonQuery()
+                        End Using
                     Case 121
                         dtBuchung = SQL.GetValuesFromSQLDT("EXECUTE [dbo].[AZ_Buchung] @intClientID = " & lngActClientID & ",
                         @intYear=" & Me.lngYear & ",
@@ -76,7 +86,6 @@ Partial Public Class UC_PlanerGrid
                         If lstdoneuserids.Contains(strperid) = False Then
                             lstdoneuserids.Add(strperid)
                         End If
-                    Case 122
                     Case 130
                         dtBuchung = SQL.GetValuesFromSQLDT("EXECUTE [dbo].[RAZ_Buchung] @intClientID = " & lngActClientID & ",
                         @intYear=" & Me.lngYear & ",
@@ -98,15 +107,15 @@ Partial Public Class UC_PlanerGrid
                             If Me.DicBuchungen.ContainsKey(lngBuchungID) = False Then
                                 Dim lststr As New List(Of String)
                                 lststr.Add(dtBuchung.Rows.Item(i).ItemArray(1).ToString)
-                                lststr.Add(If(dtBuchung.Rows.Item(i).ItemArray(2) IsNot Nothing, dtBuchung.Rows.Item(i).ItemArray(2).ToString, "0"))
+                                lststr.Add(If(Not IsDBNull(dtBuchung.Rows.Item(i).ItemArray(2)), dtBuchung.Rows.Item(i).ItemArray(2).ToString, "0"))
                                 lststr.Add(dtBuchung.Rows.Item(i).ItemArray(3).ToString)
-                                lststr.Add(If(dtBuchung.Rows.Item(i).ItemArray(4) IsNot Nothing, dtBuchung.Rows.Item(i).ItemArray(4).ToString, ""))
-                                lststr.Add(If(dtBuchung.Rows.Item(i).ItemArray(5) IsNot Nothing, dtBuchung.Rows.Item(i).ItemArray(5).ToString, ""))
-                                lststr.Add(If(dtBuchung.Rows.Item(i).ItemArray(6) IsNot Nothing, dtBuchung.Rows.Item(i).ItemArray(6).ToString, "#404040"))
+                                lststr.Add(If(Not IsDBNull(dtBuchung.Rows.Item(i).ItemArray(4)), dtBuchung.Rows.Item(i).ItemArray(4).ToString, ""))
+                                lststr.Add(If(Not IsDBNull(dtBuchung.Rows.Item(i).ItemArray(5)), dtBuchung.Rows.Item(i).ItemArray(5).ToString, ""))
+                                lststr.Add(If(Not IsDBNull(dtBuchung.Rows.Item(i).ItemArray(6)), dtBuchung.Rows.Item(i).ItemArray(6).ToString, "#404040"))
                                 lststr.Add(lngActDBObjectID.ToString)
                                 lststr.Add(0)
-                                lststr.Add(If(dtBuchung.Rows.Item(i).ItemArray(9) IsNot Nothing, dtBuchung.Rows.Item(i).ItemArray(9).ToString, ""))
-                                lststr.Add(If(dtBuchung.Rows.Item(i).ItemArray(10) IsNot Nothing, dtBuchung.Rows.Item(i).ItemArray(10).ToString, ""))
+                                lststr.Add(If(Not IsDBNull(dtBuchung.Rows.Item(i).ItemArray(9)), dtBuchung.Rows.Item(i).ItemArray(9).ToString, ""))
+                                lststr.Add(If(Not IsDBNull(dtBuchung.Rows.Item(i).ItemArray(10)), dtBuchung.Rows.Item(i).ItemArray(10).ToString, ""))
                                 Me.DicBuchungen.Add(lngBuchungID, lststr)
 
                                 ' Names are cached per personnel number, so GetPersName runs only
@@ -125,6 +134,7 @@ Partial Public Class UC_PlanerGrid
 
                             If intcol = -1 Or introw = -1 Then
                                 MsgBox("Fehler, ID nicht gefunden")
+                                Continue For
                             End If
 
                             If Me.DicBuchungen.ContainsKey(lngBuchungID) = True Then
@@ -144,14 +154,15 @@ Partial Public Class UC_PlanerGrid
                         Else
                             boolError = True
 
-                            Dim str = Replace(Left(dtBuchung.Rows(0).ItemArray(1), 10), ".", "")
-                            Dim lngID As Long = dtBuchung.Rows(0).ItemArray(0)
+                            Dim str = Replace(Left(dtBuchung.Rows(i).ItemArray(1), 10), ".", "")
+                            Dim lngID As Long = dtBuchung.Rows(i).ItemArray(0)
 
                             Dim intcol As Int32 = GetColumnIndex(str)
-                            Dim introw As Int32 = GetRowIndex_ByPersNr(dtBuchung.Rows(0).ItemArray(2))
+                            Dim introw As Int32 = GetRowIndex_ByPersNr(dtBuchung.Rows(i).ItemArray(2))
 
                             If intcol = -1 Or introw = -1 Then
                                 MsgBox("Fehler, ID nicht gefunden")
+                                Continue For
                             End If
 
                             ' The "-99" after the ID tells a rejected cell apart from a booked
@@ -161,8 +172,8 @@ Partial Public Class UC_PlanerGrid
                             If Me.DicBuchungen.ContainsKey(lngID) = True Then
                                 ' For a known ID, only the display text and note are replaced with
                                 ' the procedure's columns 10 and 9.
-                                Me.DicBuchungen.Item(lngID).Item(3) = dtBuchung.Rows(0).ItemArray(10)
-                                Me.DicBuchungen.Item(lngID).Item(4) = dtBuchung.Rows(0).ItemArray(9)
+                                Me.DicBuchungen.Item(lngID).Item(3) = dtBuchung.Rows(i).ItemArray(10)
+                                Me.DicBuchungen.Item(lngID).Item(4) = dtBuchung.Rows(i).ItemArray(9)
                             Else
                                 Dim lststr As New List(Of String)
                                 lststr.Add(dtBuchung.Rows.Item(i).ItemArray(1).ToString)
@@ -186,6 +197,8 @@ Partial Public Class UC_PlanerGrid
                 End If
 
             Next
+
+            If lngActDBObjectID = 77 Then RefreshGrid()
 
             ' Only the first non-empty note is shown, then the loop stops.
             For i = 0 To lstdoneuserids.Count - 1

@@ -1,6 +1,7 @@
 ' Personalplanung (77): an absence the planner (001) booked through Planer_PP_Buchen shows in its person's day, and the
 ' grid's own continuation (Fortschreiben, Planer_PP_Buchen over the marked days) books it on the next day; a date that
-' is no number gets the code's format message; Fortschreiben goes on up to the entered date.
+' is no number gets the code's format message; Fortschreiben goes on up to the entered date. An absence picked in the
+' context menu (DoBuchung, its ID in Tag) is booked as absence, leaving the day's working-time model as it was.
 Imports MahApps.Metro.Controls.Dialogs
 
 Public Class PersonalplanungTests
@@ -50,6 +51,18 @@ Public Class PersonalplanungTests
         Using c = Db.Verbindung()
             Assert.Equal(4, PlanenDaten.Wert(c, "SELECT COUNT(*) FROM vw_Planer_Buchungen WHERE strPK = @p0 AND PlanerArt = @p1 AND TypID = @p2 AND Datum BETWEEN @p3 AND @p4",
                 "124", "Personalplaner", 2, Montag, Donnerstag.AddDays(1)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Fehlzeit_im_Menue_buchen()
+        Dim Freitag = PlanenDaten.Tag(7, 3, 4)
+        Dim uc = Db.Oeffnen(77)
+        PlanenDaten.Markieren(uc, "124", Freitag)
+        PlanenDaten.Ausloesen(uc, "DoBuchung", New MenuItem With {.Tag = 2L})
+        Assert.StartsWith("   U ", PlanenDaten.Zelle(uc, "124", Freitag))
+        Using c = Db.Verbindung()
+            Assert.Equal(1, PlanenDaten.Wert(c, "SELECT TypID FROM tblArbeitszeitTypPersNr WHERE PersNr = @p0 AND Datum = @p1", "124", Freitag))
         End Using
     End Sub
 End Class
