@@ -237,6 +237,8 @@ Partial Public Class UC_PlanerGrid
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            DGMain.FrozenColumnCount = lngCount
+            DGMain.Columns.Resume()
         End Try
 
         ' Outside the Try, so loading also ends after an error.
