@@ -496,7 +496,7 @@ Partial Public Class UC_PlanerGrid
     ''' </summary>
     Private Sub DGMain_SortColumnsChanged(sender As Object, e As GridSortColumnsChangedEventArgs)
         If e.AddedItems.Count > 0 Then
-            Planer_DT_Grid.DefaultView.Sort = e.AddedItems(0).ColumnName
+            Planer_DT_Grid.DefaultView.Sort = e.AddedItems(0).ColumnName & If(e.AddedItems(0).SortDirection = System.ComponentModel.ListSortDirection.Descending, " DESC", "")
         Else
             Planer_DT_Grid.DefaultView.Sort = ""
         End If
