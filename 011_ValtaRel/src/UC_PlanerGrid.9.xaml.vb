@@ -22,6 +22,7 @@ Partial Public Class UC_PlanerGrid
             End If
         End If
         SetLoading(True, "Daten werden kopiert...")
+        Try
 
         Dim strLinkTabelle = "AZ_Buchung"
         ' Database object 130 uses the RAZ_Buchung procedure; every other object uses AZ_Buchung.
@@ -42,9 +43,9 @@ Partial Public Class UC_PlanerGrid
             For i As Integer = 0 To DGMain.GetSelectedCells.Count - 1
                 Dim obj = DGMain.GetSelectedCells()(i)
                 lstPersNr.Add(CType(CType(obj.RowData, DataRowView).Row.ItemArray(0), String))
-                lstDatum.Add(Date.ParseExact(CType(DGMain.GetSelectedCells()(0).Column, GridColumn).MappingName, "ddMMyyyy", Nothing))
+                lstDatum.Add(Date.ParseExact(CType(obj.Column, GridColumn).MappingName, "ddMMyyyy", Nothing))
 
-                If lstDatum(0) < datCopiedArbeitszeitStart Then 'Einfügen vor dem Kopierdatum
+                If lstDatum(i) < datCopiedArbeitszeitStart Then 'Einfügen vor dem Kopierdatum
                     boolModelVorHeuteEingefügt = True
                 End If
             Next
@@ -129,7 +130,9 @@ Partial Public Class UC_PlanerGrid
             SetErrors()
         End If
 
-        SetLoading(False, "")
+        Finally
+            SetLoading(False, "")
+        End Try
 
     End Sub
 
@@ -155,7 +158,7 @@ Partial Public Class UC_PlanerGrid
                     While rdr.Read()
                         Dim lstBuchung As New List(Of String)
                         lstBuchung.Add(rdr("Datum")) '0
-                        lstBuchung.Add(If((rdr("strPK") IsNot Nothing), rdr("strPK"), "0")) '1 strPK
+                        lstBuchung.Add(If(Not IsDBNull(rdr("strPK")), rdr("strPK"), "0")) '1 strPK
                         lstBuchung.Add(rdr("IntPK")) '2 IntPK
                         lstBuchung.Add(Functions.Nz(rdr("KurzBez"), "")) '3 KurzBez / Aufgaben-Nummer
                         lstBuchung.Add(rdr("LangBez")) '4 LangBez
