@@ -76,6 +76,7 @@ Partial Public Class UC_PlanerGrid
                             NewColName = "UTage_Max" Or
                             NewColName = "KTage_Jahr" Then
                             ColVisible = 1
+                            ByteVisibleSpalten += 1
                         Else
                             ColVisible = 0
                         End If
@@ -172,11 +173,11 @@ Partial Public Class UC_PlanerGrid
             'Abfrage der Geburtstage und Jubiläen
             If lngActDBObjectID <> 0 Then
                 'Abfrage der Geburtstage
-                strSQL = "SELECT tblPersonaldetails.[Pers Nr], CAST(CONCAT(LEFT(CONVERT(NVARCHAR(10),tblPersonaldetails.Geburtstag,104),6), " & lngYear & ") AS DATE) AS Datum,tblPersonaldetails.Geburtstag, [Year] - YEAR([Geburtstag]) AS [Alter]
+                strSQL = "SELECT tblPersonaldetails.[Pers Nr], CAST(DATEADD(YEAR, CAST(@Year - YEAR(tblPersonaldetails.Geburtstag) AS INT), tblPersonaldetails.Geburtstag) AS DATE) AS Datum,tblPersonaldetails.Geburtstag, [Year] - YEAR([Geburtstag]) AS [Alter]
                 FROM dbo.tblPersonaldetails
                 WHERE tblPersonaldetails.Year = @Year AND tblPersonaldetails.ClientID = @ClientID AND tblPersonaldetails.Geburtstag IS NOT NULL"
-                ' Moves each birthday into the planning year. Style 104 gives "dd.mm.yyyy", and
-                ' LEFT 6 keeps "dd.mm.", e.g. 1980-03-15 with year 2024 gives 15.03.2024 and Alter
+                ' Moves each birthday into the planning year; 29 February falls on 28 February in
+                ' other years, e.g. 1980-03-15 with year 2024 gives 15.03.2024 and Alter
                 ' 44.
                 Using cmd As New SqlCommand(strSQL, SQLConnection)
                     cmd.Parameters.AddWithValue("@Year", lngYear)
@@ -205,7 +206,7 @@ Partial Public Class UC_PlanerGrid
                 End Using
 
                 'Abfrage der Jubiläen
-                strSQL = "SELECT tblPersonaldetails.[Pers Nr], DATEFROMPARTS(@Year, MONTH([beschäftigt seit]), DAY([beschäftigt seit])) AS Datum, tblPersonaldetails.[beschäftigt seit], @Year - YEAR([beschäftigt seit]) AS [Jubiläum]
+                strSQL = "SELECT tblPersonaldetails.[Pers Nr], CAST(DATEADD(YEAR, CAST(@Year - YEAR([beschäftigt seit]) AS INT), [beschäftigt seit]) AS DATE) AS Datum, tblPersonaldetails.[beschäftigt seit], @Year - YEAR([beschäftigt seit]) AS [Jubiläum]
                 FROM dbo.tblPersonaldetails
                 WHERE (Year = @Year) AND (ClientID = @ClientID) AND ([beschäftigt seit] IS NOT NULL) AND (@Year - YEAR([beschäftigt seit]) > 0)"
                 ' Only staff with at least one full calendar year of service appear. E.g. employed
