@@ -240,8 +240,8 @@ Partial Public Class UC_PlanerGrid
     Private Sub ScrollInView(RowIndey As Long, ColumnIndex As Long)
         Dim RowColumnIndex As New Syncfusion.UI.Xaml.ScrollAxis.RowColumnIndex
         RowColumnIndex.RowIndex = RowIndey
-        ' The column index is capped at 365, so a request for column 370 scrolls to 365.
-        If ColumnIndex > 365 Then ColumnIndex = 365
+        ' The column index is capped at 365 plus the number of fixed columns.
+        If ColumnIndex > 365 + lstFixColumns.Count Then ColumnIndex = 365 + lstFixColumns.Count
         RowColumnIndex.ColumnIndex = ColumnIndex
         Me.DGMain.ScrollInView(RowColumnIndex)
     End Sub
