@@ -81,7 +81,7 @@ Public Class UC_Preishistorie
                     WHERE (((tblMaterial.TBID)=" & lngRememberID & ") AND ((tblMaterial.ClientID)=" & lngActClientID & "))
                     ORDER BY tblEPreisHistorie.GueltigVon"
                 Case Else
-                    strSQLString = "SELECT vw_EPreise.InternEPreis,vw_EPreise.ExternEPreis, vw_EPreise.Gueltigvon, vw_EPreise.GueltigBis
+                    strSQLString = "SELECT vw_EPreise.ClientID, vw_EPreise.StrPK, vw_EPreise.InternEPreis,vw_EPreise.ExternEPreis, vw_EPreise.Gueltigvon, vw_EPreise.GueltigBis
                     FROM vw_EPreise
                     WHERE (((vw_EPreise.StrPK)='" & Replace(GetValues.GetPersNr(lngRememberID, ConnSTPPreisHistorie), "'", "''") & "') AND ((vw_EPreise.ClientID)=" & lngActClientID & "))
                     ORDER BY vw_EPreise.Gueltigvon"
