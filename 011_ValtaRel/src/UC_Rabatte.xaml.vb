@@ -78,7 +78,7 @@ Public Class UC_Rabatte
         Set(ByVal value As Boolean)
             If value <> UC_IsChecked_Value Then
                 UC_IsChecked_Value = value
-                NotifyPropertyChanged("isChecked")
+                NotifyPropertyChanged("UC_IsChecked")
             End If
         End Set
     End Property
