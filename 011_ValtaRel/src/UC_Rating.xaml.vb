@@ -108,7 +108,7 @@ Public Class UC_Rating
     ''' example, the tag "Darstellung|3" saves 4 stars.
     ''' </summary>
     Private Sub Image_MouseDown(sender As Object, e As MouseEventArgs)
-        lstLockedImages.Clear()
+        lstLockedImages.RemoveAll(Function(x) x.Parent Is DirectCast(sender, System.Windows.Controls.Image).Parent)
         Dim strKategorie = Split(sender.tag, "|")(0)
         Dim lngStars As Byte = Split(sender.tag, "|")(1)
         Dim sp As StackPanel = sender.parent
