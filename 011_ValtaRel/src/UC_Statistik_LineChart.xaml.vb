@@ -223,6 +223,7 @@ Public Class UC_Statistik_LineChart
                 SCB = CType(.FindResource("Color_Default_Blue_Light"), Color)
             End If
 
+            Try
             Using cnSQL As System.Data.SqlClient.SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, , True)
                 Using cmd As New System.Data.SqlClient.SqlCommand(Source, cnSQL)
                     Using datareader As System.Data.SqlClient.SqlDataReader = Await cmd.ExecuteReaderAsync
@@ -245,6 +246,9 @@ Public Class UC_Statistik_LineChart
                     End Using
                 End Using
             End Using
+            Catch ex As Exception
+                Exit Sub
+            End Try
 
             'Create Series
             Dim NewColumnSeries As New ColumnSeries With {
@@ -256,7 +260,17 @@ Public Class UC_Statistik_LineChart
               .StrokeThickness = 10
               }
 
-            ChartSeries.Add(NewColumnSeries)
+            ' The numbers are those of UC_Statistik: 1 and 3 (no pie here) draw columns.
+            Select Case Charttype
+                Case 2
+                    ChartSeries.Add(New LineSeries With {.Title = Series_Title, .DataLabels = ShowLabels, .Values = tmpList_Values, .Stroke = New SolidColorBrush(SCB), .Fill = clsThememanager.Default_Transparent})
+                Case 4
+                    ChartSeries.Add(New ScatterSeries With {.Title = Series_Title, .DataLabels = ShowLabels, .Values = tmpList_Values, .Fill = New SolidColorBrush(SCB)})
+                Case 5
+                    ChartSeries.Add(New StepLineSeries With {.Title = Series_Title, .DataLabels = ShowLabels, .Values = tmpList_Values, .Stroke = New SolidColorBrush(SCB), .Fill = clsThememanager.Default_Transparent})
+                Case Else
+                    ChartSeries.Add(NewColumnSeries)
+            End Select
             ' Zero gets an empty label, so the baseline stays blank. Other values are rounded to 2
             ' decimals, with halves rounded away from zero, and Einheit is appended. For example,
             ' 3.14159 with Einheit "%" shows as "3.14%".

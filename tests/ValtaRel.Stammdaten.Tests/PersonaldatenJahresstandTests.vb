@@ -1,6 +1,8 @@
 ' Personaldaten (9): the person groups the page offers (003 SetComboSource_Personengruppe; a new person gets
 ' 'Personal'), and the year's leave and overtime boxes (SetUrlaub, SetUeberstunden), their statements read from the
 ' files: the carry-over and the entitlement, less a leave day the planner booked.
+Imports LiveCharts.Wpf
+
 Public Class PersonaldatenJahresstandTests
     Implements IClassFixture(Of SqlServerFixture)
 
@@ -27,6 +29,24 @@ Public Class PersonaldatenJahresstandTests
             Assert.Equal({2.0, 30.0, 1.0, 31.0}, Urlaub.ItemArray.Select(Function(v) CDbl(v)))
             Dim Ueberstunden = Ergebnisse(Anweisung("MainPage_Personaldaten.8.xaml.vb", "SELECT Ü,Gearbt"), conn, "@ClientID", Mandant, "@Year", Jahr, "@PersNr", "U1")(0).Rows(0)
             Assert.Equal({5.5, 0.0, 0.0, 5.5}, Ueberstunden.ItemArray.Select(Function(v) CDbl(v)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Monatsdiagramm_bei_fehlerhafter_Abfrage_und_Diagrammtyp()
+        ' the leave/overtime chart (UC_Statistik_LineChart): a failing statement must not escape its Async Sub (which
+        ' ends the program); type 1 (the page's calls) stays a column chart, type 2 draws a line
+        Verbinden(Db).Dispose()
+        Using Folge As New Dispatcherfolge
+            Dim Chart As New UC_Statistik_LineChart
+            Chart.SetStatistik("SELECT MonthName, Wert FROM tblGibtEsNicht", "MonthName", "MonthName", "Wert", 1, " Tage", 2, False)
+            Folge.Abarbeiten()
+            Assert.Empty(Chart.LineChart.Series)
+            For Each Typ In {1, 2}
+                Chart.SetStatistik("SELECT N'Januar' AS MonthName, 3 AS Wert", "MonthName", "MonthName", "Wert", CByte(Typ), " Tage", 2, False)
+                Folge.Abarbeiten()
+                Assert.Equal(If(Typ = 1, GetType(ColumnSeries), GetType(LineSeries)), Chart.LineChart.Series.Single().GetType())
+            Next
         End Using
     End Sub
 End Class

@@ -945,6 +945,12 @@ Namespace Global.LiveCharts.Wpf
         Inherits LineSeries
         Public Property StrokeThickness As Double
     End Class
+    Public Class ScatterSeries
+        Inherits LineSeries
+    End Class
+    Public Class StepLineSeries
+        Inherits LineSeries
+    End Class
     Public Class Axis
         Public Property Labels As Object
         Public Property LabelFormatter As Func(Of Double, String)
