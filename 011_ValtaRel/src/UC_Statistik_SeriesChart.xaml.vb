@@ -16,7 +16,7 @@ Class UC_Statistik_Series
 #End Region
 
     Public Property UC_ChartSeries_ShowLabels As Boolean
-    Public Property UC_ChartSeries_Rounding As Integer
+    Public Property UC_ChartSeries_Rounding As Integer = 2
     Public Property UC_ChartSeries_StrokeThickness As Integer = 2
     ''' <summary>
     ''' At 0 the area under the line stays invisible.
@@ -46,7 +46,7 @@ Class UC_Statistik_Series
     ''' For example, 12.5 becomes "12.50" followed by a space and the unit.
     ''' </summary>
     Private Function FormatCount(value As Double) As String
-        Return Math.Round(value, 2, MidpointRounding.AwayFromZero).ToString("N2") & " " &
+        Return Math.Round(value, UC_ChartSeries_Rounding, MidpointRounding.AwayFromZero).ToString("N" & UC_ChartSeries_Rounding) & " " &
                UC_ChartSeries_Einheit
     End Function
 
@@ -134,7 +134,9 @@ Class UC_Statistik_Series
                 End If
 
             Catch ex As Exception
-
+                SeriesChart.Visibility = Visibility.Collapsed
+                brdNoData.Visibility = Visibility.Visible
+                System.Diagnostics.Trace.TraceError(ex.ToString())
             End Try
         End Using
 
