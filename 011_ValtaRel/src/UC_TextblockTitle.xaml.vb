@@ -443,11 +443,13 @@ Public Class UC_TextblockTitle
                     Dim myFlexi As UC_Flexi = DicMainPages(lngActDBObjectID).getUC_Flexi()
                     Dim myGrid As DataGrid = myFlexi.GetDGMain
                     ' Reads the current record's ID from the first column before the rebuild, so
-                    ' focus can return to the same record afterwards. With no selected row, index
-                    ' -1 throws and goes to the message box.
-                    Dim lngCurID As Long = myGrid.Items.Item(myGrid.SelectedIndex).row.itemarray(0)
+                    ' focus can return to the same record afterwards. With no selected row, the
+                    ' grid is rebuilt without moving the focus.
+                    Dim boolHasSelection As Boolean = myGrid.SelectedIndex >= 0
+                    Dim lngCurID As Long = 0
+                    If boolHasSelection Then lngCurID = myGrid.Items.Item(myGrid.SelectedIndex).row.itemarray(0)
                     myFlexi.BuildGrid(strActModul, lngActSourceID, lngActDBObjectID, True, -1, -1, 0, False)
-                    myFlexi.SetFocusonID(lngCurID, 0, "", True)
+                    If boolHasSelection Then myFlexi.SetFocusonID(lngCurID, 0, "", True)
 
                 Catch ex As Exception
                     ' Every failure ends here without rethrowing. If the grid refresh fails, the
