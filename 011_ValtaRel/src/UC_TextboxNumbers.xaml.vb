@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports System.Globalization
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
@@ -300,7 +301,7 @@ Public Class UC_TextboxNumbers
                 End If
 
                 ' Prüfen, ob der Doppelpunkt erlaubt ist und ob er im String gefunden wird
-                If UC_AllowDoppelpunkt_Value AndAlso InStr(ctl.text, ":") > 0 Then
+                If UC_AllowDoppelpunkt_Value AndAlso InStr(ctl.text, ":") > 0 AndAlso (ctl.text.Replace(":", "") = "" OrElse IsSimpleNumeric(ctl.text.Replace(":", ""))) Then
                     bReturn = False
                 End If
                 Return bReturn
@@ -335,7 +336,7 @@ Public Class UC_TextboxNumbers
     Private Function IsSimpleNumeric(text As String) As Boolean
         ' Prüft, ob der Text in eine Zahl umgewandelt werden kann
         Dim parsedValue As Double
-        If Double.TryParse(text, parsedValue) Then
+        If Double.TryParse(text, NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint Or NumberStyles.AllowExponent Or NumberStyles.AllowThousands, CultureInfo.CurrentCulture, parsedValue) Then
             ' Zusätzliche Prüfung, falls der Text wissenschaftliche Notation oder Symbole enthält
             Return Not text.Contains("e") AndAlso Not text.Contains("E")
         Else
