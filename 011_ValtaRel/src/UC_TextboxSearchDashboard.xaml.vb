@@ -86,9 +86,11 @@ Public Class UC_TextboxSearchDashboard
     End Sub
 
     Private Sub TextBox_LostFocus(sender As Object, e As RoutedEventArgs)
-        sender.background = clsThememanager.White
-        If Not IsNothing(brdToolTip) Then
-            ResetToolTipError(GrTextboxText, lstBrdToolTips)
+        If Not FindSonderzeichen(sender) Then
+            sender.background = clsThememanager.White
+            If Not IsNothing(brdToolTip) Then
+                ResetToolTipError(GrTextboxText, lstBrdToolTips)
+            End If
         End If
 
         ' Starting from the current opacity lets an interrupted fade continue without a jump.
