@@ -240,6 +240,12 @@ Public Class UC_TextboxTime
                 Exit Function
             End If
 
+            ' Only a time of day is allowed, so any text that carries a calendar date is rejected.
+            If CDate(ctl.text).Date <> Date.MinValue Then
+                FindWrongTimeFormat = True
+                Exit Function
+            End If
+
             ' IsDate alone accepts shorter input, so "9:30" is rejected here because a two-digit
             ' hour is required.
             If Len(ctl.text) < 5 Then
