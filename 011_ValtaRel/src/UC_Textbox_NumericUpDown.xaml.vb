@@ -180,9 +180,9 @@ Public Class UC_TextboxNumericUpDown
     End Sub
 
     Private Sub TextBox_LostFocus(sender As Object, e As RoutedEventArgs)
-        ' While any warning bubble is still in lstBrdToolTips, focus loss keeps the red state
+        ' While the input still contains special characters, focus loss keeps the red state
         ' instead of resetting it to white.
-        If lstBrdToolTips.Count > 0 Then Exit Sub
+        If FindSonderzeichen(sender, , e.OriginalSource) Then Exit Sub
         Dim ob As Object = sender
         ob.background = clsThememanager.White
         ob.SetValue(MahApps.Metro.Controls.ControlsHelper.FocusBorderBrushProperty, clsThememanager.Default_Blue)
