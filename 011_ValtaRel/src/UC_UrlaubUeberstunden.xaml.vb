@@ -264,6 +264,9 @@ Public Class UC_UrlaubUeberstunden
                         ' built.
                         DT_UrlaubUeberstunden.Load(SQLRead)
 
+                    Else
+                        DT_UrlaubUeberstunden = Nothing
+                        MessageBox.Show("Die Urlaubs- und Überstundendaten konnten nicht geladen werden.")
                     End If
 
                 End Using
