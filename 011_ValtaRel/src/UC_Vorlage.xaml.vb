@@ -135,15 +135,15 @@ Public Class UC_Vorlage
                     strSQL = "SELECT ObjectPhotoID
                 FROM tblObjectPhoto
                 " & StrWhere & " "
+
+                    Dim odcmd As New SqlCommand(strSQL, PConn)
+                    Dim oRead As SqlDataReader = odcmd.ExecuteReader()
+
+                    Do While oRead.Read()
+
+                    Loop
+                    oRead.Close()
                 End If
-
-                Dim odcmd As New SqlCommand(strSQL, PConn)
-                Dim oRead As SqlDataReader = odcmd.ExecuteReader()
-
-                Do While oRead.Read()
-
-                Loop
-                oRead.Close()
                 boolTimerFlexi = False
             End If
         End Using
