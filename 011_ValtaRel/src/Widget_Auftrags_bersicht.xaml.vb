@@ -30,6 +30,7 @@ Public Class Widget_Auftragsuebersicht
     End Class
 
     Private boolDataLoaded As Boolean
+    Private intLoadVersion As Integer
 
     Private Sub Button_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)
         DeleteWidget(lngWidgetID)
@@ -196,6 +197,8 @@ Public Class Widget_Auftragsuebersicht
 
     Private Async Function SetAufträge(Optional DelayUiBuild As Boolean = False) As Task
         lblLoading.Visibility = Visibility.Visible
+        intLoadVersion += 1
+        Dim intVersion As Integer = intLoadVersion
 
         Try
             ' The status and client are copied before any await, so the query, the badge text and
@@ -213,11 +216,13 @@ Public Class Widget_Auftragsuebersicht
             End If
 
             Dim listAufträge As List(Of AuftragItem) = Await loadTask
+            If intVersion <> intLoadVersion Then Exit Function
             ' The old list stays visible until the new rows have arrived.
             SP_Aufträge.Children.Clear()
 
             Using cnn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False, True, Nothing, -1)
                 Await cnn.OpenAsync()
+                If intVersion <> intLoadVersion Then Exit Function
 
                 Dim brColor As SolidColorBrush = cyneren.base.Colors.GetAuftragsColors(strStatus, lngClientID, cnn)
                 Dim ReverseClolor As SolidColorBrush = cyneren.base.Colors.GetReverseColor(brColor, 0.55)
@@ -314,7 +319,7 @@ Public Class Widget_Auftragsuebersicht
             TeBloNoData.Visibility = If(listAufträge.Count = 0, Visibility.Visible, Visibility.Collapsed)
             DDB_Auftragsstatus.Content = "Auftragsstatus: " & strStatus & " "
         Finally
-            lblLoading.Visibility = Visibility.Collapsed
+            If intVersion = intLoadVersion Then lblLoading.Visibility = Visibility.Collapsed
         End Try
 
 
