@@ -281,7 +281,20 @@ Public Class Widget_FavoritePicture
 
         End If
 
-        Dim favoritePictures = Await loadTask
+        Dim favoritePictures As List(Of String)
+
+        Try
+
+            favoritePictures = Await loadTask
+
+        Catch
+
+            If activeTimerRequestId <> _loadRequestId OrElse Not IsLoaded Then Return
+
+            ShowEmptyState()
+            Return
+
+        End Try
 
         ' The page may have been unloaded, or a newer load started, during the awaits.
         If activeTimerRequestId <> _loadRequestId OrElse Not IsLoaded Then Return
