@@ -36,6 +36,11 @@ Public Class Widget_PersonalFehlzeiten
                                           Return GetSQLString(SQLConn)
                                       End Function)
 
+            If myReader Is Nothing Then
+                lblLoading.Visibility = Visibility.Hidden
+                Return
+            End If
+
             While myReader.Read()
                 ' Column 1 is the count (Anz). The month number in column 0 is not read.
                 If lngMaxI < myReader.GetValue(1) Then lngMaxI = myReader.GetValue(1)
