@@ -163,7 +163,7 @@ Partial Public Class Widget_Stammdatenuebersicht
             Dim ReadMaterialienAct As SqlClient.SqlDataReader = Await Task.Run(Function() SQL.GetSQLDataReaderAsync(strSQL, SQLConn, 0))
             Dim ReadMaterialienAlt As SqlClient.SqlDataReader = Await Task.Run(Function() SQL.GetSQLDataReaderAsync(Replace(strSQL, lngActYear, lngActYear - 1), SQLConn, 0))
 
-            SetBorder("Material", strSQL, ReadMaterialienAct, ReadMaterialienAlt, SQLConn)
+            SetBorder("Material", strSQL, ReadMaterialienAct, Nothing, SQLConn)
             ReadMaterialienAct.Close()
             ReadMaterialienAlt.Close()
 
