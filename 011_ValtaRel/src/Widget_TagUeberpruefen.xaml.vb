@@ -40,6 +40,7 @@ Public Class Widget_TagUeberpruefen
     End Sub
 
     Dim lngAddDays As Long
+    Dim intLoadVersion As Integer
 
     Private Sub Button_Click_1(sender As Object, e As RoutedEventArgs)
 
@@ -69,16 +70,17 @@ Public Class Widget_TagUeberpruefen
     End Sub
 
     Private Sub ObjDatePicker_SelectedDateChanged(sender As Object, e As SelectionChangedEventArgs)
-        Dim myDiff As TimeSpan = CDate(sender.text) - Now
-        ' Worked example: the picked date parses as midnight. Picking tomorrow at 14:00 gives -10
-        ' h = -0.42 days, plus 1 is 0.58, which rounds to 1. Picking today gives 0.42 - 1 = -0.58,
-        ' plus 1 is 0.42, which rounds to 0.
-        lngAddDays = CLng(myDiff.TotalDays + 1)
+        Dim myDiff As TimeSpan = CDate(sender.text).Date - Now.Date
+        ' Worked example: both sides are taken at midnight, so picking tomorrow gives exactly 1
+        ' day and picking today gives 0, whatever the time of day.
+        lngAddDays = CLng(myDiff.TotalDays)
         Call LoadAsync()
     End Sub
 
 
     Private Async Sub LoadAsync()
+        intLoadVersion += 1
+        Dim myVersion As Integer = intLoadVersion
 
 
         SP_SollIst.Children.Clear()
@@ -112,7 +114,12 @@ Public Class Widget_TagUeberpruefen
             ' Abrufen der Daten aus der Datenbank
             Dim ObjGeplant As SqlDataReader = Await Task.Run(Function() GetSQLString(myYear, myMonth, myDay, objDBConn))
 
-            While ObjGeplant.Read()
+            If myVersion <> intLoadVersion Then
+                ObjGeplant?.Close()
+                Exit Sub
+            End If
+
+            While ObjGeplant IsNot Nothing AndAlso ObjGeplant.Read()
 
                 ' Extrahieren der Datenwerte
                 Dim myDate As Date = ObjGeplant.GetValue(0)
@@ -186,7 +193,7 @@ Public Class Widget_TagUeberpruefen
 
             End While
             ' Closes the reader before the connection is disposed.
-            ObjGeplant.Close()
+            ObjGeplant?.Close()
         End Using
 
 
