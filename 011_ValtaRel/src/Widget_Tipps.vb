@@ -122,6 +122,10 @@ Public Class Widget_Tipps
         End If
     End Sub
 
+    Private Sub Page_Reloaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        If _wechselTimer Is Nothing AndAlso _tipps.Count > 1 Then StartWechselTimer()
+    End Sub
+
     Private Sub WechselTimer_Tick(sender As Object, e As EventArgs)
         ' A tick during a running slide is skipped, not queued. With one tip there is nothing to
         ' slide to.
