@@ -80,4 +80,22 @@ Public Class AdminKnoepfeTests
             IO.Directory.Delete(Ordner, True)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Personalstammdaten in tblUser übertragen (clsDynamicAdminFunctions.5.vb, all persons): two persons whose Pers Nr end
+    ''' in the same five digits get distinct PINs, and both are linked to their new account and get their client.
+    ''' </summary>
+    <Fact>
+    Public Sub Personen_mit_gleicher_PIN_werden_Benutzer()
+        Using conn = SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, "sa", "", 5, True)
+            Lies(conn, "INSERT INTO [tbl Personaldaten] ([Pers Nr], ClientID, [Year], Vorname, Name, Löschen) VALUES ('100001', 5, @p0, 'Anna', 'Alt', 0), ('200001', 5, @p0, 'Bert', 'Berg', 0);
+                INSERT INTO tblPersonaldetails ([Pers Nr], ClientID, [Year]) VALUES ('100001', 5, @p0), ('200001', 5, @p0)", lngActYear)
+            MahApps.Metro.Controls.Dialogs.DialogManager.Eingabe = "0"
+            Antwort = False
+            Call New clsDynamicAdminFunctions().TransformUsersToNTUsers()
+            Assert.Equal("Fertig:  Vorgang abgeschlossen.", Meldungen.Last)
+            Assert.Equal({"100001|aalt|00001", "200001|bberg|000011"}, Lies(conn, "SELECT [Pers Nr], NTUser, RepPin FROM tblPersonaldetails ORDER BY [Pers Nr]").AsEnumerable().Select(Function(r) String.Join("|", r.ItemArray)))
+            Assert.Equal(2, Zeilen(conn, "SELECT tblUserClientAccess.UserID FROM tblUserClientAccess INNER JOIN tblUser ON tblUser.UserID = tblUserClientAccess.UserID WHERE tblUserClientAccess.ClientID = 5"))
+        End Using
+    End Sub
 End Class
