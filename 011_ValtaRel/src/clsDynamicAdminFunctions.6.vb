@@ -159,10 +159,13 @@ Partial Public Class clsDynamicAdminFunctions
             Catch
             End Try
 
-            strSql = "ALTER TABLE [dbo].[tbl NK Abschnitte] ADD [NKGeography] GEOGRAPHY"
-            Using SqlCommandNKGeoAdd As SqlCommand = New SqlCommand(strSql, sqlConnectionDataTypeDelete)
-                SqlCommandNKGeoAdd.ExecuteNonQuery()
-            End Using
+            Try
+                strSql = "ALTER TABLE [dbo].[tbl NK Abschnitte] ADD [NKGeography] GEOGRAPHY"
+                Using SqlCommandNKGeoAdd As SqlCommand = New SqlCommand(strSql, sqlConnectionDataTypeDelete)
+                    SqlCommandNKGeoAdd.ExecuteNonQuery()
+                End Using
+            Catch
+            End Try
             Try
                 strSql = "ALTER TABLE [dbo].[tbl NK Abschnitte] ADD [NKGeographyArea] GEOGRAPHY"
                 Using SqlCommandNKGeoAreaAdd As SqlCommand = New SqlCommand(strSql, sqlConnectionDataTypeDelete)
