@@ -82,7 +82,7 @@ Partial Public Class clsDynamicAdminFunctions
             lastdate = result
         End If
 
-        If IsNumeric(lastdate) = False Then
+        If IsNumeric(lastdate) = True Then
             Await ShowMessageBox(CurrentWindow, "Abbruch", " Vorgang abgebrochen.", "Ok", "", "", "", 0)
             Exit Sub
         End If

@@ -8,6 +8,15 @@ Public Enum Visibility
     Collapsed
 End Enum
 
+''' <summary>clsDynamicAdminFunctions.7.vb names it Windows.Visibility.</summary>
+Namespace Windows
+    Public Enum Visibility
+        Visible
+        Hidden
+        Collapsed
+    End Enum
+End Namespace
+
 Public Enum WindowState
     Normal
     Minimized

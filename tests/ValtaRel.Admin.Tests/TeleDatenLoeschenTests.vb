@@ -40,4 +40,23 @@ Public Class TeleDatenLoeschenTests
             Assert.Equal({1, 0}, {CInt(Lies(conn, "SELECT COUNT(*) FROM tblTeleGPS").Rows(0)(0)), CInt(Lies(conn, "SELECT COUNT(*) FROM tblTeleSensorWert").Rows(0)(0))})
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The button itself (clsDynamicAdminFunctions.7.vb, compiled here) with a date as its dialog offers it (a date with
+    ''' separators): it deletes up to that day. The deployment gets its own negative ID, so the identities of the other case stay.
+    ''' </summary>
+    <Fact>
+    Public Sub Knopf_loescht_bis_zum_eingegebenen_Datum()
+        strActServer = Db.Server
+        strActDatabase = SqlServerFixture.Database
+        Meldungen.Clear()
+        Antwort = True
+        Using conn = SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, "sa", "", 5, True)
+            Lies(conn, "SET IDENTITY_INSERT tblTeleEinsatz ON; INSERT INTO tblTeleEinsatz (TeleEinsatzID, ClientID, [Year], Von, Bis) VALUES (-1, 5, 2025, '20251210 08:00', '20251210 10:00'); SET IDENTITY_INSERT tblTeleEinsatz OFF")
+            MahApps.Metro.Controls.Dialogs.DialogManager.Eingabe = CStr(New Date(2025, 12, 31))
+            Call New clsDynamicAdminFunctions().DeleteTeleData("0")
+            Assert.Equal("Funktion ausgeführt: Die Funktion wurde erfolgreich ausgeführt", Meldungen.Last)
+            Assert.Equal(0, Zeilen(conn, "SELECT TeleEinsatzID FROM tblTeleEinsatz WHERE TeleEinsatzID < 0"))
+        End Using
+    End Sub
 End Class
