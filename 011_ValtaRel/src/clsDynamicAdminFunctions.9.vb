@@ -33,6 +33,7 @@ Partial Public Class clsDynamicAdminFunctions
         Dim dictKataster As New Dictionary(Of Long, String)
         Dim lngLastKatasterID As Long = 0
         Dim lngNumOK As Long = 0
+        Dim strFehler As String = ""
         Using connInfo As SqlConnection = dinob.Base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             Using cmd As New SqlCommand("SELECT tblObjectKataster.ObjectKatasterID, tblObjectServerKontrollField.KatasterName" & vbCrLf &
             "FROM tblObjectKataster INNER JOIN tblObjectServerKontrollField ON tblObjectKataster.ObjectKatasterStandardID = tblObjectServerKontrollField.ObjectKatasterStandardID" & vbCrLf &
@@ -140,7 +141,7 @@ Partial Public Class clsDynamicAdminFunctions
             Dim strKataster As String = ""
 
             'Get Katastername
-            Dim strQuery As String = "SELECT Katastername FROM tblObjectServerKontrollField WHERE ObjectKatasterStandardID=@ObjectKatasterStandardID AND ClientID=@ClientID AND DinobKunde=@DinobKunde"
+            Dim strQuery As String = "SELECT tblObjectServerKontrollField.Katastername FROM tblObjectServerKontrollField INNER JOIN tblObjectKataster ON tblObjectKataster.ObjectKatasterStandardID = tblObjectServerKontrollField.ObjectKatasterStandardID WHERE tblObjectKataster.ObjectKatasterID=@ObjectKatasterStandardID AND tblObjectServerKontrollField.ClientID=@ClientID AND tblObjectServerKontrollField.DinobKunde=@DinobKunde"
             Using cmd As New SqlCommand(strQuery, connInfo)
                 cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 cmd.Parameters.AddWithValue("@ObjectKatasterStandardID", lngKatasterID)
@@ -302,6 +303,7 @@ Partial Public Class clsDynamicAdminFunctions
                                         Case "error"
 
                                             Dim strOutText As String = dr("msgText")
+                                            strFehler &= strOutText & vbCrLf
 
                                     End Select
 
@@ -310,6 +312,7 @@ Partial Public Class clsDynamicAdminFunctions
                             mytrans.Commit()
                         Catch x As System.Exception
                             mytrans.Rollback()
+                            strFehler &= x.Message & vbCrLf
                         End Try
                     End Using
                 Next
@@ -319,7 +322,11 @@ Partial Public Class clsDynamicAdminFunctions
 
         SetLoadingMainWindowMini(False, "Daten werden geladen...", 30, True)
 
-        Await ShowMessageBox(CurrentWindow, "Fertig", "Ausführung der Funktion wurde abgeschlossen.", "Ok", "", "", "", 0)
+        If strFehler <> "" Then
+            Await ShowMessageBox(CurrentWindow, "Fehler", "Beim Zurücksetzen der Auftragsdaten sind Fehler aufgetreten:" & vbCrLf & strFehler, "Ok", "", "", "", 0)
+        Else
+            Await ShowMessageBox(CurrentWindow, "Fertig", "Ausführung der Funktion wurde abgeschlossen.", "Ok", "", "", "", 0)
+        End If
 
     End Sub
 
