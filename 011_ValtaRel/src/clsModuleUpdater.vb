@@ -26,7 +26,7 @@ Public Class clsModuleUpdater
                 Dim folderName As String = folderInfo.Name
                 ' These subfolders use /MIR, which also deletes local files that are gone from the
                 ' server. The rest use /e, which never deletes local files.
-                If "[GalriTix][EvtaTix][ZalneLix]".Contains(folderName) Then
+                If "[GalriTix][EvtaTix][ZalneLix]".Contains("[" & folderName & "]") Then
                     RobocopyTransfer(subModule, Path.Combine(strActFrontendPath, "Module", folderName), "/MIR /MT:8 /R:2 /W:2")
                 Else
                     RobocopyTransfer(subModule, Path.Combine(strActFrontendPath, "Module", folderName), "/e /MT:8 /R:2 /W:2")
@@ -51,7 +51,7 @@ Public Class clsModuleUpdater
             robocopyProcess.WaitForExit()
 
             ' Überprüfung des Exit-Codes von Robocopy
-            Return robocopyProcess.ExitCode <= 1 ' Erfolgreiche Übertragungen geben Werte kleiner oder gleich 1 zurück
+            Return robocopyProcess.ExitCode < 8 ' Erfolgreiche Übertragungen geben Werte kleiner als 8 zurück
         Catch ex As Exception
             ' Fehlerbehandlung falls Robocopy nicht erfolgreich war
             Return False
