@@ -65,7 +65,7 @@ Public Class clsSearch_UCElementsAssigned
 
 
     Private Sub Search()
-        If Not IsNothing(txtSearchelement) Then
+        If Not IsNothing(txtSearchelement) AndAlso Not IsNothing(SPElements) Then
 
             For Each Searchelement As UC_ElementAssigned In SPElements.Children
 
