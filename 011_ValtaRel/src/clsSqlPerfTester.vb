@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports System.Threading
 Imports cyneren.base
 
 Public Class clsSqlPerfTester
@@ -122,13 +123,20 @@ SELECT CONCAT('Daten_', Nr) FROM x;
     Public Async Function RunParallelBenchmark(SQLConn As SqlConnection, clients As Integer, loops As Integer) As Task(Of Long)
         Dim sw As New Stopwatch() : sw.Start()
         Dim tasks As New List(Of Task)
+        ' The clients share one connection, so their queries run on it one at a time.
+        Dim gate As New SemaphoreSlim(1, 1)
         For client As Integer = 1 To clients
             tasks.Add(Task.Run(Async Function()
                                    For i As Integer = 1 To loops
                                        ' ORDER BY NEWID() sorts the whole 100000-row table on
                                        ' every call, so each query costs a full scan.
                                        Dim p As New SqlCommand("SELECT TOP 1 Daten FROM #PerfReadTest ORDER BY NEWID()", SQLConn)
-                                       Await p.ExecuteScalarAsync()
+                                       Await gate.WaitAsync()
+                                       Try
+                                           Await p.ExecuteScalarAsync()
+                                       Finally
+                                           gate.Release()
+                                       End Try
                                    Next
                                End Function))
         Next
