@@ -454,7 +454,7 @@ Partial Public Class Page_FlexiFilter
 
         sp8j.Children.Add(sp9j)
 
-        sp.Tag = "ANDOR=True"
+        If Me.lstFilter.Count > 0 Then sp.Tag = "ANDOR=True"
         sp.Children.Add(spSuchfeld)
         sp.Children.Add(stack2)
         sp.Children.Add(stack3)
@@ -808,6 +808,15 @@ Partial Public Class Page_FlexiFilter
             Next
             boolFilterValid = True
             If boolFilterValid Then
+                If cboFilterauswahl.SelectedIndex < 0 Then
+                    Using sqlcmdID As New SqlCommand("SELECT FlexiFilterID FROM dbo.tblFlexiFilter WHERE Filtername=@Filtername AND Modul=@Modul AND ClientID=@ClientID" & If(boolAdminMode, "", " AND UserID=@UserID"), sqlconMain)
+                        sqlcmdID.Parameters.AddWithValue("@Filtername", strFilterName)
+                        sqlcmdID.Parameters.AddWithValue("@Modul", If(strActModul = "Flexi", strActFlexiModul, strActModul))
+                        sqlcmdID.Parameters.AddWithValue("@ClientID", lngActClientID)
+                        sqlcmdID.Parameters.AddWithValue("@UserID", lngActUserID)
+                        intSelectedFilterID = CInt(If(sqlcmdID.ExecuteScalar(), 0))
+                    End Using
+                End If
                 SQL.ExecuteSQLString("DELETE FROM dbo.tblFlexiFilterDetails WHERE FlexiFilterID = " & intSelectedFilterID & "", sqlconMain, 0, Nothing)
                 If intSelectedFilterID <= 0 Then
                     strSQL = "INSERT INTO dbo.tblFlexiFilter(FilterDetails, FilterComplete, ClientID, Enabled, Modul, Filtername, UserID, SortString)"
@@ -1064,6 +1073,7 @@ Partial Public Class Page_FlexiFilter
                 .items.add("(Individuell)")
                 .displaymemberpath = ""
                 .selectedvaluepath = ""
+                RemoveHandler DirectCast(CB.content.children(0), ComboBox).SelectionChanged, AddressOf CBPeriod_SelectionChanged
                 AddHandler DirectCast(CB.content.children(0), ComboBox).SelectionChanged, AddressOf CBPeriod_SelectionChanged
             End With
         Next
@@ -1086,6 +1096,7 @@ Partial Public Class Page_FlexiFilter
         End If
 
         For Each TB As UC_TextboxNumbers In Me.lstAllNVDDays
+            RemoveHandler DirectCast(TB.content.children(0), TextBox).TextChanged, AddressOf TBDays_TextChanged
             AddHandler DirectCast(TB.content.children(0), TextBox).TextChanged, AddressOf TBDays_TextChanged
         Next
 
@@ -1116,7 +1127,7 @@ Partial Public Class Page_FlexiFilter
                 End Using
             End Using
         Catch ex As Exception
-
+            MsgBox("Fehler beim Laden der Einstellungen.")
         End Try
 
     End Sub
