@@ -113,14 +113,16 @@ Public Class SubPage_Zeiterfassung_Wochensummen
         'Get Selected Items
         Dim lngBuchungID As Long
         With CType(DicMainPages(lngActDBObjectID).getUC_Planer, UC_PlanerGrid)
-            ' Each data cell overwrites lngBuchungID, so the last selected cell wins. With none
+            ' Each data cell of a day column overwrites lngBuchungID (cells of other columns, such as
+            ' the name, are skipped), so the last selected cell wins. With none
             ' selected it stays 0 and the lookup below uses key 0.
             For i As Integer = 0 To .DGMain.GetSelectedCells.Count - 1
                 If .DGMain.GetSelectedCells.Item(i).IsDataRowCell Then
 
                     Dim strPersnr As String = CType(.DGMain.GetSelectedCells.Item(i).RowData, DataRowView).Row.ItemArray.GetValue(0)
                     Dim objValue As Object = .DGMain.View.GetPropertyAccessProvider().GetValue(.DGMain.GetSelectedCells.Item(i).RowData, CType(.DGMain.GetSelectedCells.Item(i).Column, GridColumnBase).MappingName)
-                    Dim strDateForm = Date.ParseExact(CType(.DGMain.GetSelectedCells.Item(i).Column, GridColumnBase).MappingName, "ddMMyyyy", System.Globalization.CultureInfo.InvariantCulture)
+                    Dim strDateForm As Date
+                    If Not Date.TryParseExact(CType(.DGMain.GetSelectedCells.Item(i).Column, GridColumnBase).MappingName, "ddMMyyyy", System.Globalization.CultureInfo.InvariantCulture, DateTimeStyles.None, strDateForm) Then Continue For
 
                     If Len(objValue.ToString) = 0 Then
                         MsgBox("Fehler")

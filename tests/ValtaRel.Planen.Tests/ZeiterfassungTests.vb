@@ -43,4 +43,21 @@ Public Class ZeiterfassungTests
         PlanenDaten.Ausloesen(uc, "DeleteBuchung", Nothing)
         Assert.Equal("Löschen nicht möglich: Das Löschen ist hier nicht möglich", Meldungen.Last())
     End Sub
+
+    <Fact>
+    Public Sub Wochensummen_mit_Namenszelle()
+        Dim Mittwoch = PlanenDaten.Tag(3, 1, 2)
+        Dim uc = Db.Oeffnen(101)
+        PlanenDaten.Markieren(uc, "124", Mittwoch)
+        ' the person's name cell marked as well: it names no day, the sums are the day's week
+        uc.DGMain.SelectCell(uc.DGMain.GetSelectedCells(0).RowData, uc.DGMain.Columns.First(Function(c) c.MappingName = "Name"))
+        Using Folge As New Dispatcherfolge
+            Dim Summen As New SubPage_Zeiterfassung_Wochensummen
+            Folge.Abarbeiten()
+            Using c = Db.Verbindung()
+                Assert.Equal("KW " & PlanenDaten.Wert(c, "SELECT KW FROM tblKalenderdetails WHERE [Date] = @p0", Mittwoch), Summen.KW.Text)
+            End Using
+            Assert.StartsWith("Arbeitsstunden: ", CType(Summen.SPMain.Children.Single(), UC_ElementAssigned).UC_SubTitle)
+        End Using
+    End Sub
 End Class
