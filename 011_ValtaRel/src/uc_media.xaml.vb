@@ -597,6 +597,7 @@ Public Class UC_Media
                     End Using
 
                     AddHandler miReport.Click, AddressOf MediaContextClick
+                    DDB.Items.Add(miReport)
                 End If
 
                 DDB.Items.Add(New Separator With {.Template = Application.Current.FindResource("VsMenuSep")})
@@ -961,6 +962,7 @@ Public Class UC_Media
                             End Using
 
                             AddHandler mi.Click, AddressOf MediaContextClick
+                            cm.Items.Add(mi)
                         End If
                     End If
                 End If
@@ -1183,7 +1185,7 @@ Public Class UC_Media
             ' The clipboard is emptied first, so an earlier list cannot be pasted after a failed
             ' copy.
             Clipboard.Clear()
-            If Directory.Exists(strTemp & "del") = False Then
+            If Directory.Exists(strTemp & "copy\") = False Then
                 Directory.CreateDirectory(strTemp & "copy\")
                 File.SetAttributes(strTemp, IO.FileAttributes.Hidden)
             Else
@@ -1244,7 +1246,8 @@ Public Class UC_Media
 
     ''' <summary>
     ''' Selection state is read from the border thickness: 2 or more means selected, and a second
-    ''' click deselects. Tiles get 5 pixels for small and normal, and 6 for large, plus a check mark
+    ''' click deselects. Tiles get 5 pixels for small and normal, and 6 for large and for the 300-pixel
+    ''' tiles, plus a check mark
     ''' as the border's child.
     ''' </summary>
     Private Sub SetMediaSelection(brd As Border)
@@ -1280,7 +1283,7 @@ Public Class UC_Media
                         lngThickness = 5
                     Case 0
                         lngThickness = 5
-                    Case 40
+                    Case 40, 200
                         lngThickness = 6
                 End Select
                 brd.BorderThickness = New Thickness(lngThickness)
@@ -2019,15 +2022,17 @@ Public Class UC_Media
             SetLoadingMainWindowMini(False, "Daten werden geladen...", 30, True)
         ElseIf Clipboard.ContainsImage Then
             Try
-                Dim imgClipboard As System.Drawing.Image = My.Computer.Clipboard.GetImage
-                Dim ms As New MemoryStream
-                Dim strTempFile As String = strActApplicationTempPath & Replace(Replace(Replace(Now.ToString, ".", ""), ":", ""), " ", "") & "_" & lngActUserID & "_.png"
-                If Directory.Exists(strActApplicationTempPath) = False Then
-                    Directory.CreateDirectory(strActApplicationTempPath)
-                End If
-                imgClipboard.Save(strTempFile, ImageFormat.Png)
-                DragAndDrop.SaveMedia(lngAreaIDFremd, lngIDFremd, Nothing, strTempFile, strActBackendPath, lngActClientID, lngActUserID, strActUsername, SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False), 800, 600, lngActDocCatID, lngShrinkPics, True)
-                File.Delete(strTempFile)
+                Using imgClipboard As System.Drawing.Image = My.Computer.Clipboard.GetImage
+                    Using ms As New MemoryStream
+                        Dim strTempFile As String = strActApplicationTempPath & Replace(Replace(Replace(Now.ToString, ".", ""), ":", ""), " ", "") & "_" & lngActUserID & "_.png"
+                        If Directory.Exists(strActApplicationTempPath) = False Then
+                            Directory.CreateDirectory(strActApplicationTempPath)
+                        End If
+                        imgClipboard.Save(strTempFile, ImageFormat.Png)
+                        DragAndDrop.SaveMedia(lngAreaIDFremd, If(lngActIDType = 1, 0, lngIDFremd), If(lngActIDType = 1, strIDFremd, Nothing), strTempFile, strActBackendPath, lngActClientID, lngActUserID, strActUsername, SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False), 800, 600, lngActDocCatID, lngShrinkPics, True)
+                        File.Delete(strTempFile)
+                    End Using
+                End Using
             Catch ex As Exception
                 MsgBox(ex.Message)
             End Try
