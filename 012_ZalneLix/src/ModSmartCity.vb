@@ -334,7 +334,7 @@ Module ModSmartCity
                 End If
                 File.Move(SourcePath, path & "\" & fileExt.Name)
             Catch ex As Exception
-                MsgBox(ex.Message)
+                Throw
             End Try
         End If
     End Sub
