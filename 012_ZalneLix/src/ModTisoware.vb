@@ -32,13 +32,15 @@ Module ModTisoware
         'ausführen der SPs
         Using SQLconn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             ' Both procedures run after all files are saved and in this order. Errors are
-            ' swallowed, so the second one runs even if the first fails.
+            ' written to tblCynerenErrorLog (as the procedures' warnings) and set a failing exit code; the
+            ' second one runs even if the first fails.
             Try
                 Using MySQLCmd As New SqlCommand("EXECUTE [dbo].[Schnittstelle_Tisoware_PZE]", SQLconn)
                     MySQLCmd.ExecuteNonQuery()
                 End Using
             Catch ex As Exception
-
+                cyneren.base.Log.WriteIntoCynerenErrorLog("Fehler Schnittstelle_Tisoware_PZE: " & ex.Message, "", lngActUserID, "ZalneLix", 0, "Tisoware", SQLconn)
+                Environment.ExitCode = 1
             End Try
 
             Try
@@ -46,10 +48,11 @@ Module ModTisoware
                     MySQLCmd.ExecuteNonQuery()
                 End Using
             Catch ex As Exception
-
+                cyneren.base.Log.WriteIntoCynerenErrorLog("Fehler Schnittstelle_Tisoware_Fehlz_Warn: " & ex.Message, "", lngActUserID, "ZalneLix", 0, "Tisoware", SQLconn)
+                Environment.ExitCode = 1
             End Try
         End Using
 
-        Environment.Exit(0)
+        Environment.Exit(Environment.ExitCode)
     End Sub
 End Module
