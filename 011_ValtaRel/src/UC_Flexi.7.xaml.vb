@@ -342,9 +342,8 @@ Partial Public Class UC_Flexi
                         End If
                     Case "AVG"
                         ' Divides by the grid's current item count, e.g. a sum of 10 over 4 items
-                        ' shows "2.5 ⌀". With no items, Double division gives NaN or Infinity
-                        ' instead of throwing.
-                        strSummeFormated = Math.Round(dSumme / Me.DGMain.Items.Count, 2, MidpointRounding.AwayFromZero) & " ⌀"
+                        ' shows "2.5 ⌀". With no items it shows "0 ⌀".
+                        strSummeFormated = If(Me.DGMain.Items.Count > 0, Math.Round(dSumme / Me.DGMain.Items.Count, 2, MidpointRounding.AwayFromZero), 0) & " ⌀"
                     Case Else
                         strSummeFormated = Math.Round(dSumme, 2, MidpointRounding.AwayFromZero) & " " & strCurrency
                 End Select
