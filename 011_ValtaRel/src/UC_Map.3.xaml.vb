@@ -233,7 +233,7 @@ Partial Public Class UC_Map
 
                                     ' The coordinates are passed swapped here and swapped back
                                     ' below, so "7.1,50.2" ends up as X 7.1, Y 50.2.
-                                    Dim myPoint As New MapPoint(myPunkte(1).Replace(".", ","), myPunkte(0).Replace(".", ","))
+                                    Dim myPoint As New MapPoint(Double.Parse(myPunkte(1), CultureInfo.InvariantCulture), Double.Parse(myPunkte(0), CultureInfo.InvariantCulture))
 
                                     pb.AddPoint(New MapPoint(myPoint.Y, myPoint.X))
 
@@ -303,9 +303,9 @@ Partial Public Class UC_Map
                                         End If
                                     End If
 
-                                    ' Double.Parse uses the current culture, which is why dots are
-                                    ' turned into commas first.
-                                    Dim myPoint As New MapPoint(Double.Parse(myPunkte(1).Replace("."c, ","c)), Double.Parse(myPunkte(0).Replace("."c, ","c)))
+                                    ' The coordinates have dot decimals, so they are read with the
+                                    ' invariant culture, whatever the current one.
+                                    Dim myPoint As New MapPoint(Double.Parse(myPunkte(1), CultureInfo.InvariantCulture), Double.Parse(myPunkte(0), CultureInfo.InvariantCulture))
 
                                     pb.AddPoint(New MapPoint(myPoint.Y, myPoint.X))
 
