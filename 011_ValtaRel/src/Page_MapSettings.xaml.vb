@@ -159,7 +159,7 @@ Public Class Page_MapSettings
                     Case "openstreetmap_3D"
                         UC.Create3DMap(BasemapStyle.OsmStandard, False)
                     Case "hybrid_3D"
-                        UC.Create3DMap(BasemapStyle.ArcGISImageryStandard, False)
+                        UC.Create3DMap(BasemapStyle.ArcGISImagery, False)
                     Case "geographic_3D"
                         UC.Create3DMap(BasemapStyle.ArcGISChartedTerritoryBase, False)
                     Case "topographic_3D"
