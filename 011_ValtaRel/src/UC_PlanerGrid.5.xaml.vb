@@ -431,7 +431,7 @@ Partial Public Class UC_PlanerGrid
                                     Dim mnuArbeitszeitenFortschreiben2 As New MenuItem
                                     mnuArbeitszeitenFortschreiben2.Header = "Modell von " & DicPersonal(strCopiedArbeitszeitPersNr) & " ab " & Left(datCopiedArbeitszeitStart, 5) & ". einfügen"
                                     mnuArbeitszeitenFortschreiben2.Tag = e.Source
-                                    mnuArbeitszeitenFortschreiben2.Icon = " / ValtaRel;component/Medien/Icons/nextnumber_16px.png"
+                                    mnuArbeitszeitenFortschreiben2.Icon = "/ValtaRel;component/Medien/Icons/nextnumber_16px.png"
                                     mnuArbeitszeitenFortschreiben2.Template = Me.FindResource("Template_ContextMenuSub_Planer")
                                     AddHandler mnuArbeitszeitenFortschreiben2.Click, AddressOf ArbeitszeitenInsert_Click
                                     Funktionen.Items.Add(mnuArbeitszeitenFortschreiben2)
@@ -440,7 +440,7 @@ Partial Public Class UC_PlanerGrid
                                         Dim mnuArbeitszeitenFortschreiben3 As New MenuItem
                                         mnuArbeitszeitenFortschreiben3.Header = "Modell von " & DicPersonal(strCopiedArbeitszeitPersNr) & " ab " & Left(datCopiedArbeitszeitStart, 5) & ". für alle einfügen"
                                         mnuArbeitszeitenFortschreiben3.Tag = e.Source
-                                        mnuArbeitszeitenFortschreiben3.Icon = " / ValtaRel;component/Medien/Icons/nextnumber_16px.png"
+                                        mnuArbeitszeitenFortschreiben3.Icon = "/ValtaRel;component/Medien/Icons/nextnumber_16px.png"
                                         mnuArbeitszeitenFortschreiben3.Template = Me.FindResource("Template_ContextMenuSub_Planer")
                                         AddHandler mnuArbeitszeitenFortschreiben3.Click, AddressOf ArbeitszeitenInsert_ForAll_Click
                                         Funktionen.Items.Add(mnuArbeitszeitenFortschreiben3)
