@@ -96,7 +96,9 @@ Public Class UC_TextboxSearch
 
     Private Sub TextBox_LostFocus(sender As Object, e As RoutedEventArgs)
         Dim ctl = sender
-        ' Colours are reset even if forbidden characters remain in the text.
+        ' While forbidden characters remain in the text, the red marking set by
+        ' TextBox_LostKeyboardFocus is kept.
+        If FindSonderzeichen(ctl) Then Exit Sub
         ctl.background = White
         ctl.SetValue(ControlsHelper.FocusBorderBrushProperty, Default_Blue)
 
