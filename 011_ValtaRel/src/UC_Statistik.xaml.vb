@@ -476,6 +476,8 @@ Public Class UC_Statistik
                     End If
                 End If
             End Using
+        Catch ex As Exception
+            ' A failing query leaves the charts empty instead of ending the program.
         Finally
             SetLoading(False)
         End Try
