@@ -25,6 +25,7 @@ Public Class Widget_FavoritePicture
     Private _isAnimating As Boolean = False
     Private _initialLoadCompleted As Boolean
     Private _loadRequestId As Integer
+    Private _wasUnloaded As Boolean
 
     Private _borderCurrent As Border
     Private _borderNext As Border
@@ -44,12 +45,23 @@ Public Class Widget_FavoritePicture
         ' Bumping the request id makes every pending load, decode or slide from this instance drop
         ' its result after its next await.
         _loadRequestId += 1
+        _wasUnloaded = True
 
         ResetWechselTimer()
 
         ' Clear the global only if it still points to this instance, so a newer instance's
         ' registration stays in place.
         If ReferenceEquals(MainPage_Global_FavoritePictures, Me) Then MainPage_Global_FavoritePictures = Nothing
+
+    End Sub
+
+    Private Sub Page_Reloaded(sender As Object, e As Windows.RoutedEventArgs) Handles Me.Loaded
+
+        ' Initialized does not fire again when the page is put back, so the registration, the
+        ' load and the timer that Unloaded dropped are started again here.
+        If Not _wasUnloaded Then Return
+        _wasUnloaded = False
+        Page_Initialized(sender, e)
 
     End Sub
 
