@@ -75,6 +75,11 @@ Partial Public Class clsDynamicAdminFunctions
 
         Dim method As System.Reflection.MethodInfo = t.GetMethod(strFunction)
 
+        If method Is Nothing Then
+            Await ShowMessageBox(CurrentWindow, "Abbruch", "Die hinterlegte Aktion wurde nicht gefunden.", "Ok", "", "", "", 0)
+            Exit Sub
+        End If
+
         If Len(strParameter & "") > 0 Then
             ' The target method receives exactly one string argument, the parameter text and the
             ' menu entry ID joined by "|", for example "abc|12".
