@@ -11,7 +11,7 @@ Public Class clsModuleUpdater
                 Continue For ' Diesen Unterordner überspringen
             End If
 
-            If "[EvtaTix][ZalneLix]".Contains(folderName) Then
+            If "[EvtaTix][ZalneLix]".Contains("[" & folderName & "]") Then
                 If Not RobocopyTransfer(folder, Path.Combine(Frontend, "Module", folderName),
                                  "/MIR /MT:8 /R:2 /W:2") Then success = False
             End If
