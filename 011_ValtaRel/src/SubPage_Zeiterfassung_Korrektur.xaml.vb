@@ -39,9 +39,9 @@ Public Class SubPage_Zeiterfassung_Korrektur
 
                     'Gridinhalt der Zelle holen
                     Dim objZelle As Object = MainObject.DGMain.View.GetPropertyAccessProvider.GetValue(G.RowData, CType(G.Column, GridColumn).MappingName)
-                    ' The column's MappingName must be eight digits in day, month, year order,
-                    ' otherwise ParseExact throws a FormatException.
-                    Dim dteZelle As Date = Date.ParseExact(CType(G.Column, GridColumn).MappingName, "ddMMyyyy", System.Globalization.CultureInfo.InvariantCulture)
+                    ' Day columns are named ddMMyyyy; a cell of another column (e.g. the name) is skipped.
+                    Dim dteZelle As Date
+                    If Not Date.TryParseExact(CType(G.Column, GridColumn).MappingName, "ddMMyyyy", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, dteZelle) Then Continue For
 
                     ' 1. Bei leeren Zellen abbrechen
                     If Len(objZelle.ToString) = 0 Then Exit Sub

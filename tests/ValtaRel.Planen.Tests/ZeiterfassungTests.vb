@@ -59,5 +59,7 @@ Public Class ZeiterfassungTests
             End Using
             Assert.StartsWith("Arbeitsstunden: ", CType(Summen.SPMain.Children.Single(), UC_ElementAssigned).UC_SubTitle)
         End Using
+        ' and the correction page opens for the day's booking
+        Assert.Single(New SubPage_Zeiterfassung_Korrektur().SPMain.Children)
     End Sub
 End Class
