@@ -43,10 +43,9 @@ Public Class SubPage_FahrzeugeUndGeraete_Preisermittlung
                 DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
                 'New Remove
                 DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+                'Save Button Aus 
+                Mod_Fields.ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
             End If
-
-            'Save Button Aus 
-            Mod_Fields.ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
 
             ' SaveData returns the record ID: above zero counts as saved, while zero or negative
             ' is shown in red.
