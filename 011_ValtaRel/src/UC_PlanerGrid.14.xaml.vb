@@ -58,6 +58,7 @@ Partial Public Class UC_PlanerGrid
         Dim mydgMain_HorizontalOffset As Double = Me.DGMain_ScrollView.HorizontalOffset
         Dim mydgMain_VerticalOffset As Double = Me.DGMain_ScrollView.VerticalOffset
 
+        Try
         ' One connection is opened for all selected cells and disposed when the Using block ends.
         Using actCon As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser,
                                                          strActSQLPassword, 5, True, True, Nothing, -1)
@@ -90,13 +91,8 @@ Partial Public Class UC_PlanerGrid
                         Case 77 'Sozialstationen
                         Case 101 'Planung
                             ' Object 101 blocks deletion and leaves the method at the first data
-                            ' cell.
+                            ' cell; Finally restores the view.
                             Await ShowMessageBox(CurrentWindow, "Löschen nicht möglich", "Das Löschen ist hier nicht möglich", "Ok", "", "", "", 0)
-                            Me.Planer_DT_Grid.DefaultView.Sort = strActSort
-                            Me.Planer_DT_Grid.DefaultView.RowFilter = strActFilter
-                            Me.DGMain_ScrollView.ScrollToHorizontalOffset(mydgMain_HorizontalOffset)
-                            Me.DGMain_ScrollView.ScrollToVerticalOffset(mydgMain_VerticalOffset)
-                            Me.SetLoading(False, "")
                             Exit Sub
                         Case 120
                         Case 121
@@ -268,6 +264,7 @@ Partial Public Class UC_PlanerGrid
             End If
         End Using
 
+        Finally
         Me.Planer_DT_Grid.DefaultView.Sort = strActSort
         Me.Planer_DT_Grid.DefaultView.RowFilter = strActFilter
 
@@ -275,6 +272,7 @@ Partial Public Class UC_PlanerGrid
         Me.DGMain_ScrollView.ScrollToVerticalOffset(mydgMain_VerticalOffset)
 
         Me.SetLoading(False, "")
+        End Try
     End Sub
 
 End Class
