@@ -161,11 +161,9 @@ Partial Public Class Widget_Stammdatenuebersicht
             FROM tblMaterial
             WHERE (((tblMaterial.ClientID)=" & lngActClientID & ") AND ((tblMaterial.[Delete])=0))"
             Dim ReadMaterialienAct As SqlClient.SqlDataReader = Await Task.Run(Function() SQL.GetSQLDataReaderAsync(strSQL, SQLConn, 0))
-            Dim ReadMaterialienAlt As SqlClient.SqlDataReader = Await Task.Run(Function() SQL.GetSQLDataReaderAsync(Replace(strSQL, lngActYear, lngActYear - 1), SQLConn, 0))
 
             SetBorder("Material", strSQL, ReadMaterialienAct, Nothing, SQLConn)
             ReadMaterialienAct.Close()
-            ReadMaterialienAlt.Close()
 
             strSQL = "SELECT Count([tbl Leistungsbereiche].LBID) AS AnzahlvonLBID
             FROM [tbl Leistungsbereiche]
