@@ -2023,15 +2023,13 @@ Public Class UC_Media
         ElseIf Clipboard.ContainsImage Then
             Try
                 Using imgClipboard As System.Drawing.Image = My.Computer.Clipboard.GetImage
-                    Using ms As New MemoryStream
-                        Dim strTempFile As String = strActApplicationTempPath & Replace(Replace(Replace(Now.ToString, ".", ""), ":", ""), " ", "") & "_" & lngActUserID & "_.png"
-                        If Directory.Exists(strActApplicationTempPath) = False Then
-                            Directory.CreateDirectory(strActApplicationTempPath)
-                        End If
-                        imgClipboard.Save(strTempFile, ImageFormat.Png)
-                        DragAndDrop.SaveMedia(lngAreaIDFremd, If(lngActIDType = 1, 0, lngIDFremd), If(lngActIDType = 1, strIDFremd, Nothing), strTempFile, strActBackendPath, lngActClientID, lngActUserID, strActUsername, SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False), 800, 600, lngActDocCatID, lngShrinkPics, True)
-                        File.Delete(strTempFile)
-                    End Using
+                    Dim strTempFile As String = strActApplicationTempPath & Replace(Replace(Replace(Now.ToString, ".", ""), ":", ""), " ", "") & "_" & lngActUserID & "_.png"
+                    If Directory.Exists(strActApplicationTempPath) = False Then
+                        Directory.CreateDirectory(strActApplicationTempPath)
+                    End If
+                    imgClipboard.Save(strTempFile, ImageFormat.Png)
+                    DragAndDrop.SaveMedia(lngAreaIDFremd, If(lngActIDType = 1, 0, lngIDFremd), If(lngActIDType = 1, strIDFremd, Nothing), strTempFile, strActBackendPath, lngActClientID, lngActUserID, strActUsername, SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, False), 800, 600, lngActDocCatID, lngShrinkPics, True)
+                    File.Delete(strTempFile)
                 End Using
             Catch ex As Exception
                 MsgBox(ex.Message)
