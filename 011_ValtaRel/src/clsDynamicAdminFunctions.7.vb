@@ -82,10 +82,6 @@ Partial Public Class clsDynamicAdminFunctions
             lastdate = result
         End If
 
-        If IsNumeric(lastdate) = True Then
-            Await ShowMessageBox(CurrentWindow, "Abbruch", " Vorgang abgebrochen.", "Ok", "", "", "", 0)
-            Exit Sub
-        End If
         If IsDate(lastdate) = False Then
             Await ShowMessageBox(CurrentWindow, "Datum nicht korrekt", "Das Datum ist nicht korrekt." & vbNewLine &
                                 "Vorgang wird abgebrochen.", "Ok", "", "", "", 0)

@@ -43,20 +43,29 @@ Public Class TeleDatenLoeschenTests
 
     ''' <summary>
     ''' The button itself (clsDynamicAdminFunctions.7.vb, compiled here) with a date as its dialog offers it (a date with
-    ''' separators): it deletes up to that day. The deployment gets its own negative ID, so the identities of the other case stay.
+    ''' separators, in German "31.12.2025", which VB also reads as a number): it deletes up to that day. The deployment gets
+    ''' its own negative ID, so the identities of the other case stay.
     ''' </summary>
     <Fact>
     Public Sub Knopf_loescht_bis_zum_eingegebenen_Datum()
         strActServer = Db.Server
         strActDatabase = SqlServerFixture.Database
-        Meldungen.Clear()
         Antwort = True
+        Dim Kultur = Threading.Thread.CurrentThread.CurrentCulture
         Using conn = SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, "sa", "", 5, True)
-            Lies(conn, "SET IDENTITY_INSERT tblTeleEinsatz ON; INSERT INTO tblTeleEinsatz (TeleEinsatzID, ClientID, [Year], Von, Bis) VALUES (-1, 5, 2025, '20251210 08:00', '20251210 10:00'); SET IDENTITY_INSERT tblTeleEinsatz OFF")
-            MahApps.Metro.Controls.Dialogs.DialogManager.Eingabe = CStr(New Date(2025, 12, 31))
-            Call New clsDynamicAdminFunctions().DeleteTeleData("0")
-            Assert.Equal("Funktion ausgeführt: Die Funktion wurde erfolgreich ausgeführt", Meldungen.Last)
-            Assert.Equal(0, Zeilen(conn, "SELECT TeleEinsatzID FROM tblTeleEinsatz WHERE TeleEinsatzID < 0"))
+            For Each strKultur In {"de-DE", "en-US"}
+                Meldungen.Clear()
+                Lies(conn, "SET IDENTITY_INSERT tblTeleEinsatz ON; INSERT INTO tblTeleEinsatz (TeleEinsatzID, ClientID, [Year], Von, Bis) VALUES (-1, 5, 2025, '20251210 08:00', '20251210 10:00'); SET IDENTITY_INSERT tblTeleEinsatz OFF")
+                Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo(strKultur)
+                Try
+                    MahApps.Metro.Controls.Dialogs.DialogManager.Eingabe = CStr(New Date(2025, 12, 31))
+                    Call New clsDynamicAdminFunctions().DeleteTeleData("0")
+                Finally
+                    Threading.Thread.CurrentThread.CurrentCulture = Kultur
+                End Try
+                Assert.Equal(strKultur & ": Funktion ausgeführt: Die Funktion wurde erfolgreich ausgeführt", strKultur & ": " & Meldungen.Last)
+                Assert.Equal(0, Zeilen(conn, "SELECT TeleEinsatzID FROM tblTeleEinsatz WHERE TeleEinsatzID < 0"))
+            Next
         End Using
     End Sub
 End Class
