@@ -30,16 +30,13 @@ Class Page_Preise
         Using SQLConnection1 = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             'Daten Speichern
             Dim lngReturnID = SaveData(strTablename, strTableIDField, DicMainPages(lngActDBObjectID).MainPagePropertys.lngactid, DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew, DicMainPages(lngActDBObjectID).MainPagePropertys.boolCopy, DicMainPages(lngActDBObjectID).MainPagePropertys.lngAreaID, DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, SQLConnection1, True) 'TBID-Wert dieses IDs wird zurückgegeben
-            ' The change list and the new flag are reset after a successful save, so saving again is not
-            ' treated as a new record.
+            ' Only a returned ID above zero counts as saved. Zero or less reports failure. The change list
+            ' and the new flag are reset after a successful save, so saving again is not treated as a new
+            ' record.
             If lngReturnID > 0 Then
                 DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
                 DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
                 ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
-            End If
-
-            ' Only a returned ID above zero counts as saved. Zero or less reports failure.
-            If lngReturnID > 0 Then
                 ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)
             Else
                 ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)

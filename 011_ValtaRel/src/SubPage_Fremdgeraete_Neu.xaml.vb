@@ -100,9 +100,8 @@ Public Class SubPage_Fremdgeraete_Neu
             ' Once saved, the record is no longer new, so showing the page again opens the summary
             ' instead of empty fields.
             DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+            ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0L)
         End If
-
-        ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0L)
 
         ' A returned ID of zero or less counts as not saved.
         If lngNewID > 0 Then

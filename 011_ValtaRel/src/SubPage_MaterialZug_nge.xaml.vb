@@ -36,7 +36,6 @@ Public Class SubPage_MaterialZugänge
         Dim lngTB_ID = SaveData(strTablename, strTableIDField, DicMainPages(lngActDBObjectID).MainPagePropertys.lngactid, DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew, DicMainPages(lngActDBObjectID).MainPagePropertys.boolCopy, DicMainPages(lngActDBObjectID).MainPagePropertys.lngAreaID, DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges,
                                 strActModul, lngActSourceID, lngActDBObjectID, False, True, SQLConn, True)
 
-
         SQLConn.Close()
         SQLConn.Dispose()
 
@@ -44,10 +43,10 @@ Public Class SubPage_MaterialZugänge
         If lngTB_ID > 0 Then
             DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
             DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+            ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
         End If
 
 
-        ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
 
         ' Only a positive record ID from SaveData counts as saved.
         If lngTB_ID > 0 Then

@@ -130,9 +130,8 @@ Partial Public Class SubPage_Material_Neu
             ' After saving, the next time the page becomes visible it takes the summary branch instead
             ' of resetting the fields.
             DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+            ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
         End If
-
-        ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
 
         ' SaveData returns the record ID; only a positive ID counts as saved.
         If akID > 0 Then

@@ -38,13 +38,12 @@ Public Class SubPage_Personaldaten_LohnSpecials
                                       DicMainPages.Item(lngActDBObjectID).MainPagePropertys.boolCopy, DicMainPages.Item(lngActDBObjectID).MainPagePropertys.lngAreaID,
                                       DicMainPages.Item(lngActDBObjectID).MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, ActConnection, True)
 
-            ShowPageSaveButton(False, DicMainPages.Item(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
-
             ' A SaveData result above zero counts as saved; zero or a negative value shows the red
             ' status.
             If BinSuccess > 0 Then
                 DicMainPages.Item(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
                 DicMainPages.Item(lngActDBObjectID).MainPagePropertys.boolnew = False
+                ShowPageSaveButton(False, DicMainPages.Item(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
                 ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)
             Else
                 ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)

@@ -93,9 +93,9 @@ Public Class SubPage_Unfaelle_Neu
             ' Leaving new mode means the next time the page becomes visible it opens on the save
             ' tab.
             DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+            ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
             End If
 
-        ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
             ' SaveData returns the record ID; any value above zero counts as saved.
             If lngNewObjectID > 0 Then
                 ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)

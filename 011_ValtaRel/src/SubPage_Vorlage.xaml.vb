@@ -41,8 +41,8 @@ Public Class SubPage_Vorlage
             If intReturnValue > 0 Then
                 DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
                 DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+                ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
             End If
-            ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
 
             If intReturnValue > 0 Then
                 ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)

@@ -93,12 +93,12 @@ Public Class SubPage_Vorlage_Neu
         Using SQLConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword)
             ShowLoading_Page(True, brdLoading)
             Dim dblActID = SaveData(strTablename, strTableIDField, DicMainPages(lngDBObjectID).lngactid, DicMainPages(lngDBObjectID).MainPagePropertys.boolnew, DicMainPages(lngActDBObjectID).MainPagePropertys.boolCopy, DicMainPages(lngActDBObjectID).MainPagePropertys.lngAreaID, DicMainPages(lngDBObjectID).MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, SQLConn)
-            Mod_Fields.ShowPageSaveButton(False, DicMainPages(lngActDBObjectID))
             ' SaveData returns the saved ID; zero or less is reported as not saved.
             If dblActID > 0 Then
                 ' The record now counts as existing, so the next visit opens the save tab.
                 DicMainPages(lngDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
                 DicMainPages(lngDBObjectID).MainPagePropertys.boolnew = False
+                Mod_Fields.ShowPageSaveButton(False, DicMainPages(lngActDBObjectID))
                 ShowStatusInfo("Datensatz gespeichert", "Green")
 
             Else

@@ -104,8 +104,8 @@ Partial Public Class SubPage_Strassenzuweisung_Neu
                 .boolnew = False
             End If
         End With
-        ShowPageSaveButton(False, DicMainPages(lngDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0L)
         If lngNewID > 0 Then
+            ShowPageSaveButton(False, DicMainPages(lngDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0L)
             ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)
         Else
             ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
