@@ -594,15 +594,6 @@ Partial Public Class Personalplaner
         boolUpdating = True
         fillAntraege()
 
-        Dim rows = getGrid_Left(arrayFiller, intPARBusYear, intPARGridMode, intPARClient)
-
-        ' The rows are handed over on the UI thread, where the grid reads them.
-        Try
-            Me.Invoke(New MethodInvoker(Sub() arrayRows = rows))
-        Catch ex As Exception
-            Exit Sub
-        End Try
-
         startThreadRefreshScreen()
 
     End Sub
