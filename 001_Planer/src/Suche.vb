@@ -56,60 +56,39 @@ Module Suche
             colName = Replace(colName, "|", "_")
             If cellValue.Length > 0 Then
 
-                If strSearchQuery.Equals("") Then
-                    ' "Suche..." is placeholder text and is neither highlighted nor filtered.
-                    If Not cellValue = "Suche..." Then
-                        grid(i, intFirstRowINdex - 1).Style.BackColor = colorCynerenOrangeL
-                        If cellValue.Length > 1 Then
-                            ' Two or more characters with <, > or = are passed as a raw
-                            ' comparison, for example ">5" on column Alter gives "Alter>5". A
-                            ' single character is always a text match.
-                            If cellValue.Contains("<") Or cellValue.Contains(">") Or cellValue.Contains("=") Then
-                                If cellValue.Contains("<>") Then
-                                    ' "<>" on its own adds no condition.
-                                    If cellValue.Length > 2 Then
-                                        If IsNumeric(cellValue) Then
-                                            strSearchQuery = colName & cellValue
-                                        Else
-                                            strSearchQuery = "Convert(" & colName & ", System.String) NOT LIKE '%" & cellValue.Replace("<>", "").Replace("'", "''") & "%'"
-                                        End If
+                ' "Suche..." is placeholder text and is neither highlighted nor filtered.
+                If Not cellValue = "Suche..." Then
+                    grid(i, intFirstRowINdex - 1).Style.BackColor = colorCynerenOrangeL
+                    Dim strCond As String = ""
+                    If cellValue.Length > 1 Then
+                        ' Two or more characters with <, > or = are passed as a raw
+                        ' comparison, for example ">5" on column Alter gives "Alter>5". A
+                        ' single character is always a text match.
+                        If cellValue.Contains("<") Or cellValue.Contains(">") Or cellValue.Contains("=") Then
+                            If cellValue.Contains("<>") Then
+                                ' "<>" on its own adds no condition.
+                                If cellValue.Length > 2 Then
+                                    If IsNumeric(cellValue) Then
+                                        strCond = colName & cellValue
+                                    Else
+                                        strCond = "Convert(" & colName & ", System.String) NOT LIKE '%" & cellValue.Replace("<>", "").Replace("'", "''") & "%'"
                                     End If
-                                Else
-                                    strSearchQuery = colName & cellValue
                                 End If
                             Else
-                                ' Converting to String lets LIKE match numeric and date columns,
-                                ' and doubled quotes keep the text inside the literal.
-                                strSearchQuery = "Convert(" & colName & ", System.String) Like '%" & cellValue.Replace("'", "''") & "%'"
+                                strCond = colName & cellValue
                             End If
                         Else
-                            strSearchQuery = "Convert(" & colName & ", System.String) Like '%" & cellValue.Replace("'", "''") & "%'"
+                            ' Converting to String lets LIKE match numeric and date columns,
+                            ' and doubled quotes keep the text inside the literal.
+                            strCond = "Convert(" & colName & ", System.String) Like '%" & cellValue.Replace("'", "''") & "%'"
                         End If
+                    Else
+                        strCond = "Convert(" & colName & ", System.String) Like '%" & cellValue.Replace("'", "''") & "%'"
                     End If
-                Else
-                    If Not cellValue = "Suche..." Then
-                        grid(i, intFirstRowINdex - 1).Style.BackColor = colorCynerenOrangeL
-                        If cellValue.Length > 1 Then
-                            If cellValue.Contains("<") Or cellValue.Contains(">") Or cellValue.Contains("=") Then
-                                If cellValue.Contains("<>") Then
-                                    If cellValue.Length > 2 Then
-                                        If IsNumeric(cellValue) Then
-                                            strSearchQuery &= " AND " & colName & cellValue
-                                        Else
-                                            strSearchQuery &= " AND " & "Convert(" & colName & ", System.String) NOT LIKE '%" & cellValue.Replace("<>", "").Replace("'", "''") & "%'"
-                                        End If
-                                    End If
-                                Else
-                                    strSearchQuery &= " AND " & colName & cellValue
-                                End If
-                            Else
-                                strSearchQuery &= " AND " & "Convert(" & colName & ", System.String) Like '%" & cellValue.Replace("'", "''") & "%'"
-                            End If
-                        Else
-                            strSearchQuery &= " AND " & "Convert(" & colName & ", System.String) Like '%" & cellValue.Replace("'", "''") & "%'"
-                        End If
+                    ' Conditions after the first are joined with " AND ".
+                    If strCond <> "" Then
+                        strSearchQuery = If(strSearchQuery = "", strCond, strSearchQuery & " AND " & strCond)
                     End If
-
                 End If
             Else
                 grid(i, intFirstRowINdex - 1).Style.BackColor = colorDefault
