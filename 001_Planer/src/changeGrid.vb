@@ -783,16 +783,14 @@ pass:
             End Try
         Else
 
-            Dim DelitemDATE As Date
             Dim DelitemPersoneNr As String
 
             ' Deletion runs once per entry, one day each. The command is reused, so parameters are
             ' cleared on every pass. Errors are ignored per entry so the remaining days are still
             ' processed.
             For Each item As ArrayList In arraySelectedCells
-                DelitemDATE = CDate(Split(item(1), "|")(0))
+                Dim strDatumBis2 As String = ColumnHeader2SQLDateString(item(1))
                 DelitemPersoneNr = item(0)
-                Dim strDatumBis2 As String = Format(CDate(DelitemDATE), "yyyyMMdd")
 
                 Try
 
