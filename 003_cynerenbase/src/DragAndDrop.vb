@@ -257,10 +257,6 @@ Public Class DragAndDrop
             Return Nothing
         End If
 
-        If blnCloseConn = True Then
-            Conn_SQL.Close()
-        End If
-
         Return ret
 
     End Function
