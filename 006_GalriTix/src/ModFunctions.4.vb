@@ -132,15 +132,9 @@ Module ModFunctions
                 End If
             Next
 
-            If bool3D = True Then
-                For i = 0 To lstOverlays.Count - 1
-                    Member_Page_Gmap.myMapView.GraphicsOverlays.Remove(lstOverlays(i))
-                Next
-            Else
-                For i = 0 To lstOverlays.Count - 1
-                    Member_Page_Gmap.myMapView.GraphicsOverlays.Remove(lstOverlays(i))
-                Next
-            End If
+            For i = 0 To lstOverlays.Count - 1
+                Member_Page_Gmap.myMapView.GraphicsOverlays.Remove(lstOverlays(i))
+            Next
             lstOverlays.Clear()
             For Each PoiSearchOverlay As GraphicsOverlay In Member_Page_Gmap.MySceneView.GraphicsOverlays
                 If PoiSearchOverlay.Id = "Karteninfo_" & sender.tag Then
@@ -150,15 +144,9 @@ Module ModFunctions
             Next
 
 
-            If bool3D = True Then
-                For i = 0 To lstOverlays.Count - 1
-                    Member_Page_Gmap.MySceneView.GraphicsOverlays.Remove(lstOverlays(i))
-                Next
-            Else
-                For i = 0 To lstOverlays.Count - 1
-                    Member_Page_Gmap.MySceneView.GraphicsOverlays.Remove(lstOverlays(i))
-                Next
-            End If
+            For i = 0 To lstOverlays.Count - 1
+                Member_Page_Gmap.MySceneView.GraphicsOverlays.Remove(lstOverlays(i))
+            Next
             lstOverlays.Clear()
 
             ' During bulk removal the legend is not rebuilt after every checkbox.

@@ -102,25 +102,12 @@ Partial Module ModFunctions
         Next
 
         If RemoveAll Then
-            If bool3D = True Then
-                If lst2DRemove.Count >= 1 Then
-                    Member_Page_Gmap.myMapView.GraphicsOverlays.Remove(lst2DRemove(0))
-                End If
-            Else
-                If lst2DRemove.Count >= 1 Then
-                    Member_Page_Gmap.myMapView.GraphicsOverlays.Remove(lst2DRemove(0))
-                End If
+            If lst2DRemove.Count >= 1 Then
+                Member_Page_Gmap.myMapView.GraphicsOverlays.Remove(lst2DRemove(0))
             End If
         Else
-            If bool3D = True Then
-                If lst2DRemove.Count > 1 Then
-
-                    Member_Page_Gmap.myMapView.GraphicsOverlays.Remove(lst2DRemove(0))
-                End If
-            Else
-                If lst2DRemove.Count > 1 Then
-                    Member_Page_Gmap.myMapView.GraphicsOverlays.Remove(lst2DRemove(0))
-                End If
+            If lst2DRemove.Count > 1 Then
+                Member_Page_Gmap.myMapView.GraphicsOverlays.Remove(lst2DRemove(0))
             End If
         End If
     End Sub
