@@ -374,12 +374,6 @@ Partial Module ModFunctions
                         If GraphicItem.Symbol.GetType.Name <> "TextSymbol" Then
                             Dim sp As Symbol = GraphicItem.Symbol
 
-                            ' testkart holds the Id of the overlay processed last. lyrinfoDB is
-                            ' reset when an overlay starts and again at its first graphic.
-                            If testkart <> myoverlayitem.Id Then
-                                lyrinfoDB.Clear()
-                            End If
-
                             If GraphicItem.Symbol.GetType.Name = "SimpleMarkerSymbol" Then
                                 If lyrinfoDB.Contains(1) = False Then lyrinfoDB.Add(1)
                                 shapemode = 1
@@ -396,9 +390,6 @@ Partial Module ModFunctions
                             ObjektenCount += 1
                             GesamtObjekteImPaneli += 1
                         End If
-                        ' Set after every graphic, so the check above sees the same Id for the
-                        ' rest of this overlay.
-                        testkart = myoverlayitem.Id
                     Next
 
 
