@@ -234,11 +234,12 @@ Partial Module ModFunctions
 
 
                             Dim myeinsatzcounter As Long = 0
+                            Dim arrQuery = Split(QueryString, ",")
                             For icount = 0 To DataTable_Legende.Rows.Count - 1
 
                                 ' Row columns are read as 0 for the ID, 1 for the type, 2 for km
                                 ' and 3 for hours. The Object values are converted implicitly.
-                                If Array.IndexOf(Split(QueryString, ","), CStr(DataTable_Legende.Rows(icount)(0))) >= 0 Then
+                                If Array.IndexOf(arrQuery, CStr(DataTable_Legende.Rows(icount)(0))) >= 0 Then
 
                                     If mydic.ContainsKey(DataTable_Legende.Rows(icount)(1)) Then
 
@@ -480,11 +481,12 @@ Partial Module ModFunctions
 
 
                             Dim myeinsatzcounter As Long = 0
+                            Dim arrQuery = Split(QueryString, ",")
                             For icount = 0 To DataTable_Legende.Rows.Count - 1
 
                                 ' Row columns are read as 0 for the ID, 1 for the type, 2 for km
                                 ' and 3 for hours, converted implicitly from Object.
-                                If Array.IndexOf(Split(QueryString, ","), CStr(DataTable_Legende.Rows(icount)(0))) >= 0 Then
+                                If Array.IndexOf(arrQuery, CStr(DataTable_Legende.Rows(icount)(0))) >= 0 Then
 
                                     If mydic.ContainsKey(DataTable_Legende.Rows(icount)(1)) Then
 
