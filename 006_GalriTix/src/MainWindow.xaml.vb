@@ -182,7 +182,6 @@ Partial Public Class MainWindow
 
 
             End If
-            myReader.Close()
         End If
 
     End Sub

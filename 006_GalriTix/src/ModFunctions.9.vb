@@ -292,7 +292,6 @@ Partial Module ModFunctions
         READER = cmd1.ExecuteReader
         Data = New DataTable()
         Data.Load(READER)
-        READER.Close()
         Finally
             If READER IsNot Nothing Then READER.Close()
             conn_SQL.Close()
