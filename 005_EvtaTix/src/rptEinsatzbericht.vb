@@ -35,7 +35,6 @@ Partial Public Class rptEinsatzbericht
 
     Public Sub New()
         Dim strSQL As String
-        Dim tmpErfolg As Boolean = True
         Dim tmpResult As IEnumerable
         ' Object ID and user ID make the names unique per report variant and user. For example,
         ' object 142 and user 7 give "tmptblEinsatzbericht1_142_7".
@@ -65,31 +64,25 @@ Partial Public Class rptEinsatzbericht
         _tbl = New DataTable()
         _tbl.Columns.Add("TeleEinsatzID", GetType(Integer))
 
-        Try
-            Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, False, True, Nothing, -1)
-                ' If opening fails, the error is passed on and the procedure is not called.
-                Try : conn.Open() : Catch ex As Exception : tmpErfolg = False : Throw : End Try
-                ' Achtung ColumnName in tmtblFlexiFilterIDUser ist eigentlich der FlexiFilterModulID -> Die SMALLINT sind jedoch um 100ZigMillionen zu groß für Integer
-                If tmpErfolg Then
-                    tmpResult = SQL.GetValuesFromSQL($"SELECT FlexiFilterPK" &
-                                                     $" FROM tmptblFlexiFilterIDUser" &
-                                                     $" WHERE UserID = {lngActUserID}" &
-                                                     $" AND FlexiFilterModulID = {64};", conn, 0)
-                    ' This row is added only when the connection opened. From then on the ID table
-                    ' is never empty, even if the filter query returns nothing.
-                    _tbl.Rows.Add(250100015)
-                    For Each r As DataRow In tmpResult
-                        ' Null and non-numeric values are skipped. A value beyond Integer range
-                        ' makes CInt throw, and the error is passed on to the caller.
-                        If r("FlexiFilterPK") IsNot Nothing AndAlso IsNumeric(r("FlexiFilterPK")) Then
-                            _tbl.Rows.Add(CInt(r("FlexiFilterPK")))
-                        End If
-                    Next
+        Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, False, True, Nothing, -1)
+            ' If opening fails, the error is passed on and the procedure is not called.
+            conn.Open()
+            ' Achtung ColumnName in tmtblFlexiFilterIDUser ist eigentlich der FlexiFilterModulID -> Die SMALLINT sind jedoch um 100ZigMillionen zu groß für Integer
+            tmpResult = SQL.GetValuesFromSQL($"SELECT FlexiFilterPK" &
+                                             $" FROM tmptblFlexiFilterIDUser" &
+                                             $" WHERE UserID = {lngActUserID}" &
+                                             $" AND FlexiFilterModulID = {64};", conn, 0)
+            ' This row is added only when the connection opened. From then on the ID table
+            ' is never empty, even if the filter query returns nothing.
+            _tbl.Rows.Add(250100015)
+            For Each r As DataRow In tmpResult
+                ' Null and non-numeric values are skipped. A value beyond Integer range
+                ' makes CInt throw, and the error is passed on to the caller.
+                If r("FlexiFilterPK") IsNot Nothing AndAlso IsNumeric(r("FlexiFilterPK")) Then
+                    _tbl.Rows.Add(CInt(r("FlexiFilterPK")))
                 End If
-            End Using
-        Catch ex As Exception
-            Throw
-        End Try
+            Next
+        End Using
 
         Dim gbTable As New DataTable()
         ' This is passed empty, so no group-by columns are sent.

@@ -90,14 +90,9 @@ Public Class subrptPictures
                 strSQL += " Where tblDragAndDrop.AreaID = 11 And tblDragAndDrop.FileType ='Photo'"
         End Select
 
-        Try
-            ' This replaces the SQL of the single designer query named "Query", which DataMember
-            ' is bound to.
-            CType(DataSource.Queries(0), CustomSqlQuery).Sql = strSQL
-            DataSource.Fill()
-
-        Catch ex As Exception
-            Throw
-        End Try
+        ' This replaces the SQL of the single designer query named "Query", which DataMember
+        ' is bound to.
+        CType(DataSource.Queries(0), CustomSqlQuery).Sql = strSQL
+        DataSource.Fill()
     End Sub
 End Class
