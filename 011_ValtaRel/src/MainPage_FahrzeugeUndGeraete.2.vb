@@ -18,22 +18,17 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
     ''' 30.5 = 150.5. Exceptions are passed on to the caller.
     ''' </summary>
     Private Async Function GetGesamtkosten(Kennzeichen As String, SQLConn As SqlConnection) As Task(Of Double)
-        Try
-            ' Doubling single quotes keeps a plate containing ' inside the SQL literal; Nz turns a
-            ' SUM over no rows into "0".
-            Dim a1 As String = cyneren.base.Functions.Nz(cyneren.base.SQL.GetSingleStringFromSQL($"SELECT SUM(personaleuro) from vw_Fahrzeugreparaturen
+        ' Doubling single quotes keeps a plate containing ' inside the SQL literal; Nz turns a
+        ' SUM over no rows into "0".
+        Dim a1 As String = cyneren.base.Functions.Nz(cyneren.base.SQL.GetSingleStringFromSQL($"SELECT SUM(personaleuro) from vw_Fahrzeugreparaturen
             WHERE Kennzeichen='{Replace(Kennzeichen, "'", "''")}' AND " &
-                            $"ClientID={lngActClientID} AND [Year]= {lngActYear}" & "", SQLConn, 0), "0")
+                        $"ClientID={lngActClientID} AND [Year]= {lngActYear}" & "", SQLConn, 0), "0")
 
-            Dim a2 As String = cyneren.base.Functions.Nz(cyneren.base.SQL.GetSingleStringFromSQL($"select SUM(Brutto) from vw_FahrzeugreparaturenZusatz
+        Dim a2 As String = cyneren.base.Functions.Nz(cyneren.base.SQL.GetSingleStringFromSQL($"select SUM(Brutto) from vw_FahrzeugreparaturenZusatz
             WHERE Kennzeichen='{Replace(Kennzeichen, "'", "''")}' and " &
-                $"ClientID={lngActClientID} AND [Year]= {lngActYear}" & "", SQLConn, 0), "0")
+            $"ClientID={lngActClientID} AND [Year]= {lngActYear}" & "", SQLConn, 0), "0")
 
-            Return CDbl(a1) + CDbl(a2)
-        Catch ex As Exception
-            Throw
-        End Try
-        Return 0
+        Return CDbl(a1) + CDbl(a2)
     End Function
     ''' <summary>
     ''' Same total for lngActYear - 1, but here the extras are summed from the euro column instead
