@@ -589,6 +589,13 @@ Public Class ClsDynamicContextMenu
                         End If
                     End If
                 End If
+                ' Leaves sketch mode; the loading overlay is switched off separately where it was on.
+                Dim ResetSketchUI = Sub()
+                                        UC.brdMap.BorderThickness = New Thickness(0)
+                                        UC.brd_SketchSave.Visibility = Visibility.Collapsed
+                                        UC.brdMapSettings.Visibility = Visibility.Visible
+                                        MainWindow_Global.Cursor = System.Windows.Input.Cursors.Arrow
+                                    End Sub
                 Try
                     UC.brdMapSettings.Visibility = Visibility.Collapsed
                     UC.brdMap.BorderThickness = New Thickness(10)
@@ -598,10 +605,7 @@ Public Class ClsDynamicContextMenu
                     geoPolygon = Await UC.myMapView.SketchEditor.StartAsync(SketchCreationMode.Arrow, False)
                     ' A Nothing geometry ends the action without any lookup.
                     If geoPolygon Is Nothing Then
-                        UC.brdMap.BorderThickness = New Thickness(0)
-                        UC.brd_SketchSave.Visibility = Visibility.Collapsed
-                        UC.brdMapSettings.Visibility = Visibility.Visible
-                        MainWindow_Global.Cursor = System.Windows.Input.Cursors.Arrow
+                        ResetSketchUI()
                         Exit Sub
                     End If
                     UC.SetUCMap_Loading(True)
@@ -640,19 +644,13 @@ Public Class ClsDynamicContextMenu
                             End If
                         End If
                     End If
-                    UC.brdMap.BorderThickness = New Thickness(0)
-                    UC.brd_SketchSave.Visibility = Visibility.Collapsed
-                    UC.brdMapSettings.Visibility = Visibility.Visible
-                    MainWindow_Global.Cursor = System.Windows.Input.Cursors.Arrow
+                    ResetSketchUI()
                     UC.SetUCMap_Loading(False)
                 Catch ex As Exception
                     ' A sketch cancelled by a new one leaves the map to that one; a cancelled sketch
                     ' needs no message.
                     If TypeOf ex Is TaskCanceledException AndAlso UC.myMapView.SketchEditor.CancelCommand.CanExecute(Nothing) Then Exit Sub
-                    UC.brdMap.BorderThickness = New Thickness(0)
-                    UC.brd_SketchSave.Visibility = Visibility.Collapsed
-                    UC.brdMapSettings.Visibility = Visibility.Visible
-                    MainWindow_Global.Cursor = System.Windows.Input.Cursors.Arrow
+                    ResetSketchUI()
                     UC.SetUCMap_Loading(False)
                     If Not TypeOf ex Is TaskCanceledException Then MsgBox(ex.Message)
                 End Try
