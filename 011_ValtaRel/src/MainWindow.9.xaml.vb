@@ -90,23 +90,8 @@ Partial Public Class MainWindow
 
         If boolSingleMode = False Then
             If Not IsNothing(Page_Portal_Global) Then
-                MainWindow_Global.TabControl_Main.SelectedIndex = 0
-                Page_Portal_Global.BtnRefresh_Click(Nothing, Nothing)
-
-                Dim lstTabItem As New List(Of MetroTabItem)
-                ' Tabs are collected first and removed afterwards, because removing while indexing
-                ' would shift the indexes and skip items.
-                For i = 0 To MainWindow_Global.TabControl_Main.Items.Count - 1
-                    ' Only the tab headed "_Startmenü" stays open.
-                    If Not "_Startmenü".Equals(MainWindow_Global.TabControl_Main.Items(i).header) Then
-                        Dim ThisTabItem As MetroTabItem = MainWindow_Global.TabControl_Main.Items(i)
-                        lstTabItem.Add(ThisTabItem)
-                    End If
-                Next
-
-                For i = 0 To lstTabItem.Count - 1
-                    MainWindow_Global.TabControl_Main.Items.Remove(lstTabItem(i))
-                Next
+                ' Only the tab headed "_Startmenü" stays open.
+                ResetAndGoBackToStartMenu()
             End If
         Else
             Dim lstTabItem As New List(Of MetroTabItem)

@@ -421,25 +421,9 @@ Es werden alle noch geöffneten Seiten geschlossen.", "Ja", "Nein")
                 MainWindow_Global.MenuYear.Background = clsThememanager.Default_Transparent
             End If
 
-            ' The start tab is selected and the portal refreshed with the new year before the
-            ' other tabs close.
-            MainWindow_Global.TabControl_Main.SelectedIndex = 0
-            Page_Portal_Global.BtnRefresh_Click(Nothing, Nothing)
-
-            'Alle Seiten außer Startmenü schließen
-            Dim RedundantTabs = New Collections.Generic.List(Of MetroTabItem)()
-
-            ' Tabs are collected first and removed afterwards, because removing inside the index
-            ' loop would shift later tabs and skip some. Only the tab headed "_Startmenü" is kept.
-            For i As Integer = 0 To MainWindow_Global.TabControl_Main.Items.Count - 1
-                If Not "_Startmenü".Equals(MainWindow_Global.TabControl_Main.Items.Item(i).header) Then
-                    Dim itm As MetroTabItem = MainWindow_Global.TabControl_Main.Items.Item(i)
-                    RedundantTabs.Add(itm)
-                End If
-            Next
-            For i As Integer = 0 To RedundantTabs.Count - 1
-                MainWindow_Global.TabControl_Main.Items.Remove(RedundantTabs(i))
-            Next
+            ' The start tab is selected and the portal refreshed with the new year, then every tab
+            ' except "_Startmenü" is closed.
+            ResetAndGoBackToStartMenu()
 
             ' Recolours every year item so only the new active year is blue.
             For Each YearMenuItem As Object In MainWindow_Global.MainMenuYear.Items
