@@ -335,14 +335,13 @@ Module Mod_GIS
                                         Dim ObjGeoType As clsGeoType = Mod_GIS.ReadGeoType(GeoType)
                                         ' A geography that ReadGeoType cannot convert skips
                                         ' only this row.
-                                        If Not IsNothing(ObjGeoType) Then
+                                        If IsNothing(ObjGeoType) Then Continue While
                                         Dim bytPOIArt As Byte = ObjGeoType.Markerart
                                         Dim dblLatitude As String = ObjGeoType.Y
                                         Dim dblLongitude As String = ObjGeoType.X
                                         Dim strPOIGeostring As String = ObjGeoType.Geostring
 
                                         SaveOwnPOI(strTitle, strTiptext, strDescription, strColor, strPOIGeostring, dblLatitude, dblLongitude, bytMarkerSize, bytPOIArt, Conn_SQL)
-                                        End If
                                     End If
                                 End While
                             End Using
