@@ -326,16 +326,12 @@ Module ModSmartCity
         If boolCopy Then
             File.Copy(SourcePath, path & "\" & fileExt.Name, True)
         Else
-            Try
-                ' File.Move fails if the target exists, so an older archived file with the same
-                ' name is replaced. If the move fails, the source stays where it is.
-                If File.Exists(path & "\" & fileExt.Name) Then
-                    File.Delete(path & "\" & fileExt.Name)
-                End If
-                File.Move(SourcePath, path & "\" & fileExt.Name)
-            Catch ex As Exception
-                Throw
-            End Try
+            ' File.Move fails if the target exists, so an older archived file with the same
+            ' name is replaced. If the move fails, the source stays where it is.
+            If File.Exists(path & "\" & fileExt.Name) Then
+                File.Delete(path & "\" & fileExt.Name)
+            End If
+            File.Move(SourcePath, path & "\" & fileExt.Name)
         End If
     End Sub
 End Module
