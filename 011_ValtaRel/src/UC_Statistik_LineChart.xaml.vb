@@ -251,15 +251,6 @@ Public Class UC_Statistik_LineChart
             End Try
 
             'Create Series
-            Dim NewColumnSeries As New ColumnSeries With {
-                    .Title = Series_Title,
-              .DataLabels = ShowLabels,
-              .Values = tmpList_Values,
-              .Stroke = clsThememanager.Default_Transparent,
-              .Fill = New SolidColorBrush(SCB),
-              .StrokeThickness = 10
-              }
-
             ' The numbers are those of UC_Statistik: 1 and 3 (no pie here) draw columns.
             Select Case Charttype
                 Case 2
@@ -269,7 +260,7 @@ Public Class UC_Statistik_LineChart
                 Case 5
                     ChartSeries.Add(New StepLineSeries With {.Title = Series_Title, .DataLabels = ShowLabels, .Values = tmpList_Values, .Stroke = New SolidColorBrush(SCB), .Fill = clsThememanager.Default_Transparent})
                 Case Else
-                    ChartSeries.Add(NewColumnSeries)
+                    ChartSeries.Add(New ColumnSeries With {.Title = Series_Title, .DataLabels = ShowLabels, .Values = tmpList_Values, .Stroke = clsThememanager.Default_Transparent, .Fill = New SolidColorBrush(SCB), .StrokeThickness = 10})
             End Select
             ' Zero gets an empty label, so the baseline stays blank. Other values are rounded to 2
             ' decimals, with halves rounded away from zero, and Einheit is appended. For example,
