@@ -658,7 +658,6 @@ Partial Public Class MainPage_Fahrzeugortung
                     ' A height of zero (a single point, or points on one latitude) leaves no area
                     ' to fit, so a fixed scale of 5000 is set instead.
                     If GrpOverlay.Extent.Height = 0 Then
-                        Await UC_Map.myMapView.SetViewpointGeometryAsync(GrpOverlay.Extent, 100)
                         UC_Map.myMapView.SetViewpointScaleAsync(5000)
                     End If
                 Else
