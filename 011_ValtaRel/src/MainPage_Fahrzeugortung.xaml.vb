@@ -723,9 +723,7 @@ Partial Public Class MainPage_Fahrzeugortung
     End Sub
     Private Sub TimerTrackingAutoload_Tick(Sender As Object, e As EventArgs)
         TimerTrackingAutoload.Interval = New TimeSpan(0, 0, 0, 30)
-        If IsDate(cboDatum.SelectedValue) = True Then
-            RefreshTracking(Nothing, True, CDate(cboDatum.SelectedValue))
-        End If
+        Call btnRefresh_Click(Nothing, Nothing)
 
     End Sub
     Public Sub ClearAllTracking()
