@@ -246,7 +246,6 @@ Public Class MainPage_Grünflächenmanager
                                         Dim BorderDetails As New Border With {.Background = strBackground, .BorderThickness = New Thickness(1), .BorderBrush = strBorderBrush, .HorizontalAlignment = HorizontalAlignment.Left, .CornerRadius = New CornerRadius(2.5), .Margin = New Thickness(0, 5, 0, 0)}
                                         BorderDetails.Child = New TextBlock With {.Text = SQLDrR("Sort"), .FontSize = 11, .FontWeight = FontWeights.SemiBold, .Foreground = strBorderBrush, .Margin = New Thickness(10, 2.5, 10, 2.5)}
                                         SP_FlächeninfoDetails.Children.Add(BorderDetails)
-                                        UC_FlächeninfoObj.GrObjects.Children.Add(SP_FlächeninfoDetails)
 
                                         Dim SP_Gauge As New StackPanel With {.Orientation = Orientation.Vertical, .VerticalAlignment = VerticalAlignment.Center}
 
@@ -259,9 +258,8 @@ Public Class MainPage_Grünflächenmanager
                                         SP_Gauge.Children.Add(GaugeOne)
                                         SP_Gauge.Children.Add(GaugeOneText)
                                         UC_FlächeninfoObj.GrObjects_Right.Children.Add(SP_Gauge)
-                                    Else
-                                        UC_FlächeninfoObj.GrObjects.Children.Add(SP_FlächeninfoDetails)
                                     End If
+                                    UC_FlächeninfoObj.GrObjects.Children.Add(SP_FlächeninfoDetails)
 
                                     SP_Flächeninfo.Children.Add(UC_FlächeninfoObj)
                                 End If
