@@ -484,10 +484,6 @@ Public Class MainPage_Infocenter
 
                 If Not String.IsNullOrWhiteSpace(hiddenCategories) Then
                     lstHiddenCategories = hiddenCategories.ToLower.Split("|"c).Select(Function(x) x.Trim()).Where(Function(x) x.Length > 0).ToArray()
-
-                    If lstHiddenCategories.Length > 0 Then
-                        If Len(lstHiddenCategories(0)) = 0 Then lstHiddenCategories = Nothing
-                    End If
                 End If
             End If
 
