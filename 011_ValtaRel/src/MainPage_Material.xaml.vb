@@ -351,7 +351,6 @@ Public Class MainPage_Material
                         ElseIf decMenge = 0 Then
                             '0
                             iresultOrange = clsThememanager.Default_SlateGray
-                            strRestmengEinheit = decMenge & " " & strEinheit
                         Else
                             iresultOrange = clsThememanager.Default_Red
                         End If
