@@ -92,10 +92,9 @@ Partial Public Class MainPage_Kunden
 										If plz.Length > 0 Then
 											ValidateCynerenKundeBusinessTermValue(MainPagePropertys.lngActID, BT, plz, lngActClientID, Now, VTStart, VTEnde, SQLConn)
 											' 🧩 Ländercode ableiten
-											Dim plz5 As String = plz
 											' BT-55 is written only for codes accepted as German.
 											' For all other codes no country term is written.
-											If IstPLZInDeutschland(plz5) Then
+											If IstPLZInDeutschland(plz) Then
 												ValidateCynerenKundeBusinessTermValue(MainPagePropertys.lngActID, "BT-55", "DE", lngActClientID, Now, VTStart, VTEnde, SQLConn)
 											End If
 										End If
