@@ -191,6 +191,7 @@ Public Class MainPage_Unfalldokumentation
         SQLConn.Close()
         SQLConn.Dispose()
 
+        ' SaveData returns the saved ID, and only a value above 0 counts as success.
         ' Bei fehlgeschlagenem Speichern bleiben die Änderungen und Buttons erhalten
         boolSaveSucceeded = lngSavedID > 0
         If Not boolSaveSucceeded Then
@@ -217,12 +218,7 @@ Public Class MainPage_Unfalldokumentation
         SetFields_LockVisibility(Visibility.Collapsed, Me)
         ShowPageSaveButton(False, Me, False, btnAbort, btnSave, btnNew, btnSaveAndNext, UC_Flexi, 0)
 
-        ' SaveData returns the saved ID, and only a value above 0 counts as success.
-        If lngSavedID > 0 Then
-            ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)
-        Else
-            ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
-        End If
+        ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)
 
         MainPagePropertys.boolSaveAndNext = False
 
