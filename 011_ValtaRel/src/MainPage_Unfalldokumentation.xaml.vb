@@ -20,7 +20,6 @@ Public Class MainPage_Unfalldokumentation
     Dim TimerSetData As New System.Windows.Threading.DispatcherTimer With {.Tag = "Start"}
 
     Dim strCheckBeforeSave As String = ""
-    Dim boolSaveSucceeded As Boolean = False
     Private Sub Page_Initialized(sender As Object, e As EventArgs)
 
         ' Startparameter auslesen und den Suchstring übergeben, welcher die Suchkriterien enthält
@@ -142,7 +141,7 @@ Public Class MainPage_Unfalldokumentation
         Await SaveWithoutLockScreen()
 
         ' Nur wenn das Speichern geklappt hat, einen neuen Datensatz anlegen
-        If Len(strCheckBeforeSave) = 0 AndAlso boolSaveSucceeded Then
+        If Len(strCheckBeforeSave) = 0 Then
             SetFields_ToNew(Me, False, Nothing, MTC, MainPagePropertys.DGFlexi)
             ShowPageSaveButton(True, Me, False, btnAbort, btnSave, btnNew, btnSaveAndNext, UC_Flexi, 0)
         End If
@@ -191,12 +190,13 @@ Public Class MainPage_Unfalldokumentation
         SQLConn.Close()
         SQLConn.Dispose()
 
-        ' SaveData returns the saved ID, and only a value above 0 counts as success.
+        ' SaveData returns the saved ID, and only a value above 0 counts as success. A failure is
+        ' left in strCheckBeforeSave, so btnSaveAndNext_Click does not start a new record.
         ' Bei fehlgeschlagenem Speichern bleiben die Änderungen und Buttons erhalten
-        boolSaveSucceeded = lngSavedID > 0
-        If Not boolSaveSucceeded Then
+        If lngSavedID <= 0 Then
             ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
             MainPagePropertys.boolSaveAndNext = False
+            strCheckBeforeSave = "Datensatz nicht gespeichert!"
             Exit Function
         End If
 
