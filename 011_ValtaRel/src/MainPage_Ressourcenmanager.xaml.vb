@@ -129,36 +129,28 @@ Partial Public Class MainPage_Ressourcenmanager
     End Sub
 
     Private Sub CheckType()
-        Dim sqlConnection As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, True, True, Nothing, -1)
-        ' Yields one letter per stock issue: 'M' when Kennzeichen and Artikel are both NULL, 'F'
-        ' when Artikel and Material are both NULL, otherwise 'A'.
-        strSQL = "SELECT IIF(Kennzeichen IS NULL AND Artikel IS NULL, 'M', IIF(Artikel IS NULL AND Material IS NULL, 'F', 'A'))"
-        strSQL = strSQL & " FROM dbo.tblfreieLagerausgabe"
-        strSQL = strSQL & " WHERE FreieLagerID=@FreieLagerID"
-        Dim sqlCommand As New SqlClient.SqlCommand(strSQL, sqlConnection)
-        ' A missing ID is sent as DBNull; "= NULL" matches no row, so the read below fails and the
-        ' type falls back to "M".
-        sqlCommand.Parameters.AddWithValue("@FreieLagerID", If(strFreieLagerID, DBNull.Value))
-        Dim myReader As SqlClient.SqlDataReader = Nothing
-        Try
-            myReader = sqlCommand.ExecuteReader()
-        Catch
-            sqlConnection.Close()
-            sqlConnection.Dispose()
-            Throw
-        End Try
-        Try
-            myReader.Read()
-            ' With no matching row, Read returns False and GetValue throws, so the Catch sets the
-            ' default "M".
-            strType = myReader.GetValue(0)
-        Catch ex As Exception
-            strType = "M"
-        Finally
-            myReader.Close()
-        End Try
-        sqlConnection.Close()
-        sqlConnection.Dispose()
+        Using sqlConnection As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, True, True, Nothing, -1)
+            ' Yields one letter per stock issue: 'M' when Kennzeichen and Artikel are both NULL, 'F'
+            ' when Artikel and Material are both NULL, otherwise 'A'.
+            strSQL = "SELECT IIF(Kennzeichen IS NULL AND Artikel IS NULL, 'M', IIF(Artikel IS NULL AND Material IS NULL, 'F', 'A'))"
+            strSQL = strSQL & " FROM dbo.tblfreieLagerausgabe"
+            strSQL = strSQL & " WHERE FreieLagerID=@FreieLagerID"
+            Dim sqlCommand As New SqlClient.SqlCommand(strSQL, sqlConnection)
+            ' A missing ID is sent as DBNull; "= NULL" matches no row, so the read below fails and the
+            ' type falls back to "M".
+            sqlCommand.Parameters.AddWithValue("@FreieLagerID", If(strFreieLagerID, DBNull.Value))
+            Dim myReader As SqlClient.SqlDataReader = sqlCommand.ExecuteReader()
+            Try
+                myReader.Read()
+                ' With no matching row, Read returns False and GetValue throws, so the Catch sets the
+                ' default "M".
+                strType = myReader.GetValue(0)
+            Catch ex As Exception
+                strType = "M"
+            Finally
+                myReader.Close()
+            End Try
+        End Using
     End Sub
 
 End Class
