@@ -110,16 +110,8 @@ Partial Public Class MainPage_Prueftermine
                             'Wenn der alte Monat nicht leer ist, dann wird hier noch die Ü-Termine im Expander eingetragen
                             If Not IsNothing(uc_CurMonthTitle) Then
                                 strSBar = ""
-                                If Len(strLastMon) > 0 Then
-                                    uc_CurMonthTitle.Text = uc_CurMonthTitle.Text & " (" & intTerminzaehler & ")"
-
-                                    expCurMonthExpander.Header = ""
-                                    expCurMonthExpander.Header = SetExpHeader(uc_CurMonthTitle.Text, True)
-
-                                Else
-                                    uc_CurMonthTitle.Text = uc_CurMonthTitle.Text & " (" & intTerminzaehler & ")"
-                                    expCurMonthExpander.Header = SetExpHeader(uc_CurMonthTitle.Text, boolCurMonthWarnung)
-                                End If
+                                uc_CurMonthTitle.Text = uc_CurMonthTitle.Text & " (" & intTerminzaehler & ")"
+                                expCurMonthExpander.Header = SetExpHeader(uc_CurMonthTitle.Text, Len(strLastMon) > 0 OrElse boolCurMonthWarnung)
                                 ' The counter and the overdue marker start fresh for the new
                                 ' month.
                                 intTerminzaehler = 0
@@ -274,15 +266,8 @@ Partial Public Class MainPage_Prueftermine
                     ' The last month has no following month to close it, so its count is written
                     ' here. With no rows, uc_CurMonthTitle stays Nothing and this is skipped.
                     If Not IsNothing(uc_CurMonthTitle) Then
-                        If Len(strLastMon) > 0 Then
-                            uc_CurMonthTitle.Text = uc_CurMonthTitle.Text & " (" & intTerminzaehler & ")"
-
-                            expCurMonthExpander.Header = SetExpHeader(uc_CurMonthTitle.Text, True)
-
-                        Else
-                            uc_CurMonthTitle.Text = uc_CurMonthTitle.Text & " (" & intTerminzaehler & ")"
-                            expCurMonthExpander.Header = SetExpHeader(uc_CurMonthTitle.Text, boolCurMonthWarnung)
-                        End If
+                        uc_CurMonthTitle.Text = uc_CurMonthTitle.Text & " (" & intTerminzaehler & ")"
+                        expCurMonthExpander.Header = SetExpHeader(uc_CurMonthTitle.Text, Len(strLastMon) > 0 OrElse boolCurMonthWarnung)
                         strLastMon = ""
                     End If
 
