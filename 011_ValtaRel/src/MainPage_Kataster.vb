@@ -944,7 +944,6 @@ Partial Public Class MainPage_Kataster
             SetLoadingKatasterFields(False)
         Catch ex As Exception
             If boolInitOpen Then
-                boolInitOpen = False
                 WP_KatasterFields.EndInit()
                 SetLoadingKatasterFields(False)
             End If
