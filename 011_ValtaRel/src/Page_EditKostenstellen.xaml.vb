@@ -46,7 +46,7 @@ Public Class Page_EditKostenstellen
         UC_Search.Content.children(0).text = ""
 
         strSQL = "SELECT * FROM tblVerwKostenstelle
-        WHERE ClientID=@ClientID AND [Year]=@Year AND ISNULL(IsDeleted, 0) = 0
+        WHERE ClientID=@ClientID AND [Year]=@Year AND IsDeleted=0
         ORDER BY VerwKostenstBeschreib"
 
         Try
