@@ -318,14 +318,6 @@ Public Class SubPage_Benutzerverwaltung_Benutzer
                 End Using
             End Using
         End Using
-
-        If SP_Elements.Children.Count = 0 Then
-            UC_NoData.Visibility = Visibility.Visible
-        Else
-            UC_NoData.Visibility = Visibility.Collapsed
-        End If
-
-        TeBloAnzahl.Text = "Anzahl: " & SP_Elements.Children.Count
     End Sub
 
     Private Async Sub SaveData()

@@ -389,15 +389,6 @@ Public Class SubPage_Benutzerverwaltung_Gruppen
                 End Using
             End Using
         End Using
-
-        ' UC_NoData and TeBloAnzahl sit on the Gruppen tab, so they are refreshed from the
-        ' group list.
-        If Me.SP_Elements.Children.Count = 0 Then
-            Me.UC_NoData.Visibility = Visibility.Visible
-        Else
-            Me.UC_NoData.Visibility = Visibility.Collapsed
-        End If
-        Me.TeBloAnzahl.Text = "Anzahl: " & Me.SP_Elements.Children.Count
     End Sub
     '###################################################################################################
 #End Region
