@@ -653,17 +653,8 @@ Public Class Page_ReportFlexi
             End Using
         End Using
 
-        ' Updates the favourites count, then rebuilds the currently marked category's list so the
-        ' new star shows up.
-        RefreshFavorites()
-
-        For Each UC As UC_ElementAssigned In SP_Categories.Children
-            ' The visible left border marks the selected category; see MarkUC.
-            If UC.UC_IsLeftHinweisBorderVisibility = Visibility.Visible Then
-                CreateReportsMenu(UC.Tag(0))
-                Exit For
-            End If
-        Next
+        ' Updates the favourites count and the marked category's list so the new star shows up.
+        RefreshFavoritesAndMarkedCategory()
 
         ShowStatusInfo("Als Favorit gespeichert", "Green", 1, False)
     End Sub
@@ -698,14 +689,23 @@ Public Class Page_ReportFlexi
                 End Using
             End Using
 
-            RefreshFavorites()
-            For Each UC As UC_ElementAssigned In SP_Categories.Children
-                If UC.UC_IsLeftHinweisBorderVisibility = Visibility.Visible Then
-                    CreateReportsMenu(UC.Tag(0))
-                    Exit For
-                End If
-            Next
+            RefreshFavoritesAndMarkedCategory()
         End If
+    End Sub
+    ''' <summary>
+    ''' Updates the favourites count, then rebuilds the report list of the currently marked
+    ''' category.
+    ''' </summary>
+    Private Sub RefreshFavoritesAndMarkedCategory()
+        RefreshFavorites()
+
+        For Each UC As UC_ElementAssigned In SP_Categories.Children
+            ' The visible left border marks the selected category; see MarkUC.
+            If UC.UC_IsLeftHinweisBorderVisibility = Visibility.Visible Then
+                CreateReportsMenu(UC.Tag(0))
+                Exit For
+            End If
+        Next
     End Sub
     ''' <summary>
     ''' Finds the favourites category by its title "Favoriten", not by ID 11. Renaming that entry
