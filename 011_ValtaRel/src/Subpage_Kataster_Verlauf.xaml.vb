@@ -138,11 +138,9 @@ Public Class SubPage_Kataster_Verlauf
                                 SP_Verlauf.Children.Add(BrGen)
 
                                 TbColl.Clear()
-                                TbColl.Add(CreateDetailObject(Nz(MyReader.GetValue(3), "?"), MyReader.GetValue(4)))
-                            Else
-                                ' A detail with no matching field label is shown under "?".
-                                TbColl.Add(CreateDetailObject(Nz(MyReader.GetValue(3), "?"), MyReader.GetValue(4)))
                             End If
+                            ' A detail with no matching field label is shown under "?".
+                            TbColl.Add(CreateDetailObject(Nz(MyReader.GetValue(3), "?"), MyReader.GetValue(4)))
 
                             ' The generation and date of the latest row are kept so that the
                             ' flushed group's header uses them, for example "Generation 3 (date)".
