@@ -172,13 +172,9 @@ Partial Public Class MainPage_Ressourcenmanager
     ' Prepare the table for export
     Public Sub PrepareExportTable()
 
-        ' "ShowAll" removes the blocked filter from the module's where clause. Any other value
-        ' makes sure it is contained exactly once.
-        If strShowAbgerechnet = "ShowAll" Then
-            strSQLWhere_Flexi = Replace(Mod_Ressourcenmanager_Funktionen.strSQLWhere_Flexi, " AND (blockedFlag LIKE '%gebl%')", "")
-        Else
-            strSQLWhere_Flexi = Replace(strSQLWhere_Flexi, " AND (blockedFlag LIKE '%gebl%')", "") & " AND (blockedFlag LIKE '%gebl%')"
-        End If
+        ' The module's where clause is written only here: "ShowAll" exports every row, any other
+        ' value only the blocked ones.
+        strSQLWhere_Flexi = If(strShowAbgerechnet = "ShowAll", "", " AND (blockedFlag LIKE '%gebl%')")
 
         ' The total is calculated in SQL, e.g. EPreis 2.50 * Menge 4 = Gesamtpreis 10.00. The data
         ' comes from tmptblFreieLagerausgabe, so FillTempTable must have run first.
