@@ -85,8 +85,6 @@ Partial Public Class UC_Flexi
 
             End If
             Return
-        Catch ex As Exception
-            Throw
         Finally
             ' Any failure ends the whole sequence and is passed on to the caller. Batches already
             ' sent stay in the table, and the connection is still disposed.

@@ -128,24 +128,20 @@ Public Class SubPage_Auftragsmanager_EditStatus
 
     Private Function GetMaxFieldIdentity(SQLConn As SqlConnection)
         Dim lngMaxFieldIdentity As Long
-        Try
-            Dim SQLString As String = "SELECT MAX(FieldIdentity) AS MaxvonFieldIdentity
+        Dim SQLString As String = "SELECT MAX(FieldIdentity) AS MaxvonFieldIdentity
             FROM tblFieldValue
             WHERE [Group]=@Group AND ClientID=@ClientID"
-            Using SQLCmd As New SqlCommand(SQLString, SQLConn)
-                SQLCmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
-                SQLCmd.Parameters.AddWithValue("@Group", "Auftragsstatus")
-                Using SQLReader As SqlDataReader = SQLCmd.ExecuteReader
-                    If SQLReader.Read = True Then
-                        ' The next identity is the group's highest plus one, e.g. highest 7 gives
-                        ' 8. An empty group gives 1.
-                        lngMaxFieldIdentity = If(IsDBNull(SQLReader.Item("MaxvonFieldIdentity")), 0L, CLng(SQLReader.Item("MaxvonFieldIdentity"))) + 1
-                    End If
-                End Using
+        Using SQLCmd As New SqlCommand(SQLString, SQLConn)
+            SQLCmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
+            SQLCmd.Parameters.AddWithValue("@Group", "Auftragsstatus")
+            Using SQLReader As SqlDataReader = SQLCmd.ExecuteReader
+                If SQLReader.Read = True Then
+                    ' The next identity is the group's highest plus one, e.g. highest 7 gives
+                    ' 8. An empty group gives 1.
+                    lngMaxFieldIdentity = If(IsDBNull(SQLReader.Item("MaxvonFieldIdentity")), 0L, CLng(SQLReader.Item("MaxvonFieldIdentity"))) + 1
+                End If
             End Using
-        Catch ex As Exception
-            Throw
-        End Try
+        End Using
         Return lngMaxFieldIdentity
     End Function
 
