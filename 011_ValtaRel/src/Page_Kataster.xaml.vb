@@ -191,7 +191,6 @@ Partial Public Class MainPage_Kataster
                         ' result is then today without a time.
                         If InStr(1, sqlFilterSyntax, "|") > 0 Then
                             Call MsgBox("Es gibt Filter, die noch nicht korrekt gespeichert wurden!" & vbNewLine & "Bitte speichern Sie alle Filter noch einmal ab!")
-                            sqlReader.Close()
                             Return CDate(datActControl.ToShortDateString)
                         End If
 
@@ -446,14 +445,16 @@ Partial Public Class MainPage_Kataster
 
         Catch ex As Exception
 
-            If Not IsNothing(sqlReader) AndAlso Not sqlReader.IsClosed Then
-                sqlReader.Close()
-            End If
             Call MsgBox("Die automatische Ermittlung des nächsten Kontrolldatums ist fehlgeschlagen." & vbNewLine & "Dennoch können Sie normal weiterarbeiten.")
             ' Any failure, including a missing header control or a bad cast, yields today so that
             ' editing can go on.
             datNextControl = CDate(Now.ToShortDateString)
 
+        Finally
+            ' Closes a reader left open by a failure or by the early return for an old filter.
+            If Not IsNothing(sqlReader) AndAlso Not sqlReader.IsClosed Then
+                sqlReader.Close()
+            End If
         End Try
 
         Return datNextControl
