@@ -83,13 +83,9 @@ Public Class UC_DatePicker
     Private Sub DatePicker_DateValidationError(sender As Object, e As DatePickerDateValidationErrorEventArgs)
 
         ' Non-numeric text is emptied; purely numeric text is kept.
-        Dim blnKeinDatum As Boolean = Not IsNumeric(sender.text)
-        If blnKeinDatum Then
+        If Not IsNumeric(sender.text) Then
             sender.text = ""
-        End If
 
-
-        If blnKeinDatum Then
             brdToolTip = CreateNewToolTipBorder()
             Dim lblToolTip As Label = CreateNewToolTipLabel("falsches Datumsformat!")
             brdToolTip.Child = lblToolTip
