@@ -534,14 +534,11 @@ Public Class Search
         sTerms = ""
         Dim myOPPAR As Object
         For i = 0 To lstTBSearch.Count - 1
-            If Not IsNothing(myOPPAR) Then
-                lstTBSearch(i - 1).Tag = myOPPAR
-                myOPPAR = Nothing
-            End If
+            Try
             If Len(lstTBSearch(i).Text & Nothing) > 0 Then
                 ' A Filtergenerator item whose Tag is not a string gets the plain Tag
                 ' "ColumnCaption|Text", so the Split calls below find a field and a type. myOPPAR
-                ' holds the original Tag for the write-back at the end of the loop body.
+                ' holds the original Tag for the write-back in the Finally below.
                 If lstTBSearch(i).Tag.GetType.Name <> "String" And
                     lstTBSearch(i).name = "Filtergenerator" Then
                     If Not IsNothing(lstTBSearch(i).Tag) Then
@@ -687,15 +684,15 @@ Public Class Search
                         End Select
                 End Select
             End If
+            Finally
+            ' Runs also when the body is left with Continue For, so the original Tag is always back
+            ' before the next box.
             If Not IsNothing(myOPPAR) Then
                 lstTBSearch(i).Tag = myOPPAR
                 myOPPAR = Nothing
             End If
+            End Try
         Next
-        If Not IsNothing(myOPPAR) Then
-            lstTBSearch(lstTBSearch.Count - 1).Tag = myOPPAR
-            myOPPAR = Nothing
-        End If
         ' Assigning to the function name sets the return value.
         CreateRowFilter = sResult
     End Function
