@@ -91,8 +91,13 @@ Public Class AdminKnoepfeTests
             Lies(conn, "INSERT INTO [tbl Personaldaten] ([Pers Nr], ClientID, [Year], Vorname, Name, Löschen) VALUES ('100001', 5, @p0, 'Anna', 'Alt', 0), ('200001', 5, @p0, 'Bert', 'Berg', 0);
                 INSERT INTO tblPersonaldetails ([Pers Nr], ClientID, [Year]) VALUES ('100001', 5, @p0), ('200001', 5, @p0)", lngActYear)
             MahApps.Metro.Controls.Dialogs.DialogManager.Eingabe = "0"
+            ' The answer is put back, as the other tests of this program take a message box as confirmed.
             Antwort = False
-            Call New clsDynamicAdminFunctions().TransformUsersToNTUsers()
+            Try
+                Call New clsDynamicAdminFunctions().TransformUsersToNTUsers()
+            Finally
+                Antwort = True
+            End Try
             Assert.Equal("Fertig:  Vorgang abgeschlossen.", Meldungen.Last)
             Assert.Equal({"100001|aalt|00001", "200001|bberg|000011"}, Lies(conn, "SELECT [Pers Nr], NTUser, RepPin FROM tblPersonaldetails ORDER BY [Pers Nr]").AsEnumerable().Select(Function(r) String.Join("|", r.ItemArray)))
             Assert.Equal(2, Zeilen(conn, "SELECT tblUserClientAccess.UserID FROM tblUserClientAccess INNER JOIN tblUser ON tblUser.UserID = tblUserClientAccess.UserID WHERE tblUserClientAccess.ClientID = 5"))
