@@ -8,13 +8,13 @@ Public Class CustomListEntry
     Friend WithEvents Panel As Panel
     Friend WithEvents Switch As JCS.ToggleSwitch
     Friend WithEvents Label As Label
-    Friend WithEvents Button As Velnero.Samples.VB.CustomButton
+    Friend WithEvents Button As Dotnetrix.Samples.VB.CustomButton
 
     Public Sub New()
         Panel = New Panel With {.Dock = DockStyle.Fill, .BackColor = Color.Transparent}
         Switch = New JCS.ToggleSwitch With {.Size = New Size(50, 19), .Location = New Point(3, 8)}
         Label = New Label With {.AutoSize = False, .Location = New Point(59, 0), .Size = New Size(120, 36), .TextAlign = ContentAlignment.MiddleLeft, .BackColor = Color.Transparent}
-        Button = New Velnero.Samples.VB.CustomButton With {.Size = New Size(40, 28), .Location = New Point(185, 4), .Anchor = AnchorStyles.Top Or AnchorStyles.Right, .RoundCorners = Velnero.Samples.VB.Corners.All}
+        Button = New Dotnetrix.Samples.VB.CustomButton With {.Size = New Size(40, 28), .Location = New Point(185, 4), .Anchor = AnchorStyles.Top Or AnchorStyles.Right, .RoundCorners = Dotnetrix.Samples.VB.Corners.All}
         Panel.Controls.Add(Switch)
         Panel.Controls.Add(Label)
         Panel.Controls.Add(Button)

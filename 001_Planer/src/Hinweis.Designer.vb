@@ -26,7 +26,7 @@ Partial Class Hinweis
         Me.Caption4 = New Planer.Caption()
         Me.AlphaGradientPanel6 = New System.Windows.Forms.AlphaGradientPanel()
         Me.lblMessageText = New System.Windows.Forms.Label()
-        Me.CustomButton1 = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.CustomButton1 = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.AlphaGradientPanel6.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -103,7 +103,7 @@ Partial Class Hinweis
         Me.CustomButton1.Font = New System.Drawing.Font("Segoe UI", 11.25!)
         Me.CustomButton1.Location = New System.Drawing.Point(217, 63)
         Me.CustomButton1.Name = "CustomButton1"
-        Me.CustomButton1.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.CustomButton1.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.CustomButton1.Size = New System.Drawing.Size(100, 25)
         Me.CustomButton1.TabIndex = 3
         Me.CustomButton1.Text = "OK"

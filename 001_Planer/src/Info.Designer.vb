@@ -23,9 +23,9 @@ Partial Class Info
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.Panel = New System.Windows.Forms.Panel()
-        Me.btAction = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btAction = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.lblText = New System.Windows.Forms.Label()
-        Me.btSlide = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btSlide = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Caption = New Planer.Caption()
         Me.Panel_Border = New System.Windows.Forms.Panel()
         Me.Panel.SuspendLayout()
@@ -56,7 +56,7 @@ Partial Class Info
         Me.btAction.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btAction.Location = New System.Drawing.Point(66, 88)
         Me.btAction.Name = "btAction"
-        Me.btAction.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btAction.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btAction.Size = New System.Drawing.Size(164, 30)
         Me.btAction.TabIndex = 3
         Me.btAction.Text = "Button"
@@ -83,7 +83,7 @@ Partial Class Info
         Me.btSlide.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btSlide.Location = New System.Drawing.Point(0, 0)
         Me.btSlide.Name = "btSlide"
-        Me.btSlide.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btSlide.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btSlide.Size = New System.Drawing.Size(30, 118)
         Me.btSlide.TabIndex = 1
         Me.btSlide.Text = ">"

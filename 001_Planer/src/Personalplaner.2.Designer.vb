@@ -25,7 +25,7 @@ Partial Class Personalplaner
         Me.Legendpoint3 = New Planer.Caption()
         Me.Legendpoint4 = New Planer.Caption()
         Me.Legendpoint5 = New Planer.Caption()
-        Me.btShowHide = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btShowHide = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Timer_Slide = New System.Windows.Forms.Timer(Me.components)
         Me.PB_btScrollLeft = New System.Windows.Forms.PictureBox()
         Me.PB_btScrollRight = New System.Windows.Forms.PictureBox()
@@ -33,29 +33,29 @@ Partial Class Personalplaner
         Me.BorderCenter = New System.Windows.Forms.AlphaGradientPanel()
         Me.Caption3 = New Planer.Caption()
         Me.BorderRight = New System.Windows.Forms.AlphaGradientPanel()
-        Me.btDatePicker = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btDesignOptions = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btRefresh = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btZoomMax = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btZoomMin = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btDatePicker = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btDesignOptions = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btRefresh = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btZoomMax = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btZoomMin = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.PanelMonth = New System.Windows.Forms.Panel()
         Me.CaptionMonth = New Planer.Caption()
         Me.BorderMonth = New System.Windows.Forms.AlphaGradientPanel()
         Me.FlowLayoutPanel_Month = New System.Windows.Forms.FlowLayoutPanel()
-        Me.ButtonJan = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.ButtonFeb = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.ButtonMar = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.ButtonApr = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.ButtonMay = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.ButtonJune = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.ButtonJuly = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.ButtonAug = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.ButtonSept = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.ButtonOct = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.ButtonNov = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.ButtonDec = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.ButtonYearAhead = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.ButtonYearBack = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.ButtonJan = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.ButtonFeb = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.ButtonMar = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.ButtonApr = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.ButtonMay = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.ButtonJune = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.ButtonJuly = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.ButtonAug = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.ButtonSept = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.ButtonOct = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.ButtonNov = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.ButtonDec = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.ButtonYearAhead = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.ButtonYearBack = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.lblYear = New System.Windows.Forms.Label()
         Me.FlowLayoutPanel_Modes = New System.Windows.Forms.FlowLayoutPanel()
         Me.Timer_refreshPanel = New System.Windows.Forms.Timer(Me.components)
@@ -65,13 +65,13 @@ Partial Class Personalplaner
         Me.BorderEdit = New System.Windows.Forms.AlphaGradientPanel()
         Me.lblTrennerE2 = New System.Windows.Forms.Label()
         Me.lblTrennerE1 = New System.Windows.Forms.Label()
-        Me.btEditClose = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btEditRename = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btEditClose = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btEditRename = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.tbName = New System.Windows.Forms.TextBox()
         Me.lblKurzbez = New System.Windows.Forms.Label()
         Me.tbShort = New System.Windows.Forms.TextBox()
-        Me.btChangeColor = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btShowColor = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btChangeColor = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btShowColor = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.BorderEditList = New System.Windows.Forms.AlphaGradientPanel()
         Me.gridFarbwahl = New System.Windows.Forms.DataGridView()
         Me.ImageListArrow = New System.Windows.Forms.ImageList(Me.components)
@@ -82,18 +82,18 @@ Partial Class Personalplaner
         Me.lblFort3 = New System.Windows.Forms.Label()
         Me.tbFortbis = New System.Windows.Forms.TextBox()
         Me.gridPreview = New System.Windows.Forms.DataGridView()
-        Me.btFortCancel = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btFortAccept = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btDatePicker2 = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btFortCancel = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btFortAccept = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btDatePicker2 = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Panel_Krankheitstage = New System.Windows.Forms.Panel()
-        Me.bt_Krankheitstage_Nein = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.bt_Krankheitstage_Ja = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.bt_Krankheitstage_Nein = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.bt_Krankheitstage_Ja = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Label_Krankheitstage = New System.Windows.Forms.Label()
         Me.Caption_Krankheitstage = New Planer.Caption()
         Me.AlphaGradientPanel1 = New System.Windows.Forms.AlphaGradientPanel()
         Me.lblWaitMSG2 = New System.Windows.Forms.Label()
         Me.PB_Logo = New System.Windows.Forms.PictureBox()
-        Me.btExport = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btExport = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Panel_Export = New System.Windows.Forms.Panel()
         Me.CaptionExport = New Planer.Caption()
         Me.BorderExport = New System.Windows.Forms.AlphaGradientPanel()
@@ -101,24 +101,24 @@ Partial Class Personalplaner
         Me.lblExportTrenner1 = New System.Windows.Forms.Label()
         Me.lblExportText = New System.Windows.Forms.Label()
         Me.lblExportQuartal = New System.Windows.Forms.Label()
-        Me.btExportAbbrechen = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btExportEX = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btExportQ4 = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btExportQ3 = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btExportQ2 = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btExportQ1 = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btExportH2 = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btExportH1 = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btExportMonth = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btExportYear = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btExportAbbrechen = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btExportEX = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btExportQ4 = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btExportQ3 = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btExportQ2 = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btExportQ1 = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btExportH2 = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btExportH1 = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btExportMonth = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btExportYear = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.BorderOptions = New System.Windows.Forms.AlphaGradientPanel()
-        Me.btFunctions = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.btOptions = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btFunctions = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.btOptions = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Panel_Timeframe = New System.Windows.Forms.Panel()
         Me.Switch_TimeFrame = New JCS.ToggleSwitch()
         Me.lblTimeframeMonth1 = New System.Windows.Forms.Label()
         Me.lblTimeframeYear = New System.Windows.Forms.Label()
-        Me.btFortschreiben = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btFortschreiben = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.PictureBox_WaitIcon = New System.Windows.Forms.PictureBox()
         Me.lblProgressBack = New System.Windows.Forms.Label()
         Me.lblProgressFront = New System.Windows.Forms.Label()
@@ -127,27 +127,27 @@ Partial Class Personalplaner
         Me.PanelCol = New System.Windows.Forms.Panel()
         Me.CaptionCol = New Planer.Caption()
         Me.AlphaGradientPanel3 = New System.Windows.Forms.AlphaGradientPanel()
-        Me.btColDelete = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btColDelete = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.lblColText = New System.Windows.Forms.Label()
-        Me.btColCancel = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btColCancel = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.AlphaGradientPanel2 = New System.Windows.Forms.AlphaGradientPanel()
         Me.DataGridViewColDelete = New System.Windows.Forms.DataGridView()
         Me.MyToolTip = New System.Windows.Forms.ToolTip(Me.components)
         Me.Timer_RetryReload = New System.Windows.Forms.Timer(Me.components)
         Me.Timer_DelayedRefresh = New System.Windows.Forms.Timer(Me.components)
         Me.lbl_RowHighlight = New System.Windows.Forms.Label()
-        Me.btFehlmodus = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btFehlmodus = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.lblBlendeRight = New System.Windows.Forms.Label()
         Me.lblBlendeLeft = New System.Windows.Forms.Label()
-        Me.btBackgroundHighlight = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btBackgroundHighlight = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.PanelStellvertreter = New System.Windows.Forms.Panel()
         Me.CaptionStellv = New Planer.Caption()
         Me.AlphaGradientPanel4 = New System.Windows.Forms.AlphaGradientPanel()
         Me.AlphaGradientPanel5 = New System.Windows.Forms.AlphaGradientPanel()
         Me.DataGridViewStellv = New System.Windows.Forms.DataGridView()
-        Me.btStellvOK = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btStellvOK = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.lblStellv = New System.Windows.Forms.Label()
-        Me.btStellvCancel = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btStellvCancel = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Timer_UnblockAction = New System.Windows.Forms.Timer(Me.components)
         Me.Panel_Message = New System.Windows.Forms.Panel()
         Me.Caption4 = New Planer.Caption()
@@ -159,28 +159,28 @@ Partial Class Personalplaner
         Me.Caption5 = New Planer.Caption()
         Me.AlphaGradientPanel7 = New System.Windows.Forms.AlphaGradientPanel()
         Me.lblButtonMessageText = New System.Windows.Forms.Label()
-        Me.CustomButton1 = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.CustomButton1 = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Timer_refreshLeft = New System.Windows.Forms.Timer(Me.components)
         Me.Panel_SchichtplanerCheck = New System.Windows.Forms.Panel()
         Me.Caption6 = New Planer.Caption()
         Me.AlphaGradientPanel8 = New System.Windows.Forms.AlphaGradientPanel()
         Me.DataGridViewSPW = New System.Windows.Forms.DataGridView()
-        Me.bt_SchichtplanerCheck_Delete = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.bt_SchichtplanerCheck_Delete = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Label6 = New System.Windows.Forms.Label()
-        Me.bt_SchichtplanerCheck_Keep = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.bt_SchichtplanerCheck_Keep = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Label7 = New System.Windows.Forms.Label()
-        Me.bt_SchichtplanerCheck_Abort = New Planer.Velnero.Samples.VB.CustomButton()
-        Me.bt_AntrBeenden = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.bt_SchichtplanerCheck_Abort = New Planer.Dotnetrix.Samples.VB.CustomButton()
+        Me.bt_AntrBeenden = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Timer_AntragsPlanerClose = New System.Windows.Forms.Timer(Me.components)
         Me.Label_RefreshInfo = New System.Windows.Forms.Label()
         Me.PanelDesignOptions = New System.Windows.Forms.Panel()
         Me.Caption7 = New Planer.Caption()
         Me.AlphaGradientPanel9 = New System.Windows.Forms.AlphaGradientPanel()
-        Me.btCloseDesignOptions = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btCloseDesignOptions = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Label10 = New System.Windows.Forms.Label()
         Me.Label8 = New System.Windows.Forms.Label()
         Me.CheckBoxMissingCount = New System.Windows.Forms.CheckBox()
-        Me.btFarbwahl = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.btFarbwahl = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Label9 = New System.Windows.Forms.Label()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.Panel_LoadingFehl = New System.Windows.Forms.Panel()
@@ -191,7 +191,7 @@ Partial Class Personalplaner
         Me.tb_pw = New System.Windows.Forms.TextBox()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.tb_username = New System.Windows.Forms.TextBox()
-        Me.bt_login = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.bt_login = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
         Me.Panel_Blank = New System.Windows.Forms.Panel()
@@ -201,14 +201,14 @@ Partial Class Personalplaner
         Me.tb_PW_PW = New System.Windows.Forms.TextBox()
         Me.Label11 = New System.Windows.Forms.Label()
         Me.tb_PW_User = New System.Windows.Forms.TextBox()
-        Me.bt_changePW = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.bt_changePW = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Label12 = New System.Windows.Forms.Label()
-        Me.bt_changePW_Abort = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.bt_changePW_Abort = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.Label13 = New System.Windows.Forms.Label()
         Me.tb_PW_newConfirm = New System.Windows.Forms.TextBox()
         Me.Label14 = New System.Windows.Forms.Label()
         Me.tb_PW_new = New System.Windows.Forms.TextBox()
-        Me.bt_showChangePW = New Planer.Velnero.Samples.VB.CustomButton()
+        Me.bt_showChangePW = New Planer.Dotnetrix.Samples.VB.CustomButton()
         Me.InfoBlock = New Planer.Info()
         Me.InfoReload = New Planer.Info()
         Me.InfoFlex1 = New Planer.Info()
@@ -441,7 +441,7 @@ Partial Class Personalplaner
         Me.btShowHide.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btShowHide.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btShowHide.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btShowHide.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btShowHide.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btShowHide.Size = New System.Drawing.Size(140, 30)
         Me.btShowHide.ImageList = Me.ImageListArrow
         Me.btShowHide.ImageIndex = 0
@@ -531,7 +531,7 @@ Partial Class Personalplaner
         Me.btDatePicker.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btDatePicker.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btDatePicker.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btDatePicker.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btDatePicker.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btDatePicker.Size = New System.Drawing.Size(140, 30)
         Me.btDatePicker.Name = "btDatePicker"
         '
@@ -540,7 +540,7 @@ Partial Class Personalplaner
         Me.btDesignOptions.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btDesignOptions.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btDesignOptions.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btDesignOptions.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btDesignOptions.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btDesignOptions.Size = New System.Drawing.Size(140, 30)
         Me.btDesignOptions.Name = "btDesignOptions"
         '
@@ -549,7 +549,7 @@ Partial Class Personalplaner
         Me.btRefresh.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btRefresh.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btRefresh.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btRefresh.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btRefresh.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btRefresh.Size = New System.Drawing.Size(140, 30)
         Me.btRefresh.Name = "btRefresh"
         '
@@ -558,7 +558,7 @@ Partial Class Personalplaner
         Me.btZoomMax.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btZoomMax.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btZoomMax.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btZoomMax.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btZoomMax.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btZoomMax.Size = New System.Drawing.Size(140, 30)
         Me.btZoomMax.Name = "btZoomMax"
         '
@@ -567,7 +567,7 @@ Partial Class Personalplaner
         Me.btZoomMin.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btZoomMin.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btZoomMin.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btZoomMin.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btZoomMin.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btZoomMin.Size = New System.Drawing.Size(140, 30)
         Me.btZoomMin.Name = "btZoomMin"
         '
@@ -650,7 +650,7 @@ Partial Class Personalplaner
         '
         Me.ButtonJan.BackColor = System.Drawing.Color.Silver
         Me.ButtonJan.Location = New System.Drawing.Point(3, 3)
-        Me.ButtonJan.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.ButtonJan.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.ButtonJan.Size = New System.Drawing.Size(120, 50)
         Me.ButtonJan.Text = "Januar"
         Me.ButtonJan.Name = "ButtonJan"
@@ -659,7 +659,7 @@ Partial Class Personalplaner
         '
         Me.ButtonFeb.BackColor = System.Drawing.Color.Silver
         Me.ButtonFeb.Location = New System.Drawing.Point(129, 3)
-        Me.ButtonFeb.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.ButtonFeb.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.ButtonFeb.Size = New System.Drawing.Size(120, 50)
         Me.ButtonFeb.Text = "Februar"
         Me.ButtonFeb.Name = "ButtonFeb"
@@ -668,7 +668,7 @@ Partial Class Personalplaner
         '
         Me.ButtonMar.BackColor = System.Drawing.Color.Silver
         Me.ButtonMar.Location = New System.Drawing.Point(255, 3)
-        Me.ButtonMar.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.ButtonMar.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.ButtonMar.Size = New System.Drawing.Size(120, 50)
         Me.ButtonMar.Text = "März"
         Me.ButtonMar.Name = "ButtonMar"
@@ -677,7 +677,7 @@ Partial Class Personalplaner
         '
         Me.ButtonApr.BackColor = System.Drawing.Color.Silver
         Me.ButtonApr.Location = New System.Drawing.Point(3, 59)
-        Me.ButtonApr.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.ButtonApr.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.ButtonApr.Size = New System.Drawing.Size(120, 50)
         Me.ButtonApr.Text = "April"
         Me.ButtonApr.Name = "ButtonApr"
@@ -686,7 +686,7 @@ Partial Class Personalplaner
         '
         Me.ButtonMay.BackColor = System.Drawing.Color.Silver
         Me.ButtonMay.Location = New System.Drawing.Point(129, 59)
-        Me.ButtonMay.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.ButtonMay.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.ButtonMay.Size = New System.Drawing.Size(120, 50)
         Me.ButtonMay.Text = "Mai"
         Me.ButtonMay.Name = "ButtonMay"
@@ -695,7 +695,7 @@ Partial Class Personalplaner
         '
         Me.ButtonJune.BackColor = System.Drawing.Color.Silver
         Me.ButtonJune.Location = New System.Drawing.Point(255, 59)
-        Me.ButtonJune.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.ButtonJune.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.ButtonJune.Size = New System.Drawing.Size(120, 50)
         Me.ButtonJune.Text = "Juni"
         Me.ButtonJune.Name = "ButtonJune"
@@ -704,7 +704,7 @@ Partial Class Personalplaner
         '
         Me.ButtonJuly.BackColor = System.Drawing.Color.Silver
         Me.ButtonJuly.Location = New System.Drawing.Point(3, 115)
-        Me.ButtonJuly.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.ButtonJuly.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.ButtonJuly.Size = New System.Drawing.Size(120, 50)
         Me.ButtonJuly.Text = "Juli"
         Me.ButtonJuly.Name = "ButtonJuly"
@@ -713,7 +713,7 @@ Partial Class Personalplaner
         '
         Me.ButtonAug.BackColor = System.Drawing.Color.Silver
         Me.ButtonAug.Location = New System.Drawing.Point(129, 115)
-        Me.ButtonAug.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.ButtonAug.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.ButtonAug.Size = New System.Drawing.Size(120, 50)
         Me.ButtonAug.Text = "August"
         Me.ButtonAug.Name = "ButtonAug"
@@ -722,7 +722,7 @@ Partial Class Personalplaner
         '
         Me.ButtonSept.BackColor = System.Drawing.Color.Silver
         Me.ButtonSept.Location = New System.Drawing.Point(255, 115)
-        Me.ButtonSept.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.ButtonSept.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.ButtonSept.Size = New System.Drawing.Size(120, 50)
         Me.ButtonSept.Text = "September"
         Me.ButtonSept.Name = "ButtonSept"
@@ -731,7 +731,7 @@ Partial Class Personalplaner
         '
         Me.ButtonOct.BackColor = System.Drawing.Color.Silver
         Me.ButtonOct.Location = New System.Drawing.Point(3, 171)
-        Me.ButtonOct.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.ButtonOct.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.ButtonOct.Size = New System.Drawing.Size(120, 50)
         Me.ButtonOct.Text = "Oktober"
         Me.ButtonOct.Name = "ButtonOct"
@@ -740,7 +740,7 @@ Partial Class Personalplaner
         '
         Me.ButtonNov.BackColor = System.Drawing.Color.Silver
         Me.ButtonNov.Location = New System.Drawing.Point(129, 171)
-        Me.ButtonNov.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.ButtonNov.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.ButtonNov.Size = New System.Drawing.Size(120, 50)
         Me.ButtonNov.Text = "November"
         Me.ButtonNov.Name = "ButtonNov"
@@ -749,7 +749,7 @@ Partial Class Personalplaner
         '
         Me.ButtonDec.BackColor = System.Drawing.Color.Silver
         Me.ButtonDec.Location = New System.Drawing.Point(255, 171)
-        Me.ButtonDec.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.ButtonDec.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.ButtonDec.Size = New System.Drawing.Size(120, 50)
         Me.ButtonDec.Text = "Dezember"
         Me.ButtonDec.Name = "ButtonDec"
@@ -759,7 +759,7 @@ Partial Class Personalplaner
         Me.ButtonYearAhead.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ButtonYearAhead.BackColor = System.Drawing.Color.Silver
         Me.ButtonYearAhead.Location = New System.Drawing.Point(331, 38)
-        Me.ButtonYearAhead.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.ButtonYearAhead.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.ButtonYearAhead.Size = New System.Drawing.Size(75, 23)
         Me.ButtonYearAhead.Text = ">>"
         Me.ButtonYearAhead.Name = "ButtonYearAhead"
@@ -768,7 +768,7 @@ Partial Class Personalplaner
         '
         Me.ButtonYearBack.BackColor = System.Drawing.Color.Silver
         Me.ButtonYearBack.Location = New System.Drawing.Point(16, 38)
-        Me.ButtonYearBack.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.ButtonYearBack.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.ButtonYearBack.Size = New System.Drawing.Size(75, 23)
         Me.ButtonYearBack.Text = "<<"
         Me.ButtonYearBack.Name = "ButtonYearBack"
@@ -941,7 +941,7 @@ Partial Class Personalplaner
         Me.btShowColor.BackColor = System.Drawing.Color.Maroon
         Me.btShowColor.Location = New System.Drawing.Point(272, 25)
         Me.btShowColor.Margin = New System.Windows.Forms.Padding(0)
-        Me.btShowColor.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btShowColor.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btShowColor.Size = New System.Drawing.Size(60, 30)
         Me.btShowColor.Name = "btShowColor"
         '
@@ -1078,7 +1078,7 @@ Partial Class Personalplaner
         Me.btFortCancel.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btFortCancel.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btFortCancel.Location = New System.Drawing.Point(257, 269)
-        Me.btFortCancel.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btFortCancel.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btFortCancel.Size = New System.Drawing.Size(120, 30)
         Me.btFortCancel.Text = "Abbrechen"
         Me.btFortCancel.Name = "btFortCancel"
@@ -1089,7 +1089,7 @@ Partial Class Personalplaner
         Me.btFortAccept.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btFortAccept.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btFortAccept.Location = New System.Drawing.Point(31, 269)
-        Me.btFortAccept.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btFortAccept.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btFortAccept.Size = New System.Drawing.Size(120, 30)
         Me.btFortAccept.Text = "Fortschreiben"
         Me.btFortAccept.Name = "btFortAccept"
@@ -1099,7 +1099,7 @@ Partial Class Personalplaner
         Me.btDatePicker2.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btDatePicker2.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btDatePicker2.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btDatePicker2.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btDatePicker2.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btDatePicker2.Size = New System.Drawing.Size(140, 30)
         Me.btDatePicker2.Visible = False
         Me.btDatePicker2.Name = "btDatePicker2"
@@ -1125,7 +1125,7 @@ Partial Class Personalplaner
         Me.bt_Krankheitstage_Nein.Font = New System.Drawing.Font("Segoe UI", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.bt_Krankheitstage_Nein.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.bt_Krankheitstage_Nein.Location = New System.Drawing.Point(184, 83)
-        Me.bt_Krankheitstage_Nein.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.bt_Krankheitstage_Nein.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.bt_Krankheitstage_Nein.Size = New System.Drawing.Size(115, 36)
         Me.bt_Krankheitstage_Nein.Text = "Nein"
         Me.bt_Krankheitstage_Nein.Name = "bt_Krankheitstage_Nein"
@@ -1137,7 +1137,7 @@ Partial Class Personalplaner
         Me.bt_Krankheitstage_Ja.Font = New System.Drawing.Font("Segoe UI", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.bt_Krankheitstage_Ja.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.bt_Krankheitstage_Ja.Location = New System.Drawing.Point(52, 84)
-        Me.bt_Krankheitstage_Ja.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.bt_Krankheitstage_Ja.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.bt_Krankheitstage_Ja.Size = New System.Drawing.Size(115, 36)
         Me.bt_Krankheitstage_Ja.Text = "Ja"
         Me.bt_Krankheitstage_Ja.Name = "bt_Krankheitstage_Ja"
@@ -1212,7 +1212,7 @@ Partial Class Personalplaner
         Me.btExport.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btExport.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btExport.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btExport.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btExport.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btExport.Size = New System.Drawing.Size(140, 30)
         Me.btExport.Name = "btExport"
         '
@@ -1328,7 +1328,7 @@ Partial Class Personalplaner
         Me.btExportAbbrechen.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btExportAbbrechen.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btExportAbbrechen.Location = New System.Drawing.Point(257, 260)
-        Me.btExportAbbrechen.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btExportAbbrechen.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btExportAbbrechen.Size = New System.Drawing.Size(118, 36)
         Me.btExportAbbrechen.Text = "Abbrechen"
         Me.btExportAbbrechen.Name = "btExportAbbrechen"
@@ -1339,7 +1339,7 @@ Partial Class Personalplaner
         Me.btExportEX.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btExportEX.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btExportEX.Location = New System.Drawing.Point(31, 260)
-        Me.btExportEX.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btExportEX.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btExportEX.Size = New System.Drawing.Size(118, 36)
         Me.btExportEX.Text = "Exportieren"
         Me.btExportEX.Name = "btExportEX"
@@ -1353,7 +1353,7 @@ Partial Class Personalplaner
         Me.btExportQ4.Text = "4."
         Me.btExportQ4.BackColor = System.Drawing.Color.FromArgb(CType(CType(142, Byte), Integer), CType(CType(142, Byte), Integer), CType(CType(147, Byte), Integer))
         Me.btExportQ4.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
-        Me.btExportQ4.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btExportQ4.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btExportQ4.Name = "btExportQ4"
         '
         'btExportQ3
@@ -1365,7 +1365,7 @@ Partial Class Personalplaner
         Me.btExportQ3.Text = "3."
         Me.btExportQ3.BackColor = System.Drawing.Color.FromArgb(CType(CType(142, Byte), Integer), CType(CType(142, Byte), Integer), CType(CType(147, Byte), Integer))
         Me.btExportQ3.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
-        Me.btExportQ3.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btExportQ3.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btExportQ3.Name = "btExportQ3"
         '
         'btExportQ2
@@ -1377,7 +1377,7 @@ Partial Class Personalplaner
         Me.btExportQ2.Text = "2."
         Me.btExportQ2.BackColor = System.Drawing.Color.FromArgb(CType(CType(142, Byte), Integer), CType(CType(142, Byte), Integer), CType(CType(147, Byte), Integer))
         Me.btExportQ2.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
-        Me.btExportQ2.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btExportQ2.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btExportQ2.Name = "btExportQ2"
         '
         'btExportQ1
@@ -1389,7 +1389,7 @@ Partial Class Personalplaner
         Me.btExportQ1.Text = "1."
         Me.btExportQ1.BackColor = System.Drawing.Color.FromArgb(CType(CType(142, Byte), Integer), CType(CType(142, Byte), Integer), CType(CType(147, Byte), Integer))
         Me.btExportQ1.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
-        Me.btExportQ1.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btExportQ1.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btExportQ1.Name = "btExportQ1"
         '
         'btExportH2
@@ -1401,7 +1401,7 @@ Partial Class Personalplaner
         Me.btExportH2.Text = "2. Halbjahr"
         Me.btExportH2.BackColor = System.Drawing.Color.FromArgb(CType(CType(142, Byte), Integer), CType(CType(142, Byte), Integer), CType(CType(147, Byte), Integer))
         Me.btExportH2.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
-        Me.btExportH2.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btExportH2.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btExportH2.Name = "btExportH2"
         '
         'btExportH1
@@ -1413,7 +1413,7 @@ Partial Class Personalplaner
         Me.btExportH1.Text = "1. Halbjahr"
         Me.btExportH1.BackColor = System.Drawing.Color.FromArgb(CType(CType(142, Byte), Integer), CType(CType(142, Byte), Integer), CType(CType(147, Byte), Integer))
         Me.btExportH1.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
-        Me.btExportH1.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btExportH1.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btExportH1.Name = "btExportH1"
         '
         'btExportMonth
@@ -1425,7 +1425,7 @@ Partial Class Personalplaner
         Me.btExportMonth.Text = "Aktuelle Monate"
         Me.btExportMonth.BackColor = System.Drawing.Color.FromArgb(CType(CType(142, Byte), Integer), CType(CType(142, Byte), Integer), CType(CType(147, Byte), Integer))
         Me.btExportMonth.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
-        Me.btExportMonth.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btExportMonth.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btExportMonth.Name = "btExportMonth"
         '
         'btExportYear
@@ -1437,7 +1437,7 @@ Partial Class Personalplaner
         Me.btExportYear.Text = "Gesamtes Jahr"
         Me.btExportYear.BackColor = System.Drawing.Color.FromArgb(CType(CType(142, Byte), Integer), CType(CType(142, Byte), Integer), CType(CType(147, Byte), Integer))
         Me.btExportYear.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
-        Me.btExportYear.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btExportYear.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btExportYear.Name = "btExportYear"
         '
         'BorderOptions
@@ -1464,7 +1464,7 @@ Partial Class Personalplaner
         Me.btFunctions.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btFunctions.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btFunctions.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btFunctions.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btFunctions.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btFunctions.Size = New System.Drawing.Size(140, 30)
         Me.btFunctions.Text = "Funktionen"
         Me.btFunctions.Name = "btFunctions"
@@ -1474,7 +1474,7 @@ Partial Class Personalplaner
         Me.btOptions.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btOptions.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btOptions.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btOptions.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btOptions.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btOptions.Size = New System.Drawing.Size(140, 30)
         Me.btOptions.Text = "Optionen"
         Me.btOptions.Name = "btOptions"
@@ -1526,7 +1526,7 @@ Partial Class Personalplaner
         Me.btFortschreiben.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btFortschreiben.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btFortschreiben.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btFortschreiben.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btFortschreiben.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btFortschreiben.Size = New System.Drawing.Size(140, 30)
         Me.btFortschreiben.Name = "btFortschreiben"
         '
@@ -1639,7 +1639,7 @@ Partial Class Personalplaner
         Me.btColDelete.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btColDelete.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btColDelete.Location = New System.Drawing.Point(215, 197)
-        Me.btColDelete.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btColDelete.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btColDelete.Size = New System.Drawing.Size(133, 30)
         Me.btColDelete.Text = "Löschen"
         Me.btColDelete.Name = "btColDelete"
@@ -1662,7 +1662,7 @@ Partial Class Personalplaner
         Me.btColCancel.BackColor = System.Drawing.Color.FromArgb(CType(CType(142, Byte), Integer), CType(CType(142, Byte), Integer), CType(CType(147, Byte), Integer))
         Me.btColCancel.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btColCancel.Location = New System.Drawing.Point(215, 252)
-        Me.btColCancel.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btColCancel.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btColCancel.Size = New System.Drawing.Size(133, 30)
         Me.btColCancel.Text = "Abbrechen"
         Me.btColCancel.Name = "btColCancel"
@@ -1715,7 +1715,7 @@ Partial Class Personalplaner
         Me.btFehlmodus.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btFehlmodus.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btFehlmodus.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btFehlmodus.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btFehlmodus.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btFehlmodus.Size = New System.Drawing.Size(140, 30)
         Me.btFehlmodus.Name = "btFehlmodus"
         '
@@ -1746,7 +1746,7 @@ Partial Class Personalplaner
         Me.btBackgroundHighlight.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btBackgroundHighlight.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btBackgroundHighlight.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btBackgroundHighlight.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btBackgroundHighlight.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btBackgroundHighlight.Size = New System.Drawing.Size(140, 30)
         Me.btBackgroundHighlight.Visible = False
         Me.btBackgroundHighlight.Text = ""
@@ -1835,7 +1835,7 @@ Partial Class Personalplaner
         Me.btStellvOK.Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btStellvOK.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btStellvOK.Location = New System.Drawing.Point(54, 183)
-        Me.btStellvOK.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btStellvOK.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btStellvOK.Size = New System.Drawing.Size(225, 30)
         Me.btStellvOK.Text = "OK"
         Me.btStellvOK.Name = "btStellvOK"
@@ -1858,7 +1858,7 @@ Partial Class Personalplaner
         Me.btStellvCancel.BackColor = System.Drawing.Color.FromArgb(CType(CType(142, Byte), Integer), CType(CType(142, Byte), Integer), CType(CType(147, Byte), Integer))
         Me.btStellvCancel.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btStellvCancel.Location = New System.Drawing.Point(106, 257)
-        Me.btStellvCancel.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btStellvCancel.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btStellvCancel.Size = New System.Drawing.Size(121, 30)
         Me.btStellvCancel.Text = "Abbrechen"
         Me.btStellvCancel.Name = "btStellvCancel"
@@ -2018,7 +2018,7 @@ Partial Class Personalplaner
         Me.CustomButton1.BackColor = System.Drawing.Color.FromArgb(CType(CType(142, Byte), Integer), CType(CType(142, Byte), Integer), CType(CType(147, Byte), Integer))
         Me.CustomButton1.Font = New System.Drawing.Font("Segoe UI", 11.25!)
         Me.CustomButton1.Location = New System.Drawing.Point(217, 63)
-        Me.CustomButton1.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.CustomButton1.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.CustomButton1.Size = New System.Drawing.Size(100, 25)
         Me.CustomButton1.Text = "OK"
         Me.CustomButton1.Name = "CustomButton1"
@@ -2104,7 +2104,7 @@ Partial Class Personalplaner
         Me.bt_SchichtplanerCheck_Delete.Font = New System.Drawing.Font("Segoe UI", 11.25!)
         Me.bt_SchichtplanerCheck_Delete.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.bt_SchichtplanerCheck_Delete.Location = New System.Drawing.Point(55, 183)
-        Me.bt_SchichtplanerCheck_Delete.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.bt_SchichtplanerCheck_Delete.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.bt_SchichtplanerCheck_Delete.Size = New System.Drawing.Size(227, 30)
         Me.bt_SchichtplanerCheck_Delete.Text = "Schichttypen löschen und Fehlzeit buchen?"
         Me.bt_SchichtplanerCheck_Delete.Name = "bt_SchichtplanerCheck_Delete"
@@ -2128,7 +2128,7 @@ Partial Class Personalplaner
         Me.bt_SchichtplanerCheck_Keep.Font = New System.Drawing.Font("Segoe UI", 11.25!)
         Me.bt_SchichtplanerCheck_Keep.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.bt_SchichtplanerCheck_Keep.Location = New System.Drawing.Point(55, 220)
-        Me.bt_SchichtplanerCheck_Keep.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.bt_SchichtplanerCheck_Keep.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.bt_SchichtplanerCheck_Keep.Size = New System.Drawing.Size(227, 30)
         Me.bt_SchichtplanerCheck_Keep.Text = "Schichttypen beibehalten und Fehlzeit buchen?"
         Me.bt_SchichtplanerCheck_Keep.Name = "bt_SchichtplanerCheck_Keep"
@@ -2152,7 +2152,7 @@ Partial Class Personalplaner
         Me.bt_SchichtplanerCheck_Abort.Font = New System.Drawing.Font("Segoe UI", 11.25!)
         Me.bt_SchichtplanerCheck_Abort.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.bt_SchichtplanerCheck_Abort.Location = New System.Drawing.Point(115, 257)
-        Me.bt_SchichtplanerCheck_Abort.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.bt_SchichtplanerCheck_Abort.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.bt_SchichtplanerCheck_Abort.Size = New System.Drawing.Size(106, 30)
         Me.bt_SchichtplanerCheck_Abort.Text = "Abbrechen"
         Me.bt_SchichtplanerCheck_Abort.Name = "bt_SchichtplanerCheck_Abort"
@@ -2162,7 +2162,7 @@ Partial Class Personalplaner
         Me.bt_AntrBeenden.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.bt_AntrBeenden.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.bt_AntrBeenden.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.bt_AntrBeenden.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.bt_AntrBeenden.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.bt_AntrBeenden.Size = New System.Drawing.Size(140, 30)
         Me.bt_AntrBeenden.Visible = False
         Me.bt_AntrBeenden.Text = "Antragsplaner beenden"
@@ -2253,7 +2253,7 @@ Partial Class Personalplaner
         Me.btCloseDesignOptions.Font = New System.Drawing.Font("Segoe UI", 11.25!)
         Me.btCloseDesignOptions.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btCloseDesignOptions.Location = New System.Drawing.Point(115, 257)
-        Me.btCloseDesignOptions.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btCloseDesignOptions.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btCloseDesignOptions.Size = New System.Drawing.Size(106, 30)
         Me.btCloseDesignOptions.Text = "Schließen"
         Me.btCloseDesignOptions.Name = "btCloseDesignOptions"
@@ -2298,7 +2298,7 @@ Partial Class Personalplaner
         Me.btFarbwahl.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.btFarbwahl.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.btFarbwahl.Location = New System.Drawing.Point(105, 92)
-        Me.btFarbwahl.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.btFarbwahl.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.btFarbwahl.Size = New System.Drawing.Size(118, 36)
         Me.btFarbwahl.Text = "Farbwahl"
         Me.btFarbwahl.Name = "btFarbwahl"
@@ -2419,7 +2419,7 @@ Partial Class Personalplaner
         Me.bt_login.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.bt_login.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.bt_login.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.bt_login.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.bt_login.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.bt_login.Size = New System.Drawing.Size(140, 30)
         Me.bt_login.Text = "Anmelden"
         Me.bt_login.Location = New System.Drawing.Point(20, 250)
@@ -2531,7 +2531,7 @@ Partial Class Personalplaner
         Me.bt_changePW.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.bt_changePW.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.bt_changePW.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.bt_changePW.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.bt_changePW.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.bt_changePW.Size = New System.Drawing.Size(140, 30)
         Me.bt_changePW.Text = "Ändern"
         Me.bt_changePW.Location = New System.Drawing.Point(20, 360)
@@ -2556,7 +2556,7 @@ Partial Class Personalplaner
         Me.bt_changePW_Abort.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.bt_changePW_Abort.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.bt_changePW_Abort.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.bt_changePW_Abort.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.bt_changePW_Abort.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.bt_changePW_Abort.Size = New System.Drawing.Size(140, 30)
         Me.bt_changePW_Abort.Text = "Abbrechen"
         Me.bt_changePW_Abort.Location = New System.Drawing.Point(190, 360)
@@ -2610,7 +2610,7 @@ Partial Class Personalplaner
         Me.bt_showChangePW.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(143, Byte), Integer), CType(CType(215, Byte), Integer))
         Me.bt_showChangePW.ForeColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(250, Byte), Integer))
         Me.bt_showChangePW.Font = New System.Drawing.Font("Segoe UI", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.bt_showChangePW.RoundCorners = Planer.Velnero.Samples.VB.Corners.All
+        Me.bt_showChangePW.RoundCorners = Planer.Dotnetrix.Samples.VB.Corners.All
         Me.bt_showChangePW.Size = New System.Drawing.Size(140, 30)
         Me.bt_showChangePW.Text = "Passwort ändern"
         Me.bt_showChangePW.Location = New System.Drawing.Point(190, 250)

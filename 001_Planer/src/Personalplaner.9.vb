@@ -5,7 +5,7 @@ Imports Microsoft.Win32
 Imports Planer.SharedModules
 Imports Planer.Abwesenheiten
 Imports Planer.AbwesenheitImportExport
-Imports Planer.Velnero.Samples.VB
+Imports Planer.Dotnetrix.Samples.VB
 Imports Dotnetrix.Windows
 
 Partial Public Class Personalplaner

@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On
 
-Imports Planer.Velnero.Samples.VB
+Imports Planer.Dotnetrix.Samples.VB
 Imports JCS
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class Personalplaner

@@ -1,6 +1,6 @@
 Imports System
 
-Namespace Velnero.Samples.VB
+Namespace Dotnetrix.Samples.VB
 
 #Region "Enumerations"
 

@@ -1,6 +1,6 @@
 Imports System.Drawing.Drawing2D
 
-Namespace Velnero.Samples.VB
+Namespace Dotnetrix.Samples.VB
 
     ' <summary>
     ' A flat button whose corners named in RoundCorners are rounded.
