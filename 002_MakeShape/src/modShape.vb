@@ -22,7 +22,7 @@ Module modShape
         Dim lngClientID As String = ""
         Dim strClient As String = ""
         Dim blnWertpunkt As Boolean = False, blnStreckenklassifizierung As Boolean = False
-        Dim blnPointIsPolyline As Boolean = False
+        Dim blnSuccess As Boolean = False
         Dim blnPointPending As Boolean = False
         Dim strFOK As String = ""
         Dim lngShape As Long, blnFOK As Boolean
@@ -91,14 +91,14 @@ Module modShape
         ' line flag makes the loop take the point branch, and blnPointPending triggers a second
         ' pass for _L.
         If blnStreckenklassifizierung And blnWertpunkt Then
-            blnPointIsPolyline = MTShapefile.CreateNew(Nothing, ShpfileType.SHP_POINT)
+            blnSuccess = MTShapefile.CreateNew(Nothing, ShpfileType.SHP_POINT)
             strShapefileName &= "_P"
             blnStreckenklassifizierung = False
             blnPointPending = True
         ElseIf blnStreckenklassifizierung Then
-            blnPointIsPolyline = MTShapefile.CreateNew(Nothing, ShpfileType.SHP_POLYLINE)
+            blnSuccess = MTShapefile.CreateNew(Nothing, ShpfileType.SHP_POLYLINE)
         ElseIf blnWertpunkt Then
-            blnPointIsPolyline = MTShapefile.CreateNew(Nothing, ShpfileType.SHP_POINT)
+            blnSuccess = MTShapefile.CreateNew(Nothing, ShpfileType.SHP_POINT)
         End If
 
         'Mit der Schleife starten, wenn ein weiterer Shapefiletyp (Punkt und Streckenklassifizierung) vorhanden ist
@@ -135,14 +135,14 @@ Module modShape
                                 .Width = 255
                         End Select
                     End With
-                    blnPointIsPolyline = MTShapefile.EditInsertField(objField, lngR)
+                    blnSuccess = MTShapefile.EditInsertField(objField, lngR)
                     objField = Nothing
                 End If
             Next
             ' After the loop lngR equals the number of header columns, so media fields are
             ' inserted after all header fields.
             lngFieldPos = lngR
-            blnPointIsPolyline = MTShapefile.StartEditingShapes(True)
+            blnSuccess = MTShapefile.StartEditingShapes(True)
 
             'Felder suchen
             For lngSF = 0 To UBound(strAryData)
@@ -173,7 +173,7 @@ Module modShape
                         End If
                     End If
                     blnFOK = ObjShape.CreateFromString(strFOK)
-                    blnPointIsPolyline = MTShapefile.EditInsertShape(ObjShape, lngShape)
+                    blnSuccess = MTShapefile.EditInsertShape(ObjShape, lngShape)
                     ObjShape = Nothing
 
                     'Bilder eintragen, Feldnamen mit Inhalt suchen.
@@ -194,11 +194,11 @@ Module modShape
                                 MediaFeldname.Name = "Media_" & lngR
                                 MediaFeldname.Type = FieldType.STRING_FIELD
                                 MediaFeldname.Width = 255
-                                blnPointIsPolyline = MTShapefile.EditInsertField(MediaFeldname, lngFieldPos)
+                                blnSuccess = MTShapefile.EditInsertField(MediaFeldname, lngFieldPos)
                                 lngFieldPos += 1
-                                blnPointIsPolyline = MTShapefile.EditCellValue(MTShapefile.FieldIndexByName("Media_" & lngR), lngShape, strMediaData(lngR))
+                                blnSuccess = MTShapefile.EditCellValue(MTShapefile.FieldIndexByName("Media_" & lngR), lngShape, strMediaData(lngR))
                             Else
-                                blnPointIsPolyline = MTShapefile.EditCellValue(MTShapefile.FieldIndexByName("Media_" & lngR), lngShape, strMediaData(lngR))
+                                blnSuccess = MTShapefile.EditCellValue(MTShapefile.FieldIndexByName("Media_" & lngR), lngShape, strMediaData(lngR))
                             End If
                         Next
                     End If
@@ -206,7 +206,7 @@ Module modShape
                     For lngHeadPos = 0 To UBound(strAryHead)
                         If Not InStr(strFieldNames, strAryHead(lngHeadPos), vbBinaryCompare) > 0 Then
                             strFOK = Right(strAryHead(lngHeadPos), Len(strAryHead(lngHeadPos)) - 3)
-                            blnPointIsPolyline = MTShapefile.EditCellValue(MTShapefile.FieldIndexByName(strFOK), lngShape, aryHeaderData(lngHeadPos))
+                            blnSuccess = MTShapefile.EditCellValue(MTShapefile.FieldIndexByName(strFOK), lngShape, aryHeaderData(lngHeadPos))
                         End If
                     Next
                     ' lngShape advances only after an insert, so shape indices stay contiguous
@@ -228,8 +228,8 @@ Module modShape
 
             'Datei Speichern
             With MTShapefile
-                blnPointIsPolyline = .StopEditingShapes(True, True)
-                blnPointIsPolyline = .SaveAs(strShapefilePath & strShapefileName & ".shp")
+                blnSuccess = .StopEditingShapes(True, True)
+                blnSuccess = .SaveAs(strShapefilePath & strShapefileName & ".shp")
                 .Close()
                 .CreateSpatialIndex(strShapefilePath & strShapefileName & ".shp")
             End With
