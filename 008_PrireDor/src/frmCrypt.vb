@@ -365,7 +365,7 @@ Public Class frmCrypt
         TimerResetHighlight.Stop()
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button_PWAbort.Click
+    Private Sub Button_PWAbort_Click(sender As Object, e As EventArgs) Handles Button_PWAbort.Click
         ' Button_PWAbort is also the form's CancelButton, so Esc ends the program as well.
         Environment.Exit(0)
     End Sub
