@@ -74,7 +74,7 @@ Public Class SafeUpload
     Public bolDragDropBereitsVorhanden As Boolean = False
 
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub SafeUpload_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         lblDate.Text = Date.Now.ToString()
         ReadSettings()
         CreateLog()
@@ -495,7 +495,7 @@ Public Class SafeUpload
 
             If Me.WindowState = FormWindowState.Minimized Then
                 Dim hwnd As IntPtr = Process.GetCurrentProcess().MainWindowHandle
-                Dim somethingelse = WindowsApi.FlashWindow(hwnd, True, True, 5)
+                WindowsApi.FlashWindow(hwnd, True, True, 5)
             End If
         End If
     End Sub
@@ -944,7 +944,7 @@ Public Class SafeUpload
         AbortUpload()
     End Sub
 
-    Private Sub Button1_Click_1(sender As Object, e As EventArgs)
+    Private Sub EncryptMode_Click(sender As Object, e As EventArgs)
         If btnDateienUebertragen.Text <> "Verschlüsseln" Then
             lvwDateien.Clear()
             btnDateienUebertragen.Text = "Verschlüsseln"
@@ -1045,7 +1045,7 @@ Public Class SafeUpload
         UpdateSettings()
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btInstuctions.Click
+    Private Sub btInstuctions_Click(sender As Object, e As EventArgs) Handles btInstuctions.Click
         Try
             Process.Start("https://wiki.example/support/safeupload")
         Catch ex As Exception
@@ -1099,7 +1099,7 @@ Public Class SafeUpload
     End Sub
 
 
-    Private Sub Button1_Click_2(sender As Object, e As EventArgs) Handles BT_makeBackup.Click
+    Private Sub BT_makeBackup_Click(sender As Object, e As EventArgs) Handles BT_makeBackup.Click
         Try
             lblMsg.Text = "Backup wird erstellt..."
             lblMsg.BackColor = colorOrange

@@ -28,7 +28,7 @@ Public Class SafeUploadBackupTests
             Using timer As New Timer With {.Interval = 50}
                 AddHandler timer.Tick, Sub() SafeUploadTests.MeldungenSchliessen(frm, Meldungen)
                 timer.Start()
-                t.GetMethod("Button1_Click_2", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+                t.GetMethod("BT_makeBackup_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
             End Using
             Assert.Equal("Fehler beim Erstellen des Backups.", CType(t.GetProperty("lblMsg", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), Label).Text)
         End Using
