@@ -202,10 +202,10 @@ namespace EInvoiceValidator_4_8
             serializer.close();
 
             // Validate the Transformed document
-            XmlDocument doc2 = new XmlDocument();
+            XmlDocument svrlReport = new XmlDocument();
             try
             {
-                doc2.Load(tempPath);
+                svrlReport.Load(tempPath);
             }
             finally
             {
@@ -213,7 +213,7 @@ namespace EInvoiceValidator_4_8
             }
             
             var errorBuilder = new XmlValidationErrorBuilder();
-            errorBuilder.ParseValidationTransformation(doc2, isXrechnung);
+            errorBuilder.ParseValidationTransformation(svrlReport, isXrechnung);
 
             // check the Schema
             xmlToValidate.Validate(errorBuilder.ValidationEventHandler);
@@ -297,7 +297,7 @@ namespace EInvoiceValidator_4_8
             {
                 var schemaCollection = new List<string>();
 
-                var excelDocument = "Factur-X_1.0.07";
+                var xsdFilePrefix = "Factur-X_1.0.07";
                 string path = null;
                 string xsdFileSuffix = null;
                 switch (facturxProfile)
@@ -333,7 +333,7 @@ namespace EInvoiceValidator_4_8
 
                 if (xsdFileSuffix != null)
                 {
-                    schemaCollection.Add(srcBasePath + CiiPath + path + excelDocument + xsdFileSuffix + ".xsd");
+                    schemaCollection.Add(srcBasePath + CiiPath + path + xsdFilePrefix + xsdFileSuffix + ".xsd");
                 }
 
                 return schemaCollection;
