@@ -319,7 +319,7 @@ WHERE [vw_Arbeitszeiten].[Date] >= @von
     ''' itself, so boolSelecting must be set by any caller that changes the selection in bulk, or
     ''' the handler runs again mid-change.
     ''' </summary>
-    Private Sub SelectCell2() Handles gridPlaner.SelectionChanged
+    Private Sub gridPlaner_SelectionChanged() Handles gridPlaner.SelectionChanged
         Dim st As DataGridViewSelectedCellCollection
         Dim intPlacementRowSync As Integer
         Dim intCount As Integer = 0

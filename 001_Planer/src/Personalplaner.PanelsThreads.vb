@@ -526,7 +526,7 @@ Partial Public Class Personalplaner
     ''' </summary>
     Public Sub startThread()
 
-        Dim thread As New Thread(AddressOf Invoker)
+        Dim thread As New Thread(AddressOf InvokeUpdateLeft)
 
         thread.IsBackground = True
         thread.Start()
@@ -535,7 +535,7 @@ Partial Public Class Personalplaner
 
     End Sub
 
-    Private Sub Invoker()
+    Private Sub InvokeUpdateLeft()
         Me.Invoke(New WriteTextDelegate(AddressOf UpdateLeft))
 
     End Sub
@@ -547,14 +547,14 @@ Partial Public Class Personalplaner
     Public Sub startThreadReload()
 
 
-        Dim thread As New Thread(AddressOf Invoker3)
+        Dim thread As New Thread(AddressOf InvokeReload)
 
         thread.IsBackground = True
         thread.Start()
 
     End Sub
 
-    Private Sub Invoker3()
+    Private Sub InvokeReload()
         Me.Invoke(New ReloadDelegate(AddressOf DeleteandReload))
 
     End Sub
@@ -600,7 +600,7 @@ Partial Public Class Personalplaner
 
     Public Sub startThreadRefreshScreen()
 
-        Dim thread As New Thread(AddressOf Invoker5)
+        Dim thread As New Thread(AddressOf InvokeRefreshScreen)
 
         thread.IsBackground = True
 
@@ -617,7 +617,7 @@ Partial Public Class Personalplaner
     ''' Invoke throws once the form is closed or disposed, and it also passes on exceptions from
     ''' RefreshScreen. Both are dropped here.
     ''' </summary>
-    Private Sub Invoker5()
+    Private Sub InvokeRefreshScreen()
 
         Try
 

@@ -96,7 +96,7 @@ Public Class PlanerJobTests
             If CStr(grid(0, r).Value) = strPersNr Then
                 For Each t In tage
                     grid(grid.Columns(t).Index, r).Selected = True
-                    fx.Form.GetType().GetMethod("SelectCell2", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fx.Form, Nothing)
+                    fx.Form.GetType().GetMethod("gridPlaner_SelectionChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fx.Form, Nothing)
                 Next
             End If
         Next
