@@ -50,22 +50,22 @@ Module getAntrag
             PanelAntrag.Controls(0).Dispose()
         Loop
         PanelAntrag.Controls.Clear()
-        Dim test As CustomListEntry2
+        Dim entryAntrag As CustomListEntry2
         For Each Antrag As ArrayList In arrayAntraege
             ' And binds tighter than Or. Mode 0 shows every request, mode 8 only those whose
             ' column 3 equals strPARPersNr, and other modes show none.
             If intPARGridMode = 0 Or intPARGridMode = 8 And Antrag(3) = strPARPersNr Then
-                test = New CustomListEntry2
-                test.lblName.Text = Antrag(0)
-                test.lblCount.Text = Antrag(1)
-                test.lblDate.Text = Antrag(2)
-                test.lblName.Tag = Antrag(3)
-                test.lblDate.Tag = Antrag(4)
-                test.Tag = Antrag(5)
-                AddHandler test.lblCount.Click, AddressOf Click_Antrag
-                AddHandler test.lblDate.Click, AddressOf Click_Antrag
-                AddHandler test.lblName.Click, AddressOf Click_Antrag
-                PanelAntrag.Controls.Add(test)
+                entryAntrag = New CustomListEntry2
+                entryAntrag.lblName.Text = Antrag(0)
+                entryAntrag.lblCount.Text = Antrag(1)
+                entryAntrag.lblDate.Text = Antrag(2)
+                entryAntrag.lblName.Tag = Antrag(3)
+                entryAntrag.lblDate.Tag = Antrag(4)
+                entryAntrag.Tag = Antrag(5)
+                AddHandler entryAntrag.lblCount.Click, AddressOf Click_Antrag
+                AddHandler entryAntrag.lblDate.Click, AddressOf Click_Antrag
+                AddHandler entryAntrag.lblName.Click, AddressOf Click_Antrag
+                PanelAntrag.Controls.Add(entryAntrag)
             End If
 
         Next

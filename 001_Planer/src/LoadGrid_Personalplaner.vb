@@ -342,7 +342,7 @@ Module LoadGrid_Personalplaner
     Public Sub MarkFreeDays(arrayFree As ArrayList, grid As DataGridView)
 
         Dim _locArraySelectedPerson As ArrayList = arrayFree(0)
-        Dim _locArraySelectedMadels As ArrayList = arrayFree(1)
+        Dim _locArraySelectedDays As ArrayList = arrayFree(1)
         Dim _locIntFirstIndex As Integer
         Dim _locIntLastIndex As Integer
         Dim intOffset As Integer = 0
@@ -357,8 +357,8 @@ Module LoadGrid_Personalplaner
                 ' lists each person's entries contiguously. Entries of another person in between
                 ' would be marked on this row too.
                 For intColCount As Integer = _locIntFirstIndex To _locIntLastIndex
-                    If grid.Columns.Contains(_locArraySelectedMadels(intColCount)) Then
-                        Dim intIndex As Integer = grid.Columns().Item(_locArraySelectedMadels(intColCount)).index
+                    If grid.Columns.Contains(_locArraySelectedDays(intColCount)) Then
+                        Dim intIndex As Integer = grid.Columns().Item(_locArraySelectedDays(intColCount)).index
                         ' Only empty cells are coloured, so cells with content keep their colour.
                         If grid.Item(intIndex, intRowCount).Value = "" Then
 
@@ -375,7 +375,7 @@ Module LoadGrid_Personalplaner
     Public Sub MarkFreeDaysDIFF(arrayFree As ArrayList, grid As DataGridView)
 
         Dim _locArraySelectedPerson As ArrayList = arrayFree(0)
-        Dim _locArraySelectedMadels As ArrayList = arrayFree(1)
+        Dim _locArraySelectedDays As ArrayList = arrayFree(1)
         Dim _locIntFirstIndex As Integer
         Dim _locIntLastIndex As Integer
         Dim intOffset As Integer = 0
@@ -385,8 +385,8 @@ Module LoadGrid_Personalplaner
             _locIntLastIndex = _locArraySelectedPerson.LastIndexOf(grid.Item(0, intRowCount).Value.ToString)
             If Not (_locIntLastIndex = -1) And Not (_locIntFirstIndex = -1) Then
                 For intColCount As Integer = _locIntFirstIndex To _locIntLastIndex
-                    If grid.Columns.Contains(_locArraySelectedMadels(intColCount)) Then
-                        Dim intIndex As Integer = grid.Columns().Item(_locArraySelectedMadels(intColCount)).index
+                    If grid.Columns.Contains(_locArraySelectedDays(intColCount)) Then
+                        Dim intIndex As Integer = grid.Columns().Item(_locArraySelectedDays(intColCount)).index
                         ' Unlike MarkFreeDays, this colours and clears the cell even if it already
                         ' has content.
                         grid.Item(intIndex, intRowCount).Style.BackColor = colorSASO

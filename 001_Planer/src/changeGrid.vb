@@ -596,15 +596,15 @@ pass:
 
         If boolDelete = False Then
             ' An existing daily report only triggers a warning. The booking still goes ahead.
-            Dim teststring As String = CheckTBExists(strDatumBis, strDatumVon, strPersNr)
-            If Not teststring = "" Then
+            Dim strTBHinweis As String = CheckTBExists(strDatumBis, strDatumVon, strPersNr)
+            If Not strTBHinweis = "" Then
 
-                If teststring.Contains(",") Then
-                    teststring = "An den Tagen " & teststring & " gab es schon einen Tagesbericht." & vbCrLf & "Überprüfen Sie gegebenenfalls Ihre Buchungen."
+                If strTBHinweis.Contains(",") Then
+                    strTBHinweis = "An den Tagen " & strTBHinweis & " gab es schon einen Tagesbericht." & vbCrLf & "Überprüfen Sie gegebenenfalls Ihre Buchungen."
                 Else
-                    teststring = "Am " & teststring & " gab es schon einen Tagesbericht." & vbCrLf & "Überprüfen Sie gegebenenfalls Ihre Buchungen."
+                    strTBHinweis = "Am " & strTBHinweis & " gab es schon einen Tagesbericht." & vbCrLf & "Überprüfen Sie gegebenenfalls Ihre Buchungen."
                 End If
-                MsgBox(teststring)
+                MsgBox(strTBHinweis)
             End If
 
         End If
