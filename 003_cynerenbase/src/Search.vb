@@ -292,9 +292,9 @@ Public Class Search
                                                     sResult = sResult & "[" & strDataField & "] <= #12/31/" & lstSearchItems(j) & "# "
                                                     'e = 12.22
                                                 ElseIf Len(lstSearchItems(j)) = 5 Then
-                                                    Dim blub = Replace(lstSearchItems(j), ".", "")
-                                                    sResult = sResult & "[" & strDataField & "] >= #01/01/" & blub & "# AND "
-                                                    sResult = sResult & "[" & strDataField & "] <= #12/31/" & blub & "# "
+                                                    Dim strYear = Replace(lstSearchItems(j), ".", "")
+                                                    sResult = sResult & "[" & strDataField & "] >= #01/01/" & strYear & "# AND "
+                                                    sResult = sResult & "[" & strDataField & "] <= #12/31/" & strYear & "# "
                                                 End If
                                             Else
                                                 Dim myDate As Date = lstSearchItems(j)
@@ -532,17 +532,17 @@ Public Class Search
         sOperator = ""
         sResult = ""
         sTerms = ""
-        Dim myOPPAR As Object
+        Dim objOriginalTag As Object
         For i = 0 To lstTBSearch.Count - 1
             Try
             If Len(lstTBSearch(i).Text & Nothing) > 0 Then
                 ' A Filtergenerator item whose Tag is not a string gets the plain Tag
-                ' "ColumnCaption|Text", so the Split calls below find a field and a type. myOPPAR
+                ' "ColumnCaption|Text", so the Split calls below find a field and a type. objOriginalTag
                 ' holds the original Tag for the write-back in the Finally below.
                 If lstTBSearch(i).Tag.GetType.Name <> "String" And
                     lstTBSearch(i).name = "Filtergenerator" Then
                     If Not IsNothing(lstTBSearch(i).Tag) Then
-                        myOPPAR = lstTBSearch(i).Tag
+                        objOriginalTag = lstTBSearch(i).Tag
                         lstTBSearch(i).Tag = "ColumnCaption|Text"
                     End If
                 End If
@@ -687,9 +687,9 @@ Public Class Search
             Finally
             ' Runs also when the body is left with Continue For, so the original Tag is always back
             ' before the next box.
-            If Not IsNothing(myOPPAR) Then
-                lstTBSearch(i).Tag = myOPPAR
-                myOPPAR = Nothing
+            If Not IsNothing(objOriginalTag) Then
+                lstTBSearch(i).Tag = objOriginalTag
+                objOriginalTag = Nothing
             End If
             End Try
         Next
