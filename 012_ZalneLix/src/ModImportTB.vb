@@ -315,10 +315,10 @@ Module ModImportTB
                                                                             strSQL &= "@Std = " & SqlDecimalLiteral(Reader_OLEDB3.GetValue(1)) & ", "
                                                                             strSQL &= "@KalkPersID = " & intKalkPersID
 
-                                                                            Dim result3 As IEnumerable = SQL.GetValuesFromSQL(strSQL, ConnSQL)
+                                                                            Dim resultZuschl As IEnumerable = SQL.GetValuesFromSQL(strSQL, ConnSQL)
 
-                                                                            If result3 Is Nothing OrElse result3(0).ItemArray(0) = 0 Then
-                                                                                WriteDinobErrorLog(3, lngActUserID, strBatch, "Fehler [TB_Insert_Zuschl] - " & If(result3 Is Nothing, "", result3(0).ItemArray(1)) & "|BlattNr:" & intBlattNr & "|Datei: " & strSourceFile & "|strSQL: " & Replace(strSQL, "'", "''"), "ReadMobileTB", Replace(strSQL, "'", "''"), GetErrorText(intKalkID, ConnSQL))
+                                                                            If resultZuschl Is Nothing OrElse resultZuschl(0).ItemArray(0) = 0 Then
+                                                                                WriteDinobErrorLog(3, lngActUserID, strBatch, "Fehler [TB_Insert_Zuschl] - " & If(resultZuschl Is Nothing, "", resultZuschl(0).ItemArray(1)) & "|BlattNr:" & intBlattNr & "|Datei: " & strSourceFile & "|strSQL: " & Replace(strSQL, "'", "''"), "ReadMobileTB", Replace(strSQL, "'", "''"), GetErrorText(intKalkID, ConnSQL))
                                                                             End If
 
                                                                         End While
@@ -418,10 +418,10 @@ Module ModImportTB
                                                                         End If
                                                                     End Try
                                                                 End If
-                                                                Dim result6 As IEnumerable = SQL.GetValuesFromSQL(strSQL, ConnSQL)
+                                                                Dim resultFuG As IEnumerable = SQL.GetValuesFromSQL(strSQL, ConnSQL)
 
-                                                                If result6 Is Nothing OrElse result6(0).ItemArray(0) = 0 Then
-                                                                    WriteDinobErrorLog(4, lngActUserID, strBatch, "Fehler [TB_Insert_FuG] FuG - " & If(result6 Is Nothing, "", result6(0).ItemArray(1)) & "|BlattNr:" & intBlattNr & "|Datei: " & strSourceFile & "|strSQL: " & Replace(strSQL, "'", "''"), "ReadMobileTB", Replace(strSQL, "'", "''"), GetErrorText(intKalkID, ConnSQL))
+                                                                If resultFuG Is Nothing OrElse resultFuG(0).ItemArray(0) = 0 Then
+                                                                    WriteDinobErrorLog(4, lngActUserID, strBatch, "Fehler [TB_Insert_FuG] FuG - " & If(resultFuG Is Nothing, "", resultFuG(0).ItemArray(1)) & "|BlattNr:" & intBlattNr & "|Datei: " & strSourceFile & "|strSQL: " & Replace(strSQL, "'", "''"), "ReadMobileTB", Replace(strSQL, "'", "''"), GetErrorText(intKalkID, ConnSQL))
                                                                 End If
                                                                 Continue While
                                                             End If
@@ -531,13 +531,13 @@ Module ModImportTB
                         strSQL &= "WHERE [ErrorState] = '" & Replace(strBatch, "'", "''") & "'"
                         strSQL &= "AND [ErrorInfo] LIKE '%|Datei: " & Replace(strSourceFile, "'", "") & "|%' ORDER BY [ErrorLogID]"
 
-                        Dim result12 As IEnumerable = SQL.GetValuesFromSQL(strSQL, ConnSQL)
+                        Dim errorRows As IEnumerable = SQL.GetValuesFromSQL(strSQL, ConnSQL)
 
                         ' A file with no logged error goes to Archive, otherwise to ErrorArchive
                         ' together with a .log file. Both use year and month of the last write
                         ' time. MonthName follows the current culture, so folder names are
                         ' localized.
-                        If result12 Is Nothing Then
+                        If errorRows Is Nothing Then
                             Dim strArchDest As String
                             strArchDest = strArchivePath & Year(f.LastWriteTime) & "\" & MonthName(Month(f.LastWriteTime)) & "\"
 
@@ -562,17 +562,17 @@ Module ModImportTB
 
                             Dim strTextErr As String = ""
 
-                            For Each result13 In result12
+                            For Each errorRow In errorRows
                                 ' ErrorInfo is split at '|'. Part 0 is the message and part 1
                                 ' starts with "BlattNr:". Every message written in this module has
                                 ' at least one '|'.
-                                Dim TempStr() As String = result13.ItemArray(0).ToString.Split(CType("|", Char))
+                                Dim strInfoParts() As String = errorRow.ItemArray(0).ToString.Split(CType("|", Char))
                                 'Blattnummer Datum EinleseVorgang TBInformation
 
-                                strTextErr &= result13.ItemArray(1).ToString & " | "
-                                strTextErr &= TempStr(0) & " | " & Replace(TempStr(1), "BlattNr:", "BlattNr in der mdb:") & " | "
-                                strTextErr &= "EinleseVorgang: '" & result13.ItemArray(2).ToString & "'"
-                                strTextErr &= " | TB Informationen: " & If(result13.ItemArray(3).ToString = "", "-", result13.ItemArray(3).ToString) & Environment.NewLine
+                                strTextErr &= errorRow.ItemArray(1).ToString & " | "
+                                strTextErr &= strInfoParts(0) & " | " & Replace(strInfoParts(1), "BlattNr:", "BlattNr in der mdb:") & " | "
+                                strTextErr &= "EinleseVorgang: '" & errorRow.ItemArray(2).ToString & "'"
+                                strTextErr &= " | TB Informationen: " & If(errorRow.ItemArray(3).ToString = "", "-", errorRow.ItemArray(3).ToString) & Environment.NewLine
 
                             Next
                             If String.IsNullOrEmpty(strTextErr) = False Then System.IO.File.WriteAllText(strArchDest & Replace(strSourceFile, ".mdb", ".log"), strTextErr)
