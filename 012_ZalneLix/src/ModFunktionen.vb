@@ -939,7 +939,7 @@ NextLoop:
             Dim strSQL As String
             Dim RsSP As SqlDataReader
             Dim CmdSP As SqlCommand
-            Dim TempVar As Boolean
+            Dim boolDuplicateExists As Boolean
             Dim strAppendWhere As String = ""
 
             For i As Integer = 0 To Dic.Count - 1
@@ -954,12 +954,12 @@ NextLoop:
             RsSP = CmdSP.ExecuteReader
 
             If RsSP.HasRows = True Then
-                TempVar = True
+                boolDuplicateExists = True
             Else
-                TempVar = False
+                boolDuplicateExists = False
             End If
             RsSP.Close()
-            GetCheckDuplicationsString = TempVar
+            GetCheckDuplicationsString = boolDuplicateExists
         End If
     End Function
 
