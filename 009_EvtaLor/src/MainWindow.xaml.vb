@@ -48,7 +48,7 @@ Public Class MainWindow
 
         If File.Exists(strBackendPath & "MK_Update\MK.ini") Then
 
-            Dim N As New List(Of String)
+            Dim lstOldLines As New List(Of String)
             Dim strFields() As String
             Dim strNewFields() As String
 
@@ -61,10 +61,10 @@ Public Class MainWindow
             End If
 
             ' Prüfung ob alte Felder nicht mehr in der neuen Datei vorhanden sind
-            ' Erst in N einlesen, damit ich Dateien nicht wechseln muss
+            ' Erst in lstOldLines einlesen, damit ich Dateien nicht wechseln muss
 
             For Each strRow In IO.File.ReadAllLines(strActApplicationPath & "MK.ini")
-                N.Add(strRow)
+                lstOldLines.Add(strRow)
             Next
 
             sw = My.Computer.FileSystem.OpenTextFileWriter(strActApplicationPath & "newini.ini", append:=False)
@@ -79,7 +79,7 @@ Public Class MainWindow
 
                     strNewFields = strRow.Split("="c)
 
-                    For Each strAlt In N
+                    For Each strAlt In lstOldLines
 
                         strFields = strAlt.Split("="c)
 
@@ -482,17 +482,17 @@ Public Class MainWindow
     ''' <remarks></remarks>
     Public Async Function CheckTimeStamps(strDownloadFile As String, strDestPath As String) As Task(Of Boolean)
         Try
-            Using CheckTimeStamps_ As New WebClient()
-                CheckTimeStamps_.Credentials = New NetworkCredential(strFTPUser, strFTPPassword)
+            Using webClient As New WebClient()
+                webClient.Credentials = New NetworkCredential(strFTPUser, strFTPPassword)
 
                 Dim remoteTimestampStr As String
                 Dim remoteTimestamp As DateTimeOffset
                 Dim localTimestamp As DateTime
 
-                Using fileStream = Await CheckTimeStamps_.OpenReadTaskAsync(New Uri(strDownloadFile))
+                Using fileStream = Await webClient.OpenReadTaskAsync(New Uri(strDownloadFile))
                 End Using
 
-                remoteTimestampStr = CheckTimeStamps_.ResponseHeaders?("Last-Modified")
+                remoteTimestampStr = webClient.ResponseHeaders?("Last-Modified")
                 If String.IsNullOrWhiteSpace(remoteTimestampStr) OrElse Not DateTimeOffset.TryParse(remoteTimestampStr, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.AdjustToUniversal Or Globalization.DateTimeStyles.AssumeUniversal, remoteTimestamp) Then
                     Return False
                 End If
@@ -519,13 +519,13 @@ Public Class MainWindow
             .Credentials = New NetworkCredential(strFTPUser, strFTPPassword)
         }
 
-            Using Download_Initialized_ As New HttpClient(handler)
+            Using httpClient As New HttpClient(handler)
                 Dim contentLength As Long = 0
                 Dim totalPastBytes As Long = 0
                 Dim valueHTTP As HttpResponseMessage
                 Dim stream As Stream
 
-                valueHTTP = Await Download_Initialized_.GetAsync(strDownloadFile, HttpCompletionOption.ResponseHeadersRead)
+                valueHTTP = Await httpClient.GetAsync(strDownloadFile, HttpCompletionOption.ResponseHeadersRead)
 
                 Using valueHTTP
                     valueHTTP.EnsureSuccessStatusCode()
