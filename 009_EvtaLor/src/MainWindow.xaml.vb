@@ -162,7 +162,7 @@ Public Class MainWindow
                             IO.File.Copy(sArrFiles(i), sDestPath & Replace(sFile.ToLower, "evtalor.exe", "EvtaLor.exe_Update"), True)
                         End If
 
-                        lblLoading_Process.Content = "Dateien aktualisieren (" & sFile.ToString & ")"
+                        lblLoading_Process.Content = "Dateien aktualisieren (" & sFile & ")"
                         PGLoading.Value = i * 100 / sArrFiles.Length
                         System.Windows.Forms.Application.DoEvents()
                         Thread.Sleep(10)
@@ -192,7 +192,7 @@ Public Class MainWindow
 
                         Else
                             My.Computer.FileSystem.CopyDirectory(sArrFolders(i), sDestPath & folderName, True)
-                            lblLoading_Process.Content = "Dateien aktualisieren (" & folderName.ToString & ")"
+                            lblLoading_Process.Content = "Dateien aktualisieren (" & folderName & ")"
                         End If
 
                         System.Windows.Forms.Application.DoEvents()
@@ -367,7 +367,7 @@ Public Class MainWindow
                 For Each strRow In System.IO.File.ReadAllLines(strIniFile)
 
                     Dim strLine As String
-                    strLine = Replace(Replace(strRow.ToString.ToLower, " =", "="), "= ", "=")
+                    strLine = Replace(Replace(strRow.ToLower, " =", "="), "= ", "=")
 
                     strLine = Replace(strLine, "backend-pfad", "backendpfad")
                     strLine = Replace(strLine, "frontend-pfad", "frontendpfad")
