@@ -165,8 +165,8 @@ Ende:
 
 
             Await SetLoading(TeBo_Server_Result)
-            Dim cnnConnection As Boolean = CheckSQLServer()
-            Await SetResult(TeBo_Server_Result, Img_Server_Result, cnnConnection, "SQL-Server erreichbar", "SQL-Server nicht erreichbar", "Prüfen Sie den SQL-Server")
+            Dim blnServer As Boolean = CheckSQLServer()
+            Await SetResult(TeBo_Server_Result, Img_Server_Result, blnServer, "SQL-Server erreichbar", "SQL-Server nicht erreichbar", "Prüfen Sie den SQL-Server")
 
             Await SetLoading(TeBo_Password_Result)
             Dim blnPasswordIsDefault As Boolean = False
@@ -175,10 +175,10 @@ Ende:
 
             Await SetLoading(TeBo_Database_Result)
             Dim blnDatabase As Boolean = False
-            If cnnConnection = True Then blnDatabase = CheckDatabase(strActDatabase)
+            If blnServer = True Then blnDatabase = CheckDatabase(strActDatabase)
             Await SetResult(TeBo_Database_Result, Img_Database_Result, blnDatabase, "Datenbank erreichbar", "Datenbank nicht erreichbar", "Prüfen Sie die Datenbank")
 
-            If cnnConnection = True And blnDatabase = True Then
+            If blnServer = True And blnDatabase = True Then
                 Using connection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, Me.TeBo_ServerPasswort.Password, 5, True, True, Nothing, -1)
                     Me.TeBo_BerechtigungenAusDB.Text = GetValues.GetBackendPathFromTable("", connection)
                     Me.TeBo_VerfügbarkeitAusDB.Text = Me.TeBo_BerechtigungenAusDB.Text
