@@ -136,9 +136,7 @@ Ende:
     Private Function GetCurrentClockSpeed() As UInteger
         Try
             Using key As RegistryKey = Registry.LocalMachine.OpenSubKey("HARDWARE\DESCRIPTION\System\CentralProcessor\0")
-                Dim i As UInteger = System.Convert.ToUInt32(key.GetValue("~MHz", 0))
-
-                Return i
+                Return System.Convert.ToUInt32(key.GetValue("~MHz", 0))
             End Using
         Catch ex As Exception
             Throw New Exception("Fehler beim Auslesen der CPU-Geschwindigkeit: " & ex.Message)
@@ -272,18 +270,18 @@ Ende:
 
     Private Async Sub LoadTechnik()
         Try
-            Me.Technik_PCName.Text = Environment.MachineName.ToString
+            Me.Technik_PCName.Text = Environment.MachineName
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
 
         Try
-            Me.Technik_Username.Text = Environment.UserName.ToString
+            Me.Technik_Username.Text = Environment.UserName
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
         Try
-            Me.Technik_UserDomainName.Text = Environment.UserDomainName.ToString
+            Me.Technik_UserDomainName.Text = Environment.UserDomainName
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
