@@ -61,30 +61,30 @@ Module ModSmartCity
     ''' Turns one parsed file into one new row in tblAuftragsErinnerung. Keys missing from the file
     ''' are left out of the insert.
     ''' </summary>
-    Private Sub SaveValues(DirValues As Dictionary(Of String, String), SQLConn As SqlConnection)
+    Private Sub SaveValues(DicValues As Dictionary(Of String, String), SQLConn As SqlConnection)
         Dim strAbsender As String = "9999999999"       'feste Absendernummer für DINOB Einsätze
         Dim strKey As String = ""
         Dim dicDBParams As New Dictionary(Of String, String)
 
         strKey = "SCID"
         ' A SCID that is not numeric is dropped instead of failing the insert.
-        If DirValues.ContainsKey(strKey) AndAlso IsNumeric(DirValues.Item(strKey)) Then
-            dicDBParams.Add("TeleEinsatzID", DirValues.Item(strKey))
+        If DicValues.ContainsKey(strKey) AndAlso IsNumeric(DicValues.Item(strKey)) Then
+            dicDBParams.Add("TeleEinsatzID", DicValues.Item(strKey))
         End If
 
         strKey = "Timestamp"
-        If DirValues.ContainsKey(strKey) Then
-            dicDBParams.Add(strKey, "'" & cyneren.base.Functions.FormatDateToSQLDateTime(DirValues.Item(strKey)) & "'")
+        If DicValues.ContainsKey(strKey) Then
+            dicDBParams.Add(strKey, "'" & cyneren.base.Functions.FormatDateToSQLDateTime(DicValues.Item(strKey)) & "'")
         End If
 
         strKey = "Timestamp"
-        If DirValues.ContainsKey(strKey) Then
-            dicDBParams.Add("Merkdatum", "'" & cyneren.base.Functions.FormatDateToSQLDate(DirValues.Item(strKey)) & "'")
+        If DicValues.ContainsKey(strKey) Then
+            dicDBParams.Add("Merkdatum", "'" & cyneren.base.Functions.FormatDateToSQLDate(DicValues.Item(strKey)) & "'")
         End If
 
         strKey = "Auftrag"
-        If DirValues.ContainsKey(strKey) Then
-            dicDBParams.Add(strKey, "'" & Replace(DirValues.Item(strKey), "'", "''") & "'")
+        If DicValues.ContainsKey(strKey) Then
+            dicDBParams.Add(strKey, "'" & Replace(DicValues.Item(strKey), "'", "''") & "'")
         End If
 
         ' The status is never taken from the file. If the file has any Status entry, the ID of the
@@ -94,7 +94,7 @@ Module ModSmartCity
         For i As Integer = 0 To lstStatusinfo.Count - 1
             If Split(lstStatusinfo.Item(i), "|")(0) = "angenommen" Then
                 strKey = "Status"
-                If DirValues.ContainsKey(strKey) Then
+                If DicValues.ContainsKey(strKey) Then
                     dicDBParams.Add(strKey, Split(lstStatusinfo.Item(i), "|")(1))
                 End If
                 Exit For
@@ -109,20 +109,20 @@ Module ModSmartCity
         ' The file's X goes to column Y and its Y to column X, scaled by 6000000. For example,
         ' "12.5" becomes 75000000. The string is parsed with the current culture. A value that is
         ' not numeric or overflows a Long is silently skipped.
-        If DirValues.ContainsKey(strKey) Then
+        If DicValues.ContainsKey(strKey) Then
             Dim lngX As Long = 0
             Try
-                lngX = CLng(DirValues.Item(strKey) * 6000000)
+                lngX = CLng(DicValues.Item(strKey) * 6000000)
                 dicDBParams.Add("Y", lngX)
             Catch
             End Try
         End If
 
         strKey = "Y"
-        If DirValues.ContainsKey(strKey) Then
+        If DicValues.ContainsKey(strKey) Then
             Dim lngY As Long = 0
             Try
-                lngY = CLng(DirValues.Item(strKey) * 6000000)
+                lngY = CLng(DicValues.Item(strKey) * 6000000)
                 dicDBParams.Add("X", lngY)
             Catch
             End Try
