@@ -342,7 +342,7 @@ Public Class DragAndDrop
 
         Dim Fileending As String = IO.Path.GetExtension(strFilename)
 
-        Dim Picturecopy As String
+        Dim strNote As String
         Dim fileCreateDate As Date
         Dim FileendingL As String
         Dim force_dirPath As String
@@ -420,7 +420,7 @@ Public Class DragAndDrop
 
             fileCreateDate = Now()
             ' The file name without its extension becomes the initial Note.
-            Picturecopy = Replace(Split(strFilename, "\")(Split(strFilename, "\").Length - 1), Fileending, "")
+            strNote = Replace(Split(strFilename, "\")(Split(strFilename, "\").Length - 1), Fileending, "")
 
             ' Size, dimensions and portrait flag are stored as 0. relativPath holds the folder
             ' below the type folder, which GetMedia reads back to rebuild the path.
@@ -432,7 +432,7 @@ Public Class DragAndDrop
 
             Using Command_SQL As New SqlClient.SqlCommand(strSQL, Conn_SQL)
                 Command_SQL.Parameters.AddWithValue("@relativPath", If(force_dirPath, ""))
-                Command_SQL.Parameters.AddWithValue("@Note", If(Picturecopy, ""))
+                Command_SQL.Parameters.AddWithValue("@Note", If(strNote, ""))
                 Command_SQL.Parameters.AddWithValue("@Extension", If(Replace(Fileending.ToUpper, ".", ""), ""))
                 Try
                     Max_ID = Command_SQL.ExecuteScalar
