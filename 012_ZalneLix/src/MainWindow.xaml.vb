@@ -111,7 +111,7 @@ Public Class MainWindow
         TimerLoading.Stop()
         SP_Expander.Children.Clear()
 
-        Dim lngLastImportID As String = ReadMobileTB()
+        Dim strBatch As String = ReadMobileTB()
         Dim strSQL_ImportTB As String
         Dim SQLConnection_ImportTB As SqlConnection
         Dim SQLReader_ImportTB As SqlDataReader
@@ -129,7 +129,7 @@ Public Class MainWindow
 
         Dim SQLCommand_ImportTB As New SqlCommand(strSQL_ImportTB, SQLConnection_ImportTB)
         ' A Nothing result is replaced so the parameter always carries a value.
-        SQLCommand_ImportTB.Parameters.AddWithValue("@ErrorState", If(lngLastImportID, ""))
+        SQLCommand_ImportTB.Parameters.AddWithValue("@ErrorState", If(strBatch, ""))
         SQLReader_ImportTB = SQLCommand_ImportTB.ExecuteReader()
 
         If SQLReader_ImportTB.HasRows = False Then
