@@ -1,4 +1,0 @@
-Partial Class rptAuftragsblatt
-    Inherits DevExpress.XtraReports.UI.XtraReport
-
-End Class
