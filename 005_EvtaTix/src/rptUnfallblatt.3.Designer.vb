@@ -1,4 +1,0 @@
-Partial Class rptUnfallblatt
-    Inherits DevExpress.XtraReports.UI.XtraReport
-
-End Class
