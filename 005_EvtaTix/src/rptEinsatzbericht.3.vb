@@ -8,13 +8,13 @@ Imports DevExpress.XtraReports.UI
 Partial Public Class rptEinsatzbericht
     Inherits DevExpress.XtraReports.UI.XtraReport
 
-    Partial Friend NotInheritable Class i
+    Partial Friend NotInheritable Class HeaderCellHelper
 
-        Public ay As System.Drawing.Color
-        Public az As Boolean
-        Public ba As System.Linq.ILookup(Of (System.String, System.Int32), System.Data.DataRow)
+        Public HeaderBorderColor As System.Drawing.Color
+        Public WithHeader As Boolean
+        Public HeadersByGroupSort As System.Linq.ILookup(Of (System.String, System.Int32), System.Data.DataRow)
 
-        Friend Sub bb(src As XRTableCell, ByVal dst As XRTableCell)
+        Friend Sub CopyCellStyle(src As XRTableCell, ByVal dst As XRTableCell)
             dst.StyleName = src.StyleName
             dst.Font = src.Font
             dst.ForeColor = src.ForeColor
@@ -23,16 +23,16 @@ Partial Public Class rptEinsatzbericht
             ' Alignment and borders are always fixed here, never taken from src.
             dst.TextAlignment = TextAlignment.MiddleCenter
             dst.Borders = BorderSide.All
-            dst.BorderColor = ay
+            dst.BorderColor = HeaderBorderColor
             dst.BorderWidth = src.BorderWidth
         End Sub
 
-        Friend Function bc(x As ValueTuple(Of String, String, Integer)) As (FieldName As String, Grp As String, Cat As String)
+        Friend Function WithKennzahlLabel(x As ValueTuple(Of String, String, Integer)) As (FieldName As String, Grp As String, Cat As String)
             Dim kennzahl = x.Item1
-            If az Then
+            If WithHeader Then
                 ' A missing key gives an empty sequence, so FirstOrDefault returns Nothing and
                 ' the default label from Item1 stays.
-                Dim row = ba((x.Item2, x.Item3)).FirstOrDefault
+                Dim row = HeadersByGroupSort((x.Item2, x.Item3)).FirstOrDefault
                 If row IsNot Nothing AndAlso Not IsDBNull(row("Kennzahl")) Then
                     kennzahl = CStr(row("Kennzahl"))
                 End If
@@ -44,21 +44,21 @@ Partial Public Class rptEinsatzbericht
 
     End Class
 
-    Friend NotInheritable Class k
+    Friend NotInheritable Class GeraetRowFilter
 
-        Public bd As (System.String, System.String, System.Int32)
+        Public Geraet As (System.String, System.String, System.Int32)
 
-        Public Sub New(other As k)
-            ' Without a source, bd keeps its default: Nothing, Nothing, 0.
+        Public Sub New(other As GeraetRowFilter)
+            ' Without a source, Geraet keeps its default: Nothing, Nothing, 0.
             If other IsNot Nothing Then
-                bd = other.bd
+                Geraet = other.Geraet
             End If
         End Sub
 
-        Friend Function be(r As System.Data.DataRow) As Boolean
+        Friend Function IsGeraetRow(r As System.Data.DataRow) As Boolean
             ' Option Compare Text makes this = ignore case, so keys differing only in case
             ' still match.
-            Return r.Field(Of System.String)("GeraetGrpID_TeleKennzahlStandardID_TeleKennzahlClientID") = bd.Item1
+            Return r.Field(Of System.String)("GeraetGrpID_TeleKennzahlStandardID_TeleKennzahlClientID") = Geraet.Item1
         End Function
 
     End Class
