@@ -317,7 +317,7 @@ WHERE c.object_id = OBJECT_ID(@tbl)
         ' The i-th sorted key figure binds to cell XrTableCell(27 + i). Only the first 9 are
         ' bound, even though the SELECT returns all of them. With no key figures extraCols is -1
         ' and nothing is bound.
-        Dim groupRowIndex = 27
+        Dim firstCellNumber = 27
         Dim extraCols = Math.Min(SortedNames.Count, 9) - 1
 
         For i As Integer = 0 To extraCols
@@ -325,17 +325,17 @@ WHERE c.object_id = OBJECT_ID(@tbl)
             Dim rows = dtHeaders.AsEnumerable().Where(Function(r) r.Field(Of String)("ColumnName") = kz.ColName)
             ' This reads the format string for the column. With no matching row it is Nothing, and
             ' the format becomes "{0:}".
-            Dim groupName = rows.Select(Function(r) r.Field(Of String)("FormatString")).FirstOrDefault()
+            Dim formatText = rows.Select(Function(r) r.Field(Of String)("FormatString")).FirstOrDefault()
             Console.WriteLine(kz.ColName)
-            Console.WriteLine(groupName)
+            Console.WriteLine(formatText)
             Dim b As New ExpressionBinding("BeforePrint", "Text", "[" & kz.ColName & "]")
-            Dim cellName = "XrTableCell" & (groupRowIndex + i).ToString()
+            Dim cellName = "XrTableCell" & (firstCellNumber + i).ToString()
             ' The search is recursive. A cell name not in the layout is skipped.
             Dim cell = CType(Me.FindControl(cellName, True), XRTableCell)
             If cell IsNot Nothing Then
                 cell.ExpressionBindings.Clear()
                 cell.ExpressionBindings.Add(b)
-                CType(cell, XRLabel).TextFormatString = "{0:" & groupName & "}"
+                CType(cell, XRLabel).TextFormatString = "{0:" & formatText & "}"
             End If
         Next i
 
