@@ -40,10 +40,10 @@ Partial Public Class rptTeleReportSummationBy
 
         ' Designer data sources are pointed at the shared connection parameters and given 600
         ' seconds for the report queries.
-        For Each Cntrl As Object In DevExpress.XtraReports.DataSourceManager.GetDataSources(Me)
-            If TypeOf Cntrl Is DevExpress.DataAccess.Sql.SqlDataSource Then
-                Cntrl.ConnectionParameters = ReportconnectionParameters
-                Cntrl.ConnectionOptions.DbCommandTimeout = 600
+        For Each ds As Object In DevExpress.XtraReports.DataSourceManager.GetDataSources(Me)
+            If TypeOf ds Is DevExpress.DataAccess.Sql.SqlDataSource Then
+                ds.ConnectionParameters = ReportconnectionParameters
+                ds.ConnectionOptions.DbCommandTimeout = 600
             End If
         Next
     End Sub

@@ -5,12 +5,12 @@ Public Class subrptTeleColorLegend
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call.
-        For Each Cntrl As Object In DevExpress.XtraReports.DataSourceManager.GetDataSources(Me)
+        For Each ds As Object In DevExpress.XtraReports.DataSourceManager.GetDataSources(Me)
             ' Same connection parameters and 600-second timeout as the main report, overriding the
             ' designer connection name.
-            If TypeOf Cntrl Is DevExpress.DataAccess.Sql.SqlDataSource Then
-                Cntrl.ConnectionParameters = ReportconnectionParameters
-                Cntrl.ConnectionOptions.DbCommandTimeout = 600
+            If TypeOf ds Is DevExpress.DataAccess.Sql.SqlDataSource Then
+                ds.ConnectionParameters = ReportconnectionParameters
+                ds.ConnectionOptions.DbCommandTimeout = 600
             End If
         Next
 
