@@ -533,8 +533,8 @@ Public Class MainWindow
                 ' CLng throws, and the caller reports it and exits. For example, report "Auftrag"
                 ' with open args "5511;x" gives "Auftrag_Auftrag_5511_" followed by the yyyy-MM-dd
                 ' date and ".pdf".
-                Dim invoiceID As Long = CLng(Split(Functions.strOpenArgs, ";")(0))
-                result = reportName & "_Auftrag_" & CStr(invoiceID) & "_" & datString & ".pdf"
+                Dim auftragID As Long = CLng(Split(Functions.strOpenArgs, ";")(0))
+                result = reportName & "_Auftrag_" & CStr(auftragID) & "_" & datString & ".pdf"
             Case Else
                 result = reportName & datString & ".pdf"
         End Select
