@@ -582,17 +582,17 @@ Public Class MainWindow
     ''' </summary>
     Private Sub btnDuplexdruck_Loaded(sender As Object, e As RoutedEventArgs) Handles btnDuplexdruck.Loaded
 
-        Dim tmpBol As Boolean = True
+        Dim bolConnected As Boolean = True
 
         Try
             Using sqlCon As SqlConnection = SQL.MakeNewSQLConnection(Functions.strActServer, Functions.strActDatabase, Functions.strActSQLUser, Functions.strActSQLPassword, 5, False)
                 Try
                     sqlCon.Open()
                 Catch ex As Exception
-                    tmpBol = False
+                    bolConnected = False
                     Functions.bolDuplexdruck = True
                 End Try
-                If tmpBol = True Then
+                If bolConnected = True Then
 
                     Try
 
@@ -635,7 +635,7 @@ Public Class MainWindow
     ''' </summary>
     Private Sub btnZeitformat_Loaded(sender As Object, e As RoutedEventArgs) Handles btnZeitformat.Loaded
 
-        Dim tmpBol As Boolean = True
+        Dim bolConnected As Boolean = True
 
         Try
 
@@ -643,10 +643,10 @@ Public Class MainWindow
                 Try
                     sqlCon.Open()
                 Catch ex As Exception
-                    tmpBol = False
+                    bolConnected = False
                     Functions.bolUhrzeitformat = False
                 End Try
-                If tmpBol = True Then
+                If bolConnected = True Then
 
                     Try
 
@@ -674,7 +674,7 @@ Public Class MainWindow
 
     Private Sub btnZeitformat_CheckedChanged(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs) Handles btnZeitformat.CheckedChanged
 
-        Dim tmpBol As Boolean = True
+        Dim bolConnected As Boolean = True
 
         ' The flag is set before the database work, so the reload below uses the new choice even
         ' if saving it fails.
@@ -686,10 +686,10 @@ Public Class MainWindow
                 Try
                     sqlCon.Open()
                 Catch ex As Exception
-                    tmpBol = False
+                    bolConnected = False
                 End Try
 
-                If tmpBol = True Then
+                If bolConnected = True Then
                     Try
 
                         Dim strSQL As String = "SELECT [FieldValue] FROM dbo.tblFieldValue"
