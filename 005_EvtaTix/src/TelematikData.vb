@@ -20,9 +20,8 @@ Public Class TelematikData
 
 
         ' Connection String
-        Dim strConnectionstring As String = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 600L, False, True, Nothing, -1).ConnectionString
+        Dim connectionString As String = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 600L, False, True, Nothing, -1).ConnectionString
 
-        Dim connectionString As String = strConnectionstring
         Dim storedProcedureName As String = "teleGetReportData"
         Dim tvpTypeName As String = "dbo.tblt_teleEinsatzIds"
 
