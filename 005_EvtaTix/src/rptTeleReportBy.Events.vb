@@ -74,11 +74,11 @@ Partial Public Class rptTeleReportBy
 
                     ' The procedure receives the table names and writes its four result sets into
                     ' those tables.
-                    Dim result1 As SqlClient.SqlParameter = command1.Parameters.AddWithValue("@userId", Functions.lngActUserID)
-                    Dim result4 As SqlClient.SqlParameter = command1.Parameters.AddWithValue("@tmpTableResultSetOne", strTableName1)
-                    Dim result2 As SqlClient.SqlParameter = command1.Parameters.AddWithValue("@tmpTableResultSetTwo", strTableName2)
-                    Dim result3 As SqlClient.SqlParameter = command1.Parameters.AddWithValue("@tmpTableResultSetThree", strTableName3)
-                    Dim result5 As SqlClient.SqlParameter = command1.Parameters.AddWithValue("@tmpTableResultSetFour", strTableName4)
+                    command1.Parameters.AddWithValue("@userId", Functions.lngActUserID)
+                    command1.Parameters.AddWithValue("@tmpTableResultSetOne", strTableName1)
+                    command1.Parameters.AddWithValue("@tmpTableResultSetTwo", strTableName2)
+                    command1.Parameters.AddWithValue("@tmpTableResultSetThree", strTableName3)
+                    command1.Parameters.AddWithValue("@tmpTableResultSetFour", strTableName4)
 
                     command1.ExecuteReader()
                 End Using
