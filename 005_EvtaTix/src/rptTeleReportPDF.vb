@@ -120,12 +120,12 @@ Partial Public Class rptTeleReportPDF
         ' Verbindungsparameter festlegen
         DataSource.ConnectionParameters = ReportconnectionParameters
         ' Verbindung aufbauen
-        Dim MySQLConnection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, False, True, Nothing, -1)
+        Dim sqlConnection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, False, True, Nothing, -1)
         ' SQL-Abfragen dynamisch konstruieren
         Dim sqlQuery1 As String = $"SELECT * FROM {strTableName1};"
         Dim sqlQuery2 As String = $"SELECT * FROM {strTableName2};"
-        Dim sqlQuery3 As String = ReportHelpers.BuildNumberedSelect(strTableName3, MySQLConnection, 0)
-        Dim sqlQuery4 As String = ReportHelpers.BuildNumberedSelect(strTableName4, MySQLConnection, 0)
+        Dim sqlQuery3 As String = ReportHelpers.BuildNumberedSelect(strTableName3, sqlConnection, 0)
+        Dim sqlQuery4 As String = ReportHelpers.BuildNumberedSelect(strTableName4, sqlConnection, 0)
 
         ' SQL-Abfrage festlegen
         DataSource.Queries(0).sql = sqlQuery1
