@@ -335,7 +335,7 @@ WHERE c.object_id = OBJECT_ID(@tbl)
             If cell IsNot Nothing Then
                 cell.ExpressionBindings.Clear()
                 cell.ExpressionBindings.Add(b)
-                CType(cell, XRLabel).TextFormatString = "{0:" & formatText & "}"
+                cell.TextFormatString = "{0:" & formatText & "}"
             End If
         Next i
 

@@ -256,7 +256,7 @@ Partial Public Class rptTeleReportBy
         Dim headerRow = XrTableGroupsSummary.Rows(0)
         ' Index 5 is the sixth cell; headers with fewer cells are left unchanged.
         If (headerRow.Cells.Count >= 6) Then
-            CType(headerRow.Cells(5), XRTableCell).Text = "Standzeit"
+            headerRow.Cells(5).Text = "Standzeit"
         End If
 
     End Sub

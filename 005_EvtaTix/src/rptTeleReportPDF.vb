@@ -153,7 +153,7 @@ Partial Public Class rptTeleReportPDF
         Dim row As XRTableRow = XrTableGroupsSummary.Rows.Item(0)
         ' The header is only renamed when at least six columns were built.
         If row.Cells.Count >= 6 Then
-            CType(row.Cells(5), XRTableCell).Text = "Standzeit"
+            row.Cells(5).Text = "Standzeit"
         End If
 
     End Sub
