@@ -1,4 +1,4 @@
-' Layout of rptEinsatzbericht (its designer part was missing): one detail row per deployment from
+' Layout of rptEinsatzbericht: one detail row per deployment from
 ' qryEinsatz (7 fixed columns, then up to 9 key-figure columns from XrTableCell27 on, bound in
 ' EnsureDetailStructure), the two-row column header XrTable5 (rebuilt in BuildHeaderFromDetail) and the
 ' sum tables of DetailReport1 (GroupHeaderBand2: header copy, GroupHeaderBand3: XrTableCell87 on).

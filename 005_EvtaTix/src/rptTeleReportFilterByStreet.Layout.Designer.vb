@@ -1,4 +1,4 @@
-' Layout of rptTeleReportFilterByStreet (its designer part was missing): header from sqlHeader, the
+' Layout of rptTeleReportFilterByStreet: header from sqlHeader, the
 ' catalogue/unit header rebuilt by ReportHelpers.BuildHeader from sqlColumns, the street rows
 ' (sqlResults), the product sums (sqlProduktsummen) and the grand total (sqlGesamt).
 Partial Class rptTeleReportFilterByStreet

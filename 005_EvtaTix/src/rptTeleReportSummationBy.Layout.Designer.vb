@@ -1,4 +1,4 @@
-' Layout of rptTeleReportSummationBy (its designer part was missing): header from sqlHeader, the
+' Layout of rptTeleReportSummationBy: header from sqlHeader, the
 ' catalogue/unit header rebuilt by ReportHelpers.BuildHeader from sqlColumns, the grouped rows
 ' (sqlResults) and the "Gesamt" rows (sqlSummary), both numbered by BuildNumberedSelect (keyMode 1).
 Partial Class rptTeleReportSummationBy
