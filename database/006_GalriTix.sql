@@ -23,7 +23,7 @@ GO
 -- Title the layer; ForeignKey is the object's ID in its own table (tblObject, tblAuftragserinnerung,
 -- tblTeleEinsatz, tblTelePOI). Breitengrad/Laengengrad hold a point in WGS84 degrees, GPSString the vertices
 -- "x,y x,y ..." of lines and polygons, Geograpy the same as geography. State: 'private' rows are deleted
--- when the viewer closes. The column order is read by position in ExportShape (ModFunctions.14: 1 KartInfoID,
+-- when the viewer closes. The column order is read by position in ExportShape (ModFunctions.ExportShape: 1 KartInfoID,
 -- 4 GPSString, 5 ForeignKey, 7 Breitengrad and 12 Laengengrad as ShapeExport's dblX and dblY, which MakeShape
 -- reads as latitude and longitude, 15 Title, 16 Modul).
 IF OBJECT_ID(N'dbo.tblGISKartenInfos') IS NULL

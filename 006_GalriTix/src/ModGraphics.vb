@@ -1,5 +1,5 @@
 ''' <summary>
-''' Picture helpers of GalriTix (imported by ModFunctions.11 as GalriTix.ModGraphics).
+''' Picture helpers of GalriTix (imported by ModFunctions.ProxyContextMenu as GalriTix.ModGraphics).
 ''' </summary>
 Module ModGraphics
 

@@ -1,11 +1,11 @@
-' Stands in for the rest of 006's ModFunctions module that ModThreads.vb, ModFunctions.11.vb, ModFunctions.14.vb and
+' Stands in for the rest of 006's ModFunctions module that ModThreads.vb, ModFunctions.ProxyContextMenu.vb, ModFunctions.ExportShape.vb and
 ' Mod_LockScreen.vb reach (see ModFunctions.vb), and for the WPF names they use: brushes, the MahApps dialogs, the
-' message box (which here throws its text), the lock screen's border, frame and blur; ModFunctions.8's sensor load and the
+' message box (which here throws its text), the lock screen's border, frame and blur; ModFunctions.Sensorik's sensor load and the
 ' panels its POI info fills (SP_TeleInfo, the window's SP_PoiInfo).
 Partial Friend Module ModFunctions
     Public DataAdapter_GISKarteninfos, DataAdapter_Legende, DataAdapter_Telematik, DataAdapter_Tracking, DataAdapter_Kataster, DataAdapter_Aufträge, DataAdapter_TelePOI As SqlClient.SqlDataAdapter
     Public DataTable_GISKarteninfos, DataTable_Legende, DataTable_Telematik, DataTable_Tracking, DataTable_Kataster, DataTable_Aufträge, DataTable_TelePOI As DataTable
-    Public DicTeleEinsatzTypColors As New Dictionary(Of String, Object) ' Object: the POI info (ModFunctions.8) hands a colour on to WPF's Brush
+    Public DicTeleEinsatzTypColors As New Dictionary(Of String, Object) ' Object: the POI info (ModFunctions.Sensorik) hands a colour on to WPF's Brush
     Public DicTrackingInfo As New Dictionary(Of Long, String)
     Public AryMultiTeleGPSID As New ArrayList
     Public lstCheckboxes As New List(Of Object)

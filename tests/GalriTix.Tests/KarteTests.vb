@@ -44,7 +44,7 @@ Public Class KarteTests
         Dim Bank = DirectCast(Overlays(1).Graphics(0).Geometry, Esri.ArcGISRuntime.Geometry.MapPoint)
         Assert.Equal({13.45, 52.55}, {Bank.X, Bank.Y})
 
-        ' The layer's context menu "löschen" (ModFunctions.11 ActionContextMenu).
+        ' The layer's context menu "löschen" (ModFunctions.ProxyContextMenu ActionContextMenu).
         Using cmd As New SqlClient.SqlCommand("DELETE FROM tblGISKarteninfos
                 WHERE Title=@Title", conn_SQL)
             cmd.Parameters.AddWithValue("@Title", "Baum")
@@ -84,7 +84,7 @@ Public Class KarteTests
             WHERE (((tblTeleGPSGeraet.TeleGPSID)>0) AND ((tblTeleSensorWert.TeleSensorID)=158) AND ((tblTeleKatalog.TeleKatalogGruppeID)=5))
             ORDER BY tblTeleGPSGeraet.TeleGPSID", D.Einsatz1).Rows)
 
-        ' Pie charts (ModFunctions.6): the Einsatz's version, its hours and kilometres per type.
+        ' Pie charts (ModFunctions.Statistik): the Einsatz's version, its hours and kilometres per type.
         Assert.Equal(2, CInt(D.Sql("SELECT TeleVersionID
                 FROM tblTeleEinsatz
                 WHERE (TeleEinsatzID = @p0)", D.Einsatz1)))
@@ -168,7 +168,7 @@ Public Class KarteTests
                                 WHERE tblGISKarteninfos.KartInfoID = " & selectedID & "", Texte)
         Assert.Equal("Sitzbank|public|50", D.Sql("SELECT TipText + '|' + State + '|' + CONVERT(nvarchar, opacity) FROM tblGISKartenInfos WHERE KartInfoID = @p0", selectedID))
 
-        ' A TelePOI's edit panel (ModFunctions.9/.13) and its save: class, section, buffer, type, map row.
+        ' A TelePOI's edit panel (ModFunctions.Drive/.EditPOI) and its save: class, section, buffer, type, map row.
         Assert.Equal("10|1", D.Tabelle("SELECT PufferMeter, POITypID
                 From tblTelePOI
                 Where TelePOIID=@p0", D.TelePOIID).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)) & "|" & CStr(r(1))).Single())

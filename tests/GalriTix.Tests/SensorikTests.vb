@@ -1,4 +1,4 @@
-' 006's sensor load of the Einsätze drawn as points (ModFunctions.8 LoadSensorik, which ModThreads' overlay load runs)
+' 006's sensor load of the Einsätze drawn as points (ModFunctions.Sensorik LoadSensorik, which ModThreads' overlay load runs)
 ' through 003's Telematik.LoadSensorik_NEW: the user's Einsätze in tmptblFlexiFilterIDUser handed to
 ' tele_getSensorDataByGpsId as a table of dbo.tblt_teleEinsatzIds, the sensor values of their GPS points by device group.
 Public Class SensorikTests

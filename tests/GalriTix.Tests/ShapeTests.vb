@@ -1,4 +1,4 @@
-' Shape export (ModFunctions.14 ExportShape, Export > Shape): the checked layers' map rows go into ShapeExport in the
+' Shape export (ModFunctions.ExportShape ExportShape, Export > Shape): the checked layers' map rows go into ShapeExport in the
 ' program folder, and the MakeShape.exe that 006's build put beside GalriTix.exe (002) turns them into a point
 ' shapefile under the backend path of its cyneren.ini (the program folder is a copy of GalriTix.exe's MakeShape files).
 ' Shape import (Page_ShapeImport): that shapefile is read, bulk-copied into tblShapeImport, and saved with "{Field}"
