@@ -1,4 +1,4 @@
--- Tables of 006_GalriTix's start: the licence tier check (MainWindow.2 CheckVersion reads which GIS tier rows,
+-- Tables of 006_GalriTix's start: the licence tier check (MainWindow.VersionDrive CheckVersion reads which GIS tier rows,
 -- ObjectID 2147359792/93/94 = Lite/Basic/Pro, the customer holds) and the 2-second poll for update requests that
 -- 011_ValtaRel writes (MainWindow Timer_CheckShellParameter).
 IF OBJECT_ID(N'dbo.tblKundenObjectServer') IS NULL

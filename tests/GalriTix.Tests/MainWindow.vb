@@ -1,4 +1,4 @@
-' Stands in for the WPF names 006's ModXML.vb, MainWindow.xaml.vb, MainWindow.2.xaml.vb and Page_ShapeImport.xaml.vb reach
+' Stands in for the WPF names 006's ModXML.vb, MainWindow.xaml.vb, MainWindow.VersionDrive.xaml.vb and Page_ShapeImport.xaml.vb reach
 ' (the rest of the window: MainWindow.xaml, its other partial files, the MetroWindow base; the page's XAML; WPF's message
 ' box, which here throws its text), since WPF cannot load under Mono. MustInherit keeps xunit from reflecting over the
 ' WPF-typed handlers; the tests use Friend subclasses. Names in namespace GalriTix win over the files' imported WPF ones.

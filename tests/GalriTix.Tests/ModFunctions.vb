@@ -1,6 +1,6 @@
 ' Stands in for 006's ModFunctions module (ModFunctions*.vb), which holds WPF controls and cannot load under Mono (Friend:
 ' xunit does not look into it for tests, where the WPF-typed handlers of the compiled parts would stop it):
-' only the globals and routines ModXML.vb, MainWindow.xaml.vb and MainWindow.2.xaml.vb reach; the layer tree's reload counts its calls.
+' only the globals and routines ModXML.vb, MainWindow.xaml.vb and MainWindow.VersionDrive.xaml.vb reach; the layer tree's reload counts its calls.
 Friend Module ModFunctions
     Public strActApplicationPath, strActBackendPath, strActFrontendPath, strDriver, strServer, strDatabase, strActBasemap, strFlexiSearchText As String
     Public strUser As String = "gis_user"

@@ -1,4 +1,4 @@
-' 006's start against the SQL Server stand-in, as MainWindow.9's FrmMain_Loaded and TimerTick run it after the licence
+' 006's start against the SQL Server stand-in, as MainWindow.LoadedClosing's FrmMain_Loaded and TimerTick run it after the licence
 ' check: client name (GetClient's statement; ModFunctions.vb holds WPF controls), Einsatz type colours
 ' (FillTeleEinsatzTypColors), order colours (RefreshAuftragsfarben's statement and its 003 calls; the brush is WPF),
 ' the start parameters of every module (Thread_FillStartParameter), and at the end the close (DeleteCynerenParameter).
