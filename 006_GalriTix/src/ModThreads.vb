@@ -1204,17 +1204,17 @@ Module ModThreads
         For TelematikCounter As Integer = 0 To DataTable_Telematik.Rows.Count - 1
 
             ' Column 0 of DataTable_Telematik is TeleEinsatzID and column 1 is TeleGPSID, so
-            ' tmpTeleGPSID holds the Einsatz number and tmpTeleEinsatzID the GPS point ID. The dic
+            ' tmpTeleEinsatzID holds the Einsatz number and tmpTeleGPSID the GPS point ID. The dic
             ' lookup below is therefore per Einsatz and the DicTeleInfo lookup per GPS point,
             ' which matches how both dictionaries were keyed.
-            Dim tmpTeleGPSID As Long = DataTable_Telematik.Rows(TelematikCounter)(0)
-            Dim tmpTeleEinsatzID As Long = DataTable_Telematik.Rows(TelematikCounter)(1)
+            Dim tmpTeleEinsatzID As Long = DataTable_Telematik.Rows(TelematikCounter)(0)
+            Dim tmpTeleGPSID As Long = DataTable_Telematik.Rows(TelematikCounter)(1)
             Dim tmpTeledatenInfo As String = ""
 
             'Prüfung, ob die Telematikliste die TeleGPSID enthält
-            If dic.ContainsKey(tmpTeleGPSID) = True Then
+            If dic.ContainsKey(tmpTeleEinsatzID) = True Then
 
-                Dim Feldwerte() As String = Split(dic.Item(tmpTeleGPSID), "|")
+                Dim Feldwerte() As String = Split(dic.Item(tmpTeleEinsatzID), "|")
                 darstellungstyp = Feldwerte(0)
                 radius = Feldwerte(1)
                 lbl = Feldwerte(3)
@@ -1224,13 +1224,13 @@ Module ModThreads
                 ' field 12 used below is the sensor value (SensorWert).
 
                 'Checken, ob Dokupunkt
-                If DicTeleInfo.ContainsKey(tmpTeleEinsatzID) = True Then
-                    tmpTeledatenInfo = Split(DicTeleInfo.Item(tmpTeleEinsatzID), "|")(1)
+                If DicTeleInfo.ContainsKey(tmpTeleGPSID) = True Then
+                    tmpTeledatenInfo = Split(DicTeleInfo.Item(tmpTeleGPSID), "|")(1)
                     ' A "Dokumentation" point keeps its type only when it carries a sensor value,
                     ' and it is then drawn three times as large (radius 4 becomes 12). Without a
                     ' sensor value it is coloured as "Kontrollfahrt/Leerfahrt".
                     If tmpTeledatenInfo = "Dokumentation" Then
-                        If Len(Split(DicTeleInfo.Item(tmpTeleEinsatzID), "|")(12) & vbNullString) > 0 Then
+                        If Len(Split(DicTeleInfo.Item(tmpTeleGPSID), "|")(12) & vbNullString) > 0 Then
                             ' radius is a Byte, so the product must stay at or below 255. A stored
                             ' size above 85 makes the assignment throw OverflowException.
                             radius = radius * 3
@@ -1347,24 +1347,24 @@ Module ModThreads
         'Schleife baut einzelne Punkte und Linien
         For TelematikCounter As Integer = 0 To DataTable_Telematik.Rows.Count - 1
 
-            Dim tmpTeleGPSID As Long = DataTable_Telematik.Rows(TelematikCounter)(0)
-            Dim tmpTeleEinsatzID As Long = DataTable_Telematik.Rows(TelematikCounter)(1)
+            Dim tmpTeleEinsatzID As Long = DataTable_Telematik.Rows(TelematikCounter)(0)
+            Dim tmpTeleGPSID As Long = DataTable_Telematik.Rows(TelematikCounter)(1)
             Dim tmpTeledatenInfo As String = ""
 
             'Prüfung, ob die Telematikliste die TeleGPSID enthält
-            If dic.ContainsKey(tmpTeleGPSID) = True Then
+            If dic.ContainsKey(tmpTeleEinsatzID) = True Then
 
-                Dim Feldwerte() As String = Split(dic.Item(tmpTeleGPSID), "|")
+                Dim Feldwerte() As String = Split(dic.Item(tmpTeleEinsatzID), "|")
                 darstellungstyp = Feldwerte(0)
                 radius = Feldwerte(1)
                 lbl = Feldwerte(3)
 
-                tmpTeledatenInfo = Split(DicTeleInfo.Item(tmpTeleEinsatzID), "|")(1)
+                tmpTeledatenInfo = Split(DicTeleInfo.Item(tmpTeleGPSID), "|")(1)
 
                 'Checken, ob Dokupunkt
-                If DicTeleInfo.ContainsKey(tmpTeleEinsatzID) = True Then
+                If DicTeleInfo.ContainsKey(tmpTeleGPSID) = True Then
                     If tmpTeledatenInfo = "Dokumentation" Then
-                        If Len(Split(DicTeleInfo.Item(tmpTeleEinsatzID), "|")(12) & vbNullString) > 0 Then
+                        If Len(Split(DicTeleInfo.Item(tmpTeleGPSID), "|")(12) & vbNullString) > 0 Then
                             radius = radius * 2
                         Else
                             tmpTeledatenInfo = "Kontrollfahrt/Leerfahrt"
@@ -1548,7 +1548,7 @@ Module ModThreads
 
                     If darstellungstyp = 2 Then
                         'Linie
-                        Dim Counterdick As Integer = 0
+                        Dim CounterPairOffset As Integer = 0
                         ' The first four characters of geomString are cut off. The rest is a list
                         ' of values separated by "|".
                         Dim LineStrings = Right(DataTable_TelePOI.Rows(Counter)(1), Len(DataTable_TelePOI.Rows(Counter)(1)) - 4)
@@ -1559,10 +1559,10 @@ Module ModThreads
                         ' start at or past the last index, so with an odd count the last lone
                         ' value is dropped.
                         For Counterline = 0 To LineChar.Count - 1
-                            LineStrings = LineStrings & LineChar(Counterline + Counterdick) & "," & LineChar(Counterline + Counterdick + 1) & " "
-                            Counterdick = Counterdick + 1
+                            LineStrings = LineStrings & LineChar(Counterline + CounterPairOffset) & "," & LineChar(Counterline + CounterPairOffset + 1) & " "
+                            CounterPairOffset = CounterPairOffset + 1
 
-                            If Counterdick + Counterline + 1 >= LineChar.Count - 1 Then
+                            If CounterPairOffset + Counterline + 1 >= LineChar.Count - 1 Then
                                 Exit For
                             End If
 
