@@ -91,7 +91,6 @@ Partial Module ModFunctions
                         strObjectArt = "GalriTix"
                         sngClientID = lngActClientID
                         sngClient = strActClient
-                        Dim blubb As New ArrayList
                         sTelef = Nz(dr_Sql.GetValue(4), Nothing)
 
                     Case "Telematik"

@@ -1591,7 +1591,6 @@ Module ModThreads
 
                                                 'Koordinaten zur linie hinzufügen
                                                 Liniebuilder.AddPoint(New MapPoint(mapCoord.Y, mapCoord.X))
-                                                Dim Extento = Liniebuilder.Extent
                                             End If
                                         End If
 
