@@ -39,7 +39,7 @@ Partial Module ModFunctions
     Sub SearchMap(Mapname As String)
         Dim boolEdit As Boolean = False
 
-        Dim lstHack As New List(Of CheckBox)
+        Dim lstRecheck As New List(Of CheckBox)
         ' Switching between 2D and 3D first unchecks every checked layer so its POIs are removed
         ' from the old view, then rechecks the same layers so they are added to the new one. The
         ' recheck must come after all unchecks.
@@ -54,15 +54,15 @@ Partial Module ModFunctions
                 ' a bulk removal apart from a single one.
                 boolRemoveAllPOIs = True
                 If lstCheckboxes(i).IsChecked = True Then
-                    lstHack.Add(lstCheckboxes(i))
+                    lstRecheck.Add(lstCheckboxes(i))
                     lstCheckboxes(i).IsChecked = False
                     CheckKarteninfos(lstCheckboxes(i), Nothing)
                 End If
                 boolRemoveAllPOIs = False
             Next
-            For i As Integer = 0 To lstHack.Count - 1
-                lstHack(i).IsChecked = True
-                CheckKarteninfos(lstHack(i), Nothing)
+            For i As Integer = 0 To lstRecheck.Count - 1
+                lstRecheck(i).IsChecked = True
+                CheckKarteninfos(lstRecheck(i), Nothing)
             Next
         End If
 

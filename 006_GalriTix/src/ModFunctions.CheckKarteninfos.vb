@@ -34,13 +34,13 @@ Module ModFunctions
                     Else
 
                         Dim TimeSpan As New TimeSpan(0, 0, 0, 0, 400)
-                        Dim ox As Camera
+                        Dim viewCamera As Camera
 
                         ' Camera takes latitude, longitude, altitude, so the extent center is read
                         ' as degrees: YMin 48 and YMax 49 give latitude 48.5, seen from 5000 m
                         ' straight down.
-                        ox = New Camera((PoiSearchOverlay.Extent.YMax + PoiSearchOverlay.Extent.YMin) / 2, (PoiSearchOverlay.Extent.XMax + PoiSearchOverlay.Extent.XMin) / 2, 5000, 0, 0, 0)
-                        Member_Page_Gmap.MySceneView.SetViewpointCameraAsync(ox, TimeSpan)
+                        viewCamera = New Camera((PoiSearchOverlay.Extent.YMax + PoiSearchOverlay.Extent.YMin) / 2, (PoiSearchOverlay.Extent.XMax + PoiSearchOverlay.Extent.XMin) / 2, 5000, 0, 0, 0)
+                        Member_Page_Gmap.MySceneView.SetViewpointCameraAsync(viewCamera, TimeSpan)
 
                         PoiSearchOverlay.SelectionColor = System.Drawing.ColorTranslator.FromHtml(Member_MainWindows.FindResource("Color_Map_SelectedPOI").ToString)
                         ' While screenshots are generated the category is zoomed to but not

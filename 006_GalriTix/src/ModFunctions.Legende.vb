@@ -57,8 +57,8 @@ Partial Module ModFunctions
         Dim sp_linebrush As New SolidColorBrush
         Dim shapemode As Byte
         Dim Einsatztrue As Boolean = False
-        Dim bcheck1 As Boolean = True
-        Dim testkart As String = ""
+        Dim boolFirstEinsatzOverlay As Boolean = True
+        Dim strLastOverlayId As String = ""
         Dim lyrinfoDB As New List(Of Long)
         Dim myint As Integer = 0
         Dim ObjektenCount As Long = 0
@@ -95,9 +95,9 @@ Partial Module ModFunctions
                         If GraphicItem.Symbol.GetType.Name <> "TextSymbol" Then
                             Dim sp As Symbol = GraphicItem.Symbol
 
-                            If testkart <> myoverlayitem.Id Then
+                            If strLastOverlayId <> myoverlayitem.Id Then
                                 lyrinfoDB.Clear()
-                                testkart = myoverlayitem.Id
+                                strLastOverlayId = myoverlayitem.Id
                             End If
 
                             ' Marker is 1, line is 2, anything else is 3. Type 3 is cast to
@@ -203,7 +203,7 @@ Partial Module ModFunctions
                         ' Einsatz rows are built once per call, for the first Einsatz overlay met.
                         ' Since every ticked Einsatz ID goes into the query, that one pass covers
                         ' all of them.
-                        If bcheck1 = True Then
+                        If boolFirstEinsatzOverlay = True Then
 
 
                             Dim QueryString As String = ""
@@ -224,13 +224,13 @@ Partial Module ModFunctions
 
 
                             ' Only the keys of mydic are used, as a set of types already seen.
-                            ' TypListe, ListMenge1 and ListMenge2 are parallel lists in first-seen
+                            ' TypListe, ListKm and ListStd are parallel lists in first-seen
                             ' order.
                             Dim mydic As New Dictionary(Of String, Double)
 
                             Dim TypListe As New List(Of String)
-                            Dim ListMenge1 As New List(Of Double)
-                            Dim ListMenge2 As New List(Of Double)
+                            Dim ListKm As New List(Of Double)
+                            Dim ListStd As New List(Of Double)
 
 
                             Dim myeinsatzcounter As Long = 0
@@ -246,13 +246,13 @@ Partial Module ModFunctions
                                         Dim icount2 As Long = TypListe.IndexOf(DataTable_Legende.Rows(icount)(1))
                                         ' Sums per type. Rows (A, 2.5 km, 0.5 h) and (A, 1.0 km,
                                         ' 0.25 h) give A = 3.5 km and 0.75 Std.
-                                        ListMenge1(icount2) += DataTable_Legende.Rows(icount)(2)
-                                        ListMenge2(icount2) += DataTable_Legende.Rows(icount)(3)
+                                        ListKm(icount2) += DataTable_Legende.Rows(icount)(2)
+                                        ListStd(icount2) += DataTable_Legende.Rows(icount)(3)
                                     Else
                                         mydic.Add(DataTable_Legende.Rows(icount)(1), DataTable_Legende.Rows(icount)(2))
                                         TypListe.Add(DataTable_Legende.Rows(icount)(1))
-                                        ListMenge1.Add(DataTable_Legende.Rows(icount)(2))
-                                        ListMenge2.Add(DataTable_Legende.Rows(icount)(3))
+                                        ListKm.Add(DataTable_Legende.Rows(icount)(2))
+                                        ListStd.Add(DataTable_Legende.Rows(icount)(3))
                                         myeinsatzcounter += 1
                                     End If
 
@@ -288,7 +288,7 @@ Partial Module ModFunctions
                                 t2 = New TextBlock
                                 ' Math.Round to 2 places rounds midpoints to even by default, for
                                 ' example 3.456 gives 3.46.
-                                t2.Text = Math.Round(ListMenge1(icount), 2) & " km"
+                                t2.Text = Math.Round(ListKm(icount), 2) & " km"
                                 t2.ToolTip = "km ohne Standzeit"
                                 t2.FontSize = 12
                                 t2.Width = 65
@@ -297,7 +297,7 @@ Partial Module ModFunctions
                                 sp_mync.Children.Add(t2)
 
                                 t2 = New TextBlock
-                                t2.Text = Math.Round(ListMenge2(icount), 2) & " Std."
+                                t2.Text = Math.Round(ListStd(icount), 2) & " Std."
                                 t2.ToolTip = "Std. ohne Standzeit"
                                 t2.FontSize = 12
                                 t2.Width = 65
@@ -334,7 +334,7 @@ Partial Module ModFunctions
 
                             Next
 
-                            bcheck1 = False
+                            boolFirstEinsatzOverlay = False
 
                         Else
                             ' Later Einsatz overlays add no rows. Continue For also skips the
@@ -458,7 +458,7 @@ Partial Module ModFunctions
 
                         ' Einsatz rows are built once per call, for the first Einsatz overlay met.
                         ' Later ones fall through to Continue For.
-                        If bcheck1 = True Then
+                        If boolFirstEinsatzOverlay = True Then
 
 
                             Dim QueryString As String = ""
@@ -476,8 +476,8 @@ Partial Module ModFunctions
 
                             Dim mydic As New Dictionary(Of String, Double)
                             Dim TypListe As New List(Of String)
-                            Dim ListMenge1 As New List(Of Double)
-                            Dim ListMenge2 As New List(Of Double)
+                            Dim ListKm As New List(Of Double)
+                            Dim ListStd As New List(Of Double)
 
 
                             Dim myeinsatzcounter As Long = 0
@@ -493,13 +493,13 @@ Partial Module ModFunctions
                                         Dim icount2 As Long = TypListe.IndexOf(DataTable_Legende.Rows(icount)(1))
                                         ' Sums per type into the parallel lists, indexed by the
                                         ' type's first-seen position in TypListe.
-                                        ListMenge1(icount2) += DataTable_Legende.Rows(icount)(2)
-                                        ListMenge2(icount2) += DataTable_Legende.Rows(icount)(3)
+                                        ListKm(icount2) += DataTable_Legende.Rows(icount)(2)
+                                        ListStd(icount2) += DataTable_Legende.Rows(icount)(3)
                                     Else
                                         mydic.Add(DataTable_Legende.Rows(icount)(1), DataTable_Legende.Rows(icount)(2))
                                         TypListe.Add(DataTable_Legende.Rows(icount)(1))
-                                        ListMenge1.Add(DataTable_Legende.Rows(icount)(2))
-                                        ListMenge2.Add(DataTable_Legende.Rows(icount)(3))
+                                        ListKm.Add(DataTable_Legende.Rows(icount)(2))
+                                        ListStd.Add(DataTable_Legende.Rows(icount)(3))
                                         myeinsatzcounter += 1
                                     End If
 
@@ -533,7 +533,7 @@ Partial Module ModFunctions
                                 sp_mync.Children.Add(t2)
 
                                 t2 = New TextBlock
-                                t2.Text = Math.Round(ListMenge1(icount), 2) & " km"
+                                t2.Text = Math.Round(ListKm(icount), 2) & " km"
                                 t2.ToolTip = "km ohne Standzeit"
                                 t2.FontSize = 12
                                 t2.Width = 65
@@ -542,7 +542,7 @@ Partial Module ModFunctions
                                 sp_mync.Children.Add(t2)
 
                                 t2 = New TextBlock
-                                t2.Text = Math.Round(ListMenge2(icount), 2) & " Std."
+                                t2.Text = Math.Round(ListStd(icount), 2) & " Std."
                                 t2.ToolTip = "Std. ohne Standzeit"
                                 t2.FontSize = 12
                                 t2.Width = 65
@@ -574,7 +574,7 @@ Partial Module ModFunctions
 
                             Next
 
-                            bcheck1 = False
+                            boolFirstEinsatzOverlay = False
 
                         Else
                             ' Skips the row building and the myint increment for every Einsatz

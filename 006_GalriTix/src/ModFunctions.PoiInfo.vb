@@ -472,7 +472,7 @@ Partial Module ModFunctions
         Dim strSQL As String
         Dim cmd As SqlClient.SqlCommand
         Dim reader As SqlClient.SqlDataReader
-        Dim LertGPS As Long = 0
+        Dim lngLastTeleGPSID As Long = 0
 
         strSQL = "SELECT TOP (1) tblTeleGPS.TeleGPSID
         FROM tblTeleGPS INNER JOIN tblTeleGPSGeraet ON tblTeleGPS.TeleGPSID = tblTeleGPSGeraet.TeleGPSID INNER JOIN tblTeleSensorWert ON tblTeleGPSGeraet.TeleGPSGeraetID = tblTeleSensorWert.TeleGPSGeraetID
@@ -484,11 +484,11 @@ Partial Module ModFunctions
 
         ' TOP (1) with DESC returns at most one row, so the loop runs at most once.
         Do While reader.Read
-            LertGPS = CLng(reader.GetValue(0))
+            lngLastTeleGPSID = CLng(reader.GetValue(0))
         Loop
 
         reader.Close()
-        Return LertGPS
+        Return lngLastTeleGPSID
 
     End Function
 

@@ -254,13 +254,13 @@ Partial Module ModFunctions
             ' are kept.
             Try
                 For pt As Integer = 0 To Member_Page_Gmap.myMapView.GraphicsOverlays(ol).Graphics.Count - 1
-                    Dim argg As Graphic = Member_Page_Gmap.myMapView.GraphicsOverlays(ol).Graphics(pt)
+                    Dim poiGraphic As Graphic = Member_Page_Gmap.myMapView.GraphicsOverlays(ol).Graphics(pt)
                     ' Skips the graphic of the drawn area itself and text labels, so only map
                     ' points are collected.
-                    If argg.Geometry.Equals(area) = False Then
-                        If argg.Symbol.GetType().Name <> "TextSymbol" Then
-                            If GeometryEngine.Intersects(area, argg.Geometry) Then
-                                listEvnIDsPOIs.Add(argg)
+                    If poiGraphic.Geometry.Equals(area) = False Then
+                        If poiGraphic.Symbol.GetType().Name <> "TextSymbol" Then
+                            If GeometryEngine.Intersects(area, poiGraphic.Geometry) Then
+                                listEvnIDsPOIs.Add(poiGraphic)
                             End If
                         End If
                     End If

@@ -168,8 +168,8 @@ Partial Module ModFunctions
         Dim sqlgeo As New SqlGeography
 
         Dim myResult As String
-        Dim myTestString As String = ""
-        Dim myTestString_End As String = ""
+        Dim strCoordinates As String = ""
+        Dim strClosingPoint As String = ""
 
         Dim Geotype As String = Geo.GetType.Name.ToLower
 
@@ -185,35 +185,35 @@ Partial Module ModFunctions
                         ' The comma is swapped for a dot because Well-Known Text needs a dot as
                         ' decimal separator, whatever the culture. X comes before Y, giving
                         ' longitude then latitude as geography WKT expects.
-                        myTestString = myTestString & Replace(aktPoint.X, ",", ".") & "|" & Replace(aktPoint.Y, ",", ".") & "|"
+                        strCoordinates = strCoordinates & Replace(aktPoint.X, ",", ".") & "|" & Replace(aktPoint.Y, ",", ".") & "|"
                         ' The first point visited is the last stored point; it is kept so it can
                         ' be repeated at the end to close the polygon ring.
                         If Geo.GetType.Name.ToLower = "polygon" And cTeilGeo = CType(Geo, Multipart).Parts(0).PointCount - 1 Then
-                            myTestString_End = Replace(aktPoint.X, ",", ".") & "|" & Replace(aktPoint.Y, ",", ".")
+                            strClosingPoint = Replace(aktPoint.X, ",", ".") & "|" & Replace(aktPoint.Y, ",", ".")
                         End If
                     Next
                 Else
                     Dim aktmapPoint As MapPoint = GeometryEngine.Project(CType(Geo, MapPoint), SpatialReferences.Wgs84)
-                    myTestString = myTestString & Replace(aktmapPoint.X, ",", ".") & "|" & Replace(aktmapPoint.Y, ",", ".") & "|"
+                    strCoordinates = strCoordinates & Replace(aktmapPoint.X, ",", ".") & "|" & Replace(aktmapPoint.Y, ",", ".") & "|"
                 End If
             End If
 
             ' A geometry with no points yields "" rather than an invalid WKT expression.
-            If Len(myTestString) = 0 Then Return ""
+            If Len(strCoordinates) = 0 Then Return ""
 
             Select Case Geotype
                 Case "mappoint"
                     myResult = "geography::STPointFromText ('POINT("
                 Case "polygon"
                     myResult = "geography::STPolyFromText ('POLYGON(("
-                    myTestString = myTestString & myTestString_End & "|"
+                    strCoordinates = strCoordinates & strClosingPoint & "|"
                 Case "polyline"
                     myResult = "geography::STLineFromText ('LINESTRING("
             End Select
 
             ' The string ends with "|", so the last term is empty and lands on an even index,
             ' adding a trailing " " after the final "y,".
-            Dim terms As String() = myTestString.Split("|")
+            Dim terms As String() = strCoordinates.Split("|")
             terms(0) = Right(terms(0), Len(terms(0)))
 
             For I As Integer = 0 To terms.Length - 1
@@ -264,11 +264,11 @@ Partial Module ModFunctions
             Exit Function
         End Try
 
-        Dim b As Boolean = False
-        For Each awe In xmlDoc.DocumentElement.ChildNodes
-            If awe.Name.ToLower = "system.net" Then
-                b = True
-                For Each aTeil In awe.ChildNodes
+        Dim boolSystemNet As Boolean = False
+        For Each aNode In xmlDoc.DocumentElement.ChildNodes
+            If aNode.Name.ToLower = "system.net" Then
+                boolSystemNet = True
+                For Each aTeil In aNode.ChildNodes
                     ' Only the first attribute of each node is checked, so "enabled" and
                     ' "proxyaddress" must come first in their elements.
                     If aTeil.Attributes(0).name.tolower = "enabled" Then
@@ -294,7 +294,7 @@ Partial Module ModFunctions
             End If
         Next
 
-        If Not b Then
+        If Not boolSystemNet Then
             MsgBox("Die Eintragungen für Proxy wurden nicht gefunden!")
             Exit Function
         End If
