@@ -42,12 +42,12 @@ Public Class UC_TextboxMail
     Private Sub TxtMail_LostKeyboardFocus(sender As Object, e As KeyboardFocusChangedEventArgs)
         ' OldFocus is the box that is losing focus; calling Focus on it pulls focus straight back,
         ' so the user cannot tab away from flagged text.
-        Dim neu As Object = e.OldFocus
-        Dim objSonderzeichen As Boolean = FindSonderzeichen(neu)
+        Dim objOldFocus As Object = e.OldFocus
+        Dim objSonderzeichen As Boolean = FindSonderzeichen(objOldFocus)
 
         If objSonderzeichen = True Then
-            neu.Focus()
-            neu.background = Me.FindResource("Default_Red_Light1")
+            objOldFocus.Focus()
+            objOldFocus.background = Me.FindResource("Default_Red_Light1")
             CreateSonderzeichenLabel()
         End If
 
@@ -56,8 +56,8 @@ Public Class UC_TextboxMail
         If Len(sender.text & Nothing) > 0 Then
             ' Only presence is tested, in any order: "a.b@c" passes, and so does "@.".
             If InStr(sender.text, "@") = 0 Or InStr(sender.text, ".") = 0 Then
-                neu.Focus()
-                neu.background = Me.FindResource("Default_Red_Light1")
+                objOldFocus.Focus()
+                objOldFocus.background = Me.FindResource("Default_Red_Light1")
                 CreateSonderzeichenLabelMail()
             End If
         End If
@@ -129,12 +129,12 @@ Public Class UC_TextboxMail
     ''' </summary>
     Private Function FindSonderzeichen(ctl As Object) As Boolean
         Dim objReadSonderzeichen As Boolean = False
-        ' These are the characters that are permitted, whatever the name says.
-        Dim arrNotAllowedChars() As String = Split(",|.|?|!|-| |²|³|@", "|")
-        Dim sLa4 As String = Right(System.Text.RegularExpressions.Regex.Replace(ctl.text, "\w", ""), 1)
+        ' These are the characters that are permitted.
+        Dim arrAllowedChars() As String = Split(",|.|?|!|-| |²|³|@", "|")
+        Dim lastchar As String = Right(System.Text.RegularExpressions.Regex.Replace(ctl.text, "\w", ""), 1)
 
-        If Len(Trim(sLa4) & Nothing) > 0 Then
-            If Not arrNotAllowedChars.Contains(Trim(sLa4)) Then
+        If Len(Trim(lastchar) & Nothing) > 0 Then
+            If Not arrAllowedChars.Contains(Trim(lastchar)) Then
                 objReadSonderzeichen = True
             End If
         End If

@@ -99,7 +99,7 @@ Public Class UC_TextboxText
     Private Function FindSonderzeichen(ctl) As Boolean
         FindSonderzeichen = False
         ' These characters are allowed. Splitting on "|" means "|" itself cannot be listed.
-        Dim number() As String = Split(",|.|?|!|-| |²|³|\|/|(|)|<|>|=|+|:|#|}|{", "|")
+        Dim arrAllowedChars() As String = Split(",|.|?|!|-| |²|³|\|/|(|)|<|>|=|+|:|#|}|{", "|")
         ' Removing \w (letters including umlauts, digits, underscore) leaves only special
         ' characters, and only the last one decides. Example: "a-b$" becomes "-$" and then "$",
         ' which is flagged. "$a-" ends in "-", which is allowed.
@@ -108,7 +108,7 @@ Public Class UC_TextboxText
         ' return survives Trim and is excused below, while a line feed would be flagged.
         If Len(Trim(lastchar) & "") > 0 Then
             'min 1 Zeichen
-            If Not number.Contains(Trim(lastchar)) Then
+            If Not arrAllowedChars.Contains(Trim(lastchar)) Then
                 'das letzte Zeichen größer 0
                 'am Ende des Textes
                 If lastchar <> vbCr Then
