@@ -23,13 +23,13 @@ Partial Public Class Page_GMap
             System.Windows.Forms.Application.DoEvents()
             System.Threading.Thread.Sleep(10)
         Next
-        Dim TimeOutC As Integer = 0
+        Dim intWaitCount As Integer = 0
         Try
             ' Waits for drawing to finish, at most 500 × 100 ms = 50 s, then exports anyway.
             Do While Member_Page_Gmap.myMapView.DrawStatus.ToString = "InProgress"
                 System.Threading.Thread.Sleep(100)
-                TimeOutC += 1
-                If TimeOutC > 500 Then
+                intWaitCount += 1
+                If intWaitCount > 500 Then
                     Exit Do
                 End If
             Loop
@@ -41,9 +41,9 @@ Partial Public Class Page_GMap
             Else
                 Result = Await Member_Page_Gmap.myMapView.ExportImageAsync
             End If
-            Dim Test As System.Windows.Media.ImageSource = Await Result.ToImageSourceAsync
+            Dim imgExport As System.Windows.Media.ImageSource = Await Result.ToImageSourceAsync
             ' The cast needs ToImageSourceAsync to return a WriteableBitmap.
-            Dim wBmp As System.Windows.Media.Imaging.WriteableBitmap = CType(Test, System.Windows.Media.Imaging.WriteableBitmap)
+            Dim wBmp As System.Windows.Media.Imaging.WriteableBitmap = CType(imgExport, System.Windows.Media.Imaging.WriteableBitmap)
 
 
             Dim filename As String
@@ -390,7 +390,7 @@ Partial Public Class Page_GMap
             Dim htDistance As Long = 0
             Dim ptX As Double = 0
             Dim ptY As Double = 0
-            Dim doubMarkerGo As Long = SliderStroke.Value
+            Dim lngMarkerSize As Long = SliderStroke.Value
             Dim strTipText As String = UC_TipText.Content.children(0).Text
             Dim lngMarkerArt As Long = 0
             Dim strGPSStringRetro As String = UC_Title.Content.children(0).Text
@@ -422,26 +422,26 @@ Partial Public Class Page_GMap
                         lngMarkerArt = byte_AddMarkerArt
 
                         If myMapView.SketchEditor.Geometry.GetType().Name = "MapPoint" Then
-                            Dim geopy As MapPoint = GeometryEngine.Project(myMapView.SketchEditor.Geometry, SpatialReferences.Wgs84)
+                            Dim ptWgs84 As MapPoint = GeometryEngine.Project(myMapView.SketchEditor.Geometry, SpatialReferences.Wgs84)
                             ' A single point is stored in Breitengrad (Y) and Laengengrad (X) in
                             ' WGS84. Vertex lists go into GPSString.
-                            ptY = geopy.Y
-                            ptX = geopy.X
+                            ptY = ptWgs84.Y
+                            ptX = ptWgs84.X
                         Else
                             For i = 0 To DirectCast(myMapView.SketchEditor.Geometry, Multipoint).Points.Count - 1
-                                Dim geopy As MapPoint = GeometryEngine.Project(DirectCast(GeometryEngine.Project(myMapView.SketchEditor.Geometry, SpatialReferences.Wgs84), Multipoint).Points(i), SpatialReferences.Wgs84)
+                                Dim ptWgs84 As MapPoint = GeometryEngine.Project(DirectCast(GeometryEngine.Project(myMapView.SketchEditor.Geometry, SpatialReferences.Wgs84), Multipoint).Points(i), SpatialReferences.Wgs84)
                                 ' Decimal commas become points so the string does not depend on
                                 ' culture. Output is "x,y " per vertex with a trailing space, for
                                 ' example "8.5,47.3 8.6,47.4 ".
-                                strGPSStringPointsMultipolygon += Replace(geopy.X, ",", ".") & "," & Replace(geopy.Y, ",", ".") & " "
+                                strGPSStringPointsMultipolygon += Replace(ptWgs84.X, ",", ".") & "," & Replace(ptWgs84.Y, ",", ".") & " "
                             Next
                         End If
                     Case 2, 3
                         lngMarkerArt = byte_AddMarkerArt
 
                         For i = 0 To DirectCast(myMapView.SketchEditor.Geometry, Multipart).Parts(0).PointCount - 1
-                            Dim geopy As MapPoint = GeometryEngine.Project(DirectCast(myMapView.SketchEditor.Geometry, Multipart).Parts(0).Points(i), SpatialReferences.Wgs84)
-                            strGPSStringPointsMultipolygon += Replace(geopy.X, ",", ".") & "," & Replace(geopy.Y, ",", ".") & " "
+                            Dim ptWgs84 As MapPoint = GeometryEngine.Project(DirectCast(myMapView.SketchEditor.Geometry, Multipart).Parts(0).Points(i), SpatialReferences.Wgs84)
+                            strGPSStringPointsMultipolygon += Replace(ptWgs84.X, ",", ".") & "," & Replace(ptWgs84.Y, ",", ".") & " "
                         Next
 
                 End Select
@@ -456,7 +456,7 @@ Partial Public Class Page_GMap
                 ' User-typed text goes in as parameters. Colour, coordinates, numbers and state
                 ' are concatenated into the SQL. New own POIs get ForeignKey 0.
                 strSelect = "INSERT INTO tblGISKarteninfos ( Markerinfos, MarkerColor, GPSString, ForeignKey, ClientID, Breitengrad, MarkerSize, TipText, Laengengrad, MarkerArt, Title, Modul, opacity, [User], [Timestamp], [State] )
-                SELECT  @MarkerInfos, '" & strActcolor & "', '" & strGPSStringPointsMultipolygon & "', " & htDistance & ", " & lngActClientID & ", " & Replace(ptY, ",", ".") & ", " & doubMarkerGo & ", @TipText, " & Replace(ptX, ",", ".") & ", " & lngMarkerArt & ", @Title, '" & strModuleString & "', " & doubOpacity & ", @User, '" & FormatDateToSQLDateTime(Now) & "', '" & strClass2 & "'"
+                SELECT  @MarkerInfos, '" & strActcolor & "', '" & strGPSStringPointsMultipolygon & "', " & htDistance & ", " & lngActClientID & ", " & Replace(ptY, ",", ".") & ", " & lngMarkerSize & ", @TipText, " & Replace(ptX, ",", ".") & ", " & lngMarkerArt & ", @Title, '" & strModuleString & "', " & doubOpacity & ", @User, '" & FormatDateToSQLDateTime(Now) & "', '" & strClass2 & "'"
 
                 Dim comBasic As New SqlClient.SqlCommand(strSelect, conn_SQL)
                 comBasic.Parameters.AddWithValue("@MarkerInfos", MarkerInfos & "")
@@ -611,7 +611,7 @@ Partial Public Class Page_GMap
                         ' "Alle Objekte" updates every row of the client that has the old title.
                         If boolCopyAll Then
                             strSelect = "UPDATE tblGISKarteninfos
-                            SET Markerinfos = @MarkerInfos, MarkerColor = '" & strActcolor & "', MarkerSize = " & doubMarkerGo & ", TipText = @TipText, Title = @Title, [User] = @User, [Timestamp] = '" & FormatDateToSQLDateTime(Now) & "', [State] = '" & strClass2 & "', opacity = " & doubOpacity & "
+                            SET Markerinfos = @MarkerInfos, MarkerColor = '" & strActcolor & "', MarkerSize = " & lngMarkerSize & ", TipText = @TipText, Title = @Title, [User] = @User, [Timestamp] = '" & FormatDateToSQLDateTime(Now) & "', [State] = '" & strClass2 & "', opacity = " & doubOpacity & "
                             WHERE tblGISKarteninfos.Title = @OldTitle AND ClientID = " & lngActClientID & ""
                         Else
                             ' Opacity applies to all objects with the same title, matching the
@@ -629,11 +629,11 @@ Partial Public Class Page_GMap
 
                             If btnDeletePOI.Tag = "TelePOI" Then
                                 strSelect = "UPDATE tblGISKarteninfos
-                                SET Markerinfos = @MarkerInfos, MarkerColor = '" & strActcolor & "', MarkerSize = " & doubMarkerGo & ", TipText = @TipText, Title = @Title, [User] = @User, [Timestamp] = '" & FormatDateToSQLDateTime(Now) & "', [State] = '" & strClass2 & "'
+                                SET Markerinfos = @MarkerInfos, MarkerColor = '" & strActcolor & "', MarkerSize = " & lngMarkerSize & ", TipText = @TipText, Title = @Title, [User] = @User, [Timestamp] = '" & FormatDateToSQLDateTime(Now) & "', [State] = '" & strClass2 & "'
                                 WHERE tblGISKarteninfos.ForeignKey = " & selectedID & ""
                             Else
                                 strSelect = "UPDATE tblGISKarteninfos
-                                SET Markerinfos = @MarkerInfos, MarkerColor = '" & strActcolor & "', MarkerSize = " & doubMarkerGo & ", TipText = @TipText, Title = @Title, [User] = @User, [Timestamp] = '" & FormatDateToSQLDateTime(Now) & "', [State] = '" & strClass2 & "'
+                                SET Markerinfos = @MarkerInfos, MarkerColor = '" & strActcolor & "', MarkerSize = " & lngMarkerSize & ", TipText = @TipText, Title = @Title, [User] = @User, [Timestamp] = '" & FormatDateToSQLDateTime(Now) & "', [State] = '" & strClass2 & "'
                                 WHERE tblGISKarteninfos.KartInfoID = " & selectedID & ""
                             End If
                         End If

@@ -414,20 +414,20 @@ Public Class Page_GMap
         ' boolFlightMode to False and ends this loop.
         While boolFlightMode = True
             Dim doubSpeed As Long = lngFlightSpeed
-            Dim myscene As Mapping.Camera = Member_Page_Gmap.MySceneView.Camera
+            Dim myCamera As Mapping.Camera = Member_Page_Gmap.MySceneView.Camera
 
-            Dim ObtAdd As Object = Nothing
-            ObtAdd = myscene
+            Dim objCamera As Object = Nothing
+            objCamera = myCamera
             ' Step length is (speed + camera pitch) / 1000. With speed 2000 and pitch 60, the
             ' camera moves 2.06 per 10 ms step. A speed of 0 stops movement whatever the pitch.
-            Dim doubMove As Long = doubSpeed + ObtAdd.pitch
+            Dim doubMove As Long = doubSpeed + objCamera.pitch
             If doubSpeed = 0 Then
                 doubMove = 0
             End If
-            ObtAdd = myscene.MoveForward(doubMove / 1000)
+            objCamera = myCamera.MoveForward(doubMove / 1000)
 
-            If Not IsNothing(ObtAdd) = True Then
-                Member_Page_Gmap.MySceneView.SetViewpointCamera(ObtAdd)
+            If Not IsNothing(objCamera) = True Then
+                Member_Page_Gmap.MySceneView.SetViewpointCamera(objCamera)
             End If
             System.Threading.Thread.Sleep(10)
             System.Windows.Forms.Application.DoEvents()
