@@ -1,4 +1,4 @@
-' What the grid's context menu (UC_Flexi.3/.4.xaml.vb: CreateContextMenu, CtmMain_OpenContext) and the functions it
+' What the grid's context menu (UC_Flexi.Kontextmenue/.KontextmenueAlt.xaml.vb: CreateContextMenu, CtmMain_OpenContext) and the functions it
 ' calls (ClsDynamicContextMenu.vb) use beyond the other stand-ins: the menu as plain items, the grid's state of the
 ' other UC_Flexi files, the map and GIS members (held, nothing drawn).
 Imports System.Windows

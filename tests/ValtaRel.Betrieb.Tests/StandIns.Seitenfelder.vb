@@ -15,7 +15,7 @@ Partial Public Class MainPage_Tourenzuweisung
     Friend UC_Flexi As UC_Flexi, TabControl_More, mti_Karte As Object, UC_Map As UC_Map, mti_Media, UC_Media, GrSplit_Horizontal, GrSplit_Vertical, brdLoadData, TeBloLoadData As Object
 End Class
 
-' What these pages and the code they reach (Mod_Funktionen.4.vb, UC_Flexi.3/.4, ClsDynamicContextMenu.vb) use beyond
+' What these pages and the code they reach (Mod_Funktionen.4.vb, UC_Flexi.Kontextmenue/.KontextmenueAlt, ClsDynamicContextMenu.vb) use beyond
 ' the other stand-ins: plain holders.
 Partial Public Class UC_TextblockTitle
     Public Property UC_EditColorColumnID As String = ""
