@@ -55,7 +55,7 @@ Public Class Planer_CalenderGridCell
     ''' if DicMainPages has no entry for lngActDBObjectID.
     ''' </summary>
     Public Sub New()
-        ' @  : Planer-UC für den 'dirty fix' für #33
+        ' @  : Planer-UC für den 'dirty fix'
         UC = DirectCast(DicMainPages(lngActDBObjectID), Object).getUC_Planer()
     End Sub
 
@@ -218,7 +218,7 @@ Public Class Planer_CalenderGridCell
     ''' nothing.
     ''' </summary>
     Private Sub RestoreRowFilterIfNeeded()
-        ' @  : Handle brute-force for quickfix #33
+        ' @  : Handle brute-force for quickfix
         Dim view As DataView = UC.Planer_DT_Grid.DefaultView
 
         If view.RowFilter <> UC.strOldRowFilter AndAlso
