@@ -157,9 +157,9 @@ Partial Public Class UC_Map
                         Dim size As Byte = SQLReader.GetValue(5)
                         Dim Transp As Double = SQLReader.GetValue(7)
                         Dim Farbe As String = SQLReader.GetValue(2)
-                        Dim Titel As String = SQLReader.GetValue(8)
-                        Dim GPSString As String = SQLReader.GetValue(4)
-                        Dim strKruschelDaten As String = If(SQLReader.IsDBNull(3) = False, SQLReader.GetString(3), "")
+                        Dim strLaenge As String = SQLReader.GetValue(8)
+                        Dim strBreite As String = SQLReader.GetValue(4)
+                        Dim strGPSString As String = If(SQLReader.IsDBNull(3) = False, SQLReader.GetString(3), "")
                         Dim strMarkerinfootext As String = If(SQLReader.IsDBNull(1) = False, SQLReader.GetString(1), "")
                         Dim strTooltip As String = If(SQLReader.IsDBNull(6) = False, SQLReader.GetString(6), "")
 
@@ -168,7 +168,7 @@ Partial Public Class UC_Map
                         ' 40" give "Wells||depth 40".
                         Dim strAttributeMapping As String = strTitle & "|" & strTooltip & "|" & strMarkerinfootext
 
-                        CreateMarker(SQLReader.GetValue(0), Titel, GPSString, strKruschelDaten, Nothing, MarkerArt, Farbe, size,
+                        CreateMarker(SQLReader.GetValue(0), strLaenge, strBreite, strGPSString, Nothing, MarkerArt, Farbe, size,
                 True, OwnPaintOverlay, False, ShowLabels, strAttributeMapping, 0L, strTooltip, Transp)
 
                     End While

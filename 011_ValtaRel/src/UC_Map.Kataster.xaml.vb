@@ -112,11 +112,11 @@ Partial Public Class UC_Map
             End Try
         End If
         Dim lngObjektKat As Object = Mod_Funktionen.DicMainPages(Mod_Funktionen.lngActDBObjectID).ActObjectKatasterID
-        Dim strQucher = "SELECT ObjectID, Laenge, Breite, Rechts, Hoch, GPSString, MarkerArt, ObjectKatasterID
+        Dim strSQL = "SELECT ObjectID, Laenge, Breite, Rechts, Hoch, GPSString, MarkerArt, ObjectKatasterID
         FROM tblObject
         WHERE ObjectKatasterID=@ObjectKatasterID"
         Try
-            Using sqlCom_GetPath As New SqlCommand(strQucher, conn_SQL)
+            Using sqlCom_GetPath As New SqlCommand(strSQL, conn_SQL)
                 ' With no current kataster ID, DBNull is compared with "=", which by default
                 ' matches no row.
                 sqlCom_GetPath.Parameters.AddWithValue("@ObjectKatasterID", If(lngObjektKat, DBNull.Value))
@@ -214,7 +214,7 @@ Partial Public Class UC_Map
         If IsNothing(Me.myMapView) Then Exit Sub
 
         Dim boolUseSlowMode As Boolean = True
-        Dim uc_Fex As UC_Flexi = DicMainPages(Mod_Funktionen.lngActDBObjectID).getUC_Flexi
+        Dim ucFlexi As UC_Flexi = DicMainPages(Mod_Funktionen.lngActDBObjectID).getUC_Flexi
         If boolShow Then
             ' If strCreationMode matches no case, the mode stays at the enum's default value.
             Dim sktCreationMode As Esri.ArcGISRuntime.UI.SketchCreationMode = Nothing
@@ -258,7 +258,7 @@ Partial Public Class UC_Map
             ' The save bar shows outside "Kataster-" modules, or when own POIs are drawn.
             If Left(strActModul, 9) <> "Kataster-" Or boolDrawOwnPois Then brd_SketchSave.Visibility = Visibility.Visible
             ' The grid stays disabled while a sketch is running.
-            If IsNothing(uc_Fex) = False Then uc_Fex.IsEnabled = False
+            If IsNothing(ucFlexi) = False Then ucFlexi.IsEnabled = False
         Else
             ' While own POIs are being drawn the editor keeps running. BtnSketch_Abort_Click stops
             ' it itself after this call.
