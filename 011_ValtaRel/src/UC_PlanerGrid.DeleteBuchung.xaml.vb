@@ -97,15 +97,15 @@ Partial Public Class UC_PlanerGrid
                         Case 120
                         Case 121
 
-                            Dim myDel As String = ""
+                            Dim strMenuHeader As String = ""
                             ' A null sender is treated as deleting the selected bookings, the same
                             ' as the confirmation step.
                             If IsNothing(sender) Then
-                                myDel = "Markierte Buchungen löschen"
+                                strMenuHeader = "Markierte Buchungen löschen"
                             Else
-                                myDel = CType(sender.header, String)
+                                strMenuHeader = CType(sender.header, String)
                             End If
-                            If myDel = "Markierte Buchungen löschen" Then
+                            If strMenuHeader = "Markierte Buchungen löschen" Then
 
                                 ' The start and end date are both myDate, so only this cell's day
                                 ' is deleted.
@@ -157,13 +157,13 @@ Partial Public Class UC_PlanerGrid
                         Case 122
 
                         Case 130 'Rufbereitschaft
-                            Dim mCMN As String = ""
+                            Dim strMenuHeader As String = ""
                             If IsNothing(sender) Then
-                                mCMN = "Markierte Buchungen löschen"
+                                strMenuHeader = "Markierte Buchungen löschen"
                             Else
-                                mCMN = CType(sender.header, String)
+                                strMenuHeader = CType(sender.header, String)
                             End If
-                            If mCMN = "Markierte Buchungen löschen" Then
+                            If strMenuHeader = "Markierte Buchungen löschen" Then
 
                                 myTable = SQL.GetValuesFromSQLDT("EXECUTE [dbo].[RAZ_Buchung] @intClientID = " & lngActClientID & ",
                                 @intYear=" & Me.lngYear & ",

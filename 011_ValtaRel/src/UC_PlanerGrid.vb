@@ -22,7 +22,7 @@ Partial Public Class UC_PlanerGrid
     Inherits System.Windows.Controls.UserControl
 
     Public Sub ReloadCache()
-        Dim bdi2 As Long = 0
+        Dim lngBirthdayCount As Long = 0
         DicFehlzeiten.Clear()
         DicBGColors_Fehlzeiten.Clear()
         DicBGColors_Arbeitszeiten.Clear()
@@ -194,7 +194,7 @@ Partial Public Class UC_PlanerGrid
                                 ' "PersNr|Alter".
                                 If Not DicBirthdays.TryGetValue(rd("Datum") & "_" & rd("Pers Nr"), valueR) Then
                                     DicBirthdays.Add(rd("Datum") & "_" & rd("Pers Nr"), rd("Pers Nr") & "|" & rd("Alter"))
-                                    bdi2 += 1
+                                    lngBirthdayCount += 1
                                 End If
 
                             End While
