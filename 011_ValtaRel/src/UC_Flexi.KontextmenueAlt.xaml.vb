@@ -75,9 +75,9 @@ Partial Public Class UC_Flexi
 
                                     ' Quotes are stripped so an icon stored as a quoted string
                                     ' still counts as empty when nothing is inside them.
-                                    Dim ABC As String = Split(item.Tag, "|")(5).Replace("""", "")
-                                    If Len(ABC) > 0 Then
-                                        item.Icon = ABC
+                                    Dim strIcon As String = Split(item.Tag, "|")(5).Replace("""", "")
+                                    If Len(strIcon) > 0 Then
+                                        item.Icon = strIcon
                                     End If
 
                                     AddHandler item.Click, AddressOf CtmMain_OpenContext
@@ -100,9 +100,9 @@ Partial Public Class UC_Flexi
                                 .Template = CType(System.Windows.Application.Current.FindResource("Template_ContextMenuSub"), ControlTemplate)
                             }
 
-                            Dim ABC As String = Split(item.Tag, "|")(5).Replace("""", "")
-                            If Len(ABC) > 0 Then
-                                item.Icon = ABC
+                            Dim strIcon As String = Split(item.Tag, "|")(5).Replace("""", "")
+                            If Len(strIcon) > 0 Then
+                                item.Icon = strIcon
                             End If
 
                             AddHandler item.Click, AddressOf CtmMain_OpenContext
@@ -122,9 +122,9 @@ Partial Public Class UC_Flexi
                                 .Template = CType(System.Windows.Application.Current.FindResource("Template_ContextMenuSub"), ControlTemplate)
                             }
 
-                            Dim ABC As String = Split(item.Tag, "|")(5).Replace("""", "")
-                            If Len(ABC) > 0 Then
-                                item.Icon = ABC
+                            Dim strIcon As String = Split(item.Tag, "|")(5).Replace("""", "")
+                            If Len(strIcon) > 0 Then
+                                item.Icon = strIcon
                             End If
 
                             AddHandler item.Click, AddressOf CtmMain_OpenContext
