@@ -1,6 +1,6 @@
-' 011's start (MainWindow.5, compiled here with AdminStandIns.vb) against the SQL Server stand-in: the ini beside
+' 011's start (MainWindow.Initialisierung, compiled here with AdminStandIns.vb) against the SQL Server stand-in: the ini beside
 ' the exe gives server, database and backend, Base.db is found, one argument (as 009 EvtaLor passes it) is taken;
-' then the server check and the licence check of MainWindow.6 with 003's calls: without the machine's key in
+' then the server check and the licence check of MainWindow.Laden with 003's calls: without the machine's key in
 ' tblsFehler the licence is refused, at every start. Behind it: Page_Login's checks, MainInitialized's customer
 ' (tblDinobClientActual.DinobKunde looked up in Base.db's tblDBCustomer by Mod_Startup.GetCustomerID's statement), the
 ' Base.db transfer and the main menu of a normal user and of one without rights (Mod_CreateMenu, Mod_Funktionen's
@@ -47,7 +47,7 @@ Public Class StartTests
         ' The folder the ini is read from, where BackupDatabase looks for SafeUpload.
         Assert.Equal(AppDomain.CurrentDomain.BaseDirectory, strActIniPath)
 
-        ' MainWindow.6: server, database, then the licence of product 00007.
+        ' MainWindow.Laden: server, database, then the licence of product 00007.
         Assert.True(Await SQL.CheckSQLServer(strActServer, strActSQLUser, strActSQLPassword, strActBackendPath))
         Assert.True(SQL.CheckDatabase(True, strActDatabase, strActServer, strActSQLUser, strActSQLPassword, strActBackendPath))
         Using conn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)

@@ -1,4 +1,0 @@
-Partial Public Class MainWindow
-    Inherits MahApps.Metro.Controls.MetroWindow
-
-End Class
