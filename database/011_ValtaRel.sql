@@ -42,7 +42,7 @@ GO
 -- ===== Start and shell (MainWindow*, Page_Login, Page_Portal, widgets, ModNotifications) =====
 
 -- The licence table: clsLicense.CheckLicense looks for the machine's key (licence key & product ending),
--- WriteLicense adds it, the settings page lists (MainSettings.12) and deletes (MainSettings.13) the rows.
+-- WriteLicense adds it, the settings page lists (MainSettings.Parameter) and deletes (MainSettings.Backendpfad) the rows.
 -- The table ships empty: without a row for the machine the start stops at the licence page.
 IF OBJECT_ID(N'dbo.tblsFehler') IS NULL
 CREATE TABLE dbo.tblsFehler (
@@ -247,7 +247,7 @@ GO
 
 -- ===== Admin area (Verwaltung: Einstellungen, Benutzerverwaltung, Benutzerberichte, Berichte, Benutzerprotokoll) =====
 
--- Licensed modules of the customer (MainSettings.12): the module names come from Base.db's
+-- Licensed modules of the customer (MainSettings.Parameter): the module names come from Base.db's
 -- tblDBLicenceModul (copied as tblSQLLicenceModul), the quantities per customer. Both ship empty.
 IF OBJECT_ID(N'dbo.tblSQLLicenceModul') IS NULL
 CREATE TABLE dbo.tblSQLLicenceModul (
@@ -389,7 +389,7 @@ BEGIN
 END
 GO
 
--- The drives of the database files with their size and free share (MainSettings.8): Drive (letter),
+-- The drives of the database files with their size and free share (MainSettings.SQLServer): Drive (letter),
 -- TotalGB, PercentFree.
 IF OBJECT_ID(N'dbo.Dinob_GetDiskFreeSpace') IS NOT NULL DROP PROCEDURE dbo.Dinob_GetDiskFreeSpace
 GO

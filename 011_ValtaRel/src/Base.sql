@@ -296,7 +296,7 @@ INSERT INTO tblDBAdminCommands (DBAdminCommandID, Kategorie, OrderPosition, Titl
  (19, 'Dateien', 4, 'Tisoware-Downloadpfad aktualisieren', 'Tisoware-Downloadpfad aktualisieren', 'UpdateTisowareDownloadPath'),
  (20, 'Telematik', 1, 'Beschädigte POI-Polygone reparieren', 'POI-Polygone der Telematik reparieren', 'RepairDamagedTelePOIPolygons'),
  (21, 'System', 1, 'Arbeitsspeicher freigeben', 'Arbeitsspeicher freigeben', 'ResetRAM');
--- The release notes the settings page lists (MainSettings.13 LoadReleaseNotes), newest version first.
+-- The release notes the settings page lists (MainSettings.Backendpfad LoadReleaseNotes), newest version first.
 CREATE TABLE tblDBReleaseNotes (
     ID INTEGER PRIMARY KEY,
     Version TEXT NOT NULL,

@@ -24,7 +24,7 @@ Public Class AdminTests
             SQL.ExecuteSQLString("INSERT INTO tblSQLObject (DBObjectID, DinobObjectID, CynerenObjectID, ObjectMenuDescription) VALUES (143, 143, 143, 'Bericht Personal')", conn)
             SQL.ExecuteSQLString("INSERT INTO tblUserObjectAccess (UserID, ObjectID) VALUES (7, '143')", conn)
 
-            ' Einstellungen (MainSettings.12/13, .2): users signed in / with access, modules, devices, services.
+            ' Einstellungen (MainSettings.Parameter/.Backendpfad, .SQLInfos): users signed in / with access, modules, devices, services.
             Assert.Equal(1, CInt(Lies(conn, "SELECT COUNT([User]) AS Expr1" & vbNewLine & "FROM tblLogUser" & vbNewLine & "GROUP BY AuftragsUser" & vbNewLine & "HAVING (AuftragsUser = 0)").Rows(0)(0)))
             Assert.Equal(1, CInt(Lies(conn, "SELECT Count(tblUser.UserID) AS AnzahlvonUserID" & vbNewLine &
                 "FROM tblUser INNER JOIN tblUserClientAccess ON tblUser.UserID = tblUserClientAccess.UserID" & vbNewLine &

@@ -1,7 +1,7 @@
 ' The database files and drives that 011's settings pages and notification centre read from the catalog, as the pages
-' send the statements: the files of the database (MainSettings.3), its size (Mod_Funktionen.7 GetSQLDBSize,
+' send the statements: the files of the database (MainSettings.SystemInfo), its size (Mod_Funktionen.7 GetSQLDBSize,
 ' ModNotifications Noti_CheckDBSize), maximum and growth of the data file (Einstellungen GetInfoDatabase), the logical
-' log name (MainSettings.2) and the drives with their free share (MainSettings.8,
+' log name (MainSettings.SQLInfos) and the drives with their free share (MainSettings.SQLServer,
 ' Dinob_GetDiskFreeSpace). They are the stand-in's real data file and write-ahead log and the volume they lie on.
 Imports System.Data.SqlClient
 Imports System.IO
@@ -53,7 +53,7 @@ Public Class DatenbankdateienTests
             Assert.Equal(16, Convert.ToInt32(Noti("MajorVersion")))
             Assert.Equal(dblGB, Convert.ToDouble(Noti("SizeGB")), 6)
 
-            ' Einstellungen (GetInfoDatabase): the data file grows without limit; MainSettings.2: the log's logical name.
+            ' Einstellungen (GetInfoDatabase): the data file grows without limit; MainSettings.SQLInfos: the log's logical name.
             Using cmdSizeActual As New SqlCommand("DECLARE @LogicalName sysname,
             @SizeMB BIGINT,
             @MaxSize VARCHAR(50),
@@ -86,7 +86,7 @@ Public Class DatenbankdateienTests
             FROM sys.master_files AS mf
             WHERE mf.database_id = DB_ID(@DbName) AND mf.type = 1;", "@DbName").Rows(0)("LogicalName"))
 
-            ' MainSettings.8: the drive of the files with its size and free share.
+            ' MainSettings.SQLServer: the drive of the files with its size and free share.
             Dim Laufwerk = DriveInfo.GetDrives().Where(Function(d) strDatei.StartsWith(d.RootDirectory.FullName)).OrderByDescending(Function(d) d.RootDirectory.FullName.Length).First()
             Using cmd As New SqlCommand("Dinob_GetDiskFreeSpace", conn)
                 cmd.CommandType = CommandType.StoredProcedure

@@ -1,13 +1,13 @@
 ' Einstellungen' server statistics as the pages send them (read from their files; clsSqlPerfTester compiled): sessions
-' and requests with their text, blocking, CPU and memory (MainSettings.2), the wait statistics (clsSqlPerfTester),
-' DBCC CHECKDB (MainSettings.10), DBCC SHRINKFILE from master (MainSettings) and the client versions sorted by
+' and requests with their text, blocking, CPU and memory (MainSettings.SQLInfos), the wait statistics (clsSqlPerfTester),
+' DBCC CHECKDB (MainSettings.SQLWartung), DBCC SHRINKFILE from master (MainSettings) and the client versions sorted by
 ' PARSENAME (Page_MainSettings). The stand-in answers from its own sessions, process and data file; it keeps no waits.
 Imports System.Data.SqlClient
 
 Public Class ServerstatistikTests
     Implements IClassFixture(Of SqlServerFixture)
 
-    Private Const Seite As String = "MainPage_MainSettings.2.xaml.vb"
+    Private Const Seite As String = "MainPage_MainSettings.SQLInfos.xaml.vb"
     Private ReadOnly Db As SqlServerFixture
 
     Public Sub New(Fixture As SqlServerFixture)
@@ -59,7 +59,7 @@ Public Class ServerstatistikTests
             Assert.Equal({"bernd", "carl"}, CStr(Versionen.Rows(0)("Users")).Split({", "}, StringSplitOptions.None).OrderBy(Function(x) x))
 
             ' DBCC CHECKDB finds nothing in a sound database; SHRINKFILE of the data file and of the log (emptied).
-            Const Pruefung As String = "MainPage_MainSettings.10.xaml.vb"
+            Const Pruefung As String = "MainPage_MainSettings.SQLWartung.xaml.vb"
             Assert.Equal(0, DatenbankdateienTests.Abfrage(conn, Anweisung(Pruefung, "DBCC CHECKDB") & SqlServerFixture.Database & Anweisung(Pruefung, "') WITH NO_INFOMSGS"), "@DbName").Rows.Count)
             Using Master = Verbindung("master")
                 For Each strDatei In {SqlServerFixture.Database, SqlServerFixture.Database & "_log"}

@@ -1,4 +1,4 @@
-' The release notes of the settings page (MainSettings.13 LoadReleaseNotes) from the Base.db the program ships.
+' The release notes of the settings page (MainSettings.Backendpfad LoadReleaseNotes) from the Base.db the program ships.
 Imports System.IO
 
 Public Class VersionshinweiseTests
