@@ -1,5 +1,5 @@
 ' Kataster (the Betrieb menu's "Kataster-Baum"): the page finds its menu entry and register by that name and
-' takes the columns of the register's grid table into the grid (CreateFlexiEinträge, MainPage_Kataster.14.xaml.vb).
+' takes the columns of the register's grid table into the grid (CreateFlexiEinträge, MainPage_Kataster.FlexiEintraege.xaml.vb).
 Imports System.Data.SQLite
 Imports System.IO
 
