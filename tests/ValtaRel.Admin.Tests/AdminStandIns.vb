@@ -1,4 +1,4 @@
-' Test-only stand-ins for the names that 011's MainWindow.Initialisierung.xaml.vb, Mod_Funktionen.vb, Mod_Funktionen.9.vb,
+' Test-only stand-ins for the names that 011's MainWindow.Initialisierung.xaml.vb, Mod_Funktionen.vb, Mod_Funktionen.MakeFunction.vb,
 ' ClsDynamicFunctions.vb, clsModuleUpdater.vb, Mod_DBTransfer.vb and Mod_CreateMenu.vb (compiled into this project) touch:
 ' WPF's elements and MahApps' window (WPF does not load under Mono), 011's pages, and the members of 011's other modules
 ' (their fields are of WPF types). Message boxes are written down and answered with Antwort.

@@ -1,5 +1,5 @@
 ' 011's Base.db as it ships: Verwaltung's "Datenbanksicherung" (MainWindow MI_DatabaseBackup: MakeFunction(8),
-' Mod_Funktionen.9 compiled here) reaches ClsDynamicFunctions.BackupDatabase, which hands SafeUpload (013), beside
+' Mod_Funktionen.MakeFunction compiled here) reaches ClsDynamicFunctions.BackupDatabase, which hands SafeUpload (013), beside
 ' the folder the start read the ini from, '0;<client>;<backup>' while the backup exists and deletes it after; and
 ' every table Mod_DBTransfer.BaseDBtoMSSQL copies at each start has its definition, made into the server's table
 ' by Mod_DBTransfer's own CreateSQLBaseTable. A shell script stands in SafeUpload and writes down its arguments.

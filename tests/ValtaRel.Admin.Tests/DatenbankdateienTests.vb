@@ -1,5 +1,5 @@
 ' The database files and drives that 011's settings pages and notification centre read from the catalog, as the pages
-' send the statements: the files of the database (MainSettings.SystemInfo), its size (Mod_Funktionen.7 GetSQLDBSize,
+' send the statements: the files of the database (MainSettings.SystemInfo), its size (Mod_Funktionen.FlexiListen GetSQLDBSize,
 ' ModNotifications Noti_CheckDBSize), maximum and growth of the data file (Einstellungen GetInfoDatabase), the logical
 ' log name (MainSettings.SQLInfos) and the drives with their free share (MainSettings.SQLServer,
 ' Dinob_GetDiskFreeSpace). They are the stand-in's real data file and write-ahead log and the volume they lie on.

@@ -15,7 +15,7 @@ Partial Public Class MainPage_Tourenzuweisung
     Friend UC_Flexi As UC_Flexi, TabControl_More, mti_Karte As Object, UC_Map As UC_Map, mti_Media, UC_Media, GrSplit_Horizontal, GrSplit_Vertical, brdLoadData, TeBloLoadData As Object
 End Class
 
-' What these pages and the code they reach (Mod_Funktionen.4.vb, UC_Flexi.Kontextmenue/.KontextmenueAlt, ClsDynamicContextMenu.vb) use beyond
+' What these pages and the code they reach (Mod_Funktionen.Suchfelder.vb, UC_Flexi.Kontextmenue/.KontextmenueAlt, ClsDynamicContextMenu.vb) use beyond
 ' the other stand-ins: plain holders.
 Partial Public Class UC_TextblockTitle
     Public Property UC_EditColorColumnID As String = ""
@@ -38,7 +38,7 @@ End Class
 Partial Public Module Mod_Funktionen
     Public lngActSourceZusatzID As Long
     Public Page_Portal_Global As Object
-    ''' <summary>A page setting (Mod_Funktionen.6.vb): its default here.</summary>
+    ''' <summary>A page setting (Mod_Funktionen.Einstellungen.vb): its default here.</summary>
     Public Function SetSettings(Title As String, SubTitle As String, Typ As String, Value As String, DBObjectID As Long, SQLConn As Object) As String
         Return Value
     End Function

@@ -1,7 +1,7 @@
 ' Test-only stand-ins for the 011 names the compiled operations pages touch beyond their own files: the
 ' user controls of the pages (the field controls built from their own XAML, the grid running its Base.db source, the
 ' others plain holders), and the members of Mod_Funktionen and the other page modules that the compiled Mod_Fields.vb
-' and Mod_Funktionen.5.vb leave (state the tests set; dialogs answer "yes" at once).
+' and Mod_Funktionen.Protokoll.vb leave (state the tests set; dialogs answer "yes" at once).
 Imports System.Windows
 Imports System.Windows.Controls
 
@@ -147,7 +147,7 @@ Partial Public Module Mod_Funktionen
     Public Function FindModulname(ByVal lngDBObjectID As Object) As String
         Return ""
     End Function
-    ''' <summary>The page framework's walk (Mod_Funktionen.11.vb) over the logical tree of the stand-ins.</summary>
+    ''' <summary>The page framework's walk (Mod_Funktionen.MessageBox.vb) over the logical tree of the stand-ins.</summary>
     Public Iterator Function FindLogicalChildren(Of T As DependencyObject)(depObj As DependencyObject) As IEnumerable(Of T)
         If depObj IsNot Nothing Then
             For Each child As Object In LogicalTreeHelper.GetChildren(depObj)

@@ -1,5 +1,5 @@
 ' Test-only stand-ins for the 011 names that the files compiled into this project (Mod_Fields, Mod_Save, Mod_PageSettings,
-' Mod_Funktionen.3/.4/.5/.11, the master-data pages) use beyond them: the input user controls as their own XAML builds them (a
+' Mod_Funktionen.Oberflaeche/.Suchfelder/.Protokoll/.MessageBox, the master-data pages) use beyond them: the input user controls as their own XAML builds them (a
 
 ' Grid holding the inner control), the field title (its own XAML), UC_Flexi (the page's grid: its Base.db source run on the SQL Server,
 ' rows as DataRowViews), the other page user controls as plain holders, and the members of Mod_Funktionen and other
@@ -380,11 +380,11 @@ Partial Public Module Mod_Funktionen
     Public DicOld_Color, DicOld_SolidColorBrush As New Dictionary(Of String, String)
     Public strActClientname As String = ""
     Public DT_UrlaubUeberstunden As DataTable
-    ''' <summary>As 011's (Mod_Funktionen.6.vb): the open argument, else "0" ("" for a string ID).</summary>
+    ''' <summary>As 011's (Mod_Funktionen.Einstellungen.vb): the open argument, else "0" ("" for a string ID).</summary>
     Public Function GetJumpToID(Optional StringID As Boolean = False) As String
         Return If(Len(strActOpenArgs) > 0, strActOpenArgs, If(StringID, "", "0"))
     End Function
-    ''' <summary>011's (Mod_Funktionen.7.vb) puts the column's grid caption into the message; here the message as given.</summary>
+    ''' <summary>011's (Mod_Funktionen.FlexiListen.vb) puts the column's grid caption into the message; here the message as given.</summary>
     Public Function CheckAndOptimizeMessageText(SourceID As Long, Column As String, Message As String) As String
         Return Message
     End Function
@@ -442,7 +442,7 @@ Partial Public Module Mod_Funktionen
     Public Function CheckIsModulAccess(DBObjectID As Long) As Boolean
         Return ModulZugriff.Contains(DBObjectID)
     End Function
-    ''' <summary>011's (Mod_Funktionen.7.vb) fills the country list of the e-invoice terms; not used here.</summary>
+    ''' <summary>011's (Mod_Funktionen.FlexiListen.vb) fills the country list of the e-invoice terms; not used here.</summary>
     Public Sub SetLänderkennung(cbo As ComboBox, SQLConn As SqlClient.SqlConnection)
     End Sub
     Public Function GetDinobObjectID(DBObjectID As Long) As Long

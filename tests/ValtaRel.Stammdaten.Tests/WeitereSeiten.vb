@@ -207,7 +207,7 @@ Namespace Global.System.Windows.Controls
 End Namespace
 
 Partial Public Module Mod_Funktionen
-    ''' <summary>The price-history prompt of Mod_Funktionen.12.vb (a date input dialog) when a price field changed.</summary>
+    ''' <summary>The price-history prompt of Mod_Funktionen.Preishistorie.vb (a date input dialog) when a price field changed.</summary>
     Public Function CheckEPreisHistory(strIDValue As String, strInternValue As String, strExternValue As String, Kategorie As String, boolnew As Boolean, lstCheckChanges As List(Of Object), ColIDIntern As Long, ColIDExtern As Long, SQLConn As SqlClient.SqlConnection) As Task
         Return Task.CompletedTask
     End Function

@@ -1,6 +1,6 @@
-' Test-only stand-ins for the names that Mod_Funktionen.10.vb (ExportShape, compiled into this project) touches
+' Test-only stand-ins for the names that Mod_Funktionen.ShapeExport.vb (ExportShape, compiled into this project) touches
 ' beside those of MenuStandIns.vb: WPF's DataGrid, 011's UC_Map and Kataster main page (WPF controls), and the
-' members of 011's Mod_Funktionen it reads. GetHeaderData repeats 011's Mod_Funktionen.3 (a file that needs WPF).
+' members of 011's Mod_Funktionen it reads. GetHeaderData repeats 011's Mod_Funktionen.Oberflaeche (a file that needs WPF).
 Public Class DataGrid
     Public Property SelectedIndex As Integer
     Public ReadOnly Property Items As New List(Of Object)
