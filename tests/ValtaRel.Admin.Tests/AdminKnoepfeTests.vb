@@ -82,7 +82,7 @@ Public Class AdminKnoepfeTests
     End Sub
 
     ''' <summary>
-    ''' Personalstammdaten in tblUser übertragen (clsDynamicAdminFunctions.5.vb, all persons): two persons whose Pers Nr end
+    ''' Personalstammdaten in tblUser übertragen (clsDynamicAdminFunctions.NTUsers.vb, all persons): two persons whose Pers Nr end
     ''' in the same five digits get distinct PINs, and both are linked to their new account and get their client.
     ''' </summary>
     <Fact>

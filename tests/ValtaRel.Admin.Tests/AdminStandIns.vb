@@ -8,7 +8,7 @@ Public Enum Visibility
     Collapsed
 End Enum
 
-''' <summary>clsDynamicAdminFunctions.7.vb names it Windows.Visibility.</summary>
+''' <summary>clsDynamicAdminFunctions.TeleDaten.vb names it Windows.Visibility.</summary>
 Namespace Windows
     Public Enum Visibility
         Visible

@@ -42,7 +42,7 @@ Public Class TeleDatenLoeschenTests
     End Sub
 
     ''' <summary>
-    ''' The button itself (clsDynamicAdminFunctions.7.vb, compiled here) with a date as its dialog offers it (a date with
+    ''' The button itself (clsDynamicAdminFunctions.TeleDaten.vb, compiled here) with a date as its dialog offers it (a date with
     ''' separators, in German "31.12.2025", which VB also reads as a number): it deletes up to that day. The deployment gets
     ''' its own negative ID, so the identities of the other case stay.
     ''' </summary>
