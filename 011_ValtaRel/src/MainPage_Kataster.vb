@@ -853,13 +853,13 @@ Partial Public Class MainPage_Kataster
                             If TeBloInfo_NextVisitDate.Text.Length > 0 Then
                                 ' CDate parses the text with the current culture. Text that is not
                                 ' a date throws, and the error is reported by the outer catch.
-                                Dim cgt As Date = CDate(TeBloInfo_NextVisitDate.Text)
-                                If cgt < Now.Date Then
+                                Dim datNextVisit As Date = CDate(TeBloInfo_NextVisitDate.Text)
+                                If datNextVisit < Now.Date Then
                                     brdNextVisitDate.Background = clsThememanager.Default_Red_Light1
                                     TeBloInfo_NextVisitDate.Foreground = clsThememanager.Default_Red
                                     brdNextVisitDate.ToolTip = "Kontrolle überfällig!"
                                 Else
-                                    If Now.Date < DateAdd("d", -7, cgt) Then
+                                    If Now.Date < DateAdd("d", -7, datNextVisit) Then
                                         brdNextVisitDate.Background = clsThememanager.Default_Green_Light1
                                         TeBloInfo_NextVisitDate.Foreground = clsThememanager.Default_Green
                                         brdNextVisitDate.ToolTip = ""
