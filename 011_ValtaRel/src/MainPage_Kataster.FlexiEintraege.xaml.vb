@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.Data.SQLite
 
-' CreateFlexiEinträge: called by Page_Initialized and SubPage_Kataster_Neu and defined nowhere.
+' CreateFlexiEinträge: called by Page_Initialized and SubPage_Kataster_Neu.
 Partial Public Class MainPage_Kataster
     Inherits System.Windows.Controls.Page
 
