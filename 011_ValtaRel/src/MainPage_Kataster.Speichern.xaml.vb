@@ -218,10 +218,10 @@ Partial Public Class MainPage_Kataster
                         Dim myConn As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
 
                         Try
-                            Dim ws As String = "UPDATE tblObject Set externObjectID=@externObjectID, ObjectArtID =@ObjectArtID" &
+                            Dim strSQL As String = "UPDATE tblObject Set externObjectID=@externObjectID, ObjectArtID =@ObjectArtID" &
                                               ", NKAbschnittID=@NKAbschnittID, Breite=@Breite, Laenge=@Laenge, Rechts=@Rechts, Hoch=@Hoch, firstDate=@firstDate, NextVisitDate=@NextVisitDate, Kilometer=@Kilometer, GPSString=@GPSString, MarkerArt=@MarkerArt
                     WHERE ObjectID=@ObjectID"
-                            Using updCommand As New SqlCommand(ws, myConn)
+                            Using updCommand As New SqlCommand(strSQL, myConn)
                                 updCommand.Parameters.AddWithValue("@externObjectID", lngExternObjectID)
                                 updCommand.Parameters.AddWithValue("@ObjectArtID", lngObjectArtID)
                                 updCommand.Parameters.AddWithValue("@NKAbschnittID", lngNKAbschnittID)
@@ -252,11 +252,11 @@ Partial Public Class MainPage_Kataster
                                         ' value just written. The loop keeps only the values of
                                         ' the last row. With no rows, the date stays at its
                                         ' default, the person stays Nothing and the type stays 0.
-                                        ws = "SELECT tblObject.NextVisitDate, tblObjectKontrolle.PersNr, tblObjectKontrolle.ObjectKontrollArtID
+                                        strSQL = "SELECT tblObject.NextVisitDate, tblObjectKontrolle.PersNr, tblObjectKontrolle.ObjectKontrollArtID
                                 FROM (tblObject INNER JOIN tblObjectKontrolle ON tblObject.ObjectID = tblObjectKontrolle.ObjectID) INNER JOIN tblObjectKontrollRelation ON tblObjectKontrolle.ObjectKontrollID = tblObjectKontrollRelation.ObjectKontrollID
                                 WHERE (((tblObject.ActualGeneration)=" & lngActGeneration & ") AND ((tblObject.ObjectID)=" & lngObjectID & "))
                                 GROUP BY tblObject.NextVisitDate, tblObjectKontrolle.PersNr, tblObjectKontrolle.ObjectKontrollArtID"
-                                        Using myCommand As New SqlCommand(ws, myConn)
+                                        Using myCommand As New SqlCommand(strSQL, myConn)
                                             Using myReader As SqlDataReader = myCommand.ExecuteReader
                                                 Do While myReader.Read()
                                                     dteHistDate = myReader.GetValue(0)

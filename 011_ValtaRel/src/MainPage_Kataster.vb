@@ -783,12 +783,12 @@ Partial Public Class MainPage_Kataster
                     End If
 
                     If boolShowScrollViewerGroupBox Then
-                        Dim brd As New ScrollViewer With {
+                        Dim scvKategorie As New ScrollViewer With {
                             .Content = WP_Kategorie,
                         .Margin = New Thickness(0, 0, -5, 0),
                         .VerticalScrollBarVisibility = ScrollBarVisibility.Auto
                         }
-                        grpScroll.Content = brd
+                        grpScroll.Content = scvKategorie
                         brddetail.Height = lngMaxHeightGroupBox
                     Else
                         grpScroll.Content = WP_Kategorie
