@@ -120,8 +120,7 @@ Partial Public Class MainPage_MainSettings
             ' sample taken after a delay.
             PerfomanceCounterCPU.NextValue()
             Await Task.Delay(1000)
-            Dim CPUUsage As Single = PerfomanceCounterCPU.NextValue()
-            Return CPUUsage
+            Return PerfomanceCounterCPU.NextValue()
         End Using
     End Function
 
@@ -162,8 +161,7 @@ Partial Public Class MainPage_MainSettings
 #Region "Komponents Info"
     Private Async Function GetCPUInfo() As Task(Of Object)
         ' Late-bound WMI query; the caller gets the raw collection as Object.
-        Dim colItems As Object = GetObject("winmgmts:").InstancesOf("Win32_Processor")
-        Return colItems
+        Return GetObject("winmgmts:").InstancesOf("Win32_Processor")
     End Function
 #End Region
 
