@@ -1,4 +1,4 @@
-' Prüftermine (132) through the page's own booking functions (MainPage_Prueftermine.2/.3 compiled here):
+' Prüftermine (132) through the page's own booking functions (MainPage_Prueftermine.Pruefungen/.Validierung compiled here):
 ' Prueftermine_Buchung for new, change, delete and done-with-next-date, the findings of
 ' Prueftermine_Buchung_Parameter_Validation, the grid (source 40), and the statements of the history and
 ' maintenance windows.

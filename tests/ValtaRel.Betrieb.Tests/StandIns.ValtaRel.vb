@@ -530,7 +530,7 @@ Namespace Global.cyneren.base
     End Class
 End Namespace
 
-''' <summary>The members of MainPage_Prueftermine from its files not compiled here (.xaml/.2/.3 and .vb/.2.vb are).</summary>
+''' <summary>The members of MainPage_Prueftermine from its files not compiled here (.xaml/.Pruefungen/.Validierung and .vb/.Status.vb are).</summary>
 Partial Public Class MainPage_Prueftermine
     Private Sub SetDDB_Year()
     End Sub
