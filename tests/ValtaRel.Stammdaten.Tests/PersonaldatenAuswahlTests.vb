@@ -1,7 +1,7 @@
 ' Personaldaten (9): the page's choices that come from their own editors, with the statements the pages send: the
 ' working-time models (SubPage_Personaldaten_AbweichendeArbeitszeit saves them, the page's ModellID list shows them),
 ' the time-clock settings (tblPZE_Einstellungen) and the travel allowance kinds (SubPage_Personaldaten_Wegegeldtypen:
-' save and the price of a distance; MainPage_Personaldaten.8: a person's allowances).
+' save and the price of a distance; MainPage_Personaldaten.UeberstundenWegegeld: a person's allowances).
 Public Class PersonaldatenAuswahlTests
     Implements IClassFixture(Of SqlServerFixture)
 

@@ -25,9 +25,9 @@ Public Class PersonaldatenJahresstandTests
                 INSERT INTO [tbl Leistungsbereiche] (ProbNr, ClientID, [Year], Leistungsbereich, Besonderheiten) VALUES (902, @C, @J, N'Urlaub', 2);
                 INSERT INTO [tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (@C, @J, 902, '20260210');
                 INSERT INTO [tbl Nachk Personal] ([Blatt Nr], Name, Std) SELECT MAX([Blatt Nr]), N'U1', 8 FROM [tbl Nachkalkulation];", conn, "@C", Mandant, "@J", Jahr)
-            Dim Urlaub = Ergebnisse(Anweisung("MainPage_Personaldaten.7.xaml.vb", "SELECT Vorjahr,Anspruch"), conn, "@ClientID", Mandant, "@Year", Jahr, "@PersNr", "U1")(0).Rows(0)
+            Dim Urlaub = Ergebnisse(Anweisung("MainPage_Personaldaten.RahmenzeitUrlaub.xaml.vb", "SELECT Vorjahr,Anspruch"), conn, "@ClientID", Mandant, "@Year", Jahr, "@PersNr", "U1")(0).Rows(0)
             Assert.Equal({2.0, 30.0, 1.0, 31.0}, Urlaub.ItemArray.Select(Function(v) CDbl(v)))
-            Dim Ueberstunden = Ergebnisse(Anweisung("MainPage_Personaldaten.8.xaml.vb", "SELECT Ü,Gearbt"), conn, "@ClientID", Mandant, "@Year", Jahr, "@PersNr", "U1")(0).Rows(0)
+            Dim Ueberstunden = Ergebnisse(Anweisung("MainPage_Personaldaten.UeberstundenWegegeld.xaml.vb", "SELECT Ü,Gearbt"), conn, "@ClientID", Mandant, "@Year", Jahr, "@PersNr", "U1")(0).Rows(0)
             Assert.Equal({5.5, 0.0, 0.0, 5.5}, Ueberstunden.ItemArray.Select(Function(v) CDbl(v)))
         End Using
     End Sub

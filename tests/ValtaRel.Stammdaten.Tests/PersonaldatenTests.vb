@@ -1,6 +1,6 @@
 ' Personaldaten (DBObjectID 9, Flexi source 4) through the page's own code and XAML: a person of the grid shown in its
 ' fields and in "Preise ändern", a changed Pers Nr (the page asks; Personaldaten_checkForDependenciesWithValidation, the recorded work handed on
-' by Personaldaten_updateDependencies) saved by MainPage_Personaldaten.2.vb's SQL_SaveOrUpdate in its transaction, a new
+' by Personaldaten_updateDependencies) saved by MainPage_Personaldaten.Datenbank.vb's SQL_SaveOrUpdate in its transaction, a new
 ' person (Personaldaten_Insert), one without Pers Nr refused with the page's message, the prices recalculated, a
 ' deactivated person; and a new absence type of the Fehlzeiten subpage (Planer_Create_Fehlzeit).
 
