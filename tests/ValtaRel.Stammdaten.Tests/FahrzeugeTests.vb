@@ -1,6 +1,6 @@
 ' Fahrzeuge und Geräte (DBObjectID 18, Flexi source 5) through the page's own code and XAML: a vehicle of the grid shown
 ' in its fields, a changed Kennzeichen (the page asks, its recorded work of its client and year follows, not another's)
-' saved by MainPage_FahrzeugeUndGeraete.9's SQL_SaveOrUpdate in its transaction, a new vehicle, one without Kennzeichen
+' saved by MainPage_FahrzeugeUndGeraete.Datenbank's SQL_SaveOrUpdate in its transaction, a new vehicle, one without Kennzeichen
 ' refused with the page's message; its write-off per year, the prices recalculated, "Preise ändern" on a vehicle without
 ' prices; the page's start procedures (prices of the price history, notes merged).
 Imports System.Data.SqlClient
@@ -26,7 +26,7 @@ Public Class FahrzeugeTests
             Maske.UC_Flexi.SetFocusonID(ID)
             Assert.Equal({"M-AB 1", "Unimog", "20,00", "30,00"}, {Eingabe(Maske.UC_Kennzeichen).Text, Eingabe(Maske.UC_Fahrzeugbeschreibung).Text, Eingabe(Maske.UC_Preis).Text, Eingabe(Maske.UC_Extern).Text})
 
-            ' a new Kennzeichen: the page asks, the recorded work follows, MainPage_FahrzeugeUndGeraete.9's SQL_SaveOrUpdate saves
+            ' a new Kennzeichen: the page asks, the recorded work follows, MainPage_FahrzeugeUndGeraete.Datenbank's SQL_SaveOrUpdate saves
             Eingabe(Maske.UC_Kennzeichen).Text = "M-XY 9"
             Eingabe(Maske.UC_Hersteller).Text = "Mercedes"
             Meldungen.Clear()
