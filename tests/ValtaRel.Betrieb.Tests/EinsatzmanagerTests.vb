@@ -27,7 +27,7 @@ Public Class EinsatzmanagerTests
         Dim e2 = Zeile("dbo.tblTeleEinsatz", "ClientID", c, "Year", lngActYear, "Von", #2/3/2026 8:00:00 AM#)
         Dim p = Zeile("dbo.tblTeleGPS", "TeleEinsatzID", e2, "Zeitstempel", #2/3/2026 8:30:00 AM#)
         Zeile("dbo.tblTeleEinsatzZeit", "TeleEinsatzID", e2, "VonTeleGPSID", g(0), "BisTeleGPSID", p, "Distanz", 1.0, "Standzeit", 0)
-        Dim Defekt = Abfrage(Anweisung("MainPage_Einsatzmanager.4.xaml.vb", "SET NOCOUNT ON;", lngActYear))
+        Dim Defekt = Abfrage(Anweisung("MainPage_Einsatzmanager.Telematik.xaml.vb", "SET NOCOUNT ON;", lngActYear))
         Assert.Equal({e2}, Defekt.Rows.Cast(Of DataRow).Select(Function(x) CLng(x("TeleEinsatzID"))).ToArray())
     End Sub
 
@@ -47,7 +47,7 @@ Public Class EinsatzmanagerTests
     Public Sub Einsatzstatus_in_die_Statustabelle()
         Dim e = Zeile("dbo.tblTeleEinsatz", "ClientID", NeuerMandant(), "Year", lngActYear)
         Zeile("dbo.tblMedes_CynerenEinsatzmanager", "EinsatzNr", e, "Einsatzstatus", "offen")
-        Abfrage(Anweisung("MainPage_Einsatzmanager.8.xaml.vb", "UPDATE tblMedes_CynerenEinsatzmanager"), "@Einsatzstatus", "geprüft", "@EinsatzNr", e)
+        Abfrage(Anweisung("MainPage_Einsatzmanager.Einsatzstatus.xaml.vb", "UPDATE tblMedes_CynerenEinsatzmanager"), "@Einsatzstatus", "geprüft", "@EinsatzNr", e)
         Assert.Equal("geprüft", Wert("SELECT Einsatzstatus FROM dbo.tblMedes_CynerenEinsatzmanager WHERE EinsatzNr = @e", "@e", e))
     End Sub
 
@@ -57,7 +57,7 @@ Public Class EinsatzmanagerTests
         Zeile("dbo.[tbl Personaldaten]", "Pers Nr", "P" & c, "ClientID", c, "Year", lngActYear, "Name", "Fahrer" & c, "Vorname", "Max")
         Zeile("dbo.tblPersonaldetails", "Pers Nr", "P" & c, "ClientID", c, "Year", lngActYear, "RessourceNr", c)
         Dim e = Zeile("dbo.tblTeleEinsatz", "ClientID", c, "Year", lngActYear, "Personal", "Fahrer" & c & ", Max (" & c & ")")
-        For Each s In {Anweisung("MainPage_Einsatzmanager.9.xaml.vb", "SELECT p.PersNr"), Anweisung("MainPage_Schadenmanager.xaml.vb", "SELECT vw_Personaldaten.PersNr")}
+        For Each s In {Anweisung("MainPage_Einsatzmanager.Auftrag.xaml.vb", "SELECT p.PersNr"), Anweisung("MainPage_Schadenmanager.xaml.vb", "SELECT vw_Personaldaten.PersNr")}
             Assert.Equal("P" & c, Wert(s, "@TeleEinsatzID", e))
         Next
     End Sub

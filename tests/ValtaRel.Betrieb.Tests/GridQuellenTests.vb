@@ -37,7 +37,7 @@ Public Class GridQuellenTests
             Zeile("dbo.tblTeleEinsatzStatusTypStatic", "TeleEinsatzStatusTypID", c, "EinsatzStatusTyp", "Unbestätigt")
             Einsatz = Zeile("dbo.tblTeleEinsatz", "ClientID", c, "Year", lngActYear, "Personal", "Muster, Max", "TeleEinsatzStatusTypID", c)
             Zeile("dbo.tblTeleEinsatz", "ClientID", c, "Year", lngActYear, "Personal", "Muster, Max")
-            Dim IDs = Abfrage(Anweisung("MainPage_Einsatzmanager.2.xaml.vb", "SELECT vw_TeleEinsatzDaten.TeleEinsatzID"), "@UserID", u, "@Typ", "Unbestätigt")
+            Dim IDs = Abfrage(Anweisung("MainPage_Einsatzmanager.Schaeden.xaml.vb", "SELECT vw_TeleEinsatzDaten.TeleEinsatzID"), "@UserID", u, "@Typ", "Unbestätigt")
             Quelle = Replace(Quelle, "=@EinsatzID", " IN (" & String.Join(",", IDs.AsEnumerable().Select(Function(r) r(0))) & ")")
         End If
         Dim dt = Abfrage(Quelle)
