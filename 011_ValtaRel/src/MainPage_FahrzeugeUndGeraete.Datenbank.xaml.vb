@@ -166,8 +166,8 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
 #Region "AutoHochzählen"
     Private Async Sub btnAutoHochzählen_Click(sender As Object, e As RoutedEventArgs)
 
-        Dim X = Await ShowMessageBox(Mod_Funktionen.CurrentWindow, "Telematik-Nr. hochzählen", "Soll die Telematik-Nr. automatisch hochgezählt werden?", "Ja", "Nein")
-        Dim _autoHochzählen = X = True
+        Dim boolAnswer = Await ShowMessageBox(Mod_Funktionen.CurrentWindow, "Telematik-Nr. hochzählen", "Soll die Telematik-Nr. automatisch hochgezählt werden?", "Ja", "Nein")
+        Dim _autoHochzählen = boolAnswer = True
 
         If _autoHochzählen Then
             Dim nextID As Long = Nothing

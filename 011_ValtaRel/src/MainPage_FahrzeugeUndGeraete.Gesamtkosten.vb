@@ -20,15 +20,15 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
     Private Async Function GetGesamtkosten(Kennzeichen As String, SQLConn As SqlConnection) As Task(Of Double)
         ' Doubling single quotes keeps a plate containing ' inside the SQL literal; Nz turns a
         ' SUM over no rows into "0".
-        Dim a1 As String = cyneren.base.Functions.Nz(cyneren.base.SQL.GetSingleStringFromSQL($"SELECT SUM(personaleuro) from vw_Fahrzeugreparaturen
+        Dim strPersonalkosten As String = cyneren.base.Functions.Nz(cyneren.base.SQL.GetSingleStringFromSQL($"SELECT SUM(personaleuro) from vw_Fahrzeugreparaturen
             WHERE Kennzeichen='{Replace(Kennzeichen, "'", "''")}' AND " &
                         $"ClientID={lngActClientID} AND [Year]= {lngActYear}" & "", SQLConn, 0), "0")
 
-        Dim a2 As String = cyneren.base.Functions.Nz(cyneren.base.SQL.GetSingleStringFromSQL($"select SUM(Brutto) from vw_FahrzeugreparaturenZusatz
+        Dim strZusatzkosten As String = cyneren.base.Functions.Nz(cyneren.base.SQL.GetSingleStringFromSQL($"select SUM(Brutto) from vw_FahrzeugreparaturenZusatz
             WHERE Kennzeichen='{Replace(Kennzeichen, "'", "''")}' and " &
             $"ClientID={lngActClientID} AND [Year]= {lngActYear}" & "", SQLConn, 0), "0")
 
-        Return CDbl(a1) + CDbl(a2)
+        Return CDbl(strPersonalkosten) + CDbl(strZusatzkosten)
     End Function
     ''' <summary>
     ''' Same total for lngActYear - 1, but here the extras are summed from the euro column instead
@@ -36,14 +36,14 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
     ''' </summary>
     Private Async Function GetGesamtkostenVorjahr(Kennzeichen As String, SQLConn As SqlConnection) As Task(Of Double)
         Try
-            Dim a1 As String = cyneren.base.Functions.Nz(cyneren.base.SQL.GetSingleStringFromSQL($"SELECT SUM(personaleuro) from vw_Fahrzeugreparaturen
+            Dim strPersonalkosten As String = cyneren.base.Functions.Nz(cyneren.base.SQL.GetSingleStringFromSQL($"SELECT SUM(personaleuro) from vw_Fahrzeugreparaturen
             WHERE Kennzeichen='{Replace(Kennzeichen, "'", "''")}' AND " &
                             $"ClientID={lngActClientID} AND [Year]= {lngActYear - 1}" & "", SQLConn, 0), "0")
 
-            Dim a2 As String = cyneren.base.Functions.Nz(cyneren.base.SQL.GetSingleStringFromSQL($"select SUM(euro) from vw_FahrzeugreparaturenZusatz
+            Dim strZusatzkosten As String = cyneren.base.Functions.Nz(cyneren.base.SQL.GetSingleStringFromSQL($"select SUM(euro) from vw_FahrzeugreparaturenZusatz
             WHERE Kennzeichen='{Replace(Kennzeichen, "'", "''")}' and " &
                 $"ClientID={lngActClientID} AND [Year]= {lngActYear - 1}" & "", SQLConn, 0), "0")
-            Return CDbl(a1) + CDbl(a2)
+            Return CDbl(strPersonalkosten) + CDbl(strZusatzkosten)
         Catch : End Try
         Return 0
     End Function

@@ -352,8 +352,8 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
                     ' Residual value as a share of the purchase price. A price of 30,000 with
                     ' 7,500 left gives 25. CLng rounds halves to even, so 12.5 becomes 12. SPreis
                     ' is non-zero here because of the check above.
-                    Dim abs As Long = CLng((Restwert * 100) / SPreis)
-                    TeBloPercent.Text = abs & "%"
+                    Dim lngRestwertProzent As Long = CLng((Restwert * 100) / SPreis)
+                    TeBloPercent.Text = lngRestwertProzent & "%"
                 Catch ex As Exception
                     ' Shown when the share cannot be converted to a Long.
                     TeBloPercent.Text = "? %"
