@@ -23,7 +23,7 @@ Partial Public Class MainPage_Prueftermine
 		SP_Elements_Std.Children.Clear()
 
 		' -1 means no branch was chosen and is sent as NULL for @BetriebsID.
-		Dim strBetriebsID As Long = -1
+		Dim lngBetriebsID As Long = -1
 
 		Try
 
@@ -38,7 +38,7 @@ Partial Public Class MainPage_Prueftermine
 					For i As Integer = 0 To DDB_BetriebszweigService.Items.Count - 1
 
 						If DDB_BetriebszweigService.Items(i).ischecked Then
-							strBetriebsID = Split(CStr(DDB_BetriebszweigService.Items(i).tag), "|")(1)
+							lngBetriebsID = Split(CStr(DDB_BetriebszweigService.Items(i).tag), "|")(1)
 						End If
 
 					Next i
@@ -62,10 +62,10 @@ Partial Public Class MainPage_Prueftermine
 				Using cmd
 					cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
 
-					If strBetriebsID = -1 Then
+					If lngBetriebsID = -1 Then
 						cmd.Parameters.AddWithValue("@BetriebsID", DBNull.Value)
 					Else
-						cmd.Parameters.AddWithValue("@BetriebsID", strBetriebsID)
+						cmd.Parameters.AddWithValue("@BetriebsID", lngBetriebsID)
 					End If
 
 					Using readerMaint As SqlDataReader = Await cmd.ExecuteReaderAsync()
