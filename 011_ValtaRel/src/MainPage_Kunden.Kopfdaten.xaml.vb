@@ -24,8 +24,8 @@ Partial Public Class MainPage_Kunden
                 lngDeletedIds.Add(MainPagePropertys.DGFlexi.SelectedItems(i).row(MainPagePropertys.strTableIDField))
             Next
             UC_isDeleted.Content.children(0).text = "1"
-            Dim strResult As Long = Await SaveWithoutLockScreen()
-            If (strResult > 0) Then
+            Dim lngResult As Long = Await SaveWithoutLockScreen()
+            If (lngResult > 0) Then
                 Mod_Funktionen.ShowStatusInfo("Selektierte Datensätze wurden deaktiviert", "Green", 1, False)
             Else
                 Mod_Funktionen.ShowStatusInfo("Selektierte Datensätze wurden nicht deaktiviert", "Red", 1, False)
@@ -33,7 +33,7 @@ Partial Public Class MainPage_Kunden
 
             ' Deactivated IDs are taken off the Merkliste, and the Merkliste view is reloaded
             ' after each removal. This runs only when the save succeeded.
-            If strResult <= 0 Then Exit Sub
+            If lngResult <= 0 Then Exit Sub
             For i = 0 To lngDeletedIds.Count - 1
                 If MainPagePropertys.lstMerkliste.Contains(lngDeletedIds.Item(i)) = True Then
                     MainPagePropertys.lstMerkliste.Remove(lngDeletedIds.Item(i))
@@ -54,8 +54,8 @@ Partial Public Class MainPage_Kunden
             UC_isDeleted.Content.children(0).text = "0"
             ' The restored record is assigned to the active client, whatever client it had before.
             UC_ClientID.Content.children(0).text = lngActClientID
-            Dim strResult As Long = Await SaveWithoutLockScreen()
-            If (strResult > 0) Then
+            Dim lngResult As Long = Await SaveWithoutLockScreen()
+            If (lngResult > 0) Then
                 Mod_Funktionen.ShowStatusInfo("Selektierte Datensätze wurden aktiviert", "Green", 1, False)
             Else
                 Mod_Funktionen.ShowStatusInfo("Selektierte Datensätze wurden nicht aktiviert", "Red", 1, False)
