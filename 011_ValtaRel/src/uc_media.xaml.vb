@@ -438,10 +438,10 @@ Public Class UC_Media
                 ' folder leaves the title unchanged.
                 If Left(strActModul, 9) = "Kataster-" Then
                     Try
-                        Dim s6 As String() = Split(strPfad, "\")
-                        Dim l6 As Long = s6.Length
-                        Dim lngImage As String = s6(l6 - 2)
-                        strBeschreibung = strBeschreibung & " [" & CLng(lngImage) & "]"
+                        Dim arrPfadTeile As String() = Split(strPfad, "\")
+                        Dim lngTeile As Long = arrPfadTeile.Length
+                        Dim strGeneration As String = arrPfadTeile(lngTeile - 2)
+                        strBeschreibung = strBeschreibung & " [" & CLng(strGeneration) & "]"
                     Catch ex As Exception
 
                     End Try
@@ -723,12 +723,12 @@ Public Class UC_Media
 
                 If Left(strActModul, 9) = "Kataster-" Then
                     Try
-                        Dim s6 As String() = Split(strPfad, "\")
-                        Dim l6 As Long = s6.Length
-                        Dim lngImage As String = s6(l6 - 2)
-                        tbInfo.Text = tbInfo.Text & " [" & CLng(lngImage) & "]"
+                        Dim arrPfadTeile As String() = Split(strPfad, "\")
+                        Dim lngTeile As Long = arrPfadTeile.Length
+                        Dim strGeneration As String = arrPfadTeile(lngTeile - 2)
+                        tbInfo.Text = tbInfo.Text & " [" & CLng(strGeneration) & "]"
 
-                        tbInfo.ToolTip = (strBeschreibung & " (Generation " & CLng(lngImage) & ")")
+                        tbInfo.ToolTip = (strBeschreibung & " (Generation " & CLng(strGeneration) & ")")
                     Catch ex As Exception
 
                     End Try
@@ -1426,10 +1426,10 @@ Public Class UC_Media
                     Dim strDaten As String = Split(stp.Tag, "|")(5).ToLower & strEndung.ToLower
 
                     If Left(strActModul, 9) = "Kataster-" Then
-                        Dim s6 As String() = Split(stp.Tag, "|")(0).Split("\")
-                        Dim l6 As Long = s6.Length
-                        Dim lngImage As String = s6(l6 - 2)
-                        strDaten = strDaten & " [" & CLng(lngImage) & "]"
+                        Dim arrPfadTeile As String() = Split(stp.Tag, "|")(0).Split("\")
+                        Dim lngTeile As Long = arrPfadTeile.Length
+                        Dim strGeneration As String = arrPfadTeile(lngTeile - 2)
+                        strDaten = strDaten & " [" & CLng(strGeneration) & "]"
                     End If
 
                     If InStr(strDaten, TBSearch.Text.ToLower) > 0 Then
@@ -1447,10 +1447,10 @@ Public Class UC_Media
                     Dim strDaten As String = Split(uc.Tag, "|")(5).ToLower & strEndung.ToLower
 
                     If Left(strActModul, 9) = "Kataster-" Then
-                        Dim s6 As String() = Split(uc.Tag, "|")(0).Split("\")
-                        Dim l6 As Long = s6.Length
-                        Dim lngImage As String = s6(l6 - 2)
-                        strDaten = strDaten & " [" & CLng(lngImage) & "]"
+                        Dim arrPfadTeile As String() = Split(uc.Tag, "|")(0).Split("\")
+                        Dim lngTeile As Long = arrPfadTeile.Length
+                        Dim strGeneration As String = arrPfadTeile(lngTeile - 2)
+                        strDaten = strDaten & " [" & CLng(strGeneration) & "]"
                     End If
 
                     If InStr(strDaten, TBSearch.Text.ToLower) > 0 Then
