@@ -46,9 +46,9 @@ Module Mod_PWC
         Dim strOrt As String = Nothing
         Dim strPersonenKennung As String = Nothing
         Dim strProbNr As String = Nothing
-        Dim strDesKenn As String = Nothing
+        Dim strDownloadPfad As String = Nothing
         Dim strArchivTarget As String = Nothing
-        Dim strTestTarget As String = Nothing
+        Dim strArchivDatei As String = Nothing
 
         Dim dtDatum As Date
         Dim dtUhrzeitVon As Date
@@ -66,9 +66,9 @@ Module Mod_PWC
                 Await ShowMessageBox(CurrentWindow, "PWC-Downloadpfad fehlt", "Der PWC-Downloadpfad wurde nicht gefunden." & vbNewLine & "Dieser kann über Einstellungen -> Administration hinterlegt werden.")
                 Exit Sub
             Else
-                strDesKenn = strPWCDownloadPath(0)
-                If Not IO.Directory.Exists(strDesKenn) Then
-                    Await ShowMessageBox(CurrentWindow, "PWC-Downloadpfad nicht gefunden", "Der PWC-Downloadpfad (" & strDesKenn & ") wurde nicht gefunden." & vbNewLine & "Dieser kann über Einstellungen -> Administration hinterlegt werden.")
+                strDownloadPfad = strPWCDownloadPath(0)
+                If Not IO.Directory.Exists(strDownloadPfad) Then
+                    Await ShowMessageBox(CurrentWindow, "PWC-Downloadpfad nicht gefunden", "Der PWC-Downloadpfad (" & strDownloadPfad & ") wurde nicht gefunden." & vbNewLine & "Dieser kann über Einstellungen -> Administration hinterlegt werden.")
                     Exit Sub
                 End If
             End If
@@ -92,7 +92,7 @@ Module Mod_PWC
         ' /MOV deletes each file from the download folder once robocopy has copied it, and /XO
         ' skips source files older than the copy already here. /E also copies subfolders, but only
         ' top-level files are read below.
-        RobocopyTransfer(strDesKenn, strActPWCPath, " *.pwc /E /XO /MOV")
+        RobocopyTransfer(strDownloadPfad, strActPWCPath, " *.pwc /E /XO /MOV")
 
         Dim arrFiles() As String = System.IO.Directory.GetFiles(strActPWCPath, "*.pwc", System.IO.SearchOption.TopDirectoryOnly)
 
@@ -126,10 +126,10 @@ Module Mod_PWC
                         '1.)
                         ' Jahr  Monat  Tag
                         ' 2023  03    10
-                        Dim strTest As String = arrSplit(i).Replace("-", "")
-                        Dim strDatumJahr As String = Left(strTest, 4)
-                        Dim strDatumMonat As String = Mid(strTest, 5, 2)
-                        Dim strDatumTag As String = Right(strTest, 2)
+                        Dim strDatumZiffern As String = arrSplit(i).Replace("-", "")
+                        Dim strDatumJahr As String = Left(strDatumZiffern, 4)
+                        Dim strDatumMonat As String = Mid(strDatumZiffern, 5, 2)
+                        Dim strDatumTag As String = Right(strDatumZiffern, 2)
 
                         If Not Date.TryParseExact($"{strDatumTag}.{strDatumMonat}.{strDatumJahr}", "dd.MM.yyyy", CultureInfo.InvariantCulture, DateTimeStyles.None, dtDatum) Then boolUngueltig = True
 
@@ -204,14 +204,14 @@ Module Mod_PWC
                 System.IO.Directory.CreateDirectory(strArchivTarget)
             End If
 
-            strTestTarget = System.IO.Path.Combine(strArchivTarget, strDatei)
+            strArchivDatei = System.IO.Path.Combine(strArchivTarget, strDatei)
 
             ' The copy overwrites an archived file with the same name. The source is deleted only
             ' once the archive copy exists, so a failed copy leaves the file to be read again on
             ' the next run.
-            System.IO.File.Copy(strDateipfad, strTestTarget, True)
+            System.IO.File.Copy(strDateipfad, strArchivDatei, True)
 
-            If System.IO.File.Exists(strTestTarget) Then
+            If System.IO.File.Exists(strArchivDatei) Then
                 System.IO.File.Delete(strDateipfad)
             End If
         Next
