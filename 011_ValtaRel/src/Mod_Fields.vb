@@ -331,7 +331,6 @@ Module Mod_Fields
         End If
 
         'has been done in order to get an enhanced performance for table “jump to functions” provided it already has enough records
-        'V2-1884
         Dim openFrom As Integer = strBaseQuery.IndexOf("select", StringComparison.OrdinalIgnoreCase)
         If openFrom >= 0 Then
             Dim insertAt As Integer = openFrom + 6

@@ -439,7 +439,6 @@ Public Class UC_TextblockTitle
                         SQL.ExecuteSQLString(strSQL, sqlConnectionEndcheck, 0, Nothing)
                     End Using
 
-                    '#0031
                     Dim myFlexi As UC_Flexi = DicMainPages(lngActDBObjectID).getUC_Flexi()
                     Dim myGrid As DataGrid = myFlexi.GetDGMain
                     ' Reads the current record's ID from the first column before the rebuild, so
