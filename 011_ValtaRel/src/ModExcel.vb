@@ -1322,14 +1322,14 @@ Module ModExcel
                                 ' cells get white. A value that cannot be converted to a
                                 ' SolidColorBrush throws, and the cell keeps its text.
                                 Dim myCell = activeSheet.Cells(ii, LastCol1)
-                                Dim i2 As SolidColorBrush
+                                Dim brZellFarbe As SolidColorBrush
                                 If Len(myCell.value) = 0 Then
-                                    i2 = clsThememanager.White
+                                    brZellFarbe = clsThememanager.White
                                 Else
-                                    i2 = New System.Windows.Media.BrushConverter().ConvertFromString(myCell.value)
+                                    brZellFarbe = New System.Windows.Media.BrushConverter().ConvertFromString(myCell.value)
                                 End If
                                 myCell.Font.Bold = True
-                                myCell.Font.Color = RGB(i2.Color.R, i2.Color.G, i2.Color.B)
+                                myCell.Font.Color = RGB(brZellFarbe.Color.R, brZellFarbe.Color.G, brZellFarbe.Color.B)
                                 myCell.HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlCenter
                                 myCell.Font.Name = "Wingdings"
                                 myCell.value = "l"

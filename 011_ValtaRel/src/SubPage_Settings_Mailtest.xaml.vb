@@ -111,7 +111,7 @@ Public Class SubPage_Settings_Mailtest
                             End Using
                         End Using
 
-                        Dim UC_TestElement As New UC_ElementAssigned With {
+                        Dim UC_Absender As New UC_ElementAssigned With {
                         .UC_Title = MailBez,
                         .UC_SubTitle = MailAbsenderAdresse,
                         .Margin = New Thickness(0, 2.5, 0, 2.5),
@@ -120,7 +120,7 @@ Public Class SubPage_Settings_Mailtest
                         .UC_ShowMouseOverEffect = True,
                         .UC_IsBorderVisibility = Visibility.Collapsed}
 
-                        Dim DDB As ItemsControl = UC_TestElement.ObjDDB
+                        Dim DDB As ItemsControl = UC_Absender.ObjDDB
 
                         '--> MenuItems erzeugen:
 
@@ -169,19 +169,19 @@ Public Class SubPage_Settings_Mailtest
 
                         ' The element carries the same list as its menu items, so MI_Edit_Click
                         ' can read sender.tag whichever of them raised the event.
-                        UC_TestElement.Tag = SendoutTag
+                        UC_Absender.Tag = SendoutTag
 
                         AddHandler MI_Edit.Click, AddressOf MI_Edit_Click
                         ' Releasing the mouse anywhere on the element opens it for editing, like
                         ' the Edit menu item.
-                        AddHandler UC_TestElement.MouseUp, AddressOf MI_Edit_Click
+                        AddHandler UC_Absender.MouseUp, AddressOf MI_Edit_Click
 
                         AddHandler MI_Delete.Click, AddressOf MI_Delete_Click
 
                         AddHandler MI_TestMail.Click, AddressOf MI_TestMail_Click
 
                         'UC dem Stackpanel hinzufügen und Zähler erhöhen
-                        SP_Elements.Children.Add(UC_TestElement)
+                        SP_Elements.Children.Add(UC_Absender)
                         ielements += 1
                     Loop
                 End Using

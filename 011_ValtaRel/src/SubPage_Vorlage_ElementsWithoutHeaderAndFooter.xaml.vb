@@ -78,11 +78,11 @@ Public Class SubPage_Vorlage_ElementsWithoutHeaderAndFooter
         End If
     End Sub
     Private Function CheckDublette()
-        Dim strSqlTester As String = "SELECT tblBetriebszweige.NameVorname
+        Dim strSQLDublette As String = "SELECT tblBetriebszweige.NameVorname
         FROM tblBetriebszweige
         WHERE (((tblBetriebszweige.ClientID)=@ClientID) AND ((tblBetriebszweige.NameVorname)=@Betriebszweig))"
         Using myConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
-            Using myCMD = New SqlClient.SqlCommand(strSqlTester, myConn)
+            Using myCMD = New SqlClient.SqlCommand(strSQLDublette, myConn)
                 myCMD.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 Using myReader = myCMD.ExecuteReader()
                     If myReader.HasRows Then
