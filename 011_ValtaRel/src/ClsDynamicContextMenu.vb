@@ -452,32 +452,32 @@ Public Class ClsDynamicContextMenu
                 strSQLString = strSQLString & " FROM tblGISShellParameter"
                 strSQLString = strSQLString & " WHERE (((tblGISShellParameter.Parameter)='GalriTix_Open') AND ((tblGISShellParameter.ClientID)=" & lngActClientID & ") AND ((tblGISShellParameter.[User])='" & strUserSQL & "'))"
 
-                Dim cmd11 As SqlCommand
-                cmd11 = New SqlCommand(strSQLString, conn)
+                Dim cmdShellOffen As SqlCommand
+                cmdShellOffen = New SqlCommand(strSQLString, conn)
 
-                Dim rdr11 As SqlDataReader
-                rdr11 = cmd11.ExecuteReader()
+                Dim rdrShellOffen As SqlDataReader
+                rdrShellOffen = cmdShellOffen.ExecuteReader()
 
                 ' One tblGISShellParameter row per client and user with "GalriTix_Open" marks
                 ' the viewer as registered open.
-                If rdr11.HasRows Then
+                If rdrShellOffen.HasRows Then
                     boolOpenedShell = True
                 Else
                     boolOpenedShell = False
                 End If
-                rdr11.Close()
+                rdrShellOffen.Close()
             End Using
 
             If boolOpenedShell Then
                 Dim strProzess As String = "GalriTix.exe"
-                Dim IfNoVar As String = "."
+                Dim strComputer As String = "."
                 Dim bIsProcessID As Boolean
                 Dim bRetVal As Boolean
 
                 ' Queries WMI on the local machine ("."). bIsProcessID is never set, so the
                 ' process is looked up by name, and any running GalriTix.exe counts regardless
                 ' of which user started it.
-                If GetObject("winmgmts:{impersonationLevel=impersonate}!\\" & IfNoVar & "\root\cimv2").ExecQuery("SELECT * FROM Win32_Process  WHERE " & IIf(bIsProcessID = False, "Name", "ProcessID") & " = '" & strProzess & "'").count > 0 Then
+                If GetObject("winmgmts:{impersonationLevel=impersonate}!\\" & strComputer & "\root\cimv2").ExecQuery("SELECT * FROM Win32_Process  WHERE " & IIf(bIsProcessID = False, "Name", "ProcessID") & " = '" & strProzess & "'").count > 0 Then
                     bRetVal = True
                 Else
                     bRetVal = False
