@@ -29,8 +29,7 @@ Public Class StringToBrushConverter
             Try
                 Select Case colorCode.First()
                     Case "#"c
-                        Dim convertFromString = New BrushConverter().ConvertFrom(colorCode)
-                        Return convertFromString
+                        Return New BrushConverter().ConvertFrom(colorCode)
                     Case Else
                         Return DependencyProperty.UnsetValue
                 End Select

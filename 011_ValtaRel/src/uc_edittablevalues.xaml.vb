@@ -525,8 +525,7 @@ Public Class UC_EditTableValues
                 presenter = FindVisualChild(Of DataGridCellsPresenter)(row)
             End If
 
-            Dim cell = DirectCast(presenter.ItemContainerGenerator.ContainerFromIndex(column), DataGridCell)
-            Return cell
+            Return DirectCast(presenter.ItemContainerGenerator.ContainerFromIndex(column), DataGridCell)
         End If
         Return Nothing
     End Function
