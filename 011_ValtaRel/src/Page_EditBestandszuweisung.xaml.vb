@@ -149,7 +149,7 @@ Public Class Page_EditBestandszuweisung
                               5, True, True, Nothing, -1)
                 ' Both IDs pass through CLng, so only integers go into the SQL text. The ClientID
                 ' condition limits the delete to the current client's rows.
-                SQL.ExecuteSQLString("DELETE FROM tblBauwerke WHERE BauwID=" & CLng(sender.tag(0)) & " AND ClientID=" & CLng(lngActClientID) & "", connection, 0, Nothing)
+                SQL.ExecuteSQLString("DELETE FROM tblBauwerke WHERE BauwID=" & CLng(sender.tag(0)) & " AND ClientID=" & lngActClientID & "", connection, 0, Nothing)
             End Using
 
             ' The reload also clears the search box, so the list is shown unfiltered again.

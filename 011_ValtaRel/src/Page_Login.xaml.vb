@@ -794,7 +794,7 @@ Public Class Page_Login
 
         System.Threading.Thread.Sleep(500)
         'Wenn Backupname .bak.dinob, dann entschlüsseln und raus damit
-        If CStr(Right(strCopiedFile, 10)) = ".bak.dinob" Then
+        If Right(strCopiedFile, 10) = ".bak.dinob" Then
             clsCrypt.AES_Decrypt(strCopiedFile)
             strCopiedFile = Replace(strCopiedFile, ".bak.dinob", ".bak")
         End If
