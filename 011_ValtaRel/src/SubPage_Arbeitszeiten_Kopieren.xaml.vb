@@ -22,7 +22,7 @@ Public Class SubPage_Arbeitszeiten_Kopieren
         ' are cleared here.
         strActOpenArgs = ""
         ' Object ID 121 selects working time; any other ID is treated as framework working time.
-        If lngActDBObjectID = 121 Then
+        If lngActDBObjectID = eObjectIDs.Arbeitszeiten Then
             strTitle = "Arbeitszeit"
         Else
             strTitle = "Rahmenarbeitszeit"
@@ -135,7 +135,7 @@ Public Class SubPage_Arbeitszeiten_Kopieren
                     Dim tableName As String
                     Dim proc As String
                     ' Both branches use the same table type; only the procedure differs.
-                    If lngActDBObjectID = 121 Then
+                    If lngActDBObjectID = eObjectIDs.Arbeitszeiten Then
                         tableName = "tblt_AZ_PersNr"
                         proc = "AZ_copyArbTypPers"
                     Else
