@@ -807,11 +807,11 @@ Public Class UC_Media
     ''' Reads the whole file into memory first, so no handle stays open on it. On any error the
     ''' function reaches its end and returns Nothing.
     ''' </summary>
-    Public Function SafeImageFromFile2(strActBackendPath As String) As BitmapImage
+    Public Function SafeImageFromFile2(path As String) As BitmapImage
         Dim bi As BitmapImage = Nothing
         Try
             ' Dateiinhalt direkt in den Speicher laden
-            Dim imageBytes As Byte() = File.ReadAllBytes(strActBackendPath)
+            Dim imageBytes As Byte() = File.ReadAllBytes(path)
 
             ' MemoryStream erstellen und die Daten hineinschreiben
             Using ms As New MemoryStream(imageBytes)
