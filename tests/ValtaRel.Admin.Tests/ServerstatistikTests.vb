@@ -54,7 +54,7 @@ Public Class ServerstatistikTests
             For Each v In {"3.9.5|anna", "3.10.2|bernd", "3.10.2|carl"}
                 Lies(conn, "INSERT INTO tblFieldValue (FieldValue, secondFieldValue, [Group]) VALUES (@p0, 'x', @p1)", v.Split("|"c)(0), "ClientYearQueryVersion_" & v.Split("|"c)(1))
             Next
-            Dim Versionen = Lies(conn, Anweisung("Page_MainSettings.xaml.vb", "STRING_AGG("))
+            Dim Versionen = Lies(conn, Anweisung("MainPage_MainSettings.Optionen.xaml.vb", "STRING_AGG("))
             Assert.Equal({"3.10.2", "3.9.5"}, Versionen.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("FieldValue"))))
             Assert.Equal({"bernd", "carl"}, CStr(Versionen.Rows(0)("Users")).Split({", "}, StringSplitOptions.None).OrderBy(Function(x) x))
 

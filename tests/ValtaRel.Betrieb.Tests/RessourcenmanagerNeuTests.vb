@@ -88,7 +88,7 @@ Public Class RessourcenmanagerNeuTests
 
     <Fact>
     Public Sub Neuer_Auftrag_Weiter_fuehrt_auf_den_Auftrag_Reiter()
-        ' opened for a new order (Page_Ressourcenmanager): Weiter on Grunddaten skips Vergabe and opens Auftrag (2)
+        ' opened for a new order (MainPage_Ressourcenmanager.Seite): Weiter on Grunddaten skips Vergabe and opens Auftrag (2)
         Dim s As New SubPage_Ressourcenmanager_Neu
         Innen(s.UC_Date).SelectedDate = #3/5/2026#
         Innen(s.cb_Empfänger).Items.Add("12") : Innen(s.cb_Empfänger).SelectedIndex = 0

@@ -525,7 +525,7 @@ Partial Public Class MainPage_Aufmassübersicht
     Friend brdDeletePanel As Object
 End Class
 
-' MainPage_Kataster: only its register's short name (Page_Kataster.xaml.vb) for CreateFlexiEinträge
+' MainPage_Kataster: only its register's short name (MainPage_Kataster.Seite.xaml.vb) for CreateFlexiEinträge
 Partial Public Class MainPage_Kataster
     Inherits Page
     Public strActKatasterShortName As String

@@ -31,7 +31,7 @@ Public Class UnfalldokumentationTests
         Assert.Empty(lstMessages)
     End Sub
 
-    ''' <summary>The Delete key on the grid (Page_Flexi's DGMain_PreviewKeyDown calls the open page's DeleteFlexiRow, as
+    ''' <summary>The Delete key on the grid (UC_Flexi.Zugriffe's DGMain_PreviewKeyDown calls the open page's DeleteFlexiRow, as
     ''' here) deletes nothing: the order and the note of its number stay; the order leaves the watch list.</summary>
     <Fact>
     Public Sub Entf_laesst_Auftrag_und_Notiz()
