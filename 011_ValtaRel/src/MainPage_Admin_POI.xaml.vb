@@ -239,7 +239,7 @@ Public Class MainPage_Admin_POI
 #Region "Help Button"
 
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        Call MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        Call MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
     End Sub
 
     Private Sub DDB_Help_Click(sender As Object, e As RoutedEventArgs)

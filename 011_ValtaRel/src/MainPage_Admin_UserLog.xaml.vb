@@ -75,7 +75,7 @@ Public Class MainPage_Admin_UserLog
     End Sub
 
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        MakeFunction(87, CStr(MainPagePropertys.lngDBObjectID))
+        MakeFunction(Function_Enum.FU_OwnNote, CStr(MainPagePropertys.lngDBObjectID))
     End Sub
 
     Private Sub DDB_Help_Click(sender As Object, e As RoutedEventArgs)

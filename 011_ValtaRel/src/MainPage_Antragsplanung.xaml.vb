@@ -78,7 +78,7 @@ Public Class MainPage_Antragsplanung
     '---------------------------------------------------------------------------------------------------------------------------
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
         ' lngDBObjectID from this page's properties ties the opened notes to this page.
-        Call MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        Call MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
     End Sub
     '---------------------------------------------------------------------------------------------------------------------------
     ' DDB_Help_Click

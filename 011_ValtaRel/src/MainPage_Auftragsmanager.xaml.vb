@@ -1171,7 +1171,7 @@ Public Class MainPage_Auftragsmanager
         Next
     End Sub
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
     End Sub
     Public Sub SaveStatusMassenaenderung(ByVal StatusID As Integer)
         Dim lstIDs As New List(Of Long)

@@ -451,7 +451,7 @@ Partial Public Class MainPage_Dokumentenmanager
     End Sub
 
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
     End Sub
 
     Public Async Sub GoSetData(sender As Object, e As EventArgs)

@@ -35,7 +35,7 @@ Partial Public Class MainPage_Einsatzmanager
     End Sub
 
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        MakeFunction(87, lngActDBObjectID)
+        MakeFunction(Function_Enum.FU_OwnNote, lngActDBObjectID)
     End Sub
 
     Private Sub MI_Straße_Click(sender As Object, e As RoutedEventArgs)

@@ -68,7 +68,7 @@ Partial Public Class MainPage_FahrzeugeUndGeraete
     End Function
 
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        MakeFunction(87, CStr(MainPagePropertys.lngDBObjectID))
+        MakeFunction(Function_Enum.FU_OwnNote, CStr(MainPagePropertys.lngDBObjectID))
     End Sub
 
     Private Function FindPrueftermineBeforeDelete(FUGID As Long) As Boolean

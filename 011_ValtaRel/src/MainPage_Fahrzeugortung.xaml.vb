@@ -347,7 +347,7 @@ Partial Public Class MainPage_Fahrzeugortung
 #End Region
 #Region "Einstellungen und Hilfemenue"
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        Call MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        Call MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
     End Sub
 #End Region
 #Region "Tracking"

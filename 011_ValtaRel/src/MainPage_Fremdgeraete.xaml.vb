@@ -141,7 +141,7 @@ Public Class MainPage_Fremdgeraete
         Return MainPagePropertys.DGFlexi
     End Function
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
     End Sub
 
     Private Sub DDB_Help_Click(sender As Object, e As RoutedEventArgs)

@@ -44,7 +44,7 @@ Public Class MainPage_Kartenexplorer
         Return Nothing
     End Function
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
     End Sub
     Public Async Sub CopyFlexiRow()
 

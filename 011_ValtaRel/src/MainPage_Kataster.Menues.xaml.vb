@@ -177,7 +177,7 @@ Partial Public Class MainPage_Kataster
     End Sub
 
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        Mod_Funktionen.MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        Mod_Funktionen.MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
     End Sub
 
     Private Sub MI_Art_Click(sender As Object, e As RoutedEventArgs)

@@ -324,7 +324,7 @@ Partial Public Class MainPage_Kunden
 	End Function
 
 	Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-		MakeFunction(87, MainPagePropertys.lngDBObjectID)
+		MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
 	End Sub
 
 	Private Sub DDB_Help_Click(sender As Object, e As RoutedEventArgs)

@@ -4,7 +4,7 @@ Imports System.Windows.Controls
 Imports cyneren.base
 
 ''' <summary>
-''' Eigene Notizen (DBObjectID 87, opened by MakeFunction(87, DBObjectID) from each page's help menu
+''' Eigene Notizen (DBObjectID 87, opened by MakeFunction(Function_Enum.FU_OwnNote, DBObjectID) from each page's help menu
 ''' and by MI_OpenNotice of the main window). With open args only the notes of that page are shown
 ''' and new notes are written for it; without, all notes of the client.
 ''' </summary>

@@ -188,7 +188,7 @@ Public Class MainPage_PWC
     End Sub
 
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        Mod_Funktionen.MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        Mod_Funktionen.MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
     End Sub
 
     Private Sub DDB_Help_Click(sender As Object, e As RoutedEventArgs)

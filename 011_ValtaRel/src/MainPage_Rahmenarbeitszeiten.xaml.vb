@@ -46,7 +46,7 @@ Public Class MainPage_Rahmenarbeitszeiten
     End Sub
 
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        MakeFunction(87, CStr(MainPagePropertys.lngDBObjectID))
+        MakeFunction(Function_Enum.FU_OwnNote, CStr(MainPagePropertys.lngDBObjectID))
     End Sub
 
     Private Sub DDB_Help_Click(sender As Object, e As RoutedEventArgs)

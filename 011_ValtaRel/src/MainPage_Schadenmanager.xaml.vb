@@ -804,7 +804,7 @@ Public Class MainPage_Schadenmanager
     End Sub
 
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        MakeFunction(87, lngActDBObjectID)
+        MakeFunction(Function_Enum.FU_OwnNote, lngActDBObjectID)
     End Sub
 
     ''' <summary>

@@ -34,7 +34,7 @@ Public Class MainPage_Schichtplanung
     End Sub
 
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        Call MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        Call MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
     End Sub
 
     Private Sub DDB_Help_Click(sender As Object, e As RoutedEventArgs)

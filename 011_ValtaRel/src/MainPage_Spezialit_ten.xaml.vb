@@ -739,7 +739,7 @@ Public Class MainPage_Spezialitäten
 
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
 
-        MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
 
     End Sub
 

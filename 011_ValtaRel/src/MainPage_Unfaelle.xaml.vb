@@ -315,7 +315,7 @@ Public Class MainPage_Unfaelle : Inherits Page
 #Region "Help"
 
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        Mod_Funktionen.MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        Mod_Funktionen.MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
     End Sub
 
 #End Region

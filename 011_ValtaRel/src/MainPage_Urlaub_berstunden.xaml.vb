@@ -770,7 +770,7 @@ Partial Public Class MainPage_UrlaubÜberstunden
     End Sub
 
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
     End Sub
     Private Sub DDB_Help_Click(sender As Object, e As RoutedEventArgs)
         SetDDB_OwnNotes(sender)

@@ -190,7 +190,7 @@ Public Class MainPage_Vorlage
     ''' Hilfetext anzeigen
     ''' </summary>
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
-        MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
 
     End Sub
 

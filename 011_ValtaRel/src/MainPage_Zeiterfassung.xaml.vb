@@ -36,7 +36,7 @@ Public Class MainPage_Zeiterfassung
 
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs)
         ' Notes are keyed to this page's DB object ID.
-        MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
 
     End Sub
 

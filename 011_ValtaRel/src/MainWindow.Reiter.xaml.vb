@@ -153,7 +153,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub MI_OpenNotice_Click(sender As Object, e As RoutedEventArgs)
-        MakeFunction(87, "")
+        MakeFunction(Function_Enum.FU_OwnNote, "")
     End Sub
 
     Private Sub MenuItem_PreviewMouseDown(sender As Object, e As MouseButtonEventArgs)

@@ -149,7 +149,7 @@ Public Class Page_ReportFlexi
 
 #Region "Help"
     Private Sub MI_Help_Notes_Click(sender As Object, e As RoutedEventArgs) Handles MI_Help_Notes.Click
-        MakeFunction(87, MainPagePropertys.lngDBObjectID)
+        MakeFunction(Function_Enum.FU_OwnNote, MainPagePropertys.lngDBObjectID)
     End Sub
     Private Async Sub btnPageSettings_Click(sender As Object, e As RoutedEventArgs)
         Await ShowMessageBox(CurrentWindow, "Einstellungen", "Zu diesem Modul gibt es zurzeit keine Seiteneinstellungen!", "Ok", "", "", "", 0)
