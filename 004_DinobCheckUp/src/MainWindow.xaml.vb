@@ -136,9 +136,7 @@ Ende:
     Private Function GetCurrentClockSpeed() As UInteger
         Try
             Using key As RegistryKey = Registry.LocalMachine.OpenSubKey("HARDWARE\DESCRIPTION\System\CentralProcessor\0")
-                Dim i As UInteger = System.Convert.ToUInt32(key.GetValue("~MHz", 0))
-
-                Return i
+                Return System.Convert.ToUInt32(key.GetValue("~MHz", 0))
             End Using
         Catch ex As Exception
             Throw New Exception("Fehler beim Auslesen der CPU-Geschwindigkeit: " & ex.Message)
@@ -165,8 +163,8 @@ Ende:
 
 
             Await SetLoading(TeBo_Server_Result)
-            Dim cnnConnection As Boolean = CheckSQLServer()
-            Await SetResult(TeBo_Server_Result, Img_Server_Result, cnnConnection, "SQL-Server erreichbar", "SQL-Server nicht erreichbar", "Prüfen Sie den SQL-Server")
+            Dim blnServer As Boolean = CheckSQLServer()
+            Await SetResult(TeBo_Server_Result, Img_Server_Result, blnServer, "SQL-Server erreichbar", "SQL-Server nicht erreichbar", "Prüfen Sie den SQL-Server")
 
             Await SetLoading(TeBo_Password_Result)
             Dim blnPasswordIsDefault As Boolean = False
@@ -175,10 +173,10 @@ Ende:
 
             Await SetLoading(TeBo_Database_Result)
             Dim blnDatabase As Boolean = False
-            If cnnConnection = True Then blnDatabase = CheckDatabase(strActDatabase)
+            If blnServer = True Then blnDatabase = CheckDatabase(strActDatabase)
             Await SetResult(TeBo_Database_Result, Img_Database_Result, blnDatabase, "Datenbank erreichbar", "Datenbank nicht erreichbar", "Prüfen Sie die Datenbank")
 
-            If cnnConnection = True And blnDatabase = True Then
+            If blnServer = True And blnDatabase = True Then
                 Using connection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, Me.TeBo_ServerPasswort.Password, 5, True, True, Nothing, -1)
                     Me.TeBo_BerechtigungenAusDB.Text = GetValues.GetBackendPathFromTable("", connection)
                     Me.TeBo_VerfügbarkeitAusDB.Text = Me.TeBo_BerechtigungenAusDB.Text
@@ -272,18 +270,18 @@ Ende:
 
     Private Async Sub LoadTechnik()
         Try
-            Me.Technik_PCName.Text = Environment.MachineName.ToString
+            Me.Technik_PCName.Text = Environment.MachineName
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
 
         Try
-            Me.Technik_Username.Text = Environment.UserName.ToString
+            Me.Technik_Username.Text = Environment.UserName
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
         Try
-            Me.Technik_UserDomainName.Text = Environment.UserDomainName.ToString
+            Me.Technik_UserDomainName.Text = Environment.UserDomainName
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

@@ -120,12 +120,12 @@ Partial Public Class rptTeleReportPDF
         ' Verbindungsparameter festlegen
         DataSource.ConnectionParameters = ReportconnectionParameters
         ' Verbindung aufbauen
-        Dim MySQLConnection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, False, True, Nothing, -1)
+        Dim sqlConnection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, False, True, Nothing, -1)
         ' SQL-Abfragen dynamisch konstruieren
         Dim sqlQuery1 As String = $"SELECT * FROM {strTableName1};"
         Dim sqlQuery2 As String = $"SELECT * FROM {strTableName2};"
-        Dim sqlQuery3 As String = ReportHelpers.BuildNumberedSelect(strTableName3, MySQLConnection, 0)
-        Dim sqlQuery4 As String = ReportHelpers.BuildNumberedSelect(strTableName4, MySQLConnection, 0)
+        Dim sqlQuery3 As String = ReportHelpers.BuildNumberedSelect(strTableName3, sqlConnection, 0)
+        Dim sqlQuery4 As String = ReportHelpers.BuildNumberedSelect(strTableName4, sqlConnection, 0)
 
         ' SQL-Abfrage festlegen
         DataSource.Queries(0).sql = sqlQuery1
@@ -153,7 +153,7 @@ Partial Public Class rptTeleReportPDF
         Dim row As XRTableRow = XrTableGroupsSummary.Rows.Item(0)
         ' The header is only renamed when at least six columns were built.
         If row.Cells.Count >= 6 Then
-            CType(row.Cells(5), XRTableCell).Text = "Standzeit"
+            row.Cells(5).Text = "Standzeit"
         End If
 
     End Sub
