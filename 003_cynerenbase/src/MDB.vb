@@ -165,7 +165,7 @@ Public Class MDB
             If Len(WHERE_TableField) > 0 Then
                 If Len(WHERE_strID) > 0 Then
                     sqlCommand &= " WHERE [" & Tablename & "].[" & WHERE_TableField & "] = '" & Replace(WHERE_strID, "'", "''") & "'"
-                ElseIf WHERE_lngID <> 0 Then
+                Else
                     sqlCommand &= " WHERE [" & Tablename & "].[" & WHERE_TableField & "] = " & WHERE_lngID
                 End If
             End If

@@ -818,7 +818,7 @@ Public Class SQL
         If Len(WHERE_TableField & "") > 0 Then
             If Len(WHERE_strID & "") > 0 Then
                 SQL = SQL + " WHERE [" & Tablename & "].[" & WHERE_TableField & "] = '" & Replace(WHERE_strID, "'", "''") & "'"
-            ElseIf WHERE_lngID <> 0 Then
+            Else
                 SQL = SQL + " WHERE [" & Tablename & "].[" & WHERE_TableField & "] = " & WHERE_lngID & ""
             End If
         End If

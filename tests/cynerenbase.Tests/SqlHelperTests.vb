@@ -38,6 +38,9 @@ Public Class SqlHelperTests
             Dim id As Long = InsertIntoWithResult("tblTestRows", New Dictionary(Of String, String) From {{"Name", "'Schmidt'"}, {"Menge", "5"}}, c)
             Assert.Equal(2L, id)
             Assert.Equal(8, GetSingleIntFromSQL("SELECT SUM(Menge) FROM tblTestRows", c))
+            ' a key field with ID 0 and no text ID changes no row, not every row
+            UpdateTable("tblTestRows", "ID", 0, "", New Dictionary(Of String, String) From {{"Menge", "7"}}, c)
+            Assert.Equal(8, GetSingleIntFromSQL("SELECT SUM(Menge) FROM tblTestRows", c))
             Assert.Equal("Müller", GetSingleStringFromSQL("SELECT TOP 1 Name FROM [dbo].[tblTestRows] ORDER BY ID", c))
             Assert.Equal(New Date(2026, 3, 1), GetSingleDateFromSQL("SELECT Datum FROM tblTestRows WHERE ID = 1", c))
             Dim rows = GetValuesFromSQL("SELECT Name, Menge FROM tblTestRows ORDER BY ID", c).ToList()
