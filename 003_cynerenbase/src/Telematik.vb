@@ -574,8 +574,7 @@ Public Class Telematik
         End If
         dicTableNKAbschnitte.Add("aufnehmen", 0)
 
-        InsertInto("tbl NK Abschnitte", dicTableNKAbschnitte, Conn_SQL)
-        NK_ID = GetSingleIntFromSQL("SELECT SCOPE_IDENTITY()", Conn_SQL, 0)
+        NK_ID = InsertIntoWithResult("tbl NK Abschnitte", dicTableNKAbschnitte, Conn_SQL)
 
         If NK_ID = 0 Then
             ' In an Integer function False converts to 0, so callers get 0 both here and when the

@@ -45,6 +45,8 @@ public sealed partial class Session : IDisposable
     bool _noCount;
     /// <summary>The table whose IDENTITY column takes explicit values (SET IDENTITY_INSERT t ON), or null.</summary>
     public string IdentityInsert;
+    /// <summary>An INSERT into a table with an IDENTITY column ran in this batch or procedure call: SCOPE_IDENTITY() is NULL before it.</summary>
+    public bool ScopeInserted;
     long _tranId;
     static readonly Dictionary<string, ProcDef> ProcCache = new();
 
@@ -164,6 +166,7 @@ public sealed partial class Session : IDisposable
     public void ExecuteBatch(string sql, TokenWriter w, Frame frame, bool inProc)
     {
         using var request = frame == null ? Begin(sql) : null; // a client's batch (ServerState.cs)
+        if (frame == null) ScopeInserted = false;
         frame ??= new Frame { InProc = inProc };
         if (_srv.Verbose) Console.Error.WriteLine($"[{Spid}] batch: {(sql.Length > 2000 ? sql[..2000] + "..." : sql)}");
         List<Stmt> stmts;
@@ -191,6 +194,7 @@ public sealed partial class Session : IDisposable
         if (_srv.Verbose) Console.Error.WriteLine($"[{Spid}] rpc {proc}: " + string.Join(", ", pars.Select(p => $"{p.Name}={(Conv.ToText(p.Value) is string t && t.Length > 200 ? t[..200] + "..." : Conv.ToText(p.Value))}")));
         using var request = proc.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase) && pars.Count > 0 ? Begin(Conv.ToText(pars[0].Value)) : Begin(proc, "EXECUTE");
         var frame = new Frame { InProc = true };
+        ScopeInserted = false;
         int status = 0;
         var outputs = new List<(int ordinal, RpcParam p, Func<object> get)>();
         try
@@ -920,6 +924,7 @@ public sealed partial class Session : IDisposable
         if (_srv.Verbose) Console.Error.WriteLine($"[{Spid}]   -> {(sql.Length > 2000 ? sql[..2000] + "..." : sql)}");
         if (string.IsNullOrWhiteSpace(sql)) { if (!f.InProc) w.Done(0xFD, 0, 0, 0); return; }
         using var cmd = Command(sql, tr, f);
+        if (kind == "INSERT" && tr.InsertTable != null && IdentityColumn(tr.InsertTable) != null) ScopeInserted = true;
         byte doneTok = f.InProc ? (byte)0xFF : (byte)0xFD;
         if (assign != null)
         {

@@ -503,7 +503,7 @@ public sealed class Translator
             case "NCHAR": return $"char({A(0)})";
             case "STRING_AGG": return $"group_concat({A(0)}, {A(1)})";
             case "PARSENAME": return $"tsql_parsename({A(0)}, {A(1)})";
-            case "SCOPE_IDENTITY": return "last_insert_rowid()";
+            case "SCOPE_IDENTITY": return _s.ScopeInserted ? "last_insert_rowid()" : "NULL";
             case "IDENT_CURRENT": return $"(SELECT seq FROM sqlite_sequence WHERE name = tsql_objname({A(0)}) COLLATE NOCASE)";
             // the catalog's own names are kept apart from the query's columns: OBJECT_ID(name) means the query's column
             case "OBJECT_ID": return $"(SELECT __oid FROM ({ObjectIds}) WHERE __oname = tsql_objname({A(0)}) COLLATE NOCASE LIMIT 1)";
