@@ -4,10 +4,10 @@ Public Class clsGEO
             ' Doubling ] keeps a name that contains ] inside its brackets as one identifier.
             Dim SafeTable As String = Replace(Tablename, "]", "]]")
             Dim SafeField As String = Replace(TableField, "]", "]]")
-            ' Every matching polygon is flipped on each run, so calling this twice restores the
-            ' previous orientation.
+            ' Only polygons whose reversed ring covers the rest of the globe (area above 10^12 square
+            ' metres) are flipped, so correctly oriented shapes stay as they are.
             Dim SQL = "UPDATE dbo.[" & SafeTable & "] SET [" & SafeField & "] = [" & SafeField & "].MakeValid().ReorientObject()" & vbNewLine &
-            "            WHERE [" & SafeField & "] IS NOT NULL AND [" & SafeField & "].STGeometryType() IN ('Polygon','MultiPolygon')"
+            "            WHERE [" & SafeField & "] IS NOT NULL AND [" & SafeField & "].STGeometryType() IN ('Polygon','MultiPolygon') AND [" & SafeField & "].STArea() > 1000000000000"
 
             Using SQLCommand As New System.Data.SqlClient.SqlCommand(SQL, SQLConn)
                 SQLCommand.ExecuteNonQuery()

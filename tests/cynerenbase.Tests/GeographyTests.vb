@@ -50,6 +50,22 @@ Public Class GeographyTests
     End Sub
 
     <Fact>
+    Public Sub Nur_verkehrt_umlaufende_Polygone_werden_gewendet()
+        Using c = Conn()
+            ' counter-clockwise round a small square, as SQL Server wants it; clockwise it encloses the rest of the earth
+            Dim strRichtig = "POLYGON ((11.5 48.1, 11.51 48.1, 11.51 48.11, 11.5 48.11, 11.5 48.1))"
+            Dim strSQL = "INSERT INTO [tbl NK Abschnitte] (ClientID, NKGeography) OUTPUT Inserted.NKAbschnittID VALUES (73, geography::STPolyFromText(@p0, 4326))"
+            Dim lngRichtig = CInt(Wert(c, strSQL, strRichtig))
+            Dim lngVerkehrt = CInt(Wert(c, strSQL, "POLYGON ((11.5 48.1, 11.5 48.11, 11.51 48.11, 11.51 48.1, 11.5 48.1))"))
+
+            clsGEO.CheckAndReorientGeotypes("tbl NK Abschnitte", "NKGeography", c)
+
+            Assert.Equal(strRichtig, Wert(c, "SELECT NKGeography.STAsText() FROM [tbl NK Abschnitte] WHERE NKAbschnittID = @p0", lngRichtig))
+            Assert.InRange(CDbl(Wert(c, "SELECT NKGeography.STArea() FROM [tbl NK Abschnitte] WHERE NKAbschnittID = @p0", lngVerkehrt)), 800000, 900000)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub GPS_Punkte_aus_X_Y()
         Using c = Conn()
             Dim lngEinsatz = CInt(Wert(c, "INSERT INTO tblTeleEinsatz (ClientID, [Year]) OUTPUT Inserted.TeleEinsatzID VALUES (71, 2026)"))
