@@ -211,7 +211,8 @@ Partial Module ModFunctions
             dr_Sql.Close()
             sw_Shapes.Close()
 
-            If iChecked > 0 Then
+            ' Each written row leaves strPOIHeader at Nothing; it still holds the header when no row was written.
+            If IsNothing(strPOIHeader) Then
                 If System.IO.File.Exists(strActApplicationPath & "MakeShape.exe") Then
                     ' The output folder is looked for once the converter has ended.
                     Process.Start(strActApplicationPath & "MakeShape.exe").WaitForExit()

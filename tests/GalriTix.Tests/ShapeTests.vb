@@ -92,6 +92,24 @@ Public Class ShapeTests
                      Punkte.Select(Function(p) String.Join("|", p.Attributes.GetValues().Take(3).Select(Function(v) Trim(CStr(v))))))
     End Sub
 
+    <Fact>
+    Public Sub Ohne_Zeilen_wird_MakeShape_nicht_gestartet_sondern_gemeldet()
+        ' a checked layer without rows: no row is written, so the no-data message comes (not the search for MakeShape.exe)
+        Dim strApp = strActApplicationPath, Karte = Member_Page_Gmap, Ebenen = lstCheckboxes
+        strActApplicationPath = Path.Combine(Path.GetTempPath(), "GalriTixLeer_" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(strActApplicationPath)
+        lngActGISVersion = 2 : Member_MainWindows = New Fenster
+        Member_Page_Gmap = New With {.myMapView = New Kartenansicht}
+        lstCheckboxes = New List(Of Object) From {New Ankreuzfeld With {.Tag = "Gibt es nicht"}}
+        DialogManager.Meldungen.Clear()
+        Try
+            ExportShape()
+        Finally
+            strActApplicationPath = strApp : Member_Page_Gmap = Karte : lstCheckboxes = Ebenen
+        End Try
+        Assert.Equal({"Keine GPS-Daten"}, DialogManager.Meldungen)
+    End Sub
+
     Friend Class Seite
         Inherits Page_ShapeImport
     End Class
