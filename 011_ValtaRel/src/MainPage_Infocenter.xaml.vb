@@ -240,6 +240,7 @@ Public Class MainPage_Infocenter
             WHERE vw_Infocenter.ClientID = @ClientID
             AND vw_Infocenter.[Year] = @Year
             AND MONTH(vw_Infocenter.Termin) IN (@MonthBefore, @Month, @MonthAfter)
+            AND tblUserObjectAccess.UserID = @UserID
             GROUP BY vw_Infocenter.Modul, vw_Infocenter.Sort, vw_Infocenter.Termin
             ORDER BY vw_Infocenter.Sort", MyConnection)
 
@@ -248,6 +249,7 @@ Public Class MainPage_Infocenter
                     MyCommand.Parameters.Add("@MonthBefore", SqlDbType.Int).Value = monthBefore
                     MyCommand.Parameters.Add("@Month", SqlDbType.Int).Value = monthNumber
                     MyCommand.Parameters.Add("@MonthAfter", SqlDbType.Int).Value = monthAfter
+                    MyCommand.Parameters.Add("@UserID", SqlDbType.BigInt).Value = lngActUserID
 
                     Using MyReader = MyCommand.ExecuteReader
                         While MyReader.Read
@@ -324,6 +326,7 @@ Public Class MainPage_Infocenter
               AND vw_Infocenter.[Year] = @Year
               AND vw_Infocenter.Termin >= @DateFrom
               AND vw_Infocenter.Termin < @DateTo
+              AND tblUserObjectAccess.UserID = @UserID
             ORDER BY vw_Infocenter.Sort, vw_Infocenter.Modul, vw_Infocenter.Auftrag;", MyConnection)
 
                     MyCommand.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
@@ -332,6 +335,7 @@ Public Class MainPage_Infocenter
                     ' the selected day.
                     MyCommand.Parameters.Add("@DateFrom", SqlDbType.DateTime).Value = datDate.Date
                     MyCommand.Parameters.Add("@DateTo", SqlDbType.DateTime).Value = datDate.Date.AddDays(1)
+                    MyCommand.Parameters.Add("@UserID", SqlDbType.BigInt).Value = lngActUserID
 
                     Using MyReader = MyCommand.ExecuteReader()
                         While MyReader.Read
@@ -499,6 +503,7 @@ Public Class MainPage_Infocenter
               AND vw_Infocenter.[Year] = @Year
               AND vw_Infocenter.Termin >= @DatVon
               AND vw_Infocenter.Termin < @DatBis
+              AND tblUserObjectAccess.UserID = @UserID
             ORDER BY CAST(vw_Infocenter.Termin AS date), vw_Infocenter.Sort, vw_Infocenter.Modul, vw_Infocenter.Auftrag"
             Using MyConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
                 Using MyCommand As New SqlCommand(strSQL, MyConnection)
@@ -508,6 +513,7 @@ Public Class MainPage_Infocenter
                     ' The upper bound is exclusive and lies one day after Sunday, so appointments
                     ' at any time on Sunday are included.
                     MyCommand.Parameters.Add("@DatBis", SqlDbType.DateTime).Value = datTo.Date.AddDays(1)
+                    MyCommand.Parameters.Add("@UserID", SqlDbType.BigInt).Value = lngActUserID
                     Using MyReader = MyCommand.ExecuteReader
                         While MyReader.Read
 
@@ -667,10 +673,11 @@ Public Class MainPage_Infocenter
 
             Using MyConnection As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
                 ' The month comes from Termin, while the year comes from the view's Year column.
-                Using MyCommand As New SqlCommand("SELECT DISTINCT vw_Infocenter.Modul, vw_Infocenter.Auftrag, vw_Infocenter.Sort, vw_Infocenter.Termin FROM vw_Infocenter INNER JOIN tblUserObjectAccess ON vw_Infocenter.DinobObjectID = tblUserObjectAccess.ObjectID WHERE MONTH(vw_Infocenter.Termin) = @Month AND vw_Infocenter.ClientID = @ClientID AND vw_Infocenter.[year] = @Year GROUP BY vw_Infocenter.Modul, vw_Infocenter.Auftrag, vw_Infocenter.Sort, vw_Infocenter.Termin ORDER BY vw_Infocenter.Termin", MyConnection)
+                Using MyCommand As New SqlCommand("SELECT DISTINCT vw_Infocenter.Modul, vw_Infocenter.Auftrag, vw_Infocenter.Sort, vw_Infocenter.Termin FROM vw_Infocenter INNER JOIN tblUserObjectAccess ON vw_Infocenter.DinobObjectID = tblUserObjectAccess.ObjectID WHERE MONTH(vw_Infocenter.Termin) = @Month AND vw_Infocenter.ClientID = @ClientID AND vw_Infocenter.[year] = @Year AND tblUserObjectAccess.UserID = @UserID GROUP BY vw_Infocenter.Modul, vw_Infocenter.Auftrag, vw_Infocenter.Sort, vw_Infocenter.Termin ORDER BY vw_Infocenter.Termin", MyConnection)
                     MyCommand.Parameters.Add("@Month", SqlDbType.Int).Value = IntActMonth
                     MyCommand.Parameters.Add("@ClientID", SqlDbType.BigInt).Value = lngActClientID
                     MyCommand.Parameters.Add("@Year", SqlDbType.BigInt).Value = lngActYear
+                    MyCommand.Parameters.Add("@UserID", SqlDbType.BigInt).Value = lngActUserID
 
                     Using MyReader = MyCommand.ExecuteReader
                         While MyReader.Read

@@ -17,8 +17,8 @@ Class Widget_Infocenter
         Dim result As New List(Of InfocenterItem)
 
         Try
-            ' DISTINCT collapses duplicates produced when several access rows match the same
-            ' object.
+            ' DISTINCT collapses duplicates produced when several access rows of the user match
+            ' the same object.
             Dim sql As String = "SELECT DISTINCT vw_Infocenter.Modul, vw_Infocenter.Auftrag, vw_Infocenter.Sort, vw_Infocenter.Termin
             FROM vw_Infocenter
             INNER JOIN tblUserObjectAccess ON vw_Infocenter.DinobObjectID = tblUserObjectAccess.ObjectID
@@ -26,12 +26,14 @@ Class Widget_Infocenter
             AND vw_Infocenter.[Year] = @Year
             AND vw_Infocenter.Termin >= @TerminVon
             AND vw_Infocenter.Termin < @TerminBis
+            AND tblUserObjectAccess.UserID = @UserID
             ORDER BY vw_Infocenter.Sort, vw_Infocenter.Modul, vw_Infocenter.Termin"
 
             Using sqlConn As SqlClient.SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
                 Using sqlComm As New SqlClient.SqlCommand(sql, sqlConn)
                     sqlComm.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                     sqlComm.Parameters.Add("@Year", SqlDbType.Int).Value = lngActYear
+                    sqlComm.Parameters.Add("@UserID", SqlDbType.BigInt).Value = lngActUserID
                     ' The range is half-open, from today 00:00 to tomorrow 00:00 exclusive, so a
                     ' task at 23:59 is included and one at midnight tomorrow is not.
                     sqlComm.Parameters.Add("@TerminVon", SqlDbType.DateTime).Value = Date.Today

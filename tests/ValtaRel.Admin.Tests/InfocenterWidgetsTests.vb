@@ -53,6 +53,11 @@ Public Class InfocenterWidgetsTests
             AND vw_Infocenter.Termin < @p3
             ORDER BY vw_Infocenter.Sort, vw_Infocenter.Modul, vw_Infocenter.Termin", 5, 2026, New Date(2026, 3, 5), New Date(2026, 3, 6))
             Assert.Equal("Termine|Sitzung", Tag.Rows(0)("Modul") & "|" & Tag.Rows(0)("Auftrag"))
+            ' the widget's and the day details' own statements list user 7's date for user 7 only, not for user 9
+            For Each Seite In {"Widget_Infocenter.xaml.vb|SELECT DISTINCT vw_Infocenter.Modul|@TerminVon|@TerminBis", "MainPage_Infocenter.xaml.vb|@DateFrom|@DateFrom|@DateTo"}
+                Dim t = Seite.Split("|"c), Sql = Anweisung(t(0), t(1)).Replace("@ClientID", "@p0").Replace("@Year", "@p1").Replace(t(2), "@p2").Replace(t(3), "@p3").Replace("@UserID", "@p4")
+                Assert.Equal({1, 0}, {7, 9}.Select(Function(u) Zeilen(conn, Sql, 5, 2026, New Date(2026, 3, 5), New Date(2026, 3, 6), u)))
+            Next
 
             ' HeatmapLeistungen: a Wednesday's day report with 3 + 2 staff hours, none of the absence area
             Lies(conn, "INSERT INTO [tbl Leistungsbereiche] (ProbNr, ClientID, [Year], Leistungsbereich) VALUES (1, 5, 2026, N'Grünpflege'), (2, 5, 2026, N'Allgemein Fehlzeiten');
