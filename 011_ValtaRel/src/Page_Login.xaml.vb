@@ -784,7 +784,7 @@ Public Class Page_Login
 
         Dim directoryInfo As New DirectoryInfo(strActApplicationTempPath)
         Dim directorySecurity As DirectorySecurity = directoryInfo.GetAccessControl()
-        Dim accessRule As New FileSystemAccessRule("Jeder", FileSystemRights.FullControl, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, AccessControlType.Allow)
+        Dim accessRule As New FileSystemAccessRule("Jeder", FileSystemRights.Read, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, AccessControlType.Allow)
         directorySecurity.AddAccessRule(accessRule)
         directoryInfo.SetAccessControl(directorySecurity)
 
