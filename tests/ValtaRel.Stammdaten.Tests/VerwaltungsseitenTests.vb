@@ -135,6 +135,11 @@ Public Class VerwaltungsseitenTests
             Meldungen.Clear()
             Aufruf(Maske, "SaveWithoutLockScreen")
             Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind, wurden nicht alle gefüllt.", Meldungen.Single())
+
+            ' "Datensatz löschen" (the page's DeleteFlexiRow) deletes the selected record
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Maske.DeleteFlexiRow()
+            Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM [tblLohnzuschläge] WHERE LohnzuschlagID = @I", conn, "@I", ID)))
         End Using
     End Sub
 
