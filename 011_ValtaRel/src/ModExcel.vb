@@ -614,8 +614,6 @@ Module ModExcel
 
         If lstValue.Count > 0 Then lstData.Add(lstValue)
 
-        If Not blnStop Then lstData.Add(lstValue)
-
         xlWB.Close(False)
         xlapp.Quit()
         ReleaseObject(xlRange)

@@ -1,5 +1,6 @@
 ' Kataster (the Betrieb menu's "Kataster-Baum"): the page finds its menu entry and register by that name and
-' takes the columns of the register's grid table into the grid (CreateFlexiEinträge, MainPage_Kataster.FlexiEintraege.xaml.vb).
+' takes the columns of the register's grid table into the grid (CreateFlexiEinträge, MainPage_Kataster.FlexiEintraege.xaml.vb);
+' its Excel template import (ModExcel.ReadKatasterExcelvorlage) makes the template's objects.
 Imports System.Data.SQLite
 Imports System.IO
 
@@ -45,5 +46,35 @@ Public Class KatasterTests
         End Using
         SQLiteConnection.ClearAllPools()
         File.Delete(strActSQLiteDatabase)
+    End Sub
+
+    ''' <summary>The template import (ModExcel.ReadKatasterExcelvorlage): a template whose data rows run to the end of the
+    ''' sheet, without an empty column A after them, makes one object per row.</summary>
+    <Fact>
+    Public Sub Excelvorlage_legt_jede_Zeile_einmal_an()
+        Dim c = NeuerMandant()
+        Zeile("dbo.[tbl Personaldaten]", "Pers Nr", "4711", "ClientID", c, "Year", lngActYear)
+        Dim ort = Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "Abschnitt", "K12")
+        Dim k = Zeile("dbo.tblObjectKataster", "ObjectKatasterStandardID", 700, "ClientID", c)
+        Dim Vorlage = Path.Combine(Path.GetTempPath(), "Vorlage" & c & ".xlsx")
+        Using wb As New ClosedXML.Excel.XLWorkbook()
+            Dim ws = wb.Worksheets.Add("Baum")
+            ws.Cell(1, 1).Value = "Objekt"
+            For z = 2 To 4
+                ws.Cell(z, 11).Value = "KM"
+            Next
+            For z = 5 To 6
+                ws.Cell(z, 1).Value = z : ws.Cell(z, 2).Value = "Linde" : ws.Cell(z, 5).Value = "Sicht" : ws.Cell(z, 6).Value = "4711" : ws.Cell(z, 7).Value = ort
+            Next
+            wb.SaveAs(Vorlage)
+        End Using
+        lngActDBObjectID = 1542
+        DicMainPages(1542) = New MainPage_Kataster With {.strActKatasterShortName = "Baum", .ActObjectKatasterID = k, .ActObjectKatasterStandardID = 700, .boolUseOwnObjectID = True}
+        Microsoft.Win32.OpenFileDialog.Dateien = {Vorlage}
+        Rufe(New ClsDynamicContextMenu, "fctReadKatasterExcelvorlage")
+        Microsoft.Win32.OpenFileDialog.Dateien = Nothing
+        DicMainPages.Remove(1542)
+        File.Delete(Vorlage)
+        Assert.Equal({"5", "6"}, Abfrage("SELECT externObjectID FROM dbo.tblObject WHERE ObjectKatasterID = @k ORDER BY ObjectID", "@k", k).AsEnumerable().Select(Function(r) CStr(r(0))))
     End Sub
 End Class

@@ -525,10 +525,13 @@ Partial Public Class MainPage_Aufmassübersicht
     Friend brdDeletePanel As Object
 End Class
 
-' MainPage_Kataster: only its register's short name (MainPage_Kataster.Seite.xaml.vb) for CreateFlexiEinträge
+' MainPage_Kataster: only its register's short name (MainPage_Kataster.Seite.xaml.vb) for CreateFlexiEinträge, and
+' its register and own-number setting (MainPage_Kataster.xaml.vb) for ModExcel's template import
 Partial Public Class MainPage_Kataster
     Inherits Page
     Public strActKatasterShortName As String
+    Public ActObjectKatasterID, ActObjectKatasterStandardID As Long
+    Public boolUseOwnObjectID As Boolean
 End Class
 
 Partial Public Class MainPage_Unfaelle

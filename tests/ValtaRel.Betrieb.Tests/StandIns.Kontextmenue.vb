@@ -1,6 +1,6 @@
 ' What the grid's context menu (UC_Flexi.Kontextmenue/.KontextmenueAlt.xaml.vb: CreateContextMenu, CtmMain_OpenContext) and the functions it
 ' calls (ClsDynamicContextMenu.vb) use beyond the other stand-ins: the menu as plain items, the grid's state of the
-' other UC_Flexi files, the map and GIS members (held, nothing drawn).
+' other UC_Flexi files, the map and GIS members (held, nothing drawn), what ModExcel (the Kataster template import) names.
 Imports System.Windows
 Imports System.Windows.Controls
 
@@ -56,11 +56,39 @@ Partial Public Module Mod_Funktionen
     End Function
     Public Sub ExportShape(DG As Object, Optional Modul As String = "")
     End Sub
-    Public Sub CreateKatasterExcelvorlage()
+    ' only for the compiler: ModExcel's exports, which no test here runs
+    Public strActKunde As String
+    Public Sub NAR(o As Object)
     End Sub
-    Public Sub ReadKatasterExcelvorlage()
-    End Sub
+    Public Function GetUCFlexiFilter_GetFilter(UC As UC_Flexi) As String
+        Return ""
+    End Function
 End Module
+Partial Public Class UC_Flexi
+    Public strFlexiName, ViewRowFilter As String
+    Public Function GetFilteredDT() As DataTable
+        Return Nothing
+    End Function
+End Class
+Namespace Global.System.Windows.Media
+    Partial Public Class SolidColorBrush
+        Public ReadOnly Property Color As Color
+    End Class
+    Partial Public Structure Color
+        Public R, G, B As Byte
+    End Structure
+End Namespace
+Namespace Global.Microsoft.Win32
+    ''' <summary>WPF's file dialog (ModExcel's template import): answered with Dateien, cancelled when there are none.</summary>
+    Public Class OpenFileDialog
+        Public Shared Dateien As String()
+        Public Property Multiselect As Boolean
+        Public ReadOnly Property FileNames As String() = Dateien
+        Public Function ShowDialog() As Boolean?
+            Return Dateien IsNot Nothing
+        End Function
+    End Class
+End Namespace
 
 Namespace Global.System.Windows.Controls
     Public Class ItemCollection

@@ -215,10 +215,6 @@ Public Module Mod_LockScreen
     End Sub
 End Module
 
-Public Module ModExcel
-    Public Sub ExportFlexiToExcelHelper(f As UC_Flexi)
-    End Sub
-End Module
 
 Public Class MainWindow
     Inherits Window
