@@ -724,7 +724,7 @@ Public Class SQL
         End Try
     End Function
 
-    Public Shared Sub InsertInto(Tablename As String, Dic As Dictionary(Of String, String), SQLConn As SqlClient.SqlConnection)
+    Public Shared Sub InsertInto(Tablename As String, Dic As Dictionary(Of String, String), SQLConn As SqlClient.SqlConnection, Optional TA As SqlClient.SqlTransaction = Nothing)
         Dim SQL As String
         Dim Fieldnames As String = ""
         Dim FieldValues As String = ""
@@ -743,7 +743,7 @@ Public Class SQL
         "        VALUES (" & FieldValues & ")"
 
         Try
-            ExecuteSQLString(SQL, SQLConn)
+            ExecuteSQLString(SQL, SQLConn, 0, TA)
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

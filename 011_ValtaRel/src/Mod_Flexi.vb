@@ -7,16 +7,17 @@ Module Mod_Flexi
         Dim strSql As String
         Dim RecordDic As Dictionary(Of String, String)
 
-        ' The delete and the inserts share no transaction, so a failure during the copy leaves
-        ' this source with only the rows inserted so far.
+        ' The delete and the inserts share one transaction, so a failure during the copy leaves
+        ' this source's column definitions as they were (closing the connection rolls it back).
         Using Conn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5L, True, True, Nothing, -1)
+            Dim TA As SqlTransaction = Conn.BeginTransaction(IsolationLevel.ReadCommitted)
             Using ConnSQLite As SQLiteConnection = SQLite.MakeNewSQLiteConnection(strActSQLiteDatabase, "", True)
                 'Bereits löschen wir alle bereits vorhandenen Datensätze
                 'Bleiben also so viele Datensätze aktuell, wie die Flexi hat
                 strSql = "DELETE FROM tblFlexiColumns WHERE FlexiSourceID = @FlexiSourceID"
                 ' If SQLite holds no rows for this source, the source ends up with no column
                 ' definitions in SQL Server.
-                Using Command As SqlCommand = New SqlCommand(strSql, Conn)
+                Using Command As SqlCommand = New SqlCommand(strSql, Conn, TA)
                     Command.Parameters.AddWithValue("@FlexiSourceID", FlexiSourceID)
                     Command.ExecuteNonQuery()
                 End Using
@@ -60,10 +61,11 @@ Module Mod_Flexi
                         }
                             ' Each row is inserted on the same SQL Server connection, one
                             ' statement per row.
-                            SQL.InsertInto("tblFlexiColumns", RecordDic, Conn)
+                            SQL.InsertInto("tblFlexiColumns", RecordDic, Conn, TA)
                         End While
                     End Using
                 End Using
+                TA.Commit()
             End Using
         End Using
     End Sub

@@ -242,6 +242,9 @@ Namespace Global.System.Windows.Threading
         Public Sub Invoke(a As Action, Optional p As DispatcherPriority = DispatcherPriority.Normal)
             a()
         End Sub
+        Public Function Invoke(Of T)(f As Func(Of T)) As T
+            Return f()
+        End Function
         Public Function BeginInvoke(a As [Delegate], ParamArray args() As Object) As Object
             a.DynamicInvoke(args)
             Return Nothing
