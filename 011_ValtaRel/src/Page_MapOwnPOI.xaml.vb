@@ -173,7 +173,7 @@ Public Class Page_MapOwnPOI
 
     Private Sub btnEditColor_Click(sender As Object, e As RoutedEventArgs)
         Dim colorDialog_origin As New System.Windows.Forms.ColorDialog()
-        If colorDialog_origin.ShowDialog() = True Then
+        If colorDialog_origin.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             ' A colour whose name is "Black" leaves the current colour unchanged.
             If colorDialog_origin.Color.Name <> "Black" Then
                 CType(sender.content, Border).Background = New SolidColorBrush(System.Windows.Media.Color.FromRgb(colorDialog_origin.Color.R, colorDialog_origin.Color.G, colorDialog_origin.Color.B))
