@@ -39,7 +39,7 @@ Partial Public Class UC_Map
                 Dim y As Double = 50.5840955731074
                 Dim z As Double = 1800000
                 Try
-                    Dim defaultRegion = Functions.GetFieldValue("", strActModul, lngActClientID, "", "", "UCMap_DefaultRegion", "", "True", newCon)
+                    Dim defaultRegion = Functions.GetFieldValue("", "", lngActClientID, "", "", "UCMap_DefaultRegion", "", "True", newCon)
                     ' If the lookup returns nothing or fails, the hard-coded x, y and z above are
                     ' used.
                     If defaultRegion.Count > 0 Then
