@@ -21,10 +21,9 @@ Public Class Page_RenameMedia
         Call SwitchLockScreen(strActModul, Me.NavigationService.Source.ToString, False)
     End Sub
 
-    Private Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
-        ' Save cannot be awaited. It returns here at its first Await, so the lines below do not
-        ' wait for the message box.
-        Call Save()
+    Private Async Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
+        ' After a failed check the page stays open so the name can be corrected.
+        If Not Await Save() Then Exit Sub
 
         rename_UCMedia_Gobal.UpdateMedia()
 
@@ -45,12 +44,12 @@ Public Class Page_RenameMedia
 #End Region
 
 #Region "Speichern"
-    Private Async Sub Save()
+    Private Async Function Save() As Task(Of Boolean)
         Dim Msg As String
         Msg = CheckBeforeSave(Me, False, True)
         If Len(Msg) > 0 Then
             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", Msg, "Ok", "", "", "", 0)
-            Exit Sub
+            Return False
         End If
 
         Dim TxtBox As Object = UC_Dateiname.Content.children(0)
@@ -74,8 +73,8 @@ Public Class Page_RenameMedia
             DG.SelectedIndex = lngSelectedDS
         End If
 
-
-    End Sub
+        Return True
+    End Function
 
 #End Region
 End Class

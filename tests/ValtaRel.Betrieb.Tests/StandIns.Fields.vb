@@ -951,3 +951,14 @@ Partial Public Class MainPage_Unfalldokumentation
     Friend brdLoadData As Object
     Friend TeBloLoadData As Object
 End Class
+
+Partial Public Class Page_RenameMedia
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "Page_RenameMedia.xaml")
+    End Sub
+    Friend Grid_Page As Object
+    Friend TeBloTitle As Object
+    Friend UC_Dateiname As Object
+    Friend btnSave As Object
+End Class

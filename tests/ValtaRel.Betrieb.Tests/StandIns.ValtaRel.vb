@@ -210,8 +210,10 @@ End Module
 Public Module Mod_LockScreen
     ''' <summary>The addresses of the pages the lock screen opened.</summary>
     Public lstLockScreens As New List(Of String)
+    ''' <summary>The addresses of the pages the lock screen closed.</summary>
+    Public lstLockScreensClosed As New List(Of String)
     Public Sub SwitchLockScreen(ModulName As String, strUri As String, Optional OpenPage As Boolean? = Nothing)
-        If OpenPage.GetValueOrDefault Then lstLockScreens.Add(strUri)
+        If OpenPage.GetValueOrDefault Then lstLockScreens.Add(strUri) Else lstLockScreensClosed.Add(strUri)
     End Sub
 End Module
 
@@ -275,9 +277,11 @@ Public Module Mod_PageSettings
     Public Sub SetTitle_NewOrSave(boolNew As Boolean, Teblo As TextBlock)
         Teblo.Text = If(boolNew, "Neuer Datensatz", "Änderungen speichern")
     End Sub
-    ''' <summary>Mod_PageSettings' check before a save, as far as the field framework goes: the mandatory fields.</summary>
+    ''' <summary>Mod_PageSettings' check before a save, as far as the field framework goes: the mandatory fields, then the
+    ''' error marks (Tag "ToolTipError") a field shows for a wrong input (CheckFieldsForErrors).</summary>
     Public Function CheckBeforeSave(depObject As Object, Optional AllowSave As Boolean = False, Optional CheckSelectedItems As Boolean = True) As String
-        Return If(SetAllFields_CheckPflichtfelder(depObject), Anweisung("Mod_PageSettings.vb", "Eingabefelder, die mit", vbNewLine), "")
+        If SetAllFields_CheckPflichtfelder(depObject) Then Return Anweisung("Mod_PageSettings.vb", "Eingabefelder, die mit", vbNewLine)
+        Return If(FindLogicalChildren(Of Border)(depObject).Any(Function(b) "ToolTipError".Equals(b.Tag)), Anweisung("Mod_PageSettings.vb", "Es wurden fehlerhafte", vbNewLine), "")
     End Function
 End Module
 
@@ -393,6 +397,11 @@ End Class
 Public Class UC_Media
     Inherits UserControl
     Public Sub SearchMedia(ParamArray a() As Object)
+    End Sub
+    ''' <summary>How often the media list was reloaded (after a rename).</summary>
+    Public intUpdates As Integer
+    Public Sub UpdateMedia()
+        intUpdates += 1
     End Sub
 End Class
 Public Class UC_Aufträge : Inherits UserControl : End Class

@@ -441,6 +441,8 @@ Namespace Global.System.Windows.Controls
             End Set
         End Property
         Public Event TextChanged(sender As Object, e As TextChangedEventArgs)
+        Public Sub SelectAll()
+        End Sub
         Public Property VerticalContentAlignment As VerticalAlignment
         Public Property Padding As Thickness
         Public Event PreviewTextInput(sender As Object, e As Input.TextCompositionEventArgs)
