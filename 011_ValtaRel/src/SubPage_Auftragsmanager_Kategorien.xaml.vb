@@ -184,9 +184,9 @@ Public Class SubPage_Auftragsmanager_Kategorien
         If boolResult = False Then Return
 
         Using conSQL As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
-            Dim strOperationenUsedSQL As String = "SELECT tblAuftragserinnerungKategorien.KatKontrID
-            FROM tblAuftragserinnerungKategorien
-            WHERE (((tblAuftragserinnerungKategorien.KatKontrID)=@KatKontrID))"
+            Dim strOperationenUsedSQL As String = "SELECT tblAuftragserinnerung.Kategorie
+            FROM tblAuftragserinnerung
+            WHERE (((tblAuftragserinnerung.Kategorie)=@KatKontrID))"
             Using cmdSQL As New SqlCommand(strOperationenUsedSQL, conSQL)
                 cmdSQL.Parameters.AddWithValue("@KatKontrID", sender.tag(0))
                 Using datSQL As SqlDataReader = cmdSQL.ExecuteReader()

@@ -132,6 +132,18 @@ Public Class AuftragsmanagerTests
         Assert.Equal(1, CInt(Wert("SELECT COUNT(*) FROM dbo.tblAuftragserinnerung WHERE AuftragsErinnID IN (@a, @b)", "@a", frei, "@b", gebucht)))
     End Sub
 
+    ''' <summary>The category page's delete (SubPage_Auftragsmanager_Kategorien) refuses a category only while an order has it.</summary>
+    <Fact>
+    Public Sub Kategorie_loeschen_nur_ohne_Auftraege()
+        NeuerMandant()
+        Dim frei = Zeile("dbo.tblAuftragserinnerungKategorien", "Bauwerk", "Kanal", "ClientID", lngActClientID)
+        Dim gebucht = Zeile("dbo.tblAuftragserinnerungKategorien", "Bauwerk", "Straße", "ClientID", lngActClientID)
+        Auftrag(lngActClientID, "Rohrbruch", gebucht)
+        Dim Verwendet = Function(k As Long) Abfrage(Anweisung("SubPage_Auftragsmanager_Kategorien.xaml.vb", "=@KatKontrID"), "@KatKontrID", CStr(k)).Rows.Count > 0
+        Assert.False(Verwendet(frei))
+        Assert.True(Verwendet(gebucht))
+    End Sub
+
     <Fact>
     Public Sub Kopieren_legt_neuen_Auftrag_an()
         NeuerMandant()
