@@ -1220,14 +1220,14 @@ Public Class SubPage_Kataster_Neu
     Private Sub BtnLiveStandort1_Click(sender As Object, e As RoutedEventArgs)
         Dim ary As Object = GPS.GetGPS("SENSOR", 1000, 100, True)
         UC_Kopfdaten_Laengengrad.Content.children(0).Text = ary(0)
-        UC_Kopfdaten_Breitengrad.Content.children(0).Text = ary(0)
+        UC_Kopfdaten_Breitengrad.Content.children(0).Text = ary(1)
 
     End Sub
 
     Private Sub BtnLiveStandort2_Click(sender As Object, e As RoutedEventArgs)
         Dim ary As Object = GPS.GetGPS("SENSOR", 1000, 100, True)
         UC_Kopfdaten_Laengengrad.Content.children(0).Text = ary(0)
-        UC_Kopfdaten_Breitengrad.Content.children(0).Text = ary(0)
+        UC_Kopfdaten_Breitengrad.Content.children(0).Text = ary(1)
 
     End Sub
 #End Region
