@@ -887,8 +887,8 @@ Public Class SubPage_Kataster_Neu
             ' The ExternObjectID text must convert to Long; otherwise this line throws.
             Dim lngExternObjectID As Long = txt_Kopfdaten_ExternObjectID.Text
             Dim dblKM As Double = Functions.Nz(txt_Kopfdaten_Kilometer.Text, 0)
-            Dim dblLaenge As Double = Functions.Nz(txt_Kopfdaten_Breitengrad.Text, 0)
-            Dim dblBreite As Double = Functions.Nz(txt_Kopfdaten_Längengrad.Text, 0)
+            Dim dblLaenge As Double = Functions.Nz(txt_Kopfdaten_Längengrad.Text, 0)
+            Dim dblBreite As Double = Functions.Nz(txt_Kopfdaten_Breitengrad.Text, 0)
             Dim lngObjectArt As Long = cbo_Kopfdaten_Objectart.SelectedItem.Row.ItemArray(0)
             lngKontrollArtID = DicMainPages(lngActDBObjectID).lngErsterfassungKontrollartID
 
