@@ -724,7 +724,7 @@ Public Class SQL
         End Try
     End Function
 
-    Public Shared Sub InsertInto(Tablename As String, Dic As Dictionary(Of String, String), SQLConn As SqlClient.SqlConnection)
+    Public Shared Sub InsertInto(Tablename As String, Dic As Dictionary(Of String, String), SQLConn As SqlClient.SqlConnection, Optional TA As SqlClient.SqlTransaction = Nothing)
         Dim SQL As String
         Dim Fieldnames As String = ""
         Dim FieldValues As String = ""
@@ -743,7 +743,7 @@ Public Class SQL
         "        VALUES (" & FieldValues & ")"
 
         Try
-            ExecuteSQLString(SQL, SQLConn)
+            ExecuteSQLString(SQL, SQLConn, 0, TA)
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -818,7 +818,7 @@ Public Class SQL
         If Len(WHERE_TableField & "") > 0 Then
             If Len(WHERE_strID & "") > 0 Then
                 SQL = SQL + " WHERE [" & Tablename & "].[" & WHERE_TableField & "] = '" & Replace(WHERE_strID, "'", "''") & "'"
-            ElseIf WHERE_lngID <> 0 Then
+            Else
                 SQL = SQL + " WHERE [" & Tablename & "].[" & WHERE_TableField & "] = " & WHERE_lngID & ""
             End If
         End If

@@ -887,8 +887,8 @@ Public Class SubPage_Kataster_Neu
             ' The ExternObjectID text must convert to Long; otherwise this line throws.
             Dim lngExternObjectID As Long = txt_Kopfdaten_ExternObjectID.Text
             Dim dblKM As Double = Functions.Nz(txt_Kopfdaten_Kilometer.Text, 0)
-            Dim dblLaenge As Double = Functions.Nz(txt_Kopfdaten_Breitengrad.Text, 0)
-            Dim dblBreite As Double = Functions.Nz(txt_Kopfdaten_Längengrad.Text, 0)
+            Dim dblLaenge As Double = Functions.Nz(txt_Kopfdaten_Längengrad.Text, 0)
+            Dim dblBreite As Double = Functions.Nz(txt_Kopfdaten_Breitengrad.Text, 0)
             Dim lngObjectArt As Long = cbo_Kopfdaten_Objectart.SelectedItem.Row.ItemArray(0)
             lngKontrollArtID = DicMainPages(lngActDBObjectID).lngErsterfassungKontrollartID
 
@@ -1220,14 +1220,14 @@ Public Class SubPage_Kataster_Neu
     Private Sub BtnLiveStandort1_Click(sender As Object, e As RoutedEventArgs)
         Dim ary As Object = GPS.GetGPS("SENSOR", 1000, 100, True)
         UC_Kopfdaten_Laengengrad.Content.children(0).Text = ary(0)
-        UC_Kopfdaten_Breitengrad.Content.children(0).Text = ary(0)
+        UC_Kopfdaten_Breitengrad.Content.children(0).Text = ary(1)
 
     End Sub
 
     Private Sub BtnLiveStandort2_Click(sender As Object, e As RoutedEventArgs)
         Dim ary As Object = GPS.GetGPS("SENSOR", 1000, 100, True)
         UC_Kopfdaten_Laengengrad.Content.children(0).Text = ary(0)
-        UC_Kopfdaten_Breitengrad.Content.children(0).Text = ary(0)
+        UC_Kopfdaten_Breitengrad.Content.children(0).Text = ary(1)
 
     End Sub
 #End Region

@@ -525,10 +525,13 @@ Partial Public Class MainPage_Aufmassübersicht
     Friend brdDeletePanel As Object
 End Class
 
-' MainPage_Kataster: only its register's short name (MainPage_Kataster.Seite.xaml.vb) for CreateFlexiEinträge
+' MainPage_Kataster: only its register's short name (MainPage_Kataster.Seite.xaml.vb) for CreateFlexiEinträge, and
+' its register and own-number setting (MainPage_Kataster.xaml.vb) for ModExcel's template import
 Partial Public Class MainPage_Kataster
     Inherits Page
     Public strActKatasterShortName As String
+    Public ActObjectKatasterID, ActObjectKatasterStandardID As Long
+    Public boolUseOwnObjectID As Boolean
 End Class
 
 Partial Public Class MainPage_Unfaelle
@@ -947,4 +950,15 @@ Partial Public Class MainPage_Unfalldokumentation
     Friend GrSplit_Vertical As Object
     Friend brdLoadData As Object
     Friend TeBloLoadData As Object
+End Class
+
+Partial Public Class Page_RenameMedia
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "Page_RenameMedia.xaml")
+    End Sub
+    Friend Grid_Page As Object
+    Friend TeBloTitle As Object
+    Friend UC_Dateiname As Object
+    Friend btnSave As Object
 End Class
