@@ -86,10 +86,7 @@ Public Class MainPage_Lohnzuschläge
                 ' change lngActID.
                 Dim lngback As Long = MainPagePropertys.lngActID
                 Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
-                    Using SQLComm As New SqlCommand("DELETE FROM [" & strSaveTablename & "] WHERE " & MainPagePropertys.strTableIDField & " = @ID", SQLConn)
-                        SQLComm.Parameters.Add("@ID", SqlDbType.BigInt).Value = lngback
-                        SQLComm.ExecuteNonQuery()
-                    End Using
+                    SQL.Delete(strSaveTablename, MainPagePropertys.strTableIDField, lngback, SQLConn)
                 End Using
                 UC_Flexi.BuildGrid(strActModul, lngActSourceID, MainPagePropertys.lngDBObjectID, True, -1, -1, 0, False)
 
