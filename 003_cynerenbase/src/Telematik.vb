@@ -17,7 +17,7 @@ Public Class Telematik
                     If TeleRefGeräteGruppen.Length > 1 Then
                         blnCheck = False
                         For j = 0 To TeleRefGeräteGruppen.Length - 1
-                            For z = 0 To DT.Rows.Count - 1
+                            For z = 0 To i
                                 Select Case Nz(DT.Rows(i - z)!GeräteGrID, 0)
                                     Case TeleRefGeräteGruppen(j)
                                         If Len(strReturn) > 0 Then
@@ -33,7 +33,7 @@ Public Class Telematik
                         ' With a single group the nearest matching row at or before row i wins,
                         ' and blnCheck ends the outer loop at the first hit.
                         blnCheck = True
-                        For z = 0 To DT.Rows.Count - 1
+                        For z = 0 To i
                             Select Case Nz(DT.Rows(i - z)!GeräteGrID, 0)
                                 Case TeleRefGeräteGruppen(0)
                                     strReturn = DT.Rows(i - z)!TeleGPSID

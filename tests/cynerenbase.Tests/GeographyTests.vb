@@ -102,4 +102,23 @@ Public Class GeographyTests
             Assert.Contains("Streubreite: 6 m", strText)
         End Using
     End Sub
+
+    ' GetTeleGPSIDForSensorik: per device group of the point, the nearest point at or before it with a device of that
+    ' group; a group no earlier point has is left out, the other groups' IDs are kept.
+    <Fact>
+    Public Sub Sensorik_Punkte_je_Geraetegruppe()
+        Dim dt As New DataTable
+        dt.Columns.Add("TeleGPSID", GetType(Integer))
+        dt.Columns.Add("GeräteGrID", GetType(Integer))
+        dt.Columns.Add("TeleRefGeräteGruppen", GetType(String))
+        dt.Rows.Add(11, 3, "3|7")
+        dt.Rows.Add(12, 0, "3|7")
+        dt.Rows.Add(13, 7, "3|7")
+        Assert.Equal("11", Telematik.GetTeleGPSIDForSensorik(12, dt))
+        Assert.Equal("11,13", Telematik.GetTeleGPSIDForSensorik(13, dt))
+        ' one group: the point's first row has no device of it up to there, its next row has
+        dt.Rows.Add(21, 0, "5")
+        dt.Rows.Add(21, 5, "5")
+        Assert.Equal("21", Telematik.GetTeleGPSIDForSensorik(21, dt))
+    End Sub
 End Class
