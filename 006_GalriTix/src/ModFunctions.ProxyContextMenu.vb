@@ -304,12 +304,14 @@ Partial Module ModFunctions
                 Dim result = Await DialogManager.ShowMessageAsync(Application.Current.MainWindow, Replace(sender.tag, "löschen|", "") & " löschen", "Möchten Sie " & Replace(sender.tag, "löschen|", "") & " wirklich löschen?", MessageDialogStyle.AffirmativeAndNegative, mySettings)
                 ' Choosing "Nein" leaves the database and the map unchanged.
                 If result = MessageDialogResult.Negative Then Exit Sub
-                ' This deletes every row with this title, with no filter on user or client.
+                ' This deletes the rows the entry lists: this title in this client, own or public.
                 strSQL = "DELETE FROM tblGISKarteninfos
-                WHERE Title=@Title"
+                WHERE Title=@Title AND ClientID = @ClientID AND ([User] = @User OR State = 'public')"
 
                 cmd = New SqlCommand(strSQL, conn_SQL)
                 cmd.Parameters.AddWithValue("@Title", Split(sender.tag, "|")(1))
+                cmd.Parameters.AddWithValue("@ClientID", lngActClientID)
+                cmd.Parameters.AddWithValue("@User", Environment.UserName)
                 cmd.ExecuteNonQuery()
                 Dim lst As New List(Of GraphicsOverlay)
                 ' Matching overlays are collected first and removed in a second loop, so the

@@ -44,12 +44,19 @@ Public Class KarteTests
         Dim Bank = DirectCast(Overlays(1).Graphics(0).Geometry, Esri.ArcGISRuntime.Geometry.MapPoint)
         Assert.Equal({13.45, 52.55}, {Bank.X, Bank.Y})
 
-        ' The layer's context menu "löschen" (ModFunctions.ProxyContextMenu ActionContextMenu).
-        Using cmd As New SqlClient.SqlCommand("DELETE FROM tblGISKarteninfos
-                WHERE Title=@Title", conn_SQL)
+        ' The layer's context menu "löschen" (ModFunctions.ProxyContextMenu ActionContextMenu, its statement read from
+        ' the file) deletes the rows the entry lists: not another user's private row or another client's row of that title.
+        Dim Karte = "INSERT INTO tblGISKartenInfos (ClientID, [User], [State], Title, Modul) VALUES (@p0, @p1, @p2, 'Baum', 'Kataster')"
+        D.Sql(Karte, D.ClientID, "Kollege", "private")
+        D.Sql(Karte, D.ClientID + 1, D.Benutzer, "public")
+        Using cmd As New SqlClient.SqlCommand(Anweisung(Path.Combine(Path.GetDirectoryName(New Uri(GetType(KarteTests).Assembly.CodeBase).LocalPath), "ModFunctions.ProxyContextMenu.vb"), "WHERE Title=@Title"), conn_SQL)
             cmd.Parameters.AddWithValue("@Title", "Baum")
+            cmd.Parameters.AddWithValue("@ClientID", lngActClientID)
+            cmd.Parameters.AddWithValue("@User", Environment.UserName)
             Assert.Equal(1, cmd.ExecuteNonQuery())
         End Using
+        Assert.Equal(2, CInt(D.Sql("SELECT COUNT(*) FROM tblGISKartenInfos WHERE Title = 'Baum'")))
+        D.Sql("DELETE FROM tblGISKartenInfos WHERE Title = 'Baum'")
     End Sub
 
     <Fact>
