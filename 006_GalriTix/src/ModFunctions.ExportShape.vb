@@ -74,6 +74,9 @@ Partial Module ModFunctions
             cmd_sql.Parameters.AddWithValue("@ClientID", lngActClientID)
             dr_Sql = cmd_sql.ExecuteReader
             While dr_Sql.Read()
+                ' Reset per row, so a Telematik or TelePOI row without points or geometry writes nothing.
+                strX = Nothing
+                sTelef = ""
 
                 ' The category is read from column 16. All column indexes here depend on the
                 ' column order that SELECT * returns from tblGISKartenInfos.

@@ -110,6 +110,33 @@ Public Class ShapeTests
         Assert.Equal({"Keine GPS-Daten"}, DialogManager.Meldungen)
     End Sub
 
+    <Fact>
+    Public Sub Einsatz_und_TelePOI_ohne_Punkte_wiederholen_keine_Zeile()
+        ' after the Kataster row: a Telematik layer whose Einsatz has no GPS points, a TelePOI layer whose POI has no
+        ' geometry; neither writes a row, nor is the Kataster row written again (MakeShape.exe is not in this folder)
+        Dim lngEinsatz = CLng(D.Sql("INSERT INTO tblTeleEinsatz (ClientID, FUGID, TeleVersionID) VALUES (@p0, @p1, 2); SELECT SCOPE_IDENTITY()", D.ClientID, D.FuGID))
+        Dim Karte = "INSERT INTO tblGISKartenInfos (ClientID, ForeignKey, [User], [State], Title, Modul) VALUES (@p0, @p1, @p2, 'private', @p3, @p4)"
+        D.Sql(Karte, D.ClientID, lngEinsatz, D.Benutzer, "Einsatz leer", "Telematik")
+        D.Sql(Karte, D.ClientID, 901, D.Benutzer, "POI leer", "TelePOI")
+        Dim strApp = strActApplicationPath, Ansicht = Member_Page_Gmap, Ebenen = lstCheckboxes
+        Dim strExport = Path.Combine(Path.GetTempPath(), "GalriTixLeer_" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(strExport)
+        strActApplicationPath = strExport : lngActGISVersion = 2 : Member_MainWindows = New Fenster
+        Member_Page_Gmap = New With {.myMapView = New Kartenansicht}
+        lstCheckboxes = New List(Of Object) From {New Ankreuzfeld With {.Tag = "Baum"}, New Ankreuzfeld With {.Tag = "Einsatz leer"}, New Ankreuzfeld With {.Tag = "POI leer"}}
+        Dim Kultur = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            ExportShape()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Kultur
+            strActApplicationPath = strApp : Member_Page_Gmap = Ansicht : lstCheckboxes = Ebenen
+            D.Sql("DELETE FROM tblGISKartenInfos WHERE Title IN ('Einsatz leer', 'POI leer')")
+        End Try
+        Dim strZeilen = File.ReadAllLines(strExport & "ShapeExport").Skip(1).Where(Function(z) z <> "[DATA]")
+        Assert.Equal({D.ObjectID & "|" & D.ObjectID & "|Baum"}, strZeilen.Select(Function(z) String.Join("|", z.Split("|"c).Take(3))))
+    End Sub
+
     Friend Class Seite
         Inherits Page_ShapeImport
     End Class
