@@ -180,7 +180,7 @@ Module ModFunktionen
                     Try
                         BaseSQL.ExecuteSQLString(strSQL, SQLConn)
                     Catch ex As Exception
-
+                        LstSaveErrors.Add(ex.Message)
                     End Try
                 Next
             End If

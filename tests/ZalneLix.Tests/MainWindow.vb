@@ -6,3 +6,16 @@ Public Class MainWindow
         Return Nothing
     End Function
 End Class
+
+' WPF's Visibility and an element of the loading border, for RefreshBorder.
+Public Enum Visibility
+    Visible
+    Hidden
+    Collapsed
+End Enum
+
+Public Class Anzeige
+    Public Visibility As Visibility = Visibility.Collapsed
+    Public Value As Object
+    Public Text As String
+End Class

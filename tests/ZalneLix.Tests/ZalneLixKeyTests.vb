@@ -42,4 +42,20 @@ Partial Public Class ZalneLixSqlTests
                          dt.Rows.Cast(Of DataRow).Select(Function(r) r(0) & "|" & CStr(r(1)) & "|" & Format(r(2), "0.00")))
         End Using
     End Sub
+
+    ' WritePendingInserts: a batch that fails is rolled back and its inserts run one by one; one that fails then is
+    ' reported in LstSaveErrors (the import shows "Nicht gespeichert!" and keeps the file), the others are written.
+    <Fact>
+    Public Sub Textimport_meldet_eine_Zeile_die_nicht_geschrieben_wird()
+        Using conn = Verbindung()
+            ExecuteSQLString("CREATE TABLE tblImportPflicht (Kennzeichen nvarchar(50) NOT NULL, Menge decimal(18,2))", conn)
+            LstSaveFinal.Clear() : LstSaveErrors.Clear()
+            LstSaveFinal.AddRange({"INSERT INTO tblImportPflicht (Kennzeichen, Menge) VALUES ('KFZ-1', 1)", "INSERT INTO tblImportPflicht (Kennzeichen, Menge) VALUES (NULL, 2)"})
+            MainWindow_Global = New MainWindow With {.brdLoading = New Anzeige, .PB_Loading = New Anzeige, .PB_Loading_Percent = New Anzeige, .PB_Title = New Anzeige}
+            ZalneLixTests.Privat(GetType(ModFunktionen), "WritePendingInserts", conn)
+            MainWindow_Global = Nothing
+            Assert.Equal("KFZ-1", GetSingleStringFromSQL("SELECT STRING_AGG(Kennzeichen, ',') FROM tblImportPflicht", conn))
+            Assert.Single(LstSaveErrors)
+        End Using
+    End Sub
 End Class
