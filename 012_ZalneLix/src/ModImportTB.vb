@@ -590,18 +590,22 @@ Module ModImportTB
         Finally
             RefreshBorder(True, 100, 100, "Daten werden archiviert...")
 
-            '#################################################################
-            ' 7. Specials nach Kunden
-            '#################################################################
-            ReadMobileTB_specials(strBatch)
+            ' Steps 7 and 8 run only when this run took the lock (strBatch is set right after it), so an
+            ' exit at the lock check leaves another user's lock and import alone.
+            If strBatch IsNot Nothing Then
+                '#################################################################
+                ' 7. Specials nach Kunden
+                '#################################################################
+                ReadMobileTB_specials(strBatch)
 
-            UpdateNachks(ConnSQL)
+                UpdateNachks(ConnSQL)
 
-            ' #################################################################
-            ' 8. Sperrtabelle leeren
-            ' #################################################################
-            Dim strWait As String = "DELETE FROM [dbo].[tblFieldValue] WHERE [Group]='ReadMobileTB_Sperre' AND [ClientID] = " & lngActClientID
-            SQL.ExecuteSQLString(strWait, ConnSQL)
+                ' #################################################################
+                ' 8. Sperrtabelle leeren
+                ' #################################################################
+                Dim strWait As String = "DELETE FROM [dbo].[tblFieldValue] WHERE [Group]='ReadMobileTB_Sperre' AND [ClientID] = " & lngActClientID
+                SQL.ExecuteSQLString(strWait, ConnSQL)
+            End If
             ' #################################################################
             ' 9. Aufräumen
             ' #################################################################

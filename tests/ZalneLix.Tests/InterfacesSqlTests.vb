@@ -164,4 +164,29 @@ Public Class InterfacesSqlTests
         End Using
     End Sub
 
+    ' ReadMobileTB while another user's import holds the client's lock: it stops at the lock check and leaves that lock
+    ' (and the other import's clean-ups) alone.
+    <Fact>
+    Public Sub Tagesbericht_Import_laesst_die_Sperre_eines_anderen_Benutzers_stehen()
+        If Not UriParser.IsKnownScheme("pack") Then UriParser.Register(New GenericUriParser(GenericUriParserOptions.GenericAuthority), "pack", -1)
+        Dim strBackend = strActBackendPath
+        strActBackendPath = Path.Combine(Path.GetTempPath(), "ZalneLixTB_" & Guid.NewGuid.ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(Path.Combine(strActBackendPath, "TB_Update", "Transfer", "5"))
+        File.WriteAllText(Path.Combine(strActBackendPath, "TB_Update", "Transfer", "5", "tb1.mdb"), "")
+        Using ConnSQL = Verbindung()
+            Sql(ConnSQL, "INSERT INTO [dbo].[tblFieldValue]([FieldValue], [ClientID], [isDeleted], [FieldIdentity], [secondFieldValue], [Group]) VALUES('Kollege', 5, 0, 0, CAST(CURRENT_TIMESTAMP AS DATETIME), 'ReadMobileTB_Sperre')")
+            MainWindow_Global = New MainWindow With {.img_ImportTB = New Anzeige, .TeBloTitle_ImportTB = New Anzeige, .brdLoading = New Anzeige, .PB_Loading = New Anzeige, .PB_Loading_Percent = New Anzeige, .PB_Title = New Anzeige}
+            Try
+                Assert.Null(ReadMobileTB())
+                Assert.Equal("Die Daten wurden bereits von Kollege eingelesen", MainWindow_Global.TeBloTitle_ImportTB.Text)
+                Assert.Equal("Kollege", GetSingleStringFromSQL("SELECT [FieldValue] FROM [dbo].[tblFieldValue] WHERE [Group]='ReadMobileTB_Sperre' AND [ClientID] = 5", ConnSQL))
+            Finally
+                Sql(ConnSQL, "DELETE FROM [dbo].[tblFieldValue] WHERE [Group]='ReadMobileTB_Sperre'")
+                MainWindow_Global = Nothing
+                Directory.Delete(strActBackendPath, True)
+                strActBackendPath = strBackend
+            End Try
+        End Using
+    End Sub
+
 End Class

@@ -7,7 +7,7 @@ Public Class MainWindow
     End Function
 End Class
 
-' WPF's Visibility and an element of the loading border, for RefreshBorder.
+' WPF's Visibility and an element of the window (loading border, bar, text, image), for RefreshBorder and ReadMobileTB.
 Public Enum Visibility
     Visible
     Hidden
@@ -18,4 +18,5 @@ Public Class Anzeige
     Public Visibility As Visibility = Visibility.Collapsed
     Public Value As Object
     Public Text As String
+    Public Source As Object
 End Class
