@@ -37,8 +37,8 @@ Public Class SubPage_Vorlage_ElementsWithGrid
                 cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
                 Using SQLReader As SqlDataReader = cmd.ExecuteReader
                     While SQLReader.Read
-                        Dim strSUbTitle As String = SQLReader(""),
-                            strTitle As String = SQLReader("")
+                        Dim strSUbTitle As String = "Verschiebung: " & SQLReader("Verschiebung") & " Stunden",
+                            strTitle As String = SQLReader("BeginnDatum") & " - " & SQLReader("EndeDatum")
 
                         Dim UC As New UC_ElementAssigned With {
                             .UC_Title = strTitle,

@@ -359,3 +359,34 @@ Partial Public Class Page_EditTables
     Friend UC_Tables As UC_Combobox
     Friend UC_AddNew As UC_TextboxText
 End Class
+
+Partial Public Class SubPage_Vorlage_ElementsWithGrid
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "SubPage_Vorlage_ElementsWithGrid.xaml")
+    End Sub
+    Friend Grid_Page As Grid
+    Friend TeBloTitle, TeBloAnzahl As TextBlock
+    Friend MATC As MetroAnimatedTabControl
+    Friend Ansicht_Verwaltung, Ansicht_AnlegenEditieren As MetroTabItem
+    Friend btnNew, btnAbort, btnSave As Button
+    Friend UC_Search As UC_TextboxSearch
+    Friend UC_NoData As UC_ElementNotAssigned
+    Friend SP_Elements As StackPanel
+    Friend UC_ID, UC_Verschiebung As UC_TextboxNumbers
+    Friend UC_Von, UC_Bis As UC_DatePicker
+End Class
+
+Partial Public Class SubPage_Vorlage_ElementsWithoutHeaderAndFooter
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "SubPage_Vorlage_ElementsWithoutHeaderAndFooter.xaml")
+    End Sub
+    Friend MATC As MetroAnimatedTabControl
+    Friend btnNew, btnAbort, btnSave As Button
+    Friend UC_Search As UC_TextboxSearch
+    Friend UC_NoData As UC_ElementNotAssigned
+    Friend SP_Elements As StackPanel
+    Friend UC_ID, UC_Verschiebung As UC_TextboxNumbers
+    Friend UC_Von, UC_Bis As UC_DatePicker
+End Class

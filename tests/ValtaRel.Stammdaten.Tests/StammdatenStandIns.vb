@@ -416,6 +416,8 @@ Partial Public Module Mod_Funktionen
     End Sub
     Public Sub SwitchLockScreen(ModulName As String, strUri As String, Optional OpenPage As Boolean? = Nothing)
     End Sub
+    Public Sub RefreshPageData(Optional RefreshComboboxen As Boolean = True, Optional RefreshFlexi As Boolean = True, Optional RefreshSpecial As Boolean = False)
+    End Sub
     Public Sub MakeFunction(ParamArray a() As Object)
     End Sub
     Public Sub SetDDB_OwnNotes(ParamArray a() As Object)
