@@ -83,6 +83,8 @@ Public Class SubPage_Vorlage_ElementsWithGrid
         Using SQLConnection As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using SQLCommand As New SqlCommand(strSQL, SQLConnection)
                 SQLCommand.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
+                ' The page has no name field, so the name is NULL and matches no row.
+                SQLCommand.Parameters.Add("@Betriebszweig", SqlDbType.NVarChar).Value = DBNull.Value
                 Using SQLReader As SqlDataReader = SQLCommand.ExecuteReader
                     If SQLReader.HasRows Then Return True
                 End Using

@@ -84,6 +84,8 @@ Public Class SubPage_Vorlage_ElementsWithoutHeaderAndFooter
         Using myConn = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
             Using myCMD = New SqlClient.SqlCommand(strSQLDublette, myConn)
                 myCMD.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
+                ' The page has no name field, so the name is NULL and matches no row.
+                myCMD.Parameters.Add("@Betriebszweig", SqlDbType.NVarChar).Value = DBNull.Value
                 Using myReader = myCMD.ExecuteReader()
                     If myReader.HasRows Then
                         Return True
