@@ -85,7 +85,7 @@ Public Class SubPage_Ressourcenmanager_Tourenzuweisung
 				Dim myFilter_Row As DataRowView = DirectCast(item, DataRowView)
 				Dim myFilter_Row_DataItem As DataRow = myFilter_Row.Row
 				myFilter_DataView.RowFilter = strFilter
-				Dim myFilter_DataRow_List() As DataRow = myFilter_DataView.ToTable.Select(myFilter_DataView.RowFilter)
+				Dim myFilter_DataRow_List() As DataRow = myFilter_DataView.Table.Select(myFilter_DataView.RowFilter)
 				If myFilter_DataRow_List.Contains(myFilter_Row_DataItem) Then
 					Return True
 				Else
