@@ -319,14 +319,17 @@ Partial Public Class MainPage_Bestandszuweisung
                 Next
             End If
 
-            ' A duplicate is any tblBestand row with the same Abschnitt and Bauwerk, compared on
-            ' the displayed combobox text. One matching row is enough to stop the save.
+            ' A duplicate is any other tblBestand row of the client with the same Abschnitt and
+            ' Bauwerk, compared on the displayed combobox text. One matching row is enough to stop
+            ' the save.
             If boolMandatory Then
                 Using cmd As New SqlCommand("SELECT tblBestand.Bestandsnr
                 FROM tblBestand
-                WHERE (((tblBestand.Abschnitt)=@Abschnitt) AND ((tblBestand.Bauwerk)=@Bauwerk))", SQLConn)
+                WHERE (((tblBestand.Abschnitt)=@Abschnitt) AND ((tblBestand.Bauwerk)=@Bauwerk) AND ((tblBestand.ClientID)=@ClientID) AND ((tblBestand.Bestandsnr)<>@Bestandsnr))", SQLConn)
                     cmd.Parameters.AddWithValue("@Abschnitt", CStr(UC_Abschnitt.Content.children(0).text & ""))
                     cmd.Parameters.AddWithValue("@Bauwerk", CStr(UC_Bauwerk.Content.children(0).text & ""))
+                    cmd.Parameters.AddWithValue("@ClientID", lngActClientID)
+                    cmd.Parameters.AddWithValue("@Bestandsnr", If(MainPagePropertys.boolNew, 0, MainPagePropertys.lngActID))
 
                     Using reader As SqlDataReader = cmd.ExecuteReader
                         If reader.HasRows Then

@@ -38,4 +38,29 @@ Public Class BestandszuweisungTests
         Rufe(p, "SaveWithoutLockScreen")
         Assert.Equal({"Hecke", "10"}, Abfrage("SELECT Bauwerk, [Größe/Menge] FROM dbo.tblBestand WHERE ClientID = @c AND Bestandsnr <> @b", "@c", c, "@b", b).Rows(0).ItemArray.Select(Function(v) CStr(v)))
     End Sub
+
+    <Fact>
+    Public Sub Bestand_aendern_prueft_nur_andere_Zeilen_des_Mandanten()
+        ' another client's Rasen on its own Wiese does not stop this client's
+        Dim a = NeuerMandant()
+        Zeile("dbo.tblBestand", "ClientID", a, "Abschnitt", "Wiese", "Bauwerk", "Rasen", "Größe/Menge", 5)
+        Dim c = NeuerMandant()
+        Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "Abschnitt", "Park")
+        Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "Abschnitt", "Wiese")
+        Zeile("dbo.tblBauwerke", "ClientID", c, "Bauwerk", "Rasen", "Einheit", "m²")
+        Dim b = Zeile("dbo.tblBestand", "ClientID", c, "Abschnitt", "Park", "Bauwerk", "Rasen", "Größe/Menge", 400)
+        Dim p As New MainPage_Bestandszuweisung
+        Innen(p.UC_Abschnitt).SelectedValue = "Wiese"
+        Rufe(p, "SaveWithoutLockScreen")
+        Assert.Empty(lstMessages)
+        Assert.Equal("Wiese", CStr(Wert("SELECT Abschnitt FROM dbo.tblBestand WHERE Bestandsnr = @b", "@b", b)))
+
+        ' the section chosen again with a new size: the record does not stop itself
+        Innen(p.UC_Abschnitt).SelectedValue = "Park"
+        Innen(p.UC_Abschnitt).SelectedValue = "Wiese"
+        Innen(p.UC_Größe).Text = "450"
+        Rufe(p, "SaveWithoutLockScreen")
+        Assert.Empty(lstMessages)
+        Assert.Equal(450.0, CDbl(Wert("SELECT [Größe/Menge] FROM dbo.tblBestand WHERE Bestandsnr = @b", "@b", b)))
+    End Sub
 End Class
