@@ -38,13 +38,13 @@ Public Class Page_Gueltigkeiten
 			' for lngActDBObjectID, and the steps below reset that same entry.
 			Dim lngReturn As Long = SaveData(strTablename, strTableIDField, DicMainPages(lngActDBObjectID).MainPagePropertys.lngactid, DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew, DicMainPages(lngActDBObjectID).MainPagePropertys.boolCopy, DicMainPages(lngActDBObjectID).MainPagePropertys.lngAreaID, DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, Sqlconn, True)
 
-			' Only after a save is the change list cleared and the record marked as not new;
-			' otherwise the changes stay for another try.
+			' Only after a save is the change list cleared, the record marked as not new and the
+			' save button hidden; otherwise the changes stay for another try.
 			If lngReturn > 0 Then
 				DicMainPages(lngActDBObjectID).MainPagePropertys.lstCheckChanges.Clear()
 				DicMainPages(lngActDBObjectID).MainPagePropertys.boolnew = False
+				ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
 			End If
-			ShowPageSaveButton(False, DicMainPages(lngActDBObjectID), False, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
 
 			' Only a positive return counts as saved. Zero or below shows the red message.
 			If lngReturn > 0 Then
