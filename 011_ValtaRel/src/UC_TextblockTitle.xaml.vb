@@ -474,10 +474,11 @@ Public Class UC_TextblockTitle
 
     Private Sub btnAutoHochzählen_Click(sender As Object, e As RoutedEventArgs)
         Using sqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
-            ' Unlike the colour button, this expects the StackPanel two levels above this control,
-            ' with a second child whose content's first child has a Text property. Single quotes
+            ' The object register pages put this control into a Label inside a
+            ' VirtualizingStackPanel, so the panel two levels above this control holds the field
+            ' as its second child, whose content's first child has a Text property. Single quotes
             ' in the field ID are doubled before they go into the EXECUTE string.
-            CObj(DirectCast(CObj(DirectCast(DirectCast(sender.parent.parent, Grid).Parent, UC_TextblockTitle)).Parent.parent, StackPanel).Children(1)).Content.children(0).text = SQL.GetSingleStringFromSQL("EXECUTE getNextNumber @intObjectKontrollFieldID=N'" & Replace(UC_FieldID, "'", "''") & "'", sqlConnection, 0)
+            CObj(DirectCast(CObj(DirectCast(DirectCast(sender.parent, Grid).Parent, UC_TextblockTitle)).Parent.parent, Panel).Children(1)).Content.children(0).text = SQL.GetSingleStringFromSQL("EXECUTE getNextNumber @intObjectKontrollFieldID=N'" & Replace(UC_FieldID, "'", "''") & "'", sqlConnection, 0)
         End Using
     End Sub
 
