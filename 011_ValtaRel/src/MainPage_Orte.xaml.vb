@@ -267,7 +267,7 @@ Public Class MainPage_Orte
 
         Dim sql As String
         sql = "SELECT tblWDTouren.TourNr, tblWDTouren.TourName, tblWDTouren.TourBemerk, tblWDTouren.TourKM, tblWDTouren.Farbe, tblWDTourenStrecken.Einheit, tblWDTourenStrecken.Menge
-        FROM (tblWDTouren INNER JOIN tblWDTourenStrecken ON tblWDTouren.TourID = tblWDTourenStrecken.TourID) INNER JOIN [tbl NK Abschnitte] ON tblWDTourenStrecken.Abschnitt = [tbl NK Abschnitte].Abschnitt
+        FROM (tblWDTouren INNER JOIN tblWDTourenStrecken ON tblWDTouren.TourID = tblWDTourenStrecken.TourID) INNER JOIN [tbl NK Abschnitte] ON tblWDTourenStrecken.Abschnitt = [tbl NK Abschnitte].Abschnitt AND tblWDTouren.ClientID = [tbl NK Abschnitte].ClientID
         GROUP BY [tbl NK Abschnitte].NKAbschnittID, tblWDTouren.TourNr, tblWDTouren.TourName, tblWDTouren.TourBemerk, tblWDTouren.TourKM, tblWDTouren.Farbe, tblWDTourenStrecken.Einheit, tblWDTourenStrecken.Menge
         HAVING ((([tbl NK Abschnitte].NKAbschnittID)=" & MainPagePropertys.lngActID & "))"
 

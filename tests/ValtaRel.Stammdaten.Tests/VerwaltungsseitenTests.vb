@@ -185,6 +185,14 @@ Public Class VerwaltungsseitenTests
                 Assert.Equal({CStr(ID), "B 14  4", CStr(Jahr), "125"}, {CStr(r(0)), CStr(r(1)), CStr(r(2)), CStr(CDbl(r(3)))})
             End Using
 
+            ' the tab Touren lists the client's tours through the section, not another client's on a section of that name
+            For Each t In {(Mandant, "Nord"), (Mandant + 1, "Fremd")}
+                Wert("INSERT INTO tblWDTouren (ClientID, TourName) VALUES (@C, @N); INSERT INTO tblWDTourenStrecken (TourID, Abschnitt, Menge) VALUES (SCOPE_IDENTITY(), N'B 14  4', 2)", conn, "@C", t.Item1, "@N", t.Item2)
+            Next
+            Aufruf(Maske, "SetTouren")
+            Assert.Equal({"Nord"}, Maske.SP_Touren.Children.OfType(Of UC_ElementAssigned).Select(Function(u) u.UC_Title))
+            Assert.Equal("Touren (1)", CType(Maske.mti_Touren.Header, UC_TabItemHaeder).UC_Title)
+
             Maske.btnNew_Click(Nothing, Nothing)
             Eingabe(Maske.UC_Zwischen).Text = "7"
             Eingabe(Maske.UC_NKAbschnitt).Text = "1"
