@@ -312,11 +312,12 @@ Public Class MainPage_Tourenzuweisung
 
                     strSQL = "SELECT tblWDTourenStrecken.TStreckID
                 FROM tblWDTourenStrecken
-                WHERE (((tblWDTourenStrecken.Abschnitt)=@Abschnitt) AND ((tblWDTourenStrecken.TourID)=@TourID))"
+                WHERE (((tblWDTourenStrecken.Abschnitt)=@Abschnitt) AND ((tblWDTourenStrecken.TourID)=@TourID) AND ((tblWDTourenStrecken.TStreckID)<>@TStreckID))"
 
                     Using SQLCommProgram As New SqlCommand(strSQL, SQLConnProgram)
                         SQLCommProgram.Parameters.AddWithValue("@Abschnitt", Me.UC_Abschnitt.Content.children(0).text)
                         SQLCommProgram.Parameters.AddWithValue("@TourID", Me.UC_TourID.Content.children(0).selectedvalue)
+                        SQLCommProgram.Parameters.AddWithValue("@TStreckID", If(MainPagePropertys.boolNew, 0, MainPagePropertys.lngActID))
                         Using SRProgram As SqlDataReader = SQLCommProgram.ExecuteReader()
                             If SRProgram.HasRows = True Then
                                 Await ShowMessageBox(CurrentWindow, "Plausibilitätskonflikt", "Doppelter Wert entdeckt!", "Ok", "", "", "")

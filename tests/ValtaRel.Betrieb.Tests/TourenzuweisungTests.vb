@@ -1,6 +1,7 @@
 ' Tourenzuweisung (98): the page laid out from its own MainPage_Tourenzuweisung.xaml with its own code and the field
 ' framework against the stand-in: the grid of source 29 fills the titled fields (the tour's colour on its title), typed
-' changes and a new stretch (its order number the next of its tour) are saved into tblWDTourenStrecken by SaveData.
+' changes and a new stretch (its order number the next of its tour) are saved into tblWDTourenStrecken by SaveData;
+' a section twice on one tour is refused.
 Imports System.Windows.Controls
 
 <Collection("Betrieb")>
@@ -40,7 +41,17 @@ Public Class TourenzuweisungTests
         Dim r = Abfrage("SELECT Einheit, Bemerkungen, Menge, Abschnitt FROM dbo.tblWDTourenStrecken WHERE TStreckID = @id", "@id", id).Rows(0)
         Assert.Equal({"m", "streuen", "3,5", "K12"}, {CStr(r(0)), CStr(r(1)), CStr(r(2)), CStr(r(3))})
 
+        ' only its order changed: the stretch is no duplicate of itself; a new one of the same section on the tour is
+        Innen(p.UC_Sorting).Text = "2"
+        Rufe(p, "SaveWithoutLockScreen")
+        Assert.Equal(2, CInt(Wert("SELECT Sorting FROM dbo.tblWDTourenStrecken WHERE TStreckID = @id", "@id", id)))
+        Assert.Empty(lstMessages)
         p.btnNew_Click(Nothing, Nothing)
+        Innen(p.UC_TourID).SelectedValue = nord
+        Innen(p.UC_Abschnitt).SelectedValue = k12
+        Rufe(p, "SaveWithoutLockScreen")
+        Assert.Equal({"Plausibilitätskonflikt: Doppelter Wert entdeckt!"}, lstMessages)
+        lstMessages.Clear()
         Innen(p.UC_TourID).SelectedValue = sued
         Innen(p.UC_Abschnitt).SelectedValue = k13
         Innen(p.UC_Menge).Text = "2"
@@ -50,6 +61,6 @@ Public Class TourenzuweisungTests
         Assert.Equal(1, neu.Rows.Count)
         Assert.Equal({"K13", "2", "1", CStr(c)}, neu.Rows(0).ItemArray.Select(Function(v) CStr(v)))
         Assert.Empty(lstMessages)
-        Assert.Equal(2, lstStatusInfos.Where(Function(m) m = "Datensatz gespeichert").Count)
+        Assert.Equal(3, lstStatusInfos.Where(Function(m) m = "Datensatz gespeichert").Count)
     End Sub
 End Class
