@@ -274,6 +274,8 @@ Public Class MainPage_Tourenzuweisung
 	Private Async Sub btnSaveAndNext_Click(sender As Object, e As RoutedEventArgs)
         MainPagePropertys.boolSaveAndNext = True
         Await SaveWithoutLockScreen()
+        ' Also after a refused save, so that a later plain save is no save-and-next.
+        MainPagePropertys.boolSaveAndNext = False
 
 		If Len(strCheckBeforeSave) <= 0 Then
 			SetFields_ToNew(Me, True, UC_TourID.Content.children(0), MTC)

@@ -194,6 +194,8 @@ Public Class MainPage_Unfaelle : Inherits Page
     Private Async Sub btnSaveAndNext_Click(sender As Object, e As RoutedEventArgs)
         boolSaveAndNext = True
         Await SaveWithoutLockScreen()
+        ' Also after a refused save, so that a later plain save is no save-and-next.
+        boolSaveAndNext = False
         ' An empty check result means the save passed validation. On failure the form stays as it
         ' is, with the user's input.
         If Len(strCheckBeforeSave) = 0 Then

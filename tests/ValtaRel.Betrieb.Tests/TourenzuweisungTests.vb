@@ -49,7 +49,9 @@ Public Class TourenzuweisungTests
         p.btnNew_Click(Nothing, Nothing)
         Innen(p.UC_TourID).SelectedValue = nord
         Innen(p.UC_Abschnitt).SelectedValue = k12
-        Rufe(p, "SaveWithoutLockScreen")
+        ' (by "Speichern und Neu", the tour locked; the plain save below is then no save-and-next)
+        p.UC_TourIDTitle.boolLockActivated = True
+        Rufe(p, "btnSaveAndNext_Click", Nothing, Nothing)
         Assert.Equal({"Plausibilitätskonflikt: Doppelter Wert entdeckt!"}, lstMessages)
         lstMessages.Clear()
         Innen(p.UC_TourID).SelectedValue = sued
@@ -61,6 +63,7 @@ Public Class TourenzuweisungTests
         Assert.Equal(1, neu.Rows.Count)
         Assert.Equal({"K13", "2", "1", CStr(c)}, neu.Rows(0).ItemArray.Select(Function(v) CStr(v)))
         Assert.Empty(lstMessages)
+        Assert.Empty(p.MainPagePropertys.lstCheckChanges)
         Assert.Equal(3, lstStatusInfos.Where(Function(m) m = "Datensatz gespeichert").Count)
     End Sub
 End Class
