@@ -47,45 +47,48 @@ Module Mod_DBTransfer
                             End Try
                         End If
 
-                        For Each tblName In tables
-                            ' SQL Server refuses to drop a table while a foreign key still
-                            ' references it, so the keys pointing at this table are dropped before
-                            ' CreateSQLBaseTable drops and recreates it.
-                            Dim foreignKeys = GetForeignKeys(tblName.Replace("tblDB", "tblSQL"), cnn_SQL)
-                            foreignKeys_lnk.AddLast(foreignKeys)
-                            For Each item In foreignKeys
-                                Dim cmd = String.Format(dropForeignKeyCmd, item("table"), item("FK_NAME"))
-                                Using sqlCmd As New SqlCommand(cmd, cnn_SQL)
-                                    sqlCmd.ExecuteNonQuery()
-                                End Using
+                        Try
+                            For Each tblName In tables
+                                ' SQL Server refuses to drop a table while a foreign key still
+                                ' references it, so the keys pointing at this table are dropped before
+                                ' CreateSQLBaseTable drops and recreates it.
+                                Dim foreignKeys = GetForeignKeys(tblName.Replace("tblDB", "tblSQL"), cnn_SQL)
+                                foreignKeys_lnk.AddLast(foreignKeys)
+                                For Each item In foreignKeys
+                                    Dim cmd = String.Format(dropForeignKeyCmd, item("table"), item("FK_NAME"))
+                                    Using sqlCmd As New SqlCommand(cmd, cnn_SQL)
+                                        sqlCmd.ExecuteNonQuery()
+                                    End Using
+                                Next
+
+                                CreateSQLBaseTable(tblName, cnn_SQLite, cnn_SQL)
+
+                                ' Overwrite is False because the target was just recreated empty. The
+                                ' target name swaps the prefix, e.g. "tblDBObjectMenu" becomes
+                                ' "tblSQLObjectMenu", while names without "tblDB", like
+                                ' "tbl_Invoice_Iso_6523_ICD_list", stay the same.
+                                CopyTable_SQLite_SQL(tblName, tblName.Replace("tblDB", "tblSQL"), False, cnn_SQL, cnn_SQLite)
                             Next
 
-                            CreateSQLBaseTable(tblName, cnn_SQLite, cnn_SQL)
-
-                            ' Overwrite is False because the target was just recreated empty. The
-                            ' target name swaps the prefix, e.g. "tblDBObjectMenu" becomes
-                            ' "tblSQLObjectMenu", while names without "tblDB", like
-                            ' "tbl_Invoice_Iso_6523_ICD_list", stay the same.
-                            CopyTable_SQLite_SQL(tblName, tblName.Replace("tblDB", "tblSQL"), False, cnn_SQL, cnn_SQLite)
-                        Next
-
-                        For Each collection In foreignKeys_lnk
-                            For Each item In collection
-                                ' sys.foreign_keys reports actions such as NO_ACTION or SET_NULL,
-                                ' and the underscore becomes a space to give valid T-SQL, e.g. ON
-                                ' DELETE NO ACTION. CASCADE passes through unchanged.
-                                Dim cmd = String.Format(addForeignKeyCmd, item("table"), item("FK_NAME"), item("column"), item("referenced_table"), item("referenced_column"), item("onDelete").Replace("_", " "), item("onUpdate").Replace("_", " "))
-                                Using sqlCmd As New SqlCommand(cmd, cnn_SQL)
-                                    sqlCmd.ExecuteNonQuery()
-                                End Using
+                        Finally
+                            ' Runs after a failure too, so the keys dropped so far are added again.
+                            For Each collection In foreignKeys_lnk
+                                For Each item In collection
+                                    ' sys.foreign_keys reports actions such as NO_ACTION or SET_NULL,
+                                    ' and the underscore becomes a space to give valid T-SQL, e.g. ON
+                                    ' DELETE NO ACTION. CASCADE passes through unchanged.
+                                    Dim cmd = String.Format(addForeignKeyCmd, item("table"), item("FK_NAME"), item("column"), item("referenced_table"), item("referenced_column"), item("onDelete").Replace("_", " "), item("onUpdate").Replace("_", " "))
+                                    Using sqlCmd As New SqlCommand(cmd, cnn_SQL)
+                                        sqlCmd.ExecuteNonQuery()
+                                    End Using
+                                Next
                             Next
-                        Next
+                        End Try
                     End Using
                 End Using
             Catch ex As Exception
-                ' Any failure ends the run at that table and skips the restore loop, so keys
-                ' dropped up to that point stay dropped. Only the outer wrapped message is shown,
-                ' not the inner cause.
+                ' Any failure ends the run at that table, after the keys dropped up to that point
+                ' were added again. Only the outer wrapped message is shown, not the inner cause.
                 MsgBox(ex.Message)
             End Try
 

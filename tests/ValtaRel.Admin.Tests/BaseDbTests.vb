@@ -75,4 +75,31 @@ Public Class BaseDbTests
             Next
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Uebertragung_mit_Fehler_laesst_die_Schluessel_stehen()
+        StartTests.Starten(Db)
+        Dim strKopie = Path.Combine(Path.GetTempPath(), "Base_" & Guid.NewGuid.ToString("N") & ".db")
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Base.db"), strKopie)
+        Try
+            ' A Base.db without its last listed table: the transfer stops there, after tblSQLObject's keys were dropped.
+            Using lite As New SQLiteConnection("Data Source=" & strKopie), cmd As New SQLiteCommand("DROP TABLE tbl_Invoice_Iso_6523_ICD_list", lite)
+                lite.Open()
+                cmd.ExecuteNonQuery()
+            End Using
+            BaseDBtoMSSQL(True)
+            Assert.Empty(Meldungen)
+            strActSQLiteDatabase = strKopie
+            BaseDBtoMSSQL(True)
+            Assert.Single(Meldungen)
+            ' The keys of tblSQLObjectMenu and tblSQLObjectCustomer that point at tblSQLObject are there again.
+            Using conn = SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, "sa", "", 5, True)
+                Assert.Equal({"tblSQLObjectCustomer", "tblSQLObjectMenu"}, Lies(conn, "SELECT OBJECT_NAME(parent_object_id) AS T FROM sys.foreign_keys
+                    WHERE referenced_object_id = OBJECT_ID('tblSQLObject') ORDER BY T").AsEnumerable().Select(Function(r) CStr(r("T"))))
+            End Using
+        Finally
+            SQLiteConnection.ClearAllPools()
+            File.Delete(strKopie)
+        End Try
+    End Sub
 End Class
