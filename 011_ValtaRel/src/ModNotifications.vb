@@ -649,7 +649,7 @@ Module ModNotifications
             ' Gesamtanzahl veraltete Dienste laden (ohne Limit) und 3 Namen mit Versionsinfos für den Untertitel sammeln
             Dim lngTotalCount = 0L
             Dim lstDesiredServiceNames As New List(Of String)
-            Using sqlcmdCount = New SqlCommand("EXEC dbo.Dienste_CheckUpdate", SQLConn)
+            Using sqlcmdCount = New SqlCommand("EXEC dbo.Dienste_CheckUpdate @ClientID=@ClientID", SQLConn)
                 sqlcmdCount.Parameters.Add("@ClientID", SqlDbType.Int).Value = ClientID
                 Using readerCount = Await sqlcmdCount.ExecuteReaderAsync
                     While Await readerCount.ReadAsync

@@ -103,7 +103,16 @@ Public Class ShellTests
             SetFieldValue("Dienst B", "2020-01-01 00:00:00", "1000000", "", "", "Dienst_Soll_Version", "", "", conn)
             SetFieldValue("2025-06-01 10:00:00", "Dienst A", lngClient, "", "", "service_Heartbeat", "Servername: srv1", "Install-Pfad: C:\Dienste\A", conn)
             SetFieldValue("2025-06-01 10:00:00", "Dienst B", lngClient, "", "", "service_Heartbeat", "Servername: srv1", "Install-Pfad: C:\Dienste\B", conn)
-            Dim Dienste = Lies(conn, "EXEC dbo.Dienste_CheckUpdate")
+            ' An outdated service of another client is not this client's.
+            SetFieldValue("Dienst C", "2026-01-01 00:00:00", "1000000", "", "", "Dienst_Soll_Version", "", "", conn)
+            SetFieldValue("2025-06-01 10:00:00", "Dienst C", lngClient + 1, "", "", "service_Heartbeat", "Servername: srv2", "Install-Pfad: C:\Dienste\C", conn)
+            Dim Dienste As New DataTable
+            Using cmd As New SqlClient.SqlCommand(Anweisung("ModNotifications.vb", "EXEC dbo.Dienste_CheckUpdate"), conn)
+                cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngClient
+                Using rd = cmd.ExecuteReader()
+                    Dienste.Load(rd)
+                End Using
+            End Using
             Assert.Equal({"Dienst A|srv1|C:\Dienste\A"}, Dienste.AsEnumerable().Select(Function(r) r("DienstName") & "|" & r("ServerName") & "|" & r("Installpfad")))
             Assert.Equal(2, CInt(Lies(conn, "SELECT COUNT(DISTINCT FieldValue) FROM dbo.tblFieldValue WHERE [Group]=@p0 AND ClientID=@p1
                 AND TRY_CONVERT(datetime, secondFieldValue, 120) < DATEADD(HOUR, @p2, GETDATE())", "service_Heartbeat", lngClient, -3).Rows(0)(0)))
