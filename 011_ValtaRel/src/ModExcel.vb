@@ -1662,6 +1662,9 @@ Module ModExcel
                     NAR(excelApp)
                 Catch ex As Exception
                 End Try
+                ' Excel is quit and released, so the export ends here.
+                SetLoadingMainWindowMini(False, "Daten werden geladen...", 30, True)
+                Exit Sub
             End If
 
             ' For each further source, Sheets.Add inserts a sheet before the active one, and the
