@@ -274,6 +274,8 @@ Public Class MainPage_Tourenzuweisung
 	Private Async Sub btnSaveAndNext_Click(sender As Object, e As RoutedEventArgs)
         MainPagePropertys.boolSaveAndNext = True
         Await SaveWithoutLockScreen()
+        ' Also after a refused save, so that a later plain save is no save-and-next.
+        MainPagePropertys.boolSaveAndNext = False
 
 		If Len(strCheckBeforeSave) <= 0 Then
 			SetFields_ToNew(Me, True, UC_TourID.Content.children(0), MTC)
@@ -312,11 +314,12 @@ Public Class MainPage_Tourenzuweisung
 
                     strSQL = "SELECT tblWDTourenStrecken.TStreckID
                 FROM tblWDTourenStrecken
-                WHERE (((tblWDTourenStrecken.Abschnitt)=@Abschnitt) AND ((tblWDTourenStrecken.TourID)=@TourID))"
+                WHERE (((tblWDTourenStrecken.Abschnitt)=@Abschnitt) AND ((tblWDTourenStrecken.TourID)=@TourID) AND ((tblWDTourenStrecken.TStreckID)<>@TStreckID))"
 
                     Using SQLCommProgram As New SqlCommand(strSQL, SQLConnProgram)
                         SQLCommProgram.Parameters.AddWithValue("@Abschnitt", Me.UC_Abschnitt.Content.children(0).text)
                         SQLCommProgram.Parameters.AddWithValue("@TourID", Me.UC_TourID.Content.children(0).selectedvalue)
+                        SQLCommProgram.Parameters.AddWithValue("@TStreckID", If(MainPagePropertys.boolNew, 0, MainPagePropertys.lngActID))
                         Using SRProgram As SqlDataReader = SQLCommProgram.ExecuteReader()
                             If SRProgram.HasRows = True Then
                                 Await ShowMessageBox(CurrentWindow, "Plausibilitätskonflikt", "Doppelter Wert entdeckt!", "Ok", "", "", "")

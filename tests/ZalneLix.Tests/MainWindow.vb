@@ -6,3 +6,17 @@ Public Class MainWindow
         Return Nothing
     End Function
 End Class
+
+' WPF's Visibility and an element of the window (loading border, bar, text, image), for RefreshBorder and ReadMobileTB.
+Public Enum Visibility
+    Visible
+    Hidden
+    Collapsed
+End Enum
+
+Public Class Anzeige
+    Public Visibility As Visibility = Visibility.Collapsed
+    Public Value As Object
+    Public Text As String
+    Public Source As Object
+End Class
