@@ -763,36 +763,13 @@ Möchten Sie den Vorgang fortsetzen?",
                             UCImpde.UC_SubBorderRightText = "wird verarbeitet..."
                             RefreshMask()
                             Dim RechnID As Long = 0
-                            ' Only 0 triggers supplier creation; -1 is passed to
-                            ' Invoice_processInvoice unchanged. If creation fails, 0 is passed.
-                            If Impde.LieferantID = 0 Then
-                                Dim lng = SQL_SaveOrUpdate(Impde)
-                                Impde.LieferantID = lng
-                            End If
-                            Using cmd As New Data.SqlClient.SqlCommand("[dbo].[Invoice_processInvoice]", con)
-                                cmd.CommandType = CommandType.StoredProcedure
-                                cmd.Parameters.AddWithValue("@invoiceXmlId", Impde.InvoiceXmlID)
-                                cmd.Parameters.AddWithValue("@lieferantJD", Impde.LieferantID)
-                                cmd.Parameters.AddWithValue("@userId", lngActUserID)
-                                Try
-                                    Using r = cmd.ExecuteReader
-                                        If r.Read Then
-                                            RechnID = Convert.ToInt32(r("rechnId"))
-                                        End If
-                                    End Using
-                                Catch exIpoInvoice As Exception
-                                    ' Keeps an earlier supplier-creation error in preference to
-                                    ' the processing error.
-                                    If Len(strErrtext) = 0 Then strErrtext = exIpoInvoice.Message
-                                End Try
-                            End Using
                             Try
                                 ' Compares the seller against the client's own seller name
                                 ' (BT-27), post code (BT-38) and city (BT-37). A match turns this
-                                ' row into a failure even though Invoice_processInvoice has
-                                ' already run. The name is lowercased before comparing; post code
-                                ' and city are compared exactly.
-                                If Impde.LieferantName.ToLower = clsEinvoice.GetCynerenKundeBusinessTermValue("BT-27", lngActClientID, Now, con) _
+                                ' row into a failure before a supplier is made or
+                                ' Invoice_processInvoice runs. The names are lowercased before
+                                ' comparing; post code and city are compared exactly.
+                                If Impde.LieferantName.ToLower = CStr(clsEinvoice.GetCynerenKundeBusinessTermValue("BT-27", lngActClientID, Now, con)).ToLower _
                                     AndAlso Impde.LieferantZipCode = clsEinvoice.GetCynerenKundeBusinessTermValue("BT-38", lngActClientID, Now, con) _
                                     AndAlso Impde.LieferantCity = clsEinvoice.GetCynerenKundeBusinessTermValue("BT-37", lngActClientID, Now, con) Then
                                     strErrtext = "Der Lieferant der Rechnung entspricht den eigenen Mandanteninfos!"
@@ -801,6 +778,31 @@ Möchten Sie den Vorgang fortsetzen?",
                             Catch ex As Exception
 
                             End Try
+                            If Len(strErrtext) = 0 Then
+                                ' Only 0 triggers supplier creation; -1 is passed to
+                                ' Invoice_processInvoice unchanged. If creation fails, 0 is passed.
+                                If Impde.LieferantID = 0 Then
+                                    Dim lng = SQL_SaveOrUpdate(Impde)
+                                    Impde.LieferantID = lng
+                                End If
+                                Using cmd As New Data.SqlClient.SqlCommand("[dbo].[Invoice_processInvoice]", con)
+                                    cmd.CommandType = CommandType.StoredProcedure
+                                    cmd.Parameters.AddWithValue("@invoiceXmlId", Impde.InvoiceXmlID)
+                                    cmd.Parameters.AddWithValue("@lieferantJD", Impde.LieferantID)
+                                    cmd.Parameters.AddWithValue("@userId", lngActUserID)
+                                    Try
+                                        Using r = cmd.ExecuteReader
+                                            If r.Read Then
+                                                RechnID = Convert.ToInt32(r("rechnId"))
+                                            End If
+                                        End Using
+                                    Catch exIpoInvoice As Exception
+                                        ' Keeps an earlier supplier-creation error in preference to
+                                        ' the processing error.
+                                        If Len(strErrtext) = 0 Then strErrtext = exIpoInvoice.Message
+                                    End Try
+                                End Using
+                            End If
 
                             If RechnID > 0 Then
                                 UCImpde.ToolTip = "RechnID: " & RechnID

@@ -67,6 +67,21 @@ Public Class ERechnungTests
     End Sub
 
     <Fact>
+    Public Sub Import_eigene_Rechnung_wird_nicht_gebucht()
+        Using conn = Verbinden(Db)
+            ' client 6, whose own master data (Mandanteninfos) is the invoice's seller: refused before anything is booked
+            For Each bt In {"BT-27|Grünpflege Schmidt GmbH", "BT-37|Blumenau", "BT-38|98765"}
+                Wert("INSERT INTO tbl_CynerenKunde_businessTerms (ClientID, businessTerm, businessTermValue, validFrom, validTo) VALUES (6, @B, @V, '19000101', '99991231')",
+                     conn, "@B", Split(bt, "|")(0), "@V", Split(bt, "|")(1))
+            Next
+            lngActClientID = 6
+            Dim Eintrag = Importieren(Path.Combine(Ordner, "ERechnung-Lieferant.xml"), Sub(Impde) Assert.Equal(0, Impde.LieferantID))
+            Assert.Equal({"Nicht eingelesen", "Der Lieferant der Rechnung entspricht den eigenen Mandanteninfos!"}, {Eintrag.UC_SubBorderRightText, CStr(Eintrag.ToolTip)})
+            Assert.Equal({0, 0}, {CInt(Wert("SELECT COUNT(*) FROM tblRechnungen WHERE ClientID = 6", conn)), CInt(Wert("SELECT COUNT(*) FROM tblLieferanten WHERE ClientID = 6", conn))})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Export_schreibt_gueltige_XRechnung()
         Using conn = Verbinden(Db)
             For Each bt In {"BT-27|Bauhof Musterstadt", "BT-35|Werkstraße 2", "BT-37|Musterstadt", "BT-38|54321", "BT-84|DE02120300000000202051", "BT-43|bauhof@example.org"}
