@@ -189,7 +189,7 @@ Public Class SubPage_Benutzerverwaltung_Gruppen
                             LngMitgliederAnzahl += 1
                         End If
                         Dim strImage As String = GetUserImage(26, RS.Item("UserID"))
-                        Dim UC As New UC_ElementAssigned With {.UC_Title = RS.Item("NTUser") & strTitleAdd, .UC_SubTitle = strInfo, .Margin = New Thickness(5, 2.5, 5, 2.5), .UC_ShowMouseOverEffect = True, .UC_IsImageVisibility = Visibility.Visible, .UC_ImageSource = strImage, .UC_IsCheckBoxVisibility = Visibility.Visible, .UC_IsChecked = boolChecked, .UC_IsBorderVisibility = Visibility.Collapsed}
+                        Dim UC As New UC_ElementAssigned With {.UC_Title = RS.Item("NTUser") & strTitleAdd, .UC_SubTitle = strInfo, .Margin = New Thickness(5, 2.5, 5, 2.5), .UC_ShowMouseOverEffect = True, .UC_IsImageVisibility = Visibility.Visible, .UC_ImageSource = strImage, .UC_IsCheckBoxVisibility = Visibility.Visible, .UC_IsChecked = boolChecked, .UC_IsBorderVisibility = Visibility.Collapsed, .Tag = RS.Item("UserID")}
                         Me.SP_Mitglieder.Children.Add(UC)
                         ' Reaches the CheckBox by its position inside UC_ElementAssigned, so this
                         ' depends on that control's layout.
@@ -250,6 +250,7 @@ Public Class SubPage_Benutzerverwaltung_Gruppen
                             ' written as 'a''b'.
                             dict.Add("GroupDescription", "'" & Replace(CStr(UC_Gruppenname.Content.children(0).text) & "", "'", "''") & "'")
                             InsertInto("tblUserGroup", dict, CN)
+                            UC_ID.Content.children(0).text = GetMaxID("tblUserGroup", "UserGroupID", CN)
                         End Using
                     Case 2 'Edit
                         'Update
@@ -261,6 +262,20 @@ Public Class SubPage_Benutzerverwaltung_Gruppen
                             UpdateTable("tblUserGroup", "UserGroupID", UC_ID.Content.children(0).text, "", dict, CN)
                         End Using
                 End Select
+                'Mitglieder speichern
+                Using CN As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
+                    ' Only the users listed on the tab (those with access to this client) are
+                    ' written; their Tag holds the UserID that LoadMitglieder put there.
+                    For Each UC As UC_ElementAssigned In SP_Mitglieder.Children
+                        Using CMD As New SqlCommand("DELETE FROM tblUserGroupMember WHERE UserGroupID=@UserGroupID AND UserID=@UserID
+                        IF @IsChecked = 1 INSERT INTO tblUserGroupMember (UserGroupID, UserID) VALUES (@UserGroupID, @UserID)", CN)
+                            CMD.Parameters.Add("@UserGroupID", SqlDbType.Int).Value = CLng(UC_ID.Content.children(0).text)
+                            CMD.Parameters.Add("@UserID", SqlDbType.Int).Value = CLng(UC.Tag)
+                            CMD.Parameters.Add("@IsChecked", SqlDbType.Bit).Value = UC.UC_IsChecked
+                            CMD.ExecuteNonQuery()
+                        End Using
+                    Next
+                End Using
                 '###############################################
                 LoadElements()
                 ' Back to the list tab once the insert or update has run.

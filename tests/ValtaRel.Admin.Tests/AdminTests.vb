@@ -67,6 +67,12 @@ Public Class AdminTests
                 FROM (tblUser INNER JOIN tblUserClientAccess ON tblUser.UserID = tblUserClientAccess.UserID) INNER JOIN tblUserGroupMember ON tblUser.UserID = tblUserGroupMember.UserID
                 GROUP BY tblUser.UserID, tblUser.NTUser, tblUser.datCreate, tblUser.ChristianName, tblUser.LastName, tblUser.isDeleted, tblUserClientAccess.ClientID, tblUserGroupMember.UserGroupID
                 HAVING (((tblUser.isDeleted)=0) AND ((tblUserClientAccess.ClientID)=@p0) AND ((tblUserGroupMember.UserGroupID)=@p1))", 5, lngGruppe))
+            ' The edit tab's member checkboxes as the page's SaveData writes them: user 7 unchecked, then checked again.
+            Dim strMitglied = Anweisung("SubPage_Benutzerverwaltung_Gruppen.xaml.vb", "DELETE FROM tblUserGroupMember").Replace("@UserGroupID", "@p0").Replace("@UserID", "@p1").Replace("@IsChecked", "@p2")
+            Lies(conn, strMitglied, lngGruppe, 7, False)
+            Assert.Equal(0, Zeilen(conn, "SELECT UserID FROM tblUserGroupMember WHERE UserGroupID=@p0", lngGruppe))
+            Lies(conn, strMitglied, lngGruppe, 7, True)
+            Assert.Equal(1, Zeilen(conn, "SELECT UserID FROM tblUserGroupMember WHERE UserGroupID=@p0", lngGruppe))
 
             ' Benutzerberichte: which report objects the user may see.
             Assert.Equal(1, Zeilen(conn, "SELECT DBObjectID
