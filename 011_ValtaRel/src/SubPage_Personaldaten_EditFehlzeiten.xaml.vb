@@ -295,19 +295,21 @@ Public Class SubPage_Personaldaten_EditFehlzeiten
         If Await ShowMessageBox(CurrentWindow, "Kolonne löschen", "Möchten Sie " & sender.tag(1) & " wirklich löschen?", "Ja", "Nein") Then
             Dim strSQL As String
             Using SQLConn As SqlConnection = SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
-                ' Deletion only goes ahead when vw_Personaldaten has no row for this ID.
-                strSQL = "SELECT * FROM vw_Personaldaten WHERE KolID=@KolID AND ClientID=@ClientID"
+                ' Deletion only goes ahead when no booking of the client lies on a performance area of this type.
+                strSQL = "SELECT [tbl Nachkalkulation].[Blatt Nr] FROM [tbl Nachkalkulation] INNER JOIN [tbl Leistungsbereiche] ON [tbl Leistungsbereiche].ProbNr = [tbl Nachkalkulation].ProbNr AND [tbl Leistungsbereiche].ClientID = [tbl Nachkalkulation].ClientID AND [tbl Leistungsbereiche].Year = [tbl Nachkalkulation].Year WHERE [tbl Leistungsbereiche].Besonderheiten=@FehlzeitenID AND [tbl Nachkalkulation].ClientID=@ClientID"
 
                 Using SQLCmd As New SqlCommand(strSQL, SQLConn)
                     SQLCmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
-                    SQLCmd.Parameters.AddWithValue("@KolID", sender.tag(0))
+                    SQLCmd.Parameters.AddWithValue("@FehlzeitenID", sender.tag(0))
 
                     Using Sqlreader As SqlDataReader = SQLCmd.ExecuteReader
                         If Sqlreader.HasRows Then
                             Await ShowMessageBox(CurrentWindow, "Plausibilisierungsfehler", sender.tag(1) & " wurde schon bebucht und kann nicht gelöscht werden.")
                         Else
-                            Using SQLDelCmd As New SqlCommand("DELETE FROM tblPersonalkolonne WHERE KolID=@KolID", SQLConn)
-                                SQLDelCmd.Parameters.AddWithValue("@KolID", sender.tag(0))
+                            ' The type and its special (tblBesonderheiten) share the ID, as Planer_Create_Fehlzeit made them.
+                            Using SQLDelCmd As New SqlCommand("DELETE FROM tblFehlzeiten WHERE FehlzeitenID=@FehlzeitenID AND ClientID=@ClientID; DELETE FROM tblBesonderheiten WHERE BesonderheitenID=@FehlzeitenID AND ClientID=@ClientID", SQLConn)
+                                SQLDelCmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
+                                SQLDelCmd.Parameters.AddWithValue("@FehlzeitenID", sender.tag(0))
                                 SQLDelCmd.ExecuteNonQuery()
                             End Using
                         End If

@@ -1,8 +1,8 @@
 ' Stammdaten > Tabellen: each lookup editor's list (its SELECT), a new entry (003's SQL.InsertInto with the page's
 ' values, no key), a change (SQL.UpdateTable by the key) and the page's delete (or deactivation). Keys the page sets
 ' after the insert (Kraftstoffe, Gerätegruppen) follow. The other pages' grids that the Stammdaten menu reaches with
-' a Base.db source: Lohnzuschläge (11, saved by Mod_Save.SaveData) and Spezialitäten (32). The delete of Kolonnen and of
-' Fehlzeiten bearbeiten (its statements are Kolonnen's), refused while a person of the client has the Kolonne.
+' a Base.db source: Lohnzuschläge (11, saved by Mod_Save.SaveData) and Spezialitäten (32). The delete of Kolonnen, refused
+' while a person of the client has the Kolonne, and of Fehlzeiten bearbeiten, refused while the type is booked.
 Public Class TabellenTests
     Implements IClassFixture(Of SqlServerFixture)
 
@@ -100,12 +100,27 @@ Public Class TabellenTests
             Wert("INSERT INTO [tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname) VALUES (N'K1', @C, @J, N'Kolonne', N'Karl');
                 INSERT INTO tblPersonaldetails ([Pers Nr], ClientID, [Year], KolID) VALUES (N'K1', @C, @J, @K)", conn, "@C", Mandant, "@J", Jahr, "@K", Kolonnen(0))
             Dim Pruefung = Anweisung("Page_EditKolonne.xaml.vb", "SELECT * FROM vw_Personaldaten WHERE KolID")
-            Assert.Equal(Pruefung, Anweisung("SubPage_Personaldaten_EditFehlzeiten.xaml.vb", "SELECT * FROM vw_Personaldaten WHERE KolID"))
             Assert.Equal({1, 0}, Kolonnen.Take(2).Select(Function(k) Ergebnisse(Pruefung, conn, "@KolID", k, "@ClientID", Mandant)(0).Rows.Count))
 
             SQL.ExecuteSQLString(Anweisung("Page_EditKolonne.xaml.vb", "DELETE FROM tblPersonalkolonne WHERE KolID=") & Kolonnen(1), conn)
-            Ergebnisse(Anweisung("SubPage_Personaldaten_EditFehlzeiten.xaml.vb", "DELETE FROM tblPersonalkolonne"), conn, "@KolID", Kolonnen(2))
-            Assert.Equal({Kolonnen(0)}, Ergebnisse("SELECT KolID FROM tblPersonalkolonne WHERE KolID IN (" & String.Join(",", Kolonnen) & ")", conn)(0).Rows.Cast(Of DataRow).Select(Function(r) CLng(r(0))))
+            Assert.Equal({Kolonnen(0), Kolonnen(2)}, Ergebnisse("SELECT KolID FROM tblPersonalkolonne WHERE KolID IN (" & String.Join(",", Kolonnen) & ") ORDER BY KolID", conn)(0).Rows.Cast(Of DataRow).Select(Function(r) CLng(r(0))))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Fehlzeit_loeschen_nur_ohne_Buchung()
+        Using conn = Verbinden(Db)
+            ' 801 is booked on its performance area, 802 is not
+            Wert("INSERT INTO tblFehlzeiten (FehlzeitenID, ClientID, Fehlzeiten) VALUES (801, @C, N'Kur'), (802, @C, N'Schule');
+                INSERT INTO tblBesonderheiten (BesonderheitenID, ClientID, Besonderheiten, Typ) VALUES (801, @C, N'Kur', N'Fehlzeit'), (802, @C, N'Schule', N'Fehlzeit');
+                INSERT INTO [tbl Leistungsbereiche] (ProbNr, ClientID, [Year], Besonderheiten) VALUES (8801, @C, @J, 801), (8802, @C, @J, 802);
+                INSERT INTO [tbl Nachkalkulation] (ClientID, [Year], ProbNr, Datum) VALUES (@C, @J, 8801, '20260302')", conn, "@C", Mandant, "@J", Jahr)
+            Const Seite = "SubPage_Personaldaten_EditFehlzeiten.xaml.vb"
+
+            Ergebnisse(Anweisung(Seite, "DELETE FROM t"), conn, "@FehlzeitenID", 802, "@ClientID", Mandant)
+            Assert.Equal({801}, Ergebnisse("SELECT FehlzeitenID FROM tblFehlzeiten WHERE FehlzeitenID IN (801, 802) UNION ALL SELECT BesonderheitenID FROM tblBesonderheiten WHERE BesonderheitenID IN (801, 802)", conn)(0).Rows.Cast(Of DataRow).Select(Function(r) CInt(r(0))).Distinct())
+            Dim Pruefung = Anweisung(Seite, "WHERE [tbl Leistungsbereiche].Besonderheiten=@FehlzeitenID")
+            Assert.Equal({1, 0}, {801, 802}.Select(Function(f) Ergebnisse(Pruefung, conn, "@FehlzeitenID", f, "@ClientID", Mandant)(0).Rows.Count))
         End Using
     End Sub
 End Class
