@@ -9,9 +9,9 @@ Imports cyneren.base
 Public Class SubPage_Personaldaten_LohnSpecials
 
     Private lstPflichtfelder As New List(Of Object)
-    Private strModulname As String = "Material"
-    Private strTablename As String = "tblMaterial"
-    Private strTableIDField As String = "TBID"
+    Private strModulname As String = "Personaldaten"
+    Private strTablename As String = "tblPersonaldetails"
+    Private strTableIDField As String = "PersID"
 
     Private Sub Page_Initialized(sender As Object, e As EventArgs)
         Using ActConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)

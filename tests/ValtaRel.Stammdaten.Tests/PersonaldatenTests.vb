@@ -2,7 +2,8 @@
 ' fields and in "Preise ändern", a changed Pers Nr (the page asks; Personaldaten_checkForDependenciesWithValidation, the recorded work handed on
 ' by Personaldaten_updateDependencies) saved by MainPage_Personaldaten.Datenbank.vb's SQL_SaveOrUpdate in its transaction, a new
 ' person (Personaldaten_Insert), one without Pers Nr refused with the page's message, the prices recalculated, a
-' deactivated person; and a new absence type of the Fehlzeiten subpage (Planer_Create_Fehlzeit).
+' deactivated person; a new absence type of the Fehlzeiten subpage (Planer_Create_Fehlzeit); and the person's payroll
+' details saved by the Lohn-Specials subpage.
 
 Imports System.Data.SqlClient
 
@@ -88,6 +89,20 @@ Public Class PersonaldatenTests
             Maske.DeleteFlexiRow()
             Assert.Null(Zeile(Tabelle(4, "PersID", conn), "PersID", ID))
             Assert.NotNull(Zeile(Tabelle(4, "PersID", conn, True), "PersID", ID))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Lohndaten_der_Person_speichern()
+        Using conn = Verbinden(Db)
+            Dim ID As Long = Wert("INSERT INTO [tbl Personaldaten] ([Pers Nr], ClientID, [Year], Name, Vorname, Löschen) VALUES (N'L1', @C, @J, N'Lohn', N'Lena', 0); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant, "@J", Jahr)
+            Wert("INSERT INTO tblPersonaldetails ([Pers Nr], ClientID, [Year], PersID, Euro, PersExtern) VALUES (N'L1', @C, @J, @ID, 40, 45)", conn, "@C", Mandant, "@J", Jahr, "@ID", ID)
+            Dim Maske = Seite(Of MainPage_Personaldaten)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+            ' the person's changed RAZ max saved by the subpage
+            Eingabe(Maske.UC_RAZMax).Text = "40"
+            Aufruf(New SubPage_Personaldaten_LohnSpecials, "btnSave_Click", Nothing, Nothing)
+            Assert.Equal(40.0, CDbl(Wert("SELECT RAZMax FROM tblPersonaldetails WHERE PersID = @ID", conn, "@ID", ID)))
         End Using
     End Sub
 

@@ -145,6 +145,20 @@ Partial Public Class SubPage_Fremdgeraete_Neu
     Friend brdLoading As Border
 End Class
 
+Partial Public Class SubPage_Personaldaten_LohnSpecials
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "SubPage_Personaldaten_LohnSpecials.xaml")
+    End Sub
+    Friend Grid_Page As Grid
+    Friend TeBloTitle, TeBloSpeichern As TextBlock
+    Friend UC_ReiseK, UC_SchwerbehindertenUrlaub, UC_RAZMax, UC_RAZMin, UC_WochenAZ, UC_Lohngruppe As UC_TextboxText
+    Friend UC_UrlaubsAnspruch As UC_TextboxNumbers
+    Friend UC_Rufbereitschaftsperson As UC_ToggleSwitch
+    Friend btnAbort, btnSave As Button
+    Friend brdLoading As Border
+End Class
+
 ' the leave and overtime charts of Personaldaten, which run their statements (SetStatistik)
 Partial Public Class UC_Statistik_LineChart
     Inherits UserControl
