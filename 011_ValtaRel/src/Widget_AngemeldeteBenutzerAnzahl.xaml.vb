@@ -16,17 +16,19 @@ Public Class Widget_AngemeldeteBenutzerAnzahl
         With Me
 
             Using cnMain As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
-                Dim strSQL As String = "SELECT COUNT([User]) AS Expr1
-            FROM tblLogUser
-            GROUP BY AuftragsUser
-            HAVING (AuftragsUser = 0)"
+                ' The signed-in users among those the total counts (this client's, not deleted) whose
+                ' session has not ended.
+                Dim strSQL As String = "SELECT COUNT(DISTINCT tblUser.UserID) AS Expr1
+            FROM tblLogUser INNER JOIN tblUser ON tblLogUser.[User] = tblUser.NTUser
+            WHERE (tblLogUser.AuftragsUser = 0) AND (tblLogUser.ausgelogged Is Null) AND (tblUser.[LastClientID] = @ClientID) AND (tblUser.[isDeleted] = 0)"
 
-                Using dr As SqlDataReader = Await Task.Run(Function() cyneren.base.SQL.GetSQLDataReaderAsync(strSQL, cnMain, 0))
-                    While dr.Read
-                        ' GROUP BY with HAVING gives at most one row, so with no matching log rows
-                        ' the gauge keeps its value of 0.
-                        .Gauge.Value = dr(0)
-                    End While
+                Using cmd As New SqlCommand(strSQL, cnMain)
+                    cmd.Parameters.Add("@ClientID", SqlDbType.Int).Value = lngActClientID
+                    Using dr As SqlDataReader = Await cmd.ExecuteReaderAsync()
+                        While dr.Read
+                            .Gauge.Value = dr(0)
+                        End While
+                    End Using
                 End Using
 
                 strSQL = "SELECT Count(tblUser.UserID) AS AnzahlvonUserID

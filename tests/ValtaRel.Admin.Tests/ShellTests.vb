@@ -64,7 +64,6 @@ Public Class ShellTests
                 FROM tblLogUser RIGHT JOIN tblUser ON tblLogUser.[User] = tblUser.NTUser
                 WHERE (((tblLogUser.AuftragsUser)=0 Or (tblLogUser.AuftragsUser) Is Null) AND ((tblUser.LastClientID)=@p0))
                 GROUP BY tblLogUser.eingelogged, tblLogUser.ausgelogged, tblUser.NTUser ORDER BY tblLogUser.eingelogged DESC , tblUser.NTUser", lngClient))
-            Assert.Equal(1, CInt(Lies(conn, "SELECT COUNT([User]) AS Expr1 FROM tblLogUser GROUP BY AuftragsUser HAVING (AuftragsUser = 0)").Rows(0)(0)))
             Assert.Equal(1, Zeilen(conn, "SELECT tblUser.UserID FROM (tblLogUser RIGHT JOIN tblUser ON tblLogUser.[User] = tblUser.NTUser) INNER JOIN tblUserClientAccess ON tblUser.UserID = tblUserClientAccess.UserID
                 WHERE (((tblLogUser.AuftragsUser)=0 Or (tblLogUser.AuftragsUser) Is Null) AND (Not (tblLogUser.eingelogged) Is Null))
                 GROUP BY tblUser.UserID, tblUserClientAccess.ClientID HAVING (((tblUserClientAccess.ClientID)=@p0))", lngClient))
@@ -72,6 +71,10 @@ Public Class ShellTests
                 + CASE WHEN tblUser.ChristianName <> '' AND tblUser.LastName <> '' THEN ' ' ELSE '' END + COALESCE(NULLIF(tblUser.LastName, ''), '') )), '' ) AS FullName,
                 tblLogUser.eingelogged FROM tblLogUser INNER JOIN tblUser ON tblLogUser.[User] = tblUser.NTUser
                 WHERE (((tblUser.isDeleted)=0) AND ((tblUser.LastClientID)=@p0)) ORDER BY NTUser", lngClient).Rows(0)("FullName"))
+            ' The count of Widget_AngemeldeteBenutzerAnzahl: not another client's user, not an ended session.
+            Lies(conn, "INSERT INTO tblUser (NTUser, LastClientID) VALUES ('fremd', @p1), ('ehemals', @p0);
+                INSERT INTO tblLogUser ([User], eingelogged) VALUES ('fremd', GETDATE()); INSERT INTO tblLogUser ([User], eingelogged, ausgelogged) VALUES ('ehemals', GETDATE(), GETDATE())", lngClient, lngClient + 1)
+            Assert.Equal(1, CInt(Lies(conn, Anweisung("Widget_AngemeldeteBenutzerAnzahl.xaml.vb", "SELECT COUNT(").Replace("@ClientID", "@p0"), lngClient).Rows(0)(0)))
 
             ' Notification centre: a message, its update by title prefix, the list, the outdated services.
             SQL.InsertInto("tblNotifications", New Dictionary(Of String, String) From {{"Title", "'Prüftermine'"}, {"SubTitle", "'3 fällig'"},
