@@ -108,9 +108,9 @@ Public Class Widget_PersonalFehlzeiten
             Using cmd As New SqlCommand(SQLString, SQLConn)
                 cmd.Parameters.AddWithValue("@ActYear", lngActYear)
                 cmd.Parameters.AddWithValue("@ClientID", lngActClientID)
-                ' The selected year filters the entry dates and the Leistungsbereiche year.
-                ' Personaldaten and Nachkalkulation must belong to the current calendar year.
-                cmd.Parameters.AddWithValue("@CurYear", Now.Year)
+                ' The selected year filters the entry dates and the Leistungsbereiche year;
+                ' Personaldaten and Nachkalkulation must belong to the same year.
+                cmd.Parameters.AddWithValue("@CurYear", lngActYear)
                 myReader = cmd.ExecuteReader()
             End Using
         Catch ex As Exception
