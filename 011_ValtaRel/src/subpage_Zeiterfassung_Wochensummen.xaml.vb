@@ -24,7 +24,7 @@ Public Class SubPage_Zeiterfassung_Wochensummen
         LoadDataAsync()
     End Sub
 
-    Private Function GetSollAZ(KW As Integer, PersNr As String, SQLConn As SqlClient.SqlConnection) As Double
+    Private Function GetSollAZ(KW As Integer, KWYear As Integer, PersNr As String, SQLConn As SqlClient.SqlConnection) As Double
 
         Dim sql As String
         Dim dbl As Double = 0
@@ -35,8 +35,8 @@ Public Class SubPage_Zeiterfassung_Wochensummen
         HAVING (((tblKalenderdetails.KW)=@KW) AND ((tblKalenderdetails.KWYear)=@KWYear) AND ((tblArbeitszeitTypPersNr.PersNr)=@PersNr) AND ((tblArbeitszeitTypPersNr.ClientID)=@ClientID))"
         Using sqlcomm As New SqlClient.SqlCommand(sql, SQLConn)
             sqlcomm.Parameters.AddWithValue("@KW", KW)
-            ' Both queries filter on lngActYear together with the computed week number.
-            sqlcomm.Parameters.AddWithValue("@KWYear", lngActYear)
+            ' Both queries filter on the week's year (KWYear) together with its week number.
+            sqlcomm.Parameters.AddWithValue("@KWYear", KWYear)
             sqlcomm.Parameters.AddWithValue("@PersNr", If(PersNr, ""))
             sqlcomm.Parameters.AddWithValue("@ClientID", lngActClientID)
             Using rsSQL As SqlClient.SqlDataReader = sqlcomm.ExecuteReader()
@@ -156,8 +156,11 @@ Public Class SubPage_Zeiterfassung_Wochensummen
                 Dim calendar As System.Globalization.Calendar = culture.Calendar
 
                 ' Weeks start on Monday, and week 1 is the first week with at least four days in the
-                ' new year, as Infocenter and the calendar's KW count them.
-                Dim lngKw As Integer = calendar.GetWeekOfYear(time, CalendarWeekRule.FirstFourDayWeek, DayOfWeek.Monday)
+                ' new year, as Infocenter and the calendar's KW count them. Week and week year are those
+                ' of the week's Thursday (the calendar's KWYear), which at the turn of the year may lie
+                ' in the year before or after the booking's.
+                Dim datDonnerstag As Date = startOfWeek.AddDays(3)
+                Dim lngKw As Integer = calendar.GetWeekOfYear(datDonnerstag, CalendarWeekRule.FirstFourDayWeek, DayOfWeek.Monday)
                 KW.Text = "KW " & lngKw
                 Dat.Text = startOfWeek.ToString("dd.MM.yyyy") & " - " & endOfWeek.ToString("dd.MM.yyyy")
 
@@ -166,12 +169,13 @@ Public Class SubPage_Zeiterfassung_Wochensummen
                 Dim strSQL As String = "SELECT vw_Personaldaten.PersNr, vw_Personaldaten.NameVorname, Sum([tbl Nachk Personal].Std) AS SummevonStd
             FROM vw_Personaldaten INNER JOIN (tblKalenderdetails INNER JOIN ([tbl Nachk Personal] INNER JOIN [tbl Nachkalkulation] ON [tbl Nachk Personal].[Blatt Nr] = [tbl Nachkalkulation].[Blatt Nr]) ON tblKalenderdetails.Date = [tbl Nachkalkulation].Datum) ON vw_Personaldaten.PersNr = [tbl Nachk Personal].Name
             GROUP BY tblKalenderdetails.KWYear, tblKalenderdetails.KW, vw_Personaldaten.IsDeleted, vw_Personaldaten.Year, vw_Personaldaten.ClientID, vw_Personaldaten.PersNr, vw_Personaldaten.NameVorname
-            HAVING (((tblKalenderdetails.KWYear)=@KWYear) AND ((tblKalenderdetails.KW)=@KW) AND ((vw_Personaldaten.IsDeleted)=0) AND ((vw_Personaldaten.Year)=@KWYear) AND ((vw_Personaldaten.ClientID)=@ClientID))
+            HAVING (((tblKalenderdetails.KWYear)=@KWYear) AND ((tblKalenderdetails.KW)=@KW) AND ((vw_Personaldaten.IsDeleted)=0) AND ((vw_Personaldaten.Year)=@Year) AND ((vw_Personaldaten.ClientID)=@ClientID))
             ORDER BY vw_Personaldaten.NameVorname"
 
                 Using sqlcomm = New SqlClient.SqlCommand(strSQL, SQLConn)
-                    sqlcomm.Parameters.AddWithValue("@KWYear", lngActYear)
+                    sqlcomm.Parameters.AddWithValue("@KWYear", datDonnerstag.Year)
                     sqlcomm.Parameters.AddWithValue("@KW", lngKw)
+                    sqlcomm.Parameters.AddWithValue("@Year", lngActYear)
                     sqlcomm.Parameters.AddWithValue("@ClientID", lngActClientID)
                     Using rsSQL As SqlClient.SqlDataReader = Await sqlcomm.ExecuteReaderAsync
                         ' Clears earlier rows so a repeated load replaces the list instead of
@@ -183,7 +187,7 @@ Public Class SubPage_Zeiterfassung_Wochensummen
 
                             ' This runs a second command on SQLConn while rsSQL is still open, so
                             ' the connection must allow multiple active result sets.
-                            Dim dblSollAZ As Double = GetSollAZ(lngKw, rsSQL.Item("PersNr"), SQLConn)
+                            Dim dblSollAZ As Double = GetSollAZ(lngKw, datDonnerstag.Year, rsSQL.Item("PersNr"), SQLConn)
 
                             Dim strSubTitle As String = "Arbeitsstunden: " & strArbeitsstunden
                             Dim strSubTitleRight As String = ""
