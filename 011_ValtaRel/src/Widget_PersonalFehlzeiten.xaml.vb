@@ -28,6 +28,7 @@ Public Class Widget_PersonalFehlzeiten
         Dim lngMaxI As Long = 0
         Dim myReader As SqlDataReader
         Dim FehlMonatsListe As New List(Of Long)
+        Dim FehlMonate As New List(Of Long)
 
         Using SQLConn = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
             ' Only the query runs on a pool thread. Await resumes on the UI thread, so the reading
@@ -42,9 +43,11 @@ Public Class Widget_PersonalFehlzeiten
             End If
 
             While myReader.Read()
-                ' Column 1 is the count (Anz). The month number in column 0 is not read.
+                ' Column 1 is the count (Anz), column 0 its month (Mon); months without absences
+                ' have no row.
                 If lngMaxI < myReader.GetValue(1) Then lngMaxI = myReader.GetValue(1)
                 FehlMonatsListe.Add(myReader.GetValue(1))
+                FehlMonate.Add(myReader.GetValue(0))
             End While
 
             For i = 0 To FehlMonatsListe.Count - 1
@@ -71,7 +74,7 @@ Public Class Widget_PersonalFehlzeiten
                 stack.Children.Add(Tag)
 
                 Dim lbl2 As New Label With {
-                    .Content = i + 1,
+                    .Content = FehlMonate.Item(i),
                     .FontSize = 8,
                     .Foreground = clsThememanager.Default_Black
                 }
