@@ -339,7 +339,7 @@ Public Class MainPage_Ressourcenmanager2
 
     ''' <summary>
     ''' Blocked records get the overlay and a disabled input tab. boolBlocked is also checked by
-    ''' DeleteFlexiRow and the cost statement.
+    ''' the cost statement.
     ''' </summary>
     Private Sub SetBlocked()
         If boolBlocked = True Then
@@ -602,9 +602,9 @@ Public Class MainPage_Ressourcenmanager2
                 lstDatum.Add(row("Datum"))
             End If
 
-            ' boolBlocked reflects the record shown in the fields, set from its Abgerechnet value
-            ' when that record was selected.
-            If boolBlocked Then
+            ' Each selected row's own Abgerechnet value counts, not only the record shown; as on
+            ' selection, only "Nein" leaves it deletable.
+            If row("Abgerechnet") <> "Nein" Then
                 Await ShowMessageBox(CurrentWindow, "Hinweis", "Mindestens einer der gewählten Datensätze wurde bereits abgerechnet." & vbCrLf & "Abgerechnete Datensätze können nicht gelöscht werden.", "Ok", "", "", "", 0)
                 Exit Sub
             End If

@@ -145,4 +145,21 @@ Public Class RessourcenmanagerTests
         Assert.Equal(10D, CDec(Wert("SELECT EPreis FROM dbo.tblfreieLagerausgabe WHERE FreieLagerID = @id", "@id", spaeter)))
         Assert.Contains("Datensatz gelöscht", lstStatusInfos)
     End Sub
+
+    ''' <summary>An open issue shown and a settled one selected with it: neither is deleted.</summary>
+    <Fact>
+    Public Sub Loeschen_mit_abgerechneter_Ausgabe_in_der_Auswahl_loescht_nichts()
+        NeuerMandant()
+        Dim offen = Ausgabe(Nothing, #2/10/2026#, 1, "B-RM 9")
+        Dim abgerechnet = Ausgabe(Nothing, #2/11/2026#, 1, "B-RM 9")
+        Zeile("dbo.tblAbrechnBerichte", "FreieLagerID", abgerechnet, "ClientID", lngActClientID)
+        Dim p As New MainPage_Ressourcenmanager2
+        p.UC_Flexi.SetFocusonID(abgerechnet)
+        Dim Zeile2 = p.UC_Flexi.GetDGMain.SelectedItem
+        p.UC_Flexi.SetFocusonID(offen)
+        p.UC_Flexi.GetDGMain.SelectedItems.Add(Zeile2)
+        p.DeleteFlexiRow()
+
+        Assert.Equal(2, CInt(Wert("SELECT COUNT(*) FROM dbo.tblfreieLagerausgabe WHERE FreieLagerID IN (@a, @b)", "@a", offen, "@b", abgerechnet)))
+    End Sub
 End Class
