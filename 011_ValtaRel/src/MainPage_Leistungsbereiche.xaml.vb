@@ -336,6 +336,8 @@ Public Class MainPage_Leistungsbereiche
 
         If lngSaveID = 0 AndAlso Not MainPagePropertys.boolDelete Then
             SetLoadingMainWindowMini(False, "Daten werden geladen...", 30, True)
+            ' Nothing saved: save-and-next keeps the input.
+            strCheckBeforeSave = "save_abort"
             Exit Function
         End If
 

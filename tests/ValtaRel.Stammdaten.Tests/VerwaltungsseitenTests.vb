@@ -290,6 +290,13 @@ Public Class VerwaltungsseitenTests
             Aufruf(Maske, "SaveWithoutLockScreen")
             Assert.Equal({"Mähen Böschung", "B", "10"}, Spalten(conn, "tbl Leistungsbereiche", "LBID", 501, "Leistungsbereich", "Nr", "ProbNr"))
 
+            ' save-and-next refused by the dependency check (the number is taken): the input stays in the fields
+            Wert("INSERT INTO [tbl Leistungsbereiche] (LBID, ProbNr, ClientID, [Year], Leistungsbereich) VALUES (502, 9, @C, @J, N'Kehren')", conn, "@C", Mandant, "@J", Jahr)
+            Eingabe(Maske.UC_ProbNr).Text = "9"
+            Aufruf(Maske, "btnSaveAndNext_Click", Nothing, Nothing)
+            Assert.Equal({"9", "Mähen Böschung"}, {Eingabe(Maske.UC_ProbNr).Text, Eingabe(Maske.UC_Leistungsbereich).Text})
+            Aufruf(Maske, "BtnAbort_Click", Nothing, Nothing)
+
             ' a new area: the procedure gives it the client's next number; the page's unit for new areas is "Std."
             Aufruf(Maske, "btnNew_Click", Nothing, Nothing)
             Eingabe(Maske.UC_Leistungsbereich).Text = "Winterdienst"
