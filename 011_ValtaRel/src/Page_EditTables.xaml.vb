@@ -138,7 +138,7 @@ Public Class Page_EditTables
         .Foreground = clsThememanager.Default_Black,
         .CanUserAddRows = True,
         .CanUserResizeRows = True,
-        .AutoGenerateColumns = True,
+        .AutoGenerateColumns = False,
         .BorderThickness = New Thickness(0),
         .IsReadOnly = False
     }

@@ -34,6 +34,8 @@ Public Class TabellenBearbeitenTests
             Dim ID2 As Long = Wert("INSERT INTO tblEinheiten (ClientID, Einheit) VALUES (@C, N'km'); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
             Wert("INSERT INTO tblFremdgeräte (ClientID, [Year], Kennzeichen) VALUES (@C, @J, N'Bagger 8'), (@C, @J, N'Radlader 3')", conn, "@C", Mandant, "@J", Jahr)
             Dim Maske = Oeffnen(conn, "tblEinheiten")
+            ' Fill_DG's own column per table column only (WPF would generate one more per column besides)
+            Assert.False(Maske.DG.AutoGenerateColumns)
             For Each Aenderung In {(ID, "h"), (ID2, "Kilometer")}
                 Aendern(Maske, "EinhID", Aenderung.Item1, "Einheit", Aenderung.Item2)
                 Assert.Equal(Aenderung.Item2, Wert("SELECT Einheit FROM tblEinheiten WHERE EinhID = @ID", conn, "@ID", Aenderung.Item1))
