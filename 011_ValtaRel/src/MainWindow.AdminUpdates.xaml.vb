@@ -202,7 +202,7 @@ Partial Public Class MainWindow
         End If
 
         Dim Pfad As String = "https://updates.example/downloads/ValtaRel/ValtaRel.zip"
-        Dim target As String = strActBackendPath & "FE\Module\ValtaRel"
+        Dim target As String = strActBackendPath.TrimEnd("\"c) & "\FE\Module\ValtaRel"
 
         If Await Task.Run(Function() DownloadAndExtractZipToDir(Pfad, target)) Then
             brdNewUpdateAvailable.Visibility = Visibility.Visible

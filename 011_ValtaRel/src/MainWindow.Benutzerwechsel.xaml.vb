@@ -31,7 +31,7 @@ Partial Public Class MainWindow
             strActDownloadFile = "https://updates.example/downloads/ValtaRel/ValtaRel.zip"
             ' The user ID in the file name keeps each user's downloads separate.
             strActDownloadDestFile = strActApplicationPath & "ValtaRel_" & lngActUserID & "_.zip"
-            strActDownloadDestPath = strActBackendPath & "FE\Module\ValtaRel"
+            strActDownloadDestPath = strActBackendPath.TrimEnd("\"c) & "\FE\Module\ValtaRel"
             MakeFunction(84, "")
         End If
     End Sub

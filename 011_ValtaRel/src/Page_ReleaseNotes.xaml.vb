@@ -51,13 +51,13 @@ Public Class Page_ReleaseNotes
                 strActDownloadFile = "https://www.cyneren.example/downloads/ValtaRel/ValtaRel.zip"
                 ' The zip name includes the user ID. For example, user 42 gets ValtaRel_42_.zip.
                 strActDownloadDestFile = strActApplicationPath & "ValtaRel_" & lngActUserID & "_.zip"
-                strActDownloadDestPath = strActBackendPath & "FE\Module\ValtaRel"
+                strActDownloadDestPath = strActBackendPath.TrimEnd("\"c) & "\FE\Module\ValtaRel"
                 Call MakeFunction(84, "")
                 btnSearchUpdate.Content = "Nach Updates suchen"
             End If
         Else
             Dim u As String = "https://www.cyneren.example/downloads/ValtaRel/ValtaRel.zip"
-            Dim downloadpath As String = strActBackendPath & "FE\Module\ValtaRel"
+            Dim downloadpath As String = strActBackendPath.TrimEnd("\"c) & "\FE\Module\ValtaRel"
 
             ' The "suchen..." caption doubles as a busy flag, so clicks while a check runs do
             ' nothing.
