@@ -1367,11 +1367,13 @@ Public Class SafeUpload
                 Dim startInfo As New ProcessStartInfo
                 startInfo.WindowStyle = ProcessWindowStyle.Hidden
                 startInfo.FileName = "cmd.exe"
-                startInfo.Arguments = "/C " & Application.StartupPath & "/7za.exe e """ & strFile & """ -o""" & strPath & """"
+                startInfo.WorkingDirectory = Application.StartupPath
+                startInfo.Arguments = "/C 7za.exe e """ & strFile & """ -o""" & strPath & """"
                 procUnzip.StartInfo = startInfo
                 procUnzip.Start()
                 Do Until procUnzip.HasExited
                 Loop
+                If procUnzip.ExitCode <> 0 Then Throw New Exception(" 7-Zip meldet Fehler " & procUnzip.ExitCode & ".")
             End If
             IO.File.Delete(strFile)
 

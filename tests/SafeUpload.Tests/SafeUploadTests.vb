@@ -7,7 +7,7 @@ Imports FubarDev.FtpServer.FileSystem.DotNet
 Imports Microsoft.Extensions.DependencyInjection
 
 ' Jobs of SafeUpload: settings with the 3DES-encrypted proxy password, the name rule, the command line "1;name;file…"
-' (decrypt) and the upload through WinSCP (here its stand-in) to a loopback FTP server.
+' (decrypt), unpacking a 7-Zip archive and the upload through WinSCP (here its stand-in) to a loopback FTP server.
 <Collection("SafeUpload")>
 Public Class SafeUploadTests
     Private Shared Function NewFolder() As String
@@ -77,6 +77,21 @@ Public Class SafeUploadTests
         End Using
         Assert.Equal("Inhalt", File.ReadAllText(strFile))
         Assert.False(File.Exists(strFile & ".cyneren"))
+    End Sub
+
+    <Fact>
+    Public Sub UnzipAFile_KeepsTheArchiveWhen7ZipFails()
+        Dim strFile = Path.Combine(NewFolder(), "daten.7z")
+        File.WriteAllText(strFile, "kein Archiv") ' 7-Zip ends with an error on it
+        Environment.SetEnvironmentVariable("PATH", Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/cmd")) & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
+        Dim Meldungen As New List(Of String)
+        Using frm As New Global.SafeUpload.SafeUpload, timer As New Windows.Forms.Timer With {.Interval = 50}
+            AddHandler timer.Tick, Sub() MeldungenSchliessen(frm, Meldungen)
+            timer.Start()
+            frm.UnzipAFile(strFile)
+        End Using
+        Assert.True(File.Exists(strFile))
+        Assert.StartsWith("Fehler beim entpacken der Datei.", Meldungen.Single())
     End Sub
 
     <Fact>
