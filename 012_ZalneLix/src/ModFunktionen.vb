@@ -735,6 +735,7 @@ Module ModFunktionen
                             DicSaveValues.Item(lngFieldID) = objSQLRSSP(strParentRueckgabefeld)
                         Loop
                     Else
+                        objSQLRSSP.Close() 'ohne Zeile schließen, GoTo NextLoop überspringt das Close unten
                         'wenn nein
                         'schauen ob Datensätze gemacht werden sollen - Inhalt Spalte ändern
                         '        Ja -> Variablen in eigene Dics für SSpaltenID übergeben
