@@ -102,6 +102,7 @@ Public Class SafeUpload
                 For Each item As ListViewItem In lvwDateien.Items
                     Datacrypt.AES_Decrypt(item.Text)
                 Next
+                If Datacrypt.boolError Then Environment.Exit(1) 'AES_Decrypt meldet eine fehlerhafte Datei nur über boolError
             Catch ex As Exception
                 Environment.Exit(1)
             End Try
@@ -604,6 +605,7 @@ Public Class SafeUpload
                 End If
 
                 Datacrypt.AES_Encrypt(tmpPath)
+                If Datacrypt.boolError Then Throw New Exception("Die Datei " & tmpPath & " konnte nicht verschlüsselt werden.")
                 IO.File.Delete(tmpPath)
                 IO.File.Delete(strUploadDirectory & strFilename)
             Next intZaehlerListeLesen
@@ -1088,13 +1090,15 @@ Public Class SafeUpload
 
     Private Sub Encrypt()
         Try
+            Datacrypt.boolError = False
             For Each item As ListViewItem In lvwDateien.Items
                 Datacrypt.AES_Encrypt(item.Text)
             Next
+            If Datacrypt.boolError Then Throw New Exception("Nicht alle Dateien konnten verschlüsselt werden.")
+            MsgBox("Alle Dateien erfolgreich verschlüsselt.")
         Catch ex As Exception
             MsgBox("Fehler beim Verschlüsseln. " & ex.Message)
         End Try
-        MsgBox("Alle Dateien erfolgreich verschlüsselt.")
         lvwDateien.Clear()
     End Sub
 
@@ -1319,13 +1323,15 @@ Public Class SafeUpload
 
     Private Sub Decrypt()
         Try
+            Datacrypt.boolError = False
             For Each item As ListViewItem In lvwDateien.Items
                 Datacrypt.AES_Decrypt(item.Text)
             Next
+            If Datacrypt.boolError Then Throw New Exception("Nicht alle Dateien konnten entschlüsselt werden.")
+            MsgBox("Alle Dateien erfolgreich entschlüsselt.")
         Catch ex As Exception
             MsgBox("Fehler beim Entschlüsseln. " & ex.Message)
         End Try
-        MsgBox("Alle Dateien erfolgreich entschlüsselt.")
         lvwDateien.Clear()
     End Sub
 

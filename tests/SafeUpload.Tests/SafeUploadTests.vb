@@ -80,6 +80,21 @@ Public Class SafeUploadTests
     End Sub
 
     <Fact>
+    Public Sub CommandLine_Mode1_ExitsWith1ForADamagedFile()
+        Dim strFile = Path.Combine(NewFolder(), "kaputt.txt.cyneren")
+        File.WriteAllText(strFile, "zu kurz")
+        Dim strExe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SafeUpload.exe")
+        Dim psi As New ProcessStartInfo(strExe, """1;Max Muster;" & strFile & """") With {.UseShellExecute = False}
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then psi = New ProcessStartInfo("mono", """" & strExe & """ ""1;Max Muster;" & strFile & """") With {.UseShellExecute = False}
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using p = Process.Start(psi)
+            If Not p.WaitForExit(60000) Then p.Kill()
+            Assert.Equal(1, p.ExitCode)
+        End Using
+        Assert.True(File.Exists(strFile))
+    End Sub
+
+    <Fact>
     Public Sub UnzipAFile_KeepsTheArchiveWhen7ZipFails()
         Dim strFile = Path.Combine(NewFolder(), "daten.7z")
         File.WriteAllText(strFile, "kein Archiv") ' 7-Zip ends with an error on it
