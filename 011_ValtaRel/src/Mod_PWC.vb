@@ -510,14 +510,16 @@ Module Mod_PWC
         Catch ex As Exception
             MsgBox("Fehler in PWC_TagesberichteSchreiben: " & ex.Message)
         Finally
-            ' This runs after every pass, even one that failed. The statement has no WHERE or
-            ' client filter, so Zuschlagsstunden is set to 1 on every joined row.
+            ' This runs after every pass, even one that failed. Zuschlagsstunden is set to 1 only
+            ' on the personnel rows of day reports written from this user's PWC reports.
             strSQL = "UPDATE [tbl Nachk Personal]
             SET [tbl Nachk Personal].[Zuschlagsstunden] = 1
-            FROM [dbo].[tbl Nachkalkulation] INNER JOIN [dbo].[tbl Nachk Personal] ON [tbl Nachk Personal].[Blatt Nr] = [tbl Nachkalkulation].[Blatt Nr]"
+            FROM [dbo].[tbl Nachkalkulation] INNER JOIN [dbo].[tbl Nachk Personal] ON [tbl Nachk Personal].[Blatt Nr] = [tbl Nachkalkulation].[Blatt Nr]
+            WHERE [tbl Nachkalkulation].[KalkID] IN (SELECT [KalkID] FROM [dbo].[tblKalkulation] WHERE [InternBemerk] = @InternBemerk)"
 
             Using tmpCon As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
                 Using cmd As New SqlCommand(strSQL, tmpCon)
+                    cmd.Parameters.AddWithValue("@InternBemerk", cmdDelRows)
                     cmd.ExecuteNonQuery()
                 End Using
             End Using

@@ -63,10 +63,11 @@ Public Class PWCTests
         Assert.Equal(1, grid.Rows.Count)
         Assert.Equal({"4711", "B" & c & "05", "1200", "1"}, {CStr(grid.Rows(0)("Pers Nr")), CStr(grid.Rows(0)("PWC_Ort")), CStr(grid.Rows(0)("PWC_ArbNr")), CStr(grid.Rows(0)("TB_Bezug"))})
 
-        Dim tb = Abfrage("SELECT n.EinleseVorgang, n.LBID, p.Name, p.von, p.bis FROM dbo.[tbl Nachkalkulation] n INNER JOIN dbo.[tbl Nachk Personal] p ON p.[Blatt Nr] = n.[Blatt Nr] WHERE n.ClientID = @c", "@c", c)
+        Dim tb = Abfrage("SELECT n.EinleseVorgang, n.LBID, p.Name, p.von, p.bis, p.Zuschlagsstunden FROM dbo.[tbl Nachkalkulation] n INNER JOIN dbo.[tbl Nachk Personal] p ON p.[Blatt Nr] = n.[Blatt Nr] WHERE n.ClientID = @c", "@c", c)
         Assert.Equal(1, tb.Rows.Count)
         Assert.Equal({CStr(grid.Rows(0)("ID")), "77", "4711"}, {CStr(tb.Rows(0)(0)), CStr(tb.Rows(0)(1)), CStr(tb.Rows(0)(2))})
         Assert.Equal({Tag.AddHours(5).AddMinutes(57).AddSeconds(55), Tag.AddHours(16).AddMinutes(30)}, {CDate(tb.Rows(0)("von")), CDate(tb.Rows(0)("bis"))})
+        Assert.Equal(1.0, CDbl(tb.Rows(0)("Zuschlagsstunden")))
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM dbo.tblKalkulation WHERE ClientID = @c AND KalkArtID = 99", "@c", c)))
         Assert.Contains("Es wurden 1 Tagesberichte eingelesen", lstStatusInfos)
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM dbo.tblFieldValue WHERE [Group] = 'ReadPWCData' AND ClientID = @c", "@c", c)))
@@ -111,6 +112,8 @@ Public Class PWCTests
         Dim stempel = Zeile("dbo.tblPZE_Zeiten", "Transponder", "0000000000999", "Date_Time", Tag.AddHours(6), "Kennung", "K", "IP", "Z" & c & "|1200")
         Zeile("dbo.tblPersonaldetails", "Pers Nr", "999", "ClientID", c, "Year", lngActYear, "Transponder", "0000000000999")
         Zeile("dbo.[tbl NK Abschnitte]", "ClientID", c, "STRABS_NR", "Z" & c)
+        ' a day report of the client that is no PWC report keeps its surcharge hours
+        Dim pers = Zeile("dbo.[tbl Nachk Personal]", "Blatt Nr", Zeile("dbo.[tbl Nachkalkulation]", "ClientID", c, "Year", lngActYear), "Zuschlagsstunden", 2)
 
         Try
             Mod_PWC.PWC_TagesberichteSchreiben(False)
@@ -121,5 +124,6 @@ Public Class PWCTests
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM dbo.tblKalkPersonal WHERE KalkID = @k", "@k", alt)))
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM dbo.tblKalkulation WHERE KalkID = @k", "@k", alt)))
         Assert.Contains(lstMessages, Function(m) m.Contains("PersID bei PersNr 999 nicht gefunden"))
+        Assert.Equal(2.0, CDbl(Wert("SELECT Zuschlagsstunden FROM dbo.[tbl Nachk Personal] WHERE ID = @id", "@id", pers)))
     End Sub
 End Class
