@@ -277,15 +277,17 @@ Module Mod_DBTransfer
     End Function
 
     ''' <summary>
-    ''' The order matters. A quote followed by a tab, a space or ")" is taken as a closing quote and
-    ''' becomes "]", and only the quotes left over become "[", e.g. "Name" TEXT becomes [Name]
-    ''' VARCHAR(MAX).
+    ''' The order matters. A quote followed by a tab, a space, ")", "(" or "," is taken as a closing
+    ''' quote and becomes "]", and only the quotes left over become "[", e.g. "Name" TEXT becomes
+    ''' [Name] VARCHAR(MAX).
     ''' </summary>
     Private Function parseSQLiteCmdToTSqlCmd(sqliteCmd As String) As String
         'remove unknow chars
         sqliteCmd = sqliteCmd.Replace("""" & vbTab, "] ")
         sqliteCmd = sqliteCmd.Replace(""" ", "] ")
         sqliteCmd = sqliteCmd.Replace(""")", "])")
+        sqliteCmd = sqliteCmd.Replace("""(", "](")
+        sqliteCmd = sqliteCmd.Replace(""",", "],")
         sqliteCmd = sqliteCmd.Replace("""", "[")
 
         'replace types in tsql style

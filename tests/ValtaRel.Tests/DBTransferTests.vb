@@ -29,6 +29,7 @@ Public Class DBTransferTests
             conn.Open()
             Using cmd As New SQLiteCommand("CREATE TABLE tblDBTest (TestID INTEGER PRIMARY KEY, Name TEXT, Wert DOUBLE, Aktiv BOOLEAN NOT NULL DEFAULT 1);
                 CREATE TABLE tblDBTestDetail (DetailID INTEGER PRIMARY KEY, TestID INTEGER REFERENCES tblDBTest (TestID), Notiz TEXT);
+                CREATE TABLE ""tblDBTestFoto"" (""FotoID"" INTEGER PRIMARY KEY, ""DetailID"" INTEGER REFERENCES ""tblDBTestDetail""(""DetailID""), ""Datei"" TEXT);
                 INSERT INTO tblDBTest VALUES (3, 'Linde', 2.5, 1), (7, 'Eiche', NULL, 0);
                 INSERT INTO tblDBTestDetail VALUES (1, 7, 'Astbruch')", conn)
                 cmd.ExecuteNonQuery()
@@ -37,7 +38,7 @@ Public Class DBTransferTests
 
         Using cnnSQL = SQL.MakeNewSQLConnection(Db.Server, SqlServerFixture.Database, "sa", "", 5, True)
             Using cnnSQLite = cyneren.base.SQLite.MakeNewSQLiteConnection(strBaseDb, "", True)
-                For Each strTabelle In {"tblDBTest", "tblDBTestDetail"}
+                For Each strTabelle In {"tblDBTest", "tblDBTestDetail", "tblDBTestFoto"}
                     Rufe("CreateSQLBaseTable", strTabelle, cnnSQLite, cnnSQL)
                     Rufe("CopyTable_SQLite_SQL", strTabelle, strTabelle.Replace("tblDB", "tblSQL"), False, cnnSQL, cnnSQLite)
                 Next
