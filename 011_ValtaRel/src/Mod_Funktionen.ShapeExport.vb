@@ -274,9 +274,9 @@ Partial Module Mod_Funktionen
                         Else
                             dblX = 0
                             dblY = 0
-                            ' This stores "0", so Len(strGPSID) is 1 and the row still passes the
-                            ' check below, written with coordinates 0/0.
-                            strGPSID = 0
+                            ' An empty GPS ID with dblX 0 fails the check below, so the row is
+                            ' not written.
+                            strGPSID = ""
                         End If
 
 
