@@ -165,7 +165,7 @@ Public Class ClsDynamicFunctions
 
         If currentScale Is Nothing Then
             currentScale = New System.Windows.Media.ScaleTransform(1, 1)
-            MainWindow_Global.LayoutTransform = currentScale
+            MainWindow_Global.GridMainWindow.LayoutTransform = currentScale
         End If
 
         currentScale.ScaleX = dblActZoomValue + extraSize
