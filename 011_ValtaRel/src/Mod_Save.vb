@@ -196,11 +196,11 @@ Module Mod_Save
                     End Using
                 Next
                 If dicValues.Count > 0 Then
-                    InsertInto(Tablename, dicValues, Conn_SQL)
-                    ' The new ID is taken as the highest ID in the table after the insert, which
-                    ' relies on the ID column only increasing.
-                    strColumnname = "SELECT Max([" & Tablename & "].[" & TableIDField & "]) AS NewID
-                    FROM [" & Tablename & "]"
+                    ' The new ID is the identity value of this insert, read in the same batch, so
+                    ' another client's insert at the same time cannot take its place. Only a table
+                    ' whose ID is no identity (a sequence default) falls back to its highest ID.
+                    strColumnname = GetInsertIntoString(Tablename, dicValues) & "
+                    SELECT ISNULL(SCOPE_IDENTITY(), (SELECT Max([" & Tablename & "].[" & TableIDField & "]) FROM [" & Tablename & "])) AS NewID"
                     Using cmd As New SqlCommand(strColumnname, Conn_SQL)
                         Using rdr As SqlDataReader = cmd.ExecuteReader()
                             While rdr.Read()
