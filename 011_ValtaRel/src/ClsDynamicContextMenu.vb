@@ -335,9 +335,9 @@ Public Class ClsDynamicContextMenu
             End If
 
 
-            ' The Kataster statements read strActFlexiModul, so it has to be set before the INSERT
-            ' loop. Example: "Kataster-X" becomes the group filter "X|ObjectArt".
-            strActFlexiModul = strActModul
+            ' The Kataster statements read the active module, in the Flexi view the module shown
+            ' there. Example: "Kataster-X" becomes the group filter "X|ObjectArt".
+            Dim strKatasterModul As String = If(strActModul = "Flexi", strActFlexiModul, strActModul)
 
             ' Apostrophes are doubled because the user name is embedded as a T-SQL string literal
             ' in every statement below.
@@ -383,11 +383,11 @@ Public Class ClsDynamicContextMenu
                         ' with one. The colour comes from secondfieldvalue when present.
                         strSQLString = "INSERT INTO tblGISKartenInfos ( Markerinfos, MarkerColor, GPSString, ForeignKey, ClientID, Breitengrad, MarkerSize, TipText, opacity, Laengengrad, MarkerArt, Title, Modul, [User], [Timestamp], [State] )" &
                 " SELECT '' AS MarkerInfo, iif(secondfieldvalue IS NULL,'" & MarkerColor & "',secondfieldvalue) as MarkerColor, tblObject.GPSString, tblObject.ObjectID, tblFieldValue.ClientID, tblObject.Breite, iif(gpsstring is null,15," & MarkerSize & "), tblFieldValue.FieldValue, " & Opacity & " AS Ausdr3, tblObject.Laenge, IIf([MarkerArt] Is Null,IIf([GPSString] Is Null,1,2),[MarkerArt]) AS Ausdr4, '" & GISModul & "', '" & GISModul & "' AS Ausdr5, '" & strUserSQL & "' AS Ausdr6, getDate() AS Ausdr7, 'private' AS Ausdr8 FROM tblFieldValue INNER JOIN tblObject ON tblFieldValue.FieldIdentity = tblObject.ObjectArtID" &
-                " WHERE (((tblObject.ObjectID) In (" & strMarkerInfos(lngMarkerInfoCounter) & ")) AND ((tblFieldValue.ClientID)=" & lngActClientID & ") AND ((tblFieldValue.[Group])='" & Replace(Replace(strActFlexiModul, "Kataster-", ""), "'", "''") & "|ObjectArt'))"
+                " WHERE (((tblObject.ObjectID) In (" & strMarkerInfos(lngMarkerInfoCounter) & ")) AND ((tblFieldValue.ClientID)=" & lngActClientID & ") AND ((tblFieldValue.[Group])='" & Replace(Replace(strKatasterModul, "Kataster-", ""), "'", "''") & "|ObjectArt'))"
                     Else
                         strSQLString = "INSERT INTO tblGISKartenInfos ( Markerinfos, MarkerColor, GPSString, ForeignKey, ClientID, Breitengrad, MarkerSize, TipText, opacity, Laengengrad, MarkerArt, Title, Modul, [User], [Timestamp], [State] )" &
                 " SELECT '' AS MarkerInfo, iif(secondfieldvalue IS NULL,'" & MarkerColor & "',secondfieldvalue) as MarkerColor, tblObject.GPSString, tblObject.ObjectID, tblFieldValue.ClientID, tblObject.Breite, iif(gpsstring is null,15," & MarkerSize & "), tblFieldValue.FieldValue, " & Opacity & " AS Ausdr3, tblObject.Laenge, IIf([MarkerArt] Is Null,IIf([GPSString] Is Null,1,2),[MarkerArt]) AS Ausdr4, tblFieldValue.FieldValue, '" & GISModul & "' AS Ausdr5, '" & strUserSQL & "' AS Ausdr6, getDate() AS Ausdr7, 'private' AS Ausdr8 FROM tblFieldValue INNER JOIN tblObject ON tblFieldValue.FieldIdentity = tblObject.ObjectArtID" &
-                " WHERE (((tblObject.ObjectID) In (" & strMarkerInfos(lngMarkerInfoCounter) & ")) AND ((tblFieldValue.ClientID)=" & lngActClientID & ") AND ((tblFieldValue.[Group])='" & Replace(Replace(strActFlexiModul, "Kataster-", ""), "'", "''") & "|ObjectArt'))"
+                " WHERE (((tblObject.ObjectID) In (" & strMarkerInfos(lngMarkerInfoCounter) & ")) AND ((tblFieldValue.ClientID)=" & lngActClientID & ") AND ((tblFieldValue.[Group])='" & Replace(Replace(strKatasterModul, "Kataster-", ""), "'", "''") & "|ObjectArt'))"
                     End If
                 ElseIf GISModul = "Aufträge" Then
                     If OverMaxMarkers Then

@@ -117,4 +117,28 @@ Public Class KontextmenueTests
         Assert.Equal(#3/15/2028#, CDate(Wert("SELECT PrüfTermin FROM dbo.[tblFahrzeugPrüfTermine] WHERE ClientID = @c AND PrüfStatusID = 1", "@c", c)))
         lstInputWindow = Nothing
     End Sub
+
+    ''' <summary>"In GalriTix anzeigen" (fctShowInGalriTix) for a Kataster shown in the Flexi view: the object's marker
+    ''' is written under its object kind of that Kataster, the viewer (a shell script here) is started, and the Flexi
+    ''' view keeps its module.</summary>
+    <Fact>
+    Public Sub GalriTix_aus_der_Flexi_Ansicht_eines_Katasters()
+        Dim c = NeuerMandant()
+        Zeile("dbo.tblFieldValue", "Group", "Baum|ObjectArt", "ClientID", c, "FieldIdentity", 3, "FieldValue", "Linde")
+        Dim o = Zeile("dbo.tblObject", "ObjectKatasterID", Zeile("dbo.tblObjectKataster", "ObjectKatasterStandardID", 700, "ClientID", c), "ObjectArtID", 3)
+        strActFrontendPath = Path.Combine(Path.GetTempPath(), "galritix-" & c) & Path.DirectorySeparatorChar
+        Dim strExe = Path.Combine(strActFrontendPath, "Module", "GalriTix", "GalriTix.exe")
+        Directory.CreateDirectory(Path.GetDirectoryName(strExe))
+        File.WriteAllText(strExe, "#!/bin/sh" & vbLf)
+        Process.Start("chmod", "+x """ & strExe & """").WaitForExit()
+        Dim p As New MainPage_Tourenzuweisung ' the open page, whose grid the call reads
+        Dim strModul = strActModul
+        strActModul = "Flexi" : strActFlexiModul = "Kataster-Baum"
+
+        Call New ClsDynamicContextMenu().fctShowInGalriTix("Kataster-Baum," & o)
+        strActModul = strModul
+        Directory.Delete(strActFrontendPath, True)
+        Assert.Equal("Kataster-Baum", strActFlexiModul)
+        Assert.Equal("Linde", Wert("SELECT Title FROM dbo.tblGISKartenInfos WHERE ForeignKey = @o AND ClientID = @c", "@o", o, "@c", c))
+    End Sub
 End Class
