@@ -66,31 +66,29 @@ Public Class SafeUploadTests
         clsCrypt.AES_Encrypt(strFile)
         Assert.False(File.Exists(strFile))
 
-        ' The README's form: a name with a space, so the argument comes in quotes up to the last file's end.
-        Dim strExe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SafeUpload.exe")
-        Dim psi As New ProcessStartInfo(strExe, """1;Max Muster;" & strFile & ".cyneren""") With {.UseShellExecute = False}
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then psi = New ProcessStartInfo("mono", """" & strExe & """ ""1;Max Muster;" & strFile & ".cyneren""") With {.UseShellExecute = False}
-        psi.EnvironmentVariables("MONO_IOMAP") = "all"
-        Using p = Process.Start(psi)
-            If Not p.WaitForExit(60000) Then p.Kill()
-            Assert.Equal(0, p.ExitCode)
-        End Using
+        Assert.Equal(0, Modus1(strFile & ".cyneren"))
         Assert.Equal("Inhalt", File.ReadAllText(strFile))
         Assert.False(File.Exists(strFile & ".cyneren"))
     End Sub
 
-    <Fact>
-    Public Sub CommandLine_Mode1_ExitsWith1ForADamagedFile()
-        Dim strFile = Path.Combine(NewFolder(), "kaputt.txt.cyneren")
-        File.WriteAllText(strFile, "zu kurz")
+    ''' <summary>Runs SafeUpload.exe in mode 1 on strFile and returns its exit code.</summary>
+    Private Shared Function Modus1(strFile As String) As Integer
+        ' The README's form: a name with a space, so the argument comes in quotes up to the last file's end.
         Dim strExe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SafeUpload.exe")
         Dim psi As New ProcessStartInfo(strExe, """1;Max Muster;" & strFile & """") With {.UseShellExecute = False}
         If Type.GetType("Mono.Runtime") IsNot Nothing Then psi = New ProcessStartInfo("mono", """" & strExe & """ ""1;Max Muster;" & strFile & """") With {.UseShellExecute = False}
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
         Using p = Process.Start(psi)
             If Not p.WaitForExit(60000) Then p.Kill()
-            Assert.Equal(1, p.ExitCode)
+            Return p.ExitCode
         End Using
+    End Function
+
+    <Fact>
+    Public Sub CommandLine_Mode1_ExitsWith1ForADamagedFile()
+        Dim strFile = Path.Combine(NewFolder(), "kaputt.txt.cyneren")
+        File.WriteAllText(strFile, "zu kurz")
+        Assert.Equal(1, Modus1(strFile))
         Assert.True(File.Exists(strFile))
     End Sub
 
