@@ -746,8 +746,8 @@ Public Class Page_MapOwnPOI
 
                         Dim geoWKT As String
 
-                        ' Nz returns Nothing only for a NULL column. An empty string, including
-                        ' the initial value when no row was read, still takes this branch.
+                        ' Nz returns Nothing for a NULL or empty column. An empty string, as
+                        ' the initial value keeps when no row was read, still takes this branch.
                         If Not IsNothing(strGPSString) Then
                             geoWKT = BuildWktFromGeoString(strGPSString, bytMarkerArtGeo)
                             strGPSString = WktToSqlGeographyConstructor(geoWKT)
