@@ -7,7 +7,7 @@ Imports FubarDev.FtpServer.FileSystem.DotNet
 Imports Microsoft.Extensions.DependencyInjection
 
 ' Jobs of SafeUpload: settings with the 3DES-encrypted proxy password, the name rule, the command line "1;name;file…"
-' (decrypt) and the upload through WinSCP (here its stand-in) to a loopback FTP server.
+' (decrypt), unpacking a 7-Zip archive and the upload through WinSCP (here its stand-in) to a loopback FTP server.
 <Collection("SafeUpload")>
 Public Class SafeUploadTests
     Private Shared Function NewFolder() As String
@@ -66,17 +66,45 @@ Public Class SafeUploadTests
         clsCrypt.AES_Encrypt(strFile)
         Assert.False(File.Exists(strFile))
 
+        Assert.Equal(0, Modus1(strFile & ".cyneren"))
+        Assert.Equal("Inhalt", File.ReadAllText(strFile))
+        Assert.False(File.Exists(strFile & ".cyneren"))
+    End Sub
+
+    ''' <summary>Runs SafeUpload.exe in mode 1 on strFile and returns its exit code.</summary>
+    Private Shared Function Modus1(strFile As String) As Integer
         ' The README's form: a name with a space, so the argument comes in quotes up to the last file's end.
         Dim strExe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SafeUpload.exe")
-        Dim psi As New ProcessStartInfo(strExe, """1;Max Muster;" & strFile & ".cyneren""") With {.UseShellExecute = False}
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then psi = New ProcessStartInfo("mono", """" & strExe & """ ""1;Max Muster;" & strFile & ".cyneren""") With {.UseShellExecute = False}
+        Dim psi As New ProcessStartInfo(strExe, """1;Max Muster;" & strFile & """") With {.UseShellExecute = False}
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then psi = New ProcessStartInfo("mono", """" & strExe & """ ""1;Max Muster;" & strFile & """") With {.UseShellExecute = False}
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
         Using p = Process.Start(psi)
             If Not p.WaitForExit(60000) Then p.Kill()
-            Assert.Equal(0, p.ExitCode)
+            Return p.ExitCode
         End Using
-        Assert.Equal("Inhalt", File.ReadAllText(strFile))
-        Assert.False(File.Exists(strFile & ".cyneren"))
+    End Function
+
+    <Fact>
+    Public Sub CommandLine_Mode1_ExitsWith1ForADamagedFile()
+        Dim strFile = Path.Combine(NewFolder(), "kaputt.txt.cyneren")
+        File.WriteAllText(strFile, "zu kurz")
+        Assert.Equal(1, Modus1(strFile))
+        Assert.True(File.Exists(strFile))
+    End Sub
+
+    <Fact>
+    Public Sub UnzipAFile_KeepsTheArchiveWhen7ZipFails()
+        Dim strFile = Path.Combine(NewFolder(), "daten.7z")
+        File.WriteAllText(strFile, "kein Archiv") ' 7-Zip ends with an error on it
+        Environment.SetEnvironmentVariable("PATH", Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/cmd")) & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
+        Dim Meldungen As New List(Of String)
+        Using frm As New Global.SafeUpload.SafeUpload, timer As New Windows.Forms.Timer With {.Interval = 50}
+            AddHandler timer.Tick, Sub() MeldungenSchliessen(frm, Meldungen)
+            timer.Start()
+            frm.UnzipAFile(strFile)
+        End Using
+        Assert.True(File.Exists(strFile))
+        Assert.StartsWith("Fehler beim entpacken der Datei.", Meldungen.Single())
     End Sub
 
     <Fact>
