@@ -874,6 +874,8 @@ NextLoop:
             Next
         Catch ex As Exception
             MsgBox(ex.Message)
+            LstSaveErrors.Add(ex.Message) 'Zeile nicht halb gefüllt speichern, Einlesen abbrechen
+            Exit Sub
         End Try
 
         Dic_ZusammengesetzteSpalten = AddSpecialFields(strTablename, Dic_ZusammengesetzteSpalten, SQLConn)

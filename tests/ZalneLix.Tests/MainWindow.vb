@@ -20,3 +20,12 @@ Public Class Anzeige
     Public Text As String
     Public Source As Object
 End Class
+
+' MsgBox of the linked modules: keeps the text instead of waiting for a click.
+Public Module Meldung
+    Public Meldungen As New List(Of String)
+    Public Function MsgBox(Prompt As Object, Optional Buttons As MsgBoxStyle = MsgBoxStyle.OkOnly, Optional Title As Object = Nothing) As MsgBoxResult
+        Meldungen.Add(CStr(Prompt))
+        Return MsgBoxResult.Ok
+    End Function
+End Module

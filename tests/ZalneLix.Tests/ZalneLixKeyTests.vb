@@ -58,4 +58,34 @@ Partial Public Class ZalneLixSqlTests
             Assert.Single(LstSaveErrors)
         End Using
     End Sub
+
+    ' SaveValues: a value that its format cannot read (the date "19AB26" for YYMMDD) throws inside the line's loop;
+    ' the line is reported (the import writes nothing and keeps the file), not queued with the fields read before it.
+    <Fact>
+    Public Sub Textimport_meldet_einen_Wert_den_sein_Format_nicht_liest()
+        Using conn = Verbindung()
+            ExecuteSQLString("CREATE TABLE tblImportFormat (Kennzeichen nvarchar(50), Datum datetime, ClientID int, [Year] int);
+                INSERT INTO tblSQLBuTable (BuTableID, Tablename) VALUES (92, 'tblImportFormat');
+                INSERT INTO tblSQLBuColumn (BuColumnID, BuTableID, ColumnName, ColumnType) VALUES (921, 92, 'Kennzeichen', 3), (922, 92, 'Datum', 8)", conn)
+        End Using
+        Dim m = GetType(ModFunktionen)
+        Dim lst As IList = m.GetField("LstSchnittstellenDetails", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        lst.Clear()
+        For Each t In {(921L, 0, ""), (922L, 1, "YYMMDD")}
+            Dim d = Activator.CreateInstance(m.GetNestedType("SchnittstellenDetailDefinition", BindingFlags.NonPublic))
+            d.ColumnID = t.Item1 : d.Position = t.Item2 : d.Format = t.Item3
+            d.SuchenErsetzen = "" : d.ColumnIDVerbindungView = ""
+            lst.Add(d)
+        Next
+        m.GetField("lngCachedSchnittstellenID", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, 79L)
+        LstSaveFinal.Clear() : LstSaveErrors.Clear() : ClearDictionaries() : Meldungen.Clear()
+
+        FillDictionarys(79, {"KFZ-1", "19AB26"}, Nothing)
+        SaveValues(79, "Test", Nothing)
+        ClearDictionaries()
+
+        Assert.Single(Meldungen)
+        Assert.Equal(Meldungen, LstSaveErrors)
+        Assert.Empty(LstSaveFinal)
+    End Sub
 End Class
