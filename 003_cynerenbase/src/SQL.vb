@@ -93,7 +93,7 @@ Public Class SQL
 
         Using SQLcmd As New SqlClient.SqlCommand(SQL, SQLConn)
             Using dr As SqlClient.SqlDataReader = SQLcmd.ExecuteReader()
-                If dr.Read Then
+                If dr.Read AndAlso Not IsDBNull(dr("Max")) Then
                     Return CType(dr("Max"), Long)
                 End If
             End Using

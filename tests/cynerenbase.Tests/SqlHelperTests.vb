@@ -34,6 +34,7 @@ Public Class SqlHelperTests
     Public Sub WriteAndReadRows()
         Using c = Conn(open:=True)
             ExecuteSQLString("CREATE TABLE tblTestRows (ID int IDENTITY(1,1) PRIMARY KEY, Name nvarchar(50), Menge int, Datum datetime)", c)
+            Assert.Equal(0L, GetMaxID("tblTestRows", "ID", c)) ' MAX of an empty table is NULL
             InsertInto("tblTestRows", New Dictionary(Of String, String) From {{"Name", "N'Müller'"}, {"Menge", "3"}, {"Datum", "'20260301'"}}, c)
             Dim id As Long = InsertIntoWithResult("tblTestRows", New Dictionary(Of String, String) From {{"Name", "'Schmidt'"}, {"Menge", "5"}}, c)
             Assert.Equal(2L, id)
