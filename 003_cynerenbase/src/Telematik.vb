@@ -762,7 +762,7 @@ Public Class Telematik
         If dblPufferMeter > 0 Then
             ' Both updates write the same value and differ only in MaxKM. Rows with NULL MaxKM
             ' match neither.
-            sql = "UPDATE tblTelePOI SET tblTelePOI.PufferMeter = " & dblPufferMeter & ""
+            sql = "UPDATE tblTelePOI SET tblTelePOI.PufferMeter = " & dblPufferMeter.ToString(Globalization.CultureInfo.InvariantCulture) & ""
             sql &= " WHERE (((tblTelePOI.MaxKM)>=80))"
             If Not boolOverwrite Then
                 sql &= " AND (PufferMeter is null or PufferMeter=0)"
@@ -772,7 +772,7 @@ Public Class Telematik
             End If
             ExecuteSQLString(sql, Conn_SQL, 0, Nothing)
 
-            sql = "UPDATE tblTelePOI SET tblTelePOI.PufferMeter = " & dblPufferMeter & ""
+            sql = "UPDATE tblTelePOI SET tblTelePOI.PufferMeter = " & dblPufferMeter.ToString(Globalization.CultureInfo.InvariantCulture) & ""
             sql &= " WHERE (((tblTelePOI.MaxKM)<80))"
             If Not boolOverwrite Then
                 sql &= " AND (PufferMeter is null or PufferMeter=0)"

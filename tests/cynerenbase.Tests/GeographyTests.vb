@@ -50,6 +50,21 @@ Public Class GeographyTests
     End Sub
 
     <Fact>
+    Public Sub Puffer_mit_Nachkommastelle_unter_deutschem_Zahlenformat()
+        Dim kultur = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Using c = Conn()
+                Wert(c, "INSERT INTO tblTelePOI (TelePOIID, POIName, POITypID, geomString, MaxKM) VALUES (@p0, N'K 13', 1, @p1, 50)", 7102, "3000" & "11.50|48.20|11.51|48.20|")
+                Telematik.UpdateGeography(c, True, 2.2, 7102)
+                Assert.Equal(2.2, Wert(c, "SELECT PufferMeter FROM tblTelePOI WHERE TelePOIID = @p0", 7102))
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = kultur
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Nur_verkehrt_umlaufende_Polygone_werden_gewendet()
         Using c = Conn()
             ' counter-clockwise round a small square, as SQL Server wants it; clockwise it encloses the rest of the earth
