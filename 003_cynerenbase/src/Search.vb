@@ -174,7 +174,7 @@ Public Class Search
                 strSearchString = Replace(strSearchString, ".", "")
                 Dim fromDateYear As New Date(Now.Year, CInt(strSearchString), 1)
                 Dim toDateYear As New Date(Now.Year, CInt(strSearchString), Date.DaysInMonth(fromDateYear.Year, fromDateYear.Month))
-                strRESClause = "[COL]" & " >= #" & fromDateYear.ToString("MM/dd/yyyy") & "#" & " and " & "[COL]" & " <= #" & toDateYear.ToString("MM/dd/yyyy") & "# "
+                strRESClause = "[COL]" & " >= #" & fromDateYear.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#" & " and " & "[COL]" & " <= #" & toDateYear.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "# "
                 Return strRESClause
             ElseIf Regex.Match(strSearchString, strRegexMonthOpt).Success Then '12 12.
                 ' "12" or "12." means day 12 of the current month, returned as a plain date string
@@ -195,7 +195,7 @@ Public Class Search
                     Dim fromDate As New Date(CInt(Split(strSearchString, ".")(1)), CInt(Split(strSearchString, ".")(0)), 1)
                     Dim toDate As New Date(CInt(Split(strSearchString, ".")(1)), CInt(Split(strSearchString, ".")(0)), Date.DaysInMonth(fromDate.Year, fromDate.Month))
 
-                    strRESClause = "[COL]" & " >= #" & fromDate.ToString("MM/dd/yyyy") & "#" & " and " & "[COL]" & " <= #" & toDate.ToString("MM/dd/yyyy") & "# "
+                    strRESClause = "[COL]" & " >= #" & fromDate.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#" & " and " & "[COL]" & " <= #" & toDate.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "# "
                     Return strRESClause
 
                 ElseIf Regex.Match(strSearchString, strRegexMonth).Success Then ' 02.21
@@ -207,7 +207,7 @@ Public Class Search
                 ElseIf Regex.Match(strSearchString, strRegexYear).Success Then
                     Dim fromDate As New Date(CInt(strSearchString), 1, 1)
                     Dim toDate As New Date(CInt(strSearchString), 12, 31)
-                    strRESClause = "[COL]" & " >= #" & fromDate.ToString("MM/dd/yyyy") & "#" & " and " & "[COL]" & " <= #" & toDate.ToString("MM/dd/yyyy") & "# "
+                    strRESClause = "[COL]" & " >= #" & fromDate.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#" & " and " & "[COL]" & " <= #" & toDate.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "# "
 
                 End If
             End If

@@ -61,6 +61,17 @@ Public Class CynerenBaseTests
     End Sub
 
     <Fact>
+    Public Sub Datumskuerzel_ergibt_Zeilenfilter_mit_Schraegstrichen_unter_deutscher_Kultur()
+        Dim kultur = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.Equal("[COL] >= #03/01/2022# and [COL] <= #03/31/2022# ", Search.SearchDateSpecial("03.2022"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = kultur
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Lizenzpruefung_lehnt_ohne_hinterlegten_Schluessel_ab()
         ' The typed keys are not trusted: without the machine's key in tblsFehler (here: no
         ' database at all) the check fails.
