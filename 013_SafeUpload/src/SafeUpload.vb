@@ -629,7 +629,7 @@ Public Class SafeUpload
                     If dictSettings("Protocol") = "SFTP" Then strFileNames = ListFromServer("up", strFtpBasePath & "Upload", excp)
 
                     .Open(getSessionOptions())
-                    .PutFiles(strUploadDirectory, strFtpBasePath & "Upload/", True, Nothing)
+                    .PutFiles(strUploadDirectory, strFtpBasePath & "Upload/", True, Nothing).Check()
                     If boolAbort = True Then
                         If ftpSession.FileExists(strFtpBasePath & "Upload/" & strUploadFolder) Then
                             ftpSession.RemoveFiles(strFtpBasePath & "Upload/" & strUploadFolder)

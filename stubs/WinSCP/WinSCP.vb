@@ -41,7 +41,19 @@ End Class
 Public Class TransferOptions
 End Class
 
+''' <summary>As in WinSCP: a file that fails to transfer is kept in Failures, not thrown; Check throws the first.</summary>
 Public Class TransferOperationResult
+    Public ReadOnly Property Failures As New List(Of Exception)
+
+    Public ReadOnly Property IsSuccess As Boolean
+        Get
+            Return Failures.Count = 0
+        End Get
+    End Property
+
+    Public Sub Check()
+        If Not IsSuccess Then Throw Failures(0)
+    End Sub
 End Class
 
 Public Class RemoteDirectoryInfo
@@ -151,6 +163,11 @@ Public NotInheritable Class Session
                 ftp.Connect()
             End If
             Return New TransferOperationResult()
+        Catch ex As Exception
+            ' The batch stops at the failed file, which is reported in the result; the local files stay.
+            Dim result As New TransferOperationResult()
+            result.Failures.Add(ex)
+            Return result
         End Try
         If remove Then
             If Directory.Exists(strSource) Then Directory.Delete(strSource, True) Else File.Delete(strSource)

@@ -106,4 +106,30 @@ Partial Public Class SafeUploadTests
                          Assert.Empty(Directory.GetFileSystemEntries(Path.Combine(strRoot, "httpdocs", "CynerenFTP", "Datenbanken_SafeUpload")))
                      End Sub)
     End Sub
+
+    <Fact>
+    Public Sub Upload_AFileThatFailsToTransferIsReportedAsAnError()
+        Dim strLocal = Path.Combine(NewFolder(), "Tester_2")
+        Directory.CreateDirectory(strLocal)
+        File.WriteAllText(Path.Combine(strLocal, "Protokoll.txt"), "Name: Tester")
+        File.WriteAllBytes(Path.Combine(strLocal, "a.7z.cyneren"), New Byte(999) {})
+        MitFtpServer(Sub(frm, strRoot)
+                         ' The server cannot store a.7z.cyneren: a folder of that name stands in its place.
+                         Directory.CreateDirectory(Path.Combine(strRoot, "httpdocs", "CynerenFTP", "Upload", "Tester_2", "a.7z.cyneren"))
+                         Dim t = GetType(Global.SafeUpload.SafeUpload)
+                         t.GetField("strUploadDirectory", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, strLocal & "\")
+                         t.GetField("strUploadFolder", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, "Tester_2")
+                         t.GetField("strSpecialText", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, "Dateien hochladen (100%)")
+                         Dim upload As New Thread(Sub() t.GetMethod("WinSCPUpload", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)) With {.IsBackground = True}
+                         upload.Start()
+                         Dim Meldungen As New List(Of String)
+                         Dim intWarten = 0
+                         Do Until upload.Join(100) OrElse intWarten > 600
+                             MeldungenSchliessen(frm, Meldungen) ' the error box waits on the upload thread
+                             intWarten += 1
+                         Loop
+                         Assert.StartsWith("Fehler beim Übertragen der Daten.", Meldungen.Single())
+                         Assert.True(CBool(t.GetField("boolError", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)))
+                     End Sub)
+    End Sub
 End Class
