@@ -126,10 +126,11 @@ Public Class Page_EditTables
     Private Sub Fill_DG(strSQL As String, lstHeader As List(Of String))
 
         ' A fresh DataGrid is built for every table, so columns and handlers from the previous
-        ' table are not carried over; its search boxes and sort headers are emptied likewise.
+        ' table are not carried over; its search boxes, sort headers and search filter are emptied likewise.
         brdList.Child = Nothing
         SP_Search.Children.Clear()
         lstSearchFields.Clear()
+        ViewRowFilter = ""
 
         DG = New DataGrid With {
         .Background = clsThememanager.Default_WhiteSmoke,

@@ -26,7 +26,7 @@ Public Class TabellenBearbeitenTests
     End Sub
 
     ''' <summary>Two saves in one opening both store; the next table chosen gets a search row of its own columns only,
-    ''' and its search boxes filter it.</summary>
+    ''' its headers sort it and its search boxes filter it.</summary>
     <Fact>
     Public Sub Wert_aendern_und_speichern()
         Using conn = Verbinden(Db)
@@ -48,6 +48,9 @@ Public Class TabellenBearbeitenTests
             Dim Spalten = CType(Maske.DG.ItemsSource, DataView).Table.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName)
             Assert.Contains("Kennzeichen", Spalten)
             Assert.Equal(Spalten, Koepfe().Select(Function(k) CType(k.Children(0), TextBlock).Text))
+            ' a header clicked before any search sorts all rows; the first table's search (on Einheit) is not kept
+            Aufruf(Maske, "OrderGrid", Koepfe().Single(Function(k) CType(k.Children(0), TextBlock).Text = "Kennzeichen"), Nothing)
+            Assert.Contains("Radlader 3", Maske.DG.Items.Cast(Of DataRowView).Select(Function(r) r("Kennzeichen").ToString()))
             Suche("Kennzeichen").Text = "bagger"
             Assert.Equal("Bagger 8", Maske.DG.Items.Cast(Of DataRowView).Single()("Kennzeichen"))
         End Using
