@@ -106,6 +106,8 @@ Partial Public Class clsDynamicAdminFunctions
         SetLoadingMainWindowMini(True, "Typen werden umgewandelt...")
 
         Dim strSql As String
+        ' The errors of the column adds and of the fill, shown instead of the success message.
+        Dim strError As String = ""
         ' One connection serves every step. Each statement has its own Try so that a failing step
         ' does not stop the ones after it.
         Using sqlConnectionDataTypeDelete As SqlConnection = SQL.MakeNewSQLConnection(Mod_Funktionen.strActServer, Mod_Funktionen.strActDatabase, Mod_Funktionen.strActSQLUser, Mod_Funktionen.strActSQLPassword, 100, True)
@@ -148,7 +150,8 @@ Partial Public Class clsDynamicAdminFunctions
                 Using SqlCommandPOIGeoAdd As SqlCommand = New SqlCommand(strSql, sqlConnectionDataTypeDelete)
                     SqlCommandPOIGeoAdd.ExecuteNonQuery()
                 End Using
-            Catch
+            Catch ex As Exception
+                strError &= ex.Message & vbCrLf
             End Try
 
             Try
@@ -156,7 +159,8 @@ Partial Public Class clsDynamicAdminFunctions
                 Using SqlCommandPOIGeoAreaAdd As SqlCommand = New SqlCommand(strSql, sqlConnectionDataTypeDelete)
                     SqlCommandPOIGeoAreaAdd.ExecuteNonQuery()
                 End Using
-            Catch
+            Catch ex As Exception
+                strError &= ex.Message & vbCrLf
             End Try
 
             Try
@@ -164,14 +168,16 @@ Partial Public Class clsDynamicAdminFunctions
                 Using SqlCommandNKGeoAdd As SqlCommand = New SqlCommand(strSql, sqlConnectionDataTypeDelete)
                     SqlCommandNKGeoAdd.ExecuteNonQuery()
                 End Using
-            Catch
+            Catch ex As Exception
+                strError &= ex.Message & vbCrLf
             End Try
             Try
                 strSql = "ALTER TABLE [dbo].[tbl NK Abschnitte] ADD [NKGeographyArea] GEOGRAPHY"
                 Using SqlCommandNKGeoAreaAdd As SqlCommand = New SqlCommand(strSql, sqlConnectionDataTypeDelete)
                     SqlCommandNKGeoAreaAdd.ExecuteNonQuery()
                 End Using
-            Catch
+            Catch ex As Exception
+                strError &= ex.Message & vbCrLf
             End Try
 
             Try
@@ -186,11 +192,16 @@ Partial Public Class clsDynamicAdminFunctions
                 ' This runs last, after the columns are recreated and tblBUVersion is emptied.
                 ' Until then the recreated columns hold NULL in every row.
                 SQL.ExecuteSQLString("EXECUTE [fillGeography]", sqlConnectionDataTypeDelete, 100)
-            Catch
+            Catch ex As Exception
+                strError &= ex.Message & vbCrLf
             End Try
         End Using
 
         SetLoadingMainWindowMini(False, "Daten werden geladen...")
+        If Len(strError) > 0 Then
+            MsgBox(strError)
+            Exit Sub
+        End If
 
         Dim blnReturn As Boolean = Await Mod_Funktionen.ShowMessageBox(Mod_Funktionen.CurrentWindow, "Funktion ausgeführt", "Die Funktion wurde erfolgreich ausgeführt", "Ok", "")
     End Sub

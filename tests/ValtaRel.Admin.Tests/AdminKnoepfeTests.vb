@@ -1,6 +1,6 @@
 ' The admin buttons of Einstellungen pressed as Page_MainSettings.ExecuteAdminCommand presses them: the method that
 ' Base.db's tblDBAdminCommands names for the button, called on 011's clsDynamicAdminFunctions (compiled here), on rows
-' the test made. Each runs to its closing message: Indizes reorganisieren (2), Geotyp reparieren (17), POI-Polygone
+' the test made. Each runs to its closing message: Indizes reorganisieren (2), Geotyp reparieren (17; a failed fill shows its error instead), POI-Polygone
 ' reparieren (20: a clockwise ring comes back counter-clockwise), Bilder verkleinern (16, in the folder the dialog gives).
 Imports System.Drawing
 
@@ -40,6 +40,11 @@ Public Class AdminKnoepfeTests
             Assert.Equal(0, Zeilen(conn, "SELECT * FROM tblBUVersion"))
             Assert.Equal(48.0, CDbl(Lies(conn, "SELECT GeographyPoint.Lat FROM tblTeleGPS").Rows(0)(0)))
             Assert.Equal(0, Zeilen(conn, "SELECT NKGeography, NKGeographyArea FROM [tbl NK Abschnitte]"))
+            ' a point whose latitude lies beyond 90 degrees: fillGeography fails, and that is shown instead of the success
+            Lies(conn, "INSERT INTO tblTeleGPS (TeleEinsatzID, X, Y) VALUES (2, 600000000, 66000000)")
+            Meldungen.Clear()
+            Druecken(17)
+            Assert.StartsWith("Fehler bei der SQL-Ausführung", Meldungen.Last)
         End Using
     End Sub
 
