@@ -415,7 +415,10 @@ Public Class UC_EditTableValues
         If Me.ShowOnlyNew = True Then
             RefreshSingleFlexiColumn()
             Try
-                DicMainPages(lngActDBObjectID).SetLastID(conn)
+                ' conn is disposed above; the page reads the new ID on a connection of its own.
+                Using connLastID As SqlConnection = MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True)
+                    DicMainPages(lngActDBObjectID).SetLastID(connLastID)
+                End Using
             Catch ex As Exception
             End Try
             ShowStatusInfo("Gespeichert", "Green")
