@@ -366,9 +366,8 @@ Public Class UC_Statistik
                         If drSource(ColumnName_ID).ToString = strID Then
                             strID = drSource(ColumnName_ID).ToString
                             strAxislabels = CutTitle(drSource(ColumnName_AxisLabels).ToString)
-                            ' A database NULL turns into an empty string here, and CDbl throws an
-                            ' InvalidCastException on an empty string.
-                            list.Add(CDbl(drSource(ColumnName_AxisValues).ToString))
+                            ' A database NULL turns into an empty string here, which Nz makes 0.
+                            list.Add(Functions.Nz(drSource(ColumnName_AxisValues).ToString, 0))
                             listAxislabels.Add(strAxislabels)
                         Else
                             ' The ID has changed, so the finished group becomes one series. Its
@@ -468,8 +467,8 @@ Public Class UC_Statistik
                         CartesianChart.Visibility = Visibility.Collapsed
                     Else
                         CartesianAxisY.LabelFormatter = formatter
+                        CartesianAxisX.Labels?.Clear()
                         CartesianAxisX.Labels = listAxislabels
-                        CartesianAxisX.Labels.Clear()
                         CartesianChart.Series = seriesCollection
                         CartesianChart.Visibility = Visibility.Visible
                         PieChart.Visibility = Visibility.Collapsed

@@ -1,6 +1,6 @@
 ' Sachbearbeiter (DBObjectID 72, Flexi source 17) and Leistungsbereiche (DBObjectID 20, Flexi source 8) with the
 ' statements their pages build: a new record, the check refusing an emptied name, a change, the delete; a new
-' performance area numbered by the procedure, a ProbNr change handed on to the recorded work.
+' performance area numbered by the procedure, a ProbNr change handed on to the recorded work; the page's activity chart.
 Public Class SachbearbeiterTests
     Implements IClassFixture(Of SqlServerFixture)
 
@@ -77,6 +77,21 @@ Public Class LeistungsbereicheTests
             @leistBeValuesToUpdate = @valToUpdate, @userID  = " & lngActUserID, conn)(0)))
             Assert.Equal(120, CInt(Wert("SELECT ProbNr FROM [tbl Nachkalkulation]", conn)))
             Assert.Equal(120, CInt(Zeile(Tabelle(8, "LBID", conn), "LBID", ID)("ProbNr")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Taetigkeitendiagramm_mit_leerem_Wert_zeigt_Saeulen_und_Beschriftungen()
+        ' the page's activity chart (UC_Statistik, type 1 as SetStatistik_Summe calls it): a NULL count counts 0, and
+        ' the X axis keeps one label per row
+        Verbinden(Db).Dispose()
+        Using Folge As New Dispatcherfolge
+            Dim Chart As New UC_Statistik
+            Chart.SetStatistik("SELECT N'Mähen' AS Tätigkeit, NULL AS Anzahl UNION ALL SELECT N'Mähen', 3 UNION ALL SELECT N'Streuen', 2", "Tätigkeit", "Tätigkeit", "Anzahl", 1, "", 2, True)
+            Folge.Abarbeiten()
+            Assert.Equal(2, Chart.CartesianChart.Series.Count)
+            Assert.Equal({0.0, 3.0}, CType(Chart.CartesianChart.Series(0).Values, IEnumerable(Of Double)))
+            Assert.Equal({"Mähen", "Mähen", "Streuen"}, CType(Chart.CartesianAxisX.Labels, IEnumerable(Of String)))
         End Using
     End Sub
 End Class

@@ -171,6 +171,21 @@ Partial Public Class UC_Statistik_LineChart
     Friend brdNoData As Border
 End Class
 
+' the statistics chart of the pages (Leistungsbereiche, Material, Lieferanten), which runs its statement (SetStatistik)
+Partial Public Class UC_Statistik
+    Inherits UserControl
+    Private Sub InitializeComponent()
+        XamlStandIn.Load(Me, "UC_Statistik.xaml")
+    End Sub
+    Friend TeBloChartTitle As TextBlock
+    Friend CartesianChart As CartesianChart
+    Friend PieChart As PieChart
+    Friend CartesianAxisX, CartesianAxisY, PieAxisX, PieAxisY As Axis
+    Friend DDB_EditSeries As MahApps.Metro.Controls.DropDownButton
+    Friend MI_SeriesLine, MI_SeriesPie As MenuItem
+    Friend brdNoData, brdLoading As Border
+End Class
+
 Partial Public Class MainPage_Personaldaten
     Public Sub InitializeComponent() Implements System.Windows.Markup.IComponentConnector.InitializeComponent
         XamlStandIn.Load(Me, "MainPage_Personaldaten.xaml")

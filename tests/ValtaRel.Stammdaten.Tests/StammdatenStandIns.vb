@@ -321,11 +321,6 @@ Public Class UC_Aufträge
     Public Sub SearchAuftraege(ParamArray a() As Object)
     End Sub
 End Class
-Public Class UC_Statistik
-    Inherits UserControl
-    Public Sub SetStatistik(ParamArray a() As Object)
-    End Sub
-End Class
 Public Class UC_FlexiMini
 
     Inherits UserControl

@@ -964,6 +964,8 @@ Namespace Global.LiveCharts.Wpf
         Public ReadOnly Property AxisX As New List(Of Axis)
         Public ReadOnly Property AxisY As New List(Of Axis)
     End Class
+    Public Class PieChart : Inherits CartesianChart : End Class
+    Public Class PieSeries : Inherits LineSeries : End Class
 End Namespace
 
 Namespace Global.MahApps.Metro.Controls.Dialogs
@@ -1005,6 +1007,9 @@ Namespace Global.cyneren.base
 
         Public Shared Function GetReverseColor(backBrush As Object, Optional dblBrightness As Double = 0.55) As Object
             Return backBrush
+        End Function
+        Public Shared Function GetAuftragsColors(Status As String, Optional ClientID As Long = 0, Optional Conn_SQL As Object = Nothing) As Object
+            Return New System.Windows.Media.SolidColorBrush
         End Function
         ''' <summary>As 003's: an Access colour number (0x00BBGGRR) as "#RRGGBB" (003's class can't load here: its brushes).</summary>
         Public Shared Function GetHexFromAccess(accessColor As Integer) As String
