@@ -367,8 +367,8 @@ Partial Public Class MainPage_Kataster
                 End If
             End If
         Else
-            ' This path always opens the subpage as a save without findings.
-            boolSaveWithoutFeststellung = True
+            ' Only pending check changes lead here, so the subpage opens for a save with findings.
+            boolSaveWithoutFeststellung = False
             SwitchLockScreen(strActModul, "/ValtaRel;component/Module/Kataster/SubPage_Kataster_Neu.xaml", True)
         End If
     End Sub

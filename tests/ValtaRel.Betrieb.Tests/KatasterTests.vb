@@ -1,6 +1,7 @@
 ' Kataster (the Betrieb menu's "Kataster-Baum"): the page finds its menu entry and register by that name and
 ' takes the columns of the register's grid table into the grid (CreateFlexiEinträge, MainPage_Kataster.FlexiEintraege.xaml.vb);
-' its Excel template import (ModExcel.ReadKatasterExcelvorlage) makes the template's objects.
+' its Excel template import (ModExcel.ReadKatasterExcelvorlage) makes the template's objects; its save (Save_Data) of
+' pending check changes with a changed header opens the new-entry subpage for a save with findings.
 Imports System.Data.SQLite
 Imports System.IO
 
@@ -76,5 +77,17 @@ Public Class KatasterTests
         DicMainPages.Remove(1542)
         File.Delete(Vorlage)
         Assert.Equal({"5", "6"}, Abfrage("SELECT externObjectID FROM dbo.tblObject WHERE ObjectKatasterID = @k ORDER BY ObjectID", "@k", k).AsEnumerable().Select(Function(r) CStr(r(0))))
+    End Sub
+
+    ''' <summary>Save_Data with pending check changes and a changed header opens the new-entry subpage for a save with
+    ''' the findings, not as a save without findings.</summary>
+    <Fact>
+    Public Sub Speichern_mit_Kopfdaten_und_Pruefaenderungen_oeffnet_Speichern_mit_Feststellung()
+        Dim p As New MainPage_Kataster With {.boolChangeKopfdaten = True}
+        p.DicCheckChanges.Add(11, "Wahr")
+        lstLockScreens.Clear()
+        p.Save_Data(Nothing, Nothing)
+        Assert.Equal({"/ValtaRel;component/Module/Kataster/SubPage_Kataster_Neu.xaml"}, lstLockScreens)
+        Assert.False(p.boolSaveWithoutFeststellung)
     End Sub
 End Class

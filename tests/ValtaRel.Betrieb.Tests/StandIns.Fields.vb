@@ -526,12 +526,28 @@ Partial Public Class MainPage_Aufmassübersicht
 End Class
 
 ' MainPage_Kataster: only its register's short name (MainPage_Kataster.Seite.xaml.vb) for CreateFlexiEinträge, and
-' its register and own-number setting (MainPage_Kataster.xaml.vb) for ModExcel's template import
+' its register and own-number setting (MainPage_Kataster.xaml.vb) for ModExcel's template import; for Save_Data
+' (MainPage_Kataster.Speichern.xaml.vb) the pending check changes, the header flag and what the save touches
 Partial Public Class MainPage_Kataster
     Inherits Page
     Public strActKatasterShortName As String
     Public ActObjectKatasterID, ActObjectKatasterStandardID As Long
     Public boolUseOwnObjectID As Boolean
+    Public DicCheckChanges As New Dictionary(Of Long, String)
+    Public boolChangeKopfdaten, boolSaveWithoutFeststellung As Boolean
+    Public MainPagePropertys, ObjOwnObjectID, SP_GPSString, txtGPSString, txtExternObjectID, txtLaengengrad, txtBreitengrad,
+        txtKM, txtE, txtN, cboObjektart, cboAbschnitt, datLetztesKontrolldatum, datNaechstesKontrolldatum As Object
+    Public lngActGeneration As Long
+    Public UC_Map As New UC_Map
+    Public Sub ShowSaveButton(Show As Boolean)
+    End Sub
+    Private Sub SetLoadingKatasterFields(Show As Boolean)
+    End Sub
+    Public Sub ReloadKataster(sender As Object, e As EventArgs)
+    End Sub
+    Private Function GetOldMarkerArt() As Long
+        Return 0
+    End Function
 End Class
 
 Partial Public Class MainPage_Unfaelle

@@ -33,6 +33,9 @@ Partial Public Class UC_Map
     Public myMapView As Object
     Public brdMapSettings, brdMap, brd_SketchSave, btnSketchSave_Save As Object
     Public boolUseSketchEditor As Boolean
+    Public boolShowAllObjects As Boolean
+    Public MySceneView As Object
+    Public DicKatasterGeoDaten, DicKatasterObjektArten As New Dictionary(Of Long, String)
     Public Sub SetUCMap_Loading(b As Boolean)
     End Sub
     Public Sub FillList_XY(ParamArray a() As Object)
