@@ -145,7 +145,7 @@ Public Class MainPage_Ressourcenmanager2
         @strHerkunft = 'Freie_Lagerausgabe',
         @dateDatum = '" & FormatDateToSQLDate(Datum) & "',
         @intClientID = " & lngActClientID & ",
-        @dblBuchMenge = " & Menge & ",
+        @dblBuchMenge = " & Menge.ToString(Globalization.CultureInfo.InvariantCulture) & ",
         @nurPreisErmittlung = 1,
         @intUserID = " & lngActUserID & ",
         @intBuchPK = 0,

@@ -798,6 +798,10 @@ public sealed partial class Session : IDisposable
             ExecuteBatchInner(sql, w, new Frame { InProc = true });
             return;
         }
+        // a positional argument after a named one is refused, as SQL Server refuses it
+        for (int i = 1; i < e.Args.Count; i++)
+            if (e.Args[i].name == null && e.Args[i - 1].name != null)
+                throw new TsqlException(119, $"Must pass parameter number {i + 1} and subsequent parameters as '@name = value'. After the form '@name = value' has been used, all subsequent parameters must be passed in the form '@name = value'.", 15);
         var args = new List<(string name, object value, bool output)>();
         foreach (var (name, expr, output) in e.Args)
         {

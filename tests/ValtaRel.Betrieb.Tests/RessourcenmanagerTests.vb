@@ -72,6 +72,8 @@ Public Class RessourcenmanagerTests
         Dim p As New MainPage_Ressourcenmanager2
         Assert.Equal(10.0, CDbl(Rufe(p, "GetMatEPreis", "Splitt", #1/15/2026#, 3.0)))
         Assert.Equal(12.5, CDbl(Rufe(p, "GetMatEPreis", "Splitt", #2/15/2026#, 3.0)))
+        ' a fractional quantity, as typed under the German culture
+        Assert.Equal(12.5, CDbl(Rufe(p, "GetMatEPreis", "Splitt", #2/15/2026#, 2.5)))
     End Sub
 
     ''' <summary>A material on a store place of the client for the year (what the page's material list shows).</summary>
