@@ -20,13 +20,13 @@ Public Class Page_Memo
 		If e.NewValue Then
 
 			Try
+				UC_Textbox.Content.children(0).text = objMemo.text
 
 				' The title is the first child of the StackPanel three levels above objMemo. If
-				' the layout differs, the empty Catch leaves the title and text as they were.
+				' the layout differs, the empty Catch leaves the title as it was.
 				Dim UCTextTitle As UC_TextblockTitle = DirectCast(objMemo.parent.parent.parent, StackPanel).Children(0)
 
 				TeBloTitle.Text = UCTextTitle.UC_Text
-				UC_Textbox.Content.children(0).text = objMemo.text
 			Catch ex As Exception
 
 			End Try

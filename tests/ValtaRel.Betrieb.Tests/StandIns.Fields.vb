@@ -978,3 +978,14 @@ Partial Public Class Page_RenameMedia
     Friend UC_Dateiname As Object
     Friend btnSave As Object
 End Class
+
+Partial Public Class Page_Memo
+    Inherits Page
+    Public Sub New()
+        XamlStandIn.Load(Me, "page_memo.xaml")
+    End Sub
+    Friend Grid_Page As Object
+    Friend TeBloTitle As Object
+    Friend UC_Textbox As Object
+    Friend btnSave As Object
+End Class
