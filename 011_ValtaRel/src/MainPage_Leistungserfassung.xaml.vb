@@ -121,8 +121,13 @@ Public Class MainPage_Leistungserfassung
     End Sub
 
     'HOME--> save db object ==========================
-    Private Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
-        SaveWithoutLockScreen()
+    Private Async Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
+        ' A save that throws (e.g. no connection to the server) is reported as not saved.
+        Try
+            Await SaveWithoutLockScreen()
+        Catch ex As Exception
+            ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2)
+        End Try
     End Sub
 
     'HOME --> ROWCHANGE IN FLEXI =============================================================================
@@ -782,6 +787,14 @@ Public Class MainPage_Leistungserfassung
         SQLConn.Close()
         SQLConn.Dispose()
 
+        ' Nothing saved: edit mode and the pending changes stay, and save-and-next keeps the input.
+        If lngActID <= 0 Then
+            ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2)
+            strCheckBeforeSave = "save_abort"
+            MainPagePropertys.boolSaveAndNext = False
+            Exit Function
+        End If
+
         ' On save-and-next, the entries from SetFields_NoticeLockFields become the new change
         ' list, so they count as pending changes for the next record. A plain save empties the
         ' list.
@@ -796,7 +809,7 @@ Public Class MainPage_Leistungserfassung
             MainPagePropertys.lstCheckChanges.Clear()
         End If
 
-        ' Reached after every save that passed the check, whether or not SaveData reported an ID.
+        ' Reached only after a save that SaveData reported with an ID.
         MainPagePropertys.boolNew = False
         SetFields_LockVisibility(Visibility.Collapsed, Me)
 

@@ -159,8 +159,13 @@ Public Class MainPage_Orte
     End Sub
 
 
-    Private Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
-        SaveWithoutLockScreen()
+    Private Async Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
+        ' A save that throws (e.g. no connection to the server) is reported as not saved.
+        Try
+            Await SaveWithoutLockScreen()
+        Catch ex As Exception
+            ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
+        End Try
     End Sub
 
 
@@ -411,7 +416,14 @@ Public Class MainPage_Orte
             Next
 
             UC_IsDeleted.Content.children(0).text = "1"
-            BtnSave_Click(Nothing, Nothing)
+            Try
+                Await SaveWithoutLockScreen()
+            Catch ex As Exception
+                ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
+                Exit Sub
+            End Try
+            ' A save that stopped or stored nothing leaves the records on the Merkliste.
+            If Len(strCheckBeforeSave) > 0 Then Exit Sub
 
             For i As Integer = 0 To lstIDs.Count - 1
                 If MainPagePropertys.lstMerkliste.Contains(lstIDs(i)) Then
@@ -457,8 +469,8 @@ Public Class MainPage_Orte
 
     ''' <summary>
     ''' Validates, checks for duplicate names, composes the derived name fields, then saves. On a
-    ''' validation error, a duplicate or a rejected mass change it returns early with
-    ''' strCheckBeforeSave non-empty.
+    ''' validation error, a duplicate, a rejected mass change or a save that stored nothing it
+    ''' returns early with strCheckBeforeSave non-empty.
     ''' </summary>
     Private Async Function SaveWithoutLockScreen() As Task
 
@@ -533,6 +545,14 @@ Public Class MainPage_Orte
             Save_txt_Straße.Text = Save_cbo_Klasse.Text
 
             Dim lngNewID As Long = SaveData(strSaveTablename, MainPagePropertys.strTableIDField, MainPagePropertys.lngActID, MainPagePropertys.boolNew, MainPagePropertys.boolCopy, MainPagePropertys.lngAreaID, MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, SQLConn, True)
+
+            ' Nothing saved: edit mode and the pending changes stay, and save-and-next keeps the input.
+            If lngNewID <= 0 Then
+                ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
+                strCheckBeforeSave = "save_abort"
+                MainPagePropertys.boolSaveAndNext = False
+                Exit Function
+            End If
 
             ' For save-and-next, the change list is refilled with what SetFields_NoticeLockFields
             ' returns instead of being emptied.

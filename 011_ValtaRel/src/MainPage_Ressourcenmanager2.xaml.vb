@@ -274,7 +274,7 @@ Public Class MainPage_Ressourcenmanager2
         End If
     End Sub
 
-    Private Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
+    Private Async Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
         'save flexi data
         'Alle Felder vom ControlType TextBox, UC_CheckBox, UC_Textblock und UC_Combobox prüfen ob sich geändert
         'haben. Hat sich einer geändert, in Sammelstring schreiben. Bei Save in Datenbank speichern
@@ -282,7 +282,12 @@ Public Class MainPage_Ressourcenmanager2
 
         If boolShowLockScreen = False Then
 
-            SaveWithoutLockScreen()
+            ' A save that throws (e.g. no connection to the server) is reported as not saved.
+            Try
+                Await SaveWithoutLockScreen()
+            Catch ex As Exception
+                ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
+            End Try
 
         Else
             MainPagePropertys.boolNew = False
@@ -812,8 +817,8 @@ Public Class MainPage_Ressourcenmanager2
         boolDontCheckMaterialMenge = True
         Await SaveWithoutLockScreen()
 
-        ' Non-empty means validation failed or the unit price was rejected. The entered values
-        ' then stay in the form for correction.
+        ' Non-empty means validation failed, the unit price was rejected or nothing was saved. The
+        ' entered values then stay in the form for correction.
         If Len(strCheckBeforeSave) > 0 Then
             Exit Sub
         End If
@@ -897,6 +902,14 @@ Public Class MainPage_Ressourcenmanager2
         SQLConn.Dispose()
 
         SetStatistik()
+
+        ' Nothing saved: edit mode and the pending changes stay, and save-and-next keeps the input.
+        If lngSaved <= 0 Then
+            ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
+            strCheckBeforeSave = "save_abort"
+            MainPagePropertys.boolSaveAndNext = False
+            Exit Function
+        End If
 
         If MainPagePropertys.boolSaveAndNext = True Then
             ' With save and next, the fields returned by SetFields_NoticeLockFields stay in the

@@ -179,8 +179,13 @@ Public Class MainPage_Unfaelle : Inherits Page
 
 #Region "Flexi"
 
-    Private Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
-        SaveWithoutLockScreen()
+    Private Async Sub BtnSave_Click(sender As Object, e As RoutedEventArgs)
+        ' A save that throws (e.g. no connection to the server) is reported as not saved.
+        Try
+            Await SaveWithoutLockScreen()
+        Catch ex As Exception
+            ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
+        End Try
     End Sub
 
     Private Async Sub BtnAbort_Click(sender As Object, e As RoutedEventArgs)
@@ -196,8 +201,8 @@ Public Class MainPage_Unfaelle : Inherits Page
         Await SaveWithoutLockScreen()
         ' Also after a refused save, so that a later plain save is no save-and-next.
         boolSaveAndNext = False
-        ' An empty check result means the save passed validation. On failure the form stays as it
-        ' is, with the user's input.
+        ' An empty check result means the record passed validation and was saved. On failure the
+        ' form stays as it is, with the user's input.
         If Len(strCheckBeforeSave) = 0 Then
             SetFields_ToNew(Me, False, Nothing, MTC, DGFlexi)
             ShowPageSaveButton(True, Me, False, btnAbort, btnSave, btnNew, btnSaveAndNext, UC_Flexi, 0)
@@ -211,6 +216,13 @@ Public Class MainPage_Unfaelle : Inherits Page
         Else
             Using SQLConn As SqlConnection = cyneren.base.SQL.MakeNewSQLConnection(strActServer, strActDatabase, strActSQLUser, strActSQLPassword, 5, True, True, Nothing, -1)
                 Dim lngSavedID As Long = SaveData(strSaveTablename, MainPagePropertys.strTableIDField, MainPagePropertys.lngActID, boolNew, boolCopy, MainPagePropertys.lngAreaID, MainPagePropertys.lstCheckChanges, strActModul, lngActSourceID, lngActDBObjectID, False, True, SQLConn, True)
+                ' Nothing saved: edit mode and the pending changes stay, and save-and-next keeps the input.
+                If lngSavedID <= 0 Then
+                    ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
+                    strCheckBeforeSave = "save_abort"
+                    boolSaveAndNext = False
+                    Exit Function
+                End If
                 If boolSaveAndNext Then
                     ' For save-and-next, the change list is refilled with the locked fields
                     ' instead of being left empty, so those entries carry over into the next new
@@ -226,8 +238,7 @@ Public Class MainPage_Unfaelle : Inherits Page
                 boolNew = False
                 SetFields_LockVisibility(Visibility.Collapsed, Me)
                 ShowPageSaveButton(False, Me, False, btnAbort, btnSave, btnNew, btnSaveAndNext, UC_Flexi, 0)
-                ' The change list was already cleared and edit mode left above, so a failed save
-                ' (ID of 0 or less) only shows up as this red status message.
+                ' A failed save (ID of 0 or less) has already returned above with edit mode kept.
                 If lngSavedID > 0 Then
                     ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)
                 Else

@@ -94,6 +94,23 @@ Public Class LeistungserfassungTests
         Assert.Empty(lstMessages)
     End Sub
 
+    ''' <summary>A save that stores nothing (the date cleared: SaveData reads no date and gives no ID) keeps the report in
+    ''' editing with its changes pending, and save-and-next then keeps the input.</summary>
+    <Fact>
+    Public Sub Nicht_gespeicherter_Tagesbericht_bleibt_in_Bearbeitung()
+        Dim c = NeuerMandant()
+        Dim s = Stammdaten(c)
+        Zeile("dbo.tblFieldValue", "Group", "Wetter", "ClientID", c, "FieldIdentity", 1, "FieldValue", "Nebel")
+        TBSave(c, s.Pers, s.FuG, 2, 0)
+        Dim p = Seite(Of MainPage_Leistungserfassung)()
+        Innen(p.UC_Datum).SelectedDate = Nothing
+        Innen(p.UC_Wetter).SelectedIndex = 0
+        Rufe(p, "SaveWithoutLockScreen")
+        Assert.Equal({"Datensatz nicht gespeichert!", "2", "Visible"}, {lstStatusInfos.Last(), CStr(p.MainPagePropertys.lstCheckChanges.Count), p.btnSave.Visibility.ToString})
+        Rufe(p, "btnSaveAndNext_Click", Nothing, Nothing)
+        Assert.Equal({"", "Nebel"}, {Innen(p.UC_Datum).Text, Innen(p.UC_Wetter).Text})
+    End Sub
+
     <Fact>
     Public Sub Fehlzeit_des_Planers_mit_Stunden_und_der_Fahrzeugbericht_des_Tages_bleibt()
         Dim c = NeuerMandant()

@@ -115,6 +115,19 @@ Public Class RessourcenmanagerTests
         Assert.Empty(lstMessages)
     End Sub
 
+    ''' <summary>"Speichern" of an issue whose unit price was emptied: the save's price check throws on the empty text, and
+    ''' the page reports the record as not saved.</summary>
+    <Fact>
+    Public Sub Speichern_ohne_Einzelpreis_meldet_nicht_gespeichert()
+        NeuerMandant()
+        Lagermaterial("Splitt", 10D)
+        Ausgabe("Splitt", #2/10/2026#, 1)
+        Dim p As New MainPage_Ressourcenmanager2
+        Innen(p.UC_EPreis).Text = ""
+        Rufe(p, "BtnSave_Click", Nothing, Nothing)
+        Assert.Equal("Datensatz nicht gespeichert!", lstStatusInfos.LastOrDefault())
+    End Sub
+
     <Fact>
     Public Sub Fahrzeug_fuer_externen_Auftrag_mit_Externpreis()
         Dim c = NeuerMandant()

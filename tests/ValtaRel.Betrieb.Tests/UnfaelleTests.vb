@@ -60,4 +60,16 @@ Public Class UnfaelleTests
         Assert.Equal({"P1", "05.03.2026"}, {CStr(neu.Rows(0)(0)), CDate(neu.Rows(0)(1)).ToString("dd.MM.yyyy")})
         Assert.Contains("Datensatz gespeichert", lstStatusInfos)
     End Sub
+
+    ''' <summary>A save that stores nothing (the date cleared: SaveData reads no date and gives no ID) keeps the accident in
+    ''' editing, its change pending.</summary>
+    <Fact>
+    Public Sub Nicht_gespeicherter_Unfall_bleibt_in_Bearbeitung()
+        Dim c = NeuerMandant()
+        Zeile("dbo.tblAuftragserinnerung", "ClientID", c, "Auftrag", "Auffahrunfall", "AuftrUnterscheid", 1, "MerkDatum", #3/2/2026#)
+        Dim p As New MainPage_Unfaelle
+        Innen(p.UC_Datum).SelectedDate = Nothing
+        Rufe(p, "BtnSave_Click", Nothing, Nothing)
+        Assert.Equal({"Datensatz nicht gespeichert!", "1", "Visible"}, {lstStatusInfos.Last(), CStr(p.MainPagePropertys.lstCheckChanges.Count), p.btnSave.Visibility.ToString})
+    End Sub
 End Class

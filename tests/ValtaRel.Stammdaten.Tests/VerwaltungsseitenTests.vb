@@ -216,6 +216,23 @@ Public Class VerwaltungsseitenTests
         End Using
     End Sub
 
+    ''' <summary>Orte's "Deaktivieren" of a section whose save is refused (its NK-Abschnitt, a mandatory field, empty): the
+    ''' section stays active and on the Merkliste.</summary>
+    <Fact>
+    Public Sub Orte_nicht_gespeicherte_Deaktivierung_laesst_die_Merkliste()
+        Using conn = Verbinden(Db)
+            Dim ID As Long = Wert("INSERT INTO [tbl NK Abschnitte] (ClientID, Klasse, Zwischen, Abschnitt) VALUES (@C, N'L', N'1', N'L 1  '); SELECT SCOPE_IDENTITY()", conn, "@C", Mandant)
+            Dim Maske = Seite(Of MainPage_Orte)(conn)
+            Maske.UC_Flexi.SetFocusonID(ID)
+            Maske.MainPagePropertys.lstMerkliste.Add(ID)
+            Meldungen.Clear()
+            Aufruf(Maske, "DeleteFlexiRow")
+            Assert.StartsWith("Eingabefelder, die mit einem roten * markiert sind", Meldungen.Last())
+            Assert.Equal({ID}, Maske.MainPagePropertys.lstMerkliste)
+            Assert.False(CBool(Wert("SELECT IsDeleted FROM [tbl NK Abschnitte] WHERE NKAbschnittID = @I", conn, "@I", ID)))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub Kreditorenrechnungen()
         Using conn = Verbinden(Db)
