@@ -45,14 +45,8 @@ End Class
 Public Class TransferOperationResult
     Public ReadOnly Property Failures As New List(Of Exception)
 
-    Public ReadOnly Property IsSuccess As Boolean
-        Get
-            Return Failures.Count = 0
-        End Get
-    End Property
-
     Public Sub Check()
-        If Not IsSuccess Then Throw Failures(0)
+        If Failures.Count > 0 Then Throw Failures(0)
     End Sub
 End Class
 
