@@ -72,6 +72,8 @@ Public Class RessourcenmanagerTests
         Dim p As New MainPage_Ressourcenmanager2
         Assert.Equal(10.0, CDbl(Rufe(p, "GetMatEPreis", "Splitt", #1/15/2026#, 3.0)))
         Assert.Equal(12.5, CDbl(Rufe(p, "GetMatEPreis", "Splitt", #2/15/2026#, 3.0)))
+        ' a fractional quantity, as typed under the German culture
+        Assert.Equal(12.5, CDbl(Rufe(p, "GetMatEPreis", "Splitt", #2/15/2026#, 2.5)))
     End Sub
 
     ''' <summary>A material on a store place of the client for the year (what the page's material list shows).</summary>
@@ -111,6 +113,19 @@ Public Class RessourcenmanagerTests
         Assert.Equal({3.0, 10.0, CDbl(lager)}, {CDbl(neu(0)), CDbl(neu(1)), CDbl(neu(2))})
         Assert.Equal(Today, CDate(neu(3)))
         Assert.Empty(lstMessages)
+    End Sub
+
+    ''' <summary>"Speichern" of an issue whose unit price was emptied: the save's price check throws on the empty text, and
+    ''' the page reports the record as not saved.</summary>
+    <Fact>
+    Public Sub Speichern_ohne_Einzelpreis_meldet_nicht_gespeichert()
+        NeuerMandant()
+        Lagermaterial("Splitt", 10D)
+        Ausgabe("Splitt", #2/10/2026#, 1)
+        Dim p As New MainPage_Ressourcenmanager2
+        Innen(p.UC_EPreis).Text = ""
+        Rufe(p, "BtnSave_Click", Nothing, Nothing)
+        Assert.Equal("Datensatz nicht gespeichert!", lstStatusInfos.LastOrDefault())
     End Sub
 
     <Fact>
