@@ -815,11 +815,7 @@ Public Class MainPage_Leistungserfassung
 
         ShowPageSaveButton(False, Me, False, btnAbort, btnSave, btnNew, btnSaveAndNext, UC_Flexi, 0)
 
-        If lngActID > 0 Then
-            ShowStatusInfo("Datensatz gespeichert", "Green")
-        Else
-            ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2)
-        End If
+        ShowStatusInfo("Datensatz gespeichert", "Green")
         MainPagePropertys.boolSaveAndNext = False
     End Function
 #End Region

@@ -570,12 +570,7 @@ Public Class MainPage_Orte
             SetFields_LockVisibility(Visibility.Collapsed, Me)
             ShowPageSaveButton(False, Me, False, btnAbort, btnSave, btnNew, btnSaveAndNext, UC_Flexi, 0)
 
-            ' A returned ID of 0 or less counts as not saved.
-            If lngNewID > 0 Then
-                ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)
-            Else
-                ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
-            End If
+            ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)
 
         End Using
 

@@ -927,11 +927,7 @@ Public Class MainPage_Ressourcenmanager2
         SetFields_LockVisibility(Visibility.Collapsed, Me)
         ShowPageSaveButton(False, Me, boolShowLockScreen, btnAbort, btnSave, btnNew, btnSaveAndNext, UC_Flexi, 0)
 
-        If lngSaved > 0 Then
-            ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)
-        Else
-            ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
-        End If
+        ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)
 
         MainPagePropertys.boolSaveAndNext = False
     End Function

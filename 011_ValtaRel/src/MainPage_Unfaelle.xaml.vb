@@ -238,12 +238,7 @@ Public Class MainPage_Unfaelle : Inherits Page
                 boolNew = False
                 SetFields_LockVisibility(Visibility.Collapsed, Me)
                 ShowPageSaveButton(False, Me, False, btnAbort, btnSave, btnNew, btnSaveAndNext, UC_Flexi, 0)
-                ' A failed save (ID of 0 or less) has already returned above with edit mode kept.
-                If lngSavedID > 0 Then
-                    ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)
-                Else
-                    ShowStatusInfo("Datensatz nicht gespeichert!", "Red", 2, False)
-                End If
+                ShowStatusInfo("Datensatz gespeichert", "Green", 1, False)
             End Using
             boolSaveAndNext = False
         End If
